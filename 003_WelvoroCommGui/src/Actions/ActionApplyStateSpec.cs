@@ -1,0 +1,6 @@
+namespace Welvoro.Comm.Gui.Actions
+{
+    public class ActionApplyStateSpec : ActionPathPropertyApply
+    {
+    }
+}

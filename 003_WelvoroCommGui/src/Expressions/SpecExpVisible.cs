@@ -1,0 +1,18 @@
+namespace Welvoro.Comm.Gui.Expressions
+{
+    using Base;
+    using Context;
+    using Extensions;
+
+
+    /// <summary>
+    /// Evaluates to the Visible flag of ViewSpec; ViewSpec must be assigned before Execute.
+    /// </summary>
+    public class SpecExpVisible : SpecExpGroup
+    {
+        [StateProperty(FieldTypes.OperatorText)]
+        public override string OperatorText => "IsVisible";
+
+        public override object Execute(ICommContext context) => ViewSpec.Visible;
+    }
+}

@@ -1,0 +1,183 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Specs;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.Comm.Extensions;
+using Welvoro.Comm.Converters;
+using Welvoro.Comm.Converters.UtilityTypes;
+using Welvoro.Comm.Utils;
+
+namespace Welvoro.Comm.Gui.Extensions
+{
+    public class GuiSpecSystem : PluginableSystem, IGuiSpecSystem
+    {
+        public GuiSpecSystem()
+        {
+        }
+
+        private bool m_autogenerateLayout = true;
+        /// <summary>
+        /// The accesser of the property AutoGenerate.
+        /// </summary>
+        [StatePropertyAttribute(FieldTypes.Bool)]
+		[System.ComponentModel.Category("GuiSpecSystem"),
+        System.ComponentModel.Description("True, if want to autogenerate layout")]
+        public virtual bool AutoGenerate
+		{
+			get {return this.m_autogenerateLayout;}
+			set {this.m_autogenerateLayout = value;}
+		}
+
+        private ControlTargets m_controlTarget;
+        /// <summary>
+        /// The accesser of the property ControlTarget.
+        /// </summary>
+        public virtual ControlTargets ControlTarget
+        {
+            get { return this.m_controlTarget; }
+            set { this.m_controlTarget = value; }
+        }
+
+
+        protected RootNodeViewSpec m_viewSpec;
+        /// <summary>
+        /// The root is created on first read, so any lifecycle method or search run before a root
+        /// is assigned builds and adds a default one. Assigning a root removes the previous one
+        /// from this system and renames the new one to "RootSpec", whatever name it had.
+        /// </summary>
+        public virtual RootNodeViewSpec Root
+        {
+            get
+            {
+                if (m_viewSpec==null)
+                {
+                    m_viewSpec = getNewRootNode(CurrentContext);
+                    Add(m_viewSpec);
+                }
+                return m_viewSpec;
+            }
+            set 
+            {
+                if (m_viewSpec != null)
+                {
+                    Remove(m_viewSpec);
+                }
+                m_viewSpec = value;
+                Add(m_viewSpec);
+                m_viewSpec.Name = "RootSpec";
+            }
+        }
+
+
+        /// <summary>
+        /// Returns a new root that has not been added yet; the Root getter adds it.
+        /// </summary>
+        protected RootNodeViewSpec getNewRootNode(ICommContext context)
+        {
+            RootNodeViewSpec root = new RootNodeViewSpec() { Name = "RootSpec" };
+            return root;
+        }
+
+        /// <summary>
+        /// Clears each spec's GuiChildLayouts and links every child back to its parent under "Gui
+        /// Layout Hierarchy", recursing once per level of nesting.
+        /// </summary>
+        protected void rebuildView(IViewSpec parent)
+        {
+            parent.GuiChildLayouts = string.Empty;
+            foreach (IViewSpec child in parent.GetCommChildren<IViewSpec>(false))
+            {
+                child.SetSideParent("Gui Layout Hierarchy", parent);
+                rebuildView(child);
+            }
+        }
+
+        #region Launchable Methods
+
+
+        [LaunchableMethodAttribute("System")]
+        public override void InitializeSystem(ICommContext context)
+        {
+            base.InitializeSystem(context);
+        }
+
+        [LaunchableMethodAttribute("System")]
+        public override void CloseSystem(ICommContext context)
+        {
+            // The root is prepared for close-out before CloseOut runs.
+            Root.PrepareForCloseOut(context);
+            Root.CloseOut(context);
+        }
+
+        [LaunchableMethodAttribute("System")]
+        public virtual void Refresh(ICommContext context)
+        {
+            // Refresh does nothing while AutoGenerate is false.
+            if (m_autogenerateLayout)
+            {
+                rebuildView(this.Root);
+            }
+        }
+
+        [LaunchableMethodAttribute("System")]
+        public virtual void Setup( ICommContext context)
+        {
+            // Setup builds, then initializes, then updates the root spec.
+            Root.BuildSpec(context);
+            Root.InitializeSpec(context);
+            Root.UpdateSpec(context);
+        }
+
+        [LaunchableMethodAttribute("System")]
+        public virtual void Build(ICommContext context)
+        {
+            Root.Rebuild(context);
+        }
+
+        [LaunchableMethodAttribute("System")]
+        public virtual void FinalInitialize( ICommContext context)
+        {
+            Root.InitializeControl(context);
+        }
+
+
+        [LaunchableMethodAttribute("System")]
+        public override void Play( ICommContext context)
+        {
+            Root.ReadyForUserInput(context);
+            Root.Play(context);
+        }
+
+        [LaunchableMethodAttribute("System")]
+        public virtual void ApplyDefaults( ICommContext context)
+        {
+            // Events are detached while the root is reset and its values refreshed, and reattached
+            // before layout runs.
+            Root.DetachEvents(context);
+            Root.Reset(context);
+            Root.RefreshValues(context);
+            Root.ReadyForUserInput(context);
+            Root.AttachEvents(context);
+            Root.PerformLayout(context);
+        }
+
+        [LaunchableMethodAttribute("System")]
+        public virtual void ApplyState( ICommContext context)
+        {
+            Root.ApplyValues(context);
+        }
+
+        #endregion
+
+        /// <summary>
+        /// Searches start at the root, which creates it if none exists yet.
+        /// </summary>
+        protected override ICommBase getSearchStart()
+        {
+            return this.Root;
+        }
+    }
+}

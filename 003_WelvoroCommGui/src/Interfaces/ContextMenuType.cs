@@ -1,0 +1,9 @@
+namespace Welvoro.Comm.Gui.Interfaces {
+	/// <summary>
+	/// Where a context menu is placed.
+	/// </summary>
+	public enum ContextMenuType {
+		DynamicPosition,
+		StaticPosition,
+	}
+}

@@ -1,0 +1,46 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Gui.Actions;
+using Welvoro.Comm.Serialization;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace Welvoro.Comm.Gui.Triggers
+{
+    /// <summary>
+    /// Matches "ApplyValues" commands aimed at this trigger's parent and passes them on to its
+    /// child commands.
+    /// </summary>
+    public class ApplyValuesTrigger: ActionPathPropertyApply
+    {
+        #region Constructor
+        public ApplyValuesTrigger()
+        {
+
+            CommandKey = "ApplyValues";
+        }
+        #endregion Constructor
+
+        #region Overrides
+        public override bool IsMatch(CommandEventArgs args)
+        {
+            // First() throws when ResolveTargets yields nothing, so a command with no resolved
+            // target fails here instead of returning false.
+            return (args.ResolveTargets().First() == Parent && args.CommandName == CommandKey);
+        }
+        /// <summary>
+        /// Overrides the base run step, so the children are run in place of the base apply
+        /// behaviour.
+        /// </summary>
+        protected override void run(ICommBase sender, CommandEventArgs args)
+        {
+            IEnumerable<ICommandBase> children = GetCommChildren<ICommandBase>();
+            foreach (ICommandBase child in children)
+            {
+                child.Run(sender, args);
+            }
+        }
+        #endregion Overrides
+    }
+}

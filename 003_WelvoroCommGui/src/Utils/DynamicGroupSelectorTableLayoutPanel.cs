@@ -1,0 +1,19 @@
+using System.Windows.Forms;
+using Welvoro.Comm.ClassSupport;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.Comm.Gui.Windows;
+
+namespace Welvoro.Comm.Gui.Utils
+{
+    /// <summary>
+    /// Adds no behaviour of its own beyond TableLayoutPanel.
+    /// </summary>
+    public class DynamicGroupSelectorTableLayoutPanel : TableLayoutPanel
+    {
+        public DynamicGroupSelectorTableLayoutPanel()
+            : base()
+        {
+        }
+    }
+}

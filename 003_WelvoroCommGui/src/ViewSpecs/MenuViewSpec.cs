@@ -1,0 +1,27 @@
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Interfaces;
+using Welvoro.Comm.Specs;
+using Welvoro.Comm.Messaging;
+using Welvoro.Comm.Utils;
+using Welvoro.Comm.Stats;
+using Welvoro.Comm.Extensions;
+
+using Welvoro.Comm.Messaging.Base;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Base;
+
+using Welvoro.Comm.Gui.Interfaces;
+
+namespace Welvoro.Comm.Gui.ViewSpecs {
+    /// <summary>
+    /// Group node whose control type marks it as a menu holding menu items.
+    /// </summary>
+    public class MenuViewSpec : GroupViewSpec {
+
+        public MenuViewSpec() : base(){
+            m_type = Welvoro.Comm.Gui.Interfaces.ControlTypes.Menu;
+        }
+
+    }
+}

@@ -1,0 +1,36 @@
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Expression;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Specs;
+using Welvoro.Comm.Exceptions;
+
+namespace Welvoro.Comm.Gui.ViewSpecs
+{
+    /// <summary>
+    /// The root of the view tree, which also handles its own events.
+    /// </summary>
+    public class RootNodeViewSpec : NodeViewSpec
+    {
+        public RootNodeViewSpec()
+        {
+            m_type = ControlTypes.RootContainer;
+        }
+
+        /// <summary>
+        /// This method initializes the spec by attaching handlers as necessary.
+        /// </summary>
+        [LaunchableMethod("RootSpec")]
+        public override void InitializeSpec(Welvoro.Comm.Context.ICommContext context, bool recurse)
+        {
+            ((SpecBase)this).initializeSpec(context);
+            // Initialization goes straight to the SpecBase version, then the root adds itself as a
+            // handler, and then the base initializes all children no matter what recurse is.
+            AddEventHandler(this);
+
+            base.InitializeSpec(context, true);
+        }
+    }
+}

@@ -1,0 +1,20 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Specs;
+using Welvoro.Comm.Gui.Interfaces;
+
+namespace Welvoro.Comm.Gui.ViewSpecs
+{
+  /// <summary>
+  /// A node view spec that only sets its control type to StatusStrip.
+  /// </summary>
+  public class StatusStripViewSpec : NodeViewSpec
+  {
+    public StatusStripViewSpec()
+      : base()
+    {
+      m_type = ControlTypes.StatusStrip;
+    }
+  }
+}

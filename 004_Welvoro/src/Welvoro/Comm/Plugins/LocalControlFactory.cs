@@ -1,0 +1,29 @@
+using Welvoro.Comm.Gui.Interfaces;
+
+namespace Welvoro.Comm.Plugins
+{
+    public class LocalControlFactory : IControlFactory
+    {
+        public IControlProxy GetNewControl(IViewSpec spec)
+        {
+            // A missing SpecSystem falls back to target value 0.
+            ControlTargets controlType = (ControlTargets)(spec.SpecSystem?.ControlTarget ?? 0);
+            IControlProxy control = GetNewControl(spec.ControlType, controlType);
+            // The overload below always returns null, so ViewSpec is never set here.
+            if (control != null)
+            {
+                control.ViewSpec = spec;
+            }
+            return control;
+        }
+        public IControlProxy GetNewControl(ControlTypes controlType, ControlTargets target)
+        {
+            return null;
+        }
+        public IViewSpec GetView(Welvoro.Comm.Base.ICommBase data, IViewSpec parent)
+        {
+            return null;
+        }
+    }
+
+}

@@ -1,0 +1,3 @@
+Module AppDirModule
+    Public AppDir As String
+End Module

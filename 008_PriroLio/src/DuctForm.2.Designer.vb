@@ -1,0 +1,53 @@
+Partial Class DuctForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents btnGuideMe As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnApply As System.Windows.Forms.Button
+    Friend WithEvents grbDuctSpeci As System.Windows.Forms.GroupBox
+    Friend WithEvents tabDuct As System.Windows.Forms.TabControl
+    Friend WithEvents tabMainDuct As System.Windows.Forms.TabPage
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txtStartYforMain As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents lblMainStart As System.Windows.Forms.Label
+    Friend WithEvents DGVMainDuct As System.Windows.Forms.DataGridView
+    Friend WithEvents txtStartXforMain As System.Windows.Forms.TextBox
+    Friend WithEvents lblMainhgh As System.Windows.Forms.Label
+    Friend WithEvents txtMainHeight As System.Windows.Forms.TextBox
+    Friend WithEvents lblMainWid As System.Windows.Forms.Label
+    Friend WithEvents txtMainWidth As System.Windows.Forms.TextBox
+    Friend WithEvents cmbMainDir As System.Windows.Forms.ComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lblMainLen As System.Windows.Forms.Label
+    Friend WithEvents txtMainLength As System.Windows.Forms.TextBox
+    Friend WithEvents tabSubDuct As System.Windows.Forms.TabPage
+    Friend WithEvents btnDelSubDuct As System.Windows.Forms.Button
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents cmbSubDuct As System.Windows.Forms.ComboBox
+    Friend WithEvents btnCreateSubDuct As System.Windows.Forms.Button
+    Friend WithEvents txtSubDUctCount As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents DGVSubDuct As System.Windows.Forms.DataGridView
+    Friend WithEvents cmbSubDuctDir As System.Windows.Forms.ComboBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents lblSubHgh As System.Windows.Forms.Label
+    Friend WithEvents txtSubDuctHgh As System.Windows.Forms.TextBox
+    Friend WithEvents lblSubWid As System.Windows.Forms.Label
+    Friend WithEvents txtSubDuctWid As System.Windows.Forms.TextBox
+    Friend WithEvents lblSubStart As System.Windows.Forms.Label
+    Friend WithEvents txtStartXOfSubDuct As System.Windows.Forms.TextBox
+    Friend WithEvents lblSubLen As System.Windows.Forms.Label
+    Friend WithEvents txtSubDuctLen As System.Windows.Forms.TextBox
+    Friend WithEvents grbCrack As System.Windows.Forms.GroupBox
+    Friend WithEvents lstDuct As System.Windows.Forms.ListBox
+    Friend WithEvents btnDeleteDuct As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents lstCrack As System.Windows.Forms.ListView
+    Friend WithEvents obType As System.Windows.Forms.ColumnHeader
+    Friend WithEvents btnCreate As System.Windows.Forms.Button
+End Class

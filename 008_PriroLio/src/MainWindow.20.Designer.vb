@@ -1,0 +1,64 @@
+Partial Class MainWindow
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label206 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
+    Friend WithEvents editcrackRemoveExt As System.Windows.Forms.CheckBox
+    Friend WithEvents editVaneCheck As System.Windows.Forms.CheckBox
+    Friend WithEvents editvanecurveflowlabel As System.Windows.Forms.Label
+    Friend WithEvents editVaneCurveFlow As System.Windows.Forms.ComboBox
+
+    Friend WithEvents inOutSpecBttn As System.Windows.Forms.Button
+    Friend WithEvents cracDeletefromLib As System.Windows.Forms.Button
+    Friend WithEvents cracAddtoLib As System.Windows.Forms.Button
+    Friend WithEvents GroupBox6 As System.Windows.Forms.GroupBox
+    Friend WithEvents editCrackCoilStatus As System.Windows.Forms.CheckBox
+    Friend WithEvents editCrackStat As System.Windows.Forms.CheckBox
+    Friend WithEvents editCrackStatus As System.Windows.Forms.ComboBox
+    Friend WithEvents Label112 As System.Windows.Forms.Label
+    Friend WithEvents editfrontflow As System.Windows.Forms.Label
+    Friend WithEvents editfrontflowdir As System.Windows.Forms.ComboBox
+    Friend WithEvents editCrackFlow As System.Windows.Forms.TabPage
+    Friend WithEvents editCrackairflowInput As System.Windows.Forms.TextBox
+    Friend WithEvents editCrackairflowUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents editthermoPanel As System.Windows.Forms.GroupBox
+    Friend WithEvents editthermotempUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents editthermotemp As System.Windows.Forms.TextBox
+    Friend WithEvents Label204 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox8 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label179 As System.Windows.Forms.Label
+    Friend WithEvents editCrackCCspec As System.Windows.Forms.ComboBox
+    Friend WithEvents editCracPerform As System.Windows.Forms.Panel
+    Friend WithEvents editCrackPerformBttn As System.Windows.Forms.Button
+    Friend WithEvents editCrackTempDropPanel As System.Windows.Forms.Panel
+    Friend WithEvents editCrackTempDropUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents editCrackTempDropInput As System.Windows.Forms.TextBox
+    Friend WithEvents Label115 As System.Windows.Forms.Label
+    Friend WithEvents editCrackSupTempPanel As System.Windows.Forms.Panel
+    Friend WithEvents editCrackSupTempUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents editCrackSupTempInput As System.Windows.Forms.TextBox
+    Friend WithEvents Label114 As System.Windows.Forms.Label
+    Friend WithEvents editCrackHeatRejecPanel As System.Windows.Forms.Panel
+    Friend WithEvents Label111 As System.Windows.Forms.Label
+    Friend WithEvents editCrackHeatRejecInput As System.Windows.Forms.TextBox
+    Friend WithEvents editCrackHeatRejecUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents Label113 As System.Windows.Forms.Label
+    Friend WithEvents editdummycrackname As System.Windows.Forms.TextBox
+    Friend WithEvents Label129 As System.Windows.Forms.Label
+    Friend WithEvents editCrackDisplay As System.Windows.Forms.TabPage
+    Friend WithEvents Panel22 As System.Windows.Forms.Panel
+    Friend WithEvents editCrackVisible As System.Windows.Forms.CheckBox
+    Friend WithEvents Panel23 As System.Windows.Forms.Panel
+    Friend WithEvents editCrackFill As System.Windows.Forms.CheckBox
+    Friend WithEvents editCrackColor As System.Windows.Forms.Label
+    Friend WithEvents Label329 As System.Windows.Forms.Label
+    Friend WithEvents editblocklocnew As System.Windows.Forms.ComboBox
+    Friend WithEvents createCRACflowType As System.Windows.Forms.ComboBox
+    Friend WithEvents createFrontflowDir As System.Windows.Forms.ComboBox
+    Friend WithEvents editBlockYDistInputNew As System.Windows.Forms.TextBox
+    Friend WithEvents Dis As System.Windows.Forms.Label
+    Friend WithEvents tileoffsetzunit As System.Windows.Forms.ComboBox
+    Friend WithEvents tileoffsetz As System.Windows.Forms.TextBox
+    Friend WithEvents tileoffsetx As System.Windows.Forms.TextBox
+    Friend WithEvents Label331 As System.Windows.Forms.Label
+End Class

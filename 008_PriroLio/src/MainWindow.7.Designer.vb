@@ -1,0 +1,50 @@
+Partial Class MainWindow
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents fileOpenBttn As System.Windows.Forms.Button
+    Friend WithEvents fileSaveBttn As System.Windows.Forms.Button
+    Friend WithEvents Label70 As System.Windows.Forms.Label
+    Friend WithEvents crackWidth As System.Windows.Forms.TextBox
+    Friend WithEvents fileNew As System.Windows.Forms.Button
+    Friend WithEvents fileHelp As System.Windows.Forms.Button
+    Friend WithEvents createRoom As System.Windows.Forms.Button
+    Friend WithEvents createCrac As System.Windows.Forms.Button
+    Friend WithEvents createRack As System.Windows.Forms.Button
+    Friend WithEvents createBlock As System.Windows.Forms.Button
+    Friend WithEvents createTiles As System.Windows.Forms.Button
+    Friend WithEvents createBaffle As System.Windows.Forms.Button
+    Friend WithEvents creategroupBox As System.Windows.Forms.GroupBox
+    Friend WithEvents roomWidth As System.Windows.Forms.TextBox
+    Friend WithEvents blockLocation As System.Windows.Forms.ComboBox
+    Friend WithEvents blockType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label71 As System.Windows.Forms.Label
+    Friend WithEvents Label72 As System.Windows.Forms.Label
+    Friend WithEvents blockCylPanel As System.Windows.Forms.Panel
+    Friend WithEvents blockCylHgh As System.Windows.Forms.TextBox
+    Friend WithEvents blockCylHghUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents blockXcentUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents blockXCent As System.Windows.Forms.TextBox
+    Friend WithEvents Label140 As System.Windows.Forms.Label
+    Friend WithEvents Label141 As System.Windows.Forms.Label
+    Friend WithEvents blockRadUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents blockRad As System.Windows.Forms.TextBox
+    Friend WithEvents Label142 As System.Windows.Forms.Label
+    Friend WithEvents createBlockFill As System.Windows.Forms.CheckBox
+    Friend WithEvents blockZCentUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents blockZCent As System.Windows.Forms.TextBox
+    Friend WithEvents blockYCentUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents blockYcent As System.Windows.Forms.TextBox
+    Friend WithEvents Label143 As System.Windows.Forms.Label
+    Friend WithEvents editBlockType As System.Windows.Forms.ComboBox
+    Friend WithEvents Label145 As System.Windows.Forms.Label
+    Friend WithEvents editBlockCylPanel As System.Windows.Forms.Panel
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents crackStatus As System.Windows.Forms.ComboBox
+    Friend WithEvents Label42 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
+    Friend WithEvents editroompt As System.Windows.Forms.TextBox
+    Friend WithEvents editroomHgh As System.Windows.Forms.TextBox
+    Friend WithEvents editroomWid As System.Windows.Forms.TextBox
+End Class

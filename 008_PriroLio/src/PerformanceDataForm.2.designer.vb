@@ -1,0 +1,4 @@
+Partial Class PerformanceDataForm
+    Inherits System.Windows.Forms.Form
+
+End Class

@@ -1,0 +1,19 @@
+namespace Welvoro.Comm.Graphics.Geometry
+{
+    public enum ClipType
+    {
+        /// <summary>
+        /// These values say how a placed object's box is adjusted against another object: left
+        /// alone, clipped on the side that moves it least, or clipped on one named side.
+        /// </summary>
+        DontClipOrMove,
+        KeepSize, // We don't care about clipping with another object, keep our own corners and size.
+        ClipAnySide, // We want to clip with the axis that moves us the least.  (find min abs(distance)).
+        ClipPlusX,
+        ClipPlusY,
+        ClipPlusZ,
+        ClipMinusX,
+        ClipMinusY,
+        ClipMinusZ,
+    }
+}

@@ -1,0 +1,16 @@
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.AtomLists;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Collections;
+
+namespace Welvoro.Comm.Graphics.Interfaces
+{
+    /// <summary>
+    /// The box is held as two corner triplets, one for the minimum and one for the maximum.
+    /// </summary>
+    public interface IBoundingBoxComm : IContainerComm
+    {
+        TripletComm MinCorner { get; }
+        TripletComm MaxCorner { get; }
+    }
+}

@@ -1,0 +1,70 @@
+using System.Windows.Forms;
+
+
+using Welvoro.Comm;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Interfaces;
+using Welvoro.Comm.Gui;
+using Welvoro.Comm.Gui.Attributes;
+using Welvoro.Comm.Gui.Exceptions;
+using Welvoro.Comm.Gui.Extensions;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.Specs;
+using Welvoro.Comm.Gui.WinProxy;
+using Welvoro.Comm.Gui.UtilityControls;
+
+namespace Welvoro.Comm.Graphics.WinProxy
+{
+    /// <summary>
+    /// Plain panel container for the graphics module. All layout and child handling comes from
+    /// PanelWinProxy; this class only fixes the capability flags and always reports activation as
+    /// successful.
+    /// </summary>
+    public class GraphicsMainWinProxy : PanelWinProxy
+    {
+        /// <summary>
+        /// Gets a boolean value indicating whether a View object typically supports keyboard events.
+        /// </summary>
+        public override bool HasKeyStrokeEvents { get { return true; } }
+        /// <summary>
+        /// Gets a boolean value indicating whether a View object can have a label.
+        /// </summary>
+        public override bool CanHaveLabel { get { return false; } }
+        /// <summary>
+        /// Gets a boolean value indicating if the View has a visibility property.
+        /// </summary>
+        public override bool HasVisible { get { return true; } }
+        /// <summary>
+        /// Gets a value indicating whether the View has a Enabled property.
+        /// </summary>
+        public override bool HasEnabled { get { return true; } }
+        /// <summary>
+        /// Gets a boolean value indicating if the View has an expanded property.
+        /// </summary>
+        public override bool HasExpanded { get { return false; } }
+        /// <summary>
+        /// Gets a boolean value indicating if the View has a checked property.
+        /// </summary>
+        public override bool HasChecked { get { return false; } }
+        /// <summary>
+        /// Gets a boolean value indicating if the View has a select property.
+        /// </summary>
+        public override bool HasSelected { get { return false; } }
+        /// <summary>
+        /// Gets a boolean value indicating if the View has a font property.
+        /// </summary>
+        public override bool HasTextFont { get { return true; } }
+        /// <summary>
+        /// Gets a boolean value indicating if the View has a text color property.
+        /// </summary>
+        public override bool HasTextColor { get { return true; } }
+
+        // Base overrides 
+
+        /// <summary>
+        /// Activates this view object based on the menu and tab panel entries in the view specification.
+        /// </summary>
+        public override bool ActivateElement() { return true; }
+    }
+}

@@ -1,0 +1,231 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.Comm.Utils;
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Diagnostics;
+using System.Globalization;
+using System.IO;
+using System.Text;
+using System.Windows.Forms;
+
+namespace Welvoro.CoolSim.Commands
+{
+	/// <summary>
+	/// Writes library records to an ASCII CSV file with a header row and opens the file afterwards.
+	/// Subclasses supply the records through getItems; the base returns none, which gives an empty
+	/// header line.
+	/// </summary>
+	public class ExportLibraryCommand : ModelCommand
+	{
+		private string m_libraryName = null;
+
+		private int m_recordStart = 1;
+
+		private int m_maxRecords = 10000;
+
+		private string m_filename = null;
+
+		private bool m_exportRaw = false;
+
+		[StatePropertyAttribute(FieldTypes.String)]
+		[Category("ExportLibraryCommand")]
+		[Description("")]
+		public virtual string LibraryName
+		{
+			get
+			{
+				return m_libraryName;
+			}
+			set
+			{
+				m_libraryName = value;
+			}
+		}
+
+		[StatePropertyAttribute(FieldTypes.Integer)]
+		[Category("ExportLibraryCommand")]
+		[Description("")]
+		public virtual int RecordStart
+		{
+			get
+			{
+				return m_recordStart;
+			}
+			set
+			{
+				m_recordStart = value;
+			}
+		}
+
+		[StatePropertyAttribute(FieldTypes.Integer)]
+		[Category("ExportLibraryCommand")]
+		[Description("")]
+		public virtual int MaxRecords
+		{
+			get
+			{
+				return m_maxRecords;
+			}
+			set
+			{
+				m_maxRecords = value;
+			}
+		}
+
+		[StatePropertyAttribute(FieldTypes.Bool)]
+		[Category("ExportLibraryCommand")]
+		[Description("")]
+		public virtual bool ExportRawData
+		{
+			get
+			{
+				return m_exportRaw;
+			}
+			set
+			{
+				m_exportRaw = value;
+			}
+		}
+
+		[StatePropertyAttribute(FieldTypes.String)]
+		[Category("ExportLibraryCommand")]
+		[Description("")]
+		public virtual string Filename
+		{
+			get
+			{
+				return m_filename;
+			}
+			set
+			{
+				m_filename = value;
+			}
+		}
+
+		public ExportLibraryCommand()
+		{
+			m_commandKey = "ExportLibrary";
+			m_dataArgPropertyNames = "LibraryName,Filename,RecordStart,MaxRecords,ExportRawData";
+			m_filename = "ExportLibrary.csv";
+			m_exportRaw = false;
+		}
+
+		protected override void run(ICommBase sender, CommandEventArgs args)
+		{
+			string exportLocation = getExportLocation(args.Context);
+			Dictionary<string, FieldInfoPacket> dictionary = new Dictionary<string, FieldInfoPacket>();
+			if (string.IsNullOrEmpty(exportLocation))
+			{
+				return;
+			}
+			StreamWriter streamWriter = new StreamWriter(exportLocation, append: false, Encoding.ASCII);
+			List<IDocumentComm> list = getItems(args.Context);
+			List<string> list2 = new List<string>();
+			foreach (IDocumentComm item in list)
+			{
+				list2.Clear();
+				// Names in NonDatabaseFields are left out of the export. A dotted field is also
+				// left out when any leading part of it is listed, so listing "A" hides "A.B.C".
+				list2.AddRange(StringUtilities.SplitByComma(item.NonDatabaseFields));
+				List<FieldInfoPacket> allFieldsAndType = item.GetAllFieldsAndType();
+				foreach (FieldInfoPacket item2 in allFieldsAndType)
+				{
+					// Spaces are removed before matching, so "Inlet Temp" matches a listed
+					// "InletTemp".
+					string text = item2.FieldName.Replace(" ", "");
+					if (text.Contains("."))
+					{
+						List<string> list3 = StringUtilities.SplitByString(text, ".");
+						bool flag = false;
+						while (list3.Count > 0)
+						{
+							if (list2.Contains(StringUtilities.JoinByString(list3, ".")))
+							{
+								flag = true;
+								break;
+							}
+							list3.Remove(list3[list3.Count - 1]);
+						}
+						if (flag)
+						{
+							continue;
+						}
+					}
+					else if (list2.Contains(item2.FieldName) || list2.Contains(item2.FieldName.Replace(" ", "")))
+					{
+						continue;
+					}
+					// Columns are keyed by field name across all items, so a field shared by
+					// several items makes one column and the last item's field info wins.
+					if (dictionary.ContainsKey(item2.FieldName))
+					{
+						dictionary[item2.FieldName] = item2;
+					}
+					else
+					{
+						dictionary.Add(item2.FieldName, item2);
+					}
+				}
+			}
+			// Column order follows the dictionary's key order, and every row is written in that
+			// same order so values line up under the header.
+			streamWriter.WriteLine(StringUtilities.JoinByComma(new List<string>(dictionary.Keys)));
+			List<string> list4 = new List<string>();
+			foreach (IDocumentComm item3 in list)
+			{
+				list4.Clear();
+				foreach (string key in dictionary.Keys)
+				{
+					string formattedPropertyValue = item3.GetFormattedPropertyValue(key, args.Context);
+					// Values of this type that start with "-" are read as DateTime binary form;
+					// when a comma is present, only the part before it is parsed. Text that
+					// doesn't parse is written as it is.
+					if (dictionary[key].FieldType == FieldTypes.DateTimeOffset && formattedPropertyValue.StartsWith("-"))
+					{
+						if (long.TryParse(formattedPropertyValue.Contains(",") ? StringUtilities.SplitByComma(formattedPropertyValue)[0] : formattedPropertyValue, out var result))
+						{
+							DateTime dateTime = DateTime.FromBinary(result);
+							// The date is written in invariant culture with the local time zone id
+							// added, for example "Mon 03 Jun 2024 4:05 PM +10:00" followed by the
+							// id.
+							formattedPropertyValue = $"{dateTime.ToString("ddd dd MMM yyyy h:mm tt zzz", CultureInfo.InvariantCulture)} {TimeZoneInfo.Local.Id}";
+						}
+					}
+					list4.Add(formattedPropertyValue);
+				}
+				streamWriter.WriteLine(StringUtilities.JoinByCommaEncoded(list4));
+			}
+			streamWriter.Close();
+			if (File.Exists(exportLocation))
+			{
+				// Opens the CSV with whichever program Windows has set for the file type.
+				Process.Start(exportLocation);
+			}
+		}
+
+		protected virtual string getExportLocation(ICommContext context)
+		{
+			FileDialogViewSpec obj = new FileDialogViewSpec
+			{
+				DialogType = FileDialogType.SaveFile,
+				FileName = Filename,
+				Filter = "Comma Delimited File|*.csv"
+			};
+			((NodeViewSpec)obj).Activate(context, raiseViewChanged: false);
+			// An empty or null name means the dialog was cancelled, and run stops before creating
+			// any file.
+			return obj.FileName;
+		}
+
+		protected virtual List<IDocumentComm> getItems(ICommContext context)
+		{
+			return new List<IDocumentComm>();
+		}
+	}
+}

@@ -1,0 +1,89 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Collections;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Dialog2;
+using Welvoro.Comm.Dialog2.Controls;
+using Welvoro.Comm.Performance;
+using Welvoro.Comm.Queries;
+using Welvoro.Comm.Utils;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.IO;
+using Welvoro.Comm.LanguageSupport;
+using Welvoro.Comm.Graphics.Interfaces;
+using Welvoro.Comm.GraphicsPackage;
+using Welvoro.Comm.Graphics.Appliances;
+using Welvoro.Comm.Graphics.Geometry;
+using Welvoro.Comm.Graphics.Setup;
+using Welvoro.Comm.AtomLists;
+using Welvoro.CoolSimRSFLib;
+using Welvoro.RSFLib;
+using Welvoro.RSFLib.Utils;
+using RF = Welvoro.RSFLib;
+
+using Welvoro.Comm.Gui;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.Comm.Gui.MenuManagement;
+using Welvoro.Comm.Widgets;
+using RT = Welvoro.Comm.Runtime;
+using System.Windows.Forms;
+using Welvoro.Comm.Base.SummaryECUPdfGenerator;
+using Welvoro.Comm.ExportManager.PdfExport;
+using Welvoro.Comm.ExportManager;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Comms.Mnemonices;
+using Welvoro.CoolSim.Scripting;
+using Welvoro.Comm.CoolSimBase.Help;
+using Welvoro.Comm.CoolSimBase.Mnemonics;
+using Welvoro.Comm.CoreParser;
+using Welvoro.CoolSim.Comms.Graphics;
+using Welvoro.Comm.CoolSimBase.MenuAndViewSpec;
+using Welvoro.Comm.CoolSimBase.Dialogs;
+using Welvoro.CoolSimRSFLib.Validation;
+using Welvoro.CoolSim.Comms.Outputs;
+using Welvoro.CoolSim.Forms;
+using Welvoro.CoolSimCommands;
+using Welvoro.CoolSim.Comms.DataCenter;
+
+namespace Welvoro.CoolSim.Commands
+{
+  /// <summary>
+  /// Open AHU Editor Command
+  /// </summary>
+  public class OpenAHUEditorCommand : ModelCommand
+  {
+    #region Ctor
+    /// <summary>
+    /// Constructor
+    /// </summary>
+    public OpenAHUEditorCommand()
+    {
+      // Key under which this command is registered and fired; it must match the key used by menus
+      // and callers.
+      this.CommandKey = "OpenAHUEditor";
+      // DataPath is filled from the "TargetPaths" data argument and names the unit to edit.
+      this.m_dataArgPropertyNames = "TargetPaths";
+    }
+    #endregion Ctor
+
+    #region Methods
+    /// <summary>
+    /// Runs the Open AHU Editor Command
+    /// </summary> 
+    protected override void run(ICommBase sender, CommandEventArgs args)
+    {
+      IGeometryComm m_target;
+      // A null result is not checked here, so it is stored as is and reaches the editor.
+      m_target = ((ICommBase)args.Context.CurrentDocument).FindObject<IGeometryComm>(DataPath, args.Context);
+      // Must be added before the editor is built, because the editor receives this context and the
+      // unit is stored under "SelectedCRAC".
+      args.Context.AddDataItem("SelectedCRAC", m_target);
+      // The editor is created again on every run, so each run opens a fresh instance with no
+      // shared state.
+      AHUEditor ae = new AHUEditor(args.Context);
+      ae.Load();
+    }
+    #endregion Methods
+  }
+}

@@ -1,0 +1,43 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.CoolSim.Comms;
+using Welvoro.Comm.Graphics.Interfaces;
+
+
+namespace Welvoro.CoolSim.Commands
+{
+    public class ResetBaffleCommand : ModelCommand
+    {
+        #region ICommBase Members
+        public ResetBaffleCommand()
+        {
+            CommandKey = "ResetBaffle";
+            m_dataArgPropertyNames = "TargetPaths";
+        }     
+
+        /// <summary>
+        /// Does nothing when the target path doesn't resolve to a Baffle.
+        /// </summary>
+        protected override void run(ICommBase sender, CommandEventArgs args)
+        {
+            IGeometryComm w = args.Context.CurrentDocument.FindObject<IGeometryComm>(DataPath, args.Context);
+            if (w is Baffle)
+            {
+                Baffle b = w  as Baffle;
+                // Sets the rotation back to 0, clears the chosen rotation edge and its highlight,
+                // then redraws the baffle.
+                b.UpdateRotation(0, args.Context);
+                b.HighlightRotationEdge = false;
+                b.RotationEdge = BaffleEdge.Unknown_Edge;
+                b.Invalidate();
+                ((GeometryComm)b).RefreshObject(args.Context);
+
+            }
+        }
+
+
+        #endregion
+    }
+}

@@ -1,0 +1,3 @@
+namespace Welvoro.CoolSim.Forms.Models
+{
+}

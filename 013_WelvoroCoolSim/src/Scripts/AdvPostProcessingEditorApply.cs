@@ -1,0 +1,44 @@
+using System.Windows.Forms;
+
+using Welvoro;
+using Welvoro.RSF;
+using Welvoro.RSF.Base;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Gui.Base;
+using Welvoro.Comm.Utils;
+using Welvoro.Comm.Repo;
+using Welvoro.Comm.Repo.Base;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Graphics.Interfaces;
+using Welvoro.Comm.Graphics;
+using Welvoro.CoolSim.Scripts;
+
+namespace Welvoro.CoolSim.Scripts
+{
+    [CompiledScriptAttribute("AdvPostProcessingEditorApply")]
+    public class AdvPostProcessingEditorApply:CompiledScriptEntry
+    {
+        public override bool CanRun(ICommContext context)
+        {
+            dynamic obj = null;
+            // res marks rejection; once set it stays true, and the result is its negation.
+            bool res = false;
+            dynamic ruleActionObj = context.GetDataItem("RuleAction");
+            // A missing or non-string RuleAction also counts as not ApplyValues and rejects.
+            if (!Equals(ruleActionObj, "ApplyValues"))
+                res = true;
+            obj = context.GetObject("Target");
+            if ((!res && !CommFactory.IsOfType(obj.GetType(), "EditorViewSpec")))
+                res = true;
+            // The front copy is fetched even after an earlier rejection, so Target must always
+            // answer GetGuiAid.
+            IGuiSetupAid guiAid = obj.GetGuiAid();
+            obj = guiAid.GetFrontCopy(context);
+            // This checks the front copy, not Target itself.
+            if ((!res && !CommFactory.IsOfType(obj.GetType(), "AdvPostProcessingComm")))
+                res = true;
+            return !res;
+        }
+    }
+}

@@ -1,0 +1,14 @@
+using Welvoro.Comm.Utils;
+namespace Welvoro.CoolSim.Scripts
+{
+[CompiledScript("BlockEditorApply")]
+public partial class BlockEditorApply : CompiledScriptEntry
+    {
+        /// <summary>
+        /// Public and parameterless, and it does no setup of its own.
+        /// </summary>
+        public BlockEditorApply()
+        {
+        }
+    }
+}

@@ -1,0 +1,47 @@
+#region
+
+using Welvoro.Comm;
+using Welvoro.Comm.Adapters;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Constructs;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Enums;
+using Welvoro.Comm.FileSystem;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Interfaces;
+using Welvoro.Comm.ScriptAPI;
+using Welvoro.Comm.Utils;
+using Welvoro.Graphics.Interfaces;
+using Microsoft.CSharp.RuntimeBinder;
+
+#endregion
+
+namespace Welvoro.CoolSim.Scripts
+{
+    [CompiledScript("BlockEditorApply")]
+    public class BlockEditorApply : CompiledScriptEntry
+    {
+        public override bool CanRun(ICommContext context)
+        {
+            // Despite its name, a true value here means the action is refused; each check only
+            // sets it, and CanRun returns its negation.
+            var applyValues = false;
+            dynamic rule = context.GetDataItem("RuleAction");
+            // A missing or null rule, or any value other than "ApplyValues", refuses the action.
+            if (!Equals(rule, "ApplyValues")) applyValues = true;
+
+            dynamic filter = context.GetObject("Target");
+
+            if (!applyValues && !CommFactory.IsOfType(filter.GetType(),
+                "EditorViewSpec")) applyValues = true;
+
+            // This runs for every target, even one already refused above.
+            dynamic gui = ((IGuiSetupAid)filter.GetGuiAid()).GetFrontCopy(context);
+
+            if (!applyValues && CommFactory.IsOfType(gui.GetType(),
+                "PDU")) applyValues = true;
+
+            return !applyValues;
+        }
+    }
+}

@@ -1,0 +1,102 @@
+using Welvoro.Comm;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Data;
+using Welvoro.Comm.Db;
+using Welvoro.Comm.Gui.Controls;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.Widgets;
+using Welvoro.Comm.Gui.Widgets.Panels;
+using Welvoro.Comm.Model;
+using Welvoro.Comm.Object;
+using Welvoro.Comm.Security;
+using Welvoro.Comm.Service;
+using Welvoro.Comm.Utils;
+
+namespace Welvoro.CoolSim.Scripts {
+  /// <summary>
+  /// Runs when validating and before Commit of a block edit.
+  /// Purpose: replaces the original of a new block with a copy of the edited data in GUI level.
+  /// </summary>
+  [CompiledScript("BlockEditorBeforeCommit")]
+  public class BlockEditorBeforeCommit : CompiledScriptEntry {
+    public override bool CanRun(ICommContext context) {
+      var result = false;
+      dynamic action = context.GetDataItem("RuleAction");
+      // A non-null result means skip: the script runs only when all three checks leave it false,
+      // i.e. a BeforeCommit action on an EditorViewSpec target whose front copy is not a PDU.
+      if (!Equals(action, "BeforeCommit")) {
+        result = true;
+      }
+
+      dynamic target = context.GetObject("Target");
+      if (!result && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
+        result = true;
+      }
+
+      // Evaluated even when result is already true, so the target must always offer a GUI aid
+      // here.
+      dynamic targetEntryGui = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+      if (!result && CommFactory.IsOfType(targetEntryGui.GetType(), "PDU")) {
+        result = true;
+      }
+
+      return !result;
+    }
+
+    public override void DoWork(ICommContext context) {
+      var mapp = context.CurrentMainApplication;
+      dynamic currrntApp = context.CurrentApplication;
+      var rootDoc = currrntApp.CurrentContext.CurrentRootDocument;
+
+      dynamic target = context.GetObject("Target");
+      IGuiSetupAid guiAid = (IGuiSetupAid)target.GetGuiAid();
+      dynamic targetEntryGui = guiAid.GetFrontCopy(context);
+      if (CommFactory.IsOfType(targetEntryGui.GetType(), "IBlock")) {
+        dynamic dh = guiAid.GetDataHandler(context);
+        var dhData = dh.DataCopy;
+        var dhDefaults = dh.Defaults;
+        // Only the first entry of the data copy is treated as the edited block; an empty copy
+        // fails here.
+        var block = dhData[0];
+        var defaultBlock = dhDefaults[0];
+
+        if (guiAid.IsNewObject()) {
+          dynamic toBeCopied = guiAid.GetOriginalObject(context);
+          if (toBeCopied != null) {
+            rootDoc.RemoveObject(toBeCopied, context);
+            toBeCopied.CloseOut(context);
+            var copied = block.Duplicate(block.Name);
+            // The start point is read before the edited block is closed out, since the editor
+            // fields may no longer be readable afterwards.
+            var val1 = EditorAid.Temp(guiAid, "Start Point X", context).Value;
+            var val2 = EditorAid.Temp(guiAid, "Start Point Z", context).Value;
+            block.CloseOut(context);
+            rootDoc.AddGeometryObject(copied, true, false, false, context);
+            if (CommFactory.IsOfType(copied.GetType(), "IrregularPolygonBlock")) {
+              var relevAbs = EditorAid.Temp(guiAid, "Absolute Values", context).Value;
+              // Absolute Values decides which vertex set is the source: the absolute vertices
+              // rebuild the relative ones, otherwise the reverse.
+              if (Py.Truth(relevAbs)) {
+                copied.UpdateVerticesFromAbsolute(context);
+              } else {
+                copied.UpdateAbsoluteVertices(context);
+              }
+              copied.Transform.Translation.X.Value = val1;
+              copied.Transform.Translation.Z.Value = val2;
+            }
+            //Explicitly reset the DataPath.
+            target.DataPath = copied.GUID;
+            dh.DataPath = copied.GUID;
+            dh.ReloadData(context);
+            // A synching aid refreshes normally; otherwise the refresh comes from the copy.
+            bool synching = guiAid.IsSynching(context);
+            guiAid.ScriptRequestsRefresh = synching;
+            guiAid.ScriptRequestsRefreshFromCopy = !synching;
+          }
+        }
+        guiAid.GetFrontCopy(context);
+      }
+    }
+  }
+}

@@ -1,0 +1,49 @@
+using Welvoro.Comm;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Utils;
+
+namespace Welvoro.CoolSim.Scripts
+{
+    [CompiledScript("BlockEditorRefresh")]
+    public class BlockEditorRefresh : CompiledScriptEntry
+    {
+        public override bool CanRun(Welvoro.Comm.Context.ICommContext context)
+        {
+            //temporary to solve a problem that editor is invalidated unnecessarily after each mouse move
+            bool refresh = false;
+
+            // Any other action, or a missing one, stops the script from running.
+            if (!Equals(context.GetDataItem("RuleAction"), "PostRefreshValues"))
+            {
+                refresh = true;
+            }
+
+
+            dynamic onTarget = context.GetObject("Target");
+            if (!refresh
+                && !CommFactory.IsOfType(onTarget.GetType(), "EditorViewSpec"))
+            {
+                refresh = true;
+            }
+
+
+            // Reached only for an EditorViewSpec target after PostRefreshValues, so GetGuiAid is
+            // never called on other targets.
+            if (!refresh)
+            {
+                IGuiSetupAid aid = onTarget.GetGuiAid();
+                dynamic srie = aid.GetFrontCopy(context);
+                // A PDU is rejected even when it is also an IBlock.
+                if (!CommFactory.IsOfType(srie.GetType(), "IBlock")
+                    || CommFactory.IsOfType(srie.GetType(), "PDU"))
+                {
+                    refresh= true;
+                }
+            }
+
+            // The flag marks a reason to skip, so the script runs only when no check set it.
+            return !refresh;
+        }
+    }
+}

@@ -1,0 +1,16 @@
+using Welvoro.Comm.Utils;
+
+
+namespace Welvoro.CoolSim.Scripts
+{
+    [CompiledScript("CracEditorValidate")]
+    public partial class CracEditorValidate : CompiledScriptEntry
+    {
+        /// <summary>
+        /// Public parameterless constructor for the entry loaded by its registered name.
+        /// </summary>
+        public CracEditorValidate()
+        {
+        }
+    }
+}

@@ -1,0 +1,18 @@
+using Welvoro.Comm.Utils;
+
+using FrmBase = Welvoro.Comm.Gui.FormBase;
+using Welvoro.CoolSim.Lib;
+
+namespace Welvoro.CoolSim.Scripts
+{
+    public partial class GenerateEnergyPara : CompiledScriptEntry
+    {
+        /// <summary>
+        /// Has no setup of its own; behaviour comes from CompiledScriptEntry.
+        /// </summary>
+        public GenerateEnergyPara()
+        {
+
+        }
+    }
+}

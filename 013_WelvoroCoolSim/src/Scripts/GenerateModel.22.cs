@@ -1,0 +1,40 @@
+using Welvoro.Comm;
+using Welvoro.Comm.Data;
+using Welvoro.Comm.Utils;
+using Welvoro.CoolSim.Properties;
+using Welvoro.CoolSimRSFLib;
+using Welvoro.RSFLib.DrawingExport;
+using Welvoro.RSFLib.Drawing;
+using Welvoro.RSFLib.Stream;
+using System;
+
+namespace Welvoro.CoolSim.Scripts
+{
+  public partial class GenerateModel : CompiledScriptEntry
+  {
+    public GenerateModel()
+    {
+
+    }
+
+    #region  Define exceptions
+
+    /// <summary>
+    /// Nested and private, so only GenerateModel code can throw or catch it; sealed, so catch
+    /// blocks match no subclasses of it.
+    /// </summary>
+    private sealed class ModelScriptDataError : Exception
+    {
+      /// <summary>
+      /// Carries only a message, no inner exception.
+      /// </summary>
+      public ModelScriptDataError(string message)
+       : base(message)
+      {
+
+      }
+    }
+
+    #endregion
+  }
+}

@@ -1,0 +1,32 @@
+using System.CodeDom.Compiler;
+using Welvoro.CoolSimRSFLib.Data;
+using Welvoro.CoolSimRSFLib.Extra;
+using Welvoro.Comm.Gui.IntegratedForm;
+using Welvoro.Comm.Utils;
+
+namespace Welvoro.CoolSim.Scripts
+{
+    public partial class GenerateModel : CompiledScriptEntry
+    {
+               
+        
+        /// <summary>
+        /// Emits one set-value entry spanning two child reference points, each offset from the
+        /// parent's X and Z translation, at the parent's ceiling-extension top.
+        /// </summary>
+        private void SetValuesParentedForCrac( dynamic parentComm , dynamic childComm , string additionalValues)
+        {
+
+            dynamic vpc = parentComm.Transform.Translation;
+            // Y ignores the child's points and the parent's Y translation.
+            var vs =  new object[] { vpc[0].Value + GetPoint1(childComm, 0), parentComm.Size.Y.Value + parentComm.CeilingExtensionHeight.Value,
+                vpc[2].Value + GetPoint1(childComm, 2) };
+
+            PrintSetval(vs ,  new object[]{vpc[0].Value + GetPoint2(childComm, 0), parentComm.Size.Y.Value + parentComm.CeilingExtensionHeight.Value,
+                vpc[2].Value + GetPoint2(childComm, 2)},
+                additionalValues);
+
+        }
+    }
+
+}

@@ -1,0 +1,44 @@
+using System;
+using Welvoro.CoolSim.Comms;
+
+namespace Welvoro.CoolSim.Scripts
+{
+    [Welvoro.Comm.Utils.CompiledScript("GeneratePara")]
+    public class GeneratePara: Welvoro.Comm.Utils.CompiledScriptEntry
+    {
+        private static dynamic GetFloorArea(dynamic room, Welvoro.Comm.Context.ICommContext context)
+        {
+            dynamic wid_hei;
+            dynamic prisum_area;
+
+            // Size[0] times Size[2] gives the floor footprint; Size[1] is not used.
+            wid_hei = room["Size"][0].Value * room["Size"][2].Value;
+
+            prisum_area = 0.0;
+
+            foreach(dynamic geometry_child in room.GetGeometryChildren<RectangularBlock>(context))
+            {
+                // Only active blocks whose Block Location equals 2 are subtracted; other blocks
+                // leave the floor area unchanged.
+                if (geometry_child.IsGeometryActive && geometry_child["Block Location"].Value == 2)
+                {
+                    prisum_area += geometry_child["Size"][0].Value * geometry_child["Size"][2].Value;
+                }
+            }
+
+            foreach (dynamic geometry_child in room.GetGeometryChildren<CylindricalBlock>(context))
+            {
+                if (geometry_child.IsGeometryActive && geometry_child["Block Location"].Value == 2)
+                {
+                    // A cylinder's footprint is pi times radius squared.
+                    prisum_area += Math.PI * Welvoro.Comm.Utils.Py.MathPow(geometry_child["Cylinder Radius"].Value, 2);
+                }
+            }
+
+            // 0.09290304 is the exact square metres in one square foot, so dividing converts m² to
+            // ft²; e.g. 10 m² gives about 107.64 ft².
+            return (wid_hei - prisum_area) / 0.09290304;
+        }
+
+    }
+}

@@ -1,0 +1,49 @@
+using System.Windows.Forms;
+using Welvoro.Comm;
+using Welvoro.Comm.Utils;
+using Welvoro.Comm.Forms;
+using Welvoro.Comm.Graphics;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Const;
+using Welvoro.RSFLib.Comm.Const;
+using Welvoro.Comm.Gui.Items;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Shared.Items;
+using Welvoro.Comm.Planning;
+using Welvoro.Comm.Collections;
+namespace Welvoro.CoolSim.Scripts
+{
+    [CompiledScript("RackEditorApply")]
+    public class RackEditorApply : CompiledScriptEntry
+    {
+        public override bool CanRun(Welvoro.Comm.Context.ICommContext context)
+        {
+            // Set once any condition fails and returned negated, so the result is true only when
+            // all three checks pass.
+            bool canRun = false;
+            dynamic action = context.GetDataItem("RuleAction");
+            
+            if (!Equals(action, "ApplyValues")) {
+                canRun = true;
+            }
+            
+            dynamic target = context.GetObject("Target");
+            // Short-circuits once the action check has failed, so the type test runs only for
+            // "ApplyValues".
+            if (!canRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
+                canRun = true;
+            }
+
+            // GetGuiAid is reached only after the target was found to be an EditorViewSpec.
+            if (!canRun) {
+                IGuiSetupAid guiAid = target.GetGuiAid();
+                dynamic editor = guiAid.GetFrontCopy(context);
+                if (!CommFactory.IsOfType(editor.GetType(), "RackRow")) {
+                    canRun = true;
+                }
+            }
+            return !canRun;
+        }
+        
+    }
+}

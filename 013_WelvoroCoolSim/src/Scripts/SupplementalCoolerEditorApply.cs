@@ -1,0 +1,32 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Context;
+
+namespace Welvoro.CoolSim.Scripts
+{
+    using Welvoro.Comm.Utils;
+    using System.Windows.Forms;
+    using Welvoro.Comm;
+    using Welvoro.Comm.Context;
+    using Welvoro.CoolSim;
+
+    [CompiledScript("SupplementalCoolerEditorApply")]
+    public partial class SupplementalCoolerEditorApply : CompiledScriptEntry
+    {
+        public override bool CanRun(Welvoro.Comm.Context.ICommContext context)
+        {
+            // True means the check fails; the method returns its negation.
+            bool foundInspector = false;
+            dynamic rule = context.GetDataItem("RuleAction");
+            // A null or different rule action also blocks the run.
+            if (!Equals(rule, "ApplyValues"))
+                foundInspector = true;
+
+            dynamic target = context.GetObject("Target");
+            // Short-circuits, so target's type is read only when the rule action matched.
+            if (false == foundInspector && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
+                foundInspector = true;
+
+            return !foundInspector;
+        }
+    }
+}

@@ -1,0 +1,9 @@
+using Welvoro.Comm.Utils;
+
+namespace Welvoro.CoolSim.Scripts
+{
+  [CompiledScript("SupplementalCoolerEditorValidate")]
+  public partial class SupplementalCoolerEditorValidate : CompiledScriptEntry
+  {
+  }
+}

@@ -1,0 +1,50 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Con;
+using Welvoro.Comm.Geometry;
+using Welvoro.Comm.Graphics;
+using Welvoro.Comm.Gui;
+using Welvoro.Comm.Gui.Cli.CliInterfaces;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.UI;
+using Welvoro.Comm.UI.Gui;
+using Welvoro.Comm.UI.Gui.WinForms;
+using Welvoro.Comm.UI.Gui.WinForms.SampleCtls;
+using Welvoro.Comm.UI.Gui.WinForms.SharedGuiHost;
+using Welvoro.Comm.Utils;
+using Welvoro.Comm.UI.WPF;
+using Welvoro.Comm.UI.WPF.WpfViews;
+using Welvoro.Comm.Context;
+
+namespace Welvoro.CoolSim.Scripts
+{
+	[Welvoro.Comm.Utils.CompiledScript( "TileRowEditorApply" )]
+public class TileRowEditorApply: CompiledScriptEntry
+{
+    /// <summary>
+    /// Returns true only when all three checks pass: the rule action is "ApplyValues", the target
+    /// is an EditorViewSpec, and its front copy is a TileRow.
+    /// </summary>
+    public override bool CanRun( ICommContext context )
+    {
+        bool cancel = false;
+        dynamic item = context.GetDataItem( "RuleAction" );
+// The static Equals is false for a null item, so a missing "RuleAction" entry blocks the run.
+if ( !( Equals( item, "ApplyValues" ) ) )
+{
+            cancel = true;
+        }
+        dynamic target = context.GetObject( "Target" );
+if ( !cancel && !( CommFactory.IsOfType( target.GetType(), "EditorViewSpec" ) ) )
+{
+            cancel = true;
+        }
+        dynamic dataItem = ( ( IGuiSetupAid )( target.GetGuiAid() ) ).GetFrontCopy( context );
+if ( !cancel && !( CommFactory.IsOfType( dataItem.GetType(), "TileRow" ) ) )
+{
+            cancel = true;
+        }
+        // Once any check sets cancel, later checks cannot clear it.
+        return !cancel;
+    }    
+}
+}

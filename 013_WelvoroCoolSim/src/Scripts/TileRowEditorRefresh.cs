@@ -1,0 +1,55 @@
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Utils;
+using Welvoro.CoolSimRSFLib.Asts;
+using Welvoro.RSFLib.Exps;
+using System.Linq;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Ast;
+using System;
+
+namespace Welvoro.CoolSim.Scripts {
+  [CompiledScript("TileRowEditorRefresh")]
+  public partial class TileRowEditorRefresh : CompiledScriptEntry {
+    /// <summary>
+    /// The flag records a reason to skip, so the method returns true only when the action is
+    /// PostRefreshValues, the target is an EditorViewSpec and its front copy is a TileRow.
+    /// </summary>
+    public override bool CanRun(ICommContext context) {
+      bool okay = false;
+      dynamic actionObj = context.GetDataItem("RuleAction");
+
+      if (!Equals(actionObj, "PostRefreshValues")) {
+        okay = true;
+      }
+
+      dynamic target = context.GetObject("Target");
+      if (!okay && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
+        okay = true;
+      }
+
+      if (!okay) {
+        // Runs only after the type check, so the cast applies only to EditorViewSpec targets.
+        dynamic ncase = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+        if (!CommFactory.IsOfType(
+              ncase.GetType(), "TileRow"
+            )
+        ) {
+          okay = true;
+        }
+      }
+
+      return !okay;
+    }
+
+    /// <summary>
+    /// A count of 3 gives "1,2,3"; zero gives an empty string.
+    /// </summary>
+    static string Numbered(int count) {
+      return string.Join(",",
+        Enumerable.Range(1, count)
+          .Select(Py.Str)
+        );
+    }
+  }
+}

@@ -1,0 +1,14 @@
+using Welvoro.Comm.Specs;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Containers;
+using Welvoro.CoolSim.Comms.Models;
+
+namespace Welvoro.CoolSim.Specs
+{
+    /// <summary>
+    /// Package spec that adds nothing to the base PackageSpec.
+    /// </summary>
+    public class CoolsimPackageSpec : PackageSpec
+    {        
+    }
+}

@@ -1,0 +1,53 @@
+using Welvoro.Comm.Comm;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Comm.Interfaces;
+using Welvoro.Comm.Comm.Links;
+using Welvoro.Comm.Debugging;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Utils;
+using RsfLib.ExpressionParsing;
+using RsfLib;
+
+namespace Welvoro
+{
+	namespace CoolSim
+	{
+		namespace Scripts
+		{
+			[CompiledScript("BaffleEditorApply")]
+			public class BaffleEditorApply : Welvoro.Comm.Utils.CompiledScriptEntry
+			{
+				public override bool CanRun(ICommContext context)
+				{
+					// ret is set once any check fails, so later checks are skipped and the first
+					// failure stands.
+					bool ret = false;
+
+					dynamic action = context.GetDataItem("RuleAction");
+					if (!Equals(action, "ApplyValues"))
+					{
+						ret = true;
+					}
+
+					dynamic target = context.GetObject("Target");
+					if ((!ret) && (!Welvoro.Comm.Base.CommFactory.IsOfType(target.GetType(), "EditorViewSpec")))
+					{
+						ret = true;
+					}
+
+					// This call runs even when an earlier check already failed, so the target must
+					// still provide a gui aid and front copy.
+					dynamic ba = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+					if ((!ret) && (!Welvoro.Comm.Base.CommFactory.IsOfType(ba.GetType(), "Baffle")))
+					{
+						ret = true;
+					}
+					// Inverted so the script runs only when all three checks pass.
+					return !ret;
+				}//end CanRun()
+			}//end BaffleEditorApply
+
+		}
+	}
+}

@@ -1,0 +1,32 @@
+#region Using Declarations
+
+
+using Welvoro.Comm.Base;
+
+
+using System.Dynamic;
+
+
+using Welvoro.Comm.Support;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Extensions;
+
+
+using Welvoro.Comm.Utils;
+
+
+using Welvoro.Comm.Context;
+using System.Windows.Forms;
+
+using System.ComponentModel.Design;
+using Welvoro.Comm.Support.SerializableDictionary;
+using Welvoro.Comm.Support.Language;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.AAssert;
+using Welvoro.Comm.Support.StringFormats;
+using Welvoro.Comm.Expressions;
+#endregion
+
+namespace Welvoro.Comm.Containers
+{
+}

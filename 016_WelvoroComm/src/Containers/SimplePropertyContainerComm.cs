@@ -1,0 +1,17 @@
+using Welvoro.Comm.Utils;
+using Welvoro.Comm.Schema;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Base;
+
+namespace Welvoro.Comm.Containers
+{
+    /// <summary>
+    /// Concrete form of PropertyContainerComm.
+    /// </summary>
+    public class SimplePropertyContainerComm : PropertyContainerComm
+    {
+        public SimplePropertyContainerComm()
+        {
+        }
+    }
+}

@@ -1,0 +1,25 @@
+using System.ComponentModel.Design.Serialization;
+using System.Runtime.Serialization.Formatters;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.Services;
+using Welvoro.Comm.Context;
+
+namespace Welvoro.Comm.Containers
+{
+    public class ThreadApplicationComm : ApplicationComm
+    {
+        public ThreadApplicationComm(string threadId) : base(threadId)
+        {
+
+
+        }
+        public override void CloseOut(ICommContext context)
+        {
+             
+                base.CloseOut(context);
+
+               
+        }
+    }
+}

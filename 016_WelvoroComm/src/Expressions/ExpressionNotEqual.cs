@@ -1,0 +1,40 @@
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Utils;
+using Welvoro.Comm.Context;
+
+namespace Welvoro.Comm.Expressions
+{
+    /// <summary>
+    /// Inequality test through IComparable. String operands compare as text.
+    /// </summary>
+    public class ExpressionNotEqual : ExpressionOp
+    {
+
+
+        /// <summary> operatorText</summary>
+        /// <Summary> 
+        ///  Gets not equal !=
+        /// </Summary>
+        [StateProperty(FieldTypes.String50)]
+        public override string OperatorText
+        {
+            get { return "!="; }
+        }
+        public override object Execute(ICommContext context)
+        {
+            object left = Left.Execute(context);
+            object right = Right.Execute(context);
+            if (left is System.IComparable && right is System.IComparable)
+            {
+                // Mixed built-in operand types make CompareTo throw ArgumentException.
+                return ((System.IComparable)left).CompareTo(right) != 0;
+            }
+            else
+            {
+                // A null or non-comparable operand returns the base pair of values, not true.
+                return base.Execute(context);
+            }           
+        }
+
+    }
+}

@@ -1,0 +1,12 @@
+namespace Welvoro.Comm.Extensions {
+  // There are certain types of containers that do not require the typed search  
+  // we want to do all containers should derive from this one of the 
+  public interface ICatagorizedAttentionContainer 
+    : IApplicationAttentionContainer {
+
+    /// <summary>
+    /// The category string selects this container without the typed search.
+    /// </summary>
+    string Category { get; set; }
+  }
+}

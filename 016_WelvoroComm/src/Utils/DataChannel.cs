@@ -1,0 +1,7 @@
+namespace Welvoro.Comm.Utils
+{
+    public class DataChannel
+    {
+        public DataChannel() { }
+    }
+}

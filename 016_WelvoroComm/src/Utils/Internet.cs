@@ -1,0 +1,14 @@
+using System.Runtime.InteropServices;
+
+namespace Welvoro.Comm.Utils {
+    public class Internet {
+        [DllImport("wininet.dll", CharSet = CharSet.Auto)]
+        private extern static bool InternetGetConnectedState(ref ConnectionState lpdwFlags, int dwReserved);
+
+        public static bool IsConnectedToInternet() {
+            ConnectionState flags = 0;
+            var intReturn = InternetGetConnectedState(ref flags, 0);
+            return intReturn;
+        }
+    }
+}

@@ -1,0 +1,13 @@
+using Pririno.MhtmlLib.Collections;
+
+namespace Pririno.MhtmlLib.Media
+{
+    public class MhtmlContext
+    {
+        private GraphCollection m_pageMap = new GraphCollection();
+
+        public MhtmlContext()
+        {
+        }
+    }
+}
