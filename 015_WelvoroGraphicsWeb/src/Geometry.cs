@@ -36,9 +36,9 @@ namespace Welvoro.Graphics.Web
             {
                 case Axis.X: return V3.UnitX;
                 case Axis.Y: return V3.UnitY;
-                case Axis.Negative_X: return -V3.UnitX;
-                case Axis.Negative_Y: return -V3.UnitY;
-                case Axis.Negative_Z: return -V3.UnitZ;
+                case Axis.NEG_X: return -V3.UnitX;
+                case Axis.NEG_Y: return -V3.UnitY;
+                case Axis.NEG_Z: return -V3.UnitZ;
                 default: return V3.UnitZ;
             }
         }

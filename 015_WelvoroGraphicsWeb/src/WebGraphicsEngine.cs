@@ -779,13 +779,13 @@ namespace Welvoro.Graphics.Web
         }
 
         /// <summary>
-        /// The naming is inverted on purpose. A Min face aligns on each box's max edge, and a Max
-        /// face aligns on its min edge.
+        /// The naming is inverted on purpose. A min face (Left, Bottom, Back) aligns on each box's
+        /// max edge, and a max face (Right, Top, Front) aligns on its min edge.
         /// </summary>
         private static readonly (AlignFaces face, int axis, bool max)[] Faces =
         {
-            (AlignFaces.MinX, 0, true), (AlignFaces.MinY, 1, true), (AlignFaces.MinZ, 2, true),
-            (AlignFaces.MaxX, 0, false), (AlignFaces.MaxY, 1, false), (AlignFaces.MaxZ, 2, false)
+            (AlignFaces.Left, 0, true), (AlignFaces.Bottom, 1, true), (AlignFaces.Back, 2, true),
+            (AlignFaces.Right, 0, false), (AlignFaces.Top, 1, false), (AlignFaces.Front, 2, false)
         };
 
         private bool Align(AlignFaces face, double? location)

@@ -554,7 +554,7 @@ namespace Welvoro.Graphics.Web
 		{
 			ViewCamera c = cam;
 			// A negative mode means no box pick is made; 1 is passed as the planar flag.
-			int planar = ViewCamera.BoxMode(currentView == StandardView.TOP, startY, endY);
+			int planar = ViewCamera.BoxMode(currentView == StandardView.Top, startY, endY);
 			if (planar < 0 || engine == null || c == null)
 			{
 				return new List<string>();

@@ -6,14 +6,14 @@ namespace Welvoro.Graphics.Base {
 	[Flags]
 	public enum AlignFaces {
 		None	= 0x0000,
-		MaxX	= 0x0001,
-		MaxY	= 0x0002,
-		MaxZ	= 0x0004,
-		MinX	= 0x0008,
-		MinY	= 0x0010,
-		MinZ	= 0x0020,
-		DefaultText = MaxY | MaxZ,
-		DefaultAlign = MaxZ
+		Right	= 0x0001,
+		Top	= 0x0002,
+		Front	= 0x0004,
+		Left	= 0x0008,
+		Bottom	= 0x0010,
+		Back	= 0x0020,
+		DefaultText = Top | Front,
+		DefaultAlign = Front
 	};
 	public enum GraphicsObjectType {
 		None,

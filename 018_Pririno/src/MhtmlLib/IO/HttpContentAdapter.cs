@@ -237,7 +237,9 @@ namespace Pririno.MhtmlLib.IO
                     }
                     else
                     {
-                        switch(((HttpWebResponse)wxException.Response).StatusCode)
+                        //  No response at all (no server there) counts as not found
+                        switch(wxException.Response == null ? HttpStatusCode.NotFound
+                            : ((HttpWebResponse)wxException.Response).StatusCode)
                         {
                             case HttpStatusCode.NotFound:
                             case HttpStatusCode.InternalServerError:

@@ -98,8 +98,9 @@ namespace Pririno.MhtmlLib.IO
 		public void WriteMessageHeader(string name, string data, params HeaderParameter[] hps)
 		{
 			// Writes through a buffered StreamWriter, while other methods write straight to the
-			// stream; unless that writer is flushed, its text can appear after later raw writes.
-			StreamWriter sw = GetWriterForEncoding(Encoding.UTF8);
+			// stream, so the writer is flushed at the end to keep the order. UTF-8 without a byte
+			// order mark, which would otherwise lead the message.
+			StreamWriter sw = GetWriterForEncoding(new UTF8Encoding(false));
 			sw.Write(name + ": " + data);
 
 			//add the boundary to content-type headers
@@ -120,6 +121,7 @@ namespace Pririno.MhtmlLib.IO
 			}
 
 			sw.Write("\r\n");
+			sw.Flush();
 		}
 
 		public void WriteLine(string data, Encoding enc)
@@ -265,9 +267,7 @@ namespace Pririno.MhtmlLib.IO
 
 		public void WriteContentStart()
 		{
-			// Uses Environment.NewLine, so on Windows the line ends in CRLF, matching the literal
-			// "\r\n" used elsewhere.
-			byte[] boundaryBin = Encoding.UTF8.GetBytes("--" + m_curBoundary + Environment.NewLine);
+			byte[] boundaryBin = Encoding.UTF8.GetBytes("--" + m_curBoundary + "\r\n");
 			m_dataStream.Write(boundaryBin, 0, boundaryBin.Length);
 			m_contentWritten = false;
 		}
@@ -275,7 +275,7 @@ namespace Pririno.MhtmlLib.IO
 		public void WriteContentEnd()
 		{
 			//finish content with closing boundary.
-			byte[] boundaryBin = Encoding.UTF8.GetBytes(Environment.NewLine);
+			byte[] boundaryBin = Encoding.UTF8.GetBytes("\r\n");
 			m_dataStream.Write(boundaryBin, 0, boundaryBin.Length);
 			m_contentWritten = false;
 		}

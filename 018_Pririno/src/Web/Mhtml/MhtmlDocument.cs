@@ -1,5 +1,7 @@
 using System;
+using System.IO;
 using System.Net;
+using System.Xml;
 using Pririno.MhtmlLib.IO;
 using Pririno.MhtmlLib.Collections;
 using Pririno.MhtmlLib.Media;
@@ -141,11 +143,34 @@ namespace Pririno.Web.Mhtml
         }
 
         /// <summary>
-        /// ToXml always returns null, and Clone does the same.
+        /// Gives the document as XML: its address and capture date, and each artifact with its
+        /// location, content type and bytes in base64. Clone always returns null.
         /// </summary>
         public string ToXml()
         {
-            return null;
+            StringWriter sw = new StringWriter();
+            XmlTextWriter xw = new XmlTextWriter(sw);
+
+            xw.WriteStartElement("mhtml");
+            if (BaseUrl != null)
+                xw.WriteAttributeString("baseUrl", BaseUrl.ToString());
+            xw.WriteAttributeString("captureDate", XmlConvert.ToString(CaptureDate, XmlDateTimeSerializationMode.RoundtripKind));
+            for (int i = 0; i < Artifacts.Count; i++)
+            {
+                ArtifactBase artifact = Artifacts[i];
+                MemoryStream data = new MemoryStream();
+                Utilities.CopyStream(artifact.BaseStream, data);
+
+                xw.WriteStartElement("artifact");
+                xw.WriteAttributeString("location", artifact.Location.ToString());
+                xw.WriteAttributeString("contentType", artifact.ContentType);
+                xw.WriteBase64(data.ToArray(), 0, (int)data.Length);
+                xw.WriteEndElement();
+            }
+            xw.WriteEndElement();
+            xw.Close();
+
+            return sw.ToString();
         }
 
         public object Clone()
