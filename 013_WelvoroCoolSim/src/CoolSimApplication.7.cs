@@ -36,7 +36,7 @@ using Welvoro.CoolSimRSFLib;
 
 namespace Welvoro.CoolSim
 {
-    public class CoolSimApplication : MainApplicationComm, IEngineHolder
+    public partial class CoolSimApplication : MainApplicationComm, IEngineHolder
     {
         #region Protected Fields
 

@@ -68,7 +68,6 @@ namespace Welvoro.CoolSim
         protected ILibraryComm m_appLibrary;
         protected LibraryBrowserViewSpec m_libraryBrowser;
         protected RSFInfoDialogViewSpec m_rsfInfoDialog;
-        protected AddPropertyChanged m_docChanged;
         protected List<Action<ICommContext>> m_scriptsEarly;
         protected List<Action<ICommContext>> m_scriptsAfterStartup;
         protected List<Action<ICommContext>> m_scriptsBeforePlay;

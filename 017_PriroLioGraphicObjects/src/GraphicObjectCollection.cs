@@ -171,8 +171,8 @@ namespace PriroLio.GraphicObjects
 
 
         /// <summary>
-        /// Draws every shape in list order, so later shapes cover earlier ones. Units are inches
-        /// scaled by Scale, and the caller's transform is restored afterwards.
+        /// Draws every shape in list order, so later shapes cover earlier ones. Units are pixels
+        /// scaled by Scale (the zoom), and the caller's transform is restored afterwards.
         /// </summary>
         public void DrawObjects(Graphics g, float Scale)
         {
@@ -183,9 +183,9 @@ namespace PriroLio.GraphicObjects
             System.Drawing.Drawing2D.GraphicsContainer graphicsContainer =
                 g.BeginContainer();
 
-            // Inches are used so pictures and shapes measured at the collection's DPI keep their
-            // physical size at any screen resolution.
-            g.PageUnit = GraphicsUnit.Inch;
+            // Pixels, as in DrawSelectedObject: one unit is Scale pixels, so the outline lies over
+            // the shape. (Mono's GDI+ drops an Inch page unit inside each shape's own container.)
+            g.PageUnit = GraphicsUnit.Pixel;
 
             // Scale all subsequent container graphic
             // positions by drawScale factor

@@ -9,7 +9,7 @@ using Welvoro.Comm.Gui.Singletons;
 using Welvoro.Comm.Gui.DataModel;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Utils.ArrayUtilities;
+using static Welvoro.Comm.Utils.ArrayUtilities;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;
 using System.ComponentModel;

@@ -13,8 +13,7 @@ using System.Collections.Generic;
 using Welvoro.Graphics.Interfaces;
 
 namespace Welvoro.CoolSim.Scripts{
-    [CompiledScript("AdvPostProcessingEditorApply")]
-    public class AdvPostProcessingEditorApply : CompiledScriptEntry{
+    public partial class AdvPostProcessingEditorApply : CompiledScriptEntry{
         /// <summary>
         /// Copies the editor's values into the front copy of the advanced post-processing settings
         /// and asks for a refresh from that copy. Nothing is written unless the front copy is an

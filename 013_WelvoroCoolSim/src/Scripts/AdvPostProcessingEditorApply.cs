@@ -17,7 +17,7 @@ using Welvoro.CoolSim.Scripts;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScriptAttribute("AdvPostProcessingEditorApply")]
-    public class AdvPostProcessingEditorApply:CompiledScriptEntry
+    public partial class AdvPostProcessingEditorApply:CompiledScriptEntry
     {
         public override bool CanRun(ICommContext context)
         {

@@ -6,7 +6,7 @@ using Welvoro.Comm.Utils;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("AdvPostProcessingEditorRefresh")]
-    public class AdvPostProcessingEditorRefresh : CompiledScriptEntry
+    public partial class AdvPostProcessingEditorRefresh : CompiledScriptEntry
     {
         public override bool CanRun(ICommContext context)
         {

@@ -9,7 +9,7 @@ using Welvoro.Comm.Base;
 
 namespace Welvoro.CoolSim.Scripts {
     [CompiledScript("BaffleEditorApply")]
-    public class BaffleEditorApply : CompiledScriptEntry {
+    public partial class BaffleEditorApply : CompiledScriptEntry {
         public override void DoWork(ICommContext context) {
             dynamic myApp = context.CurrentApplication;
             dynamic mySession = myApp.Session;

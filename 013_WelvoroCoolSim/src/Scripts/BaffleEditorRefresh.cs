@@ -29,7 +29,7 @@ using Microsoft.CSharp.RuntimeBinder;
 
 namespace Welvoro.CoolSim.Scripts {
     [CompiledScript("BaffleEditorRefresh")]
-    public class BaffleEditorRefresh : CompiledScriptEntry {
+    public partial class BaffleEditorRefresh : CompiledScriptEntry {
         public override bool CanRun(ICommContext context) {
             bool cancel = false;
             dynamic ruleAction = context.GetDataItem("RuleAction");

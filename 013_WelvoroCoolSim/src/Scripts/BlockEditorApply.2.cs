@@ -1,7 +1,6 @@
 using Welvoro.Comm.Utils;
 namespace Welvoro.CoolSim.Scripts
 {
-[CompiledScript("BlockEditorApply")]
 public partial class BlockEditorApply : CompiledScriptEntry
     {
         /// <summary>

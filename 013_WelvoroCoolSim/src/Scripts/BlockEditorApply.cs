@@ -19,7 +19,7 @@ using Microsoft.CSharp.RuntimeBinder;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("BlockEditorApply")]
-    public class BlockEditorApply : CompiledScriptEntry
+    public partial class BlockEditorApply : CompiledScriptEntry
     {
         public override bool CanRun(ICommContext context)
         {

@@ -2,7 +2,6 @@ using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {
-	[CompiledScript("BlockEditorRefresh")]
 	public partial class BlockEditorRefresh : CompiledScriptEntry
 	{
 		/// <summary>

@@ -6,7 +6,7 @@ using Welvoro.Comm.Utils;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("BlockEditorRefresh")]
-    public class BlockEditorRefresh : CompiledScriptEntry
+    public partial class BlockEditorRefresh : CompiledScriptEntry
     {
         public override bool CanRun(Welvoro.Comm.Context.ICommContext context)
         {

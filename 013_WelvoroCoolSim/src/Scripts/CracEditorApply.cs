@@ -9,7 +9,7 @@ namespace Welvoro.CoolSim.Scripts
 	/// This script is for the Apply action of the Crac Editor Visualization.
 	/// </summary>
 	[CompiledScript("CracEditorApply")]
-	public class CracEditorApply
+	public partial class CracEditorApply
 	: CompiledScriptEntry
 	{
 

@@ -8,7 +8,6 @@ using Welvoro.CoolSim.Scripts;
 using Welvoro.Comm.Utils;
 namespace Welvoro.CoolSim.Scripts
 {
-	[Welvoro.Comm.Utils.CompiledScript("CracEditorRefresh")]
 	public partial class CracEditorRefresh : Welvoro.Comm.Utils.CompiledScriptEntry
 	{
 		/// <summary>

@@ -11,7 +11,7 @@ using System.Windows.Forms;
 namespace Welvoro.CoolSim.Scripts 
 {
     [CompiledScriptAttribute("CracEditorRefresh")]
-    public class CracEditorRefresh : CompiledScriptEntry
+    public partial class CracEditorRefresh : CompiledScriptEntry
     {
         /// <summary>
         /// Returns true only when all three checks pass.

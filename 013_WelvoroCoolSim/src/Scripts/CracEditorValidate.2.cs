@@ -3,7 +3,6 @@ using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("CracEditorValidate")]
     public partial class CracEditorValidate : CompiledScriptEntry
     {
         /// <summary>

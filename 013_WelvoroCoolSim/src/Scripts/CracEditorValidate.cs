@@ -4,7 +4,7 @@ using Welvoro.Comm.Context;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("CracEditorValidate")]
-    public class CracEditorValidate: CompiledScriptEntry
+    public partial class CracEditorValidate: CompiledScriptEntry
     {
         public override bool CanRun(ICommContext context)
         {

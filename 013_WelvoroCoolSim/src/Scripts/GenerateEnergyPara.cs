@@ -12,7 +12,7 @@ using Welvoro.Comm.Context;
 namespace Welvoro.CoolSim.Scripts
 {
 	[CompiledScript("GenerateEnergyPara")]
-	public class GenerateEnergyPara : CompiledScriptEntry
+	public partial class GenerateEnergyPara : CompiledScriptEntry
 	{
 
 		private static string ConvertName(string inputName, string inputType, int inputNum)

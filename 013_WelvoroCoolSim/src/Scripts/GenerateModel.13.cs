@@ -13,15 +13,6 @@ using Welvoro.Comm.Scs;
 namespace Welvoro.CoolSim.Scripts {
 public partial class GenerateModel: CompiledScriptEntry {
 
-private string m_a;
-private string m_breadth;
-private string m_height;
-private string m_length;
-private string m_temperature;
-private string m_flowrateXYplane;
-private string m_flowrateZYplane;
-private double m_e;
-
 private static double CalcXCoeffQ( double area)
 {
     // A zero area would divide by zero below, so it is rejected with a script data error instead.

@@ -17,8 +17,6 @@ namespace Welvoro.CoolSim.Scripts
 {
     public partial class GenerateModel : CompiledScriptEntry
     {
-        private CoolSimDoc m_doc;
-        
         /// <summary>
         /// Writes every active baffle as either a flow resistance or a solid plate. Axis-aligned
         /// baffles become quad shapes, and rotated ones become incline shapes built from their

@@ -7,11 +7,8 @@ using Welvoro.CoolSim.Comms;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("GenerateModel")]
     public partial class GenerateModel : CompiledScriptEntry
     {
-        private CoolSimDoc m_doc;
-
         /// <summary>
         /// Writes one resistance object for each active grille that has active geometry; grilles
         /// without active geometry produce no output.

@@ -12,11 +12,6 @@ namespace Welvoro.CoolSim.Scripts
 {
   public partial class GenerateModel : CompiledScriptEntry
   {
-    public GenerateModel()
-    {
-
-    }
-
     #region  Define exceptions
 
     /// <summary>

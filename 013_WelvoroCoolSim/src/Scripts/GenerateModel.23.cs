@@ -6,11 +6,10 @@ using Welvoro.Comm.Utils;
 using Welvoro.Units;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Comms.Crac;
+using static Welvoro.CoolSim.Comms.Crac;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("GenerateModel")]
     public partial class GenerateModel : CompiledScriptEntry
     {
         /// <summary>

@@ -6,8 +6,7 @@ using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("GenerateModel")]
-    public class GenerateModel : CompiledScriptEntry
+    public partial class GenerateModel : CompiledScriptEntry
     {        
 
         public override bool CanRun(ICommContext context)

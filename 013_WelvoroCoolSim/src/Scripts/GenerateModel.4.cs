@@ -8,9 +8,6 @@ namespace Welvoro.CoolSim.Scripts
 {
     public partial class GenerateModel : CompiledScriptEntry
     {
-        const string Indent = "    ";
-
-        int m_indentLevel;
 
         void PlenumWallThermal(dynamic room)
         {

@@ -32,14 +32,6 @@ namespace Welvoro.CoolSim.Scripts
 
         double m_density;
         int m_meshDensity;
-        string m_a;
-        string m_breadth;
-        string m_height;
-        string m_length;
-        string m_temperature;
-        string m_flowrateXYplane;
-        string m_flowrateZYplane;
-        double m_e;
 
         List<TileRow> m_tilerows;
         double m_tilesPerSqFt;

@@ -15,7 +15,6 @@ using Welvoro.Comm.Utils.Excel;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("GeneratePara")]
     public partial class GeneratePara : CompiledScriptEntry
     {
 

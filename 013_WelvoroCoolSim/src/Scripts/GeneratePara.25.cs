@@ -13,7 +13,6 @@ namespace Welvoro.CoolSim.Scripts {
     /// </summary>
     
     
-	[CompiledScript("GeneratePara")]
 	public partial class GeneratePara: CompiledScriptEntry {
 		
 		/// <summary>

@@ -11,7 +11,6 @@ using Welvoro.CoolSim.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {
-	[CompiledScript("GeneratePara")]
 	public partial class GeneratePara : CompiledScriptEntry
 	{
 		/// <summary>

@@ -7,7 +7,7 @@ using Welvoro.Graphics.Interfaces;
 using Welvoro.Graphics.Model;
 using Welvoro.Graphics.SmartSetup;
 using Welvoro.CoolSimRSFLib;
-using Welvoro.CoolSim.Comms.Crac;
+using static Welvoro.CoolSim.Comms.Crac;
 using Welvoro.RSFLib;
 using Welvoro.RSFLib.Units;
 using Welvoro.RSFLib.Command;
@@ -29,10 +29,10 @@ namespace Welvoro.CoolSim.Scripts
 {
     /// <summary>
     /// The attribute's name is the key the host uses to find and run this script, so renaming it
-    /// changes how callers must refer to it; the class adds nothing beyond its base.
+    /// changes how callers must refer to it; this part of the class adds nothing else.
     /// </summary>
     [CompiledScript("GeneratePara")]
-    public class GeneratePara : CompiledScriptEntry
+    public partial class GeneratePara : CompiledScriptEntry
     {
     }
 }

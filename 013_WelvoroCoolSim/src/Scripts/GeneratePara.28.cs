@@ -17,7 +17,6 @@ using Welvoro.CoolSimRSFLib.Model;
 using Welvoro.CoolSim.Model;
 
 namespace Welvoro.CoolSim.Scripts {
-	[CompiledScript("GeneratePara")]
 	public partial class GeneratePara : CompiledScriptEntry {
 	}
 }

@@ -5,8 +5,7 @@ using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("GeneratePara")]
-    public class GeneratePara : CompiledScriptEntry
+    public partial class GeneratePara : CompiledScriptEntry
     {
         public override bool CanRun(ICommContext context)
         {

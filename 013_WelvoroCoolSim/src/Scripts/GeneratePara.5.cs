@@ -3,8 +3,7 @@ using Welvoro.CoolSim.Comms;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [Welvoro.Comm.Utils.CompiledScript("GeneratePara")]
-    public class GeneratePara: Welvoro.Comm.Utils.CompiledScriptEntry
+    public partial class GeneratePara: Welvoro.Comm.Utils.CompiledScriptEntry
     {
         private static dynamic GetFloorArea(dynamic room, Welvoro.Comm.Context.ICommContext context)
         {

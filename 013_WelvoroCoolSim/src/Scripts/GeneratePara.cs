@@ -26,7 +26,6 @@ using System.Windows.Forms;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("GeneratePara")]
     public partial class GeneratePara : CompiledScriptEntry
     {
         private object m_app;

@@ -6,7 +6,7 @@ using Welvoro.Comm.Utils;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("GrillEditorApply")]
-    public class GrillEditorApply : CompiledScriptEntry
+    public partial class GrillEditorApply : CompiledScriptEntry
     {
         /// <summary>
         /// Returns true only when all three checks pass; the first failing check sets changed, so

@@ -7,8 +7,7 @@ using Welvoro.CoolSim.Comms;
 
 namespace Welvoro.CoolSim.Scripts
 {
-	[CompiledScript("GrillEditorApply")]
-	public class GrillEditorApply : CompiledScriptEntry
+	public partial class GrillEditorApply : CompiledScriptEntry
 	{
 		public override void DoWork(ICommContext context)
 		{

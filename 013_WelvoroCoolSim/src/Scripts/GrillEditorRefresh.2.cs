@@ -13,8 +13,7 @@ using Welvoro;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("GrillEditorRefresh")]
-    public class GrillEditorRefresh : CompiledScriptEntry
+    public partial class GrillEditorRefresh : CompiledScriptEntry
     {
         /// <summary>
         /// Rebuilds the derived point fields of a grill from its size and translation, then sets

@@ -9,10 +9,9 @@ using Welvoro.Comm.Utils;
 namespace Welvoro.CoolSim.Scripts
 {
     /// <summary>
-    /// The class adds no members, so all its behaviour comes from CompiledScriptEntry.
+    /// This part adds no members; CanRun and DoWork stand in the other parts of the class.
     /// </summary>
-    [CompiledScript("GrillEditorRefresh")]
-    public class GrillEditorRefresh : CompiledScriptEntry
+    public partial class GrillEditorRefresh : CompiledScriptEntry
     {
     }
 }

@@ -7,7 +7,7 @@ using System.Windows.Forms;
 namespace Welvoro.CoolSim.Scripts
 {
 	[CompiledScript("GrillEditorRefresh")]
-	public class GrillEditorRefresh : CompiledScriptEntry
+	public partial class GrillEditorRefresh : CompiledScriptEntry
     {
         public override bool CanRun(ICommContext context)
         {

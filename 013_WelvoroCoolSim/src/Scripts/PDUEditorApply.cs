@@ -9,7 +9,7 @@ using Welvoro.Graphics;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("PDUEditorApply")]
-    public class PDUEditorApply : CompiledScriptEntry
+    public partial class PDUEditorApply : CompiledScriptEntry
     {
         public override bool CanRun(ICommContext context)
         {

@@ -14,7 +14,7 @@ using Welvoro.Comm.Collections;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("RackEditorApply")]
-    public class RackEditorApply : CompiledScriptEntry
+    public partial class RackEditorApply : CompiledScriptEntry
     {
         public override bool CanRun(Welvoro.Comm.Context.ICommContext context)
         {

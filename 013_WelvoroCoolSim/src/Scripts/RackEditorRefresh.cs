@@ -27,7 +27,7 @@ namespace Welvoro.CoolSim.Scripts
 /// The rule may run only when all three checks pass.
 /// </summary>
 [CompiledScript("RackEditorRefresh")]
-public class RackEditorRefresh : CompiledScriptEntry
+public partial class RackEditorRefresh : CompiledScriptEntry
 {
 	public override bool CanRun(ICommContext context)
 	{

@@ -13,8 +13,7 @@ using Welvoro.CoolSim.CableCutout;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("RackEditorValidate")]
-    public class RackEditorValidate: CompiledScriptEntry
+    public partial class RackEditorValidate: CompiledScriptEntry
     {
         public override void DoWork(ICommContext context)
         {

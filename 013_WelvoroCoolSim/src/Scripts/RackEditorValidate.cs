@@ -4,7 +4,7 @@ using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts {
     [CompiledScript("RackEditorValidate")]
-    public class RackEditorValidate : CompiledScriptEntry {
+    public partial class RackEditorValidate : CompiledScriptEntry {
         public override bool CanRun(ICommContext context) {
             var shouldReturnFalse = false;
             dynamic action = context.GetDataItem("RuleAction");

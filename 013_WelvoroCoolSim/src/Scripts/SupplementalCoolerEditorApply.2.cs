@@ -16,7 +16,6 @@ using Welvoro.Graphics;
 
 namespace Welvoro.CoolSim.Scripts
 {
-    [CompiledScript("SupplementalCoolerEditorApply")]
     public partial class SupplementalCoolerEditorApply : CompiledScriptEntry
     {
         /// <summary>

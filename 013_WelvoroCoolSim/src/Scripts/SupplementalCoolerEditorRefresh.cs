@@ -7,7 +7,7 @@ namespace Welvoro.CoolSim.Scripts {
     using Welvoro.Comm.Graphics;
     
     [CompiledScript("SupplementalCoolerEditorRefresh")]
-    public class SupplementalCoolerEditorRefresh : CompiledScriptEntry {
+    public partial class SupplementalCoolerEditorRefresh : CompiledScriptEntry {
         
         /// <summary>
         ///_调用规则时要求脚本判断触发条件的方法。如果返回true, 那么就进一步调用规则对应的Action_

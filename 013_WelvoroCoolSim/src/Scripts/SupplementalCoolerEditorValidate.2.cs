@@ -27,7 +27,7 @@ using Welvoro.Comm.Gui;
 using Welvoro.Comm.Compression;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics;
-using Welvoro.CoolSim.Comms.SupplementalCooler;
+using static Welvoro.CoolSim.Comms.SupplementalCooler;
 
 namespace Welvoro.CoolSim.Scripts
 {

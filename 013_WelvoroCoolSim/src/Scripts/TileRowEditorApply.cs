@@ -18,7 +18,7 @@ using Welvoro.Comm.Context;
 namespace Welvoro.CoolSim.Scripts
 {
 	[Welvoro.Comm.Utils.CompiledScript( "TileRowEditorApply" )]
-public class TileRowEditorApply: CompiledScriptEntry
+public partial class TileRowEditorApply: CompiledScriptEntry
 {
     /// <summary>
     /// Returns true only when all three checks pass: the rule action is "ApplyValues", the target

@@ -15,8 +15,7 @@ namespace Welvoro
 	{
 		namespace Scripts
 		{
-			[CompiledScript("BaffleEditorApply")]
-			public class BaffleEditorApply : Welvoro.Comm.Utils.CompiledScriptEntry
+			public partial class BaffleEditorApply : Welvoro.Comm.Utils.CompiledScriptEntry
 			{
 				public override bool CanRun(ICommContext context)
 				{

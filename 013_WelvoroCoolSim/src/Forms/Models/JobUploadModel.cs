@@ -23,7 +23,7 @@ using System.IO;
 using System.IO.Compression;
 using System.Windows.Forms;
 using Welvoro.CoolSim.Forms.Contracts;
-using Welvoro.CoolSim.Extensions.JobUploadingManager;
+using static Welvoro.CoolSim.Extensions.JobUploadingManager;
 using Welvoro.CoolSim.SimModelLib.Model;
 using Welvoro.CoolSim.Specs;
 using Welvoro.CoolSim.Commands;

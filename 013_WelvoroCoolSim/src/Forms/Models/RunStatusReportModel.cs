@@ -1,5 +1,5 @@
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Extensions.RunStatusReportManager;
+using static Welvoro.CoolSim.Extensions.RunStatusReportManager;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.Views;
 using Welvoro.CoolSimRSFLib;

@@ -12,7 +12,7 @@ using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Base.GUI;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.CoolSim.Forms.Controllers;
-using Welvoro.CoolSim.Extensions.DuctSystemManager;
+using static Welvoro.CoolSim.Extensions.DuctSystemManager;
 using Welvoro.CoolSim.Forms.UserControls;
 
 namespace Welvoro.CoolSim.Forms.Views

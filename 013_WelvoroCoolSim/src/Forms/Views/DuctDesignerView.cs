@@ -5,7 +5,7 @@ namespace Welvoro.CoolSim.Forms.Views
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Context;
     using Welvoro.Comm.Extensions;
-    using Welvoro.CoolSim.Extensions.DuctSystemManager;
+    using static Welvoro.CoolSim.Extensions.DuctSystemManager;
     using Welvoro.CoolSim.Forms.Controllers;
     using Welvoro.CoolSim.Forms.UserControls;
     using Welvoro.Graphics.Base;

@@ -5,7 +5,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Welvoro.Comm.Elements;
 using Welvoro.CoolSim.Elements.Runtime;
-using Welvoro.CoolSim.Extensions.DuctSystemManager;
+using static Welvoro.CoolSim.Extensions.DuctSystemManager;
 using Welvoro.Graphics.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.RSF;

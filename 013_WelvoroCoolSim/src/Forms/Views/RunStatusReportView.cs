@@ -5,7 +5,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.UtilityControls;
-using Welvoro.CoolSim.Extensions.RunStatusReportManager;
+using static Welvoro.CoolSim.Extensions.RunStatusReportManager;
 using Welvoro.CoolSim.Forms.Controllers;
 
 namespace Welvoro.CoolSim.Forms.Views

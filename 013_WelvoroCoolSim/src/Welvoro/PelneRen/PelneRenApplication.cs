@@ -14,8 +14,8 @@ using Welvoro.Comm.Scripts;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utilities;
-using Welvoro.PelneRen;
-using Welvoro.PelneRen.Specs;
+using Welvoro.CoolSim;
+using Welvoro.CoolSim.Specs;
 using Welvoro.Graphics.Interfaces;
 using System;
 using System.Collections.Generic;
@@ -23,12 +23,12 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 
-namespace Welvoro.PelneRen
+namespace Welvoro.CoolSim
 {
     /// <summary>
     /// The main application.
     /// </summary>
-    public partial class PelneRenApplication : MainApplicationComm, Welvoro.Comm.Graphics.Interfaces.IEngineHolder
+    public partial class CoolSimApplication : MainApplicationComm, Welvoro.Comm.Graphics.Interfaces.IEngineHolder
     {
         #region Main Methods
 
@@ -45,13 +45,13 @@ namespace Welvoro.PelneRen
             Welvoro.Comm.Containers.IPreferencesComm pref = this["Preferences"] as Welvoro.Comm.Containers.IPreferencesComm;
             if (pref != null)
             {
-                audit = TemplateComm.RunTemplate(pref.GetPreferenceAsString("General", "PelneRen Library Path", context), context);
+                audit = TemplateComm.RunTemplate(pref.GetPreferenceAsString("General", "CoolSim Library Path", context), context);
             }
 
             // or publish the libraries as defined via an environment variable.
             if (string.IsNullOrEmpty(audit) || !System.IO.Directory.Exists(audit))
             {
-                audit = System.Environment.GetEnvironmentVariable("PELNEREN_LIBRARIES");
+                audit = System.Environment.GetEnvironmentVariable("COOLSIM_LIBRARIES");
             }
 
             // default to the app working directory.
@@ -98,7 +98,7 @@ namespace Welvoro.PelneRen
             // or publish the libraries as defined via an environment variable.
             if (string.IsNullOrEmpty(library) || !System.IO.Directory.Exists(library))
             {
-                library = System.Environment.GetEnvironmentVariable("PELNEREN_USER_LIBRARIES");
+                library = System.Environment.GetEnvironmentVariable("COOLSIM_USER_LIBRARIES");
             }
 
             if (string.IsNullOrEmpty(library) || !System.IO.Directory.Exists(library))
@@ -199,7 +199,7 @@ namespace Welvoro.PelneRen
 
             // load the file
             var apbase = this.GetLibraryPath(context);
-            var apath2 = System.IO.Path.Combine(apbase, "PelneRen_Library");
+            var apath2 = System.IO.Path.Combine(apbase, "CoolSim_Library");
             var path2 = System.IO.Path.Combine(apath2, "library.xml");
             if (System.IO.File.Exists(path2))
             {
@@ -211,7 +211,7 @@ namespace Welvoro.PelneRen
 
                 Dictionary<string, string> adic = new Dictionary<string, string>();
                 adic["path"] = apath2;
-                adic["dbName"] = "PelneRen_Library";
+                adic["dbName"] = "CoolSim_Library";
                 adic["username"] = "SYSDBA";
                 adic["password"] = "<database-password>";
 
@@ -556,7 +556,7 @@ namespace Welvoro.PelneRen
                                     GetPreferenceAsString("General", "Working Directory", this.CurrentContext),
                                     this.CurrentContext);
                                 // Always uses the working-directory Libraries folder, never the
-                                // PELNEREN_* environment variables or the library-path
+                                // COOLSIM_* environment variables or the library-path
                                 // preferences.
                                 string dirpath = wpath + System.IO.Path.DirectorySeparatorChar + "Libraries" + System.IO.Path.DirectorySeparatorChar + libname;
                                 string filepath = dirpath + System.IO.Path.DirectorySeparatorChar + "library.xml";
@@ -643,7 +643,7 @@ namespace Welvoro.PelneRen
             tasks.Name = "Tasks";
             LinkRootViewSpec linker = new LinkRootViewSpec();
             tasks.Root.Add("TasksLink", linker);
-            linker.Add(new PelneRenCurrentTasksViewSpec()
+            linker.Add(new CoolSimCurrentTasksViewSpec()
             {
                 Name = "TasksGroup",
                 Label = "Tasks",

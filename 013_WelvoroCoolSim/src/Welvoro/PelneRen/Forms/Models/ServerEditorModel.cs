@@ -1,15 +1,15 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using Welvoro.PelneRen.Forms.Controllers;
+using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.PelneRen.Comms;
-using Welvoro.PelneRen.Singletons;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Singletons;
 using Welvoro.Comm.Annotations;
 using Welvoro.Comm.Utils;
 
-namespace Welvoro.PelneRen.Forms.Models
+namespace Welvoro.CoolSim.Forms.Models
 {
     public class ServerEditorModel : ModelBase
     {
@@ -89,7 +89,7 @@ namespace Welvoro.PelneRen.Forms.Models
                     double flowRate = (double)data["FlowRate"];
                     // Specific heat here is per unit volume: the room's air density times the
                     // specific heat constant, so the flow comes out as a volume rate.
-                    double specificHeat = ((PelneRenDoc)Context.CurrentRootDocument).GetRoom().Density.Value * PelneRenConstants.Instance.SpecificHeatConstanat.Value;
+                    double specificHeat = ((CoolSimDoc)Context.CurrentRootDocument).GetRoom().Density.Value * CoolSimConstants.Instance.SpecificHeatConstanat.Value;
                     // The flow rate is the heat carried by air, that is the load less the
                     // percentage rejected to liquid, divided by specific heat times temperature
                     // rise. For example a load of 1000 with 20 rejected and a rise of 10 gives 800

@@ -1,6 +1,6 @@
 using System;
 
-namespace Welvoro.PelneRen.Forms.Models
+namespace Welvoro.CoolSim.Forms.Models
 {
     /// <summary>
     /// What the account-check service said, turned into what the start

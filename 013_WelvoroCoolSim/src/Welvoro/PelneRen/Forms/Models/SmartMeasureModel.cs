@@ -8,13 +8,13 @@ using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
-using Welvoro.PelneRen.Comms;
-using Welvoro.PelneRen.Forms.Controllers;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 using WinTimer = System.Windows.Forms.Timer;
 
-namespace Welvoro.PelneRen.Forms.Models
+namespace Welvoro.CoolSim.Forms.Models
 {
     /// <summary>
     /// The Smart Measure tool: two ends, each a picked object, a face of a
@@ -142,7 +142,7 @@ namespace Welvoro.PelneRen.Forms.Models
         public bool IsCurrent
         {
             get { return !m_closed &&
-                  ReferenceEquals(((ICommBase)((IApplicationComm)Context.CurrentMainApplication).Session).CurrentContext.CurrentRootDocument, PelneRenDocument); }
+                  ReferenceEquals(((ICommBase)((IApplicationComm)Context.CurrentMainApplication).Session).CurrentContext.CurrentRootDocument, CoolSimDocument); }
         }
 
         /// <summary>
@@ -216,7 +216,7 @@ namespace Welvoro.PelneRen.Forms.Models
             // ms to close the tool.
             if (!ReferenceEquals(
                     ((ICommBase)((IApplicationComm)Context.CurrentMainApplication).Session).CurrentContext.CurrentRootDocument,
-                    PelneRenDocument))
+                    CoolSimDocument))
             {
                 FireModelPropertyChanged(this,
                     CreateCommandEventArgs("CloseTool",
@@ -282,7 +282,7 @@ namespace Welvoro.PelneRen.Forms.Models
 
         private Reading read(out double[] fromPoint, out double[] toPoint)
         {
-            string unit = PelneRenApplication.GetPreferredUnitsForQuantity("Length", Context);
+            string unit = CoolSimApplication.GetPreferredUnitsForQuantity("Length", Context);
 
             var reading = new Reading { Corners = m_corners, Armed = m_armed,
                                         Unit = unit, Note = m_note };
@@ -553,7 +553,7 @@ namespace Welvoro.PelneRen.Forms.Models
         {
             // Each mark gets a fresh id so it can be deleted later by that id alone.
             string id = System.Guid.NewGuid().ToString();
-            PelneRenDocument.GraphicsEngine.CreateObject(id, shape);
+            CoolSimDocument.GraphicsEngine.CreateObject(id, shape);
             return id;
         }
 
@@ -563,7 +563,7 @@ namespace Welvoro.PelneRen.Forms.Models
             {
                 if (m_markIds[i] != null)
                 {
-                    PelneRenDocument.GraphicsEngine.Delete(m_markIds[i]);
+                    CoolSimDocument.GraphicsEngine.Delete(m_markIds[i]);
                     m_markIds[i] = null;
                 }
             }

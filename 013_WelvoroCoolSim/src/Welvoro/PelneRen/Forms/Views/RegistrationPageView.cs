@@ -1,14 +1,14 @@
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.UtilityControls;
-using Welvoro.PelneRen.Forms.Controllers;
+using Welvoro.CoolSim.Forms.Controllers;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.Drawing;
 using System.Windows.Forms;
 
-namespace Welvoro.PelneRen.Forms.Views
+namespace Welvoro.CoolSim.Forms.Views
 {
 	public class RegistrationPageView : ViewBase
 	{
@@ -19,7 +19,7 @@ namespace Welvoro.PelneRen.Forms.Views
 		private const int LogoWidth = 132;
 		private const string PricingUrl = "https://www.sim-vendor.example/pricing/";
 
-		private PelneRen.Forms.Models.SignInCheck m_check;
+		private CoolSim.Forms.Models.SignInCheck m_check;
 		// Between Sign In and the answer there is no verdict to show; the button reads it off this, and
 		// re-entrancy off Enabled.
 		private bool m_busy;
@@ -67,17 +67,17 @@ namespace Welvoro.PelneRen.Forms.Views
 			}
 		}
 
-		private static PelneRen.Forms.Models.RegistrationPageModel.ViewData viewData(Dictionary<string, object> data)
+		private static CoolSim.Forms.Models.RegistrationPageModel.ViewData viewData(Dictionary<string, object> data)
 		{
 			// A null dictionary, a missing "ViewData" key and a value of the wrong type all throw
 			// the same exception.
 			if (data == null || !data.TryGetValue("ViewData", out var raw) ||
-				raw is not PelneRen.Forms.Models.RegistrationPageModel.ViewData result)
+				raw is not CoolSim.Forms.Models.RegistrationPageModel.ViewData result)
 				throw new Exception("Invalid Input Data");
 			return result;
 		}
 
-		private void show(PelneRen.Forms.Models.RegistrationPageModel.ViewData viewData)
+		private void show(CoolSim.Forms.Models.RegistrationPageModel.ViewData viewData)
 		{
 			// New view data is the answer to a pending Sign In, so the busy state ends here.
 			m_busy = false;
@@ -101,7 +101,7 @@ namespace Welvoro.PelneRen.Forms.Views
 			if (m_busy)
 				banner.Set(MessageIcon.Progress, true, "Signing in", "Checking your account with the simulation facility.");
 			else if (m_check != null && !m_check.Allowed)
-				banner.Set(m_check.Problem == PelneRen.Forms.Models.SignInProblem.Connection ? MessageIcon.Warning : MessageIcon.Problem,
+				banner.Set(m_check.Problem == CoolSim.Forms.Models.SignInProblem.Connection ? MessageIcon.Warning : MessageIcon.Problem,
 				           false, m_check.Heading, m_check.Detail);
 
 			banner.Visible = showsBanner();
@@ -227,7 +227,7 @@ namespace Welvoro.PelneRen.Forms.Views
 			render();
 			// While busy the fields are disabled and cannot hold the focus.
 			ActiveControl = buttonExit;
-			PelneRen.Forms.Models.RegistrationPageModel.ViewData authData = new()
+			CoolSim.Forms.Models.RegistrationPageModel.ViewData authData = new()
 			{
 				CSFKey1 = textBoxCSFKey1.Text,
 				CSFKey2 = textBoxCSFKey2.Text,
