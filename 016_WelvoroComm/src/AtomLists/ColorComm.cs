@@ -6,7 +6,6 @@ using System.Linq;
 
 using Welvoro.Comm;
 using System.CodeDom;
-using Welvoro.Comm.Base.Constants;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Utils;

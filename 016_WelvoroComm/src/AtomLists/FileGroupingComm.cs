@@ -95,14 +95,14 @@ namespace Welvoro.Comm.AtomLists
 
             // Entries are stored under the segment folder inside the archive. For example, a
             // segment of "Set1" and a file named a.txt give the entry Set1\a.txt.
-            using (var archive = PackageZip.CreateNew(Path.Combine(directoryToSave, Name + ".zip")))
+            using (var archive = PackageZip.CreateNew(System.IO.Path.Combine(directoryToSave, Name + ".zip")))
             {
                 string segment = GetSegment(context);
                 foreach (FileComm file in this.Atoms)
                 {
                     // Each file is opened for reading and passed to PackageZip, which this method
                     // does not dispose.
-                    PackageZip.AddStream(archive, Path.Combine(segment, file.Value), File.OpenRead(file.FullPath), null, 0, 0);
+                    PackageZip.AddStream(archive, System.IO.Path.Combine(segment, file.Value), File.OpenRead(file.FullPath), null, 0, 0);
                 }
             }
         }
@@ -115,7 +115,7 @@ namespace Welvoro.Comm.AtomLists
         public virtual void CopyGroup(string directoryToCopyTo, ICommContext context)
         {
             string segment = GetSegment(context);
-            string inner = Path.Combine(directoryToCopyTo, segment);
+            string inner = System.IO.Path.Combine(directoryToCopyTo, segment);
             if (!Directory.Exists(inner))
             {
                 Directory.CreateDirectory(inner);
@@ -143,7 +143,7 @@ namespace Welvoro.Comm.AtomLists
         public virtual void CopyGroupAndOpen(string directoryToCopyTo, string fileToOpen, string programToLaunch, string programArgs, ICommContext context)
         {
             string segment = GetSegment(context);
-            string inner = Path.Combine(directoryToCopyTo, segment);
+            string inner = System.IO.Path.Combine(directoryToCopyTo, segment);
             if (!Directory.Exists(inner))
             {
                 Directory.CreateDirectory(inner);
@@ -157,7 +157,7 @@ namespace Welvoro.Comm.AtomLists
                 // match, the last one wins.
                 if (entry.Value == fileToOpen)
                 {
-                    file = Path.Combine(inner, entry.Value);
+                    file = System.IO.Path.Combine(inner, entry.Value);
                 }
             }
 
@@ -186,7 +186,7 @@ namespace Welvoro.Comm.AtomLists
             string newVal = context.CurrentApplication.GetTemporaryDirectory(context);
             if (!string.IsNullOrEmpty(TemporaryArea))
             {
-                newVal = Path.Combine(newVal, TemporaryArea);
+                newVal = System.IO.Path.Combine(newVal, TemporaryArea);
             }
 
             return newVal;
@@ -239,11 +239,11 @@ namespace Welvoro.Comm.AtomLists
                     break;
 
                 case FileDirectoryAreas.Libraries:
-                    directory = Path.Combine(context.CurrentApplication.GetWorkingDirectory(context), "Libraries");
+                    directory = System.IO.Path.Combine(context.CurrentApplication.GetWorkingDirectory(context), "Libraries");
                     break;
 
                 case FileDirectoryAreas.ApplicationLibraries:
-                    directory = Path.Combine(context.CurrentApplication.GetWorkingDirectory(context), "ApplicationLibraries");
+                    directory = System.IO.Path.Combine(context.CurrentApplication.GetWorkingDirectory(context), "ApplicationLibraries");
                     break;
 
                 case FileDirectoryAreas.Install:
@@ -265,7 +265,7 @@ namespace Welvoro.Comm.AtomLists
             string path = GetSegment(context);
             if (!string.IsNullOrEmpty(path))
             {
-                directory = Path.Combine(directory, path);
+                directory = System.IO.Path.Combine(directory, path);
             }
 
             return directory;

@@ -1,6 +1,5 @@
 using Welvoro.Comm;
 using System.CodeDom;
-using Welvoro.Comm.Base.Constants;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Utils;

@@ -3,7 +3,6 @@ using System.IO;
 using System.ComponentModel;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Mementos;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.AtomLists;
 

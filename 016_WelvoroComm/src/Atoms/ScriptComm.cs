@@ -1,6 +1,5 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.Messages;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.Comm.Atoms {

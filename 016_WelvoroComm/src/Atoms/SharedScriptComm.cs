@@ -1,8 +1,6 @@
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.Messages;
-using Welvoro.Comm.Mementos;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Context;
 

@@ -1,6 +1,5 @@
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Base.Constants;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Singletons;

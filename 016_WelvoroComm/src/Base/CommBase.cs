@@ -580,7 +580,7 @@ namespace Welvoro.Comm.Base {
     virtual public void SetStateMap(StateBuilder builder, Dictionary<string,object> stateDict, IReporter reporter, ICommContext context) {
       // A Virgin builder is initialized from the dictionary; a builder that is writing keeps its
       // current contents.
-      if (builder.Status == StateBuilder.BuilderStatusType.Virgin)
+      if (builder.Status == StateBuilder.BuilderStatusType.Uninitialized)
         builder.InitiateStateAsDictionary(stateDict, context);
       else if (builder.Status != StateBuilder.BuilderStatusType.Writing) 
         builder.SetCurrentStateFromDictionary(stateDict, context);
@@ -898,7 +898,7 @@ namespace Welvoro.Comm.Base {
           break;
         // The default label shares the None branch, so unknown parse types return the raw text.
         default:
-        case ParseTypes.None:
+        case ParseTypes.NoParsing:
           output = data;
           break;
       }
@@ -1150,7 +1150,7 @@ namespace Welvoro.Comm.Base {
     virtual protected Dictionary<string, object> getStateMap(StateBuilder builder, IReporter reporter, ICommContext context) {
       // A builder in a non-Virgin state is converted according to its kind; a writer still open is
       // flushed through writeState before its dictionary is taken.
-      if (builder.CurrentType != StateBuilder.BuilderType.Virgin) {
+      if (builder.Status != StateBuilder.BuilderStatusType.Uninitialized) {
         if (builder.CurrentType == StateBuilder.BuilderType.InMemoryDictionary) {
           if (builder.Writer != null && builder.Writer.WriteState != System.Xml.WriteState.Closed) {
             this.writeState(builder, reporter, context);

@@ -8,7 +8,6 @@ using System.Text;
 
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Nodes;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.Comm.Base

@@ -888,7 +888,7 @@ namespace Welvoro.Comm.Base
 			return comms;
 		}
 
-		public virtual List<T> GetCommChildren<T>( bool recurse ) where T : ICommBase
+		public virtual List<T> GetCommChildren<T>( bool recurse = false ) where T : ICommBase
 		{
 			List<T> comms = new List<T>();
 			foreach( ICommBase current in m_dataList )

@@ -2,7 +2,6 @@ namespace Welvoro.Comm.Base
 {
     using System.Runtime.Serialization;
     using System.Security.Permissions;
-    using Welvoro.Comm.Support;
 
     /// <summary>
     /// Two values read as plain objects; ISerializable lets them be saved with the rest of the

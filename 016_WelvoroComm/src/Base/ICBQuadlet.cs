@@ -2,8 +2,6 @@ namespace Welvoro.Comm.Base
 {
     using System.Runtime.Serialization;
     using System.Security.Permissions;
-    using Welvoro.Comm.Support;
-    using Welvoro.Comm.Support.StringFormats;
     
     /// <summary>
     /// Four values read as plain objects. Being ISerializable lets them be stored with the object's

@@ -2,8 +2,6 @@ namespace Welvoro.Comm.Base
 {
     using System.Runtime.Serialization;
     using System.Security.Permissions;
-    using Welvoro.Comm.Support;
-    using Welvoro.Comm.Support.StringFormats;
     
     /// <summary>
     /// Three values read as plain objects, saved and restored through ISerializable.

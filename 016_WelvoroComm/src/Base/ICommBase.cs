@@ -24,7 +24,7 @@ namespace Welvoro.Comm.Base
     /// Root contract for every named object in the tree: naming, parent links, property and atom
     /// access, state save and load, merging and duplication.
     /// </summary>
-    public interface ICommBase : ICloneable
+    public interface ICommBase : ICloneable, IName
     {
         /// <summary>
         /// State holds the saved text form; StateMap holds the same state as named values.

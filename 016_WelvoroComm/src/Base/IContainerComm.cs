@@ -8,7 +8,6 @@ namespace Welvoro.Comm.Base
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Context;
     using Welvoro.Comm.Extensions;
-    using Welvoro.Comm.Support.Language;
     using Welvoro.Comm.Utils;
 
     #region Delegates
@@ -143,7 +142,7 @@ namespace Welvoro.Comm.Base
 
                 T GetCommChildByName<T>( string name, bool recurse ) where T : ICommBase;
 
-                List<T> GetCommChildren<T>(bool recurse) where T : ICommBase;
+                List<T> GetCommChildren<T>(bool recurse = false) where T : ICommBase;
                 List<T> GetCommChildContainers<T>() where T : IContainerComm;
 
                 Int64 GetTotalNumberChildren(ICommContext context);

@@ -5,7 +5,6 @@ namespace Welvoro.Comm.Base
     using System;
     using System.Security.Permissions;
     using Welvoro.Comm.Containers;
-    using Welvoro.Comm.Support.Language;
     using Welvoro.Comm.Utils;
 
     #endregion

@@ -2,7 +2,6 @@ namespace Welvoro.Comm.Base
 {
     using System;
     using System.Security.Permissions;
-    using Welvoro.Comm.Support.Language;
 
     /// <summary>
     /// Flags that set how a merge treats empty values, required names and unmatched children.

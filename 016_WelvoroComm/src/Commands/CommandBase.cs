@@ -5,7 +5,6 @@ using System.ComponentModel;
 
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Actors;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;

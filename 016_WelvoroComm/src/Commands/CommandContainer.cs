@@ -6,8 +6,6 @@ using System.ComponentModel;
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Actors;
-using Welvoro.Comm.Helpers;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Singletons;

@@ -1,4 +1,3 @@
-using Welvoro.Comm.Actors;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;

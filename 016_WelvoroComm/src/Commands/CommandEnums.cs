@@ -2,7 +2,6 @@ namespace Welvoro.Comm.Commands
 {
     using System.Security.Permissions;
     using Welvoro.Comm.Containers;
-    using Welvoro.Comm.Support.Language;
 
     /// <summary>
     /// How a command is sent: to all listeners, to named groups, or to a specific target.

@@ -3,7 +3,6 @@ namespace Welvoro.Comm.Commands
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.Hints;
 
     public delegate void CommandEventHandler(ICommBase sender, CommandEventArgs e);
 

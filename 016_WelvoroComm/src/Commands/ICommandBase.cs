@@ -5,11 +5,8 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Engines;
 using Welvoro.Comm.Expressions;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Hints;
-using Welvoro.Comm.Support.Language;
 #endregion
 
 namespace Welvoro.Comm.Commands

@@ -1,15 +1,11 @@
 #region Using Declarations
 
 using System;
-using Welvoro.Comm.AAssert;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Hints;
-using Welvoro.Comm.Support;
-using Welvoro.Comm.Support.Language;
 using Welvoro.Comm.Utils;
 #endregion
 

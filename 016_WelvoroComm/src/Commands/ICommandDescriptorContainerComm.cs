@@ -6,8 +6,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Hints;
-using Welvoro.Comm.Support.Language;
 using Welvoro.Comm.Utils;
 #endregion
 

@@ -4,9 +4,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Hints;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Support.Language;
 using Welvoro.Comm.Utils;
 #endregion
 

@@ -1,7 +1,6 @@
 #region Using Declarations
 
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Commands.CommandDescriptors;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;

@@ -2,18 +2,13 @@
 
 using System;
 using System.Collections.Generic;
-using Welvoro.Comm.AAssert;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Expressions;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Support;
-using Welvoro.Comm.Support.Language;
 using Welvoro.Comm.Utils;
 using System.Windows.Forms;
-using Welvoro.Comm.Services.Win;
-using Welvoro.Comm.Engines;
 #endregion
 
 namespace Welvoro.Comm.Commands

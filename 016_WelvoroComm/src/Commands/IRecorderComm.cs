@@ -3,7 +3,6 @@ namespace Welvoro.Comm.Commands
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Extensions;
-    using Welvoro.Comm.Support.Language;
 
     
 

@@ -2,16 +2,11 @@ namespace Welvoro.Comm.Commands
 {
     using System.Security.Permissions;
     using System.Windows.Forms;
-    using Welvoro.Comm.AAssert;
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Context;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Expressions;
     using Welvoro.Comm.Extensions;
-    using Welvoro.Comm.Services.Win;
-    using Welvoro.Comm.Support;
-    using Welvoro.Comm.Support.Language;
-    using Welvoro.Comm.Support.SerializableDictionary;
     using Welvoro.Comm.Utils;
 
     #region IWorkflowAction

@@ -3,7 +3,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Atoms.Properties;
 
 namespace Welvoro.Comm.Commands
 {

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Reporting;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;

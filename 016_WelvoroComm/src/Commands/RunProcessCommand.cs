@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Diagnostics;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Reporting;
 using Welvoro.Comm.Containers;
 using System.IO;
 using Welvoro.Comm.Context;

@@ -152,7 +152,7 @@ namespace Welvoro.Comm.Commands
 								else
 								{
 									Package.LastKnownUserSetFileLocation = (string)(sender as IContainerComm).GetPropertyOrAtomValue("FileName", true);
-									Package.LastKnownShortFileName = Path.GetFileNameWithoutExtension((string)Package.LastKnownUserSetFileLocation);
+									Package.LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension((string)Package.LastKnownUserSetFileLocation);
 									saveToUserSelectedLocation = true;
 								}
 							}
@@ -165,7 +165,7 @@ namespace Welvoro.Comm.Commands
 								{
 									if (!String.IsNullOrEmpty(Package.LastKnownUserSetFileLocation))
 									{
-                                        Package.Name = Path.GetFileNameWithoutExtension(Package.LastKnownUserSetFileLocation);
+                                        Package.Name = System.IO.Path.GetFileNameWithoutExtension(Package.LastKnownUserSetFileLocation);
                                         Package.CreatePackage(Package.LastKnownUserSetFileLocation, args.Context);
 										args.Context.CurrentApplication.GetRecycleLibrary().ClearAllSnapShots(args.Context);
 										Status = SaveStatus.SaveEnd;

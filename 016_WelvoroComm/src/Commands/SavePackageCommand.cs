@@ -116,7 +116,7 @@ namespace Welvoro.Comm.Commands
                                 else
                                 {
                                     package.LastKnownUserSetFileLocation = (string)((IContainerComm)sender).GetPropertyOrAtomValue("FileName", true);
-                                    package.LastKnownShortFileName = Path.GetFileNameWithoutExtension(package.LastKnownUserSetFileLocation);
+                                    package.LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension(package.LastKnownUserSetFileLocation);
                                     gotFilename = true;
                                 }
                             }
@@ -129,7 +129,7 @@ namespace Welvoro.Comm.Commands
                                 {
                                     if (!string.IsNullOrEmpty(package.LastKnownUserSetFileLocation))
                                     {
-                                        package.Name = Path.GetFileNameWithoutExtension(package.LastKnownUserSetFileLocation);
+                                        package.Name = System.IO.Path.GetFileNameWithoutExtension(package.LastKnownUserSetFileLocation);
                                         
                                         package.CreatePackage(package.LastKnownUserSetFileLocation, args.Context);
                                         package.SaveNew = false;

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Welvoro.Comm.SLayers;
 using Welvoro.Comm.Base;
 using System.ComponentModel;
 using Welvoro.Comm.Atoms;

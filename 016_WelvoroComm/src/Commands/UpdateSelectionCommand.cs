@@ -2,7 +2,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.SLayers;
 using System.ComponentModel;
 
 namespace Welvoro.Comm.Commands

@@ -112,7 +112,7 @@ namespace Welvoro.Comm.Containers
             string lcSpecificFolder = System.IO.Path.Combine(lcFolder, ((IApplicationComm)Parent).GetProductName() + "_" + Name);
             if (!System.IO.Directory.Exists(lcSpecificFolder))
                 System.IO.Directory.CreateDirectory(lcSpecificFolder).Attributes = default(FileAttributes);
-            m_curFullPath = Path.Combine(lcSpecificFolder, "LibraryItems.zip");
+            m_curFullPath = System.IO.Path.Combine(lcSpecificFolder, "LibraryItems.zip");
             ZipArchive archive = null;
             ZipArchive srcArchive = null;
             StateBuilder currentStateSB = null;
@@ -124,7 +124,7 @@ namespace Welvoro.Comm.Containers
             IApplicationLibraryComm archiveLib = null;
 
             // Create the zip archive in the temp folder
-            string tempSaveFile = Path.GetTempFileName();
+            string tempSaveFile = System.IO.Path.GetTempFileName();
             try
             {
                 PackageZip.ZipProgress rsa = null;
@@ -161,8 +161,8 @@ namespace Welvoro.Comm.Containers
                     sa = new PackageZip.ZipProgress(reportSaveProgress);
                     srcArchive = PackageZip.OpenRead(m_curFullPath);
                     // The random suffix keeps the temp folders of separate saves from colliding.
-                    stateTempDir = Path.GetTempPath() + ((IApplicationComm)Parent).GetProductName() + "_" + Name + "_" + Path.GetRandomFileName();
-                    tempXmlFile = Path.Combine(stateTempDir, "CurrentState.xml");
+                    stateTempDir = System.IO.Path.GetTempPath() + ((IApplicationComm)Parent).GetProductName() + "_" + Name + "_" + System.IO.Path.GetRandomFileName();
+                    tempXmlFile = System.IO.Path.Combine(stateTempDir, "CurrentState.xml");
                     Directory.CreateDirectory(stateTempDir);
                     // Extract the current state
                     PackageZip.ExtractEntry(srcArchive, "CurrentState.xml", stateTempDir, rsa);
@@ -337,8 +337,8 @@ namespace Welvoro.Comm.Containers
                 long archiveTicks = ArchiveInTicks;
                 using (ZipArchive archive = PackageZip.OpenRead(lcFullPath))
                 {
-                    string workingState = Path.GetTempPath() + ((IApplicationComm)Parent).GetProductName() + "_" + Name + "_" + Path.GetRandomFileName();
-                    string workingFileName = Path.Combine(workingState, "CurrentState.xml");
+                    string workingState = System.IO.Path.GetTempPath() + ((IApplicationComm)Parent).GetProductName() + "_" + Name + "_" + System.IO.Path.GetRandomFileName();
+                    string workingFileName = System.IO.Path.Combine(workingState, "CurrentState.xml");
                     Directory.CreateDirectory(workingState);
                     PackageZip.ExtractEntry(archive, "CurrentState.xml", workingState, new PackageZip.ZipProgress(reportExtractProgress));
                     // Setting State rebuilds the items from the extracted XML, read as UTF-8.

@@ -4,20 +4,12 @@ using System;
 using System.Security.Permissions;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Hints;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Support;
-using Welvoro.Comm.Support.Language;
 #endregion
 
 namespace Welvoro.Comm.Containers
 {
     #region Delegates
 
-    /// <summary>
-    /// Gives the index of the changed item and the value it had before the change.
-    /// </summary>
-    public delegate void AtomListValueChanged<T>(Int32 index, T oldValue);
     public delegate void CalculationCompletedEventHandler(object sender, CalculationCompletedEventArgs e);
     public delegate void CalculationProgressChangedEventHandler(object sender, CalculationProgressChangedEventArgs e);
 

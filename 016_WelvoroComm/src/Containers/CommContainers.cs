@@ -7,7 +7,6 @@ using Welvoro.Comm.Base;
 using System.Dynamic;
 
 
-using Welvoro.Comm.Support;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
 
@@ -19,11 +18,7 @@ using Welvoro.Comm.Context;
 using System.Windows.Forms;
 
 using System.ComponentModel.Design;
-using Welvoro.Comm.Support.SerializableDictionary;
-using Welvoro.Comm.Support.Language;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.AAssert;
-using Welvoro.Comm.Support.StringFormats;
 using Welvoro.Comm.Expressions;
 #endregion
 

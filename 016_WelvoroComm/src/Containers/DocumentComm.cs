@@ -758,8 +758,10 @@ namespace Welvoro.Comm.Containers
 
         public virtual List<ICommBase> PathSearch(string path)
         {
-            
-            return SearchManager.Instance.PathSearch(path, this.CurrentContext);
+            // The search starts from this document as the current node.
+            ICommContext context = this.CurrentContext;
+            addContextInfo(context);
+            return SearchManager.Instance.PathSearch(path, context);
         }
 
         /// <summary>
@@ -1292,7 +1294,7 @@ namespace Welvoro.Comm.Containers
         {
             Dictionary<string, string> props = new Dictionary<string,string>();
             Dictionary<string, string> children = new Dictionary<string,string>();
-            ICommApplication app = context.CurrentApplication;
+            IApplicationComm app = context.CurrentApplication;
             IStateApplierContainer node = new StateApplierContainer();
             node.Name = Name;
 
@@ -1441,7 +1443,7 @@ namespace Welvoro.Comm.Containers
         public virtual List<CBPair<string, object>> GetPropertiesByCategory(TreeGroupings group, TreeInfoTypes preferredInfoType, ICommContext context)
         {
             List<CBPair<string, object>> ret = new List<CBPair<string,object>>();
-            if(group == TreeGroupings.Name)
+            if(group == TreeGroupings.All)
             {
                 List<FieldInfoPacket> props = this.GetAllFieldsAndType();
                 foreach (FieldInfoPacket f in props)

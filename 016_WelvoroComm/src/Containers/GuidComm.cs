@@ -5,9 +5,7 @@ using System.Text;
 using System.IO;
 
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Com;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Errors;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Context;
@@ -719,7 +717,7 @@ public abstract class GuidComm : VersionedComm, IGuidComm
         int index = 0;
         string path = string.Empty;
         foreach (int subLen in divisions) {
-            path += stripped.Substring(index, subLen) + Path.DirectorySeparatorChar;
+            path += stripped.Substring(index, subLen) + System.IO.Path.DirectorySeparatorChar;
             index += subLen; }
         return path; }
         

@@ -101,16 +101,16 @@ namespace Welvoro.Comm.Containers
     {
       string envLibPath = Environment.GetEnvironmentVariable("WELVORO_COMM_LIBRARIES");
       string libPath = string.IsNullOrEmpty(envLibPath) || !Directory.Exists(envLibPath)
-        ? Path.Combine(context.CurrentApplication.GetWorkingDirectory(context), "Libraries")
+        ? System.IO.Path.Combine(context.CurrentApplication.GetWorkingDirectory(context), "Libraries")
         : envLibPath;
-      String path = Path.Combine(libPath, this.Name);
-      string xmlpath = Path.Combine(path, "library.xml");
+      String path = System.IO.Path.Combine(libPath, this.Name);
+      string xmlpath = System.IO.Path.Combine(path, "library.xml");
       if (!File.Exists(xmlpath))
       {
         if (Directory.Exists(LibraryPath))
         {
           path = LibraryPath;
-          xmlpath = Path.Combine(path, "library.xml");
+          xmlpath = System.IO.Path.Combine(path, "library.xml");
         }
       }
 
@@ -423,8 +423,8 @@ namespace Welvoro.Comm.Containers
         {
           String commFile =
             this.GetLibraryContainer(context) +
-            Path.DirectorySeparatorChar +
-            GetGuidPath(guid) + Path.DirectorySeparatorChar +
+            System.IO.Path.DirectorySeparatorChar +
+            GetGuidPath(guid) + System.IO.Path.DirectorySeparatorChar +
             "comm.xml";
           IDocumentComm loadedComm = (IDocumentComm)CommFactory.LoadCommFromDisk(commFile, context);
           m_libraryGuidCache.Add(guid, loadedComm);
@@ -440,8 +440,8 @@ namespace Welvoro.Comm.Containers
       List<IDocumentComm> savedGuids = new List<IDocumentComm>();
       foreach (IDocumentComm comm in guids)
       {
-        String dir = GetLibraryContainer(context) + Path.DirectorySeparatorChar + GetGuidPath(comm.GUID);
-        CommFactory.SaveCommToDisk(dir + Path.DirectorySeparatorChar + "comm.xml", comm, context);
+        String dir = GetLibraryContainer(context) + System.IO.Path.DirectorySeparatorChar + GetGuidPath(comm.GUID);
+        CommFactory.SaveCommToDisk(dir + System.IO.Path.DirectorySeparatorChar + "comm.xml", comm, context);
         if (! m_libraryGuidCache.ContainsKey(comm.GUID))
         {
           m_libraryGuidCache.Add(comm.GUID, comm);
@@ -572,12 +572,12 @@ namespace Welvoro.Comm.Containers
 
       // Save the file to the appropriate place
       string path = GetLibraryContainer(context);
-      String commPath = path + Path.DirectorySeparatorChar + this.GetGuidPath(comm.GUID);
+      String commPath = path + System.IO.Path.DirectorySeparatorChar + this.GetGuidPath(comm.GUID);
       if (! Directory.Exists(commPath))
       {
         Directory.CreateDirectory(commPath);
       }
-      comm.Save(commPath + Path.DirectorySeparatorChar + "comm.xml");
+      comm.Save(commPath + System.IO.Path.DirectorySeparatorChar + "comm.xml");
 
       // Attach the file atoms of the part to its folder
       foreach (IFileComm atomFile in comm.GetCommChildren<IFileComm>(false))
@@ -667,7 +667,7 @@ namespace Welvoro.Comm.Containers
         iniF[removedInfo][rem] = string.Format("{1}; removed on {0}", System.DateTime.Now.ToLongDateString(), oldVal);
 
         m_libraryGuidCache.Remove(rem);
-        var f = new FileInfo(Path.Combine(GetFullGuidPath(exp.TableName, rem, context), "comm.xml"));
+        var f = new FileInfo(System.IO.Path.Combine(GetFullGuidPath(exp.TableName, rem, context), "comm.xml"));
         if (f.Exists)
           removedParts.Add(RemovedParts.Line(underLibrary(f.FullName), f.LastWriteTimeUtc.Ticks));
       }
@@ -726,7 +726,7 @@ namespace Welvoro.Comm.Containers
         setExp.UpdateComm(commObj);
 
         String path = GetLibraryContainer(context);
-        String commPath = path + Path.DirectorySeparatorChar + commObj.GetGuidPath();
+        String commPath = path + System.IO.Path.DirectorySeparatorChar + commObj.GetGuidPath();
         if (!Directory.Exists(commPath))
         {
           Directory.CreateDirectory(commPath);
@@ -792,7 +792,7 @@ namespace Welvoro.Comm.Containers
     {
       IDatabaseConnect provider = DatabaseManager.Instance.Provider;
 
-      string failedMarker = Path.Combine(LibraryPath, Name + ".index-building");
+      string failedMarker = System.IO.Path.Combine(LibraryPath, Name + ".index-building");
       bool previousBuildCrashed = File.Exists(failedMarker);
 
       if (provider.HasDatabase(ConnectionString) && !previousBuildCrashed && this.indexIsCurrent())
@@ -827,13 +827,13 @@ namespace Welvoro.Comm.Containers
       Dictionary<String, HashSet<String>> tableColumns = new Dictionary<String, HashSet<String>>();
       Boolean needsPublish = false;
 
+      HashSet<String> createdTables = new HashSet<String>(StringComparer.OrdinalIgnoreCase);
       DbConnection dbConnection = provider.GetConnection(this.ConnectionString);
       try
       {
         dbConnection.Open();
         int done = 0;
         var inserts = new List<String>();
-        HashSet<String> createdTables = new HashSet<String>(StringComparer.OrdinalIgnoreCase);
         var unlisted = new List<IDocumentComm>();
         // Walk the part files once, preparing bulk inserts.
         foreach (String file in catalogFiles)
@@ -923,7 +923,7 @@ namespace Welvoro.Comm.Containers
 
     private CatalogFiling catalogFiling(ICommContext context)
     {
-      IniFile ini = new IniFile(Path.Combine(LibraryPath, "config.ini"));
+      IniFile ini = new IniFile(System.IO.Path.Combine(LibraryPath, "config.ini"));
       ini.Load();
       return new CatalogFiling(
         ini.Select(s => new KeyValuePair<string, IEnumerable<string>>(s.Key, s.Value.Keys)),
@@ -949,19 +949,19 @@ namespace Welvoro.Comm.Containers
 
     private string indexStatePath
     {
-      get { return Path.Combine(LibraryPath, Name + ".index-state"); }
+      get { return System.IO.Path.Combine(LibraryPath, Name + ".index-state"); }
     }
 
     private string removedPartsPath
     {
-      get { return Path.Combine(LibraryPath, Name + ".removed"); }
+      get { return System.IO.Path.Combine(LibraryPath, Name + ".removed"); }
     }
 
     private string underLibrary(string file)
     {
-      var root = Path.GetFullPath(LibraryPath).TrimEnd('\\', '/');
-      var full = Path.GetFullPath(file);
-      return full.StartsWith(root + Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) ? full.Substring(root.Length + 1) : full;
+      var root = System.IO.Path.GetFullPath(LibraryPath).TrimEnd('\\', '/');
+      var full = System.IO.Path.GetFullPath(file);
+      return full.StartsWith(root + System.IO.Path.DirectorySeparatorChar, StringComparison.OrdinalIgnoreCase) ? full.Substring(root.Length + 1) : full;
     }
 
     private RemovedParts readRemovedParts(ICommContext context)
@@ -1020,7 +1020,7 @@ namespace Welvoro.Comm.Containers
 
     protected virtual bool copyIndexSeed(List<String> files, IDatabaseConnect provider, ICommContext context)
     {
-      string root = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LibraryIndex", Name);
+      string root = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LibraryIndex", Name);
       if (!File.Exists(root + ".digest"))
         return false;
       try
@@ -1051,7 +1051,7 @@ namespace Welvoro.Comm.Containers
     {
       string exeDir = AppDomain.CurrentDomain.BaseDirectory;
       var inputs = files.Select(f => new KeyValuePair<string, string>("lib/" + f.Substring(libraryPath.Length).TrimStart('\\', '/').Replace('\\', '/').ToLowerInvariant(), f))
-        .Concat(Directory.GetFiles(exeDir, "*.dll").Concat(Directory.GetFiles(exeDir, "CoolSim*.exe")).Select(f => new KeyValuePair<string, string>("app/" + Path.GetFileName(f).ToLowerInvariant(), f)));
+        .Concat(Directory.GetFiles(exeDir, "*.dll").Concat(Directory.GetFiles(exeDir, "CoolSim*.exe")).Select(f => new KeyValuePair<string, string>("app/" + System.IO.Path.GetFileName(f).ToLowerInvariant(), f)));
       byte[] buffer = new byte[1024 * 1024];
       using (System.Security.Cryptography.SHA256 sha = new System.Security.Cryptography.SHA256CryptoServiceProvider())
       {
@@ -1140,7 +1140,7 @@ namespace Welvoro.Comm.Containers
       {
         Directory.CreateDirectory(LibraryPath);
       }
-      IniFile libIni = new IniFile(Path.Combine(LibraryPath, "config.ini"));
+      IniFile libIni = new IniFile(System.IO.Path.Combine(LibraryPath, "config.ini"));
       libIni.Load();
       bool needsNew = false;
       bool needToSave = false;
@@ -1210,7 +1210,7 @@ namespace Welvoro.Comm.Containers
     public virtual void Publish(ICommContext context)
     {
       string path = LibraryPath;
-      string xmlpath = path + Path.DirectorySeparatorChar + "library.xml";
+      string xmlpath = path + System.IO.Path.DirectorySeparatorChar + "library.xml";
       if (!Directory.Exists(LibraryPath))
       {
         Directory.CreateDirectory(LibraryPath);
@@ -1460,7 +1460,7 @@ namespace Welvoro.Comm.Containers
     [LaunchableMethod("Library")]
     public virtual string GetFullGuidPath(string catalog, string guid, ICommContext context)
     {
-      return this.GetLibraryContainer(context) + Path.DirectorySeparatorChar + GetGuidPath(guid);
+      return this.GetLibraryContainer(context) + System.IO.Path.DirectorySeparatorChar + GetGuidPath(guid);
     }
 
     [LaunchableMethod("Library")]
@@ -1475,7 +1475,7 @@ namespace Welvoro.Comm.Containers
       {
         path
           .Append(simpleGuid.Substring(absoluteIndex, indexLength))
-          .Append(Path.DirectorySeparatorChar);
+          .Append(System.IO.Path.DirectorySeparatorChar);
         absoluteIndex += indexLength;
       }
       return path.ToString();
@@ -1580,9 +1580,9 @@ namespace Welvoro.Comm.Containers
     public virtual String GetScript(string catalog, string name, ICommContext context)
     {
       var path = GetLibraryContainer(context);
-      if (File.Exists(path + Path.DirectorySeparatorChar + name))
+      if (File.Exists(path + System.IO.Path.DirectorySeparatorChar + name))
       {
-        return File.ReadAllText(GetLibraryContainer(context) + Path.DirectorySeparatorChar + name);
+        return File.ReadAllText(GetLibraryContainer(context) + System.IO.Path.DirectorySeparatorChar + name);
       }
       var c = context.CurrentApplication;
       var bytes = c.GetResourceAsBytes(name);
@@ -1595,7 +1595,7 @@ namespace Welvoro.Comm.Containers
       if (parentGuidComm != null)
       {
         String path = this.GetLibraryContainer(context);
-        String commPath = path + Path.DirectorySeparatorChar + this.GetGuidPath(parentGuidComm.GUID);
+        String commPath = path + System.IO.Path.DirectorySeparatorChar + this.GetGuidPath(parentGuidComm.GUID);
         if (!Directory.Exists(commPath))
         {
           Directory.CreateDirectory(commPath);

@@ -8,12 +8,8 @@ using System.Linq;
 using FirebirdSql.Data.FirebirdClient;
 
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Communications;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.DataSystems;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Forms;
-using Welvoro.Comm.Generic;
 using Welvoro.Comm.Utils;
 using System.ComponentModel;
 

@@ -293,7 +293,7 @@ namespace Welvoro.Comm.Containers
             // Values with magnitude below 1e-10 are shown as the literal "0" and skip preferences
             // and unit conversion entirely, so tiny noise such as 3e-17 never prints in exponent
             // form.
-            bool zeroCheck = Math.Abs(data) < 1e-10;
+            bool zeroCheck = System.Math.Abs(data) < 1e-10;
 
             String ret = "0";
             if (!zeroCheck) // no zeros
@@ -301,7 +301,7 @@ namespace Welvoro.Comm.Containers
                 IPreferencesComm pc = (IPreferencesComm)this["Preferences"];
 
                 //force sci notation depending on data value
-                bool numTest = Math.Abs(data) > 1000 && Math.Abs(data) < 1e10;
+                bool numTest = System.Math.Abs(data) > 1000 && System.Math.Abs(data) < 1e10;
                 // Eight digits for the mid range, otherwise six unless the preference overrides
                 // it; with G6, 1234567 would fall back to "1.23457E+06".
                 int numFormat = numTest ? 8 : 6;
@@ -604,7 +604,7 @@ namespace Welvoro.Comm.Containers
 
                                 foreach (string possPath in possPaths)
                                 {
-                                    string possPluginPath = Path.Combine(possPath, filename);
+                                    string possPluginPath = System.IO.Path.Combine(possPath, filename);
                                     if (File.Exists(possPluginPath))
                                     {
                                         loadedFilename = possPluginPath;
@@ -728,7 +728,7 @@ namespace Welvoro.Comm.Containers
                                 this.m_debugMode = int.Parse(m_commandLineArgs[i].Substring(6));
 
                                 // construct file name
-                                this.m_debugLogPath = Path.Combine(testDir2,
+                                this.m_debugLogPath = System.IO.Path.Combine(testDir2,
                                     String.Format("{4}_{0}{1}{2}{3}_debug{5}.txt",
                                     DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, (int)(DateTime.Now.TimeOfDay.TotalMinutes), GetProductName(), this.m_debugMode));
 

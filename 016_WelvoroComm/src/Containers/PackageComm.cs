@@ -559,10 +559,10 @@ namespace Welvoro.Comm.Containers
             // uses the session folder plus the safe package name; otherwise the folder of the last
             // saved file is used.
             if (string.IsNullOrEmpty(this.m_lastKnownFileLocation) | create)
-                dir = Path.Combine(context.CurrentApplication.GetSessionDirectory(context),
+                dir = System.IO.Path.Combine(context.CurrentApplication.GetSessionDirectory(context),
                 StringUtilities.RemoveNonSafeFilenameChars(this.Name));
             else
-                dir = Path.GetDirectoryName(this.m_lastKnownFileLocation);
+                dir = System.IO.Path.GetDirectoryName(this.m_lastKnownFileLocation);
 
             if (!string.IsNullOrEmpty(dir) && create)
                 if (!Directory.Exists(dir))
@@ -621,7 +621,7 @@ namespace Welvoro.Comm.Containers
             string safeFilename = StringUtilities.RemoveNonSafeFilenameChars(filename.Trim());
             m_progressStartedAt = (long)context.CurrentReporter.PercentValue;
 
-            LastKnownShortFileName = Path.GetFileNameWithoutExtension(Path.GetFileName(safeFilename));
+            LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension(System.IO.Path.GetFileName(safeFilename));
             LastKnownFileLocation = safeFilename;
             Name = LastKnownShortFileName;
             UpdateDisplayName(context);
@@ -630,7 +630,7 @@ namespace Welvoro.Comm.Containers
             {
                 // Each package extracts into its own folder named by its GUID under the
                 // application temporary directory.
-                string temporaryDirectory = Path.Combine(context.CurrentApplication.GetTemporaryDirectory(context), GUID);
+                string temporaryDirectory = System.IO.Path.Combine(context.CurrentApplication.GetTemporaryDirectory(context), GUID);
                 ZipArchive zip;
                 using (zip = PackageZip.OpenRead(safeFilename))
                 {
@@ -640,7 +640,7 @@ namespace Welvoro.Comm.Containers
                     PackageZip.ExtractAll(zip, temporaryDirectory, reportExtractProgress);
                 }
 
-                string packageXMLFile = Path.Combine(temporaryDirectory, "Package.xml");
+                string packageXMLFile = System.IO.Path.Combine(temporaryDirectory, "Package.xml");
 
                 // Without Package.xml an error is logged and no state is loaded, yet the method
                 // still returns true and runs PostOpen.
@@ -678,7 +678,7 @@ namespace Welvoro.Comm.Containers
             // file name and the display name is updated again.
             if (string.IsNullOrEmpty(this.LastKnownShortFileName))
             {
-                LastKnownShortFileName = Path.GetFileNameWithoutExtension(safeFilename);
+                LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension(safeFilename);
                 IsModified = false;
                 IsPostModified = false;
                 IsModelModified = false;
@@ -735,7 +735,7 @@ namespace Welvoro.Comm.Containers
             if (!string.IsNullOrEmpty(m_backupName))
             {
                 filename = m_backupName;
-                filenameAndPath = Path.Combine(directory, "Backups", filename);
+                filenameAndPath = System.IO.Path.Combine(directory, "Backups", filename);
 
                 if (File.Exists(filenameAndPath))
                 {
@@ -755,10 +755,10 @@ namespace Welvoro.Comm.Containers
               "_" + DateTime.Now.ToString().Replace("/", "_").Replace(":", "_").Replace(" ", "_") + "." +
               GetExtension(context);
 
-            if (!Directory.Exists(Path.Combine(directory, "Backups")))
-                Directory.CreateDirectory(Path.Combine(directory, "Backups"));
+            if (!Directory.Exists(System.IO.Path.Combine(directory, "Backups")))
+                Directory.CreateDirectory(System.IO.Path.Combine(directory, "Backups"));
 
-            filenameAndPath = Path.Combine(directory, "Backups", filename);
+            filenameAndPath = System.IO.Path.Combine(directory, "Backups", filename);
             m_backupName = filename;
 
             // The backup is written as an autosave, so the package location, name and modified
@@ -774,7 +774,7 @@ namespace Welvoro.Comm.Containers
 
                 // dirinfo.ini in the session folder lists every backup name once, along with its
                 // full path, time and modified state.
-                string propFile = Path.Combine(directory, "dirinfo.ini");
+                string propFile = System.IO.Path.Combine(directory, "dirinfo.ini");
                 IniFile a = new IniFile(propFile);
                 a.Load();
 
@@ -906,11 +906,11 @@ namespace Welvoro.Comm.Containers
 
             // A random hidden file in Backups receives an autosave copy of the current package;
             // the backup argument is not used.
-            string filename = Path.GetRandomFileName();
-            string filenameAndPath = Path.Combine(directory, "Backups", filename);
+            string filename = System.IO.Path.GetRandomFileName();
+            string filenameAndPath = System.IO.Path.Combine(directory, "Backups", filename);
 
-            if (!Directory.Exists(Path.Combine(directory, "Backups")))
-                Directory.CreateDirectory(Path.Combine(directory, "Backups"));
+            if (!Directory.Exists(System.IO.Path.Combine(directory, "Backups")))
+                Directory.CreateDirectory(System.IO.Path.Combine(directory, "Backups"));
 
             bool ok = CreatePackage(filenameAndPath, true, context);
             if (ok && File.Exists(filenameAndPath))
@@ -954,8 +954,8 @@ namespace Welvoro.Comm.Containers
             if (!isAutosave)
             {
                 LastKnownFileLocation = safeFilename;
-                FileLoadedFrom = Path.GetDirectoryName(safeFilename);
-                LastKnownShortFileName = Path.GetFileNameWithoutExtension(Path.GetFileName(safeFilename));
+                FileLoadedFrom = System.IO.Path.GetDirectoryName(safeFilename);
+                LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension(System.IO.Path.GetFileName(safeFilename));
                 UpdateDisplayName(context);
                 IsModified = false;
                 IsPostModified = false;
@@ -966,7 +966,7 @@ namespace Welvoro.Comm.Containers
 
             // GetTempFileName creates an empty file, and it is deleted so the zip can be created
             // fresh at that path.
-            string tempFilename = Path.GetTempFileName();
+            string tempFilename = System.IO.Path.GetTempFileName();
             File.Delete(tempFilename);
 
             // Autosaves report no progress, so a background backup does not move the progress bar.
@@ -1081,7 +1081,7 @@ namespace Welvoro.Comm.Containers
 
             // The temporary path is freed so the package can be saved there. This is a real save,
             // so it also moves the package's known location to this path.
-            string filePath = Path.GetTempFileName();
+            string filePath = System.IO.Path.GetTempFileName();
             File.Delete(filePath);
 
             // Nothing is sent when the save fails, and null is returned as it is when there is no
@@ -1197,13 +1197,13 @@ namespace Welvoro.Comm.Containers
             // Rejects any name that resolves outside baseDir, e.g. "..\x" under "C:\a" gives
             // "C:\x", which fails the prefix test and throws InvalidDataException. A null or empty
             // baseDir is checked against the current directory.
-            string combined = Path.Combine(baseDir ?? string.Empty, name);
-            string fullBase = Path.GetFullPath(string.IsNullOrEmpty(baseDir) ? "." : baseDir);
+            string combined = System.IO.Path.Combine(baseDir ?? string.Empty, name);
+            string fullBase = System.IO.Path.GetFullPath(string.IsNullOrEmpty(baseDir) ? "." : baseDir);
             // The trailing separator keeps a sibling such as "C:\ab" from passing as inside "C:\a"
             // through a plain prefix match.
-            if (!fullBase.EndsWith(Path.DirectorySeparatorChar.ToString()))
-                fullBase += Path.DirectorySeparatorChar;
-            string fullPath = Path.GetFullPath(string.IsNullOrEmpty(combined) ? "." : combined);
+            if (!fullBase.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
+                fullBase += System.IO.Path.DirectorySeparatorChar;
+            string fullPath = System.IO.Path.GetFullPath(string.IsNullOrEmpty(combined) ? "." : combined);
             // The comparison ignores case, which matches Windows paths not differing by case
             // alone.
             if (!fullPath.StartsWith(fullBase, StringComparison.OrdinalIgnoreCase))
@@ -1232,14 +1232,14 @@ namespace Welvoro.Comm.Containers
                     IFileGroupingComm fileGrouper = (IFileGroupingComm)next;
                     string segment = fileGrouper.GetSegment(context);
                     foreach (FileComm file in fileGrouper.Atoms)
-                        PackageZip.AddStream(zip, Path.Combine(segment, file.StorageName),
+                        PackageZip.AddStream(zip, System.IO.Path.Combine(segment, file.StorageName),
                             File.OpenRead(file.CurrentTempFile), progress);
 
                     foreach (IFileGroupingComm fileGrouper2 in fileGrouper.GetCommChildContainers<IFileGroupingComm>())
                     {
                         string segment2 = fileGrouper2.GetSegment(context);
                         foreach (FileComm file in fileGrouper2.Atoms)
-                            PackageZip.AddStream(zip, Path.Combine(Path.Combine(segment, segment2), file.StorageName),
+                            PackageZip.AddStream(zip, System.IO.Path.Combine(System.IO.Path.Combine(segment, segment2), file.StorageName),
                                 File.OpenRead(file.CurrentTempFile), progress);
                     }
                 }
@@ -1249,7 +1249,7 @@ namespace Welvoro.Comm.Containers
                     // A loose file is filed under the GUID of the nearest GUID-bearing ancestor,
                     // starting with the package itself.
                     string gid = ((IGuidComm)container).GUID;
-                    PackageZip.AddStream(zip, Path.Combine(gid, file.StorageName),
+                    PackageZip.AddStream(zip, System.IO.Path.Combine(gid, file.StorageName),
                         File.OpenRead(file.CurrentTempFile), progress);
                 }
                 else if (next is IGuidComm)

@@ -43,7 +43,7 @@ namespace Welvoro.Comm.Containers
         {
             string applicationDataPath = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData);
             // Builds ApplicationData\<company>\<product>.xml from the current application's names.
-            m_prefPath = Path.Combine(applicationDataPath, Path.Combine(context.CurrentApplication.GetCompanyName(), context.CurrentApplication.GetProductName() + ".xml"));
+            m_prefPath = System.IO.Path.Combine(applicationDataPath, System.IO.Path.Combine(context.CurrentApplication.GetCompanyName(), context.CurrentApplication.GetProductName() + ".xml"));
         }
 
         [LaunchableMethod("Preferences")]

@@ -1,13 +1,11 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Schema;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Templates;
 
 namespace Welvoro.Comm.Containers
 {
@@ -358,7 +356,7 @@ namespace Welvoro.Comm.Containers
         {
             StateApplierContainer retVal = new StateApplierContainer();
             retVal.Name = this.Name;
-            retVal.AddApplierProperty("FullType", this.FullType);
+            retVal.AddApplierProperty("FullType", this.FullType, this.GetPropertyVersion("FullType"));
             return retVal;
         }
 

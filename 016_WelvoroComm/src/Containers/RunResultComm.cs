@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Schema;
 using Welvoro.Comm.Context;
 using System.ComponentModel;
 using Welvoro.Comm.Atoms;

@@ -4,7 +4,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Schema;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.Comm.Containers

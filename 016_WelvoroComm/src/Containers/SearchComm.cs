@@ -3,7 +3,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Schema;
 
 namespace Welvoro.Comm.Containers
 {
@@ -12,6 +11,19 @@ namespace Welvoro.Comm.Containers
     /// </summary>
     public class SearchComm : ContainerComm, ISearchComm
     {
+        /// <summary>
+        /// The children with that name, also below the direct children when recurse is set.
+        /// </summary>
+        public virtual ICommBase[] Find(string name, bool recurse)
+        {
+            List<ICommBase> found = new List<ICommBase>();
+            foreach (ICommBase comm in GetCommChildren<ICommBase>(recurse))
+            {
+                if (comm.Name == name)
+                    found.Add(comm);
+            }
+            return found.ToArray();
+        }
     }
 
     /// <summary>

@@ -1,12 +1,10 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Schema;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Templates;
 
 namespace Welvoro.Comm.Containers
 {

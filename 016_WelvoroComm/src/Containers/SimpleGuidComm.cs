@@ -1,5 +1,4 @@
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Schema;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 

@@ -2,12 +2,11 @@ using System.ComponentModel.Design.Serialization;
 using System.Runtime.Serialization.Formatters;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Services;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.Comm.Containers
 {
-    public class ThreadApplicationComm : ApplicationComm
+    public class ThreadApplicationComm : ApplicationComm, IThreadApplicationComm
     {
         public ThreadApplicationComm(string threadId) : base(threadId)
         {

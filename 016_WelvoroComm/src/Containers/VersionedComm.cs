@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.AtomValues;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
 using System.Reflection;

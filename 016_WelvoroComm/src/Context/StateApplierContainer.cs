@@ -6,7 +6,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Expressions;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Attributes;
 namespace Welvoro.Comm.Context {
 	/// <summary>
 	/// This is a container which applies properties to the objects
@@ -563,6 +562,10 @@ namespace Welvoro.Comm.Context {
 			return this.applyTests(context, obj);
 		}
 
+		public virtual List<IStateApplierTest<T>> GetTests(ICommContext context) {
+			return this.GetCommChildren<IStateApplierTest<T>>(false);
+		}
+
 		private Dictionary<ICommBase, object> m_recentObjRun;
 
 		protected override bool applyTests(ICommContext context, ICommBase obj) {
@@ -596,6 +599,20 @@ namespace Welvoro.Comm.Context {
 
 		public virtual void AddTestGroup(IStateApplierTestGroup group, ICommContext context) {
 			this.Add((ICommBase)group);
+		}
+
+		public virtual void AddTestGroup(IStateApplierTestGroup<T> group, ICommContext context) {
+			this.Add((ICommBase)group);
+		}
+
+		public virtual void RemoveTestGroup(string name, ICommContext context) {
+			if (this.Contains(name)) {
+				this.Remove(this[name]);
+			}
+		}
+
+		public virtual List<IStateApplierTestGroup<T>> GetTestGroups(ICommContext context) {
+			return this.GetCommChildren<IStateApplierTestGroup<T>>(false);
 		}
 	}
 }

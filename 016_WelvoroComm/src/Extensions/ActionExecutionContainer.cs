@@ -1,7 +1,6 @@
 using System.ComponentModel;
 
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Attachments;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 

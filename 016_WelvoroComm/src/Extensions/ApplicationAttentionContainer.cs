@@ -4,7 +4,6 @@ using System.ComponentModel;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Attachments;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;

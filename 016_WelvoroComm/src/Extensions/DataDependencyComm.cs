@@ -69,6 +69,62 @@ namespace Welvoro.Comm.Extensions
 
         }
 
+        /// <summary>
+        /// Keeps the dependency as a child under that name and passes its change notices on.
+        /// </summary>
+        public virtual void AttachDependency(string name, IDataDependencyComm deps, ICommContext context)
+        {
+            if (Contains(name))
+                Remove(name);
+            Add(name, deps);
+            deps.OnDataDependencyChange += HandleDataChange;
+        }
+
+        /// <summary>
+        /// Makes a dependency item on the document (kept in its Tag) and attaches it under that
+        /// name.
+        /// </summary>
+        public virtual void CreateDependencyAndAttach(string group, T doc, ICommContext context)
+        {
+            DataDependencyItemComm<T> item = new DataDependencyItemComm<T>();
+            item.Tag = doc;
+            item.DependencyLastUpdated = DateTime.Now;
+            AttachDependency(group, item, context);
+        }
+
+        public virtual void CreateDependencyAndAttachRaw(string group, IDocumentComm doc, ICommContext context)
+        {
+            CreateDependencyAndAttach(group, (T)doc, context);
+        }
+
+        /// <summary>
+        /// Removes the dependency items made on that document.
+        /// </summary>
+        public virtual void DetachDependency(IDocumentComm doc, ICommContext context)
+        {
+            foreach (IDataDependencyComm deps in GetCommChildren<IDataDependencyComm>(false))
+            {
+                if (object.Equals(deps.Tag, doc))
+                {
+                    deps.OnDataDependencyChange -= HandleDataChange;
+                    Remove(deps);
+                }
+            }
+        }
+
+        /// <summary>
+        /// Updates every dependency held and marks them verified now.
+        /// </summary>
+        public virtual void RefreshDependency<T0>(ICommContext context)
+        {
+            foreach (IDataDependencyComm deps in GetCommChildren<IDataDependencyComm>(false))
+            {
+                deps.Update(context);
+                deps.DependencyLastVerified = DateTime.Now;
+            }
+            DependencyLastVerified = DateTime.Now;
+        }
+
         public IEnumerator GetEnumerator()
         {
             return m_dataList.GetEnumerator();

@@ -15,5 +15,46 @@ namespace Welvoro.Comm.Extensions
         {
             Contains(group);
         }
+
+        /// <summary>
+        /// Adds a dependency container of this container's document type under that name, once.
+        /// </summary>
+        public virtual void AddDependencyContainer<T0>(string name, ICommContext context)
+        {
+            if (!Contains(name))
+                Add(name, new DataDependencyContainer<T>());
+        }
+
+        public virtual void RefreshDependency(string group, string name, ICommContext context)
+        {
+            RefreshDependency(name, context);
+        }
+
+        public virtual void RefreshDependency(string name, ICommContext context)
+        {
+            if (Contains(name) && this[name] is IDataDependencyComm)
+                ((IDataDependencyComm)this[name]).RefreshDependency<T>(context);
+        }
+
+        public virtual void RefreshAllDependencies(string group, ICommContext context)
+        {
+            RefreshAllDependencies(context);
+        }
+
+        public virtual void RefreshAllDependencies(ICommContext context)
+        {
+            RefreshDependency<T>(context);
+        }
+
+        public virtual void DetachDependency(string group, string name, ICommContext context)
+        {
+            DetachDependency(name, context);
+        }
+
+        public virtual void DetachDependency(string name, ICommContext context)
+        {
+            if (Contains(name))
+                Remove(name);
+        }
     }
 }

@@ -17,6 +17,42 @@ namespace Welvoro.Comm.Extensions
         Description(".")]
         public virtual string CheckoutId { get { return m_checkoutId; } set { m_checkoutId = value; } }
 
+        protected System.DateTime m_signedOutTime;
+        [Category("DataSignatory"),
+        Description("When the data was last checked out.")]
+        public virtual System.DateTime SignedOutTime { get { return m_signedOutTime; } set { m_signedOutTime = value; } }
+
+        /// <summary>
+        /// Checks the data out under a new id when it is not checked out, or when the last checkout
+        /// is older than timeout seconds, and refreshes it from its holder.
+        /// </summary>
+        public virtual bool Checkout(out string newId, int timeout, ICommContext context)
+        {
+            if (!string.IsNullOrEmpty(m_checkoutId) && System.DateTime.Now < m_signedOutTime.AddSeconds(timeout))
+            {
+                newId = null;
+                return false;
+            }
+            newId = System.Guid.NewGuid().ToString();
+            m_checkoutId = newId;
+            m_signedOutTime = System.DateTime.Now;
+            RefreshData(context);
+            return true;
+        }
+
+        /// <summary>
+        /// Applies the data to its holder when newId is the current checkout and it is not older
+        /// than timeout seconds, and ends the checkout.
+        /// </summary>
+        public virtual bool Commit(string newId, int timeout, ICommContext context)
+        {
+            if (string.IsNullOrEmpty(newId) || newId != m_checkoutId || System.DateTime.Now >= m_signedOutTime.AddSeconds(timeout))
+                return false;
+            ApplyData(context);
+            m_checkoutId = null;
+            return true;
+        }
+
         public virtual void InitializeData(ICommContext context)
         {
             

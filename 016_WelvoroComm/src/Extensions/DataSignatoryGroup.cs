@@ -35,6 +35,14 @@ namespace Welvoro.Comm.Extensions
         }
 
         //-----
+        public virtual IPropertyContainerComm GetRemoteContainer(ICommContext context)
+        {
+            if (string.IsNullOrEmpty(RemoteDataPath))
+                return null;
+            return FindObject<IPropertyContainerComm>(RemoteDataPath, context);
+        }
+
+        //-----
         public virtual void InitializeData(string prefix, ICommContext context)
         {
         }

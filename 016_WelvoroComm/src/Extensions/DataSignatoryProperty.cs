@@ -326,5 +326,39 @@ namespace Welvoro.Comm.Extensions
                 }
             }
         }
+
+        //-----
+        [LaunchableMethod("DataSignatoryProperty")]
+        public void SetLocalValueAsString(string value, ICommContext context)
+        {
+            setValueAsString(GetLocalObject(context), value);
+        }
+
+        //-----
+        [LaunchableMethod("DataSignatoryProperty")]
+        public void SetRemoteValueAsString(string value, ICommContext context)
+        {
+            setValueAsString(GetRemoteObject(context), value);
+        }
+
+        /// <summary>
+        /// Atoms and value properties take the text as it is; an atom list takes it comma
+        /// separated, one value for each atom in turn.
+        /// </summary>
+        private void setValueAsString(ICommBase target, string value)
+        {
+            if (target == null || string.IsNullOrEmpty(NameSegment))
+                return;
+            if (IsAtom || IsValueOnlyProperty)
+            {
+                target.SetPropertyOrAtomValue(NameSegment, value);
+            }
+            else if (IsAtomList && target is IAtomList)
+            {
+                List<string> values = StringUtilities.SplitByComma(value ?? string.Empty);
+                for (int i = 0; i < values.Count; i++)
+                    target.SetPropertyOrAtomValue(i.ToString(), values[i]);
+            }
+        }
     }
 }

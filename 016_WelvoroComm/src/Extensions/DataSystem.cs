@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Molds;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Utils;
@@ -373,11 +372,45 @@ namespace Welvoro.Comm.Extensions
         }
 
         //-----
-        private List<IDataDependencyComm<T>> GetDependencies<T>(string group, string name, ICommContext context)
+        public List<IDataDependencyComm<T>> GetDependencies<T>(string group, string name, ICommContext context)
             where T : IDocumentComm
         {
             List<IDataDependencyComm<T>> results = new List<IDataDependencyComm<T>>();
+            IDataDependencyContainer<T> dependencyGroup = GetDependencyGroup<T>(group, context);
+            if (dependencyGroup.Contains(name) && dependencyGroup[name] is IDataDependencyComm<T>)
+                results.Add((IDataDependencyComm<T>)dependencyGroup[name]);
             return results;
+        }
+
+        //-----
+        public void RefreshAllDependencies(ICommContext context)
+        {
+            foreach (IDataDependencyContainer dependencyGroup in GetCommChildren<IDataDependencyContainer>(true))
+                dependencyGroup.RefreshAllDependencies(context);
+        }
+
+        //-----
+        /// <summary>
+        /// Keeps the path of the document that answers for the name in the group.
+        /// </summary>
+        public void AddAttentionMapIem(string group, string name, string path, ICommContext context)
+        {
+            if (!Contains("AttentionMap")) this.Add(new SimpleContainerComm("AttentionMap"));
+            IContainerComm map = (IContainerComm)this["AttentionMap"];
+            if (!map.Contains(group)) map.Add(new SimpleContainerComm(group));
+            IContainerComm groupMap = (IContainerComm)map[group];
+            if (!groupMap.Contains(name)) groupMap.Add(name, new StringComm());
+            ((StringComm)groupMap[name]).Value = path;
+        }
+
+        //-----
+        public IDocumentComm GetAttentionMapIem(string group, string name, ICommContext context)
+        {
+            if (!Contains("AttentionMap")) return null;
+            IContainerComm map = (IContainerComm)this["AttentionMap"];
+            if (!map.Contains(group) || !((IContainerComm)map[group]).Contains(name)) return null;
+            string path = ((StringComm)((IContainerComm)map[group])[name]).Value;
+            return string.IsNullOrEmpty(path) ? null : FindObject<IDocumentComm>(path, context);
         }
 
         //-----

@@ -5,7 +5,6 @@ using System.ComponentModel;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.RichClient;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Utils;

@@ -6,11 +6,9 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.RichClient.Design;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Utils;
 using System.Linq;
-using Welvoro.Comm.CustomActions;
 
 namespace Welvoro.Comm.Extensions
 {

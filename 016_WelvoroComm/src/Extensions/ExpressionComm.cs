@@ -5,7 +5,6 @@ using System.Reflection;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.RichClient;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Singletons;
 
@@ -87,6 +86,15 @@ namespace Welvoro.Comm.Extensions
         {
             get { return m_prefix; }
             set { m_prefix = value; }
+        }
+
+        /// <summary>
+        /// The table the expression's ids refer to; a plain expression names none.
+        /// </summary>
+        public virtual String TableName
+        {
+            get { return null; }
+            set { }
         }
 
         [StateProperty(FieldTypes.String255)]        

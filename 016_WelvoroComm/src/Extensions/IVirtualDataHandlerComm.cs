@@ -10,7 +10,6 @@ using Welvoro.Comm.Commands;
 
 namespace Welvoro.Comm.Extensions
 {
-    public enum DataHandlerStatus { ReadOnly, DataError, Running }
 
     /// <summary>
     /// Handles data through paths to the data, recorder, transformers and defaults, plus a

@@ -4,6 +4,7 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
+using Welvoro.Comm.Commands;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.Comm.Extensions
@@ -116,6 +117,45 @@ namespace Welvoro.Comm.Extensions
 
         public virtual void AddSearchableItem(IGuidComm guid, ICommContext context)
         {
+        }
+
+        public virtual void AddQueryContainer(IQueryDataContainer queryCont, ICommContext context)
+        {
+            if (queryCont.Parent != this)
+                Add(queryCont);
+        }
+
+        /// <summary>
+        /// One item for each object held under the dot-separated key, labelled by its name and
+        /// located by its GUID path.
+        /// </summary>
+        public virtual List<IObjectItemInfo> GetItems(string key, ICommContext context)
+        {
+            List<IObjectItemInfo> items = new List<IObjectItemInfo>();
+            IContainerComm cont = GetChildPath(key, false, context);
+            foreach (ICommBase comm in cont.GetCommChildren<ICommBase>(false))
+            {
+                ObjectItemInfo item = new ObjectItemInfo();
+                item.ItemPath = new GuidPath(comm).GetPathFromLastGuid();
+                item.ItemLabel = comm.Name;
+                item.ItemDescription = comm.Description;
+                item.IsSelectable = true;
+                items.Add(item);
+            }
+            return items;
+        }
+
+        /// <summary>
+        /// Drops what is held under the dot-separated path, so that it is queried again.
+        /// </summary>
+        public virtual void InvalidateQuery(string path, ICommContext context)
+        {
+            List<string> groupList = path.SplitByString(".");
+            string last = groupList[groupList.Count - 1];
+            groupList.RemoveAt(groupList.Count - 1);
+            IContainerComm cont = groupList.Count > 0 ? GetChildPath(string.Join(".", groupList.ToArray()), false, context) : this;
+            if (cont.Contains(last))
+                cont.Remove(last);
         }
     }
 }

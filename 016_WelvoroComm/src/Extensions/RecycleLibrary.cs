@@ -128,7 +128,7 @@ namespace Welvoro.Comm.Extensions
             // The type is written out even when false is returned, so callers can tell NoAction
             // apart from other snapshots.
             type = m_lastSnap.SnapType;
-            if (m_lastSnap.SnapType == SnapShotType.NoAction)
+            if (m_lastSnap.SnapType == SnapShotType.Undefined)
             {
                 return false;
             }

@@ -1,16 +1,13 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Enums;
 using Welvoro.Comm.Guids;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Instructions;
 
 using System.ComponentModel;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Meshes;
 
 namespace Welvoro.Comm.Extensions
 {

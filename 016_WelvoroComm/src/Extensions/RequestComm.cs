@@ -1,12 +1,10 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Enums;
 using Welvoro.Comm.Guids;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Instructions;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.Comm.Extensions

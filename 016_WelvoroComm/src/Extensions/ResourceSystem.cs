@@ -4,13 +4,7 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Enums;
-using Welvoro.Comm.Factories;
-using Welvoro.Comm.Instructions;
-using Welvoro.Comm.IO;
-using Welvoro.Comm.Types;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.FE;
 
 
 namespace Welvoro.Comm.Extensions

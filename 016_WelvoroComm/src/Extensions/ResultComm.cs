@@ -1,6 +1,5 @@
 using System;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Enums;
 using Welvoro.Comm.Guids;
 using Welvoro.Comm.Base;
 

@@ -194,7 +194,7 @@ namespace Welvoro.Comm.Extensions
                 args["ProgressMaximum"] = 100;
                 args["ProgressValue"] = reportedValue;
                 string target = CommUtilities.BuildTarget(
-                    (ICommBase)this,
+                    (IGuidComm)this,
                     "Application.ProgressReport",
                     this.CurrentContext);
                 // Sent as a targeted "ProgressReport" to the application's progress report target

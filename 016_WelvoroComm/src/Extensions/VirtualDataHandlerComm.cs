@@ -3,14 +3,12 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Plugins;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
-using Welvoro.Comm.Serializers;
 
 namespace Welvoro.Comm.Extensions
 {

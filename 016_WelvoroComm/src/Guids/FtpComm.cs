@@ -1,3 +1,4 @@
+using Welvoro.Comm.Base;
 using System;
 using System.IO;
 using System.Net;

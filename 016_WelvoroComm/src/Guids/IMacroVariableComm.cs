@@ -26,7 +26,7 @@ namespace Welvoro.Comm.Guids
     /// A macro variable. Its value comes from VariableText or Resource depending on VariableType,
     /// and it is refreshed according to VariableUpdateType.
     /// </summary>
-    public interface IMacroVariableComm : IDocumentComm, IBasicCommandHandler
+    public partial interface IMacroVariableComm : IDocumentComm, IBasicCommandHandler
     {
         String VariableText { get; set; }
         

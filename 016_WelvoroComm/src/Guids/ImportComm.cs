@@ -133,7 +133,7 @@ namespace Welvoro.Comm.Guids
 
                 // The Importer reads from a path, so the text is written to a fresh temp file; the
                 // empty file created by GetTempFileName is removed first.
-                var temppath = Path.GetTempFileName();
+                var temppath = System.IO.Path.GetTempFileName();
                 File.Delete(temppath);
                 File.WriteAllText(temppath, text);
                 imp.InputPath = temppath;
@@ -169,7 +169,7 @@ namespace Welvoro.Comm.Guids
 
                 imp.Type = ImportType.XML;
 
-                var temppath = Path.GetTempFileName();
+                var temppath = System.IO.Path.GetTempFileName();
                 File.Delete(temppath);
                 File.WriteAllText(temppath, text);
                 imp.InputPath = temppath;
@@ -207,7 +207,7 @@ namespace Welvoro.Comm.Guids
                 // CSO input also goes through the XML importer type.
                 imp.Type = ImportType.XML;
 
-                var temppath = Path.GetTempFileName();
+                var temppath = System.IO.Path.GetTempFileName();
                 File.Delete(temppath);
                 File.WriteAllText(temppath, text);
                 imp.InputPath = temppath;

@@ -8,7 +8,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Connections;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Commands;

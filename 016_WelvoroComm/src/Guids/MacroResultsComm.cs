@@ -3,10 +3,8 @@ using System.ComponentModel;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Connections;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Extensions.Presenters;
 using Welvoro.Comm.Commands;
 
 namespace Welvoro.Comm.Guids

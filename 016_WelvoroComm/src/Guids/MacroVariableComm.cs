@@ -6,7 +6,6 @@ using System.Windows.Forms.Design;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Attachments;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Utils;
@@ -19,29 +18,14 @@ namespace Welvoro.Comm.Guids
 	/// A document with fixed Data, Results and Frequency children plus a set of stored settings
 	/// that describe a macro variable.
 	/// </summary>
-	public interface IMacroVariableComm : IDocumentComm
+	public partial interface IMacroVariableComm : IDocumentComm
 	{
 		IContainerComm Data { get; }
 		IContainerComm Results { get; }
-		DoubleComm Frequency { get; }
 
 		string MimeType { get; set; }
 
-		string VariableText { get; set; }
-		string Resource { get; set; }
 		string ThreadId { get; set; }
-		string ListenerPaths { get; set; }
-		bool IsInitializedAtStart { get; set; }
-		bool IsDisabled { get; set; }
-		bool IsActive { get; set; }
-		string LogPath { get; set; }
-		MacroVariableMode VariableMode { get; set; }
-		MacroVariableType VariableType { get; set; }
-		MacroVariableUpdateType VariableUpdateType { get; set; }
-		int NumUpdates { get; set; }
-		bool IsReadOnly { get; set; }
-		bool IsHidden { get; set; }
-		int EventHandlingDepth { get; set; }
 	}
 
 	/// <summary>

@@ -1,3 +1,5 @@
+using Welvoro.Comm.Containers;
+
 namespace Welvoro.Comm.Guids
 {
 	/// <summary>

@@ -17,10 +17,10 @@ namespace Welvoro.Comm.Singletons
 			m_numProvider = new NumberFormatInfo();
 			m_numProvider.NumberDecimalSeparator = ".";
 			m_numProvider.NumberGroupSeparator = ",";
-			// The empty name gives the invariant culture. Its number format is replaced so that
-			// the decimal separator is "." and the group separator is ",", e.g. 1234.5 formats as
-			// "1,234.5" with N1.
-			m_cultureInfo = CultureInfo.CreateSpecificCulture("");
+			// The empty name gives the invariant culture. A writable copy of it gets its number
+			// format replaced so that the decimal separator is "." and the group separator is ",",
+			// e.g. 1234.5 formats as "1,234.5" with N1.
+			m_cultureInfo = (CultureInfo)CultureInfo.CreateSpecificCulture("").Clone();
 			m_cultureInfo.NumberFormat = m_numProvider;
 			m_globalCache = new Dictionary<string, object>();
 		}

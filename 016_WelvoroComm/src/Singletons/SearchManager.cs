@@ -383,6 +383,11 @@ namespace Welvoro.Comm.Singletons
                 {
                     continue;
                 }
+                // A leading "Name=Value" filter applies to the children of the current node.
+                if (parent == null && i < 2 && context.CurrentNode is IContainerComm && Regex.IsMatch(part, "^[-A-Za-z0-9_ ]+=.*$"))
+                {
+                    parent = (IContainerComm)context.CurrentNode;
+                }
                 // known GUID
                 else if (GuidPath.IsValidGuid(part))
                 {
@@ -417,7 +422,8 @@ namespace Welvoro.Comm.Singletons
                 else if (parent != null && Regex.IsMatch(part, "^[-A-Za-z0-9_ ]+=.*$"))
                 {
                     string prop_name = part.Substring(0, part.IndexOf('='));
-                    string prop_value = part.Substring(part.IndexOf('=') + 1);
+                    // The value may be written in quotes, as in Name='MyInt'.
+                    string prop_value = part.Substring(part.IndexOf('=') + 1).Trim('\'', '"');
 
                     foreach (ICommBase child in parent)
                     {

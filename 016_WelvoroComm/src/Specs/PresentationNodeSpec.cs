@@ -125,6 +125,47 @@ namespace Welvoro.Comm.Specs
 				}
 				return tempList;
 			}
+			set
+			{
+				// Setting keeps only the GUIDs of the given specs.
+				m_dependencies = new List<string>();
+				if (value == null)
+					return;
+				foreach (IPresentationNodeSpec spec in value)
+				{
+					if (spec != null && !m_dependencies.Contains(spec.GUID))
+						m_dependencies.Add(spec.GUID);
+				}
+			}
+		}
+
+		/// <summary>
+		/// The spec whose GUID is DependencyParent, looked up on every read.
+		/// </summary>
+		public IPresentationNodeSpec Progenitor
+		{
+			get
+			{
+				if (string.IsNullOrEmpty(m_progenitor))
+					return null;
+				return SearchManager.Instance.GetGuidById<IPresentationNodeSpec>(m_progenitor, CurrentContext);
+			}
+			set { DependencyParent = value != null ? value.GUID : null; }
+		}
+
+		private IObjectItemInfo m_dataItem;
+		private IObjectItemInfo m_infoItem;
+
+		public IObjectItemInfo DataItem
+		{
+			get { return m_dataItem; }
+			set { m_dataItem = value; }
+		}
+
+		public IObjectItemInfo InfoItem
+		{
+			get { return m_infoItem; }
+			set { m_infoItem = value; }
 		}
 		
 		public PresentationNodeSpec()

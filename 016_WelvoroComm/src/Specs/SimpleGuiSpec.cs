@@ -29,7 +29,7 @@ namespace Welvoro.Comm.Specs
 				if (!recurse)
 					return;
 				
-				IGuiSpec[] spec = this.GetCommChildren<IGuiSpec>(false);
+				IGuiSpec[] spec = this.GetCommChildren<IGuiSpec>(false).ToArray();
 				foreach (IGuiSpec comm in spec)
 				{					
 					comm.Play(context, recurse);

@@ -42,7 +42,7 @@ where T : IDictionary<K, V>, new()
         /// an earlier one; a key or value of the wrong type throws InvalidCastException at the
         /// cast.
         /// </summary>
-        public static IDictionary<T, V> Merge<T, V>(IDictionary[] dictionaries)
+        public static IDictionary<T, V> Merge<T, V>(params IDictionary[] dictionaries)
         {
             IDictionary<T, V> newDictionary = new Dictionary<T, V>();
             for (int y = 0; y < dictionaries.Length; y++)

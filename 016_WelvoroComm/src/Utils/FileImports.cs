@@ -46,10 +46,6 @@ namespace Welvoro.Comm.Utils
 	/// An event is raised for console output
 	/// </summary>
 	public delegate void ConsoleEventHanlder(Object sender, ConsoleEventArgs args);
-	/// <summary>
-	/// An event is raised when a safe timer reports progress
-	/// </summary>
-	public delegate void SafeTimerUpdateEventHandler(Object sender, ProgressChangedEventArgs e);
 
 	/// <summary>
 	/// HIGH is member 0, so an uninitialized priority reads as HIGH rather than NORMAL.
@@ -76,7 +72,7 @@ namespace Welvoro.Comm.Utils
 	/// </summary>
 	public enum ImportType
 	{
-		XML, CommaDelimList
+		XML, CommaDelimList, XMLDocComm
 	};
 
 	/// <summary>

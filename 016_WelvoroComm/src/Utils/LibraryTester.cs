@@ -2,7 +2,6 @@ using System;
 using System.Text;
 
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Control;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;

@@ -2,12 +2,10 @@ using System;
 
 using Welvoro.Comm;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Control;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Events;
 
 namespace Welvoro.Comm.Utils {
     // Methods to help with decoding MIME (Multipurpose Internet Mail Extensions)

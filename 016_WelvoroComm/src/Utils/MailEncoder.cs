@@ -4,12 +4,10 @@ using System.IO;
 
 using Welvoro.Comm;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Control;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Events;
 
 namespace Welvoro.Comm.Utils {
 

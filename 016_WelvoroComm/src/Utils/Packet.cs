@@ -8,7 +8,6 @@ using System.Runtime.Serialization;
 using System.Globalization;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Serialization;
 using Welvoro.Comm.Singletons;
 
 namespace Welvoro.Comm.Utils

@@ -4,9 +4,6 @@ using System.Linq;
 using System.Data.Common;
 using System.Data.SqlClient;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Common;
-using Welvoro.Comm.Utils.Database;
-using Welvoro.Comm.Utils.Interfaces;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
 
@@ -226,6 +223,14 @@ namespace Welvoro.Comm.Utils
         public string GetIntoFieldInfo(string fieldName)
         {
             return string.Empty;
+        }
+
+        /// <summary>
+        /// Returns the column of the field, as GetSelectFieldInfo names it, with the sort direction.
+        /// </summary>
+        public string GetSortInfo(string fieldName, bool isAscending)
+        {
+            return string.Format("{0}.{1}{2}Name {3}", "{tableName}", "{columnPrefix}", fieldName, isAscending ? "ASC" : "DESC");
         }
 
         /// <summary>

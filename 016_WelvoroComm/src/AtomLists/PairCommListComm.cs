@@ -1,0 +1,13 @@
+using Welvoro.Comm;
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.Containers;
+
+namespace Welvoro.Comm.AtomLists
+{
+    /// <summary>
+    /// A list of pairs, such as the points of a chart line or the vertices of a polygon.
+    /// </summary>
+    public class PairCommListComm : AtomListList<PairComm, DoubleComm, double>
+    {
+    }
+}

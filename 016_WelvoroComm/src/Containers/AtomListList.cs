@@ -1,0 +1,58 @@
+using System.Collections.Generic;
+using Welvoro.Comm.Base;
+
+namespace Welvoro.Comm.Containers
+{
+    /// <summary>
+    /// A list of atom lists of one kind, such as a list of points.
+    /// </summary>
+    /// <typeparam name="T">Atom list type</typeparam>
+    /// <typeparam name="U">Atom type of the atom lists</typeparam>
+    /// <typeparam name="V">Atom data type contents</typeparam>
+    public abstract class AtomListList<T, U, V> : PropertyContainerComm, IAtomListList<T, U, V>
+        where T : IAtomList<U, V>, new()
+        where U : IAtomComm<V>
+    {
+        /// <summary>
+        /// The child atom lists as generic atom lists.
+        /// </summary>
+        public virtual List<IAtomList> RawList
+        {
+            get
+            {
+                List<IAtomList> lcAns = new List<IAtomList>();
+                foreach (T l_it in List)
+                    lcAns.Add(l_it);
+                return lcAns;
+            }
+        }
+
+        /// <summary>
+        /// The child atom lists; setting it replaces all children with the given lists.
+        /// </summary>
+        public virtual List<T> List
+        {
+            get { return GetCommChildren<T>(false); }
+            set
+            {
+                Clear<T>();
+                if (value == null)
+                    return;
+                foreach (T item in value)
+                    Add(item);
+            }
+        }
+
+        public virtual T CreateAndAppend()
+        {
+            T item = new T();
+            Add(item);
+            return item;
+        }
+
+        public System.Collections.IEnumerator GetEnumerator()
+        {
+            return m_dataList.GetEnumerator();
+        }
+    }
+}

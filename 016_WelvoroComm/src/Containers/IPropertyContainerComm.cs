@@ -1,0 +1,11 @@
+using Welvoro.Comm.Base;
+
+namespace Welvoro.Comm.Containers
+{
+    /// <summary>
+    /// A container whose children stand for its properties.
+    /// </summary>
+    public interface IPropertyContainerComm : IContainerComm
+    {
+    }
+}

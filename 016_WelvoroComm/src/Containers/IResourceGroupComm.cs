@@ -1,0 +1,11 @@
+using Welvoro.Comm.Base;
+
+namespace Welvoro.Comm.Containers
+{
+    /// <summary>
+    /// A group of resources.
+    /// </summary>
+    public interface IResourceGroupComm : IContainerComm
+    {
+    }
+}

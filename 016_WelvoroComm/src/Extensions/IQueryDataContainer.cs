@@ -1,0 +1,11 @@
+using Welvoro.Comm.Containers;
+
+namespace Welvoro.Comm.Extensions
+{
+    /// <summary>
+    /// A container of query data.
+    /// </summary>
+    public interface IQueryDataContainer : IDocumentComm
+    {
+    }
+}

@@ -1,0 +1,10 @@
+
+namespace Welvoro.Comm.Extensions
+{
+    /// <summary>
+    /// An expression that is written out as SQL.
+    /// </summary>
+    public interface ISQLExpressionComm : IExpressionComm
+    {
+    }
+}
