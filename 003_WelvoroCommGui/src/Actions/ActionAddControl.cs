@@ -13,14 +13,14 @@ namespace Welvoro.Comm.Gui.Actions
     /// </summary>
     public class ActionAddControl : ActionGuiCommand
     {
-        [StateProperty(FieldTypes.BaseFields)]
+        [StateProperty(FieldTypes.Boolean)]
         public bool IsLazy { get; set; } = true;
 
         protected virtual void addControl(IViewSpec parentSpec, string type, Context.ICommContext context)
         {
             // The parent is rebuilt before the new control is constructed, so the control is built
             // against current spec state.
-            parentSpec.Rebuild(context);
+            parentSpec.Rebuild(context, true);
             GuiSpecManager.Instance.GetNewControl(parentSpec).ConstructElement();
         }
 

@@ -19,7 +19,7 @@ namespace Welvoro.Comm.Gui.Actions
     {
         private string m_pluginName;
 
-        [StateProperty(FieldTypes.PathList)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string PluginName
         {
             get { return m_pluginName; }
@@ -59,7 +59,7 @@ namespace Welvoro.Comm.Gui.Actions
 
                 foreach (var dir in paths)
                 {
-                    var filepath = Path.Combine(dir, pluginpath);
+                    var filepath = System.IO.Path.Combine(dir, pluginpath);
                     if (File.Exists(filepath))
                     {
                         path_to_use = filepath;
@@ -101,12 +101,12 @@ namespace Welvoro.Comm.Gui.Actions
             }
             if (!string.IsNullOrEmpty(errorMessage))
             {
-                var newMessage = Extensions.MessageComm.CreateNewMessage(Extensions.MessageKey.Standard, "Problem Loading Plugin", "Cannot open:" + Environment.NewLine + " \"" + pluginpath + "\"" + Environment.NewLine + errorMessage, 5);
+                var newMessage = Comm.Extensions.MessageComm.CreateNewMessage(Comm.Extensions.MessageKey.Notice, "Problem Loading Plugin", "Cannot open:" + Environment.NewLine + " \"" + pluginpath + "\"" + Environment.NewLine + errorMessage, 5);
                 // Falls back to StartupMessages while the application has no "Messages" library
                 // yet.
                 if (app.Contains("Messages"))
                 {
-                    ((MessageLibrary)app["Messages"]).Add(newMessage);
+                    ((Comm.Extensions.MessageLibrary)app["Messages"]).Add(newMessage);
                 }
                 else
                 {

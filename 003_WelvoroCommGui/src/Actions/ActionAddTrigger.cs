@@ -18,7 +18,7 @@ namespace Welvoro.Comm.Gui.Actions
         protected virtual void addTrigger(IViewSpec parentSpec, string type)
         {
             var context = parentSpec.CurrentContext;
-            parentSpec.Rebuild(context);
+            parentSpec.Rebuild(context, true);
             GuiSpecManager.Instance.GetNewControl(parentSpec).ConstructElement();
         }
     }

@@ -18,7 +18,7 @@ namespace Welvoro.Comm.Gui.Actions
     {
         private string m_objectType;
 
-        [StateProperty(FieldTypes.PathIdentifier)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ActionAddViewSpec")]
         [Description("")]
         public virtual string WantType

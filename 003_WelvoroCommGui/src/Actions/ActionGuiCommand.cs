@@ -9,7 +9,6 @@ namespace Welvoro.Comm.Gui.Actions
     using Context;
     using Extensions;
     using Gui.Interfaces;
-    using Libraries;
     using ViewSpecs;
 
 
@@ -27,35 +26,35 @@ namespace Welvoro.Comm.Gui.Actions
         protected string m_matchingProperties = string.Empty;
         protected int m_weight;
 
-        [StateProperty(FieldTypes.PathList)]
+        [StateProperty(FieldTypes.Text)]
         public string ViewSpecPath
         {
             get { return m_parentPath; }
             set { m_parentPath = value; }
         }
 
-        [StateProperty(FieldTypes.PathList)]
+        [StateProperty(FieldTypes.Text)]
         public string CopyRunTo
         {
             get { return m_destRunPath; }
             set { m_destRunPath = value; }
         }
 
-        [StateProperty(FieldTypes.PathList)]
+        [StateProperty(FieldTypes.Text)]
         public string FriendlyLabel
         {
             get { return m_friendlyLabel; }
             set { m_friendlyLabel = value; }
         }
 
-        [StateProperty(FieldTypes.PathList)]
+        [StateProperty(FieldTypes.Text)]
         public string MatchingProperties
         {
             get { return m_matchingProperties; }
             set { m_matchingProperties = value; }
         }
 
-        [StateProperty(FieldTypes.ExpressionIdentifier)]
+        [StateProperty(FieldTypes.Integer)]
         public int PriorityWeight
         {
             get { return m_weight; }

@@ -20,7 +20,7 @@ namespace Welvoro.Comm.Gui.Actions
             CommandKey = "HandleEvent";
         }
 
-        [StateProperty(FieldTypes.PathList)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ActionHandleEventTrigger")]
         [Description(".")]
         public virtual string EventNames

@@ -2,12 +2,9 @@ namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Atoms;
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
-    using Welvoro.Comm.Commands.Operations;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Specs;
-    using Welvoro.Comm.UndoRedo;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.Singletons;

@@ -3,11 +3,9 @@ namespace Welvoro.Comm.Gui.Actions {
 
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
-    using Welvoro.Comm.Commands.Operations;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.Singletons;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Specs;
     using Welvoro.Comm.Utils;
 
@@ -16,7 +14,7 @@ namespace Welvoro.Comm.Gui.Actions {
     /// entries satisfy the matching properties.
     /// </summary>
     public class ActionKeyStrokeTrigger : Welvoro.Comm.Gui.Actions.ActionGuiCommand, IActionKeyStrokeTrigger {
-        [ System.ComponentModel.Category( "ActionKeyStrokeTrigger" ), System.ComponentModel.Description( "" ), StateProperty( FieldTypes.FieldType_List )]
+        [ System.ComponentModel.Category( "ActionKeyStrokeTrigger" ), System.ComponentModel.Description( "" ), StateProperty( FieldTypes.StringList )]
         public KeyStrokeActions KeyStrokeActionType {
             get {
                 return m_keyStrokeType;
@@ -29,7 +27,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
 		/// The key code associated with the trigger.
 		/// </summary>
-        [ StateProperty( FieldTypes.FieldType_List )]
+        [ StateProperty( FieldTypes.Text )]
         [ System.ComponentModel.Category("ActionKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public string KeyCode {
             get {
@@ -42,7 +40,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
 		/// The key data associated with the trigger.
 		/// </summary>
-        [ StateProperty( FieldTypes.FieldType_LongText )]
+        [ StateProperty( FieldTypes.Text )]
         [ System.ComponentModel.Category("ActionKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public string KeyData {
             get {
@@ -56,7 +54,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The key value associated with the trigger.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Integer )]
+        [ StateProperty( FieldTypes.Integer )]
         [ System.ComponentModel.Category("ActionKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public int KeyValue {
             get {
@@ -70,7 +68,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The alt key associated with the trigger.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Boolean )]
+        [ StateProperty( FieldTypes.Boolean )]
         [ System.ComponentModel.Category("ActionKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public bool KeyAlt {
             get {
@@ -84,7 +82,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The control key associated with the trigger.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Boolean )]
+        [ StateProperty( FieldTypes.Boolean )]
         [ System.ComponentModel.Category("ActionKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public bool KeyControl {
             get {
@@ -98,7 +96,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The shift key associated with the trigger.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Boolean )]
+        [ StateProperty( FieldTypes.Boolean )]
         [ System.ComponentModel.Category("ActionKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public bool KeyShift {
             get {

@@ -3,11 +3,9 @@ namespace Welvoro.Comm.Gui.Actions {
 
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
-    using Welvoro.Comm.Commands.Operations;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.Singletons;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Specs;
     using Welvoro.Comm.Utils;
 
@@ -17,7 +15,7 @@ namespace Welvoro.Comm.Gui.Actions {
     /// </summary>
     public class ActionMouseTrigger : Welvoro.Comm.Gui.Actions.ActionGuiCommand, IActionMouseTrigger
     {
-        [ StateProperty( FieldTypes.FieldType_List )]
+        [ StateProperty( FieldTypes.StringList )]
         public MouseActions MouseActionsType {
             get {
                 return m_mouseType;

@@ -80,7 +80,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
 		/// The key codes associated with the trigger.
 		/// </summary>
-        [ StateProperty( FieldTypes.FieldType_Text )]
+        [ StateProperty( FieldTypes.Text )]
         [ System.ComponentModel.Category("ActionMuliKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public string ListKeyCodes {
             get {
@@ -96,7 +96,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The key code index.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Integer )]
+        [ StateProperty( FieldTypes.Integer )]
         [ System.ComponentModel.Category("ActionMuliKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public int CurrentKeyIndex {
             get {
@@ -110,7 +110,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// Whether the key sequence is an admin key stroke.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Boolean )]
+        [ StateProperty( FieldTypes.Boolean )]
         [ System.ComponentModel.Category("ActionMuliKeyStrokeTrigger"), System.ComponentModel.Description("")]
         public bool IsAdmin {
             get {

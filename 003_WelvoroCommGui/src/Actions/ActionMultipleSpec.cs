@@ -1,12 +1,9 @@
 namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Atoms;
-    using Welvoro.Comm.Atoms.MemoryAtoms;
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.Specs.SpecDesigner;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.Singletons;

@@ -5,7 +5,6 @@ namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Specs;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Gui.Interfaces;
@@ -22,7 +21,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// </summary>
         String m_isSelectedIds;
 
-        [ StateProperty( FieldTypes.FieldType_Text )]
+        [ StateProperty( FieldTypes.Text )]
         [ System.ComponentModel.Category("ActionOpenGetSubset")]
         [ System.ComponentModel.Description("." )]
         public string SelectedIds {

@@ -6,7 +6,6 @@ namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Specs;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Gui.Interfaces;
@@ -18,7 +17,7 @@ namespace Welvoro.Comm.Gui.Actions {
 	/// creating a new one under the "MonitorDialogs" dialog.
 	/// </summary>
 	public class ActionOpenObjectMonitorSpec : ActionPath {
-        [ StateProperty( FieldTypes.FieldType_Text )]
+        [ StateProperty( FieldTypes.Text )]
         [ System.ComponentModel.Category("ActionOpenObjectMonitorSpec")]
         [ System.ComponentModel.Description(".")]
         public virtual string PropertyGroup {
@@ -30,7 +29,7 @@ namespace Welvoro.Comm.Gui.Actions {
             }
         }
 
-        [ StateProperty( FieldTypes.FieldType_Boolean )]
+        [ StateProperty( FieldTypes.Boolean )]
         public virtual bool CannotBeDocked {
             get {
                 return m_cannotBeDocked;

@@ -3,7 +3,6 @@ namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Specs;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Gui.Interfaces;
@@ -15,7 +14,7 @@ namespace Welvoro.Comm.Gui.Actions {
     /// view spec and monitor dialog parent and uses none of them.
     /// </summary>
     public class ActionOpenSearchReplaceDialog : Welvoro.Comm.Gui.Actions.ActionGuiCommand {
-        [ StateProperty( FieldTypes.FieldType_Text )]
+        [ StateProperty( FieldTypes.Text )]
         [ System.ComponentModel.Category("ActionOpenSearchReplaceDialog")]
         [ System.ComponentModel.Description(".")]
         public virtual string SearchString {
@@ -27,7 +26,7 @@ namespace Welvoro.Comm.Gui.Actions {
             }
         }
 
-        [ StateProperty( FieldTypes.FieldType_Text )]
+        [ StateProperty( FieldTypes.Text )]
         [ System.ComponentModel.Category("ActionOpenSearchReplaceDialog")]
         [ System.ComponentModel.Description(".")]
         public virtual string ReplaceString {
@@ -39,7 +38,7 @@ namespace Welvoro.Comm.Gui.Actions {
             }
         }
 
-        [ StateProperty( FieldTypes.FieldType_Boolean )]
+        [ StateProperty( FieldTypes.Boolean )]
         public virtual bool IsSearchOnly {
             get {
                 return m_isSearchOnly;

@@ -3,13 +3,11 @@ namespace Welvoro.Comm.Gui.Actions {
 
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
-    using Welvoro.Comm.Commands.Operations;
     using Welvoro.Comm.Containers;
     using Welvoro.Comm.Atoms;
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.Singletons;
     using Welvoro.Comm.Gui.ViewSpecs;
-    using Welvoro.Comm.UndoRedo;
 
     /// <summary>
     /// Base for actions that resolve their targets from the comma-separated TargetPaths property.
@@ -39,7 +37,7 @@ namespace Welvoro.Comm.Gui.Actions {
             return targets;
         }
 
-        [ StateProperty( FieldTypes.FieldType_Text ), System.ComponentModel.Category( "ActionPath" ), System.ComponentModel.Description( "The commands that activates this." )]
+        [ StateProperty( FieldTypes.Text ), System.ComponentModel.Category( "ActionPath" ), System.ComponentModel.Description( "The commands that activates this." )]
         public virtual string TriggerCommands {
             get {
                 return m_triggerCommands;

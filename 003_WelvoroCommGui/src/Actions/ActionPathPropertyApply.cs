@@ -3,7 +3,6 @@ namespace Welvoro.Comm.Gui.Actions {
     using System.Collections.Generic;
 
     using Welvoro.Comm.Atoms;
-    using Welvoro.Comm.Atoms.MemoryAtoms;
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Context;
@@ -11,8 +10,6 @@ namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.Singletons;
     using Welvoro.Comm.Singletons;
-    using Welvoro.Comm.Specs.SpecDesigner;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Utils;
 
     /// <summary>
@@ -22,7 +19,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The argument which holds the path to the target comm.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Text ), System.ComponentModel.Category( "Action" ), System.ComponentModel.Description( "The paths to the comms." )]
+        [ StateProperty( FieldTypes.Text ), System.ComponentModel.Category( "Action" ), System.ComponentModel.Description( "The paths to the comms." )]
         public virtual string PropertyPaths {
             get {
                 return m_propPaths;
@@ -35,7 +32,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The argument which holds the name of the property to set.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Text ), System.ComponentModel.Category( "Action" ), System.ComponentModel.Description( "The names of properties." )]
+        [ StateProperty( FieldTypes.Text ), System.ComponentModel.Category( "Action" ), System.ComponentModel.Description( "The names of properties." )]
         public virtual string PropertyNames {
             get {
                 return m_propNames;
@@ -48,7 +45,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <summary>
         /// The argument which holds the value of the property to set.
         /// </summary>
-        [ StateProperty( FieldTypes.FieldType_Text ), System.ComponentModel.Category( "Action" ), System.ComponentModel.Description( "The values of properties." )]
+        [ StateProperty( FieldTypes.Text ), System.ComponentModel.Category( "Action" ), System.ComponentModel.Description( "The values of properties." )]
         public virtual string PropertyValues {
             get {
                 return m_propValues;

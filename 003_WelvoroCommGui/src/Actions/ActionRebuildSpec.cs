@@ -6,11 +6,8 @@ namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.Commands.Operations;
     using Welvoro.Comm.Containers;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Utils;
-	using Welvoro.Comm.UndoRedo;
 	using Welvoro.Comm.Gui.Interfaces;
 	using Welvoro.Comm.Specs;
 	using System.Linq;

@@ -2,9 +2,7 @@ namespace Welvoro.Comm.Gui.Actions {
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Commands;
     using Welvoro.Comm.Context;
-    using Welvoro.Comm.Commands.Operations;
     using Welvoro.Comm.Containers;
-    using Welvoro.Comm.TypeServices;
     using Welvoro.Comm.Specs;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Gui.Interfaces;

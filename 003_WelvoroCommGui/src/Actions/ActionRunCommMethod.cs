@@ -3,7 +3,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
 using System;
@@ -25,7 +24,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets the name of the method.
         /// </summary>
         /// <value>The name of the method.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.StringField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Text)]
         [Category("ActionSetVisible")]
         [Description("The method name to call.")]
         public string MethodName {
@@ -38,7 +37,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets the arguments.
         /// </summary>
         /// <value>The arguments.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.StringField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Text)]
         [Category("ActionSetVisible")]
         [Description("The args to call.")]
         public string Args {

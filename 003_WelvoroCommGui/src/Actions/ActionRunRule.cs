@@ -2,7 +2,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Library;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -18,7 +17,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets the name of the spec variable.
         /// </summary>
         /// <value>The name of the spec variable.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.PathField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Text)]
         [Category("ActionRunRule")]
         [Description("Name of variable in Context.")]
         public virtual string ViewSpecVariableName {

@@ -5,7 +5,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Library;
 using System;
 using System.Linq;
 
@@ -102,7 +101,7 @@ namespace Welvoro.Comm.Gui.Actions {
                 this.Add(runs);
             }
             var currentrun = new SimpleContainerComm() { Name = "Run" };
-            this["Runs"].Add(currentrun);
+            ((IContainerComm)this["Runs"]).Add(currentrun);
             int scriptcount = 0;
             // The caller label falls back to the first script's name when there is no parent.
             string caller = this.Parent != null ? this.Parent.Name : "";

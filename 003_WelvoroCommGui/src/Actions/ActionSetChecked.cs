@@ -1,6 +1,5 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Library;
 using System.ComponentModel;
 
 namespace Welvoro.Comm.Gui.Actions {
@@ -17,7 +16,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets a value indicating whether this <see cref="Checked" /> is checked.
         /// </summary>
         /// <value><c>true</c> if checked; otherwise, <c>false</c>.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.BooleanField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Boolean)]
         [Category("ActionSetChecked")]
         [Description("If the control is checked.")]
         public bool Checked {

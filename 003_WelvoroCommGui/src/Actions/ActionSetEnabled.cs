@@ -1,6 +1,5 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Library;
 using System.ComponentModel;
 
 namespace Welvoro.Comm.Gui.Actions {
@@ -17,7 +16,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets a value indicating whether this <see cref="Enabled" /> is enabled.
         /// </summary>
         /// <value><c>true</c> if enabled; otherwise, <c>false</c>.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.BooleanField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Boolean)]
         [Category("ActionSetEnabled")]
         [Description("If the control is enabled.")]
         public bool Enabled {

@@ -1,6 +1,5 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Library;
 using System.ComponentModel;
 
 namespace Welvoro.Comm.Gui.Actions {
@@ -17,7 +16,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets a value indicating whether this <see cref="Selected" /> is selected.
         /// </summary>
         /// <value><c>true</c> if selected; otherwise, <c>false</c>.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.BooleanField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Boolean)]
         [Category("ActionSetSelected")]
         [Description("The selection value of the control.")]
         public bool Selected {

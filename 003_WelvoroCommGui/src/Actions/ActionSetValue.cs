@@ -2,7 +2,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Library;
 using System.ComponentModel;
 
 namespace Welvoro.Comm.Gui.Actions {
@@ -16,7 +15,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets the value.
         /// </summary>
         /// <value>The value.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.StringField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Text)]
         [Category("ActionSetValue")]
         [Description("The value of the control.")]
         public string Value {

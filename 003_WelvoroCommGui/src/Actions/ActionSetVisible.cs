@@ -1,6 +1,5 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Library;
 using System.ComponentModel;
 
 namespace Welvoro.Comm.Gui.Actions {
@@ -19,7 +18,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// Gets or sets a value indicating whether this <see cref="Visible" /> is visible.
         /// </summary>
         /// <value><c>true</c> if visible; otherwise, <c>false</c>.</value>
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.BooleanField)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Boolean)]
         [Category("ActionSetVisible")]
         [Description("The visibility value of the control.")]
         public bool Visible {

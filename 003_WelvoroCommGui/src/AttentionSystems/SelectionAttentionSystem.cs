@@ -1,6 +1,6 @@
 namespace Welvoro.Comm.Gui.AttentionSystems
 {
-    using Extensions;
+    using Comm.Extensions;
 
 
     /// <summary>

@@ -11,7 +11,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpChecked : SpecExpGroup
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "IsChecked";
 
         public override object Execute(ICommContext context) => ViewSpec.Checked;

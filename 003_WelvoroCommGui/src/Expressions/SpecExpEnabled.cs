@@ -10,7 +10,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpEnabled : SpecExpGroup
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "IsEnabled";
 
         public override object Execute(ICommContext context) => ViewSpec.Enabled;

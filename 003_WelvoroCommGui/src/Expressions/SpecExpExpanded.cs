@@ -12,7 +12,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpExpanded : SpecExpGroup
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "IsExpanded";
 
         public override object Execute(ICommContext context) => ViewSpec.Expanded;

@@ -12,7 +12,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpHasParameter : SpecExpOp
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "HasParameter";
 
         public override object Execute(ICommContext context)

@@ -11,7 +11,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpIsNamed : SpecExpOp
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "IsNamed";
 
         public override object Execute(ICommContext context)

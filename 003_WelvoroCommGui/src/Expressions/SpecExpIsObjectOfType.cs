@@ -12,7 +12,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpIsObjectOfType : SpecExpOp
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "IsObjectOfType";
 
         public override object Execute(ICommContext context)
@@ -21,7 +21,7 @@ namespace Welvoro.Comm.Gui.Expressions
             var rightValue = (string)Right.Execute(context);
             // Type.GetType returns null for a name it cannot resolve, and IsSubclassOf then
             // throws.
-            var type = Type.GetType(rightValue);
+            var type = System.Type.GetType(rightValue);
             // IsSubclassOf is false for the type itself, so an object exactly of the named type
             // gives false.
             return leftObject.GetType().IsSubclassOf(type);

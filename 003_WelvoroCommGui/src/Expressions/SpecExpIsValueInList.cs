@@ -11,7 +11,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpIsValueInList : SpecExpOp
     {
-        [Base.StateProperty(Base.FieldTypes.OperatorText)]
+        [Base.StateProperty(Base.FieldTypes.Text)]
         public override string OperatorText => "IsValueInList";
 
         public override object Execute(ICommContext context)

@@ -21,7 +21,7 @@ namespace Welvoro.Comm.Gui.Expressions
             set { m_viewSpec = value; }
         }
 
-        [StateProperty(FieldTypes.Value)]
+        [StateProperty(FieldTypes.Text)]
         public override string Value
         {
             get { return m_valuePath; }
@@ -39,7 +39,7 @@ namespace Welvoro.Comm.Gui.Expressions
         /// </summary>
         public virtual ICommBase ValueObject => (ICommBase)GetValue();
 
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string Identifier
         {
             get { return m_identifier; }

@@ -11,7 +11,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpSelected : SpecExpGroup
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "IsSelected";
 
         public override object Execute(ICommContext context) => ViewSpec.Selected;

@@ -18,7 +18,7 @@ namespace Welvoro.Comm.Gui.Expressions
             set { base.Value = value; }
         }
 
-        [StateProperty(FieldTypes.PathIdentifier)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ParameterName
         {
             get { return m_parameterName; }

@@ -10,7 +10,7 @@ namespace Welvoro.Comm.Gui.Expressions
     /// </summary>
     public class SpecExpVisible : SpecExpGroup
     {
-        [StateProperty(FieldTypes.OperatorText)]
+        [StateProperty(FieldTypes.Text)]
         public override string OperatorText => "IsVisible";
 
         public override object Execute(ICommContext context) => ViewSpec.Visible;

@@ -2,7 +2,6 @@ using System.Windows.Forms;
 
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Containers.Builtin;
 
 namespace Welvoro.Comm.Gui.Extensions
 {

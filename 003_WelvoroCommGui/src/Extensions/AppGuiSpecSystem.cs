@@ -3,21 +3,9 @@ using System.Windows.Forms;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Commands.Builtin;
-using Welvoro.Comm.Commands.Events;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Containers.Builtin;
-using Welvoro.Comm.Containers.App.Builtin;
-using Welvoro.Comm.Containers.App;
-using Welvoro.Comm.Containers.App.Serialization;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Extensions.Builtin;
-using Welvoro.Comm.ExtensionSystem;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Builtin;
-using Welvoro.Comm.Gui.Container;
-using Welvoro.Comm.Gui.Commands;
-using Welvoro.Comm.Serialization;
 
 namespace Welvoro.Comm.Gui.Extensions
 {
@@ -30,7 +18,7 @@ namespace Welvoro.Comm.Gui.Extensions
 
     [Category("AppSystem")]
     [Description("")]
-    [StateProperty(FieldTypes.Things)]
+    [StateProperty(FieldTypes.Text)]
     public virtual string LatestApplicationVersionOnline
     {
       get { return (m_onlineVersion); }

@@ -955,8 +955,7 @@ namespace Welvoro.Comm.Gui.Extensions
         /// The default constrains all four edges, meaning the proxy fills its parent until the spec
         /// or a caller says otherwise.
         /// </summary>
-        protected AlignmentTypes m_dockAlignment = AlignmentTypes.LeftConstrained | AlignmentTypes.TopConstrained 
-                                                    | AlignmentTypes.RightConstrained | AlignmentTypes.BottomConstrained;
+        protected AlignmentTypes m_dockAlignment = AlignmentTypes.DockFill;
         public virtual bool HasSetDocking
         {
             get { return m_hasSetDocking; }

@@ -42,7 +42,7 @@ namespace Welvoro.Comm.Gui.Extensions
     /// <summary>
     /// The status of this editor group
     /// </summary>
-    protected GuiSetupStatus m_status = GuiSetupStatus.NotReady;
+    protected GuiSetupStatus m_status = GuiSetupStatus.Uninitialized;
 
     /// <summary>
     /// The data transformer mapping paths to transforms
@@ -144,7 +144,7 @@ namespace Welvoro.Comm.Gui.Extensions
     /// <summary>
     /// The path of the view spec for this aid
     /// </summary>
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("GuiSetupAid"), Description("The path of the associated data.")]
     public string ViewSpec
     {
@@ -178,7 +178,7 @@ namespace Welvoro.Comm.Gui.Extensions
     /// <summary>
     /// This holds the label map for the view
     /// </summary>
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("GuiSetupAid"), Description("The path of the associated data.")]
     public virtual string LabelData
     {

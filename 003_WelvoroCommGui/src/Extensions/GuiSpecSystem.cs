@@ -6,8 +6,6 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Converters;
-using Welvoro.Comm.Converters.UtilityTypes;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.Comm.Gui.Extensions
@@ -22,7 +20,7 @@ namespace Welvoro.Comm.Gui.Extensions
         /// <summary>
         /// The accesser of the property AutoGenerate.
         /// </summary>
-        [StatePropertyAttribute(FieldTypes.Bool)]
+        [StatePropertyAttribute(FieldTypes.Boolean)]
 		[System.ComponentModel.Category("GuiSpecSystem"),
         System.ComponentModel.Description("True, if want to autogenerate layout")]
         public virtual bool AutoGenerate
@@ -126,29 +124,29 @@ namespace Welvoro.Comm.Gui.Extensions
         public virtual void Setup( ICommContext context)
         {
             // Setup builds, then initializes, then updates the root spec.
-            Root.BuildSpec(context);
-            Root.InitializeSpec(context);
-            Root.UpdateSpec(context);
+            Root.BuildSpec(context, true);
+            Root.InitializeSpec(context, true);
+            Root.UpdateSpec(context, true);
         }
 
         [LaunchableMethodAttribute("System")]
         public virtual void Build(ICommContext context)
         {
-            Root.Rebuild(context);
+            Root.Rebuild(context, true);
         }
 
         [LaunchableMethodAttribute("System")]
         public virtual void FinalInitialize( ICommContext context)
         {
-            Root.InitializeControl(context);
+            Root.InitializeControl(context, true);
         }
 
 
         [LaunchableMethodAttribute("System")]
         public override void Play( ICommContext context)
         {
-            Root.ReadyForUserInput(context);
-            Root.Play(context);
+            Root.ReadyForUserInput(context, true);
+            Root.Play(context, true);
         }
 
         [LaunchableMethodAttribute("System")]
@@ -156,18 +154,18 @@ namespace Welvoro.Comm.Gui.Extensions
         {
             // Events are detached while the root is reset and its values refreshed, and reattached
             // before layout runs.
-            Root.DetachEvents(context);
-            Root.Reset(context);
-            Root.RefreshValues(context);
-            Root.ReadyForUserInput(context);
-            Root.AttachEvents(context);
-            Root.PerformLayout(context);
+            Root.DetachEvents(context, true);
+            Root.Reset(context, true);
+            Root.RefreshValues(context, true);
+            Root.ReadyForUserInput(context, true);
+            Root.AttachEvents(context, true);
+            Root.PerformLayout(context, true);
         }
 
         [LaunchableMethodAttribute("System")]
         public virtual void ApplyState( ICommContext context)
         {
-            Root.ApplyValues(context);
+            Root.ApplyValues(context, true);
         }
 
         #endregion

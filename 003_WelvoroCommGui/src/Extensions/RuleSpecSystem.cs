@@ -5,13 +5,9 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Models.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.AtomValues;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Converters;
-using Welvoro.Comm.Converters.UtilityTypes;
 using Welvoro.Comm.Utils;
 namespace Welvoro.Comm.Gui.Extensions
 {

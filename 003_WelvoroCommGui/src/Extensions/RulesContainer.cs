@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Converters;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Context;
@@ -10,7 +9,6 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Singletons;
 
-using Welvoro.Comm.Gui.Manager;
 
 namespace Welvoro.Comm.Gui.Extensions
 {
@@ -21,7 +19,7 @@ namespace Welvoro.Comm.Gui.Extensions
     public class RulesContainer : RulesContainerBase, IRulesContainer
     {
         protected string m_viewSpecPath;
-        [StatePropertyAttribute(FieldTypes.StrCol)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public string ViewSpecPath
         {
             get { return m_viewSpecPath; }
@@ -29,7 +27,7 @@ namespace Welvoro.Comm.Gui.Extensions
         }
 
         protected string m_ruleKeys;
-        [StatePropertyAttribute(FieldTypes.Str)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [System.ComponentModel.Category("NodeViewSpec"),
         System.ComponentModel.Description("Keys to use to locate rules.")]
         public virtual string RuleKeys

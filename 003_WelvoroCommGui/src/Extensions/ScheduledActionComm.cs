@@ -2,7 +2,6 @@ using System;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 
-using Welvoro.Comm.AtomValues;
 namespace Welvoro.Comm.Gui.Extensions
 {
     /// <summary>
@@ -12,7 +11,7 @@ namespace Welvoro.Comm.Gui.Extensions
     public class ScheduledActionComm : ContainerComm
     {
         private string m_action;
-        [StatePropertyAttribute(FieldTypes.Str)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [System.ComponentModel.Category("ScheduledActionComm"),
         System.ComponentModel.Description("")]
         public virtual string Action
@@ -22,7 +21,7 @@ namespace Welvoro.Comm.Gui.Extensions
         }
 
         private string m_args;
-        [StatePropertyAttribute(FieldTypes.Str)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [System.ComponentModel.Category("ScheduledActionComm"),
         System.ComponentModel.Description("")]
         public virtual string Args

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.AtomValues;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Utils;
@@ -32,7 +31,7 @@ namespace Welvoro.Comm.Gui.Extensions
         #region Properties
 
         private string m_id;
-        [StatePropertyAttribute(FieldTypes.Str)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [System.ComponentModel.Category("ScreenComm"),
         System.ComponentModel.Description("")]
         public virtual string ScreenId
@@ -42,7 +41,7 @@ namespace Welvoro.Comm.Gui.Extensions
         }
 
  
-        [StatePropertyAttribute(FieldTypes.Int)]
+        [StatePropertyAttribute(FieldTypes.Integer)]
         [System.ComponentModel.Category("ScreenComm"),
         System.ComponentModel.Description("")]
         public virtual int ScreenIndex
@@ -52,7 +51,7 @@ namespace Welvoro.Comm.Gui.Extensions
         }
 
         private bool m_isPrimary;
-        [StatePropertyAttribute(FieldTypes.Bool)]
+        [StatePropertyAttribute(FieldTypes.Boolean)]
         [System.ComponentModel.Category("ScreenComm"),
         System.ComponentModel.Description("")]
         public  virtual bool ScreenIsPrimary
@@ -62,7 +61,7 @@ namespace Welvoro.Comm.Gui.Extensions
         }
 
         private int m_screenBitsPerPixel;
-        [StatePropertyAttribute(FieldTypes.Int)]
+        [StatePropertyAttribute(FieldTypes.Integer)]
         [System.ComponentModel.Category("ScreenComm"),
         System.ComponentModel.Description("")]
         public virtual int ScreenBitsPerPixel

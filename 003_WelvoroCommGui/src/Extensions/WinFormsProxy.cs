@@ -2431,7 +2431,7 @@ namespace Welvoro.Comm.Gui.Extensions
 						result = true;
 					}
 					break;
-				case AlignmentTypes.Center:
+				case AlignmentTypes.CenterMiddle:
 					{
 						if (control is System.Windows.Forms.Label)
 						{
@@ -2448,7 +2448,7 @@ namespace Welvoro.Comm.Gui.Extensions
 						}
 					}
 					break;
-				case AlignmentTypes.Left:
+				case AlignmentTypes.LeftMiddle:
 					{
 						if (control is System.Windows.Forms.Label)
 						{
@@ -2468,7 +2468,7 @@ namespace Welvoro.Comm.Gui.Extensions
 							}
 					}
 					break;
-				case AlignmentTypes.Right:
+				case AlignmentTypes.RightMiddle:
 					{
 						if (control is System.Windows.Forms.Label)
 						{
@@ -2498,7 +2498,7 @@ namespace Welvoro.Comm.Gui.Extensions
 		/// </summary>
 		protected virtual bool getCommAlignment(object control, out AlignmentTypes align)
 		{
-			align = AlignmentTypes.Center;
+			align = AlignmentTypes.CenterMiddle;
 			return true;
 		}
 		protected virtual bool getControlAlignment(object control, out System.Drawing.ContentAlignment align)
@@ -2514,7 +2514,7 @@ namespace Welvoro.Comm.Gui.Extensions
 		protected virtual bool getCommDocking(object control, out AlignmentTypes align)
 		{
 			bool result = false;
-			align = AlignmentTypes.NotSet;
+			align = AlignmentTypes.Default;
 			DockStyle ds;
 			if (getControlDocking(control, out ds))
 			{
@@ -2529,13 +2529,13 @@ namespace Welvoro.Comm.Gui.Extensions
 					// Fill maps to Foreground, which is the reverse of the mapping used when
 					// setting docking.
 					case DockStyle.Fill:
-						align = AlignmentTypes.Foreground; 
+						align = AlignmentTypes.DockFill; 
 						result = true; break;
 					case DockStyle.Top:
-						align = AlignmentTypes.Top; 
+						align = AlignmentTypes.DockTop; 
 						result = true; break;
 					case DockStyle.Bottom:
-						align = AlignmentTypes.Bottom; 
+						align = AlignmentTypes.DockBottom; 
 						result = true; break;
 
 				}
@@ -2575,17 +2575,17 @@ namespace Welvoro.Comm.Gui.Extensions
 				// Overlay anchors to all four sides and Lifted to top, left and right. Anchors are
 				// applied only while Dock is None, because WinForms ignores Anchor under any other
 				// docking.
-				case AlignmentTypes.Overlay:
+				case AlignmentTypes.AnchorFill:
 					style = System.Windows.Forms.DockStyle.None;
 					astyle = (AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right);
 					result = true;
 					break;
-				case AlignmentTypes.Lifted:
+				case AlignmentTypes.AnchorLeftTopRight:
 					style = System.Windows.Forms.DockStyle.None;
 					astyle = (AnchorStyles.Top | AnchorStyles.Left | AnchorStyles.Right);
 					result = true;
 					break;
-				case AlignmentTypes.Foreground:
+				case AlignmentTypes.DockFill:
 					style = System.Windows.Forms.DockStyle.Fill;
 					result = true;
 					break;
@@ -2597,15 +2597,15 @@ namespace Welvoro.Comm.Gui.Extensions
 					style = System.Windows.Forms.DockStyle.Right;
 					result = true;
 					break;
-				case AlignmentTypes.Top:
+				case AlignmentTypes.DockTop:
 					style = System.Windows.Forms.DockStyle.Top;
 					result = true;
 					break;
-				case AlignmentTypes.Bottom:
+				case AlignmentTypes.DockBottom:
 					style = System.Windows.Forms.DockStyle.Bottom;
 					result = true;
 					break;
-				case AlignmentTypes.NotSet:
+				case AlignmentTypes.Default:
 					style = System.Windows.Forms.DockStyle.None;
 					result = true;
 					break;

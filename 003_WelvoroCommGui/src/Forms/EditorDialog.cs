@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using Ai.Control;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Forms;
 using Welvoro.Comm.Gui.Interfaces;
@@ -13,11 +12,6 @@ using Welvoro.Comm.Gui.Utils;
 
 namespace Welvoro.Comm.Gui.Forms
 {
-    /// <summary>
-    /// Signature of OnEditorHelp handlers, which take no arguments.
-    /// </summary>
-    public delegate void EditorDialogHelp();
-
     public class EditorDialog : ExtendedForm, IWindowUpdate
     {
         /// <summary>
@@ -87,7 +81,7 @@ namespace Welvoro.Comm.Gui.Forms
             }
 
             // Placement runs whether or not any fitting happened.
-            DialogPlacement.Place(this, statusChrome: true);
+            DialogPlacement.Place(this, true);
         }
 
         // Width: if the tab labels don't all fit within the header strip, widen

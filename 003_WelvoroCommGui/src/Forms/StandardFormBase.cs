@@ -1,6 +1,4 @@
 using System.Windows.Forms;
-using Welvoro.Comm.Gui.Controls;
-using Welvoro.Comm.Gui.Controls.Specific;
 using Welvoro.Comm.Singletons;
 
 namespace Welvoro.Comm.Gui.Forms {

@@ -17,6 +17,7 @@ namespace Welvoro.Comm.Gui.Interfaces {
 		LayoutSuppressed,
 		GuiSuppressed,
 		LayoutSuppressedRandomOther,
+		DoNothing,
 	}
 	/// <summary>
 	/// Names of proxy and view lifecycle steps, usable to tag or trace calls.

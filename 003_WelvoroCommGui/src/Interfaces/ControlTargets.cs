@@ -8,6 +8,8 @@ namespace Welvoro.Comm.Gui.Interfaces {
 		ASPNet,
 		WindowsLite,
 		ASPNetLite,
-		Custom
+		Custom,
+		Unknown,
+		WinForms = WindowsForms
 	}
 }

@@ -116,5 +116,11 @@ namespace Welvoro.Comm.Gui.Interfaces {
 		UserControl03,
 		UserControl04,
 		UserControl05,
+		ObjectItemInfoPanel,
+		GraphicsMainWin = GraphicsMainContainer,
+		GraphicsPerspectiveWin = GraphicsPerspective,
+		GraphicsViewportWin = GraphicsViewport,
+		GraphicsWin = GraphicsView,
+		Graphics2DWin = Graphics2D,
 	}
 }

@@ -7,6 +7,7 @@ namespace Welvoro.Comm.Gui.Interfaces {
 	[Serializable]
 	[Flags]
 	public enum DockableAreas {
+		None = 0,
 		/// <summary>
 		/// Float Option
 		/// </summary>

@@ -1,6 +1,5 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.Comm.Gui.Interfaces {

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.Comm.Gui.Interfaces {

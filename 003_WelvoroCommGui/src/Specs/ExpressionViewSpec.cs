@@ -1,8 +1,6 @@
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Distributions.Monte;
-using Welvoro.Comm.Gui.Atoms;
 using Welvoro.Comm.Gui.Interfaces;
 
 namespace Welvoro.Comm.Gui.Specs

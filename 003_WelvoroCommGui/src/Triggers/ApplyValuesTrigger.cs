@@ -2,7 +2,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Serialization;
 using System.Collections.Generic;
 using System.Linq;
 

@@ -3,7 +3,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Serialization;
 using System.Collections.Generic;
 
 namespace Welvoro.Comm.Gui.Triggers
@@ -43,7 +42,7 @@ namespace Welvoro.Comm.Gui.Triggers
                 {
                     // A cast that throws when the "Status" value is not an OpenStatus.
                     Welvoro.Comm.Commands.OpenStatus status = (Welvoro.Comm.Commands.OpenStatus)dict["Status"];
-                    if (status == OpenStatus.Opened)
+                    if (status == OpenStatus.OpenSuccess)
                     {
                         // The caller must be an IViewSpec when the status is Opened; any other
                         // caller throws InvalidCastException here.

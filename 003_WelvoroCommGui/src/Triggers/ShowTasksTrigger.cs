@@ -3,7 +3,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Serialization;
 using System.Collections.Generic;
 
 namespace Welvoro.Comm.Gui.Triggers

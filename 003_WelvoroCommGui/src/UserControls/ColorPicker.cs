@@ -13,7 +13,7 @@ namespace Welvoro.Comm.Gui.UserControls
     {
         public FloatCtrl Editor => m_floatCtrl;
 
-        public event Welvoro.Comm.Gui.UtilityControls.ColorValueChanged OnColorValueChanged;
+        public event Welvoro.Comm.Gui.UserControls.ColorValueChanged OnColorValueChanged;
 
         /// <summary>A small rounded swatch that shows the color and the alpha checker.</summary>
         private class ColorSwatch : Control

@@ -3,7 +3,6 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using Welvoro.Comm.Utils;
-using Ai.Control;
 
 namespace Welvoro.Comm.Gui.UserControls {
     public partial class ComboDrillDown : UserControl {

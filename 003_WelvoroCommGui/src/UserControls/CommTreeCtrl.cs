@@ -16,21 +16,13 @@ using Welvoro.Comm.Gui.Forms;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Services;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.Utility;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Xml;
 
 #nullable enable
 
 namespace Welvoro.Comm.Gui.UserControls
 {
-    public delegate void OnSelectCommHandler(Object sender, ICommBase selected);
-    public delegate void OnPreMethodArgsDialogOpen(Object sender, MethodArgsPicker argsPicker);
-    public delegate void OnSearchWanted(Object sender, String searchQuery);
-    public delegate void OnStateApplierShowChanged(Object sender, bool showApplier);
-    public delegate void OnPostConstructionTreeNode(Object sender, TreeNode node, string groupName, Dictionary<String, Object> data);
     public class CommTreeCtrl : UserControl
     {
         bool m_showAppliersState = true;

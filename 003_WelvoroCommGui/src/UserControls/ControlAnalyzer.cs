@@ -1,11 +1,9 @@
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Messages;
 using System;
 using System.Collections.Generic;
 using System.Drawing;

@@ -7,9 +7,7 @@ using System.Windows.Forms;
 using System.Xml;
 using System.IO;
 
-using Ai.Control.HsminNavigation;
 
-using Welvoro.Library.Collections;
 
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Singletons;
@@ -17,7 +15,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.AtomLists;
 
 namespace Welvoro.Comm.Gui.UserControls
@@ -462,7 +459,7 @@ namespace Welvoro.Comm.Gui.UserControls
 			// here than in m_filesTempAreasCmb.
 			m_filesAddToTempRootArea.Items.Add("Temporary Root");
 
-			string[] areaNames = AppComm.GetCurrentTempAreaNames(context);
+			string[] areaNames = AppComm.GetCurrentTempAreaNames(context).ToArray();
 			foreach (string areaName in areaNames)
 			{
 				m_filesTempAreasCmb.Items.Add(areaName);

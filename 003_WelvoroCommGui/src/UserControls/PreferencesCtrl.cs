@@ -1,4 +1,5 @@
 using Welvoro.Comm.Base;
+using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;

@@ -58,7 +58,7 @@ namespace Welvoro.Comm.Gui.UserControls
             m_unitsCombo.Items.Clear();
           }
 
-          List<string> units = Singletons.UnitsManager.Instance.GetUnits(m_quantity);
+          List<string> units = Comm.Singletons.UnitsManager.Instance.GetUnits(m_quantity);
           List<string> filterted = new List<string>();
 
           // An empty AcceptableUnits list means no filtering.
@@ -117,7 +117,7 @@ namespace Welvoro.Comm.Gui.UserControls
         }
 
         // Checks the unfiltered list for the quantity, not the AcceptableUnits subset.
-        if (Singletons.UnitsManager.Instance.GetUnits(m_quantity).Contains(value))
+        if (Comm.Singletons.UnitsManager.Instance.GetUnits(m_quantity).Contains(value))
         {
           m_units = value;
           m_unitsCombo.SelectedIndex = m_unitsCombo.FindStringExact(m_units);

@@ -432,8 +432,8 @@ namespace Welvoro.Comm.Gui.UtilityControls
           }
         }
 
-        // The Line marker type means no markers at all, only the connecting line.
-        if ( line.ChartMarkerType == ChartMarkerTypes.Line )
+        // The None marker type means no markers at all, only the connecting line.
+        if ( line.ChartMarkerType == ChartMarkerTypes.None )
         {
           continue;
         }
@@ -458,7 +458,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
       float half = size / 2f;
       switch ( type )
       {
-        case ChartMarkerTypes.Box:
+        case ChartMarkerTypes.Square:
           g.FillRectangle(fillBrush, center.X - half, center.Y - half, size, size);
           break;
 
@@ -472,7 +472,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
           });
           break;
 
-        case ChartMarkerTypes.UpArrow:
+        case ChartMarkerTypes.Triangle:
           g.FillPolygon(fillBrush, new[]
           {
             new PointF(center.X, center.Y - half),
@@ -481,7 +481,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
           });
           break;
 
-        case ChartMarkerTypes.DownArrow:
+        case ChartMarkerTypes.TriangleDown:
           g.FillPolygon(fillBrush, new[]
           {
             new PointF(center.X, center.Y + half),
@@ -499,16 +499,16 @@ namespace Welvoro.Comm.Gui.UtilityControls
           g.DrawLine(linePen, center.X - half, center.Y + half, center.X + half, center.Y - half);
           break;
 
-        case ChartMarkerTypes.CrissCross:
+        case ChartMarkerTypes.Plus:
           g.DrawLine(linePen, center.X - half, center.Y, center.X + half, center.Y);
           g.DrawLine(linePen, center.X, center.Y - half, center.X, center.Y + half);
           break;
 
-        case ChartMarkerTypes.HorizontalLine:
+        case ChartMarkerTypes.HDash:
           g.DrawLine(linePen, center.X - half, center.Y, center.X + half, center.Y);
           break;
 
-        case ChartMarkerTypes.VerticalLine:
+        case ChartMarkerTypes.VDash:
           g.DrawLine(linePen, center.X, center.Y - half, center.X, center.Y + half);
           break;
 

@@ -8,7 +8,6 @@ using System.Linq;
 using System.Windows.Forms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.ClassSupport;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.Comm.Gui.Utils

@@ -1,8 +1,6 @@
 using System.Windows.Forms;
-using Welvoro.Comm.ClassSupport;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.Windows;
 
 namespace Welvoro.Comm.Gui.Utils
 {

@@ -131,8 +131,7 @@ namespace Welvoro.Comm.Gui.Utils
                     {
                         // Only a page fills its parent in both directions; nested layout groups
                         // keep their authored dock.
-                        child.Dock = AlignmentTypes.FillFromLeftToRight
-                                    | AlignmentTypes.FillFromTopToBottom;
+                        child.Dock = AlignmentTypes.DockFill;
                     }
                 }
                 else if (child is BooleanViewSpec)
@@ -141,9 +140,9 @@ namespace Welvoro.Comm.Gui.Utils
 
                     // A check box stretched across the row is packed to its own width; any other
                     // alignment is kept.
-                    if (child.Alignment == AlignmentTypes.FillLeftToRight)
+                    if (child.Alignment == AlignmentTypes.DockFill)
                     {
-                        child.Alignment = AlignmentTypes.PackLeftToRight;
+                        child.Alignment = AlignmentTypes.Default;
                     }
                 }
                 else if (child is LabelViewSpec)

@@ -8,18 +8,10 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Specs.Containers;
 using System.ComponentModel;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Constants;
-using Welvoro.Comm.Conversions;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Events;
-using WelvoroGraphs.GraphSpecs;
-using WelvoroGraphics;
-using Welvoro.Specs;
-using Welvoro.Comm.Gui.Specs.Extensions;
 using Welvoro.Comm.Gui.ViewSpecs;
 
 namespace Welvoro.Comm.Gui.ViewSpecGroups
@@ -31,7 +23,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
     {
         [Description("...")]
         [Category("AboutDialogViewSpec")]
-        [StateProperty(FieldTypes.Strings)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string AssemblyName
         {
             get { return m_assemblyName; }
@@ -40,7 +32,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
 
         [Description("...")]
         [Category("AboutDialogViewSpec")]
-        [StateProperty(FieldTypes.Strings)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string AboutDescription
         {
             get { return m_aboutDesc; }

@@ -9,7 +9,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Autumn;
 using Welvoro.Comm.Specs;
 
 namespace Welvoro.Comm.Gui.ViewSpecGroups
@@ -27,7 +26,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
         private bool m_showUrl = false;
         #region Properties
 
-        [StateProperty(FieldTypes.Granted)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("ListManagerViewSpec")]
         [Description("show url")]
         /// <summary>
@@ -81,7 +80,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
                                 ILibraryComm library = (ILibraryComm)CommFactory.LoadCommFromDisk(path, context);
                                 // The library path is the folder holding the descriptor, not the
                                 // descriptor file itself.
-                                library.LibraryPath = Path.GetDirectoryName(path);
+                                library.LibraryPath = System.IO.Path.GetDirectoryName(path);
                                 context.CurrentMainApplication.AddLibrary(library);
                                 FireLibrarySelected((library as ICommBase).Name, true);
                             }
@@ -96,10 +95,10 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
                         string path = commInQuestion.LastRawValue;
                         if (!string.IsNullOrEmpty(path))
                         {
-                            List<string> container = path.Split(Path.DirectorySeparatorChar).ToList();
+                            List<string> container = path.Split(System.IO.Path.DirectorySeparatorChar).ToList();
                             string name = container[container.Count - 1];
                             container.RemoveAt(container.Count - 1);
-                            path = string.Join(Path.DirectorySeparatorChar.ToString(), container.ToArray());
+                            path = string.Join(System.IO.Path.DirectorySeparatorChar.ToString(), container.ToArray());
                             // The parent folder is created when it does not exist yet, before
                             // CreateLibrary is called with it.
                             if (!Directory.Exists(path))
@@ -194,7 +193,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
 		// The event is sent as a CallGui command named LibrarySelected, with the library name
 		// passed in the LibraryName argument.
 		string target = buildTarget("LibrarySelected", CurrentContext);
-		CommandEventArgs event_args = new CommandEventArgs("LibrarySelected", target, CurrentContext, args,"", CommandMode.CallGui);
+		CommandEventArgs event_args = new CommandEventArgs("LibrarySelected", target, CurrentContext, args,"", CommandMode.Targeted);
 		FireEvent(event_args, fireEvent);
          }
 

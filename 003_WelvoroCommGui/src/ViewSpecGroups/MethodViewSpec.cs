@@ -1,13 +1,10 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Gui.LayeredWindows;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Windows;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.ClassSupport;
 
 namespace Welvoro.Comm.Gui.ViewSpecGroups
 {

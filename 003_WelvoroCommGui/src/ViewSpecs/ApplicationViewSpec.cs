@@ -3,19 +3,9 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Preferences;
-using Welvoro.Comm.Gui.Probes;
-using Welvoro.Comm.Gui.Renderer;
-using Welvoro.Comm.Managers;
-using Welvoro.Comm.Notifications;
-using Welvoro.Comm.Probes;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Triggers;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Validation;
-using Welvoro.Comm.Visitors;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -67,7 +57,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             m_busyStack = new Stack<CBPair<ICommBase, CommandEventArgs>>();
             m_openDialogs = new Dictionary<string, IContainerComm>();
 
-            Dock = AlignmentTypes.SubControl | AlignmentTypes.Bottom | AlignmentTypes.Left | AlignmentTypes.Right;
+            Dock = AlignmentTypes.DockFill;
             // Appliers run after a rebuild and on activation, which is after Reset has loaded the
             // stored state from preferences.
             AppliersRunAt = "PostRebuild,Activate";
@@ -191,7 +181,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 {
                     // Each listed name becomes an entry in the result container under that same
                     // name.
-                    string[] props = StringUtilities.SplitByComma(dialog.PropertiesForResults);
+                    string[] props = StringUtilities.SplitByComma(dialog.PropertiesForResults).ToArray();
                     foreach (var p in props)
                     {
                         var prop = dialog.GetPropertyOrAtomValue(p);
@@ -244,7 +234,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             data2["SelectedIds"] = guids;
             string target = buildTarget("RequestSelectMultipleObject", CurrentContext);
             CommandEventArgs ce2 = new CommandEventArgs("RequestSelectMultipleObject", target, CurrentContext
-                , data2, "", CommandMode.Local);
+                , data2, "", CommandMode.Targeted);
             FireEvent(ce2, fireEvent);
         }
 
@@ -357,7 +347,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                         var status = (OpenStatus)(data["Status"]);
                         // Refreshes only on a final status, succeeded or failed. Other statuses
                         // are ignored.
-                        if (status == OpenStatus.Open_Succeeded || status == OpenStatus.Open_Failed)
+                        if (status == OpenStatus.OpenSuccess || status == OpenStatus.OpenFailed)
                         {
                             RefreshValues(args.Context, true);
                             PerformLayout(args.Context, true);
@@ -537,7 +527,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             var prefs = (IPreferencesComm)context.CurrentApplication["Preferences"];
 
-            var def = prefs.AddPreferenceStringValue("RSF", "Queue Prefix", "rsf_normal", false, context);
+            prefs.AddPreferenceStringValue("RSF", "Queue Prefix", "rsf_normal", false, context);
 
             bool isAdminMode = context.CurrentApplication.IsRunningInAdminMode(context);
             // Debug mode counts as admin mode for the visibility of the window preference groups.
@@ -550,7 +540,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // kept.
             if (!prefs.HasPreference("General", Name, context))
             {
-                var sa = (IStateApplierContainer)CreateStateApplier(context, isRequired: true, propagate: false);
+                var sa = (IStateApplierContainer)CreateStateApplier(context, true, false);
                 sa.Name = Name;
                 prefs.AddPreferenceObject("General", sa, false, context);
             }
@@ -644,7 +634,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 
             // Replaces the stored state applier with a new snapshot of the current state.
-            var stateApplier = CreateStateApplier(context, isRequired: true, propagate: false);
+            var stateApplier = CreateStateApplier(context, true, false);
             prefs.AddPreferenceObject("General", stateApplier, true, context);
         }
 
@@ -679,7 +669,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             Dictionary<string, object> data = new Dictionary<string, object>();
             string target = buildTarget("AppIsUp", CurrentContext);
             CommandEventArgs args = new CommandEventArgs("AppIsUp", target, CurrentContext
-                , data, "", CommandMode.Local);
+                , data, "", CommandMode.Targeted);
             FireEvent(args, fireEvent);
         }
         public virtual void FireTitleChange(bool fireEvent)
@@ -688,7 +678,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             data["CurrentTitle"] = CurrentTitle;
             string target = buildTarget("AppForm.TitleChange", CurrentContext);
             CommandEventArgs args = new CommandEventArgs("AppForm.TitleChange", target, CurrentContext
-                , data, "", CommandMode.Local);
+                , data, "", CommandMode.Targeted);
             FireEvent(args, fireEvent);
         }
 

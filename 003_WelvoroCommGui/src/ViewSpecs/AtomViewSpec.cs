@@ -34,7 +34,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         #region Public properties ============================================
 
-        [StateProperty(FieldTypes.Json)]
+        [StateProperty(FieldTypes.Text)]
         [Category("AtomViewSpec")]
         [Description( "Raw string value from control." )]
         public virtual string LastRawValue

@@ -19,7 +19,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         #endregion ==============================================================
 
         #region Public properties ===============================================
-        [StateProperty(FieldTypes.Pickle)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ChartLineViewSpec")]
         [Description( "." )]
         public virtual ChartComm ChartData => (ChartComm)this["ChartData"];

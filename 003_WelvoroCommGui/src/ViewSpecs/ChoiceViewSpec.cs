@@ -22,7 +22,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         #region Public properties ============================================
 
-        [StateProperty(FieldTypes.Pickle)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ChoiceViewSpec")]
         [Description( "A comma delimeted list of choices." )]
         public virtual string Choices
@@ -36,7 +36,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 m_choices = value;
             }
         }
-        [StateProperty(FieldTypes.Pickle)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ChoiceViewSpec")]
         [Description( "A comma delimeted list of available choices." )]
         public virtual string AvailableChoices
@@ -51,7 +51,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.Pickle)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ChoiceViewSpec")]
         [Description( "A comma delimeted list of choice labels." )]
         public virtual string ChoiceLabels

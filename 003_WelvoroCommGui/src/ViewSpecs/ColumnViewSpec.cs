@@ -4,8 +4,6 @@ using System.ComponentModel;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Mirror;
-using Welvoro.Comm.Schema;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Utils;
@@ -51,56 +49,56 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		
 		protected string m_columnFilterExpression;
 		
-		[StateProperty(FieldTypes.Single|FieldTypes.Data)]
+		[StateProperty(FieldTypes.Float|FieldTypes.Float)]
 		public virtual float ColumnSize
 		{
 			get { return m_size; }
 			set { m_size = value; }
 		}
 		
-		[StateProperty(FieldTypes.Int|FieldTypes.Params)]
+		[StateProperty(FieldTypes.Integer|FieldTypes.Integer)]
 		public virtual int MaxWidth
 		{
 			get { return m_maxWidth; }
 			set { m_maxWidth = value; }
 		}
 		
-		[StateProperty(FieldTypes.Int|FieldTypes.Params)]
+		[StateProperty(FieldTypes.Integer|FieldTypes.Integer)]
 		public virtual int PreferredPosition
 		{
 			get { return m_preferredPosition; }
 			set { m_preferredPosition = value; }
 		}
 
-		[StateProperty(FieldTypes.List|FieldTypes.Data)]
+		[StateProperty(FieldTypes.StringList|FieldTypes.Text)]
 		public virtual ColumnSizeType ColumnType
 		{
 			get { return m_colType; }
 			set { m_colType = value; }
 		}
 		
-		[StateProperty(FieldTypes.FieldType|FieldTypes.Data)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public virtual FieldTypes DataType
 		{
 			get { return m_dataType; }
 			set { m_dataType = value; }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public virtual string Expression
 		{
 			get { return m_expression; }
 			set { m_expression = value; }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public virtual string HeadingExpression
 		{
 			get { return m_headingExpression; }
 			set { m_headingExpression = value; }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		[Category("ColumnViewSpec")]
 		[Description(".")]
 		public virtual string HeadingExpressionVariable
@@ -111,14 +109,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		[Category("ColumnData")]
 		[Description("Expression type.")]
-		[StateProperty(FieldTypes.List|FieldTypes.Properties)]
+		[StateProperty(FieldTypes.StringList|FieldTypes.Text)]
 		public virtual CellExpressionParseType HeadingExpressionParseType
 		{
 			get { return m_headingExpressionParseType; }
 			set { m_headingExpressionParseType = value; }
 		}
 		
-		[StateProperty(FieldTypes.Boolean|FieldTypes.Params)]
+		[StateProperty(FieldTypes.Boolean|FieldTypes.Boolean)]
 		[Category("ColumnViewSpec")]
 		[Description(".")]
 		public virtual bool CanSort
@@ -127,42 +125,42 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			set { m_canSort = value; }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public virtual string AdditionalExpressionVariables
 		{
 			get { return StringUtilities.JoinByComma(m_expressionVariables); }
 			set { m_expressionVariables = StringUtilities.SplitByComma(value); }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public virtual string ExpressionVariable
 		{
 			get { return m_expressionVariable; }
 			set { m_expressionVariable = value; }
 		}
 
-		[StateProperty(FieldTypes.List|FieldTypes.Properties)]
+		[StateProperty(FieldTypes.StringList|FieldTypes.Text)]
 		public virtual CellExpressionParseType ExpressionParseType
 		{
 			get { return m_expressionParseType; }
 			set { m_expressionParseType = value; }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public string Quantity
 		{
 			get { return m_quantity; }
 			set { m_quantity = value; }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public string Units
 		{
 			get { return m_units; }
 			set { m_units = value; }
 		}
 		
-		[StateProperty(FieldTypes.String|FieldTypes.Appearance)]
+		[StateProperty(FieldTypes.Text|FieldTypes.Text)]
 		public string ColumnFilterExpression
 		{
 			get { return m_columnFilterExpression; }

@@ -2,7 +2,6 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Values;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

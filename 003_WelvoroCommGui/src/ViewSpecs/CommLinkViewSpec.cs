@@ -1,12 +1,10 @@
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Values;
 
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Persona;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

@@ -10,7 +10,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
 
-using Welvoro.Comm.Values;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -38,7 +37,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		[Category("ContainerBrowser")]
 		[Description("List of browsable object types.")]
-		[StateProperty(FieldTypes.StringList | FieldTypes.Properties)]
+		[StateProperty(FieldTypes.StringList | FieldTypes.StringList)]
 		public List<string> BrowsableObjectTypes
 		{
 			get { return m_browsableObjects; }
@@ -47,7 +46,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		
 		private bool m_canSelectType;
 		
-		[StateProperty(FieldTypes.BoolChangePeer | FieldTypes.Properties)]
+		[StateProperty(FieldTypes.Boolean | FieldTypes.Boolean)]
 		[Category("ContainerBrowser")]
 		[Description("If true, show the type combo.")]
 		public virtual bool CanSelectType

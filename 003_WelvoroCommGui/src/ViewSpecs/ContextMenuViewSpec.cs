@@ -13,7 +13,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 	{
 		private System.Drawing.Point m_position;
 
-		[StateProperty(FieldTypes.Int | FieldTypes.Properties)]
+		[StateProperty(FieldTypes.Integer | FieldTypes.Text)]
 		[System.ComponentModel.Category("ContextMenuViewSpec")]
 		[System.ComponentModel.Description("This is the current position of the menu.")]
 		public System.Drawing.Point Position
@@ -23,7 +23,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		}
 
 		private ContextMenuType m_menuType;
-		[StateProperty(FieldTypes.Int | FieldTypes.Properties)]
+		[StateProperty(FieldTypes.Integer | FieldTypes.Text)]
 		[System.ComponentModel.Category("ContextMenuViewSpec")]
 		[System.ComponentModel.Description("This determines is position is changeable.")]
 		public ContextMenuType MenuType
@@ -33,7 +33,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		}
 
 		private bool m_manualHandling;
-		[StateProperty(FieldTypes.BoolChangePeer | FieldTypes.Properties)]
+		[StateProperty(FieldTypes.Boolean | FieldTypes.Boolean)]
 		[System.ComponentModel.Category("ContextMenuViewSpec")]
 		[System.ComponentModel.Description("If true, then don't automatically handle the menu.")]
 		public bool Manual

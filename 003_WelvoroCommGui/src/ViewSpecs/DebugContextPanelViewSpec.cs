@@ -2,9 +2,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Values;
-using Welvoro.Comm.Values.Filters;
-using Welvoro.Comm.Environment;
 
 
 namespace Welvoro.Comm.Gui.ViewSpecs

@@ -4,15 +4,9 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Values;
-using Welvoro.Comm.Values.Filters;
-using Welvoro.Comm.Environment;
-using Welvoro.Comm.Persona;
 
 using System.Windows.Forms;
-using Welvoro.Comm.Schema;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Mirror;
 using Welvoro.Comm.Containers;
 
 namespace Welvoro.Comm.Gui.ViewSpecs

@@ -7,10 +7,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Values;
-using Welvoro.Comm.Values.Filters;
-using Welvoro.Comm.Schema;
-using Welvoro.Comm.Mirror;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Containers;
 
@@ -39,7 +35,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		}
 		#endregion
 
-		public event Welvoro.Comm.Base.EventInfo EventHook;
+		public event Welvoro.Comm.Gui.ViewSpecs.EventInfo EventHook;
 
 		public DebugDialogViewSpec()
 			: base()
@@ -94,11 +90,11 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			{
 				switch ((OpenStatus)extras["OpenStatus"])
 				{
-					case OpenStatus.SimpleUpdate:
+					case OpenStatus.OpenStart:
 						m_noTextUpdates = true;
 						break;
 
-					case OpenStatus.ComplextUpdate:
+					case OpenStatus.OpenEnd:
 						m_noTextUpdates = false;
 						break;
 				}

@@ -1,5 +1,4 @@
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Values;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

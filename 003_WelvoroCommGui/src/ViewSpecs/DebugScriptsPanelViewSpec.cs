@@ -11,10 +11,8 @@ using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;
 
-using Welvoro.Comm.Values;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Gui.ControlProxies;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

@@ -1,6 +1,5 @@
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Mirror;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Specs;
 

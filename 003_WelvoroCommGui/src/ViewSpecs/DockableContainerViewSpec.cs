@@ -1,24 +1,10 @@
-using Welvoro.Comm.Analytics;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.BaseGenerators;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Data;
-using Welvoro.Comm.DataAccess;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Factories;
-using Welvoro.Comm.General;
-using Welvoro.Comm.Generators;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Licensing;
-using Welvoro.Comm.Lists;
-using Welvoro.Comm.Security;
-using Welvoro.Comm.Serializers;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Statistics;
-using Welvoro.Comm.Warrior;
-using Welvoro.Comm.Xml;
 using System.ComponentModel;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -37,7 +23,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// If true, docking container will load this form to be the TopLevel dock of the set.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfBool)]
+        [StateProperty(Base.FieldTypes.Boolean)]
         [Category("StandardFormViewSpec")]
         [Description("If true, dialog is modal.")]
         public virtual bool IsTopLevelDock
@@ -57,7 +43,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // has no effect until the next build.
             AppliersRunAt = "BuildSpec";
             ApplierProperties = "IsTopLevelDock";
-            Dock = AlignmentTypes.aNone;
+            Dock = AlignmentTypes.None;
         }
 
         #region INameItem Members

@@ -1,23 +1,10 @@
-using Welvoro.Comm.Analytics;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.BaseGenerators;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.DataAccess;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Factories;
-using Welvoro.Comm.General;
-using Welvoro.Comm.Generators;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Licensing;
-using Welvoro.Comm.Lists;
-using Welvoro.Comm.Security;
-using Welvoro.Comm.Serializers;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Statistics;
-using Welvoro.Comm.Warrior;
-using Welvoro.Comm.Xml;
 using System.Collections.Generic;
 using System.ComponentModel;
 
@@ -41,7 +28,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the dockedstate.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfEnumeration)]
+        [StateProperty(Base.FieldTypes.Text)]
         public DockedPosition DockedState
         {
             get { return m_dockedState; }
@@ -51,7 +38,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the availableareas.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfEnumeration)]
+        [StateProperty(Base.FieldTypes.Text)]
         public DockableAreas AvailableAreas
         {
             get { return m_availableAreas; }
@@ -61,7 +48,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the undockedleftposition.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfInteger)]
+        [StateProperty(Base.FieldTypes.Integer)]
         public int UndockedLeftPosition
         {
             get { return m_undockedLeftPosition; }
@@ -71,7 +58,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the undockedtopposition.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfInteger)]
+        [StateProperty(Base.FieldTypes.Integer)]
         public int UndockedTopPosition
         {
             get { return m_undockedTopPosition; }
@@ -81,7 +68,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the undockedwidth.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfInteger)]
+        [StateProperty(Base.FieldTypes.Integer)]
         public int UndockedWidth
         {
             get { return m_undockedWidth; }
@@ -91,7 +78,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the undockedheight.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfInteger)]
+        [StateProperty(Base.FieldTypes.Integer)]
         public int UndockedHeight
         {
             get { return m_undockedHeight; }
@@ -102,7 +89,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the undockedscreen Id.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfString)]
+        [StateProperty(Base.FieldTypes.Text)]
         public string UndockedScreenId
         {
             get { return m_undockedScreenId; }
@@ -113,7 +100,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the PinnedState.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfEnumeration)]
+        [StateProperty(Base.FieldTypes.Text)]
         public DockedPinnedState PinnedState
         {
             get { return m_pinnedState; }
@@ -124,7 +111,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// If true, display tabs control on bottom of the dock.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfBool)]
+        [StateProperty(Base.FieldTypes.Boolean)]
         public bool ShowTabsOnBottom
         {
             get { return m_showTabsOnBottom; }
@@ -135,7 +122,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Provides for length of the panel from the screen edge when docked.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfInteger)]
+        [StateProperty(Base.FieldTypes.Integer)]
         public int DockedLengthFromEdge
         {
             get { return m_dockedLengthFromEdge; }
@@ -146,7 +133,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Provides for the auto hide bar length from edge.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfInteger)]
+        [StateProperty(Base.FieldTypes.Integer)]
         public int AutoHideStripLengthFromEdge
         {
             get { return m_autoHideStripLengthFromEdge; }
@@ -159,7 +146,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// </summary>
         public DockableDocumentViewSpec()
         {
-            Dock = AlignmentTypes.aNone;
+            Dock = AlignmentTypes.None;
 
             // Default settings
             m_type = ControlTypes.DockableDocument;
@@ -208,7 +195,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // The target is the Editor.DockDocument data item that a DockableContainerViewSpec
             // registers with its own GUID in InitializeSpec.
             string target = buildTarget("Editor.DockDocument", CurrentContext);
-            CommandEventArgs arg = new CommandEventArgs("DockDocument", target, CurrentContext, extraData, "", CommandMode.Send);
+            CommandEventArgs arg = new CommandEventArgs("DockDocument", target, CurrentContext, extraData, "", CommandMode.Targeted);
             FireEvent(arg, fireEvent);
         }
     
@@ -227,7 +214,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
            
             extraData["SelectedDocument"] = DataPath;
             string target = buildTarget("Editor.SelectDocument", CurrentContext);
-            CommandEventArgs arg = new CommandEventArgs("SelectDocument", target, CurrentContext, extraData, "", CommandMode.Send);
+            CommandEventArgs arg = new CommandEventArgs("SelectDocument", target, CurrentContext, extraData, "", CommandMode.Targeted);
             FireEvent(arg, fireEvent);
         }
         #endregion

@@ -3,7 +3,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.General;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
 
@@ -22,7 +21,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// If true, dialog will hide when closed.
         /// </summary>
-        [StateProperty(Base.FieldTypes.bfBool)]
+        [StateProperty(Base.FieldTypes.Boolean)]
         [Category("StandardFormViewSpec")]
         [Description("If true, dialog will hide when closed.")]
         public virtual bool HideOnClose
@@ -39,7 +38,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             m_type = ControlTypes.DockableStandardForm;
             // Default settings
-            Dock = AlignmentTypes.aBottom;
+            Dock = AlignmentTypes.DockBottom;
             Width = 500;
         }
 

@@ -1,26 +1,12 @@
 using DynamicTypeDescriptor;
 
-using Welvoro.Comm.Analytics;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.BaseGenerators;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Data;
-using Welvoro.Comm.DataAccess;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Factories;
-using Welvoro.Comm.General;
-using Welvoro.Comm.Generators;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Licensing;
-using Welvoro.Comm.Lists;
-using Welvoro.Comm.Security;
-using Welvoro.Comm.Serializers;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Statistics;
-using Welvoro.Comm.Warrior;
-using Welvoro.Comm.Xml;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -36,7 +22,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// If true, the DynamicPropertyGridViewSpec is forced to undock from container limits.
         /// </summary>
-        [StateProperty(FieldTypes.bfBool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool ForceUndock
         {
             get { return m_forceUndock; }

@@ -5,7 +5,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Enums;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;

@@ -4,14 +4,11 @@ using System.ComponentModel;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Traversal;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Gui.Layout;
 
 
 namespace Welvoro.Comm.Gui.ViewSpecs {
@@ -31,7 +28,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
 		/// <summary>
 		/// The type of the editable object.
 		/// </summary>
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		[Category("EditorGroupViewSpec"),
 		Description("The type of the object to be edited.")]
 		public string EditableType {

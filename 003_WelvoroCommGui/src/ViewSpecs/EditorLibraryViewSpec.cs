@@ -5,11 +5,8 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Fields;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Layout;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Traversal;
 using Welvoro.Comm.Utils;
 
 
@@ -272,7 +269,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
 			groupLib.Name = "AddToLibrary";
 			groupLib.Label = "Library Extension";
 			groupLib.ShowBorder = true;
-			groupLib.Dock = AlignmentTypes.High;
+			groupLib.Dock = AlignmentTypes.DockTop;
 			vert.Add(groupLib);
 			{
 				RadioButtonViewSpec button = new RadioButtonViewSpec();

@@ -66,7 +66,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.Value)] 
+        [StateProperty(FieldTypes.Text)] 
         public virtual EditorStatus Status
         {
             get
@@ -193,7 +193,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string CloseResults
         {
             get
@@ -206,7 +206,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string RuleApplyPath
         {
             get
@@ -219,7 +219,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string RuleRebuildPath
         {
             get
@@ -232,7 +232,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string RuleBuildSpecPath
         {
             get
@@ -245,7 +245,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string RuleUpdateSpecPath
         {
             get
@@ -258,7 +258,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string RuleRefreshPath
         {
             get
@@ -271,7 +271,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string RuleValidatePath
         {
             get
@@ -284,7 +284,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string RuleBeforeCommit
         {
             get

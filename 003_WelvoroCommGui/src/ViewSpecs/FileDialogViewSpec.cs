@@ -1,13 +1,10 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Modules;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Gui.ContextMenus;
 using Welvoro.Comm.Gui.Interfaces;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -20,14 +17,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		string m_chosenExt;
 		bool m_lastWasCancelled = false;
 
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public string Filter
 		{
 			get { return m_filter; }
 			set { m_filter = value; }
 		}
 
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public string FileName
 		{
 			get { return m_filename; }
@@ -41,7 +38,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			set { m_chosenExt = value; }
 		}
 
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public string FolderPath
 		{
 			get { return m_folderPath; }
@@ -49,14 +46,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		}
 
 		FileDialogType m_dialogType = FileDialogType.OpenFile;
-		[StateProperty(FieldTypes.Enum)]
+		[StateProperty(FieldTypes.Text)]
 		public FileDialogType DialogType
 		{
 			get { return m_dialogType; }
 			set { m_dialogType = value; }
 		}
 
-		[StateProperty(FieldTypes.Bool)]
+		[StateProperty(FieldTypes.Boolean)]
 		public virtual bool LastWasCancelled
 		{
 		 	get { return m_lastWasCancelled; }

@@ -3,13 +3,10 @@ using System.Linq;
 using System.ComponentModel;
 using System.IO;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Modules;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Gui.ContextMenus;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Atoms;
 
@@ -41,7 +38,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		[Category("FileViewSpec")]
 		[Description("The file type.")]
-		[StateProperty(FieldTypes.Enum)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual FileViewSpecType FileViewType
 		{
 		 	get { return m_fileViewType; }
@@ -50,7 +47,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		[Category("FileViewSpec")]
 		[Description("The file type.")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual string FilterString
 		{
 		 	get { return m_filterString; }
@@ -60,7 +57,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		string m_fileName;
 		[Category("FileViewSpec")]
 		[Description("The file type.")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual string FileName
 		{
 		 	get { return m_fileName; }
@@ -68,7 +65,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		}
 
 		bool m_allowEmpty = true;
-		[StateProperty(FieldTypes.Bool)]
+		[StateProperty(FieldTypes.Boolean)]
 		[Category("FileViewSpec")]
 		[Description("Does this button have an image?")]
 		public virtual bool AllowEmpty
@@ -80,7 +77,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		string m_filePath;
 		[Category("FileViewSpec")]
 		[Description("The file type.")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual string FilePath
 		{
 		 	get { return m_filePath; }
@@ -190,7 +187,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 				{
 					fileInfo = (FileComm)data[0];
 
-					FilePath = Path.GetDirectoryName(fileInfo.FullPath);
+					FilePath = System.IO.Path.GetDirectoryName(fileInfo.FullPath);
 
 					FileName = fileInfo.Name;
 
@@ -243,12 +240,12 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 					case FileViewSpecType.OpenFile:
 						m_fileDialog.FileName = FileName;
 						m_fileDialog.FolderPath = FilePath;
-						((IValue)ControlProxy).StringValue = Path.Combine(FilePath, FileName);
+						((IValue)ControlProxy).StringValue = System.IO.Path.Combine(FilePath, FileName);
 						break;
 					case FileViewSpecType.SaveFile:
 						m_fileDialog.FileName = FileName;
 						m_fileDialog.FolderPath = FilePath;
-						((IValue)ControlProxy).StringValue = Path.Combine(FilePath, FileName);
+						((IValue)ControlProxy).StringValue = System.IO.Path.Combine(FilePath, FileName);
 						break;
 				}
 			}
@@ -294,7 +291,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			// Computed before the defaults below, so a missing part yields an empty string rather
 			// than a default path.
 			if (!String.IsNullOrEmpty(FilePath) && !String.IsNullOrEmpty(FileName))
-				stringValue = Path.Combine(m_fileDialog.FolderPath, m_fileDialog.FileName);
+				stringValue = System.IO.Path.Combine(m_fileDialog.FolderPath, m_fileDialog.FileName);
 			else
 				stringValue = "";
 
@@ -321,7 +318,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			fileInfo.Filter = FilterString;
 			fileInfo.Value = FileName;
 			// Example: "C:\data" and "file.dat" give "C:\data\file.dat".
-			fileInfo.FullPath = Path.Combine (FilePath, FileName);
+			fileInfo.FullPath = System.IO.Path.Combine (FilePath, FileName);
 
 			if (strInfo != null)
 				strInfo.Value = stringValue;

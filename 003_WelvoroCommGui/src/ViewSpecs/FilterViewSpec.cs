@@ -7,8 +7,6 @@ using Welvoro.Comm.Utils;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Gui.ContextMenus;
 using Welvoro.Comm.Gui.Interfaces;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -24,7 +22,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		[Category("FilterViewSpec")]
 		[Description("")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public string ComboLabel1
 		{
 		 	get { return m_comboLabel1; }
@@ -33,7 +31,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		[Category("FilterViewSpec")]
 		[Description("")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public string ComboLabel2
 		{
 		 	get { return m_comboLabel2; }
@@ -42,7 +40,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		[Category("FilterViewSpec")]
 		[Description("")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public string ComboLabel3
 		{
 		 	get { return m_comboLabel3; }
@@ -52,7 +50,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		protected string m_choices;
 		[Category("FilterViewSpec")]
 		[Description("")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public string Choices
 		{
 		 	get { return m_choices; }
@@ -79,7 +77,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		}
 
 	    protected string m_availableChoices = "";
-	    [StateProperty(FieldTypes.String)]
+	    [StateProperty(FieldTypes.Text)]
 	    [Category("ChoiceViewSpec")]
 		[Description("A comma delimeted list of available choices.")]
 	    public virtual string AvailableChoices
@@ -93,7 +91,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			m_type = ControlTypes.Filter;
 
 			Height = 50;
-			Dock = AlignmentTypes.DockAlignment;
+			Dock = AlignmentTypes.DockTop;
 		}
 
 	    public override void FireValueChanged(bool fireEvent)

@@ -7,14 +7,10 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.Exec;
-using Welvoro.Comm.IO;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Fabrics;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Compress;
 using Welvoro.Comm.Specs;
 
 using Welvoro.Comm.Gui.Interfaces;
@@ -73,7 +69,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Format string sent to the control proxy.
         /// </summary>
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
         [Category("FloatViewSpec"), Description("The allowable units for the quantity value.")]
         public string FormatString
         {
@@ -84,7 +80,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Special format string sent to the control proxy.
         /// </summary>
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
         [Category("FloatViewSpec"), Description("The allowable units for the quantity value.")]
         public string FormatStringSpecial
         {
@@ -95,7 +91,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The allowable units for the quantity value.
         /// </summary>
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
         [Category("FloatViewSpec"), Description("The allowable units for the quantity value.")]
         public string AcceptableUnits
         {

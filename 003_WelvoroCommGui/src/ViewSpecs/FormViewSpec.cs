@@ -7,19 +7,14 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.Exec;
-using Welvoro.Comm.IO;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Fabrics;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Compress;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Singletons;
 
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Utilities;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -115,7 +110,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The startup x position.
         /// </summary>
-        [StateProperty(FieldTypes.Int32)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("Form"), Description("The startup x position.")]
         public virtual int WindowStartX
         {
@@ -126,7 +121,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The startup y position.
         /// </summary>
-        [StateProperty(FieldTypes.Int32)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("Form"), Description("The startup y position.")]
         public virtual int WindowStartY
         {
@@ -137,7 +132,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The startup width.
         /// </summary>
-        [StateProperty(FieldTypes.Int32)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("Form"), Description("The startup width.")]
         public virtual int WindowStartWidth
         {
@@ -148,7 +143,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The startup height.
         /// </summary>
-        [StateProperty(FieldTypes.Int32)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("Form"), Description("The startup height.")]
         public virtual int WindowStartHeight
         {
@@ -192,7 +187,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The width of frame.
         /// </summary>
-        [StateProperty(FieldTypes.Int32)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("Form"), Description("The width of frame.")]
         public virtual int BorderWidth
         {
@@ -214,7 +209,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The screen id to display into.
         /// </summary>
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Form"), Description("The screen id to display into.")]
         public virtual string ScreenId
         {
@@ -225,7 +220,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The parsing method of the title.
         /// </summary>
-        [StateProperty(FieldTypes.Enum)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Form"), Description("The parsing method of the title.")]
         public virtual ParseTypes TitleParseType
         {
@@ -236,7 +231,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The scripted name for the title.
         /// </summary>
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Form"), Description("The scripted name for the title.")]
         public virtual string Title
         {
@@ -244,7 +239,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_title = value; }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Form"), Description("")]
         public virtual string ScreenExclusionList
         {
@@ -252,7 +247,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_screenExclusionList = ArrayUtilities.SplitIntListByComma(value); }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Form"), Description("")]
         public virtual string PropertiesForResults
         {
@@ -263,7 +258,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Filename of window icon resource.
         /// </summary>
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Form"), Description("Filename of window icon resource.")]
         public virtual string TitleIconResourceId
         {

@@ -1,10 +1,8 @@
 using System;
 using System.Collections.Generic;
 
-using Ai.Utils;
 
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Gui.Events;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
@@ -30,7 +28,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
     protected IViewSpec m_desc;
 
-    [StatePropertyAttribute(FieldTypes.String)]
+    [StatePropertyAttribute(FieldTypes.Text)]
     [System.ComponentModel.Category("ListManagerViewSpec")]
     [System.ComponentModel.Description("type to edit")]
     public virtual string EditingItemLabel
@@ -39,7 +37,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_editingItemLabel = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.String)]
+    [StatePropertyAttribute(FieldTypes.Text)]
     [System.ComponentModel.Category("ListManagerViewSpec")]
     [System.ComponentModel.Description("columns of table view")]
     public virtual string ColumnFieldsToDisplay
@@ -48,7 +46,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_colFields = value.SplitByComma(); }
     }
 
-    [StatePropertyAttribute(FieldTypes.String)]
+    [StatePropertyAttribute(FieldTypes.Text)]
     [System.ComponentModel.Category("ListManagerViewSpec")]
     [System.ComponentModel.Description("columns of table view")]
     public virtual string ColumnFieldsDisplayNames
@@ -58,7 +56,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     }
 
     protected int m_maxInputs = 2;
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("ListManagerViewSpec")]
     [System.ComponentModel.Description("type to edit")]
     public virtual int MaxInputs
@@ -68,7 +66,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     }
 
     protected bool m_showLineNumbers = true;
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("ListManagerViewSpec")]
     [System.ComponentModel.Description("type to edit")]
     public virtual bool ShowLineNumbers
@@ -134,7 +132,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
       ColumnViewSpec col = new ColumnViewSpec();
       col.Name = "LeftColumn";
-      col.ColumnType = ColumnSizeType.Star;
+      col.ColumnType = ColumnSizeType.Percent;
       col.ColumnSize = 43;
       group.Add(col);
 

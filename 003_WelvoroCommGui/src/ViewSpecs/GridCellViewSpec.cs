@@ -1,11 +1,7 @@
-using Ai.Utils;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
-using Archive = Welvoro.Comm.Xml.Archive;
-using FileScanner = Welvoro.Comm.Xml.FileScanner;
-using MethodNames = Welvoro.Comm.Xml.MethodNames;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -16,7 +12,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// </summary>
     private int m_row, m_col;
 
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("GridCellViewSpec")]
     [System.ComponentModel.Description("")]
     public int Row
@@ -25,7 +21,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_row = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("GridCellViewSpec")]
     [System.ComponentModel.Description("")]
     public int Column
@@ -38,7 +34,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// Spans default to 1 so a cell covers one row and one column unless widened.
     /// </summary>
     private int m_rowSpan = 1;
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("GridCellViewSpec")]
     [System.ComponentModel.Description("")]
     public int RowSpan
@@ -48,7 +44,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     }
 
     private int m_colSpan = 1;
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("GridCellViewSpec")]
     [System.ComponentModel.Description("")]
     public int ColumnSpan

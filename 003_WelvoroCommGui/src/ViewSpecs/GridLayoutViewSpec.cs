@@ -1,13 +1,9 @@
 using Welvoro.Comm.Base;
 
-using Ai.Utils;
 
-using Archive = Welvoro.Comm.Xml.Archive;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Gui.Style;
-using FileScanner = Welvoro.Comm.Xml.FileScanner;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -28,7 +24,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     protected bool m_rowsAreFixed = false;
     protected bool m_columnsAreFixed = false;
 
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public int NumCols
@@ -37,7 +33,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_numCols = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public int NumRows
@@ -46,7 +42,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_numRows = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("If true, hide horizontal scroll.")]
     public bool HideHorizontalScroll
@@ -55,7 +51,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_hideHorizontalScroll = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public bool ReapplyAutosizeOnLayout
@@ -64,7 +60,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_reapplyAutosizeOnLayout = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public bool IgnoreLabels
@@ -73,7 +69,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_ignoreLabels = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public bool AutoKeepLastRowToFill
@@ -82,7 +78,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_autoKeepLastRowToFill = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Int)]
+    [StatePropertyAttribute(FieldTypes.Integer)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public int NumVisibleRows
@@ -91,7 +87,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_numVisibleRows = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public bool RowsAreFixed
@@ -100,7 +96,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_rowsAreFixed = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("GridLayoutViewSpec")]
     [System.ComponentModel.Description("")]
     public bool ColumnsAreFixed

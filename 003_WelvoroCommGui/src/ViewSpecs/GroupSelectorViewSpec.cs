@@ -18,7 +18,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// </summary>
     private float m_labelColumnSize = 120;
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("GroupSelectorLayout")]
     [System.ComponentModel.Description("Does this button have an image?")]
     public virtual bool IsMutuallyExclusive
@@ -27,7 +27,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_isMutuallyExclusive = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.RealNumber)]
+    [StatePropertyAttribute(FieldTypes.Float)]
     [System.ComponentModel.Category("GroupSelectorLayout")]
     [System.ComponentModel.Description("")]
     public float LabelColumnSize
@@ -36,7 +36,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       set { m_labelColumnSize = value; }
     }
 
-    [StatePropertyAttribute(FieldTypes.EnumString)]
+    [StatePropertyAttribute(FieldTypes.Text)]
     [System.ComponentModel.Category("GroupSelectorLayout")]
     [System.ComponentModel.Description("Does this button have an image?")]
     public virtual GroupSelectorLayout GroupSelectorLayoutType
@@ -116,7 +116,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         target,
         CurrentContext,
         data,
-        mode: CommandMode.Edit
+        "",
+        mode: CommandMode.Targeted
         );
       FireEvent(cData, fireEvent);
     }
@@ -136,7 +137,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       Add(colV);
       colV = new ColumnViewSpec();
       colV.Name = "Column1";
-      colV.ColumnType = ColumnSizeType.Star;
+      colV.ColumnType = ColumnSizeType.Percent;
       // Star size of 50 fills the space left after the absolute label column.
       colV.ColumnSize = 50;
       Add(colV);

@@ -1,4 +1,3 @@
-using Ai.Utils;
 
 using Welvoro.Comm.Base;
 
@@ -11,7 +10,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// </summary>
     private bool m_showBorder = true;
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     public virtual bool ShowBorder
     {
       get { return m_showBorder; }

@@ -1,12 +1,9 @@
 using Welvoro.Comm.Base;
 
-using Ai.Utils;
 
-using Archive = Welvoro.Comm.Xml.Archive;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
-using FileScanner = Welvoro.Comm.Xml.FileScanner;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

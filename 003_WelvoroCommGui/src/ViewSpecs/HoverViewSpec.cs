@@ -1,11 +1,8 @@
-using Ai.Utils;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Defaults;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Gui.Data;
 using Welvoro.Comm.Gui.Interfaces;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -17,7 +14,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// </summary>
     private bool m_isDraggable = true;
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     public virtual bool IsDraggable
     {
       get { return m_isDraggable; }

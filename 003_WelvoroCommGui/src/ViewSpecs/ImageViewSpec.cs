@@ -1,12 +1,8 @@
-using Ai.Utils;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Gui.Data;
 using Welvoro.Comm.Specs;
 using CommBase = Welvoro.Comm.Base.CommBase;
-using Interpreter = Welvoro.Comm.Events.Interpreter;
 using ControlTypes = Welvoro.Comm.Gui.Interfaces.ControlTypes;
-using LeafNodeCommBase = Welvoro.Comm.Base.LeafNodeCommBase;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

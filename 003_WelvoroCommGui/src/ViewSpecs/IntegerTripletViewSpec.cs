@@ -1,13 +1,10 @@
-using Ai.Utils;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Specs;
 using CommBase = Welvoro.Comm.Base.CommBase;
-using Interpreter = Welvoro.Comm.Events.Interpreter;
 using ControlTypes = Welvoro.Comm.Gui.Interfaces.ControlTypes;
-using LeafNodeCommBase = Welvoro.Comm.Base.LeafNodeCommBase;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

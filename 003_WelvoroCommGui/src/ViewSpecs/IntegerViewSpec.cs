@@ -1,14 +1,10 @@
-using Ai.Utils;
 
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Gui.Data;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
 using CommBase = Welvoro.Comm.Base.CommBase;
-using Interpreter = Welvoro.Comm.Events.Interpreter;
 using ControlTypes = Welvoro.Comm.Gui.Interfaces.ControlTypes;
-using LeafNodeCommBase = Welvoro.Comm.Base.LeafNodeCommBase;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -16,7 +12,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
   {
     private bool m_allowOutOfRange = false;
 
-    [StatePropertyAttribute(FieldTypes.Bool)]
+    [StatePropertyAttribute(FieldTypes.Boolean)]
     [System.ComponentModel.Category("IValueRangeSpec")]
     [System.ComponentModel.Description("Allow out of range entry.")]
     public virtual bool AllowOutOfRange

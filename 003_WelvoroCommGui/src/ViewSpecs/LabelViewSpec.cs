@@ -4,7 +4,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
 using ControlTypes = Welvoro.Comm.Gui.Interfaces.ControlTypes;
-using Welvoro.Comm.Typing;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Base;
 
@@ -14,7 +13,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
   {
     private string m_labelData = null;
 
-    [StatePropertyAttribute(FieldTypes.String)]
+    [StatePropertyAttribute(FieldTypes.Text)]
     [System.ComponentModel.Category("LabelViewSpec")]
     [System.ComponentModel.Description(".")]
     public virtual string LabelData
@@ -26,7 +25,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     public LabelViewSpec()
     {
       m_type = ControlTypes.Label;
-      Alignment = AlignmentTypes.Left;
+      Alignment = AlignmentTypes.LeftMiddle;
       LeftPadding = 5;
     }
 

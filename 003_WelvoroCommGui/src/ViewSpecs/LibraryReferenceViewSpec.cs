@@ -43,7 +43,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         private string m_currentSelectedId;
 
 
-        [Welvoro.Comm.Base.StateProperty(FieldTypes.String)]
+        [Welvoro.Comm.Base.StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("LibraryReferenceViewSpec")]
         [System.ComponentModel.Description(".")]
         public virtual string CurrentLibraryName
@@ -75,28 +75,28 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
                 
 
-        [Welvoro.Comm.Base.StateProperty(FieldTypes.String)]
+        [Welvoro.Comm.Base.StateProperty(FieldTypes.Text)]
         public virtual string WhereFields
         {
             get { return m_whereFields; }
             set { m_whereFields = value; }
         }
 
-        [Welvoro.Comm.Base.StateProperty(FieldTypes.String)]
+        [Welvoro.Comm.Base.StateProperty(FieldTypes.Text)]
         public virtual string WhereColumnFields
         {
             get { return m_whereColumnFields; }
             set { m_whereColumnFields = value; }
         }
 
-        [Welvoro.Comm.Base.StateProperty(FieldTypes.String)]
+        [Welvoro.Comm.Base.StateProperty(FieldTypes.Text)]
         public virtual string WhereValueFields
         {
             get { return m_whereValueFields; }
             set { m_whereValueFields = value; }
         }
 
-        [Welvoro.Comm.Base.StateProperty(FieldTypes.String)]
+        [Welvoro.Comm.Base.StateProperty(FieldTypes.Text)]
         public virtual string ForTypeNames
         {
             get { return m_forTypeNames; }
@@ -163,7 +163,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // An empty id means no item was picked, so the field value is left as it was.
             if (!String.IsNullOrEmpty(m_currentSelectedId))
             {
-                ControlProxy.Value = m_currentSelectedId;
+                ((IValue<string>)ControlProxy).Value = m_currentSelectedId;
                 FireValueChanged(true);
             }
         }
@@ -254,7 +254,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         protected virtual void updateFromProxy(string name, ICommContext context)
         {
-            string libName = m_table.ControlProxy.StringValue;
+            string libName = ((IValue)m_table.ControlProxy).StringValue;
             updateCatalog(libName, context);
         }
 
@@ -290,8 +290,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             setSelectedPrimaryChoice(context);
             if (!String.IsNullOrEmpty(CurrentTableName))
             {
-                m_paginationPanel.DisplayFields = lib[CurrentTableName].DisplayFields;
-                m_paginationPanel.SearchResultFields = lib[CurrentTableName].WhereByColumnFields;
+                m_paginationPanel.DisplayFields = ((LibraryTableComm)lib[CurrentTableName]).DisplayFields;
+                m_paginationPanel.SearchResultFields = ((LibraryTableComm)lib[CurrentTableName]).WhereByColumnFields;
             }
             if (!String.IsNullOrEmpty(CurrentTableName))
             {
@@ -318,7 +318,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 IViewSpec spec = (IViewSpec)sender;
                 if (spec.Name == "Library")
                 {
-                    string libName = spec.ControlProxy.StringValue;
+                    string libName = ((IValue)spec.ControlProxy).StringValue;
                     updateCatalog(libName, args.Context);
                     
                 }
@@ -348,7 +348,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 string libName = (string)args.Data["LibraryName"];
                 ILibraryComm lib = args.Context.CurrentMainApplication.GetLibrary(libName);
                 updateLibraryNames(libName, args.Context);
-                m_library.ControlProxy.Value = libName;
+                ((IValue<string>)m_library.ControlProxy).Value = libName;
                 setSelectedLibrary(lib, args.Context);
                 m_library.FireValueChanged(true);
                 RefreshPagination(args.Context);
@@ -477,7 +477,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             if (lib != null && CurrentLibraryName != lib.Name)
             {
                 CurrentLibraryName = lib.Name;
-                m_library.ControlProxy.Value = CurrentLibraryName;
+                ((IValue<string>)m_library.ControlProxy).Value = CurrentLibraryName;
                 if (StringUtilities.SplitByComma(m_table.Choices).Count > 0)
                 {
                     CurrentTableName = StringUtilities.SplitByComma(m_table.Choices)[0];
@@ -494,7 +494,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         private void setSelectedCatalog(ICommContext context)
         {
-            string libName = m_library.ControlProxy.StringValue;
+            string libName = ((IValue)m_library.ControlProxy).StringValue;
             if (!string.IsNullOrEmpty(libName) && context.CurrentMainApplication.GetLibrary(libName) != null)
             {
                 // An empty selection in the proxy never overwrites the current table name.

@@ -20,7 +20,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// GetLinkedViewSpec call.
         /// </summary>
         ILinkerViewSpec m_cachedLink;
-        [StateProperty(FieldTypes.Path)]
+        [StateProperty(FieldTypes.Text)]
         [Description("The path to inserting child viewspec.")]
         [Category("LinkerViewSpec")]
         public virtual string LinkPath

@@ -26,13 +26,13 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
       protected string m_editingType;
 
-      [StateProperty(FieldTypesEx.StringOnly)]
+      [StateProperty(FieldTypes.Text)]
       [Category("ListManagerViewSpec"), Description("type to edit")]
       public virtual string EditingType { get { return m_editingType; } set { m_editingType = value; } }
 
       protected string m_editingItemLabel;
 
-      [StateProperty(FieldTypesEx.StringOnly)]
+      [StateProperty(FieldTypes.Text)]
       [Category("ListManagerViewSpec"), Description("type to edit")]
       public virtual string EditingItemLabel { get { return m_editingItemLabel; } set { m_editingItemLabel = value; } }
 
@@ -42,13 +42,13 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
       protected List<string> m_colFields;
 						
-      [StateProperty(FieldTypesEx.StringOnly)]
+      [StateProperty(FieldTypes.Text)]
       [Category("ListManagerViewSpec"), Description("columns of table view")]
       public virtual string ColumnFieldsToDisplay { get { return StringUtilities.JoinByComma(m_colFields); } set { m_colFields = StringUtilities.SplitByComma(value); } }
 
       protected List<string> m_colFieldsDisplayNames;
 
-      [StateProperty(FieldTypesEx.StringOnly)]
+      [StateProperty(FieldTypes.Text)]
       [Category("ListManagerViewSpec"), Description("columns of table view")]
       public virtual string ColumnFieldsDisplayNames { get { return StringUtilities.JoinByComma(m_colFieldsDisplayNames); } set { m_colFieldsDisplayNames = StringUtilities.SplitByComma(value); } }
 
@@ -57,25 +57,25 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       /// </summary>
       protected int m_maxInputs = 2;
 
-      [StateProperty(FieldTypesEx.IntOnly)]
+      [StateProperty(FieldTypes.Integer)]
       [Category("ListManagerViewSpec"), Description("type to edit")]
       public virtual int MaxInputs{ get { return m_maxInputs; } set { m_maxInputs = value; } }
 
       protected int m_gridWidth = -1;
 
-      [StateProperty(FieldTypesEx.IntOnly)]
+      [StateProperty(FieldTypes.Integer)]
       [Category("ListManagerViewSpec"), Description("type to edit")]
       public virtual int GridHeight { get { return m_gridHeight; } set { m_gridHeight = value; } }
 
       protected int m_gridHeight = -1;
 
-      [StateProperty(FieldTypesEx.IntOnly)]
+      [StateProperty(FieldTypes.Integer)]
       [Category("ListManagerViewSpec"), Description("type to edit")]
       public virtual int GridWidth { get { return m_gridWidth; } set { m_gridWidth = value; } }
 
       protected bool m_showLineNumbers = true;
 
-      [StateProperty(FieldTypesEx.BoolOnly)]
+      [StateProperty(FieldTypes.Boolean)]
       [Category("ListManagerViewSpec"), Description("type to edit")]
       public virtual bool ShowLineNumbers { get { return m_showLineNumbers; } set { m_showLineNumbers = value; } }
 
@@ -143,7 +143,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
          m_colFields = new List<string>();
          m_selMap = new Dictionary<string, int>();
          m_buttons = new Dictionary<string, ButtonViewSpec>();
-         Dock = Specs.AlignmentTypes.Fill;
+         Dock = Comm.Specs.AlignmentTypes.DockFill;
          m_setAutoSizeAtLayout = true;
          ShowLineNumbers = false;
       }
@@ -277,23 +277,23 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                child.CloseOut(context);
                child.RemoveFromParent();
             }
-            parent.InitializeControl(context);
+            parent.InitializeControl(context, true);
             List<IViewSpec> inputs = new List<IViewSpec>();
             int n = 1;
             foreach (IAtomComm child in item)
             {
-               IViewSpec vs = parent.AddChildViewSpec(child);
+               IViewSpec vs = parent.AddChildViewSpec(child, true);
                vs.BuddyId = GUID;
                vs.Label=m_colFieldsDisplayNames[n++];
                vs.DataPath = new GuidPath(child).GetPathFromLastGuid();
                inputs.Add(vs);
             }
             // Each stage runs over all inputs before the next stage starts.
-            foreach (IViewSpec child in inputs) { child.BuildSpec(context); }
-            foreach (IViewSpec child in inputs) { child.InitializeSpec(context); }
-            foreach (IViewSpec child in inputs) { child.UpdateSpec(context); }
-            foreach (IViewSpec child in inputs) { child.Rebuild(context); }
-            foreach (IViewSpec child in inputs) { child.InitializeControl(context); }
+            foreach (IViewSpec child in inputs) { child.BuildSpec(context, true); }
+            foreach (IViewSpec child in inputs) { child.InitializeSpec(context, true); }
+            foreach (IViewSpec child in inputs) { child.UpdateSpec(context, true); }
+            foreach (IViewSpec child in inputs) { child.Rebuild(context, true); }
+            foreach (IViewSpec child in inputs) { child.InitializeControl(context, true); }
          }
          else
          {
@@ -307,8 +307,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
          }
          m_inputTypeList=currentInputViewTypes;
          parent.Label=item.Name;
-         parent.Reset(context);  // NOTE: Changed this back because it was mucking up other stuff like; timeplot splitter distance and mouse under control when resizing.
-         parent.RefreshValues(context);
+         parent.Reset(context, true);  // NOTE: Changed this back because it was mucking up other stuff like; timeplot splitter distance and mouse under control when resizing.
+         parent.RefreshValues(context, true);
          // resume inputs if suspended
          bool resumed = false;
          List<IViewSpec> supended = new List<IViewSpec>();
@@ -332,7 +332,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                }
             }
          }
-         parent.PerformLayout(context);
+         parent.PerformLayout(context, true);
          if (resumed)
          {
             parent.SuspendGuiUpdates(context);
@@ -373,7 +373,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
          ColumnViewSpec vcol1 = new ColumnViewSpec();
          vcol1.Name="LeftColumn";
-         vcol1.ColumnType= (GridWidth > 0 ? ColumnSizeType.Percent : ColumnSizeType.Remainder);
+         vcol1.ColumnType= (GridWidth > 0 ? ColumnSizeType.Percent : ColumnSizeType.Fill);
          vcol1.ColumnSize=n1; // percent
          vmain.Add(vcol1);
          ColumnViewSpec vcol2 = new ColumnViewSpec();
@@ -383,7 +383,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
          vmain.Add(vcol2);
          ColumnViewSpec vcol3 = new ColumnViewSpec();
          vcol3.Name="DescriptionColumn";
-         vcol3.ColumnType= ColumnSizeType.Remainder;
+         vcol3.ColumnType= ColumnSizeType.Fill;
          vcol3.ColumnSize=n3; // percent
          vmain.Add(vcol3);
 			RowViewSpec vrow1 = new RowViewSpec();
@@ -458,7 +458,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             ColumnViewSpec vcol = new ColumnViewSpec();
             vcol.Name=m_colFields[n];
             vcol.Label=(m_colFieldsDisplayNames[n]);
-            vcol.ColumnType=ColumnSizeType.Remainder;
+            vcol.ColumnType=ColumnSizeType.Fill;
             m_lineItems.Add(vcol);
          }
       }
@@ -493,7 +493,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                   // first row was removed.
                   SelectedId = m_lineItems.SelectedId = list[n>0 ? n-1 : 0].Name;
                }
-               ApplyValues(args.Context);
+               ApplyValues(args.Context, true);
                FireValueChanged(true);
             }
          }
@@ -505,7 +505,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                if (SelectedId != m_lineItems.SelectedId &&( mouse == MouseActions.LeftRelease || mouse == MouseActions.RightRelease))
                {
                   SelectedId = m_lineItems.SelectedId;
-                  FireSelected();
+                  FireSelected(true);
                }
             }            
          }
@@ -513,7 +513,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
          {
             string id = SelectedId;
             string name = sender.Name;
-            (sender as IViewSpec).ApplyValues(args.Context);
+            (sender as IViewSpec).ApplyValues(args.Context, true);
             FireValueChanged(true);
             return;
          }

@@ -1,7 +1,6 @@
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Serialization;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

@@ -5,9 +5,7 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Exceptions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Factories;
 
 namespace Welvoro.Comm.Gui.ViewSpecs {
     //--Enums

@@ -21,7 +21,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// </summary>
         [Category("Command Listing")]
         [Description(".")]
-        [StatePropertyAttribute(FieldTypes.AvailableCommands)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public ListingViewSpecType ListingType
         {
             get { return m_listingType; }
@@ -30,7 +30,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         
         [Category("Command Listing")]
         [Description(".")]
-        [StatePropertyAttribute(FieldTypes.AvailableCommands)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public ListingViewSpecMode ListingMode
         {
             get { return m_listingMode; }

@@ -5,12 +5,9 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Stats;
 using Welvoro.Comm.AtomLists;
 
-using Welvoro.Comm.Messaging.Base;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.Comm.Gui.ViewSpecs {
@@ -215,10 +212,10 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
 
                 var layout = new VerticalLayoutViewSpec();
                 layout.IgnoreLabels = true;
-                layout.Alignment = Welvoro.Comm.Specs.AlignmentTypes.All;
+                layout.Alignment = Welvoro.Comm.Specs.AlignmentTypes.Default;
                 layout.BottomPadding = layout.TopPadding = 1;
                 layout.Name = string.Format("Radio_{0}", k);
-                layout.Dock = Welvoro.Comm.Specs.AlignmentTypes.Horizontal;
+                layout.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockTop;
                 layout.TopPadding = 2 * k;
                 layout.BottomPadding = 2 * ((k+1)%2);
                 grid.Add(layout);
@@ -245,8 +242,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
                     // The Tag receives j before the increment, so the padding below uses the
                     // already incremented value: the first sub item gets TopPadding 4.
                     r2.Tag = j++;
-                    r2.Dock = Welvoro.Comm.Specs.AlignmentTypes.Fill;
-                    r2.Alignment = Welvoro.Comm.Specs.AlignmentTypes.Left;
+                    r2.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
+                    r2.Alignment = Welvoro.Comm.Specs.AlignmentTypes.LeftMiddle;
                     r2.TopPadding = 4 * j;
                     r2.BottomPadding = 4 * ((j+1) % 2);
                     m_labels.Add(r2);
@@ -291,9 +288,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
                 }
                 this.MainIndex = main;
                 this.SubIndex = sub;
-                DetachEvents(args.Context, refresh: true);
+                DetachEvents(args.Context, true);
                 refreshRadios(args.Context);
-                AttachEvents(args.Context, refresh: true);
+                AttachEvents(args.Context, true);
                 FireValueChanged(fireEvent: true);
                 return;
             }else if (args.CommandName == "ValueChanged" && sender == this){
@@ -301,7 +298,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
                 // A ValueChanged event from this panel itself is written back to the data only
                 // when the proxy holds a value and the data is not a setup aid.
                 if (this.ControlProxy is Welvoro.Comm.Gui.Interfaces.IValue && data.Count > 0 && (data[0] is Welvoro.Comm.Gui.Interfaces.IGuiSetupAid) == false){
-                    ApplyValues(args.Context, reset: false);
+                    ApplyValues(args.Context, false);
                 }
             }
 
@@ -320,7 +317,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
                     radio.ControlProxy.HasSetChecked = false;
                 }
                 radio.Checked = key == main || key == sub;
-                radio.MinimalReset(context, refresh: true);
+                radio.MinimalReset(context, true);
             }
             // Values are refreshed in a second pass, after every radio's Checked state is set, so
             // no radio refreshes while others still hold stale state.
@@ -349,7 +346,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
             }
         }
 
-        [Welvoro.Comm.Base.StateProperty(Welvoro.Comm.Base.FieldTypes.String), System.ComponentModel.Category("MainSubChoiceViewSpec"), System.ComponentModel.Description("")]
+        [Welvoro.Comm.Base.StateProperty(Welvoro.Comm.Base.FieldTypes.Text), System.ComponentModel.Category("MainSubChoiceViewSpec"), System.ComponentModel.Description("")]
         public virtual string ChoiceData{
             get{
                 return m_choiceData;

@@ -1,13 +1,9 @@
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Messaging;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Stats;
 using Welvoro.Comm.Extensions;
 
-using Welvoro.Comm.Messaging.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 

@@ -4,10 +4,7 @@ using System.Text;
 
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Stats;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Factory;
 
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;

@@ -2,15 +2,12 @@ using System;
 using System.Collections.Generic;
 using System.Xml.Serialization;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Support;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Config;
 using Welvoro.Comm.Context;
 
 
@@ -161,20 +158,20 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
                 ColumnViewSpec col = new ColumnViewSpec();
                 col.Name = "Key";
-                col.ColumnType = ColumnSizeType.Weight;
+                col.ColumnType = ColumnSizeType.Percent;
                 col.ColumnSize = 33.4f;
                 gl.Add(col);
 
                 ColumnViewSpec col2 = new ColumnViewSpec();
                 col2.Name = "Date";
-                col2.ColumnType = ColumnSizeType.Weight;
+                col2.ColumnType = ColumnSizeType.Percent;
                 col2.ColumnSize = 33.3f;
-                col2.DataType = FieldTypes.DateTime;
+                col2.DataType = FieldTypes.Date;
                 gl.Add(col2);
 
                 ColumnViewSpec col3 = new ColumnViewSpec();
                 col3.Name = "Message";
-                col3.ColumnType = ColumnSizeType.Weight;
+                col3.ColumnType = ColumnSizeType.Percent;
                 col3.ColumnSize = 33.3f;
                 gl.Add(col3);
 

@@ -1,10 +1,8 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Support;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Commands;
@@ -75,7 +73,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             col.Name = "GUID";
             col.Label = "ID";
             col.Visible = false;
-            col.ColumnType = ColumnSizeType.AutoFit;
+            col.ColumnType = ColumnSizeType.AutoSize;
             col.ColumnSize = 0.0f;
             Add(col);
 
@@ -83,20 +81,20 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             ColumnViewSpec col2 = new ColumnViewSpec();
             col2.Name = "Key";
             col2.Label = "Type";
-            col2.ColumnType = ColumnSizeType.PixelCount;
+            col2.ColumnType = ColumnSizeType.Absolute;
             Add(col2);
 
             ColumnViewSpec col3 = new ColumnViewSpec();
             col3.Name = "EventDate";
             col3.Label = "Date";
-            col3.DataType = FieldTypes.DateTime;
-            col3.ColumnType = ColumnSizeType.PixelCount;
+            col3.DataType = FieldTypes.Date;
+            col3.ColumnType = ColumnSizeType.Absolute;
             Add(col3);
 
             m_msgCol = new ColumnViewSpec();
             m_msgCol.Name = "Message";
             m_msgCol.Label = "Message";
-            m_msgCol.ColumnType = ColumnSizeType.PixelCount;
+            m_msgCol.ColumnType = ColumnSizeType.Absolute;
             m_msgCol.ColumnSize = 100;
             m_msgCol.MaxWidth = 300;
             Add(m_msgCol);
@@ -199,7 +197,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             foreach (IMessageComm comm in GetData(context))
             {
-                if (comm.Priority >= 8 && comm.IsRead == false && (comm.Key == MessageKey.AssertMsg || comm.Key == MessageKey.ExceptionMsg || comm.Key == MessageKey.ErrorMsg))
+                if (comm.Priority >= 8 && comm.IsRead == false && (comm.Key == MessageKey.InternalError || comm.Key == MessageKey.SevereError || comm.Key == MessageKey.Error))
                 {
                     var monitorComm = SearchManager.Instance.GetGuidById<IViewSpec>(BuddyId, context);
                     if (monitorComm is MessageItemViewSpec && !(monitorComm as MessageItemViewSpec).IsFull(context))
@@ -256,7 +254,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             foreach (IMessageComm comm in GetData(context))
             {
-                if (comm.Priority >= 8 && comm.IsRead == false && comm.Key != MessageKey.AssertMsg && comm.Key != MessageKey.PrintoutMsg)
+                if (comm.Priority >= 8 && comm.IsRead == false && comm.Key != MessageKey.InternalError && comm.Key != MessageKey.Journal)
                 {
                     var monitorComm = SearchManager.Instance.GetGuidById<IViewSpec>(BuddyId, context);
                     if (monitorComm is MessageItemViewSpec && !(monitorComm as MessageItemViewSpec).IsFull(context))

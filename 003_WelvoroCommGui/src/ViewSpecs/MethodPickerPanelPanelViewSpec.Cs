@@ -2,15 +2,12 @@ using System.Collections.Generic;
 using System.Xml.Serialization;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Support;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Config;
 using System.Windows.Forms;
 using WeifenLuo.WinFormsUI.Docking;
-using Welvoro.Comm.ComPlexTypes;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Context;
 

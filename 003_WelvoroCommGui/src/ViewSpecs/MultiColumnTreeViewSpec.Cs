@@ -1,6 +1,5 @@
 using System.Xml.Serialization;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Support;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Specs;

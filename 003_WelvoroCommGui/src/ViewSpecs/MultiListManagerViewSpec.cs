@@ -49,11 +49,11 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // An index past the end of the lists leaves the panel visible but unchanged.
             if (lists == null || lists.Count <= index)
                 return;
-            var rowAtomList = lists[index];
+            var rowAtomList = lists.List[index];
             // Labels start at display name 1, and the counter advances only when a new input is
             // created, not when an existing one is reused.
             int i = 1;
-            foreach (var item in rowAtomList)
+            foreach (ICommBase item in rowAtomList)
             {
                 if (!existingNames.ContainsKey(item.Name))
                 {

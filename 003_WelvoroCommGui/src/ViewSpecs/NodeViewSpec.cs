@@ -135,7 +135,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// Gets or sets the identifier used by the control to find criteria for
         /// population and build you via a call to BuildSpec() in GuiSpecManager.Instance.GetSpecUsingControlAlgorithm.
         /// </summary>
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NodeViewSpec")]
         [Description("Identifier for the control.")]
         public virtual string ControlIdentifier
@@ -181,7 +181,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets the control type.
         /// </summary>
-        [StateProperty(FieldTypes.Enumerated)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NodeViewSpec")]
         [Description("This is the control type.")]
         public virtual ControlTypes ControlType
@@ -224,7 +224,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the reference comm that we need to create this spec based on the comm.
         /// </summary>
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NodeViewSpec")]
         [Description("The comm type associated with this viewspec.")]
         public virtual string ReferenceTypeId
@@ -244,7 +244,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// You can allow the control factory take care of setting this value based on the ControlIdentifier
         /// or you can set it manually.
         /// </summary>
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NodeViewSpec")]
         [Description("The path of the associated buddy widget.")]
         public virtual string BuddyId
@@ -262,7 +262,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the paths of the rules this viewspec uses.
         /// </summary>
-        [StateProperty(FieldTypes.List)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NodeViewSpec")]
         [Description("Paths to rules.")]
         public virtual string Rules
@@ -281,7 +281,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the name of the rule keys the rules are to use.
         /// </summary>
-        [StateProperty(FieldTypes.List)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NodeViewSpec")]
         [Description("Keys to use to locate rules.")]
         public virtual string RuleKeys
@@ -603,7 +603,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.List)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Applier")]
         [Description("Comma delimited list of property names.")]
         public virtual string ApplierProperties
@@ -618,7 +618,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.List)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Applier")]
         [Description("Comma delimited list of applier branching tests.")]
         public virtual string ApplierTests
@@ -633,7 +633,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.Enumerated)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Applier")]
         [Description("Determines when to merge state.")]
         public virtual string AppliersRunAt
@@ -648,7 +648,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.Enumerated)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Applier")]
         [Description("")]
         public virtual string AppliersPullAt
@@ -989,7 +989,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
         #endregion -------------Fields and Properties-----------------
 
-        [StateProperty(FieldTypes.Enumerated)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Event")]
         [Description("The comm type associated with this viewspec.")]
         public virtual string PropertyWatcher
@@ -998,7 +998,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_eventWatcher = value; }
         }
   
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("Event")]
         [Description("List of properties for which watcher listens.")]
         public virtual string PropertyWatcherEvents
@@ -2697,7 +2697,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 {
                     // Non-isolated specs pass the event to a command-handling parent, unless the
                     // event itself is Isolated. Otherwise it goes straight to the spec system.
-                    if (Parent is ICommandHandler && args.Mode != CommandMode.Isolated)
+                    if (Parent is ICommandHandler && args.Mode != CommandMode.Targeted)
                     {
                         ((ICommandHandler)Parent).RaiseEvent(sender, args);
                     }
@@ -2761,7 +2761,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
             // Mouse actions are always fired as Isolated, which makes runChildren accept them from
             // any sender.
-            CommandMode mode = CommandMode.Isolated;
+            CommandMode mode = CommandMode.Targeted;
             string target = buildTarget("MouseAction", SpecSystem.CurrentContext);
             CommandEventArgs args2 = new CommandEventArgs("MouseAction", target, SpecSystem.CurrentContext, args, "", mode);
             FireEvent(args2, fireEvent);
@@ -2787,7 +2787,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             args["RuleName"] = name;
             args["RuleAction"] = action;
             string target = buildTarget("RunRule", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RunRule", target, CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("RunRule", target, CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -2796,7 +2796,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             Dictionary<string, object> args = new Dictionary<string, object>();
             args["RuleAction"] = action;
             string target = buildTarget("RunRules", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RunRules", target, CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("RunRules", target, CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
 
         }
@@ -2864,7 +2864,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["PressedAtY"] = screenCoords.Y;
             }
             string target = buildTarget("Checked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Checked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("Checked", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -2883,7 +2883,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("Selected", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Selected", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("Selected", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -2904,7 +2904,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("DoubleClicked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -2924,7 +2924,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("DoubleClicked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, data, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -2940,7 +2940,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["DraggedToY"] = screenCoords.Y;
             }
             string target = buildTarget("DragStarted", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DragStarted", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("DragStarted", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -2952,7 +2952,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["DraggedFrom"] = this.GUID;
             }
             string target = buildTarget("DragEnded", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DragEnded", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("DragEnded", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -2965,7 +2965,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             args["DraggedToX"] = screenCoords.X;
             args["DraggedToY"] = screenCoords.Y;
             string target = buildTarget("GuidsDropped", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("GuidsDropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("GuidsDropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
 
         }
@@ -2982,7 +2982,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["ReferenceTypeId"] = from.ReferenceTypeId;
             }
             string target = buildTarget("Dropped", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Dropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("Dropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -3124,7 +3124,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             // Events from other senders reach the children only when PassEventsToActions is set or
             // the event is Isolated. An event the spec fired itself always reaches them.
-            if (sender != this && m_passEventsToActions == false && args.Mode != CommandMode.Isolated)
+            if (sender != this && m_passEventsToActions == false && args.Mode != CommandMode.Targeted)
             {
                 return;
             }
@@ -3657,7 +3657,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             newContext.AddDataItem("OriginatingPositionY", coordinates.Second);
             newContext.AddObjectItem("OriginatingViewSpec", from);
             string target = buildTarget("Application.RequestShowTasks", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RequestShowTasks", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("RequestShowTasks", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 
@@ -3675,7 +3675,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             SpecSystem.CurrentContext.AddObjectItem("OriginatingViewSpec", this);
             string target = buildTarget("Application.WatcherUpdate", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("WatcherUpdate", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
+            CommandEventArgs args2 = new CommandEventArgs("WatcherUpdate", target, SpecSystem.CurrentContext, data, "", CommandMode.Targeted);
             FireEvent(args2, fireEvent);
         }
 

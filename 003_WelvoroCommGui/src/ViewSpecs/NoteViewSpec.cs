@@ -15,7 +15,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// </summary>
         public NoteViewSpec()
         {
-            Dock        = AlignmentTypes.All;
+            Dock        = AlignmentTypes.DockFill;
             LeftPadding = -1;
         }
 
@@ -25,7 +25,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         private string m_heading = string.Empty;
 
         /// <summary>The note's heading, above its text.</summary>
-        [StateProperty(FieldTypes.FString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NoteViewSpec")]
         [Description("The note's heading, above its text.")]
         public virtual string Heading
@@ -41,7 +41,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         private string m_kind = "Info";
 
         /// <summary>Info, Warning, Error or Hint.</summary>
-        [StateProperty(FieldTypes.FString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("NoteViewSpec")]
         [Description("Info, Warning, Error or Hint.")]
         public virtual string Kind

@@ -57,7 +57,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_catalogName = value; }
         }
 
-        [StateProperty(FieldTypes.FBool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("PaginationPanelViewSpec")]
         [Description("If true, then the data is ascending.")]
         public virtual bool IsAscending
@@ -66,7 +66,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_isAscending = value; }
         }
 
-        [StateProperty(FieldTypes.FBool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("PaginationPanelViewSpec")]
         [Description("If true, then dragging out it allowed.")]
         public virtual bool AllowDragOut
@@ -75,7 +75,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_allowDragOut = value; }
         }
 
-        [StateProperty(FieldTypes.FBool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("PaginationPanelViewSpec")]
         [Description("If true, then dragging out it allowed.")]
         public virtual bool AllowMultiSelect
@@ -84,7 +84,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_allowMultiSelect = value; }
         }
 
-        [StateProperty(FieldTypes.FName)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description("The field name to sort by.")]
         public virtual string SortField
@@ -93,7 +93,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_sortField = value; }
         }
 
-        [StateProperty(FieldTypes.FName)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual string LibraryName
@@ -102,7 +102,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_libraryName = value; }
         }
 
-        [StateProperty(FieldTypes.FString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual string DisplayFields
@@ -111,7 +111,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_displayFields = value; }
         }
 
-        [StateProperty(FieldTypes.FString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual string SearchResultFields
@@ -120,7 +120,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_searchResultFields = value; }
         }
 
-        [StateProperty(FieldTypes.FString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual string HiddenColumns
@@ -129,7 +129,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_hiddenColumns = value; }
         }
 
-        [StateProperty(FieldTypes.FString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual string WhereValues
@@ -138,7 +138,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_whereValues = value; }
         }
 
-        [StateProperty(FieldTypes.FString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual string WhereFields
@@ -147,7 +147,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_whereFields = value; }
         }
 
-        [StateProperty(FieldTypes.FName)]
+        [StateProperty(FieldTypes.Text)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual string LibraryTableName
@@ -156,7 +156,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_libraryTable = value; }
         }
 
-        [StateProperty(FieldTypes.FInt32)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("PaginationPanelViewSpec")]
         [Description("Current page.")]
         public virtual int CurrentPage
@@ -165,7 +165,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_currentPage = value; }
         }
 
-        [StateProperty(FieldTypes.FInt32)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("PaginationPanelViewSpec")]
         [Description(".")]
         public virtual int NumberItemsPerPage
@@ -194,7 +194,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             m_whereFields           = "";
 
             DragEnabled             = true;
-            Dock                    = AlignmentTypes.All;
+            Dock                    = AlignmentTypes.DockFill;
         }
 
         #endregion
@@ -363,19 +363,19 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
                         ISQLExpressionComm secondSecondWhere = (ISQLExpressionComm)secondWhere["RightExpression"];
 
-                        secondSecondWhere.Operator = OperatorType.Equal;
+                        secondSecondWhere.Operator = OperatorType.Equals;
                         secondSecondWhere.LeftId   = StringUtilities.GetFinalProperShortName(fields[2]);
                         secondSecondWhere.RightId  = values[2];
                     }
 
-                    second.Operator = OperatorType.Equal;
+                    second.Operator = OperatorType.Equals;
                     second.LeftId   = StringUtilities.GetFinalProperShortName(fields[1]);
                     second.RightId  = values[1];
                 }
 
                 // The first comparison is filled in last, because first is either top itself or
                 // top's left branch, depending on the shape chosen above.
-                first.Operator = OperatorType.Equal;
+                first.Operator = OperatorType.Equals;
                 first.LeftId   = StringUtilities.GetFinalProperShortName(fields[0]);
                 first.RightId  = values[0];
 

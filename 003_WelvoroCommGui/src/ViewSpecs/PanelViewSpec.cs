@@ -19,7 +19,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// </summary>
         private bool m_forceUndock = false;
 
-        [StateProperty(FieldTypes.FBool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool ForceUndock
         {
             get { return m_forceUndock; }

@@ -19,7 +19,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		#region ImageResources
 		private string m_imageResources = null;
 
-		[StateProperty(FieldTypes.FtString)]
+		[StateProperty(FieldTypes.Text)]
 		[Category("PathViewSpec")]
 		[Description(".")]
 		public virtual string ImageResources { get { return m_imageResources; } set { m_imageResources = value; } }

@@ -46,7 +46,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		#region IsOpened
 
-		[StateProperty(FieldTypes.FtBool)]
+		[StateProperty(FieldTypes.Boolean)]
 		public virtual bool IsOpened
 		{
 			get { return m_isOpened; }
@@ -55,7 +55,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 		#endregion IsOpened
 
-		[StateProperty(FieldTypes.FtString)]
+		[StateProperty(FieldTypes.Text)]
 		public string GroupsToRunScripts
 		{
 			get
@@ -68,7 +68,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			}
 		}
 
-		[StateProperty(FieldTypes.FtString)]
+		[StateProperty(FieldTypes.Text)]
 		public string ScriptsToRun
 		{
 			get
@@ -303,7 +303,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			Dictionary<string, object> dict = new Dictionary<string, object>();
 			string targetStr = buildTarget("Application.PreferencesUpdated", CurrentContext);
 
-			CommandEventArgs args = new CommandEventArgs("PreferencesUpdated", targetStr, CurrentContext, dict, "", CommandMode.CmInternal);
+			CommandEventArgs args = new CommandEventArgs("PreferencesUpdated", targetStr, CurrentContext, dict, "", CommandMode.Targeted);
 			FireEvent(args, fireEvent);
 		}
 

@@ -17,7 +17,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         #region Properties
 
-		[StateProperty(FieldTypes.FtString)]
+		[StateProperty(FieldTypes.Text)]
 		public string PreferenceGroupPath
 		{
 			get { return m_groupPath; }
@@ -36,7 +36,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			ScrollType = ScrollTypes.None;
 			AutoScroll = false;
 
-			Dock = AlignmentTypes.Fill;
+			Dock = AlignmentTypes.DockFill;
 		}
 		#endregion ctors & dtors
 

@@ -10,7 +10,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 	{
 		private string m_groupPath = null;
 
-		[StateProperty(FieldTypes.FtString)]
+		[StateProperty(FieldTypes.Text)]
 		public string PreferenceGroupPath
 		{
 			get { return m_groupPath; }

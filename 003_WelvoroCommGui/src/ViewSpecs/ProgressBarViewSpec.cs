@@ -21,14 +21,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         protected bool m_includeCancel;
         protected ButtonViewSpec m_stopBtn;
 
-        [StateProperty(FieldTypes.FT_Bool), Category("ProgressBarViewSpec"), Description("If true, include cancel btn.")]
+        [StateProperty(FieldTypes.Boolean), Category("ProgressBarViewSpec"), Description("If true, include cancel btn.")]
         public virtual bool IncludeCancel
         {
             get { return m_includeCancel; }
             set { m_includeCancel = value; }
         }
 
-        [StateProperty(FieldTypes.FT_Integer), Category("ProgressBarViewSpec"), Description("The minimum value of the progress bar.")]
+        [StateProperty(FieldTypes.Integer), Category("ProgressBarViewSpec"), Description("The minimum value of the progress bar.")]
         public virtual int ProgressMinimum
         {
             get { return m_minimumValue; }
@@ -37,14 +37,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         protected int m_maximumValue = 100;
         
-        [StateProperty(FieldTypes.FT_Integer), Category("ProgressBarViewSpec"), Description("The maximum value of the progress bar.")]
+        [StateProperty(FieldTypes.Integer), Category("ProgressBarViewSpec"), Description("The maximum value of the progress bar.")]
         public virtual int ProgressMaximum
         {
             get { return m_maximumValue; }
             set { m_maximumValue = value; }
         }
 
-        [StateProperty(FieldTypes.FT_Integer), Category("ProgressBarViewSpec"), Description("The value of the progress bar.")]
+        [StateProperty(FieldTypes.Integer), Category("ProgressBarViewSpec"), Description("The value of the progress bar.")]
         public virtual int ProgressValue
         {
             get { return m_value; }

@@ -3,8 +3,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Exceptions;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
 

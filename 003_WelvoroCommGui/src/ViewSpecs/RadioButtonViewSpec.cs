@@ -3,16 +3,10 @@ using System.ComponentModel;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Sensitivity;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Viewer;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Utilities;
-using Welvoro.Comm.RuleSystem;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Exceptions;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -34,7 +28,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the flag indicating whether the radio button is the only one in its group.
         /// </summary>
-        [StateProperty(FieldTypes.FT_Bool), CategoryAttribute("RadioButtonViewSpec"), Description("")]
+        [StateProperty(FieldTypes.Boolean), CategoryAttribute("RadioButtonViewSpec"), Description("")]
         public bool ManualGroup
         {
             get { return m_manualGroup; }
@@ -44,7 +38,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the flag indicating whether the "Unselected" method should be called when another radio in the same group is checked.
         /// </summary>
-        [StateProperty(FieldTypes.FT_Bool), CategoryAttribute("RadioButtonViewSpec"), Description("")]
+        [StateProperty(FieldTypes.Boolean), CategoryAttribute("RadioButtonViewSpec"), Description("")]
         public bool DontFireUnselected
         {
             get { return m_dontFireUnselected; }
@@ -59,7 +53,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         public RadioButtonViewSpec()
         {
             m_type = ControlTypes.RadioButton;
-            this.Alignment = AlignmentTypes.Right;
+            this.Alignment = AlignmentTypes.RightMiddle;
             m_setAutoSizeAtLayout = true;
         }
         #endregion

@@ -2,10 +2,8 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Expression;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Exceptions;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -25,7 +23,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         [LaunchableMethod("RootSpec")]
         public override void InitializeSpec(Welvoro.Comm.Context.ICommContext context, bool recurse)
         {
-            ((SpecBase)this).initializeSpec(context);
+            initializeSpec(context);
             // Initialization goes straight to the SpecBase version, then the root adds itself as a
             // handler, and then the base initializes all children no matter what recurse is.
             AddEventHandler(this);

@@ -2,10 +2,8 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Expression;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Exceptions;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -20,21 +18,21 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         private float m_size;
         private FieldTypes m_dataType;
         #endregion
-        [StateProperty(FieldTypes.FT_Float)]
+        [StateProperty(FieldTypes.Float)]
         public float RowSize
         {
             get { return m_size; }
             set { m_size = value; }
         }
 
-        [StateProperty(FieldTypes.FT_Enumeration)]
+        [StateProperty(FieldTypes.Text)]
         public RowSizeType RowType
         {
             get { return m_rowType; }
             set { m_rowType = value; }
         }
 
-        [StateProperty(FieldTypes.FT_Enumeration)]
+        [StateProperty(FieldTypes.Text)]
         public FieldTypes DataType
         {
             get { return m_dataType; }

@@ -4,8 +4,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Exceptions;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
 
@@ -23,7 +21,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         #endregion
 
         #region public properties
-        [StateProperty(FieldTypes.FT_Bool), Category("SearchReplaceViewSpec"), Description("")]
+        [StateProperty(FieldTypes.Boolean), Category("SearchReplaceViewSpec"), Description("")]
         public virtual bool SearchOnly
         {
             get { return m_searchOnly; }

@@ -2,11 +2,9 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Expression;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
 using System.ComponentModel;
-using Welvoro.Comm.Exceptions;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -15,7 +13,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// </summary>
     public class SearchViewSpec : StringViewSpec
     {
-        [StateProperty(FieldTypes.FT_Bool), Category("SearchViewSpec"), Description("")]
+        [StateProperty(FieldTypes.Boolean), Category("SearchViewSpec"), Description("")]
         public virtual bool ShowLabel
         {
             get { return m_showLabel; }

@@ -2,10 +2,8 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Expression;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Exceptions;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {

@@ -4,7 +4,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Specs;
 
@@ -26,7 +25,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// Gets or sets the flag indicating whether the dialog is modal or not.
         /// </summary>
-        [StateProperty(FieldTypes.FT_Bool), Category("StandardFormViewSpec"), Description("If true, dialog is modal.")]
+        [StateProperty(FieldTypes.Boolean), Category("StandardFormViewSpec"), Description("If true, dialog is modal.")]
         public virtual bool IsModal
         {
             get { return m_isModal; }
@@ -36,7 +35,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// The Form Layout type.
         /// </summary>
-        [StateProperty(FieldTypes.FT_Enumeration), Category("StandardFormViewSpec"), Description("The Form Layout type.")]
+        [StateProperty(FieldTypes.Text), Category("StandardFormViewSpec"), Description("The Form Layout type.")]
         public virtual SpecialFormLayout FormLayout
         {
             get { return m_formLayout; }

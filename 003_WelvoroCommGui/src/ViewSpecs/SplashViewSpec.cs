@@ -147,7 +147,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             base.RefreshValues(context, recurse);
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("SplashViewSpec"),
         Description("Current status of threaded operation.")]
         public virtual string CurrentStatus

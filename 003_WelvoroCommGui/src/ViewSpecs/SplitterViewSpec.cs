@@ -49,7 +49,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		}//SplitterViewSpec
 
         //-------------------------------------------
-        [StateProperty(FieldTypes.kBoolean),
+        [StateProperty(FieldTypes.Boolean),
         Category("SplitterViewSpec"),
         Description("If true, .")]
         public virtual bool IsDistancePercent
@@ -59,7 +59,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
 
         //-------------------------------------------
-        [StateProperty(FieldTypes.kBoolean),
+        [StateProperty(FieldTypes.Boolean),
         Category("SplitterViewSpec"),
         Description("If true, splitter is horizontal.")]
         public virtual bool IsHorizontal
@@ -69,7 +69,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
 
         //-------------------------------------------
-        [StateProperty(FieldTypes.kFloat),
+        [StateProperty(FieldTypes.Float),
         Category("SplitterViewSpec"),
         Description("The distance from the left or top to the splitter.")]
         public virtual float Distance
@@ -79,7 +79,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
 
         //-------------------------------------------
-        [StateProperty(FieldTypes.kInt),
+        [StateProperty(FieldTypes.Integer),
         Category("SplitterViewSpec"),
         Description("")]
         public int Panel1MinSize
@@ -89,7 +89,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
 
         //-------------------------------------------
-        [StateProperty(FieldTypes.kInt),
+        [StateProperty(FieldTypes.Integer),
         Category("SplitterViewSpec"),
         Description("")]
         public int Panel2MinSize
@@ -99,7 +99,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
 
         //-------------------------------------------
-        [StateProperty(FieldTypes.kBoolean),
+        [StateProperty(FieldTypes.Boolean),
         Category("SplitterViewSpec"),
         Description("")]
         public bool Panel1Collapsed
@@ -109,7 +109,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
 
         //-------------------------------------------
-        [StateProperty(FieldTypes.kBoolean),
+        [StateProperty(FieldTypes.Boolean),
         Category("SplitterViewSpec"),
         Description("")]
         public bool Panel2Collapsed
@@ -119,7 +119,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
 
         //-------------------------------------------
-        [StateProperty( FieldTypes.kEnum),
+        [StateProperty( FieldTypes.Text),
         Category("Appearance"),
         Description("This is the scroll type for panel 1.")]
         public virtual ScrollTypes ScrollTypePanel1
@@ -129,7 +129,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }//ScrollTypes
 
         //-------------------------------------------
-        [StateProperty( FieldTypes.kEnum),
+        [StateProperty( FieldTypes.Text),
         Category("Appearance"),
         Description("This is the scroll type for panel 1.")]
         public virtual ScrollTypes ScrollTypePanel2

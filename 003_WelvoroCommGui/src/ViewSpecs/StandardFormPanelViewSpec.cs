@@ -50,10 +50,10 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             m_formPositionType = StandardFormPositionType.ApplicationCentered;
             // BottomPadding gets 3 here while TopMargin, LeftMargin and RightMargin also get 3.
             TopMargin = BottomPadding = LeftMargin = RightMargin = 3;
-            Dock = AlignmentTypes.Center;
+            Dock = AlignmentTypes.DockFill;
         }
 
-        [StateProperty(FieldTypes.kBoolean),
+        [StateProperty(FieldTypes.Boolean),
         Category("StandardFormViewSpec"),
         Description("If true, dialog has control box.")]
         public virtual bool ControlBox
@@ -62,7 +62,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_controlBox = value; }
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The Form type.")]
         public virtual StandardFormType FormType
@@ -71,7 +71,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_formType = value; }
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The Form Layout type.")]
         public virtual StandardFormLayout FormLayout
@@ -80,7 +80,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { this.m_formLayout = value; }
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The Form Layout type.")]
         public virtual StandardFormSizeType FormSizeType
@@ -89,7 +89,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_formSizeType = value; }
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The Form Layout type.")]
         public virtual StandardFormButtonType FormButtonType
@@ -98,7 +98,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_formButtonType = value; }
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The Form position starting type.")]
         public virtual StandardFormPositionType FormPositionType
@@ -107,7 +107,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_formPositionType = value; }
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The form auxilary checkbox key.")]
         public virtual string AuxCheckboxKey
@@ -116,7 +116,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_auxCheckboxKey = value; }
         }
 
-        [StateProperty(FieldTypes.kBoolean),
+        [StateProperty(FieldTypes.Boolean),
         Category("StandardFormViewSpec"),
         Description("The form auxilary checkbox is checked.")]
         public virtual bool AuxCheckboxIsChecked
@@ -125,7 +125,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_auxCheckboxIsChecked = value; }
         }
 
-        [StateProperty(FieldTypes.kUnicode),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The form auxilary checkbox label.")]
         public virtual string AuxCheckBoxLabel
@@ -134,7 +134,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_auxCheckboxLabel = value; }
         }
 
-        [StateProperty(FieldTypes.kInt),
+        [StateProperty(FieldTypes.Integer),
         Category("StandardFormViewSpec"),
         Description("The form auxilary checkbox label.")]
         public virtual int AuxCheckBoxAssocValue
@@ -143,7 +143,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_auxCheckBoxAssocValue = value; }
         }
 
-        [StateProperty(FieldTypes.kUnicode),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("The Form button labels.")]
         public virtual string ButtonLabels
@@ -163,7 +163,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.kString),
+        [StateProperty(FieldTypes.Text),
         Category("StandardFormViewSpec"),
         Description("Dialog results")]
         public virtual String DialogResults
@@ -219,7 +219,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             // This event is sent as OneShot with an empty extra argument, unlike the button and
             // checkbox events, which use the shorter constructor.
-            CommandEventArgs args = new CommandEventArgs("StandardPanelClosingResults", target, this.CurrentContext, data, string.Empty, CommandMode.OneShot);
+            CommandEventArgs args = new CommandEventArgs("StandardPanelClosingResults", target, this.CurrentContext, data, string.Empty, CommandMode.Targeted);
 
             FireEvent(args, fireEvent);
         }//FireStandardPanelClosingResults

@@ -91,7 +91,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     #endregion Fields
 
     #region public members
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StandardFormViewSpec"), Description("If true, dialog is modal.")]
     public virtual bool IsModal
     {
@@ -105,7 +105,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StandardFormViewSpec"), Description("If true, dialog can be resized.")]
     public virtual bool IsResizable
     {
@@ -119,7 +119,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StandardFormViewSpec"), Description("If true, dialog has control box.")]
     public virtual bool ControlBox
     {
@@ -133,7 +133,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StandardFormViewSpec"), Description("If true, dialog can be minimized.")]
     public virtual bool AllowMinimize
     {
@@ -147,7 +147,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StandardFormViewSpec"), Description("If true, dialog can be .")]
     public virtual bool TakeOwnership
     {
@@ -161,7 +161,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("StandardFormViewSpec"), Description("The Form type.")]
     public virtual StandardFormType FormType
     {
@@ -175,7 +175,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("StandardFormViewSpec"), Description("The Form Layout type.")]
     public virtual StandardFormLayout FormLayout
     {
@@ -189,7 +189,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("StandardFormViewSpec"), Description("The Form Layout type.")]
     public virtual StandardFormSizeType FormSizeType
     {
@@ -210,7 +210,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("StandardFormViewSpec"), Description("The Form Layout type.")]
     public virtual StandardFormButtonType FormButtonType
     {
@@ -224,7 +224,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("StandardFormViewSpec"), Description("The Form position starting type.")]
     public virtual StandardFormPositionType FormPositionType
     {
@@ -238,7 +238,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("StandardFormViewSpec"), Description("The form auxilary checkbox key.")]
     public virtual string AuxCheckboxKey
     {
@@ -252,7 +252,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StandardFormViewSpec"), Description("The form auxilary checkbox is checked.")]
     public virtual bool AuxCheckboxIsChecked
     {
@@ -316,7 +316,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// <summary>
     /// Never returns null. FireDialogClosingResults writes this value as well as the setter.
     /// </summary>
-    [StateProperty(FieldTypes.String)]
+    [StateProperty(FieldTypes.Text)]
     [Category("StandardFormViewSpec"), Description("Dialog results")]
     public virtual string DialogResults
     {
@@ -385,14 +385,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     public virtual void FireDialogPrepareForModal(bool fireEvent)
     {
       Dictionary<string, object> args = new Dictionary<string, object>() {  };
-      CommandEventArgs newArgs = new CommandEventArgs("DialogPrepareForModal", buildTarget("DialogPrepareForModal", CurrentContext), CurrentContext, args, "");
+      CommandEventArgs newArgs = new CommandEventArgs("DialogPrepareForModal", buildTarget("DialogPrepareForModal", CurrentContext), CurrentContext, args, "", CommandMode.Targeted);
       FireEvent(newArgs, fireEvent);
     }
 
     public virtual void FireDialogWantsTopMost(bool wantsTop, bool fireEvent)
     {
       Dictionary<string, object> args = new Dictionary<string, object>() { { "WantsTop", wantsTop } };
-      CommandEventArgs newArgs = new CommandEventArgs("DialogWantsTopMost", buildTarget("DialogWantsTopMost", CurrentContext), CurrentContext, args, "");
+      CommandEventArgs newArgs = new CommandEventArgs("DialogWantsTopMost", buildTarget("DialogWantsTopMost", CurrentContext), CurrentContext, args, "", CommandMode.Targeted);
       FireEvent(newArgs, fireEvent);
     }
 
@@ -404,7 +404,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     {
       m_dialogResult = results;
       Dictionary<string, object> args = new Dictionary<string, object>() { { "DialogResults", results } };
-      CommandEventArgs newArgs = new CommandEventArgs("DialogClosingResults", buildTarget("DialogClosingResults", CurrentContext), CurrentContext, args, "");
+      CommandEventArgs newArgs = new CommandEventArgs("DialogClosingResults", buildTarget("DialogClosingResults", CurrentContext), CurrentContext, args, "", CommandMode.Targeted);
       FireEvent(newArgs, fireEvent);
     }
 

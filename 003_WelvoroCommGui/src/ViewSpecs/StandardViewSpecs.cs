@@ -2,13 +2,10 @@ using System.Windows.Forms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Exceptions;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Expressions;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.ReferenceManage;
-using Welvoro.Comm.Gui.Factories;
 using Welvoro.Comm.Gui.Interfaces;
 
 namespace Welvoro.Comm.Gui.ViewSpecs {
@@ -27,7 +24,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
         /// The name spells out the layout it stands for, as vertical and with disabled entries kept
         /// visible.
         /// </summary>
-        VerticalDisabledVisibleLayout1
+        VerticalDisabledVisibleLayout1,
+        TableLayout
     }
     //--PartialEnums
     //--Delegates

@@ -26,7 +26,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     #endregion Fields
 
     #region public members
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StringViewSpec"), Description(".")]
     public virtual bool DisplayAsRich
     {
@@ -40,7 +40,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("StringViewSpec"), Description(".")]
     public virtual bool MultiLine
     {

@@ -34,7 +34,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     protected int m_maximumVisibleRows = -1;
     protected bool m_showCellUnits = true;
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("TableSpecialViewSpec"), Description("If true, show the group border.")]
     public bool HasHeader
     {
@@ -62,7 +62,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Boolean)]
     [Category("TableSpecialViewSpec"), Description("If false, number cells have no units picker; the table's caption names the units.")]
     public bool ShowCellUnits
     {
@@ -76,7 +76,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
       }
     }
 
-    [StateProperty(FieldTypes.Checkbox)]
+    [StateProperty(FieldTypes.Integer)]
     [Category("TableSpecialViewSpec"), Description(".")]
     public int NumCols
     {

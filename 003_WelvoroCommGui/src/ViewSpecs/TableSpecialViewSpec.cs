@@ -1,9 +1,7 @@
 using System.Collections.Generic;
-using Ai.Control.Framework;
 using System;
 using System.Data;
 using System.Drawing.Design;
-using Ai.Control.Spreadsheet;
 using System.ComponentModel;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Singletons;
@@ -288,7 +286,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 // Falls back to "Col n" when there is no header or too few header labels.
                 string label = (HasHeader && m_headerLabels.Count > i) ? m_headerLabels[i] : "Col " + i.ToString();
                 if (checkboxCols[i - 1])
-                    colInfo.Add(new CBTriplet<string, ColumnSizeType, float>(label, ColumnSizeType.Exact, 0));
+                    colInfo.Add(new CBTriplet<string, ColumnSizeType, float>(label, ColumnSizeType.Absolute, 0));
                 else
                     colInfo.Add(new CBTriplet<string, ColumnSizeType, float>(label, ColumnSizeType.Percent, colPercent));
             }
@@ -371,8 +369,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     spec.BottomMargin = 0;
                     spec.LeftPadding = 0;
                     spec.TopPadding = 0;
-                    spec.Dock = AlignmentTypes.Fill;
-                    spec.Alignment = AlignmentTypes.BottomLeft;
+                    spec.Dock = AlignmentTypes.DockFill;
+                    spec.Alignment = AlignmentTypes.LeftBottom;
 
                     if (HasHeader && kvp.Key.First == 0)
                         spec.TextColor = DaylightTheme.InkSecondary;
@@ -383,7 +381,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     spec.TopPadding = 0;
                     spec.RightPadding = 0;
                     spec.BottomPadding = 0;
-                    spec.Alignment = AlignmentTypes.BottomLeft;
+                    spec.Alignment = AlignmentTypes.LeftBottom;
                 }
                 else
                 {
@@ -480,7 +478,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             // Throws if the label has no entry in m_cellData.
             List<string> paths = m_cellData[label];
-            List<IViewSpec> rowViewSpecs = new List<IViewSpec>() { new LabelViewSpec() { Name = "Row_" + label, Label = label, Dock = AlignmentTypes.TopLeft, TopPadding = 5, LeftPadding = 10 } };
+            List<IViewSpec> rowViewSpecs = new List<IViewSpec>() { new LabelViewSpec() { Name = "Row_" + label, Label = label, Dock = AlignmentTypes.Default, TopPadding = 5, LeftPadding = 10 } };
             foreach(string path in paths)
             {
                 if(parent is IGuiSetupAid)

@@ -19,7 +19,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     {
         string m_wantType;
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("TableViewSpec")]
         [Description("Only include items of this type.")]
         public virtual string WantType
@@ -41,7 +41,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         string m_sortBy;
 
-        [StateProperty(FieldTypes.Guid)]
+        [StateProperty(FieldTypes.Text)]
         [Category("TableViewSpec")]
         [Description(".")]
         public virtual string SortBy
@@ -52,7 +52,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         bool m_sortAsc;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TableViewSpec")]
         [Description(".")]
         public virtual bool SortAsc
@@ -63,7 +63,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         bool m_showLineNumbers;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TableViewSpec")]
         [Description("")]
         public virtual bool ShowLineNumbers
@@ -74,7 +74,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         bool m_canSort;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TableViewSpec")]
         [Description("")]
         public virtual bool CanSort
@@ -163,7 +163,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                                     (col.Name == "Name")  ? new GuidPath(comm).GetPathAfterLastGuid().Replace('/', '.') : comm.GetProperty(col.Name);
                         }
 
-                        if (col.DataType == FieldTypes.DateTime)
+                        if (col.DataType == FieldTypes.Date)
                         {
                             // A missing date is shown as the current time instead of being left
                             // blank.

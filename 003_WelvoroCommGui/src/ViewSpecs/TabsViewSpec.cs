@@ -9,19 +9,11 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Specs.Containers;
 using System.ComponentModel;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Constants;
-using Welvoro.Comm.Conversions;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Events;
-using WelvoroGraphs.GraphSpecs;
-using WelvoroGraphics;
-using Welvoro.Specs;
 using static System.Net.Mime.MediaTypeNames;
-using Welvoro.Comm.Gui.Specs.Extensions;
 using Welvoro.Comm.Gui.ViewSpecGroups;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -33,7 +25,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     public class TabsViewSpec : NodeViewSpec, ITabsViewSpec
     {
         protected bool m_showTabsAtBottom;
-        [StateProperty(FieldTypes.Enum)]
+        [StateProperty(FieldTypes.Text)]
         [Category("TabsViewSpec")]
         [Description("If true, show tabs at bottom.")]
         public TabDisplayStyles TabsStyle
@@ -42,7 +34,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_tabsStyle = value; }
         }
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TabsViewSpec")]
         [Description("If true, show tabs at bottom.")]
         public bool ShowTabsAtBottom
@@ -57,7 +49,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// </summary>
         protected bool m_usePreferenceStyle = true;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TabsViewSpec")]
         [Description("If true, use simple, default OS tab control.")]
         public bool UseSimple
@@ -68,7 +60,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         protected bool m_isRIghtToLeft;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TabsViewSpec")]
         [Description("If true, show from right to left.")]
         public bool IsRightToLeft
@@ -79,7 +71,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         protected bool m_showTabCloser;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TabsViewSpec")]
         [Description("If true, show from right to left.")]
         public bool ShowTabCloser
@@ -92,7 +84,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         protected TabDisplayStyles m_tabsStyle;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TabsViewSpec")]
         [Description(".")]
         public bool UsePreferenceStyle
@@ -103,7 +95,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         protected bool m_isMultiline;
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("TabsViewSpec")]
         [Description(".")]
         public bool IsMultiline

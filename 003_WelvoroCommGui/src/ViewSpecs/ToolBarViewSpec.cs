@@ -8,19 +8,11 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Specs.Containers;
 using System.ComponentModel;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Constants;
-using Welvoro.Comm.Conversions;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Events;
-using WelvoroGraphs.GraphSpecs;
-using WelvoroGraphics;
-using Welvoro.Specs;
 using static System.Net.Mime.MediaTypeNames;
-using Welvoro.Comm.Gui.Specs.Extensions;
 using Welvoro.Comm.Gui.ViewSpecGroups;
 
 
@@ -33,7 +25,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     {        
         [Description("If true, this object is selected.")]
         [Category("DocumentComm")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsSmallSize
         {
             get { return m_isSmallSize; }
@@ -51,7 +43,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         public ToolBarViewSpec()
         {
             m_type = ControlTypes.Toolbar;
-            Dock = AlignmentTypes.Fill;
+            Dock = AlignmentTypes.DockFill;
             // Zero margins and position keep the toolbar flush against the edges of its container.
             TopMargin = BottomMargin = RightMargin = LeftMargin = 0;
             TopPadding = BottomPadding = RightPadding = LeftPadding = 2;

@@ -8,18 +8,10 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Specs.Containers;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Constants;
-using Welvoro.Comm.Conversions;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Events;
-using WelvoroGraphs.GraphSpecs;
-using WelvoroGraphics;
-using Welvoro.Specs;
 using static System.Net.Mime.MediaTypeNames;
-using Welvoro.Comm.Gui.Specs.Extensions;
 using Welvoro.Comm.Gui.ViewSpecGroups;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -29,7 +21,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// </summary>
     public class ToolTiplViewSpec : NodeViewSpec
     {
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool ForceUndock { get { return m_forceUndock; } set { m_forceUndock = value; } }
 
         /// <summary>

@@ -8,19 +8,11 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Specs.Containers;
 using System.ComponentModel;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Constants;
-using Welvoro.Comm.Conversions;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Events;
-using WelvoroGraphs.GraphSpecs;
-using WelvoroGraphics;
-using Welvoro.Specs;
 using static System.Net.Mime.MediaTypeNames;
-using Welvoro.Comm.Gui.Specs.Extensions;
 using Welvoro.Comm.Gui.ViewSpecGroups;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
@@ -38,10 +30,10 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         TreeBuilderScriptEntry m_treeEntry;
 
         private string m_treeEntryScriptName;              
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool StartDetached { get { return m_startDetached; } set { m_startDetached = value; } }
        
-        [StateProperty(FieldTypes.Strings)]
+        [StateProperty(FieldTypes.Text)]
         [Category("TreeView")]
         [Description("")]
         public virtual string TreeEntryScriptName { get { return m_treeEntryScriptName; } set { m_treeEntryScriptName = value; } }

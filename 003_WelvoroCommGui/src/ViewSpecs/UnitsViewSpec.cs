@@ -2,10 +2,8 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Constants;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
@@ -35,19 +33,19 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// </summary>
         protected bool m_dontUpdateUnits;
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("FloatViewSpec")]
         [Description("The set quantity for the float value.")]
         public string Quantity
         { get { return m_quantity; } set { m_quantity = value; } }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("FloatViewSpec")]
         [Description("The chosen units for the quantity value.")]
         public string Units
         { get { return m_units; } set { m_units = value; } }
 
-        [StateProperty(FieldTypes.Strings)]
+        [StateProperty(FieldTypes.Text)]
         [Category("FloatViewSpec")]
         [Description("The allowable units for the quantity value.")]
         public string AcceptableUnits
@@ -56,7 +54,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set { m_acceptableUnits = StringUtilities.SplitByComma(value); }
         }
 
-        [StateProperty(FieldTypes.Strings)]
+        [StateProperty(FieldTypes.Text)]
         [Category("FloatViewSpec")]
         [Description("The allowable units for the quantity value.")]
         public string FormatStringSpecial

@@ -9,27 +9,14 @@ using Welvoro.Comm.Utils;
 using System.ComponentModel;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Specs.Containers;
-using Welvoro.Comm.Specs.Extensions;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Constants;
-using Welvoro.Comm.Conversions;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Events;
-using WelvoroGraphs.GraphSpecs;
-using WelvoroGraphics;
-using Welvoro.Specs;
 using System.Windows.Media.Animation;
 using System.Windows;
-using Welvoro.Comm.Base.Intentions;
 using Welvoro.Comm.Gui.ViewSpecGroups;
-using Welvoro.Comm.Gui.Interfaces.Intentions;
-using Welvoro.Comm.Exceptions;
 using WeifenLuo.WinFormsUI.Docking;
 using static System.Net.Mime.MediaTypeNames;
-using Welvoro.Comm.Extensions.Intentions;
-using Welvoro.Comm.Specs.Extensions.ViewIntentions;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -38,7 +25,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     /// </summary>
     public class VerticalLayoutViewSpec : GridLayoutViewSpec
     {
-        [StateProperty(FieldTypes.Int)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("VerticalLayoutViewSpec")]
         [Description("")]
         public int MaximumLabelWidth { get { return m_maxLabelWidth; } set { m_maxLabelWidth = value; } }

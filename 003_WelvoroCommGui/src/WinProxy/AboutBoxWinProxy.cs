@@ -1,11 +1,9 @@
 using System.Windows.Forms;
-using Ai.Control;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Forms;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecGroups;
-using Welvoro.Comm.Namespaces;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Specs;
 

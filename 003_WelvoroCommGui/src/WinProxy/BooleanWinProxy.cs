@@ -174,7 +174,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         protected override void initializeControls()
         {
-            if (ViewSpec.Alignment == AlignmentTypes.Top) m_cbox.CheckAlign = ContentAlignment.TopLeft;
+            if (ViewSpec.Alignment == AlignmentTypes.CenterTop) m_cbox.CheckAlign = ContentAlignment.TopLeft;
 
             base.initializeControls();
         }

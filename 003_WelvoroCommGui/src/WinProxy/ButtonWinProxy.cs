@@ -126,14 +126,14 @@ namespace Welvoro.Comm.Gui.WinProxy
                         ToolStripSplitButton button = (ToolStripSplitButton)m_control;
                         button.ToolTipText = bspec.Tooltip;
 
-                        if (ViewSpec.Alignment == AlignmentTypes.Right) button.Alignment = ToolStripItemAlignment.Right;
+                        if (ViewSpec.Alignment == AlignmentTypes.RightMiddle) button.Alignment = ToolStripItemAlignment.Right;
                     }
                     else
                     {
                         ToolStripDropDownButton button = ((ToolStripDropDownButton)m_control);
                         button.ToolTipText = bspec.Tooltip;
 
-                        if (ViewSpec.Alignment == AlignmentTypes.Right) button.Alignment = ToolStripItemAlignment.Right;
+                        if (ViewSpec.Alignment == AlignmentTypes.RightMiddle) button.Alignment = ToolStripItemAlignment.Right;
                     }
                 }
                 else
@@ -141,7 +141,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                     ToolStripButton button = ((ToolStripButton)m_control);
                     button.CheckOnClick = bspec.CanToggle;
                     button.ToolTipText = bspec.Tooltip;
-                    if (ViewSpec.Alignment == AlignmentTypes.Right) button.Alignment = ToolStripItemAlignment.Right;
+                    if (ViewSpec.Alignment == AlignmentTypes.RightMiddle) button.Alignment = ToolStripItemAlignment.Right;
                 }
             }
             else if (bspec.IsLinkButton)

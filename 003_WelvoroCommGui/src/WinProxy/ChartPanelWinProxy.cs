@@ -7,19 +7,14 @@ using System.ComponentModel;
 using Welvoro;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Collections;
-using Welvoro.Comm.Bindings;
-using Welvoro.Comm.Gui.Attributes;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.UserControls;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.DataSpecs;
 
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Singletons;
 
-using Ai.Control.GraphPanel;
 using Guids = Welvoro.Comm.Guids;
 
 using Welvoro.Comm.Gui.Utils;

@@ -4,14 +4,10 @@ using System.Windows.Forms;
 using Welvoro;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Collections;
-using Welvoro.Comm.Bindings;
-using Welvoro.Comm.Gui.Attributes;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.UserControls;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.DataSpecs;
 
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Singletons;

@@ -10,9 +10,6 @@ using System.Linq;
 using Welvoro;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Collections;
-using Welvoro.Comm.Bindings;
-using Welvoro.Comm.Gui.Attributes;
 using Welvoro.Comm.Gui.Interfaces;
 
 using Welvoro.Comm.Utils;
@@ -307,7 +304,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         private void combo_SelectedIndexChanged(object sender, EventArgs e)
         {
-            ViewSpec.FireValueChanged(true);
+            ((IValueSpec)ViewSpec).FireValueChanged(true);
         }
 
         #endregion

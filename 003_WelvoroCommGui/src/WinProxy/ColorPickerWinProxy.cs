@@ -10,15 +10,10 @@ using System.Linq;
 using Welvoro;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Collections;
-using Welvoro.Comm.Bindings;
-using Welvoro.Comm.Gui.Attributes;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.UserControls;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.DataSpecs;
-using Welvoro.Comm.Gui.TypeConvertors;
 
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Singletons;
@@ -212,7 +207,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             // Value changes are reported only while GUI updates are enabled.
             if (IsGuiUpdatesEnabled())
             {
-                ViewSpec.FireValueChanged(true);
+                ((IValueSpec)ViewSpec).FireValueChanged(true);
             }
         }
 

@@ -8,14 +8,10 @@ using System.Linq;
 using Welvoro;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Collections;
-using Welvoro.Comm.Bindings;
-using Welvoro.Comm.Gui.Attributes;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.UserControls;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.DataSpecs;
 
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Singletons;
@@ -194,7 +190,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         private void comp_OnSelectedIndexChanged(object sender, EventArgs e)
         {
-            ViewSpec.FireValueChanged(true);
+            ((IValueSpec)ViewSpec).FireValueChanged(true);
         }
 
 

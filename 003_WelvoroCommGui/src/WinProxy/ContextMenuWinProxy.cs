@@ -62,7 +62,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 			{
 				if (ViewSpec is IContextMenuViewSpec)
 				{
-					if (((IContextMenuViewSpec)ViewSpec).MenuType != ContextMenuType.General)
+					if (((IContextMenuViewSpec)ViewSpec).MenuType != ContextMenuType.DynamicPosition)
 					{
 						return;
 					}

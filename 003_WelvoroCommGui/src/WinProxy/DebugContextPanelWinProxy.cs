@@ -456,8 +456,8 @@ namespace Welvoro.Comm.Gui.WinProxy
 		/// </summary>
 		private void initializeComponents()
 		{
-			int rightoffset= 522 - this.m_container.Width;
-			int bottomoffset = 380 - this.m_container.Height;
+			int rightoffset= 522 - ((Control)this.m_container).Width;
+			int bottomoffset = 380 - ((Control)this.m_container).Height;
 
 			DataGridViewCellStyle dataGridViewCellStyle1 = new DataGridViewCellStyle();
 			DataGridViewCellStyle dataGridViewCellStyle2 = new DataGridViewCellStyle();

@@ -95,11 +95,11 @@ namespace Welvoro.Comm.Gui.WinProxy
             m_isCapturingEvents = false;
 
             // Add each sub control to the container associated with this proxy
-            m_container.Controls.Add(this.m_clearAllEventsBtn);
+            ((Control)m_container).Controls.Add(this.m_clearAllEventsBtn);
             // Buttons are added before the grid, so they come first in the container's control
             // order.
-            m_container.Controls.Add(this.m_startStopEventsBtn);
-            m_container.Controls.Add(this.m_eventGrid);
+            ((Control)m_container).Controls.Add(this.m_startStopEventsBtn);
+            ((Control)m_container).Controls.Add(this.m_eventGrid);
         }
 
         #endregion // Protected Methods **********************************
@@ -199,8 +199,8 @@ namespace Welvoro.Comm.Gui.WinProxy
             // The layout was drawn for a 497 x 360 container; these differences shift positions
             // and sizes to the real size. Example: a 597-wide container gives -100, so Clear All
             // sits at x 435.
-            int l_widthdiff = 497 - m_container.Width;
-            int l_heightdiff = 360 - m_container.Height;
+            int l_widthdiff = 497 - ((Control)m_container).Width;
+            int l_heightdiff = 360 - ((Control)m_container).Height;
 
             // 
             // m_bindingSource

@@ -9,7 +9,6 @@ using Welvoro.Comm.Atoms;
 using System.ComponentModel;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui.UserControls;
-using Welvoro.Comm.Output;
 using WeifenLuo.WinFormsUI.Docking;
 
 

@@ -2,13 +2,11 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Utils;
-using Welvoro.Comm.Structures;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.Comm.Gui.WinProxy

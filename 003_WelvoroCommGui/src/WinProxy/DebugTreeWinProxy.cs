@@ -2,20 +2,14 @@ using System.Collections.Generic;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Structures;
 using Welvoro.Comm.Gui.Utils;
 using System.Windows.Forms;
-using Welvoro.Comm.UserInteraction;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Attributes;
 using System.Linq;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Output;
 using Welvoro.Comm.Gui.UserControls;
-using Welvoro.Comm.Application;
 using Welvoro.Comm.Gui.Forms;
-using Welvoro.Comm.Database;
 using Welvoro.Comm.Atoms;
 
 

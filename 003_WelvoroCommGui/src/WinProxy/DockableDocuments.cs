@@ -12,8 +12,6 @@ using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Base;
-using Ai.Control.Container;
-using Welvoro.Comm.DataItems;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

@@ -11,9 +11,7 @@ using Welvoro.Comm.Containers;
 
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.Enums;
 using Welvoro.Comm.Gui.Utils;
-using Welvoro.Comm.Gui.Vessel;
 using Welvoro.Comm.Gui.Forms;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;

@@ -9,7 +9,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Vessel;
 
 using Welvoro.Comm.Gui.Utils;
 

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using Welvoro.Comm.Gui.Utils;
+using Welvoro.Comm.Gui.Interfaces;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

@@ -237,7 +237,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             if (m_mainForm != null)
             {
                 // InitForm(show: false) runs before Hide.
-                this.GetExtendedForm().InitForm(show: false);
+                this.GetExtendedForm().InitForm(false);
                 m_mainForm.Hide();
             }
         }
@@ -369,7 +369,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             {
                 Form frm = m_mainForm;
                 VS vewSpec = (VS)ViewSpec;
-                vewSpec.FireWindowClosed(ignoreProxy: true);
+                vewSpec.FireWindowClosed(true);
                 // Clearing the spec's proxy after closing leaves later notifications for this
                 // window going to no proxy.
                 vewSpec.ControlProxy = null;
@@ -384,7 +384,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             {
                 this.StoreWindowSize();
                 Form frm = m_mainForm;
-                ((VS)ViewSpec).FireWindowChanged(ignoreProxy: true);
+                ((VS)ViewSpec).FireWindowChanged(true);
                 this.m_locationPending = false;
                 // Every store pushes onto all three stacks and nothing pops them. Only Peek is
                 // used, so they grow with each stored change.
@@ -438,7 +438,7 @@ namespace Welvoro.Comm.Gui.WinProxy
         {
             FormViewSpec spec = (FormViewSpec)ViewSpec;
             
-            this.GetExtendedForm().InitForm(show: true);
+            this.GetExtendedForm().InitForm(true);
             m_mainForm.TopMost = spec.IsTopMost;
 
             // Blocking stops the move and resize events raised while the form is shown from

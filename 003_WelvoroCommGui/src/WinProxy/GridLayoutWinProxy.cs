@@ -6,14 +6,11 @@ using System.Drawing;
 using System.ComponentModel;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Ai.Control;
 using Welvoro.Comm.Gui.UtilityControls;
 using DynamicTypeDescriptor;
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Gui.Factories;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.WinProxy;
 using Welvoro.Comm.Containers;
@@ -509,7 +506,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                     // Outside the editor layout, forced auto-size-off fills the parent instead of
                     // sizing to content.
                     m_forceAutoSizeOff = true;
-                    Dock = AlignmentTypes.Fill;
+                    Dock = AlignmentTypes.DockFill;
                 }
             }
             ResetRowCols();

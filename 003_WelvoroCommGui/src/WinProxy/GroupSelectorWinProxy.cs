@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using DynamicTypeDescriptor;
-using Ai.Control;
 using System.Windows.Forms;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
@@ -10,9 +9,7 @@ using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Gui.Factories;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.WinProxy;
 using Welvoro.Comm.Containers;
@@ -109,7 +106,7 @@ namespace Welvoro.Comm.Gui.WinProxy
         {
             // Only the TableLayout type builds a table here. initializeControls still casts
             // m_control to TableLayoutPanel for every type.
-            if (((GroupSelectorViewSpec)this.ViewSpec).GroupSelectorLayoutType == GroupSelectorViewSpec.GroupSelectorTypes.TableLayout)
+            if (((GroupSelectorViewSpec)this.ViewSpec).GroupSelectorLayoutType == GroupSelectorLayout.TableLayout)
             {
                 DynamicGroupSelectorTableLayoutPanel tableLayoutPanelControl = new DynamicGroupSelectorTableLayoutPanel();
                 m_suspendId = ControlUtilities.MonitoredSuspendLayout(tableLayoutPanelControl);
@@ -143,7 +140,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             base.Add(child);
 
             GroupSelectorViewSpec spec = (GroupSelectorViewSpec)this.ViewSpec;
-            if (spec.GroupSelectorLayoutType == GroupSelectorViewSpec.GroupSelectorTypes.TableLayout)
+            if (spec.GroupSelectorLayoutType == GroupSelectorLayout.TableLayout)
             {
                 TableLayoutPanel tableLayoutPanelControl = (TableLayoutPanel)m_control;
                 // Radios are created only for mutually exclusive groups. Otherwise the child is

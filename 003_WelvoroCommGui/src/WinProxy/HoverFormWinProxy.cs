@@ -1,8 +1,5 @@
 using System.Windows.Forms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Gui.ControlProxies;
-using Welvoro.Comm.Gui.Controls;
-using Welvoro.Comm.Gui.Enums;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Forms;
 using Welvoro.Comm.Gui.UtilityControls;

@@ -9,7 +9,6 @@ using Welvoro.Comm.Gui.Utils;
 using System.ComponentModel;
 using Welvoro.Comm.Gui.Extensions;
 using System.Globalization;
-using Welvoro.Comm.Gui.Enums;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {
@@ -131,10 +130,10 @@ namespace Welvoro.Comm.Gui.WinProxy
 
     public string StringValue
     {
-      get { return Value.ToString("0", Singletons.Config.Instance.NumberProvider); }
+      get { return Value.ToString("0", Comm.Singletons.Config.Instance.NumberProvider); }
       set
       {
-        NumberFormatInfo nfi = Singletons.Config.Instance.NumberProvider;
+        NumberFormatInfo nfi = Comm.Singletons.Config.Instance.NumberProvider;
         // Parsing uses the configured number format; invalid text throws a FormatException before
         // Value is touched.
         Value = int.Parse(value, nfi);

@@ -114,7 +114,7 @@ namespace Welvoro.Comm.Gui.WinProxy
           // An unknown or null note kind falls back to the information icon; matching ignores
           // case.
           MessageIcon sev = System.Enum.TryParse(noteRule.Kind, true, out MessageIcon parsed)
-            ? parsed : MessageIcon.Information;
+            ? parsed : MessageIcon.Info;
           sb.Set(sev, false, noteRule.Heading, lvs.GetCurrentLabel(ViewSpec.CurrentContext));
         }
         else if (ViewSpec.Parent is StatusStripViewSpec)

@@ -1,5 +1,4 @@
 using System.Windows.Forms;
-using Welvoro.Comm.Gui.ControlProxies;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Extensions;
 

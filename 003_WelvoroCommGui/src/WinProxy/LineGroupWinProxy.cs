@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
-using Welvoro.Comm.Enumerations;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;
@@ -154,7 +153,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
             // 15 pixels are reserved at the right for a scroll bar when the spec scrolls; e.g.
             // bordered group box right padding becomes 5 + 15 = 20.
-            int scrollBarWidth = ((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.NONE ? 15 : 0;
+            int scrollBarWidth = ((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.None ? 15 : 0;
 
             LineGroupViewSpec spec = (LineGroupViewSpec)ViewSpec;
             TableLayoutPanel table = (TableLayoutPanel)m_container;
@@ -165,7 +164,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             m_controls_line.Clear();
 
             #region Set Layout and Padding for AutoScrolling Containers
-            if (((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.NONE)
+            if (((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.None)
             {
                 if (spec.ShowBorder)
                 {
@@ -173,7 +172,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                     m_layout.AutoSizeMode = AutoSizeMode.GrowAndShrink;
                     // The inner panel scrolls when this spec asks for auto scroll or its parent
                     // scrolls; the table itself never scrolls, so only one scroll bar appears.
-                    m_layout.AutoScroll = ((IGuiSpec)ViewSpec).AutoScroll || ((IViewSpec)(((IGuiSpec)ViewSpec).Parent)).ScrollType != ScrollTypes.NONE;
+                    m_layout.AutoScroll = ((IGuiSpec)ViewSpec).AutoScroll || ((IViewSpec)(((IGuiSpec)ViewSpec).Parent)).ScrollType != ScrollTypes.None;
                     table.AutoScroll = false;
 
                     m_groupbox.Text = ((ISpecBase)ViewSpec).Label;
@@ -279,7 +278,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             m_layout.Padding = Padding.Empty;
             m_layout.Margin = Padding.Empty;
             // In editor layout scrolling depends only on this spec's own ScrollType.
-            m_layout.AutoScroll = spec.ScrollType != ScrollTypes.NONE;
+            m_layout.AutoScroll = spec.ScrollType != ScrollTypes.None;
 
             if (spec.ShowBorder)
             {

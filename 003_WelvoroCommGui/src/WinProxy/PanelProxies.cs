@@ -5,17 +5,11 @@ using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
 using System.Windows.Forms;
-using Welvoro.Comm.Gui.BaseProxies;
-using Ai.Control;
-using Ai.Control.Container;
-using Welvoro.Comm.Workflow;
-using EditorElementsWin;
 using Welvoro.Comm.Gui.Forms;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui.Utils;
-using Welvoro.Comm.Gui.Editors;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

@@ -188,11 +188,11 @@ namespace Welvoro.Comm.Gui.WinProxy {
             this.m_radioBtn.AutoSize = true;
             this.m_radioBtn.Dock = System.Windows.Forms.DockStyle.Fill;
 
-            if (this.ViewSpec.Alignment == Comm.Specs.AlignmentTypes.Left) {
+            if (this.ViewSpec.Alignment == Comm.Specs.AlignmentTypes.LeftMiddle) {
                 this.m_radioBtn.TextAlign = System.Drawing.ContentAlignment.MiddleLeft;
             }
 
-            if (this.ViewSpec.Alignment == Comm.Specs.AlignmentTypes.Top) {
+            if (this.ViewSpec.Alignment == Comm.Specs.AlignmentTypes.CenterTop) {
                 this.m_radioBtn.TextAlign = System.Drawing.ContentAlignment.TopLeft;
             }
 

@@ -1,7 +1,6 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Io;
 using Welvoro.Comm.Gui.UserControls;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;

@@ -87,7 +87,7 @@ namespace Welvoro.Comm.Gui.WinProxy {
 
                 // Only OkCancel and DoneOnly change the form; any other button type leaves the
                 // previous FormType in place.
-                if (spec.FormButtonType == Interfaces.StandardFormButtonType.OkCancel) {
+                if (spec.FormButtonType == Interfaces.StandardFormButtonType.CancelOk) {
                     form.FormType = Forms.StandardFormTypes.OkCancel;
                 }
                 else if (spec.FormButtonType == Interfaces.StandardFormButtonType.DoneOnly) {

@@ -137,11 +137,11 @@ namespace Welvoro.Comm.Gui.WinProxy {
 
                 // Pads to 22 so a scrollbar does not cover content: right padding unless scrolling
                 // is bottom-only, bottom padding unless right-only.
-                if (spec.RightPadding <= 10 && scrollType != ScrollTypes.Bottom) {
+                if (spec.RightPadding <= 10 && scrollType != ScrollTypes.Horizontal) {
                     spec.RightPadding = 22;
                 }
 
-                if (spec.BottomPadding <= 10 && scrollType != ScrollTypes.Right) {
+                if (spec.BottomPadding <= 10 && scrollType != ScrollTypes.Vertical) {
                     spec.BottomPadding = 22;
                 }
 
@@ -150,13 +150,13 @@ namespace Welvoro.Comm.Gui.WinProxy {
                 int width = size.Width;
                 int height = size.Height;
 
-                if (scrollType != ScrollTypes.Bottom) {
+                if (scrollType != ScrollTypes.Horizontal) {
                     // The description width wins when it is 0 or more; -1 means the panel's
                     // preferred width, and anything below -1 gives 0.
                     width = ((Comm.Specs.IGuiSpec)this.ViewSpec).Width > -1 ? ((Comm.Specs.IGuiSpec)this.ViewSpec).Width : (((Comm.Specs.IGuiSpec)this.ViewSpec).Width == -1 ? size.Width : 0);
                 }
 
-                if (scrollType != ScrollTypes.Right) {
+                if (scrollType != ScrollTypes.Vertical) {
                     height = ((Comm.Specs.IGuiSpec)this.ViewSpec).Height > -1 ? ((Comm.Specs.IGuiSpec)this.ViewSpec).Height : (((Comm.Specs.IGuiSpec)this.ViewSpec).Height == -1 ? size.Height : 0);
                 }
 
@@ -348,11 +348,11 @@ namespace Welvoro.Comm.Gui.WinProxy {
                 if (m_split.Panel1Collapsed != prop.Panel1Collapsed || m_split.Panel2Collapsed != prop.Panel2Collapsed) {
                     if (m_split.Panel1Collapsed != prop.Panel1Collapsed) {
                         prop.Panel1Collapsed = m_split.Panel1Collapsed;
-                        prop.FireSplitterCollapsed(m_split.Panel1Collapsed, m_split.Panel1Collapsed);
+                        prop.FireSplitterCollapsed(m_split.Panel1Collapsed, m_split.Panel1Collapsed, true);
                     }
                     if (m_split.Panel2Collapsed != prop.Panel2Collapsed) {
                         prop.Panel2Collapsed = m_split.Panel2Collapsed;
-                        prop.FireSplitterCollapsed(m_split.Panel2Collapsed, m_split.Panel2Collapsed);
+                        prop.FireSplitterCollapsed(m_split.Panel2Collapsed, m_split.Panel2Collapsed, true);
                     }
                 }
                 else if (!prop.IsDistancePercent) {
@@ -372,7 +372,7 @@ namespace Welvoro.Comm.Gui.WinProxy {
                 if (y > 0)
                     prop.Distance = y;
 
-                prop.FireSplitterMoved(y);
+                prop.FireSplitterMoved(y, true);
             }
         }
     }

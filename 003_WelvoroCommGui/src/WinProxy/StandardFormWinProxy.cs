@@ -217,7 +217,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 // FormType as it was.
                 if (spec.FormButtonType == StandardFormButtonType.OKOnly)
                     winForm.FormType = global::Welvoro.Comm.Gui.Forms.StandardFormTypes.OKOnly;
-                else if (spec.FormButtonType == StandardFormButtonType.OkCancel)
+                else if (spec.FormButtonType == StandardFormButtonType.CancelOk)
                     winForm.FormType = global::Welvoro.Comm.Gui.Forms.StandardFormTypes.OkCancel;
                 else if (spec.FormButtonType == StandardFormButtonType.CloseOnly)
                     winForm.FormType = global::Welvoro.Comm.Gui.Forms.StandardFormTypes.CloseOnly;

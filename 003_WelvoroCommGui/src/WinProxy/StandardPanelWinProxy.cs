@@ -245,7 +245,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 pnl.FormType = StandardFormTypes.None;
             else if (spec.FormButtonType == StandardFormButtonType.OKOnly)
                 pnl.FormType = StandardFormTypes.OKOnly;
-            else if (spec.FormButtonType == StandardFormButtonType.OkCancel)
+            else if (spec.FormButtonType == StandardFormButtonType.CancelOk)
                 pnl.FormType = StandardFormTypes.OkCancel;
             else if (spec.FormButtonType == StandardFormButtonType.CloseOnly)
                 pnl.FormType = StandardFormTypes.CloseOnly;

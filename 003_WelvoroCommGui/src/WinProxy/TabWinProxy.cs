@@ -2,16 +2,12 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Blocks;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Gui.Factories;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Interfaces;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

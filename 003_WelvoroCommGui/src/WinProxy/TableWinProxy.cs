@@ -471,7 +471,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 						DataGridViewAutoSizeColumnMode.NotSet;
 				}
 				else if(columnSpec.ColumnType == 
-				        ColumnSizeType.Fit)
+				        ColumnSizeType.AutoSize)
 				{
 					dgColumn.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells;
 				}

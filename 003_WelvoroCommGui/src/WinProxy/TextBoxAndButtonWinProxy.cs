@@ -3,13 +3,10 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.UserControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Library;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

@@ -1,11 +1,9 @@
 using System.Windows.Forms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Blocks;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.UtilityControls;
-using Welvoro.Comm.Library;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

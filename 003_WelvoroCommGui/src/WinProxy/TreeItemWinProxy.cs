@@ -1,16 +1,11 @@
 using System.Windows.Forms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Events;
-using Welvoro.Comm.Gui.App.Base;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Library;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Library;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

@@ -1,24 +1,16 @@
-using Ai.Control;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Linq;
-using DynamicTypeDescValue;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Gui.Factories;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Library;
-using Welvoro.Comm.Gui.PropertyCollectionProxy;
 using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.UserControls;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Library;
 
 namespace Welvoro.Comm.Gui.WinProxy
 {

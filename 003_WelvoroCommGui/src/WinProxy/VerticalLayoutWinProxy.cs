@@ -54,8 +54,8 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
             
 
             base.initializeControls();
-            var scrollBarWidth=ViewSpec.ScrollType!=ScrollTypes.NONE?15:0;
-            if(ViewSpec.ScrollType!=ScrollTypes.NONE) {
+            var scrollBarWidth=ViewSpec.ScrollType!=ScrollTypes.None?15:0;
+            if(ViewSpec.ScrollType!=ScrollTypes.None) {
                 table.AutoSizeMode=System.Windows.Forms.AutoSizeMode.GrowAndShrink;
                 table.AutoScroll=true;
                 table.GrowStyle=TableLayoutPanelGrowStyle.AddRows;
@@ -318,7 +318,7 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
             // Example: a plain field with Height 50 gets a fixed 50 pixel row, while a
             // non-scrolling group with Height 50 sizes to its content. A height of 34 or less
             // always sizes to content.
-            if(child.Height>34 && (!panelLike || child.ScrollType!=ScrollTypes.NONE)) {
+            if(child.Height>34 && (!panelLike || child.ScrollType!=ScrollTypes.None)) {
                 return new RowStyle(SizeType.Absolute,child.Height);
             }
             return new RowStyle(SizeType.AutoSize);

@@ -18,5 +18,12 @@ namespace Welvoro.Comm.AtomLists
             this.Add("X", new DoubleComm());
             this.Add("Y", new DoubleComm());
         }
+
+        public PairComm(double x, double y)
+            : this()
+        {
+            X.Value = x;
+            Y.Value = y;
+        }
     }
 }

@@ -9,5 +9,11 @@ namespace Welvoro.Comm.AtomLists
     /// </summary>
     public class PairCommListComm : AtomListList<PairComm, DoubleComm, double>
     {
+        public override PairComm CreateAndAppend()
+        {
+            PairComm pair = new PairComm();
+            Add(pair);
+            return pair;
+        }
     }
 }

@@ -9,5 +9,11 @@ namespace Welvoro.Comm.AtomLists
     /// </summary>
     public class QuadCommListComm : AtomListList<DoubleListComm, DoubleComm, double>
     {
+        public override DoubleListComm CreateAndAppend()
+        {
+            DoubleListComm row = new DoubleListComm();
+            Add(row);
+            return row;
+        }
     }
 }

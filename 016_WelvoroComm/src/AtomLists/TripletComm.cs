@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using Welvoro.Comm;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
@@ -41,6 +42,20 @@ namespace Welvoro.Comm.AtomLists
                 X.PreferredUnits = value;
                 Y.PreferredUnits = value;
                 Z.PreferredUnits = value;
+            }
+        }
+
+        /// <summary>
+        /// The values of X, Y and Z in their preferred units, in that order.
+        /// </summary>
+        public virtual List<double> PreferredValue
+        {
+            get { return new List<double>() { X.PreferredValue, Y.PreferredValue, Z.PreferredValue }; }
+            set
+            {
+                X.PreferredValue = value[0];
+                Y.PreferredValue = value[1];
+                Z.PreferredValue = value[2];
             }
         }
 

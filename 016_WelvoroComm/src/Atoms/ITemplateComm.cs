@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
@@ -15,5 +16,12 @@ namespace Welvoro.Comm.Atoms
         string ProcessScript(string script, ICommContext context);
         string ReplaceVariables(string toReplace, bool isPreProcess, ICommContext context);
         void SetScriptEntry(ScriptEntry entry);
+        ScriptEntry GetScriptEntry();
+        string ScriptEngineName { get; set; }
+        bool PreCompileSource { get; set; }
+        bool IsCompiled(ICommContext context);
+        string CompileSource(ICommContext context);
+        string Execute(ICommContext context);
+        string ExecuteCompiledFunctionNonSpecific(string funcName, List<object> args, ICommContext context);
     }
 }

@@ -396,6 +396,22 @@ namespace Welvoro.Comm.Atoms
         }
 
         /// <summary>
+        /// Runs the compiled entry for one of its functions: the function name and arguments are
+        /// put in the context's data as "FunctionName" and "FunctionArgs" before the entry runs.
+        /// When no entry is compiled the compile errors are returned.
+        /// </summary>
+        public virtual string ExecuteCompiledFunctionNonSpecific(string funcName, List<object> args, ICommContext context)
+        {
+            if (!IsCompiled(context))
+            {
+                return CompileSource(context);
+            }
+            context.AddDataItem("FunctionName", funcName);
+            context.AddDataItem("FunctionArgs", args);
+            return Execute(context);
+        }
+
+        /// <summary>
         /// The maximum depth to execute before causing a recursion error.
         /// </summary>
         private static long s_maxExecuteDepth = 10;

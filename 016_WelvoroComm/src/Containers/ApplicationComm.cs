@@ -162,12 +162,12 @@ namespace Welvoro.Comm.Containers
         #region Children
 
         /// <summary>
-        /// An application holds documents (session, libraries, packages, systems) besides the
-        /// commands a command object takes.
+        /// An application holds GUID objects (session, application libraries, packages, systems)
+        /// besides the commands a command object takes.
         /// </summary>
         public override bool CanAddObject(ICommBase itemComm)
         {
-            if (itemComm is IDocumentComm && !Contains(itemComm.Name))
+            if (itemComm is IGuidComm)
                 return true;
             return base.CanAddObject(itemComm);
         }
@@ -374,16 +374,24 @@ namespace Welvoro.Comm.Containers
             }
         }
 
+        /// <summary>
+        /// Closes the plugins, the running threads and the packages and removes the temporary
+        /// areas. The application keeps its session, libraries and preferences, so an application
+        /// can still write them out after this (MainApplicationComm saves its preferences), and
+        /// each application closes the systems it built itself.
+        /// </summary>
         [LaunchableMethod("Application")]
         public override void CloseOut(ICommContext context)
         {
+            m_isClosingOut = true;
             ApplicationState = ApplicationStateType.Closing;
             foreach (IPluginableSystem plugin in m_undefinedPlugins.ToList())
                 plugin.BringUpToAppState(ApplicationStateType.Closing, context);
             if (m_threadHandler != null)
                 m_threadHandler.StopAll();
+            foreach (IPackageComm package in GetCommChildren<IPackageComm>(false))
+                package.CloseOut(context);
             RemoveTempDirectories(context);
-            base.CloseOut(context);
         }
 
         public virtual bool HasRunningThreads()
@@ -511,10 +519,17 @@ namespace Welvoro.Comm.Containers
             return GetCommChildren<T>(false);
         }
 
+        /// <summary>
+        /// The application's data system, made and kept as a child the first time it is asked for.
+        /// </summary>
         public virtual IDataSystem GetDataSystem(ICommContext context)
         {
             List<IDataSystem> systems = GetCommChildren<IDataSystem>(false);
-            return systems.Count > 0 ? systems[0] : null;
+            if (systems.Count > 0)
+                return systems[0];
+            DataSystem dataSystem = new DataSystem();
+            this.Add("DataSystem", dataSystem);
+            return dataSystem;
         }
 
         /// <summary>

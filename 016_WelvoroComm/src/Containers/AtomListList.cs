@@ -10,7 +10,7 @@ namespace Welvoro.Comm.Containers
     /// <typeparam name="U">Atom type of the atom lists</typeparam>
     /// <typeparam name="V">Atom data type contents</typeparam>
     public abstract class AtomListList<T, U, V> : PropertyContainerComm, IAtomListList<T, U, V>
-        where T : IAtomList<U, V>, new()
+        where T : IAtomList<U, V>
         where U : IAtomComm<V>
     {
         /// <summary>
@@ -43,11 +43,12 @@ namespace Welvoro.Comm.Containers
             }
         }
 
+        /// <summary>
+        /// In this base class the new atom list is default(T); derived classes override it.
+        /// </summary>
         public virtual T CreateAndAppend()
         {
-            T item = new T();
-            Add(item);
-            return item;
+            return default(T);
         }
 
         public System.Collections.IEnumerator GetEnumerator()

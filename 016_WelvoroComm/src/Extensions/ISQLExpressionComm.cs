@@ -6,5 +6,6 @@ namespace Welvoro.Comm.Extensions
     /// </summary>
     public interface ISQLExpressionComm : IExpressionComm
     {
+        bool IsDatabaseField { get; set; }
     }
 }

@@ -166,13 +166,15 @@ namespace Welvoro.Comm.Extensions
 
         int m_lastValue = 0;
         /// <summary>
-        /// Assumes the reporter child exists; the handler is detached so the reporter stops calling
-        /// into a closed session.
+        /// The handler is detached so the reporter stops calling into a closed session. When the
+        /// session closes as a container its children, the reporter among them, are closed and
+        /// removed first, so there is then nothing left to detach.
         /// </summary>
         protected override void closeOut(ICommContext context)
         {
-            ((IReporter)this["Reporter"]).OnReporterUpdate -=
-                    new ReporterUpdate(SessionComm_OnReporterUpdate);
+            IReporter reporter = this["Reporter"] as IReporter;
+            if (reporter != null)
+                reporter.OnReporterUpdate -= new ReporterUpdate(SessionComm_OnReporterUpdate);
             base.closeOut(context);
         }
 

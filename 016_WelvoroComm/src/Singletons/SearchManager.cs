@@ -379,14 +379,14 @@ namespace Welvoro.Comm.Singletons
             for (int i = 0; i < subs.Length; i++)
             {
                 string part = subs[i];
-                if (String.IsNullOrEmpty(part))
-                {
-                    continue;
-                }
                 // A leading "Name=Value" filter applies to the children of the current node.
                 if (parent == null && i < 2 && context.CurrentNode is IContainerComm && Regex.IsMatch(part, "^[-A-Za-z0-9_ ]+=.*$"))
                 {
                     parent = (IContainerComm)context.CurrentNode;
+                }
+                if (String.IsNullOrEmpty(part))
+                {
+                    continue;
                 }
                 // known GUID
                 else if (GuidPath.IsValidGuid(part))

@@ -11,9 +11,11 @@ namespace Welvoro.Comm.Utils
 {
     /// <summary>
     /// Firebird implementation of IDatabaseConnect, built on FirebirdSql.Data.FirebirdClient. Each
-    /// library keeps its database in the file "&lt;library name&gt;.fdb" in its library folder; the
-    /// server, user and password come from the library's connection string, else from the
-    /// ISC_USER and ISC_PASSWORD environment variables Firebird's own tools read.
+    /// library keeps its database in the file "&lt;library name&gt;.fdb" in its library folder. A
+    /// connection string that names a data source goes to that Firebird server, else the embedded
+    /// engine of the installed Firebird client opens the file; user and password come from the
+    /// connection string, else from the ISC_USER and ISC_PASSWORD environment variables Firebird's
+    /// own tools read.
     /// </summary>
     public class FirebirdDatabaseHandler : IDatabaseConnect
     {
@@ -28,8 +30,14 @@ namespace Welvoro.Comm.Utils
         private static FbConnectionStringBuilder getBuilder(string connectionString)
         {
             FbConnectionStringBuilder builder = new FbConnectionStringBuilder(connectionString ?? string.Empty);
-            if (string.IsNullOrEmpty(builder.DataSource))
-                builder.DataSource = "localhost";
+            // Without a server named, the database file is opened in process by Firebird's
+            // embedded engine, with the rights of the user running the program.
+            if (string.IsNullOrEmpty(builder.DataSource) && builder.ServerType == FbServerType.Default)
+            {
+                builder.ServerType = FbServerType.Embedded;
+                if (Environment.OSVersion.Platform == PlatformID.Unix)
+                    builder.ClientLibrary = "libfbclient.so.2";
+            }
             if (string.IsNullOrEmpty(builder.UserID))
                 builder.UserID = Environment.GetEnvironmentVariable("ISC_USER") ?? "SYSDBA";
             if (string.IsNullOrEmpty(builder.Password))
@@ -55,6 +63,10 @@ namespace Welvoro.Comm.Utils
             if (parameters.TryGetValue("password", out value)) builder.Password = value;
             if (parameters.TryGetValue("datasource", out value)) builder.DataSource = value;
             if (parameters.TryGetValue("database", out value)) builder.Database = value;
+            // MainApplicationComm.CreateLibrary names the library folder and the database name.
+            string path, dbName;
+            if (parameters.TryGetValue("path", out path) && parameters.TryGetValue("dbName", out dbName))
+                builder.Database = System.IO.Path.Combine(path, dbName + ".fdb");
             return getBuilder(builder.ToString()).ToString();
         }
 

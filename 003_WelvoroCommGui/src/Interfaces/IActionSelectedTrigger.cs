@@ -1,0 +1,7 @@
+namespace Welvoro.Comm.Gui.Interfaces {
+	/// <summary>
+	/// Trigger whose child actions run on selections of its spec.
+	/// </summary>
+	public interface IActionSelectedTrigger : Welvoro.Comm.Commands.ICommandBase {
+	}
+}

@@ -1,0 +1,9 @@
+namespace Welvoro.Comm.Gui.Interfaces
+{
+	/// <summary>
+	/// View spec shown as a tree.
+	/// </summary>
+	public interface ITreeViewSpec : IViewSpec
+	{
+	}
+}
