@@ -141,7 +141,8 @@ namespace Welvoro.Comm.Containers
         #region Constructors
 
         /// <summary>
-        /// Creates the application for a thread, with its session as the child "Session".
+        /// Creates the application for a thread, with its session as the child "Session" and its
+        /// message library as "Messages".
         /// </summary>
         protected ApplicationComm(string threadId)
         {
@@ -155,6 +156,8 @@ namespace Welvoro.Comm.Containers
 
             SessionComm session = new SessionComm();
             this.Add("Session", session);
+            // Containers report refused additions to the "Messages" library from the start.
+            this.Add("Messages", new MessageLibrary());
         }
 
         #endregion
@@ -330,7 +333,7 @@ namespace Welvoro.Comm.Containers
                     }
                     catch (Exception ex)
                     {
-                        m_startupMessages.Add(MessageComm.CreateNewMessage(MessageKey.Warning, "No Directory", "Cannot create directory:\n \"" + dir + "\".\n" + ex.Message, 5));
+                        GetMessageLibrary().AddWarning("No Directory", "Cannot create directory:\n \"" + dir + "\".\n" + ex.Message, context);
                     }
                 }
             }
@@ -877,31 +880,35 @@ namespace Welvoro.Comm.Containers
 
         #region Events and action items
 
-        protected virtual void sendApplicationEvent(string commandName, Dictionary<string, object> data, ICommContext context)
+        /// <summary>
+        /// Sends a targeted application event, the way commands send theirs, to the handlers the
+        /// data system lists under the event's name.
+        /// </summary>
+        protected virtual void sendApplicationEvent(string commandName, ICommBase sender, Dictionary<string, object> data, ICommContext context)
         {
-            CommandEventArgs args = new CommandEventArgs(commandName, (ICommBase)this, context, data);
-            Session.Commands.SendCommandEvent(this, args);
+            CommandEventArgs args = new CommandEventArgs(commandName, CommUtilities.BuildTarget(this, commandName, context), context, data, "", CommandMode.Targeted);
+            Session.Commands.SendCommandEvent(sender, args);
         }
 
         public virtual void NotifyApplicationStatus(string status, ICommContext context)
         {
             Dictionary<string, object> data = new Dictionary<string, object>();
             data["Status"] = status;
-            sendApplicationEvent("ApplicationStatus", data, context);
+            sendApplicationEvent("ApplicationStatus", this, data, context);
         }
 
+        /// <summary>
+        /// The event comes from the object with that GUID, or from the application when there is
+        /// none.
+        /// </summary>
         public virtual void FireStartLongOperationEvent(string fromGuid, ICommContext context)
         {
-            Dictionary<string, object> data = new Dictionary<string, object>();
-            data["FromGuid"] = fromGuid;
-            sendApplicationEvent("StartLongOperation", data, context);
+            sendApplicationEvent("StartLongOperation", (ICommBase)GuidComm.GetComm(fromGuid, context) ?? this, new Dictionary<string, object>(), context);
         }
 
         public virtual void FireEndLongOperationEvent(string fromGuid, ICommContext context)
         {
-            Dictionary<string, object> data = new Dictionary<string, object>();
-            data["FromGuid"] = fromGuid;
-            sendApplicationEvent("EndLongOperation", data, context);
+            sendApplicationEvent("EndLongOperation", (ICommBase)GuidComm.GetComm(fromGuid, context) ?? this, new Dictionary<string, object>(), context);
         }
 
         public virtual void AddActionGroup(string group, ICommContext context)

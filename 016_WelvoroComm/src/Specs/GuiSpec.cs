@@ -230,13 +230,11 @@ namespace Welvoro.Comm.Specs
 		}
 
 		/// <summary>
-		/// Records that the event came from this spec; the caller decides whether it is raised or
-		/// handled here.
+		/// Hook for a spec that fires events from its control; a derived spec raises the event
+		/// (fireEvent) or handles it itself. A plain GUI spec has no control, so nothing is fired.
 		/// </summary>
 		public virtual void FireEvent(CommandEventArgs args, bool fireEvent)
 		{
-			if (args != null && args.Context != null)
-				args.Context.AddObjectItem("EventSpec", this);
 		}
 
 		#endregion

@@ -213,24 +213,30 @@ namespace Welvoro.Comm.Utils
             }
         }
 
+        // The paging procedures of Install.SqlDataProvider list each field with these, the GUID
+        // column last, so every entry ends with a separator.
+
+        /// <summary>
+        /// The output parameter of the paging procedure for a field.
+        /// </summary>
         public string GetReturnFieldInfo(string fieldName, FieldTypes type)
         {
-            return string.Empty;
+            return "\"{columnPrefix}" + fieldName + "\" " + GetFieldType(type) + ", ";
         }
 
         public string GetSelectFieldInfo(string fieldName)
         {
-            return string.Format("{0}.{1}{2}Name,{3}", "{tableName}", "{columnPrefix}", fieldName, Environment.NewLine);
+            return "{tableName}.\"{columnPrefix}" + fieldName + "\", ";
         }
 
         public string GetIntoFieldInfo(string fieldName)
         {
-            return string.Empty;
+            return ":\"{columnPrefix}" + fieldName + "\", ";
         }
 
         public string GetSortInfo(string fieldName, bool isAscending)
         {
-            return string.Format("{0}.{1}{2}Name {3}", "{tableName}", "{columnPrefix}", fieldName, isAscending ? "ASC" : "DESC");
+            return "\"{columnPrefix}" + fieldName + "\" " + (isAscending ? "ASC" : "DESC");
         }
 
         public bool IncludePrefixInExpression()
