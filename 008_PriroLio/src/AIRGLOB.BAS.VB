@@ -1,36 +1,4 @@
 Module CracInletFlowModule
-    Public crx As Double
-    Public cry As Double
-    Public crlen As Double
-    Public crwid As Double
-
-    Public crxu As Integer
-    Public cryu As Integer
-    Public crlenu As Integer
-    Public crwidu As Integer
-
-    Public inlet_num As Integer
-    Public outlet_num As Integer
-    Public inlet_offz() As Double
-    Public outlet_offz() As Double
-    Public inlet_offzu() As Integer
-    Public outlet_offzu() As Integer
-
-    Public inlet_offx() As Double
-    Public outlet_offx() As Double
-    Public inlet_offxu() As Integer
-    Public outlet_offxu() As Integer
-
-    Public inlet_len As Double
-    Public inlet_wid As Double
-    Public inlet_lunit As Integer
-    Public inlet_wunit As Integer
-
-    Public outlet_len As Double
-    Public outlet_wid As Double
-    Public outlet_lunit As Integer
-    Public outlet_wunit As Integer
-
     Public TFFlowDir As String
 End Module
 

@@ -27,7 +27,7 @@ Partial Public Class CRACPerformDataForm
       Case 0 '选择"制热量"情况
         ' When this flag is set the inputs are disabled, and the boxes only display the stored
         ' values.
-        If libcool Then
+        If CracSpeciModule.libcool Then
           enableInputsforCRAC(False)
         Else
           enableInputsforCRAC(True)
@@ -42,28 +42,28 @@ Partial Public Class CRACPerformDataForm
         ' Boxes fill cumulatively, so the first num boxes get values. With num = 6, boxes 1 to 6
         ' are filled. With num below 4 none are filled, and boxes past num keep their previous
         ' text.
-        If num = 4 Or num = 5 Or num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then
-          heatData1.Text = data4(0)
-          heatData2.Text = data4(1)
-          heatData3.Text = data4(2)
-          heatData4.Text = data4(3)
+        If CracSpeciModule.num = 4 Or CracSpeciModule.num = 5 Or CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then
+          heatData1.Text = CracSpeciModule.data4(0)
+          heatData2.Text = CracSpeciModule.data4(1)
+          heatData3.Text = CracSpeciModule.data4(2)
+          heatData4.Text = CracSpeciModule.data4(3)
         End If
-        If num = 5 Or num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData5.Text = data4(4)
-        If num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData6.Text = data4(5)
-        If num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData7.Text = data4(6)
-        If num = 8 Or num = 9 Or num = 10 Then heatData8.Text = data4(7)
-        If num = 9 Or num = 10 Then heatData9.Text = data4(8)
-        If num = 10 Then heatData10.Text = data4(9)
+        If CracSpeciModule.num = 5 Or CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData5.Text = CracSpeciModule.data4(4)
+        If CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData6.Text = CracSpeciModule.data4(5)
+        If CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData7.Text = CracSpeciModule.data4(6)
+        If CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData8.Text = CracSpeciModule.data4(7)
+        If CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData9.Text = CracSpeciModule.data4(8)
+        If CracSpeciModule.num = 10 Then heatData10.Text = CracSpeciModule.data4(9)
         ' method records the chosen type with the same 0/1/2 values as CrackSpec's index.
-        method = 0
+        CracSpeciModule.method = 0
         ' The first num stored values become the working set in data2, so data4 and data2 must
         ' hold at least num elements. With num = 0 nothing is copied.
-        For j = 0 To num - 1
-          data2(j) = data4(j)
+        For j = 0 To CracSpeciModule.num - 1
+          data2(j) = CracSpeciModule.data4(j)
         Next j
 
       Case 1 '选择"制冷量"情况
-        If libsuptemp Then
+        If CracSpeciModule.libsuptemp Then
           enableInputsforCRAC(False)
         Else
           enableInputsforCRAC(True)
@@ -74,25 +74,25 @@ Partial Public Class CRACPerformDataForm
         tempU.Visible = True
         tempU.SelectedIndex = CracSpeciModule.tempu
         heatU.Visible = False
-        If num = 4 Or num = 5 Or num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then
-          heatData1.Text = data3(0)
-          heatData2.Text = data3(1)
-          heatData3.Text = data3(2)
-          heatData4.Text = data3(3)
+        If CracSpeciModule.num = 4 Or CracSpeciModule.num = 5 Or CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then
+          heatData1.Text = CracSpeciModule.data3(0)
+          heatData2.Text = CracSpeciModule.data3(1)
+          heatData3.Text = CracSpeciModule.data3(2)
+          heatData4.Text = CracSpeciModule.data3(3)
         End If
-        If num = 5 Or num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData5.Text = data3(4)
-        If num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData6.Text = data3(5)
-        If num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData7.Text = data3(6)
-        If num = 8 Or num = 9 Or num = 10 Then heatData8.Text = data3(7)
-        If num = 9 Or num = 10 Then heatData9.Text = data3(8)
-        If num = 10 Then heatData10.Text = data3(9)
-        method = 1
-        For j = 0 To num - 1
-          data2(j) = data3(j)
+        If CracSpeciModule.num = 5 Or CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData5.Text = CracSpeciModule.data3(4)
+        If CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData6.Text = CracSpeciModule.data3(5)
+        If CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData7.Text = CracSpeciModule.data3(6)
+        If CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData8.Text = CracSpeciModule.data3(7)
+        If CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData9.Text = CracSpeciModule.data3(8)
+        If CracSpeciModule.num = 10 Then heatData10.Text = CracSpeciModule.data3(9)
+        CracSpeciModule.method = 1
+        For j = 0 To CracSpeciModule.num - 1
+          data2(j) = CracSpeciModule.data3(j)
         Next j
 
       Case 2 '选择"温降"情况
-        If libtempdrop Then
+        If CracSpeciModule.libtempdrop Then
           enableInputsforCRAC(False)
         Else
           enableInputsforCRAC(True)
@@ -103,21 +103,21 @@ Partial Public Class CRACPerformDataForm
         tempU.Visible = True
         tempU.SelectedIndex = dropu
         heatU.Visible = False
-        If num = 4 Or num = 5 Or num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Or num = 11 Or num = 12 Or num = 13 Then
-          heatData1.Text = data5(0)
-          heatData2.Text = data5(1)
-          heatData3.Text = data5(2)
-          heatData4.Text = data5(3)
+        If CracSpeciModule.num = 4 Or CracSpeciModule.num = 5 Or CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Or CracSpeciModule.num = 11 Or CracSpeciModule.num = 12 Or CracSpeciModule.num = 13 Then
+          heatData1.Text = CracSpeciModule.data5(0)
+          heatData2.Text = CracSpeciModule.data5(1)
+          heatData3.Text = CracSpeciModule.data5(2)
+          heatData4.Text = CracSpeciModule.data5(3)
         End If
-        If num = 5 Or num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData5.Text = data5(4)
-        If num = 6 Or num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData6.Text = data5(5)
-        If num = 7 Or num = 8 Or num = 9 Or num = 10 Then heatData7.Text = data5(6)
-        If num = 8 Or num = 9 Or num = 10 Then heatData8.Text = data5(7)
-        If num = 9 Or num = 10 Then heatData9.Text = data5(8)
-        If num = 10 Then heatData10.Text = data5(9)
-        method = 2
-        For j = 0 To num - 1
-          data2(j) = data5(j)
+        If CracSpeciModule.num = 5 Or CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData5.Text = CracSpeciModule.data5(4)
+        If CracSpeciModule.num = 6 Or CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData6.Text = CracSpeciModule.data5(5)
+        If CracSpeciModule.num = 7 Or CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData7.Text = CracSpeciModule.data5(6)
+        If CracSpeciModule.num = 8 Or CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData8.Text = CracSpeciModule.data5(7)
+        If CracSpeciModule.num = 9 Or CracSpeciModule.num = 10 Then heatData9.Text = CracSpeciModule.data5(8)
+        If CracSpeciModule.num = 10 Then heatData10.Text = CracSpeciModule.data5(9)
+        CracSpeciModule.method = 2
+        For j = 0 To CracSpeciModule.num - 1
+          data2(j) = CracSpeciModule.data5(j)
         Next j
     End Select
     ' The air-flow unit index is saved again every time a type is applied.

@@ -304,7 +304,7 @@ Partial Public Class CRACPerformDataForm
     ''' </summary>
     Private Sub retU_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles retU.SelectedIndexChanged
         Dim i As Integer
-        For i = 0 To num - 1
+        For i = 0 To CracSpeciModule.num - 1
             data1(i) = returnTempusingUnit1(returntokelvin1(data1(i), CracSpeciModule.retu), retU.SelectedIndex)
             atu(i) = retU.SelectedIndex
         Next
@@ -324,21 +324,21 @@ Partial Public Class CRACPerformDataForm
         tstatu = UnitModule.tmUnit
 
         Dim i As Integer
-        For i = 0 To num - 1
+        For i = 0 To CracSpeciModule.num - 1
             data1(i) = returnTempusingUnit1(returntokelvin1(data1(i), CracSpeciModule.retu), UnitModule.tmUnit)
             atu(i) = UnitModule.tmUnit
 
             ' data2 is converted as capacity when method is 0, as an absolute temperature when 1,
             ' and as a temperature difference when 2.
-            If method = 0 Then '2
+            If CracSpeciModule.method = 0 Then '2
                 data2(i) = Math.Round(returnCCapUsingUnit(returntoWatt(data2(i), CracSpeciModule.heatu), UnitModule.cpUnit), 3)
             End If
 
-            If method = 1 Then '1
+            If CracSpeciModule.method = 1 Then '1
                 data2(i) = returnTempusingUnit1(returntokelvin1(data2(i), CracSpeciModule.tempu), UnitModule.tmUnit)
             End If
 
-            If method = 2 Then '0
+            If CracSpeciModule.method = 2 Then '0
                 data2(i) = returnTempusingUnit(returntoKelvin(data2(i), dropu), UnitModule.tmUnit)
 
             End If
@@ -369,22 +369,22 @@ Partial Public Class CRACPerformDataForm
     ''' and data3 as absolute temperatures. Method 2 treats data2 and data5 as differences in dropu.
     ''' </summary>
     Private Sub tempU_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tempU.SelectedIndexChanged
-        Select Case method
+        Select Case CracSpeciModule.method
             Case 0 '2
 
             Case 1 '1
                 Dim i As Integer
-                For i = 0 To num - 1
+                For i = 0 To CracSpeciModule.num - 1
                     data2(i) = Math.Round((returnTempusingUnit1(returntokelvin1(data2(i), CracSpeciModule.tempu), tempU.SelectedIndex)), 3)
-                    data3(i) = Math.Round((returnTempusingUnit1(returntokelvin1(data3(i), CracSpeciModule.tempu), tempU.SelectedIndex)), 3)
+                    CracSpeciModule.data3(i) = Math.Round((returnTempusingUnit1(returntokelvin1(CracSpeciModule.data3(i), CracSpeciModule.tempu), tempU.SelectedIndex)), 3)
                     stu(i) = tempU.SelectedIndex
                 Next
                 CracSpeciModule.tempu = tempU.SelectedIndex
             Case 2 '0
                 Dim i As Integer
-                For i = 0 To num - 1 ' tempertature Sub Cooling
+                For i = 0 To CracSpeciModule.num - 1 ' tempertature Sub Cooling
                     data2(i) = Math.Round((returnTempusingUnit(returntoKelvin(data2(i), dropu), tempU.SelectedIndex)), 3)
-                    data5(i) = Math.Round((returnTempusingUnit(returntoKelvin(data5(i), dropu), tempU.SelectedIndex)), 3)
+                    CracSpeciModule.data5(i) = Math.Round((returnTempusingUnit(returntoKelvin(CracSpeciModule.data5(i), dropu), tempU.SelectedIndex)), 3)
 
                     tdu(i) = tempU.SelectedIndex
 
@@ -412,13 +412,13 @@ Partial Public Class CRACPerformDataForm
     ''' </summary>
     Private Sub heatU_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles heatU.SelectedIndexChanged
     
-        Select Case method
+        Select Case CracSpeciModule.method
             Case 0 '2
                 Dim i As Integer
-                For i = 0 To num - 1
+                For i = 0 To CracSpeciModule.num - 1
 
                     data2(i) = Math.Round(returnCCapUsingUnit(returntoWatt(data2(i), CracSpeciModule.heatu), heatU.SelectedIndex), 3)
-                    data4(i) = Math.Round(returnCCapUsingUnit(returntoWatt(data4(i), CracSpeciModule.heatu), heatU.SelectedIndex), 3)
+                    CracSpeciModule.data4(i) = Math.Round(returnCCapUsingUnit(returntoWatt(CracSpeciModule.data4(i), CracSpeciModule.heatu), heatU.SelectedIndex), 3)
 
                     hru(i) = heatU.SelectedIndex
                 Next

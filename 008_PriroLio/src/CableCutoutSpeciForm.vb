@@ -60,7 +60,7 @@ Public Class CableCutoutSpeciForm
         newFontSize *= horz_ratio
         Me.Font = New Font(Me.Font.FontFamily, newFontSize)
 
-        Dim num_row As Integer = num
+        Dim num_row As Integer = RackModule.num
         ' ReDim gives an upper bound of num, so each array has num + 1 slots; rows use 0 to num -
         ' 1.
         ReDim lbl(num_row)
@@ -110,7 +110,7 @@ Public Class CableCutoutSpeciForm
     Public Sub updateval()
         Dim i As Integer
         If Me.indCableSpec.Checked = True Then
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 If text1(i).Enabled = True Then
                     If checkforLenandWid(returntofeetindex(text2(i).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(text3(i).Text, Me.cablewidunit.SelectedIndex)) = False Then
                         MsgBox("Length or width of the cable cutout under " & i + 1 & " rack is exceeding the rack length or width. " & vbLf & vbCr & "Please modify the length or width of cable cutout.", MsgBoxStyle.Information, "CoolSim")
@@ -132,7 +132,7 @@ Public Class CableCutoutSpeciForm
                 End If
             Next
         Else
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 ' In all-racks mode row 0 stands for every rack, and its checkbox and entries are
                 ' copied to each one.
                 If text1(0).Enabled = True Then
@@ -173,7 +173,7 @@ Public Class CableCutoutSpeciForm
     Private Sub applyBttn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles applyBttn.Click
         Dim i As Integer
         If Me.indCableSpec.Checked = True Then
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 If text1(i).Enabled = True Then
                     If checkforLenandWid(returntofeetindex(text2(i).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(text3(i).Text, Me.cablewidunit.SelectedIndex)) = False Then
                         MsgBox("Length or width of the cable cutout under " & i + 1 & " rack is exceeding the rack length or width. " & vbLf & vbCr & "Please modify the length or width of cable cutout.", MsgBoxStyle.Information, "CoolSim")
@@ -192,7 +192,7 @@ Public Class CableCutoutSpeciForm
                 End If
             Next
         Else
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 If text1(0).Enabled = True Then
                     If checkforLenandWid(returntofeetindex(text2(0).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(text3(0).Text, Me.cablewidunit.SelectedIndex)) = False Then
                         MsgBox("Length or width of the cable cutout is exceeding the rack length or width. " & vbLf & vbCr & "Please modify the length or width of cable cutout.", MsgBoxStyle.Information, "CoolSim")
@@ -244,7 +244,7 @@ Public Class CableCutoutSpeciForm
 
             Me.Panel1.Controls.Add(Me.GroupBox2)
 
-            num_row = num
+            num_row = RackModule.num
             indCable = True
             ReDim lbl(num_row)
             ReDim text1(num_row)
@@ -255,7 +255,7 @@ Public Class CableCutoutSpeciForm
             temp_gap = 32
             Me.cablelenunit.SelectedIndex = lcu
             Me.cablewidunit.SelectedIndex = wcu
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 lbl(i) = New Windows.Forms.Label
                 ' Rows sit 32 pixels apart starting at y = 56, so rack 3 (i = 2) is at y = 120.
                 ' The x positions line up with the header labels, and Panel1 scrolls when rows
@@ -321,7 +321,7 @@ Public Class CableCutoutSpeciForm
             Me.Panel1.Controls.Add(Me.cablewidunit)
             Me.Panel1.Controls.Add(Me.GroupBox2)
 
-            num_row = num
+            num_row = RackModule.num
             ReDim lbl(num_row)
             ReDim text1(num_row)
             ReDim text2(num_row)
@@ -547,7 +547,7 @@ Public Class CableCutoutSpeciForm
         If firsttime Then Exit Sub
         If Me.indCableSpec.Checked = True Then
 
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 ' Converts from the old unit lcu to the newly selected one by way of feet. lcu is
                 ' updated only after the loop; updating it first would make the conversion start
                 ' from the new unit. Example: 2 ft to inch gives 24.
@@ -556,7 +556,7 @@ Public Class CableCutoutSpeciForm
             Next i
             lcu = cablelenunit.SelectedIndex
         Else
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 ' Every rack's stored length is converted, not only row 0, so all stored values
                 ' stay in the one unit held in lcu.
                 Me.text2(0).Text = returnUsingUnit(returntofeetindex(lofcab(i), lcu), Me.cablelenunit.SelectedIndex)
@@ -574,7 +574,7 @@ Public Class CableCutoutSpeciForm
         If firsttime Then Exit Sub
         If Me.indCableSpec.Checked = True Then
 
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 Me.text3(i).Text = returnUsingUnit(returntofeetindex(wofcab(i), wcu), Me.cablewidunit.SelectedIndex)
                 wofcab(i) = text3(i).Text
             Next i
@@ -582,7 +582,7 @@ Public Class CableCutoutSpeciForm
 
 
         Else
-            For i = 0 To num - 1
+            For i = 0 To RackModule.num - 1
                 Me.text3(0).Text = returnUsingUnit(returntofeetindex(wofcab(i), wcu), Me.cablewidunit.SelectedIndex)
                 wofcab(i) = text3(0).Text
             Next i

@@ -470,7 +470,7 @@ Partial Public Class CracRSDimYZForm
     ''' <summary>
     ''' There is no Handles clause, so this runs only when attached with AddHandler.
     ''' </summary>
-    Private Sub inletOffX6unit_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub inletOffX6unit_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles inletOffX6unit.SelectedIndexChanged
         inletOffX6.Text = CStr(returnUsingUnit(returntofeetindex(inlet_offx(5), inlet_offxu(5)), inletOffX6unit.SelectedIndex))
         inlet_offx(5) = CDbl(inletOffX6.Text)
         inlet_offxu(5) = inletOffX6unit.SelectedIndex

@@ -22,7 +22,7 @@ Public Class DensitySpeciForm
     End Function
 
     Private Sub applyBttn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles applyBttn.Click
-        method = densityBttn.Checked
+        DensityModule.method = densityBttn.Checked
         density = CDbl(densityInput.Text)
         denunit = densityUnit.SelectedIndex
 

@@ -4,10 +4,6 @@ Imports PriroLio.Common
 Partial Public Class DuctForm
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Must be filled before any Leave handler runs, since entry 0 is read as the room.
-    ''' </summary>
-    Public Property ArrAllTFCrackInfo() As ArrayList
 
     ''' <summary>
     ''' Blocks printable punctuation, letters and space. Digits lie between "/" and ":" and pass, as

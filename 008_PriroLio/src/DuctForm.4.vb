@@ -419,9 +419,6 @@ Partial Public Class DuctForm
         End If
     End Sub
 
-    Public ArrAllDuctInfo As ArrayList
-    Public ArrAllTFCrackInfo As ArrayList
-    Public ArrInlineCrackInfo As ArrayList
     ''' <summary>
     ''' Converts a value to feet using a unit name. A name other than the five listed returns 0, so
     ''' a bad unit looks the same as a zero length.
@@ -466,7 +463,6 @@ Partial Public Class DuctForm
     End Function
 
 
-    Public frm As Form
     ''' <summary>
     ''' Order matters. The CRAC count is checked and the CRACs are sorted before the fields are
     ''' copied into objDuct. DuctFlag is set only after every check passes. A failed check leaves

@@ -13,8 +13,6 @@ Partial Public Class DuctForm
     Inherits System.Windows.Forms.Form
 
 #Region "Properties"
-    Public Property ArrAllTFCrackInfo As System.Collections.ArrayList
-    Public Property ArrInlineCrackInfo As System.Collections.ArrayList
 #End Region
 
 #Region "Methods"

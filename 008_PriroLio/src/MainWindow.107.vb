@@ -924,9 +924,9 @@ Partial Public Class MainWindow
     ''' Count and method are compared first; doubles use a 0.00001 tolerance.
     ''' </summary>
     Function checkPerformDiff() As Boolean
-        If (Not (num = crackObject(Crac_id).pCurve.num)) Then
+        If (Not (CracSpeciModule.num = crackObject(Crac_id).pCurve.num)) Then
             Return True
-        ElseIf (Not (method = crackObject(Crac_id).pCurve.method)) Then
+        ElseIf (Not (CracSpeciModule.method = crackObject(Crac_id).pCurve.method)) Then
             Return True
         ElseIf (Math.Abs(flowRate - crackObject(Crac_id).pCurve.flowRate) > 0.00001) Then
             Return True
@@ -949,14 +949,14 @@ Partial Public Class MainWindow
         ' num was already checked equal to pCurve.num, so data1, data2 and the stored curve arrays
         ' are indexed over the same count. A point difference returns True only when it is at the
         ' last index.
-        For c = 0 To num - 1
+        For c = 0 To CracSpeciModule.num - 1
             If (Math.Abs(data1(c) - crackObject(Crac_id).pCurve.data1(c)) > 0.00001) Then
-                If (c = num - 1) Then
+                If (c = CracSpeciModule.num - 1) Then
                     Return True
                 End If
             End If
             If (Math.Abs(data2(c) - crackObject(Crac_id).pCurve.data2(c)) > 0.00001) Then
-                If (c = num - 1) Then
+                If (c = CracSpeciModule.num - 1) Then
                     Return True
                 End If
             End If

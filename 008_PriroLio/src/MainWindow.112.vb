@@ -35,6 +35,7 @@ Partial Public Class MainWindow
         Dim cellcount As Integer = 0
         Dim count_entities As Integer
         Dim num_entities As Boolean
+        Dim num As Integer
 
         count_entities = SupCool_count - 1
         For supIdx = 0 To count_entities
@@ -343,6 +344,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         Dim cellcount As Integer = 0
         Dim count_entities As Integer
         Dim num_entities As Boolean
+        Dim num As Integer
 
         count_entities = SupCool_count - 1
         For supIdx = 0 To count_entities
@@ -570,6 +572,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         Dim cellcount As Integer = 0
         Dim count_entities As Integer
         Dim num_entities As Boolean
+        Dim num As Integer
 
         count_entities = SupCool_count - 1
         For supIdx = 0 To count_entities

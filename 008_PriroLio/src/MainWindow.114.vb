@@ -84,7 +84,7 @@ Partial Public Class MainWindow
         Next
         ' Rounding changes only the legend bounds, since the colours are already drawn: whole
         ' numbers when frUnit is 0, otherwise two places.
-        If Me.frUnit = 0 Then
+        If frUnit = 0 Then
             mintemp = Math.Round(mintemp)
             temp1 = Math.Round(temp1)
         Else
@@ -169,7 +169,7 @@ Partial Public Class MainWindow
             End If
 
         Next
-        If Me.frUnit = 0 Then
+        If frUnit = 0 Then
             mintemp = Math.Round(mintemp)
             temp1 = Math.Round(temp1)
         Else

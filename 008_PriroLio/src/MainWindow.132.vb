@@ -467,7 +467,7 @@ Partial Public Class MainWindow
         nfrm.Dispose()
         nfrm = New CoolSimNavForm
 
-        nfrm.Location = New System.Drawing.Point(Me.Location.X + Me.Width - nfrm.Width, Me.Location.Y + Me.Height - nfrm.Height)
+        nfrm.Location = New System.Drawing.Point(MyBase.Location.X + Me.Width - nfrm.Width, MyBase.Location.Y + Me.Height - nfrm.Height)
     End Sub
 
     ''' <summary>

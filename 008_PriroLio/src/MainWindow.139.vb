@@ -536,8 +536,8 @@ Partial Public Class MainWindow
                         ReDim ptsy(pt - 1)
 
                         For j = 0 To pt - 1
-                            ptsx(j) = blockObject(i).blockgraphicobject.pts.Item(j).X
-                            ptsy(j) = blockObject(i).blockgraphicobject.pts.Item(j).Y
+                            ptsx(j) = blockObject(i).blockgraphicobject.pts(j).X
+                            ptsy(j) = blockObject(i).blockgraphicobject.pts(j).Y
                         Next
                         Array.Sort(ptsx)
                         Array.Sort(ptsy)
@@ -556,8 +556,8 @@ Partial Public Class MainWindow
                         ReDim ptsy(pt - 1)
 
                         For j = 0 To pt - 1
-                            ptsx(j) = blockObject(i).blockgraphicobject.pts.Item(j).X
-                            ptsy(j) = blockObject(i).blockgraphicobject.pts.Item(j).Y
+                            ptsx(j) = blockObject(i).blockgraphicobject.pts(j).X
+                            ptsy(j) = blockObject(i).blockgraphicobject.pts(j).Y
                         Next
                         Array.Sort(ptsx)
                         Array.Sort(ptsy)

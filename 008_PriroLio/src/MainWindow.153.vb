@@ -280,10 +280,10 @@ Partial Public Class MainWindow
 
                 '------- The below code is for open the performance curve
 
-                num = CInt(textRead.ReadLine())
+                CracSpeciModule.num = CInt(textRead.ReadLine())
                 flowRate = Convert.ToDouble(textRead.ReadLine(), frm)
                 flowRateUnit = CInt(textRead.ReadLine())
-                method = CInt(textRead.ReadLine())
+                CracSpeciModule.method = CInt(textRead.ReadLine())
 
 
                 tstat = Convert.ToDouble(textRead.ReadLine(), frm) ' temperature for averta ratio
@@ -296,26 +296,26 @@ Partial Public Class MainWindow
 
                 ' ReDim(num) makes num + 1 elements while the loops fill 0 to num - 1. With num =
                 ' 0 no points are read.
-                ReDim data1(num)
-                ReDim data2(num)
-                ReDim data3(num)
-                ReDim data4(num)
-                ReDim data5(num)
-                ReDim atu(num)
-                ReDim hru(num)
-                ReDim stu(num)
-                ReDim tdu(num)
+                ReDim data1(CracSpeciModule.num)
+                ReDim data2(CracSpeciModule.num)
+                ReDim CracSpeciModule.data3(CracSpeciModule.num)
+                ReDim CracSpeciModule.data4(CracSpeciModule.num)
+                ReDim CracSpeciModule.data5(CracSpeciModule.num)
+                ReDim atu(CracSpeciModule.num)
+                ReDim hru(CracSpeciModule.num)
+                ReDim stu(CracSpeciModule.num)
+                ReDim tdu(CracSpeciModule.num)
 
-                For i1 = 0 To num - 1
+                For i1 = 0 To CracSpeciModule.num - 1
 
                     data1(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Return Temperature
                     data2(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Heat Capicty
                     ' Files read as 1.005 hold no supply, airflow or drop values per point. data3,
                     ' data4 and data5 then stay 0 from the ReDim and are still converted below.
                     If newVersion = 1.0052 Or newVersion = 1.006 Or newVersion = 1.1 Then
-                        data3(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Suply Temperature
-                        data4(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Airflow rate
-                        data5(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Temperature Drop
+                        CracSpeciModule.data3(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Suply Temperature
+                        CracSpeciModule.data4(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Airflow rate
+                        CracSpeciModule.data5(i1) = Convert.ToDouble(textRead.ReadLine(), frm) 'Temperature Drop
                     End If
 
 
@@ -333,32 +333,32 @@ Partial Public Class MainWindow
                 ' data3 is converted as an absolute temperature in tempu and data5 as a drop in
                 ' dropu. data2 is a temperature only for method 1 (absolute) or method 2 (drop).
                 ' For method 0 it is heat capacity and stays as read.
-                For i3 = 0 To num - 1
+                For i3 = 0 To CracSpeciModule.num - 1
 
-                    data3(i3) = returntempusingUnit1(returntokelvin1(data3(i3), tempu), tmUnit)
-                    data5(i3) = returntempusingUnit(returntoKelvin(data5(i3), dropu), tmUnit)
+                    CracSpeciModule.data3(i3) = returntempusingUnit1(returntokelvin1(CracSpeciModule.data3(i3), tempu), tmUnit)
+                    CracSpeciModule.data5(i3) = returntempusingUnit(returntoKelvin(CracSpeciModule.data5(i3), dropu), tmUnit)
 
-                    If (method = 1) Then
+                    If (CracSpeciModule.method = 1) Then
                         data2(i3) = returntempusingUnit1(returntokelvin1(data2(i3), tempu), tmUnit)
                     End If
 
-                    If (method = 2) Then
+                    If (CracSpeciModule.method = 2) Then
                         data2(i3) = returntempusingUnit(returntoKelvin(data2(i3), dropu), tmUnit)
                     End If
                 Next
                 ' This must come after the conversion loop, which still needs the file's tempu and
                 ' dropu. With no points the file's units are kept.
-                If num > 0 Then
+                If CracSpeciModule.num > 0 Then
                     tempu = tmUnit
                     dropu = tmUnit
                     retu = tmUnit
 
                 End If
-                crackObject(Crac_id).pCurve.num = num
-                crackObject(Crac_id).pCurve.method = method
+                crackObject(Crac_id).pCurve.num = CracSpeciModule.num
+                crackObject(Crac_id).pCurve.method = CracSpeciModule.method
                 crackObject(Crac_id).pCurve.flowRate = flowRate
                 crackObject(Crac_id).pCurve.flowRateUnit = flowRateUnit
-                crackObject(Crac_id).pCurve.method = method
+                crackObject(Crac_id).pCurve.method = CracSpeciModule.method
                 crackObject(Crac_id).pCurve.tstat = tstat
                 crackObject(Crac_id).pCurve.tstatu = tstatu
                 crackObject(Crac_id).pCurve.retu = retu
@@ -383,9 +383,9 @@ Partial Public Class MainWindow
                     ' decimals.
                     crackObject(Crac_id).pCurve.data1(j1) = Math.Round(returntempusingUnit1(returntokelvin1(data1(j1), 0), retu), 3)
                     crackObject(Crac_id).pCurve.data2(j1) = data2(j1)
-                    crackObject(Crac_id).pCurve.data3(j1) = data3(j1)
-                    crackObject(Crac_id).pCurve.data4(j1) = data4(j1)
-                    crackObject(Crac_id).pCurve.data5(j1) = data5(j1)
+                    crackObject(Crac_id).pCurve.data3(j1) = CracSpeciModule.data3(j1)
+                    crackObject(Crac_id).pCurve.data4(j1) = CracSpeciModule.data4(j1)
+                    crackObject(Crac_id).pCurve.data5(j1) = CracSpeciModule.data5(j1)
                     crackObject(Crac_id).pCurve.atu(j1) = atu(j1)
                     ' Only the unit array matching the curve method is copied; the other two stay
                     ' 0.

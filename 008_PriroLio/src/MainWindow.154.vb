@@ -251,7 +251,7 @@ Partial Public Class MainWindow
                 Dim tempAirFlow As Welvoro.Comm.Atoms.DoubleComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).airFlow", crackObject), Welvoro.Comm.Atoms.DoubleComm)
                 tempAirFlow.IsUpdateOnHold = True
                 tempAirFlow.Value = Convert.ToDouble(legacyLib.ReadLine, numsep)
-                tempAirFlow.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.VolumeFlow)(CInt(legacyLib.ReadLine))
+                tempAirFlow.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.FlowRate)(CInt(legacyLib.ReadLine))
                 tempAirFlow.IsUpdateOnHold = False
 
                 Dim tempCoolCapSpec As Welvoro.Comm.Atoms.IntegerComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).ccSpec", crackObject), Welvoro.Comm.Atoms.IntegerComm)
@@ -286,10 +286,10 @@ Partial Public Class MainWindow
 
                 ' The curve header is read in this fixed order: point count, flow rate, flow unit
                 ' code, method, thermostat value, thermostat unit, and then five unit codes.
-                num = legacyLib.ReadLine
+                CracSpeciModule.num = legacyLib.ReadLine
                 flowRate = Convert.ToDouble(legacyLib.ReadLine, numsep)
                 flowRateUnit = legacyLib.ReadLine
-                method = legacyLib.ReadLine
+                CracSpeciModule.method = legacyLib.ReadLine
                 tstat = Convert.ToDouble(legacyLib.ReadLine, numsep)
                 tstatu = legacyLib.ReadLine
                 retu = legacyLib.ReadLine
@@ -299,18 +299,18 @@ Partial Public Class MainWindow
 
                 ' ReDim(num) gives num+1 slots, indices 0 to num. Only 0 to num-1 are filled, and
                 ' num = 0 reads no point lines.
-                ReDim data1(num), data2(num), data3(num), data4(num), data5(num)
-                ReDim atu(num), hru(num), stu(num), tdu(num)
-                For i = 0 To num - 1
+                ReDim data1(CracSpeciModule.num), data2(CracSpeciModule.num), CracSpeciModule.data3(CracSpeciModule.num), CracSpeciModule.data4(CracSpeciModule.num), CracSpeciModule.data5(CracSpeciModule.num)
+                ReDim atu(CracSpeciModule.num), hru(CracSpeciModule.num), stu(CracSpeciModule.num), tdu(CracSpeciModule.num)
+                For i = 0 To CracSpeciModule.num - 1
                     data1(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
                     data2(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
                     ' The extra three columns are read only for files stored as 1.006 or 1.1,
                     ' which include "1.0052" files. For 1.005 files data3 to data5 are not read
                     ' from the file, yet they are still written to each Data entry below.
                     If libLegFormatVersion = 1.0052 Or libLegFormatVersion = 1.006 Or libLegFormatVersion = 1.1 Then
-                        data3(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
-                        data4(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
-                        data5(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
+                        CracSpeciModule.data3(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
+                        CracSpeciModule.data4(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
+                        CracSpeciModule.data5(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
                     End If
                     atu(i) = legacyLib.ReadLine
                     hru(i) = legacyLib.ReadLine
@@ -323,19 +323,19 @@ Partial Public Class MainWindow
                 crackObject.Add(tempPerfCurve)
 
                 Dim tempPerfCurveNum As Welvoro.Comm.Atoms.IntegerComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.num", tempPerfCurve), Welvoro.Comm.Atoms.IntegerComm)
-                tempPerfCurveNum.Value = num
+                tempPerfCurveNum.Value = CracSpeciModule.num
 
                 Dim tempPerfMethod As Welvoro.Comm.Atoms.IntegerComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.method", tempPerfCurve), Welvoro.Comm.Atoms.IntegerComm)
-                tempPerfMethod.Value = method
+                tempPerfMethod.Value = CracSpeciModule.method
 
                 Dim tempPerfFlowRate As Welvoro.Comm.Atoms.DoubleComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.flowRate", tempPerfCurve), Welvoro.Comm.Atoms.DoubleComm)
-                tempPerfFlowRate.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.VolumeFlow)(flowRateUnit)
+                tempPerfFlowRate.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.FlowRate)(flowRateUnit)
                 tempPerfFlowRate.PreferredValue = flowRate
 
                 Dim tempPerfTstat As Welvoro.Comm.Atoms.DoubleComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.tstat", tempPerfCurve), Welvoro.Comm.Atoms.DoubleComm)
                 tempPerfTstat.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tstatu)
                 tempPerfTstat.PreferredValue = tstat
-                For i = 0 To num - 1
+                For i = 0 To CracSpeciModule.num - 1
                     Dim tempPerfData As New Welvoro.Comm.Containers.SimpleContainerComm
                     tempPerfData.Name = "Data"
                     tempPerfCurve.Add(tempPerfData)
@@ -351,17 +351,17 @@ Partial Public Class MainWindow
                     ' The method decides what data2 holds: 0 is cooling capacity in heat units, 1
                     ' is an absolute temperature and 2 is a temperature difference. Any other
                     ' method leaves data2 without a quantity, unit or value.
-                    If method = 0 Then
+                    If CracSpeciModule.method = 0 Then
                         tempPerfData2.Quantity = "CoolingCapacity"
-                        tempPerfData2.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Heat)(heatu)
+                        tempPerfData2.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.CoolingCapacity)(heatu)
                         tempPerfData2.PreferredValue = data2(i)
-                        tempPerfData2.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Heat)(cpUnit)
-                    ElseIf method = 1 Then
+                        tempPerfData2.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.CoolingCapacity)(cpUnit)
+                    ElseIf CracSpeciModule.method = 1 Then
                         tempPerfData2.Quantity = "Temperature"
                         tempPerfData2.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tempu)
                         tempPerfData2.PreferredValue = data2(i)
                         tempPerfData2.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tmUnit)
-                    ElseIf method = 2 Then ' 07/07/2011 - Method is now 2 in the new libraries instead of 3 (old method)
+                    ElseIf CracSpeciModule.method = 2 Then ' 07/07/2011 - Method is now 2 in the new libraries instead of 3 (old method)
                         tempPerfData2.Quantity = "RelativeTemperature"
                         tempPerfData2.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.RelativeTemperature)(dropu)
                         tempPerfData2.PreferredValue = data2(i)
@@ -369,15 +369,15 @@ Partial Public Class MainWindow
                     End If
                     Dim tempPerfData3 As Welvoro.Comm.Atoms.DoubleComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.data3(dts)", tempPerfData), Welvoro.Comm.Atoms.DoubleComm)
                     tempPerfData3.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tempu)
-                    tempPerfData3.PreferredValue = data3(i)
+                    tempPerfData3.PreferredValue = CracSpeciModule.data3(i)
                     tempPerfData3.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tmUnit)
                     Dim tempPerfData4 As Welvoro.Comm.Atoms.DoubleComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.data4(dts)", tempPerfData), Welvoro.Comm.Atoms.DoubleComm)
-                    tempPerfData4.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Heat)(heatu)
-                    tempPerfData4.PreferredValue = data4(i)
+                    tempPerfData4.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.CoolingCapacity)(heatu)
+                    tempPerfData4.PreferredValue = CracSpeciModule.data4(i)
                     tempPerfData4.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Power)(cpUnit)
                     Dim tempPerfData5 As Welvoro.Comm.Atoms.DoubleComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.data5(dts)", tempPerfData), Welvoro.Comm.Atoms.DoubleComm)
                     tempPerfData5.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.RelativeTemperature)(dropu)
-                    tempPerfData5.PreferredValue = data5(i)
+                    tempPerfData5.PreferredValue = CracSpeciModule.data5(i)
                     tempPerfData5.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tmUnit)
                 Next
 

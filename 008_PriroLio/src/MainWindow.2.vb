@@ -127,7 +127,7 @@ Partial Public Class MainWindow
         nfrm.Close()
         nfrm = New CoolSimNavForm()
         Try
-            nfrm.Location = New Point(Location.X + Me.Width - nfrm.Width, Location.Y + Me.Height - nfrm.Height)
+            nfrm.Location = New Point(MyBase.Location.X + Me.Width - nfrm.Width, MyBase.Location.Y + Me.Height - nfrm.Height)
         Catch ex As Exception
 
         End Try

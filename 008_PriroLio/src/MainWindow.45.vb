@@ -451,7 +451,7 @@ Partial Public Class MainWindow
         If (Me.plot_mode) Then
             Dim savewindow As New SaveImageForm
 
-            savewindow.Location = Me.Location
+            savewindow.Location = MyBase.Location
             savewindow.Show()
             savewindow.Refresh()
             Me.Refresh()
@@ -500,7 +500,7 @@ Partial Public Class MainWindow
 
             Dim savewindow As New SaveImageForm
 
-            savewindow.Location = Me.Location
+            savewindow.Location = MyBase.Location
             savewindow.Show()
             savewindow.Refresh()
             Me.Refresh()

@@ -172,11 +172,11 @@ Partial Public Class MainWindow
                     recentCrackUpdate(DesignSurface1.SelectedObject.X, DesignSurface1.SelectedObject.Y)
 
                     '''here the number of input and output should also be updated.
-                    crackObject(Crac_id).inl.num = CracInletFlowModule.inlet_num
-                    crackObject(Crac_id).inl.len = CracInletFlowModule.inlet_len
-                    crackObject(Crac_id).inl.wid = CracInletFlowModule.inlet_wid
-                    crackObject(Crac_id).inl.lunit = CracInletFlowModule.inlet_lunit
-                    crackObject(Crac_id).inl.wunit = CracInletFlowModule.inlet_wunit
+                    crackObject(Crac_id).inl.num = CracInletSpeciModule.inlet_num
+                    crackObject(Crac_id).inl.len = CracInletSpeciModule.inlet_len
+                    crackObject(Crac_id).inl.wid = CracInletSpeciModule.inlet_wid
+                    crackObject(Crac_id).inl.lunit = CracInletSpeciModule.inlet_lunit
+                    crackObject(Crac_id).inl.wunit = CracInletSpeciModule.inlet_wunit
                     ' ReDim takes an upper bound, so num = 3 gives four slots (0 to 3). The loop
                     ' fills only 0 to 2, and the last slot keeps its default value. With num = 0
                     ' each array holds one slot and the loop does not run.
@@ -189,28 +189,28 @@ Partial Public Class MainWindow
 
 
                     For in_ctr = 0 To crackObject(Crac_id).inl.num - 1
-                        crackObject(Crac_id).inl.offx(in_ctr) = CracInletFlowModule.inlet_offx(in_ctr)
-                        crackObject(Crac_id).inl.offz(in_ctr) = CracInletFlowModule.inlet_offz(in_ctr)
-                        crackObject(Crac_id).inl.offxu(in_ctr) = CracInletFlowModule.inlet_offxu(in_ctr)
-                        crackObject(Crac_id).inl.offzu(in_ctr) = CracInletFlowModule.inlet_offzu(in_ctr)
+                        crackObject(Crac_id).inl.offx(in_ctr) = CracInletSpeciModule.inlet_offx(in_ctr)
+                        crackObject(Crac_id).inl.offz(in_ctr) = CracInletSpeciModule.inlet_offz(in_ctr)
+                        crackObject(Crac_id).inl.offxu(in_ctr) = CracInletSpeciModule.inlet_offxu(in_ctr)
+                        crackObject(Crac_id).inl.offzu(in_ctr) = CracInletSpeciModule.inlet_offzu(in_ctr)
                     Next
 
                     '''here the number of input and output should also be updated.
-                    crackObject(Crac_id).out.num = CracInletFlowModule.outlet_num
-                    crackObject(Crac_id).out.len = CracInletFlowModule.outlet_len
-                    crackObject(Crac_id).out.wid = CracInletFlowModule.outlet_wid
-                    crackObject(Crac_id).out.lunit = CracInletFlowModule.outlet_lunit
-                    crackObject(Crac_id).out.wunit = CracInletFlowModule.outlet_wunit
+                    crackObject(Crac_id).out.num = CracInletSpeciModule.outlet_num
+                    crackObject(Crac_id).out.len = CracInletSpeciModule.outlet_len
+                    crackObject(Crac_id).out.wid = CracInletSpeciModule.outlet_wid
+                    crackObject(Crac_id).out.lunit = CracInletSpeciModule.outlet_lunit
+                    crackObject(Crac_id).out.wunit = CracInletSpeciModule.outlet_wunit
                     ReDim crackObject(Crac_id).out.offx(crackObject(Crac_id).out.num)
                     ReDim crackObject(Crac_id).out.offxu(crackObject(Crac_id).out.num)
                     ReDim crackObject(Crac_id).out.offz(crackObject(Crac_id).out.num)
                     ReDim crackObject(Crac_id).out.offzu(crackObject(Crac_id).out.num)
 
                     For in_ctr = 0 To crackObject(Crac_id).out.num - 1
-                        crackObject(Crac_id).out.offx(in_ctr) = CracInletFlowModule.outlet_offx(in_ctr)
-                        crackObject(Crac_id).out.offz(in_ctr) = CracInletFlowModule.outlet_offz(in_ctr)
-                        crackObject(Crac_id).out.offxu(in_ctr) = CracInletFlowModule.outlet_offxu(in_ctr)
-                        crackObject(Crac_id).out.offzu(in_ctr) = CracInletFlowModule.outlet_offzu(in_ctr)
+                        crackObject(Crac_id).out.offx(in_ctr) = CracInletSpeciModule.outlet_offx(in_ctr)
+                        crackObject(Crac_id).out.offz(in_ctr) = CracInletSpeciModule.outlet_offz(in_ctr)
+                        crackObject(Crac_id).out.offxu(in_ctr) = CracInletSpeciModule.outlet_offxu(in_ctr)
+                        crackObject(Crac_id).out.offzu(in_ctr) = CracInletSpeciModule.outlet_offzu(in_ctr)
                     Next
 
                     ' change the module to original value
@@ -348,11 +348,11 @@ Partial Public Class MainWindow
 
 
                     '''here the number of input and output should also be updated.
-                    crackObject(Crac_id).inl.num = CracInletFlowModule.inlet_num
-                    crackObject(Crac_id).inl.len = CracInletFlowModule.inlet_len
-                    crackObject(Crac_id).inl.wid = CracInletFlowModule.inlet_wid
-                    crackObject(Crac_id).inl.lunit = CracInletFlowModule.inlet_lunit
-                    crackObject(Crac_id).inl.wunit = CracInletFlowModule.inlet_wunit
+                    crackObject(Crac_id).inl.num = CracInletSpeciModule.inlet_num
+                    crackObject(Crac_id).inl.len = CracInletSpeciModule.inlet_len
+                    crackObject(Crac_id).inl.wid = CracInletSpeciModule.inlet_wid
+                    crackObject(Crac_id).inl.lunit = CracInletSpeciModule.inlet_lunit
+                    crackObject(Crac_id).inl.wunit = CracInletSpeciModule.inlet_wunit
                     ReDim crackObject(Crac_id).inl.offx(crackObject(Crac_id).inl.num)
                     ReDim crackObject(Crac_id).inl.offxu(crackObject(Crac_id).inl.num)
                     ReDim crackObject(Crac_id).inl.offz(crackObject(Crac_id).inl.num)
@@ -361,30 +361,30 @@ Partial Public Class MainWindow
                     Dim in_ctr As Integer
 
                     For in_ctr = 0 To crackObject(Crac_id).inl.num - 1
-                        crackObject(Crac_id).inl.offx(in_ctr) = CracInletFlowModule.inlet_offx(in_ctr)
-                        crackObject(Crac_id).inl.offz(in_ctr) = CracInletFlowModule.inlet_offz(in_ctr)
-                        crackObject(Crac_id).inl.offxu(in_ctr) = CracInletFlowModule.inlet_offxu(in_ctr)
-                        crackObject(Crac_id).inl.offzu(in_ctr) = CracInletFlowModule.inlet_offzu(in_ctr)
+                        crackObject(Crac_id).inl.offx(in_ctr) = CracInletSpeciModule.inlet_offx(in_ctr)
+                        crackObject(Crac_id).inl.offz(in_ctr) = CracInletSpeciModule.inlet_offz(in_ctr)
+                        crackObject(Crac_id).inl.offxu(in_ctr) = CracInletSpeciModule.inlet_offxu(in_ctr)
+                        crackObject(Crac_id).inl.offzu(in_ctr) = CracInletSpeciModule.inlet_offzu(in_ctr)
                     Next
 
 
                     '''here the number of input and output should also be updated.
 
-                    crackObject(Crac_id).out.num = CracInletFlowModule.outlet_num
-                    crackObject(Crac_id).out.len = CracInletFlowModule.outlet_len
-                    crackObject(Crac_id).out.wid = CracInletFlowModule.outlet_wid
-                    crackObject(Crac_id).out.lunit = CracInletFlowModule.outlet_lunit
-                    crackObject(Crac_id).out.wunit = CracInletFlowModule.outlet_wunit
+                    crackObject(Crac_id).out.num = CracInletSpeciModule.outlet_num
+                    crackObject(Crac_id).out.len = CracInletSpeciModule.outlet_len
+                    crackObject(Crac_id).out.wid = CracInletSpeciModule.outlet_wid
+                    crackObject(Crac_id).out.lunit = CracInletSpeciModule.outlet_lunit
+                    crackObject(Crac_id).out.wunit = CracInletSpeciModule.outlet_wunit
                     ReDim crackObject(Crac_id).out.offx(crackObject(Crac_id).out.num)
                     ReDim crackObject(Crac_id).out.offxu(crackObject(Crac_id).out.num)
                     ReDim crackObject(Crac_id).out.offz(crackObject(Crac_id).out.num)
                     ReDim crackObject(Crac_id).out.offzu(crackObject(Crac_id).out.num)
 
                     For in_ctr = 0 To crackObject(Crac_id).out.num - 1
-                        crackObject(Crac_id).out.offx(in_ctr) = CracInletFlowModule.outlet_offx(in_ctr)
-                        crackObject(Crac_id).out.offz(in_ctr) = CracInletFlowModule.outlet_offz(in_ctr)
-                        crackObject(Crac_id).out.offxu(in_ctr) = CracInletFlowModule.outlet_offxu(in_ctr)
-                        crackObject(Crac_id).out.offzu(in_ctr) = CracInletFlowModule.outlet_offzu(in_ctr)
+                        crackObject(Crac_id).out.offx(in_ctr) = CracInletSpeciModule.outlet_offx(in_ctr)
+                        crackObject(Crac_id).out.offz(in_ctr) = CracInletSpeciModule.outlet_offz(in_ctr)
+                        crackObject(Crac_id).out.offxu(in_ctr) = CracInletSpeciModule.outlet_offxu(in_ctr)
+                        crackObject(Crac_id).out.offzu(in_ctr) = CracInletSpeciModule.outlet_offzu(in_ctr)
                     Next
 
                     ' change the module to original value

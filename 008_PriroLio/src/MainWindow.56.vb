@@ -3,7 +3,6 @@ Imports PriroLio.GraphicObjects.GraphicObject
 Imports System.Windows.Forms
 Imports System.IO
 Imports System.Collections
-Imports System.Collections.IEnumerable
 Imports System.Object
 Imports System.Math
 Imports System.Drawing.Drawing2D

@@ -15,7 +15,6 @@ Imports System.Math
 Partial Public Class MainWindow
     Inherits System.Windows.Forms.Form
 
-    Public Property ParaSimFlag As Integer
     ''' <summary>
     ''' Holds the rack builder form last found or created, so a second click brings the open one to
     ''' the front.
@@ -26,8 +25,6 @@ Partial Public Class MainWindow
     ''' Set to 0 until the low-resolution warning has been shown.
     ''' </summary>
     Dim ResolutionFlag As Integer
-    Public Property ArrAllRackInfo As ArrayList
-    Public Property ArrAllParaSim As ArrayList
 
     Friend WithEvents cmbBlocklocNonRaised As System.Windows.Forms.ComboBox
     Friend WithEvents cmbBaffleLocForNonRaised As System.Windows.Forms.ComboBox

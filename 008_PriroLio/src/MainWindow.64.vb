@@ -12,7 +12,6 @@ Imports Welvoro.CoolSim
 Partial Public Class MainWindow
     Inherits System.Windows.Forms.Form
 
-    Public Property ArrAllParaSim As ArrayList
 
     Private Sub cmbCrackManfForFF_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbCrackManfForFF.SelectedIndexChanged
         If Not DesignSurface1.SelectedObject Is Nothing Then

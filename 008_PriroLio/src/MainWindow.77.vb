@@ -121,12 +121,12 @@ Partial Public Class MainWindow
                 ' first vertex + height. A block type outside these cases keeps whatever endY it
                 ' already had.
                 If Not (blockObject(ICount).blockgraphicobject Is Nothing) Then
-                    If (blockObject(ICount).type = blockType.cub) Then
+                    If (blockObject(ICount).type = [CType].cub) Then
                         blockObject(ICount).blockgraphicobject.endY = returntofeetindex(blockObject(ICount).cub.height, _
                         blockObject(ICount).cub.hUnit) + returntofeetindex(blockObject(ICount).cub.Ydist, blockObject(ICount).cub.yunit)
 
                     End If
-                    If (blockObject(ICount).type = blockType.cyl) Then
+                    If (blockObject(ICount).type = [CType].cyl) Then
                         If (blockObject(ICount).cyl.vert = True) Then
                             blockObject(ICount).blockgraphicobject.endY = returntofeetindex(blockObject(ICount).cyl.height, _
                             blockObject(ICount).cyl.hUnit) + returntofeetindex(blockObject(ICount).cyl.Ycent, blockObject(ICount).cyl.yUnit)
@@ -135,7 +135,7 @@ Partial Public Class MainWindow
                             blockObject(ICount).cyl.rUnit) + returntofeetindex(blockObject(ICount).cyl.Ycent, blockObject(ICount).cyl.yUnit)
                         End If
                     End If
-                    If (blockObject(ICount).type = blockType.poly) Then
+                    If (blockObject(ICount).type = [CType].poly) Then
                         If (blockObject(ICount).poly.type = polyType.reg) Then
                             blockObject(ICount).blockgraphicobject.endY = returntofeetindex(blockObject(ICount).poly.reg.height, _
                             blockObject(ICount).poly.reg.hUnit) + _

@@ -4,7 +4,6 @@ Option Explicit On
 Partial Public Class MainWindow
     Inherits System.Windows.Forms.Form
 
-    Public Property ArrAllParaSim As System.Collections.ArrayList
 
     ''' <summary>
     ''' Returns True only if the rack-flux.jou journal exists for the current simulation. With more

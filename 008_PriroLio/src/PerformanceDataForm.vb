@@ -101,49 +101,49 @@ Partial Public Class PerformanceDataForm
                 If supdatanum = 4 Or supdatanum = 5 Or supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
                     ' supdata4 must hold at least supdatanum elements, or the highest index read
                     ' here raises an IndexOutOfRangeException.
-                    heatData1.Text = supdata4(0)
-                    heatData2.Text = supdata4(1)
-                    heatData3.Text = supdata4(2)
-                    heatData4.Text = supdata4(3)
+                    heatData1.Text = SupCoolSpeciModule.supdata4(0)
+                    heatData2.Text = SupCoolSpeciModule.supdata4(1)
+                    heatData3.Text = SupCoolSpeciModule.supdata4(2)
+                    heatData4.Text = SupCoolSpeciModule.supdata4(3)
                 End If
                 If supdatanum = 5 Or supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData5.Text = supdata4(4)
+                    heatData5.Text = SupCoolSpeciModule.supdata4(4)
                 End If
                 If supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData6.Text = supdata4(5)
+                    heatData6.Text = SupCoolSpeciModule.supdata4(5)
                 End If
                 If supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData7.Text = supdata4(6)
+                    heatData7.Text = SupCoolSpeciModule.supdata4(6)
                 End If
                 If supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData8.Text = supdata4(7)
+                    heatData8.Text = SupCoolSpeciModule.supdata4(7)
                 End If
                 If supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData9.Text = supdata4(8)
+                    heatData9.Text = SupCoolSpeciModule.supdata4(8)
                 End If
                 If supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData10.Text = supdata4(9)
+                    heatData10.Text = SupCoolSpeciModule.supdata4(9)
                 End If
                 If supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData11.Text = supdata4(10)
+                    heatData11.Text = SupCoolSpeciModule.supdata4(10)
                 End If
                 If supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData12.Text = supdata4(11)
+                    heatData12.Text = SupCoolSpeciModule.supdata4(11)
                 End If
                 If supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData13.Text = supdata4(12)
+                    heatData13.Text = SupCoolSpeciModule.supdata4(12)
                 End If
                 If supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData14.Text = supdata4(13)
+                    heatData14.Text = SupCoolSpeciModule.supdata4(13)
                 End If
                 If supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData15.Text = supdata4(14)
+                    heatData15.Text = SupCoolSpeciModule.supdata4(14)
                 End If
                 If supdatanum = 16 Or supdatanum = 17 Then
-                    heatData16.Text = supdata4(15)
+                    heatData16.Text = SupCoolSpeciModule.supdata4(15)
                 End If
                 If supdatanum = 17 Then
-                    heatData17.Text = supdata4(16)
+                    heatData17.Text = SupCoolSpeciModule.supdata4(16)
                 End If
 
 
@@ -167,49 +167,49 @@ Partial Public Class PerformanceDataForm
                 ' Same cumulative fill as capacity, but from supdata3. Supply temperature values
                 ' also go into the heatData boxes; only the visible label and unit box change.
                 If supdatanum = 4 Or supdatanum = 5 Or supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData1.Text = supdata3(0)
-                    heatData2.Text = supdata3(1)
-                    heatData3.Text = supdata3(2)
-                    heatData4.Text = supdata3(3)
+                    heatData1.Text = SupCoolSpeciModule.supdata3(0)
+                    heatData2.Text = SupCoolSpeciModule.supdata3(1)
+                    heatData3.Text = SupCoolSpeciModule.supdata3(2)
+                    heatData4.Text = SupCoolSpeciModule.supdata3(3)
                 End If
                 If supdatanum = 5 Or supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData5.Text = supdata3(4)
+                    heatData5.Text = SupCoolSpeciModule.supdata3(4)
                 End If
                 If supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData6.Text = supdata3(5)
+                    heatData6.Text = SupCoolSpeciModule.supdata3(5)
                 End If
                 If supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData7.Text = supdata3(6)
+                    heatData7.Text = SupCoolSpeciModule.supdata3(6)
                 End If
                 If supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData8.Text = supdata3(7)
+                    heatData8.Text = SupCoolSpeciModule.supdata3(7)
                 End If
                 If supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData9.Text = supdata3(8)
+                    heatData9.Text = SupCoolSpeciModule.supdata3(8)
                 End If
                 If supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData10.Text = supdata3(9)
+                    heatData10.Text = SupCoolSpeciModule.supdata3(9)
                 End If
                 If supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData11.Text = supdata3(10)
+                    heatData11.Text = SupCoolSpeciModule.supdata3(10)
                 End If
                 If supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData12.Text = supdata3(11)
+                    heatData12.Text = SupCoolSpeciModule.supdata3(11)
                 End If
                 If supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData13.Text = supdata3(12)
+                    heatData13.Text = SupCoolSpeciModule.supdata3(12)
                 End If
                 If supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData14.Text = supdata3(13)
+                    heatData14.Text = SupCoolSpeciModule.supdata3(13)
                 End If
                 If supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData15.Text = supdata3(14)
+                    heatData15.Text = SupCoolSpeciModule.supdata3(14)
                 End If
                 If supdatanum = 16 Or supdatanum = 17 Then
-                    heatData16.Text = supdata3(15)
+                    heatData16.Text = SupCoolSpeciModule.supdata3(15)
                 End If
                 If supdatanum = 17 Then
-                    heatData17.Text = supdata3(16)
+                    heatData17.Text = SupCoolSpeciModule.supdata3(16)
                 End If
 
 
@@ -234,49 +234,49 @@ Partial Public Class PerformanceDataForm
                 ' seventeen heatData boxes, so switching type overwrites only the first supdatanum
                 ' rows.
                 If supdatanum = 4 Or supdatanum = 5 Or supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData1.Text = supdata5(0)
-                    heatData2.Text = supdata5(1)
-                    heatData3.Text = supdata5(2)
-                    heatData4.Text = supdata5(3)
+                    heatData1.Text = SupCoolSpeciModule.supdata5(0)
+                    heatData2.Text = SupCoolSpeciModule.supdata5(1)
+                    heatData3.Text = SupCoolSpeciModule.supdata5(2)
+                    heatData4.Text = SupCoolSpeciModule.supdata5(3)
                 End If
                 If supdatanum = 5 Or supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData5.Text = supdata5(4)
+                    heatData5.Text = SupCoolSpeciModule.supdata5(4)
                 End If
                 If supdatanum = 6 Or supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData6.Text = supdata5(5)
+                    heatData6.Text = SupCoolSpeciModule.supdata5(5)
                 End If
                 If supdatanum = 7 Or supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData7.Text = supdata5(6)
+                    heatData7.Text = SupCoolSpeciModule.supdata5(6)
                 End If
                 If supdatanum = 8 Or supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData8.Text = supdata5(7)
+                    heatData8.Text = SupCoolSpeciModule.supdata5(7)
                 End If
                 If supdatanum = 9 Or supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData9.Text = supdata5(8)
+                    heatData9.Text = SupCoolSpeciModule.supdata5(8)
                 End If
                 If supdatanum = 10 Or supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData10.Text = supdata5(9)
+                    heatData10.Text = SupCoolSpeciModule.supdata5(9)
                 End If
                 If supdatanum = 11 Or supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData11.Text = supdata5(10)
+                    heatData11.Text = SupCoolSpeciModule.supdata5(10)
                 End If
                 If supdatanum = 12 Or supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData12.Text = supdata5(11)
+                    heatData12.Text = SupCoolSpeciModule.supdata5(11)
                 End If
                 If supdatanum = 13 Or supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData13.Text = supdata5(12)
+                    heatData13.Text = SupCoolSpeciModule.supdata5(12)
                 End If
                 If supdatanum = 14 Or supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData14.Text = supdata5(13)
+                    heatData14.Text = SupCoolSpeciModule.supdata5(13)
                 End If
                 If supdatanum = 15 Or supdatanum = 16 Or supdatanum = 17 Then
-                    heatData15.Text = supdata5(14)
+                    heatData15.Text = SupCoolSpeciModule.supdata5(14)
                 End If
                 If supdatanum = 16 Or supdatanum = 17 Then
-                    heatData16.Text = supdata5(15)
+                    heatData16.Text = SupCoolSpeciModule.supdata5(15)
                 End If
                 If supdatanum = 17 Then
-                    heatData17.Text = supdata5(16)
+                    heatData17.Text = SupCoolSpeciModule.supdata5(16)
                 End If
 
 

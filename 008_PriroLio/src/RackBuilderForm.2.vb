@@ -50,6 +50,9 @@ Partial Public Class RackBuilderForm
     Private LoadFlag As Integer = 0
     Private TempRack0 As RackBuilderVO = New RackBuilderVO
 	Private MaxRackSize As Integer = 0
+	Private BlankCnt As Integer = 0
+	Private GapCnt As Integer = 0
+	Private col As Integer = 0
 	Private SetDefaultFlag As Integer = 1
 	Private CheckFlag As Integer = 0
 	Private Selected As Integer = 0

@@ -74,8 +74,6 @@ Partial Public Class RackBuilderForm
     Private objButton As Button
     Private objRack As RackBuilderVO
     Private TotSize() As Integer
-    Dim g As Integer
-    Dim b As Integer
     Private LastIndex As Integer
     ''' <summary>
     ''' One rack unit is 1.75 inches under the common rack standard. Because this is a Public Const,

@@ -17,8 +17,6 @@ Partial Public Class MainWindow
 
 #Region "Declaration of local variables"
     Dim last_obj As PriroLio.GraphicObjects.GraphicObject
-    Public Property ArrAllDuctInfo As Collections.ArrayList
-    Public Property ArrAllRackInfo As Collections.ArrayList
     Dim lname As String
     Dim pname As String
 
