@@ -8,6 +8,7 @@ using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.Forms;
+using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.CoolSim.Forms;
 
@@ -178,7 +179,7 @@ namespace Welvoro.CoolSim
                 // failed or rejected startup leaves Main with nothing to run.
                 if (MainApp_ != null && MainApp_.App != null && MainApp_.App.AppSpec != null)
                 {
-                    Application.Run((Form)MainApp_.App.AppSpec.ControlProxy.RawControl);
+                    Application.Run((Form)((IViewSpec)MainApp_.App.AppSpec).ControlProxy.RawControl);
                 }
             }
             catch (Exception ex)
@@ -186,7 +187,7 @@ namespace Welvoro.CoolSim
                 // When the main window already exists and is not disposed, Main returns without
                 // showing this report.
                 if (MainApp_ != null &&
-                    !MainApp_.App.AppSpec.ControlProxy.RawControl.IsDisposed)
+                    !((Control)((IViewSpec)MainApp_.App.AppSpec).ControlProxy.RawControl).IsDisposed)
                     return;
                 MessageViewer MessageBox = new MessageViewer();
                 string sBackupMsgs = MessageBox.MessageLabel =

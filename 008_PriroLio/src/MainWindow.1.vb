@@ -1,9 +1,11 @@
 Imports PriroLio.GraphicObjects
+Imports System.IO
 
 Partial Public Class MainWindow
     Inherits System.Windows.Forms.Form
 
 #Region "Declaration of variables"
+    Friend WithEvents TabControlView As System.Windows.Forms.TabControl
     Dim App_dir As String
     Dim ins_area As String
     Dim licPath As String
@@ -25,7 +27,7 @@ Partial Public Class MainWindow
     Dim rctemp() As Integer
     Dim ptemp() As Integer
     Dim btemp() As Integer
-    Dim temp1, temp2, temp3, temp4 As Integer
+    Dim temp1, temp2, temp3, temp4 As String
 
     Dim FloorFlag As Integer
     Dim RackInitFlag As Integer
@@ -477,6 +479,390 @@ Partial Public Class MainWindow
             PolygonBlock = 2
         End Enum
     End Class
+#End Region
+
+#Region "Save as default"
+    ' Writes the edited object's values into its .def file under CoolSim_Files\CoolSim_Def, line
+    ' for line in the order Form1_Load reads them back into the create panel. A line that the
+    ' object does not hold keeps the current default.
+    Private Sub editSaveasDefBttn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles editSaveasDefBttn.Click
+        Dim use_dir As String = getUserWorkingDir() & "\CoolSim_Files\CoolSim_Def"
+        Dim p As New System.Globalization.NumberFormatInfo
+        p.NumberDecimalSeparator = "."
+        Dim sw As StreamWriter = Nothing
+        Dim i As Integer
+        Try
+            Directory.CreateDirectory(use_dir)
+            Select Case CStr(editobjTypeInput.SelectedItem)
+                Case "ROOM"
+                    sw = defWriter(use_dir & "\Room.def", "Room", 8)
+                    sw.WriteLine(editroomName.Text)
+                    sw.WriteLine(CDbl(editroomlen.Text).ToString(p))
+                    sw.WriteLine(CDbl(editroomWid.Text).ToString(p))
+                    sw.WriteLine(CDbl(editroomHgh.Text).ToString(p))
+                    sw.WriteLine(CDbl(editroompt.Text).ToString(p))
+                    sw.WriteLine(editroomlenUnit.SelectedIndex)
+                    sw.WriteLine(editroomWidUnit.SelectedIndex)
+                    sw.WriteLine(editroomHghUnit.SelectedIndex)
+                    sw.WriteLine(editroomptUnit.SelectedIndex)
+                    sw.WriteLine(objRoom.Roomcolor.ToArgb())
+                    sw.WriteLine(objRoom.RoomLayout)
+                    sw.WriteLine(objRoom.Tileoffsetx.ToString(p))
+                    sw.WriteLine(objRoom.Tileoffsetxunit)
+                    sw.WriteLine(objRoom.Tileoffsetz.ToString(p))
+                    sw.WriteLine(objRoom.Tileoffsetzunit)
+                    sw.WriteLine(DO_TILE_SNAP)
+                Case "Supplemental Cooling"
+                    Dim s As SupCool = SupCoolobject(SupCool_id)
+                    sw = defWriter(use_dir & "\SupCool.Def", "Supplemental Cooling", 8)
+                    sw.WriteLine(s.align)
+                    sw.WriteLine(s.num)
+                    sw.WriteLine(s.thermoStat.ToString(p))
+                    sw.WriteLine(s.thermoStatUnit)
+                    sw.WriteLine(s.flowdir)
+                    sw.WriteLine(s.coolSpec)
+                    sw.WriteLine(s.status(0))
+                    sw.WriteLine(s.flowRate(0).ToString(p))
+                    sw.WriteLine(s.flowRateUnit(0))
+                    sw.WriteLine(s.tempDrop(0).ToString(p))
+                    sw.WriteLine(s.tempDropUnit(0))
+                    sw.WriteLine(s.supTemp(0).ToString(p))
+                    sw.WriteLine(s.supTempUnit(0))
+                    sw.WriteLine(s.coolCap(0))
+                    sw.WriteLine(s.coolCapUnit(0))
+                    sw.WriteLine(s.pcurve.num)
+                    sw.WriteLine(s.pcurve.method)
+                    sw.WriteLine(s.pcurve.flowRate.ToString(p))
+                    sw.WriteLine(s.pcurve.flowRateUnit)
+                    defWriteCurveTail(sw, s.pcurve, p)
+                    sw.WriteLine(s.make)
+                    sw.WriteLine(s.model)
+                    sw.WriteLine(s.XDV.loc)
+                    sw.WriteLine(s.XDV.stacked)
+                    sw.WriteLine(s.XDV.sy.ToString(p))
+                    sw.WriteLine(s.XDV.sxunit)
+                    sw.WriteLine(s.XDV.syunit)
+                    sw.WriteLine(s.XDV.szunit)
+                    sw.WriteLine(s.XDO.sy.ToString(p))
+                    sw.WriteLine(s.XDO.sxunit)
+                    sw.WriteLine(s.XDO.syunit)
+                    sw.WriteLine(s.XDO.szunit)
+                    sw.WriteLine(s.Diff.sy.ToString(p))
+                    sw.WriteLine(s.Diff.sxunit)
+                    sw.WriteLine(s.Diff.syunit)
+                    sw.WriteLine(s.Diff.szunit)
+                    sw.WriteLine(s.Diff.len.ToString(p))
+                    sw.WriteLine(s.Diff.wid.ToString(p))
+                    sw.WriteLine(s.Diff.hgh.ToString(p))
+                    sw.WriteLine(s.Diff.lenunit)
+                    sw.WriteLine(s.Diff.widunit)
+                    sw.WriteLine(s.Diff.hghunit)
+                    sw.WriteLine(s.color.ToArgb())
+                    sw.WriteLine(s.inds)
+                    sw.WriteLine(s.flowdir)
+                    sw.WriteLine(s.fan(0))
+                    sw.WriteLine(s.freq(0))
+                    sw.WriteLine(s.freq(0))
+                Case "CRAC"
+                    Dim c As crack = crackObject(Crac_id)
+                    sw = defWriter(use_dir & "\CRAC.def", "CRAC", 9)
+                    sw.WriteLine(c.cracLibType)
+                    sw.WriteLine(c.cracLib)
+                    sw.WriteLine(c.heattype.met)
+                    sw.WriteLine(c.loc)
+                    sw.WriteLine(c.XPos.ToString(p))
+                    sw.WriteLine(c.YPos.ToString(p))
+                    sw.WriteLine(c.Len.ToString(p))
+                    sw.WriteLine(c.Wid.ToString(p))
+                    sw.WriteLine(c.Hgh.ToString(p))
+                    sw.WriteLine(c.Xunit)
+                    sw.WriteLine(c.Yunit)
+                    sw.WriteLine(c.lenUnit)
+                    sw.WriteLine(c.widUnit)
+                    sw.WriteLine(c.hghUnit)
+                    sw.WriteLine(c.CrackStatus)
+                    sw.WriteLine(CInt(IIf(c.turningVane, CheckState.Checked, CheckState.Unchecked)))
+                    sw.WriteLine(c.FlowType)
+                    sw.WriteLine(c.Frontflowdir)
+                    If c.turningVane Then
+                        sw.WriteLine(curvedDirInput.Items.Count)
+                        For i = 0 To curvedDirInput.Items.Count - 1
+                            sw.WriteLine(curvedDirInput.Items(i))
+                        Next
+                        sw.WriteLine(c.FlowDirection)
+                    End If
+                    sw.WriteLine(c.airFlow.ToString(p))
+                    sw.WriteLine(c.airFlowUnit)
+                    sw.WriteLine(c.ccSpec)
+                    sw.WriteLine(c.heatRejec.ToString(p))
+                    sw.WriteLine(c.heatRejecUnit)
+                    sw.WriteLine(c.tempDrop.ToString(p))
+                    sw.WriteLine(c.tempDropUnit)
+                    sw.WriteLine(c.supTemp.ToString(p))
+                    sw.WriteLine(c.supTempUnit)
+                    sw.WriteLine(c.pCurve.num)
+                    sw.WriteLine(c.pCurve.flowRate.ToString(p))
+                    sw.WriteLine(c.pCurve.flowRateUnit)
+                    sw.WriteLine(c.pCurve.method)
+                    defWriteCurveTail(sw, c.pCurve, p)
+                    sw.WriteLine(c.inl.num)
+                    sw.WriteLine(c.inl.len.ToString(p))
+                    sw.WriteLine(c.inl.wid.ToString(p))
+                    sw.WriteLine(c.inl.lunit)
+                    sw.WriteLine(c.inl.wunit)
+                    For i = 0 To c.inl.num - 1
+                        sw.WriteLine(c.inl.offx(i).ToString(p))
+                        sw.WriteLine(c.inl.offxu(i))
+                        sw.WriteLine(c.inl.offz(i).ToString(p))
+                        sw.WriteLine(c.inl.offzu(i))
+                    Next
+                    sw.WriteLine(c.out.num)
+                    sw.WriteLine(c.out.len.ToString(p))
+                    sw.WriteLine(c.out.wid.ToString(p))
+                    sw.WriteLine(c.out.lunit)
+                    sw.WriteLine(c.out.wunit)
+                    For i = 0 To c.out.num - 1
+                        sw.WriteLine(c.out.offx(i).ToString(p))
+                        sw.WriteLine(c.out.offxu(i))
+                        sw.WriteLine(c.out.offz(i).ToString(p))
+                        sw.WriteLine(c.out.offzu(i))
+                    Next
+                    sw.WriteLine(c.color.ToArgb())
+                    sw.WriteLine(c.libcool)
+                    sw.WriteLine(c.libtempdrop)
+                    sw.WriteLine(c.libperform)
+                    sw.WriteLine(c.libsuptemp)
+                    sw.WriteLine(CracSpeciModule.libcool)
+                    sw.WriteLine(CracSpeciModule.libtempdrop)
+                    sw.WriteLine(CracSpeciModule.libsuptemp)
+                Case "CABLE CUTOUT"
+                    Dim c As Cable = cableObject(Cable_id)
+                    sw = defWriter(use_dir & "\Cable.def", "Cable Cutout", 9)
+                    sw.WriteLine(c.len.ToString(p))
+                    sw.WriteLine(c.wid.ToString(p))
+                    sw.WriteLine(c.x.ToString(p))
+                    sw.WriteLine(c.z.ToString(p))
+                    sw.WriteLine(c.lenunit)
+                    sw.WriteLine(c.widunit)
+                    sw.WriteLine(c.xunit)
+                    sw.WriteLine(c.zunit)
+                    sw.WriteLine(c.openunit)
+                    sw.WriteLine(c.open.ToString(p))
+                    sw.WriteLine(c.clr.ToArgb())
+                Case "GRILL"
+                    Dim g As Gril = grilobject(Gril_id)
+                    sw = defWriter(use_dir & "\Grill.def", "Grill", 12)
+                    sw.WriteLine(g.len.ToString(p))
+                    sw.WriteLine(g.wid.ToString(p))
+                    sw.WriteLine(g.lunit)
+                    sw.WriteLine(g.wunit)
+                    sw.WriteLine(g.perOpenArea.ToString(p))
+                    sw.WriteLine(g.color.ToArgb())
+                Case "ROW OF RACK"
+                    Dim r As Rack = rackObject(Rack_id)
+                    sw = defWriter(use_dir & "\Rack.def", "Row of Racks", 8)
+                    sw.WriteLine(r.rackAlign)
+                    sw.WriteLine(r.num)
+                    sw.WriteLine(createCableUnderRack.Checked)
+                    sw.WriteLine(CDbl(createPerofRackFlow.Text).ToString(p))
+                    sw.WriteLine(createPerofRackFlowunit.SelectedIndex)
+                    sw.WriteLine(r.flowRate(0).ToString(p))
+                    sw.WriteLine(r.flowRateUnit(0))
+                    sw.WriteLine(r.length.ToString(p))
+                    sw.WriteLine(r.width.ToString(p))
+                    sw.WriteLine(r.height.ToString(p))
+                    sw.WriteLine(r.xPos.ToString(p))
+                    sw.WriteLine(r.zPos.ToString(p))
+                    sw.WriteLine(r.lunit)
+                    sw.WriteLine(r.wunit)
+                    sw.WriteLine(r.hunit)
+                    sw.WriteLine(r.xunit)
+                    sw.WriteLine(r.zunit)
+                    sw.WriteLine(r.flowDir)
+                    sw.WriteLine(CInt(IIf(r.inds, CheckState.Checked, CheckState.Unchecked)))
+                    sw.WriteLine(r.type)
+                    sw.WriteLine(r.thermalCond)
+                    sw.WriteLine(r.heatload(0).ToString(p))
+                    sw.WriteLine(r.heatloadunit(0))
+                    sw.WriteLine(r.expectrise(0).ToString(p))
+                    sw.WriteLine(r.expectriseunit(0))
+                    sw.WriteLine(r.tempRise(0).ToString(p))
+                    sw.WriteLine(r.tempRiseunit(0))
+                    sw.WriteLine(r.color.ToArgb())
+                    sw.WriteLine(r.make)
+                    sw.WriteLine(r.model)
+                    sw.WriteLine(r.VED)
+                    sw.WriteLine(r.VEDLength)
+                    sw.WriteLine(r.VEDLengthunit)
+                    sw.WriteLine(r.lid)
+                    sw.WriteLine(r.lidU)
+                    sw.WriteLine(r.wid)
+                    sw.WriteLine(r.widU)
+                    sw.WriteLine(r.hid)
+                    sw.WriteLine(r.hidU)
+                    sw.WriteLine(r.cable.num)
+                    sw.WriteLine(r.cable.indCable)
+                    sw.WriteLine(r.cable.lcu)
+                    sw.WriteLine(r.cable.wcu)
+                    For i = 0 To r.cable.num - 1
+                        sw.WriteLine(r.cable.cable(i))
+                        sw.WriteLine(r.cable.perflow(i).ToString(p))
+                        sw.WriteLine(r.cable.lofcab(i).ToString(p))
+                        sw.WriteLine(r.cable.wofcab(i).ToString(p))
+                    Next
+                Case "VENT TILES"
+                    Dim t As Tile = tileobject(Tile_id)
+                    sw = defWriter(use_dir & "\Tile.def", "Vent Tiles", 8)
+                    sw.WriteLine(t.align)
+                    sw.WriteLine(t.num)
+                    sw.WriteLine(t.xdist.ToString(p))
+                    sw.WriteLine(t.zdist.ToString(p))
+                    sw.WriteLine(t.xunit)
+                    sw.WriteLine(t.zunit)
+                    sw.WriteLine(CInt(IIf(t.inds, CheckState.Checked, CheckState.Unchecked)))
+                    sw.WriteLine(t.perOpenArea(0))
+                    sw.WriteLine(t.perOpenAreaUnit(0))
+                    sw.WriteLine(t.color.ToArgb())
+                Case "BLOCK"
+                    Dim b As block = blockObject(Block_id)
+                    sw = defWriter(use_dir & "\Block.def", "Block", 8)
+                    sw.WriteLine(b.loc)
+                    sw.WriteLine(b.type)
+                    sw.WriteLine(b.new_loc)
+                    If b.type = 0 Then
+                        sw.WriteLine(b.cub.length.ToString(p))
+                        sw.WriteLine(b.cub.width.ToString(p))
+                        sw.WriteLine(b.cub.height.ToString(p))
+                        sw.WriteLine(b.cub.Xdist.ToString(p))
+                        sw.WriteLine(b.cub.Ydist.ToString(p))
+                        sw.WriteLine(b.cub.Zdist.ToString(p))
+                        sw.WriteLine(b.cub.lUnit)
+                        sw.WriteLine(b.cub.wUnit)
+                        sw.WriteLine(b.cub.hUnit)
+                        sw.WriteLine(b.cub.xUnit)
+                        sw.WriteLine(b.cub.yunit)
+                        sw.WriteLine(b.cub.zUnit)
+                    ElseIf b.type = 1 Then
+                        sw.WriteLine(b.cyl.vert)
+                        If Not b.cyl.vert Then sw.WriteLine(b.cyl.plane)
+                        If b.cyl.vert Or b.cyl.plane = 0 Or b.cyl.plane = 1 Then
+                            ' Vertical cylinders and both horizontal planes share the same ten lines.
+                            If b.cyl.vert Then sw.WriteLine(b.cyl.height.ToString(p))
+                            sw.WriteLine(b.cyl.Xcent.ToString(p))
+                            sw.WriteLine(b.cyl.Ycent.ToString(p))
+                            sw.WriteLine(b.cyl.zcent.ToString(p))
+                            sw.WriteLine(b.cyl.Rad.ToString(p))
+                            If Not b.cyl.vert Then sw.WriteLine(b.cyl.height.ToString(p))
+                            If b.cyl.vert Then sw.WriteLine(b.cyl.hUnit)
+                            sw.WriteLine(b.cyl.xUnit)
+                            sw.WriteLine(b.cyl.yUnit)
+                            sw.WriteLine(b.cyl.zunit)
+                            sw.WriteLine(b.cyl.rUnit)
+                            If Not b.cyl.vert Then sw.WriteLine(b.cyl.hUnit)
+                        End If
+                    ElseIf b.type = 2 Then
+                        sw.WriteLine(b.poly.type)
+                        If b.poly.type = 0 Then
+                            sw.WriteLine(True)
+                            sw.WriteLine(b.poly.reg.num)
+                            sw.WriteLine(b.poly.reg.height.ToString(p))
+                            sw.WriteLine(b.poly.reg.length.ToString(p))
+                            sw.WriteLine(b.poly.reg.startX.ToString(p))
+                            sw.WriteLine(b.poly.reg.StartY.ToString(p))
+                            sw.WriteLine(b.poly.reg.startz.ToString(p))
+                            sw.WriteLine(b.poly.reg.sXUnit)
+                            sw.WriteLine(b.poly.reg.sYUnit)
+                            sw.WriteLine(b.poly.reg.sZUnit)
+                            sw.WriteLine(b.poly.reg.hUnit)
+                            sw.WriteLine(b.poly.reg.lUnit)
+                        ElseIf b.poly.type = 1 Then
+                            sw.WriteLine(True)
+                            sw.WriteLine(b.poly.irreg.height.ToString(p))
+                            sw.WriteLine(b.poly.irreg.hunit)
+                            sw.WriteLine(b.poly.irreg.num)
+                            For i = 0 To b.poly.irreg.num - 1
+                                sw.WriteLine("Vertex" & (i + 1))
+                                sw.WriteLine(b.poly.irreg.vert(i).x.ToString(p))
+                                sw.WriteLine(b.poly.irreg.vert(i).y.ToString(p))
+                                sw.WriteLine(b.poly.irreg.vert(i).z.ToString(p))
+                                sw.WriteLine(b.poly.irreg.vert(i).xunit)
+                                sw.WriteLine(b.poly.irreg.vert(i).yunit)
+                                sw.WriteLine(b.poly.irreg.vert(i).zunit)
+                            Next
+                        End If
+                    End If
+                    sw.WriteLine(b.heat.ToString(p))
+                    sw.WriteLine(b.heatUnit)
+                    sw.WriteLine(b.flowUnit)
+                    sw.WriteLine(b.flow.ToString(p))
+                    sw.WriteLine(b.color.ToArgb())
+                Case "BAFFLE"
+                    Dim b As BaffleVO = arlBaffleObject(Baffle_id)
+                    sw = defWriter(use_dir & "\Baffle.def", "Baffle", 8)
+                    sw.WriteLine(b.loc)
+                    sw.WriteLine(b.plane)
+                    sw.WriteLine(b.SxUnit)
+                    sw.WriteLine(b.ExUnit)
+                    sw.WriteLine(b.SyUnit)
+                    sw.WriteLine(b.EyUnit)
+                    sw.WriteLine(b.SzUnit)
+                    sw.WriteLine(b.EzUnit)
+                    sw.WriteLine(CDbl(b.Sx).ToString(p))
+                    sw.WriteLine(CDbl(b.Ex).ToString(p))
+                    sw.WriteLine(CDbl(b.Sy).ToString(p))
+                    sw.WriteLine(CDbl(b.Ey).ToString(p))
+                    sw.WriteLine(CDbl(b.Sz).ToString(p))
+                    sw.WriteLine(CDbl(b.Ez).ToString(p))
+                    sw.WriteLine(baffle_len.ToString(p))
+                    sw.WriteLine(baffle_wid.ToString(p))
+                    sw.WriteLine(CInt(IIf(b.allowFlow, CheckState.Checked, CheckState.Unchecked)))
+                    sw.WriteLine(CDbl(b.percentOpenArea).ToString(p))
+                    sw.WriteLine(b.POAUnit)
+                    sw.WriteLine(b.color.ToArgb())
+            End Select
+        Catch ex As Exception
+            MsgBox("Could not save the default: " & ex.Message, MsgBoxStyle.Exclamation, "CoolSim")
+        Finally
+            If Not sw Is Nothing Then sw.Close()
+        End Try
+    End Sub
+
+    ' Opens a .def file for writing and fills the header lines its reader skips.
+    Private Function defWriter(ByVal file As String, ByVal what As String, ByVal headerLines As Integer) As StreamWriter
+        Dim sw As New StreamWriter(file, False)
+        sw.WriteLine("************************************************************************")
+        sw.WriteLine(("********************CoolSim Version " & getVersionString()).PadRight(72, "*"c))
+        sw.WriteLine("************************************************************************")
+        sw.WriteLine("************************************************************************")
+        sw.WriteLine("*******This File is software generated, so do not edit this file*******")
+        sw.WriteLine("************************************************************************")
+        sw.WriteLine(("*************************DEFAULTS for " & what.ToUpper()).PadRight(72, "*"c))
+        For i As Integer = 8 To headerLines
+            sw.WriteLine("************************************************************************")
+        Next
+        Return sw
+    End Function
+
+    ' The performance curve lines that CRAC.def and SupCool.Def share after their first four.
+    Private Sub defWriteCurveTail(ByVal sw As StreamWriter, ByVal pc As PerformCurve, ByVal p As System.Globalization.NumberFormatInfo)
+        sw.WriteLine(pc.tstat.ToString(p))
+        sw.WriteLine(pc.tstatu)
+        sw.WriteLine(pc.retu)
+        sw.WriteLine(pc.tempu)
+        sw.WriteLine(pc.dropu)
+        sw.WriteLine(pc.heatu)
+        For i As Integer = 0 To pc.num - 1
+            sw.WriteLine(pc.data1(i).ToString(p))
+            sw.WriteLine(pc.data2(i).ToString(p))
+            sw.WriteLine(pc.data3(i).ToString(p))
+            sw.WriteLine(pc.data4(i).ToString(p))
+            sw.WriteLine(pc.data5(i).ToString(p))
+            sw.WriteLine(pc.atu(i))
+            sw.WriteLine(pc.hru(i))
+            sw.WriteLine(pc.stu(i))
+            sw.WriteLine(pc.tdu(i))
+        Next
+    End Sub
 #End Region
 
 End Class

@@ -27,7 +27,7 @@ Partial Public Class MainWindow
     '+     Main Function To Save the Entire contains of the Main Screen.	 +/
     '+     It Basically Write the Global Variable and Its Associates		 +/
     '+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++/
-    Public Sub SaveTheDtc()
+    Public Sub SaveTheDtc(Optional ByVal target As String = "")
         ' Numbers passed through Convert.ToString with Info always use a dot, whatever the
         ' machine's regional settings. For example, 2.5 is written as "2.5" and never as "2,5".
         Dim Info As New System.Globalization.NumberFormatInfo()
@@ -36,9 +36,11 @@ Partial Public Class MainWindow
         Dim ssads As String = Directory.GetCurrentDirectory()
         ssads = ssads & "\GDS_Scratch"
         ssads = scratch_dir
-        ' The undo counter is the file name prefix. For example, undo_count 3 writes "3dtcscr.dtc"
+        ' Without a target (a saved model's .dtc), the undo counter is the file name prefix. For
+        ' example, undo_count 3 writes "3dtcscr.dtc"
         ' in scratch_dir. FileMode.Create replaces any existing file with the same number.
-        Dim fs_dtc As New FileStream(ssads & "\" & undo_count.ToString & "dtcscr.dtc", FileMode.Create)
+        If target = "" Then target = ssads & "\" & undo_count.ToString & "dtcscr.dtc"
+        Dim fs_dtc As New FileStream(target, FileMode.Create)
         Dim sr_dtc As New StreamWriter(fs_dtc)
         ' The file has no field names. Every value is identified only by its position, so the
         ' order of the WriteLine calls below is the file layout. Inserting, removing or reordering

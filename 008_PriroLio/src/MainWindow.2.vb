@@ -1858,6 +1858,8 @@ Partial Public Class MainWindow
         old_zoom = 1.0
         new_zoom = 1.0
         Dim filList() As String
+        ' SaveTheScratch sets scratch_dir and makes the folder; the files it writes are cleared here.
+        SaveTheScratch()
         ' Every file directly in scratch_dir is deleted. Subfolders are left. undo_level and
         ' undo_count are reset right after.
         filList = System.IO.Directory.GetFiles(scratch_dir)

@@ -434,6 +434,7 @@ Partial Public Class MainWindow
         Me.Label249 = New System.Windows.Forms.Label()
         Me.DesignSurface2 = New GraphicObjects.DesignSurface()
         Me.TabPage3D = New System.Windows.Forms.TabPage()
+        Me.TabControlView = New System.Windows.Forms.TabControl()
         Me.modetypePanel.SuspendLayout()
         Me.creategroupBox.SuspendLayout()
         Me.createPanel.SuspendLayout()

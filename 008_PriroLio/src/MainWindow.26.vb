@@ -164,6 +164,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub openMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles openMenu.Click
+        OLD_openMenu_Click(sender, e)
     End Sub
 
     Private Sub editbafflestartXUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editbafflestartXUnit.SelectedIndexChanged

@@ -61,6 +61,7 @@ Partial Public Class MainWindow
         ' The new document joins the package before the dialog opens. m_NoUpdates is cleared only
         ' at the end of this method, after a load that reached the success message.
         m_coolSimCommDoc = New CoolSimDoc 
+        If m_currentPackage Is Nothing Then m_currentPackage = New CoolSimPackage
         m_currentPackage.Add(m_coolSimCommDoc)
         m_NoUpdates = True
         With OpenFilename
@@ -237,6 +238,7 @@ Partial Public Class MainWindow
                     DesignSurface1.LoadFromFile(t1fileName)
                     FileOpenFlag = 1   'to prevent the text to polygon conversions
                     RestoreDefaultToAdvPostProPara()
+                    tRetVal = read2file(Nothing)
                     If tRetVal = False Then
                         MsgBox("File failed to load.", MsgBoxStyle.Critical)
                         Return

@@ -966,6 +966,17 @@ Partial Public Class MainWindow
         Me.TabPage3D.Text = "3D View"
         Me.TabPage3D.UseVisualStyleBackColor = True
         '
+        'TabControlView
+        '
+        Me.TabControlView.Alignment = System.Windows.Forms.TabAlignment.Bottom
+        Me.TabControlView.Controls.Add(Me.TabPageLayout)
+        Me.TabControlView.Controls.Add(Me.TabPage3D)
+        Me.TabControlView.Location = New System.Drawing.Point(304, 32)
+        Me.TabControlView.Name = "TabControlView"
+        Me.TabControlView.SelectedIndex = 0
+        Me.TabControlView.Size = New System.Drawing.Size(805, 808)
+        Me.TabControlView.TabIndex = 110
+        '
         'MainWindow
         '
         Me.BackColor = System.Drawing.SystemColors.Control
@@ -980,6 +991,7 @@ Partial Public Class MainWindow
         Me.Controls.Add(Me.modePanel)
         Me.Controls.Add(Me.runPanel)
         Me.Controls.Add(Me.createPanel)
+        Me.Controls.Add(Me.TabControlView)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Menu = Me.MainMenu1
         Me.Name = "MainWindow"

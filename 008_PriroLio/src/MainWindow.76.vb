@@ -57,8 +57,7 @@ Partial Public Class MainWindow
 
         DesignSurface1.SaveToFile(FILE_NAME2)
         If Not run2 Then
-
-
+            SaveTheDtc(f2name)
         End If
         ' Cleared whether or not it was set.
         run2 = False

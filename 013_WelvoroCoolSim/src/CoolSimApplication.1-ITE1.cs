@@ -522,7 +522,7 @@ namespace Welvoro.CoolSim
 		public virtual IDataSystem CreateDataStoreSystem(ICommContext context)
 		{
 			IApplicationComm obj = context.CurrentApplication;
-			IDataSystem item = new CoolSimDataSystem
+			IDataSystem item = new DataSystem
 			{
 				Name = "DataStore"
 			};

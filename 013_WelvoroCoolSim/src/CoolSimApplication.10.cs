@@ -1,10 +1,8 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Context.Actions.Extensions;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Gui.Extensions;
-using Welvoro.Comm.Utilities;
 using Welvoro.CoolSim.Actions;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.StateAppliers;

@@ -4,7 +4,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Expressions;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Graphics;
@@ -12,9 +11,7 @@ using Welvoro.Comm.Graphics.Commands;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Serialization;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.UnitsManager;
 using Welvoro.CoolSim.Commands;
 using Welvoro.CoolSim.Extensions;
 using System;
@@ -44,7 +41,7 @@ public partial class CoolSimApplication
             Name = "MessageTable",
             SortBy = "EventDate",
             SortAsc = false,
-            Dock = Welvoro.Comm.Specs.AlignmentTypes.LeftTopRightBottom,
+            Dock = Welvoro.Comm.Specs.AlignmentTypes.AnchorFill,
         };
 
         string messageViewPath = @"$(CurrentApplication)/Dialogs/[0]/CommonDialogs/MessageView";
@@ -84,7 +81,7 @@ public partial class CoolSimApplication
         {
             Name = "Reports Panel",
             Label = "Reports",
-            Dock = Welvoro.Comm.Specs.AlignmentTypes.LeftTopRightBottom,
+            Dock = Welvoro.Comm.Specs.AlignmentTypes.AnchorFill,
         };
         reportsTabs.Add(NewReportsBrowser());
         linkRoot.Add(reportsTabs);
@@ -101,7 +98,7 @@ public partial class CoolSimApplication
         WebBrowserViewSpec reportsBrowser = new()
         {
             Name = "Reports Browser",
-            Dock = Welvoro.Comm.Specs.AlignmentTypes.LeftTopRightBottom,
+            Dock = Welvoro.Comm.Specs.AlignmentTypes.AnchorFill,
         };
 
         // The browser starts on a blank address, and BlankHtml supplies the placeholder page that
@@ -176,7 +173,7 @@ public partial class CoolSimApplication
             {
                 Left = new ExpressionValue()
                 {
-                    ValueType = ValueRenderType.Variable,
+                    ValueType = ValueRenderType.VariableReplacementOnly,
                     Value = "$(CommandName)"
                 },
                 Right = new ExpressionValue()
@@ -188,7 +185,7 @@ public partial class CoolSimApplication
             {
                 Left = new ExpressionValue()
                 {
-                    ValueType = ValueRenderType.Variable,
+                    ValueType = ValueRenderType.VariableReplacementOnly,
                     Value = "$(Caller)"
                 },
                 Right = new ExpressionValue()

@@ -384,8 +384,8 @@ namespace Welvoro.CoolSim
                     while (!isOptionValid)
                     {
 
-                        IStandardFormView saveChangesDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save changes to \"" + package.Name + "\" before closing?", "Confirm Close", StandardFormType.Dialog, StandardFormSizeType.Small, StandardFormPositionType.CentreParent, "");
-                        saveChangesDialog.FormButtonType = StandardFormButtonType.CustomOne;
+                        IStandardFormView saveChangesDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save changes to \"" + package.Name + "\" before closing?", "Confirm Close", StandardFormType.NoIcon, StandardFormSizeType.Small, StandardFormPositionType.ApplicationCentered, "");
+                        saveChangesDialog.FormButtonType = StandardFormButtonType.Button1Button2Button3;
                         saveChangesDialog.ButtonLabels = "Save,Don't Save,Cancel";
                         saveChangesDialog.IsTopMost = true;
                         IContainerComm results = ((Comm.Gui.ViewSpecs.ApplicationViewSpec)this.AppSpec).OpenDialog(saveChangesDialog, context);
@@ -462,7 +462,7 @@ namespace Welvoro.CoolSim
                 // catch.
                 m_appSpec.StorePreferences(context);
                 Dictionary<string, object> data = new Dictionary<string, object>();
-                CommandEventArgs args = new CommandEventArgs("Application.Shutdown", CommUtilities.BuildTarget(this, "Application.Shutdown", this.Session.CurrentContext), m_appGuiSystem.CurrentContext, data, "");
+                CommandEventArgs args = new CommandEventArgs("Application.Shutdown", CommUtilities.BuildTarget(this, "Application.Shutdown", this.Session.CurrentContext), m_appGuiSystem.CurrentContext, data, "", CommandMode.Targeted);
                 ((Welvoro.Comm.Commands.IBasicCommandHandler)m_appGuiSystem).RaiseEvent(this, args);
                 // The handler is detached before subsystems close so that nothing removed or added
                 // during shutdown calls back into the container handler.
@@ -473,7 +473,7 @@ namespace Welvoro.CoolSim
                 // more than one copy running, the shared server is left alone and the method
                 // returns early, which also skips closing the subsystems below; the message system
                 // and base close-out still run after the try block.
-                int numOfCoolSimIns = Process.GetProcessesByName(Path.GetFileNameWithoutExtension(Assembly.GetEntryAssembly().Location)).Length;
+                int numOfCoolSimIns = Process.GetProcessesByName(System.IO.Path.GetFileNameWithoutExtension(Assembly.GetEntryAssembly().Location)).Length;
                 if(IsServerRunning)
                 {
                     if(numOfCoolSimIns == 1)
@@ -531,7 +531,7 @@ namespace Welvoro.CoolSim
             // the base lookup is used.
             if (!String.IsNullOrEmpty(Environment.GetEnvironmentVariable("COOLSIM_RESOURCE_DIR")))
             {
-                string path = Environment.GetEnvironmentVariable("COOLSIM_RESOURCE_DIR") + Path.DirectorySeparatorChar + name;
+                string path = Environment.GetEnvironmentVariable("COOLSIM_RESOURCE_DIR") + System.IO.Path.DirectorySeparatorChar + name;
                 if (File.Exists(path))
                 {
                     return File.Open(path, FileMode.Open);
@@ -568,7 +568,7 @@ namespace Welvoro.CoolSim
                 }
                 if (String.IsNullOrEmpty(workingDir))
                 {
-                    workingDir = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + Path.DirectorySeparatorChar + productName;
+                    workingDir = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + System.IO.Path.DirectorySeparatorChar + productName;
                 }
                 if (!System.IO.Directory.Exists(workingDir))
                 {

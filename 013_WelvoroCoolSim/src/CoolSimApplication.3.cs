@@ -15,17 +15,9 @@ using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSimRSFLib;
 using Welvoro.Comm.Gui;
-using System.Windows.Forms.Integration;
-using Welvoro.Comm.Gui.Wpf.Controls;
-using Welvoro.Comm.Gui.Wpf.ViewSpecs;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Graphics.A3D;
-using Welvoro.Comm.Graphics.A3D.Optimization;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Gui.Wpf;
-using Welvoro.Comm.Gui.Wpf.Graphics;
 using System.Net;
-using Welvoro.CoolSim.Comms.Graphics.ViewSpecs;
 
 namespace Welvoro.CoolSim
 {
@@ -51,7 +43,7 @@ namespace Welvoro.CoolSim
                     "Python scripting has been removed, so " + path + " was not run. " +
                     "A -run script is now a .dll with a public static Run(ICommContext).", c);
             }
-            var runMethodInfo = Assembly.LoadFrom(Path.GetFullPath(path)).GetExportedTypes()
+            var runMethodInfo = Assembly.LoadFrom(System.IO.Path.GetFullPath(path)).GetExportedTypes()
                 .Select(t => t.GetMethod("Run", BindingFlags.Public | BindingFlags.Static, null, new Type[] { typeof(ICommContext) }, null))
                 .Where(m => m != null)
                 .Single();

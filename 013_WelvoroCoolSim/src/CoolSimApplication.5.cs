@@ -97,9 +97,9 @@ namespace Welvoro.CoolSim
 
             // Tab and graphics view both dock to Fill plus Top, so the design view takes up the
             // page.
-            var mainTab = new TabViewSpec() { Name = "Design", Label = "Design", Dock = AlignmentTypes.Fill|AlignmentTypes.Top};
+            var mainTab = new TabViewSpec() { Name = "Design", Label = "Design", Dock = AlignmentTypes.DockFill};
             a_graphicsPage.Add(mainTab);
-            var mainGraphics = new CoolSimGraphicsWinManViewSpec() { Name = "Main Graphics", Dock = AlignmentTypes.Fill | AlignmentTypes.Top };
+            var mainGraphics = new CoolSimGraphicsWinManViewSpec() { Name = "Main Graphics", Dock = AlignmentTypes.DockFill };
             mainTab.Add(mainGraphics);
 
             return graphicsSystem;

@@ -9,7 +9,6 @@ using Welvoro.Comm.Gui.ViewSpecGroups;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Gui.Workflows;
 using Welvoro.Comm.Base;
 using System;
 using System.Text;
@@ -55,7 +54,7 @@ namespace Welvoro.CoolSim
             #region SaveControl
             FileDialogViewSpec saveControlFileDialog = new FileDialogViewSpec()
             {
-                DialogType = FileDialogType.Save,
+                DialogType = FileDialogType.SaveFile,
                 DataPath = "$(CurrentPackage)",
                 Filter = "CoolSim Package|*.csp",
                 Label = "Save Project"
@@ -73,7 +72,7 @@ namespace Welvoro.CoolSim
             #region SaveAsControl
             FileDialogViewSpec saveAsControlFileDialog = new FileDialogViewSpec()
             {
-                DialogType = FileDialogType.Save,
+                DialogType = FileDialogType.SaveFile,
                 DataPath = "$(CurrentPackage)",
                 Filter = "CoolSim Package|*.csp",
                 Label = "Save Project As"
@@ -91,7 +90,7 @@ namespace Welvoro.CoolSim
             #region OpenControl
             FileDialogViewSpec openControlFileDialog = new FileDialogViewSpec()
             {
-                DialogType = FileDialogType.Open,
+                DialogType = FileDialogType.OpenFile,
                 DataPath = "$(CurrentPackage)",
                 Filter = "CoolSim Package|*.csp",
                 Label = "Open Project"
@@ -124,7 +123,7 @@ namespace Welvoro.CoolSim
             #region Import
             FileDialogViewSpec importControlFileDialog = new FileDialogViewSpec()
             {
-                DialogType = FileDialogType.Open,
+                DialogType = FileDialogType.OpenFile,
                 DataPath = "$(CurrentPackage)",
                 Filter = "CoolSim Legacy|*.dtc",
                 Label = "Import Legacy Project"
@@ -157,7 +156,7 @@ namespace Welvoro.CoolSim
             // current export object rather than the package, unlike the project dialogs.
             FileDialogViewSpec exportControlFileDialog = new FileDialogViewSpec()
             {
-                DialogType = FileDialogType.Save,
+                DialogType = FileDialogType.SaveFile,
                 ChosenExt = "cso",
                 DataPath = "$(CurrentExportObject)",
                 Filter = "CoolSim Objects|*.cso",
@@ -191,7 +190,7 @@ namespace Welvoro.CoolSim
             // needs matching support in that command.
             FileDialogViewSpec snapControlFileDialog = new FileDialogViewSpec()
             {
-                DialogType = FileDialogType.Save,
+                DialogType = FileDialogType.SaveFile,
                 Label = "Save Screen as Image",
                 FileName = "CoolSimScreen",
                 DataPath = "$(CurrentPackage)",
@@ -300,9 +299,9 @@ namespace Welvoro.CoolSim
             {
                 Label = "Choose Library",
                 Name = "LibraryPicker",
-                FormType = StandardFormType.OkCancel,
+                FormType = StandardFormType.Question,
                 FormSizeType = StandardFormSizeType.Large,
-                FormButtonType = StandardFormButtonType.Default
+                FormButtonType = StandardFormButtonType.CancelOk
             };
             commonDialogContainer.Add(libraryPicker);
             #endregion
@@ -311,9 +310,9 @@ namespace Welvoro.CoolSim
             {
                 Label = "Choose Catalog",
                 Name = "CatalogPicker",
-                FormType = StandardFormType.OkCancel,
-                FormSizeType = StandardFormSizeType.MegaLarge,
-                FormButtonType = StandardFormButtonType.Default
+                FormType = StandardFormType.Question,
+                FormSizeType = StandardFormSizeType.Large,
+                FormButtonType = StandardFormButtonType.CancelOk
             };
             commonDialogContainer.Add(catalogPicker);
             #endregion
@@ -326,9 +325,9 @@ namespace Welvoro.CoolSim
                 Label = "View Message",
                 Name = "MessageView",
                 FormSizeType = StandardFormSizeType.Large,
-                FormType = StandardFormType.OkCancel,
+                FormType = StandardFormType.Question,
                 WindowStartCentered = true,
-                FormButtonType = StandardFormButtonType.None
+                FormButtonType = StandardFormButtonType.NoButton
             };
             commonDialogContainer.Add(messageView);
             #endregion

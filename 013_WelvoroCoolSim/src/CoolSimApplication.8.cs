@@ -6,7 +6,6 @@ namespace Welvoro.CoolSim {
     using Welvoro.Comm.Graphics.Commands;
     using Welvoro.Comm.Graphics.Interfaces;
     using Welvoro.Comm.Gui.Actions;
-    using Welvoro.Comm.Gui.Commands;
     using Welvoro.Comm.Gui.Extensions;
     using Welvoro.Comm.Gui.Forms;
     using Welvoro.Comm.Gui.Interfaces;
@@ -14,7 +13,6 @@ namespace Welvoro.CoolSim {
     using Welvoro.Comm.Gui.ViewSpecs;
     using Welvoro.CoolSim.Actions;
     using Welvoro.CoolSim.Commands;
-    using Welvoro.CoolSim.Core;
     using Welvoro.CoolSim.Specs;
     using Welvoro.Graphics.Base;
 
@@ -117,7 +115,7 @@ namespace Welvoro.CoolSim {
             // create action trigger to process debugging keystroke
             ActionMultiKeyStrokeTrigger debugTrigger = new ActionMultiKeyStrokeTrigger();
             debugTrigger.Name = "Debug";
-            debugTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPress;
+            debugTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
             // ListKeyCodes is a comma-separated sequence. Here Ctrl is held while X and then D are
             // pressed. Many of the triggers below begin with X, so each full sequence must stay
             // unique or two triggers will fire on the same keys.
@@ -148,7 +146,7 @@ namespace Welvoro.CoolSim {
             // KeyPress, not KeyDown.
             lineTrigger.Name = "Line";
 
-            lineTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPress;
+            lineTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
             lineTrigger.KeyCode = "L";
 
             lineTrigger.KeyAlt = false;
@@ -169,7 +167,7 @@ namespace Welvoro.CoolSim {
             ActionKeyStrokeTrigger lineEscTrigger = new ActionKeyStrokeTrigger();
             // This trigger has no Name. It is also the only trigger here with all modifiers false
             // apart from Delete, so it fires on a bare Esc press anywhere this spec receives keys.
-            lineEscTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPress;
+            lineEscTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
             lineEscTrigger.KeyCode = "Esc";
 
             lineEscTrigger.KeyAlt = false;
@@ -628,7 +626,7 @@ namespace Welvoro.CoolSim {
 
             // create command to close gaps
             CloseGapsOnSelectedObjectsCommand closeGapsOnPositiveXcommand = new CloseGapsOnSelectedObjectsCommand();
-            closeGapsOnPositiveXcommand.AlongAxis = AxisDirection.Positive_X;
+            closeGapsOnPositiveXcommand.AlongAxis = AxisDirection.X;
             closeGapsOnPositiveXcommand.Name = "CloseGapsOnPositiveXCommand";
 
             // add command to object trigger
@@ -650,7 +648,7 @@ namespace Welvoro.CoolSim {
 
             // create command to close gaps
             CloseGapsOnSelectedObjectsCommand closeGapsOnPositiveYcommand = new CloseGapsOnSelectedObjectsCommand();
-            closeGapsOnPositiveYcommand.AlongAxis = AxisDirection.Positive_Y;
+            closeGapsOnPositiveYcommand.AlongAxis = AxisDirection.Y;
             closeGapsOnPositiveYcommand.Name = "CloseGapsOnPositiveYCommand";
 
             // add command to gaps trigger
@@ -672,7 +670,7 @@ namespace Welvoro.CoolSim {
 
             // create command to close gaps
             CloseGapsOnSelectedObjectsCommand closeGapsOnPositiveZcommand = new CloseGapsOnSelectedObjectsCommand();
-            closeGapsOnPositiveZcommand.AlongAxis = AxisDirection.Positive_Z;
+            closeGapsOnPositiveZcommand.AlongAxis = AxisDirection.Z;
             closeGapsOnPositiveZcommand.Name = "CloseGapsOnPositiveZCommand";
 
             // add command to gaps trigger
@@ -695,7 +693,7 @@ namespace Welvoro.CoolSim {
 
             // create command to close gaps
             CloseGapsOnSelectedObjectsCommand closeGapsOnNegativeXcommand = new CloseGapsOnSelectedObjectsCommand();
-            closeGapsOnNegativeXcommand.AlongAxis = AxisDirection.Negative_X;
+            closeGapsOnNegativeXcommand.AlongAxis = AxisDirection.NegativeX;
             closeGapsOnNegativeXcommand.Name = "CloseGapsOnNegativeXCommand";
 
             // add command to object trigger
@@ -717,7 +715,7 @@ namespace Welvoro.CoolSim {
 
             // create command to close gaps
             CloseGapsOnSelectedObjectsCommand closeGapsOnNegativeYcommand = new CloseGapsOnSelectedObjectsCommand();
-            closeGapsOnNegativeYcommand.AlongAxis = AxisDirection.Negative_Y;
+            closeGapsOnNegativeYcommand.AlongAxis = AxisDirection.NegativeY;
             // This command name uses spaces, unlike its sibling gap commands, which use camel
             // case. Anything matching these names has to allow for both forms.
             closeGapsOnNegativeYcommand.Name = "Close Gaps On Negative Y Command";
@@ -741,7 +739,7 @@ namespace Welvoro.CoolSim {
 
             // create command to close gaps
             CloseGapsOnSelectedObjectsCommand closeGapsOnNegativeZcommand = new CloseGapsOnSelectedObjectsCommand();
-            closeGapsOnNegativeZcommand.AlongAxis = AxisDirection.Negative_Z;
+            closeGapsOnNegativeZcommand.AlongAxis = AxisDirection.NegativeZ;
             closeGapsOnNegativeZcommand.Name = "CloseGapsOnNegativeZCommand";
 
             // add command to gaps trigger
@@ -800,7 +798,7 @@ namespace Welvoro.CoolSim {
             ActionKeyStrokeTrigger copyTrigger = new ActionKeyStrokeTrigger();
             copyTrigger.Name = "Copy";
 
-            copyTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPress;
+            copyTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
             // Copy and paste fire on KeyPress, but duplicate, group and save fire on KeyDown.
             // Changing the event type changes which key events reach the trigger.
             copyTrigger.KeyCode = "C";
@@ -846,7 +844,7 @@ namespace Welvoro.CoolSim {
             ActionKeyStrokeTrigger pasteTrigger = new ActionKeyStrokeTrigger();
             pasteTrigger.Name = "Paste";
 
-            pasteTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPress;
+            pasteTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
             pasteTrigger.KeyCode = "V";
 
             pasteTrigger.KeyAlt = false;
@@ -988,7 +986,7 @@ namespace Welvoro.CoolSim {
             ActionKeyStrokeTrigger undoTrigger = new ActionKeyStrokeTrigger();
             undoTrigger.Name = "Undo";
 
-            undoTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPress;
+            undoTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
             // Ctrl+Z and Ctrl+Y fire on KeyPress, like copy and paste.
             undoTrigger.KeyCode = "Z";
 
@@ -1011,7 +1009,7 @@ namespace Welvoro.CoolSim {
             ActionKeyStrokeTrigger redoTrigger = new ActionKeyStrokeTrigger();
             redoTrigger.Name = "Redo";
 
-            redoTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPress;
+            redoTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
             redoTrigger.KeyCode = "Y";
 
             redoTrigger.KeyAlt = false;

@@ -12,10 +12,8 @@ using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Singletons;
 using Welvoro.Comm.Gui.ViewSpecGroups;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Rsf;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Gui.Resources;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Specs;
 using Welvoro.Graphics.Interfaces;
@@ -142,9 +140,9 @@ namespace Welvoro.CoolSim
             result.Root.Add("CanvasLink", link);
 
             // Add a tabs to display the canvas stuff in the link
-            var tab = new TabViewSpec { Name = "Canvas", Label = "Canvas", Dock = AlignmentTypes.All };
+            var tab = new TabViewSpec { Name = "Canvas", Label = "Canvas", Dock = AlignmentTypes.DockFill };
 
-            var graphicsView = new CSCanvasGraphicsWinManViewSpec { Name = "Canvas Graphics", Dock = AlignmentTypes.All };
+            var graphicsView = new CSCanvasGraphicsWinManViewSpec { Name = "Canvas Graphics", Dock = AlignmentTypes.DockFill };
             tab.Add(graphicsView);
             link.Add(tab);
             return result;
@@ -165,9 +163,9 @@ namespace Welvoro.CoolSim
         /// <param name="context">build context</param>
         public override void BuildSystems(ICommContext context)
         {
-            // Both flags are set together, marking the application as built but not yet opened.
-            // Later steps move the state to Initialized and then to Opened.
-            ApplicationState = ApplicationStateType.Closed | ApplicationStateType.Built;
+            // The application is building its systems; InitializeSystems moves the state on to
+            // InitializingSystemsEnding and then to Running.
+            ApplicationState = ApplicationStateType.BuildingSystems;
 
             // Resource system
             m_resourceSystem = CreateResourceSystem(context);
@@ -223,7 +221,7 @@ namespace Welvoro.CoolSim
         public override void InitializeSystems(ICommContext context)
         {
             // Any failure during startup is recorded in the Messages library instead of being
-            // thrown. In that case ApplicationState never reaches Opened and AddChild is never
+            // thrown. In that case ApplicationState never reaches Running and AddChild is never
             // subscribed.
             try
             {
@@ -353,13 +351,13 @@ namespace Welvoro.CoolSim
                 runScripts(m_scriptsBeforePlay, context);
 
                 // Switch the state to "done initializing"
-                ApplicationState = ApplicationStateType.Initialized;
+                ApplicationState = ApplicationStateType.InitializingSystemsEnding;
 
                 // Add in the (execution containers) systems which access 
                 // microunits and flowsheets, print, etc.
                 NotifyApplicationStatus("Add execution containers system...", context);
 
-                // Execution containers are added only after the state is Initialized and before
+                // Execution containers are added only after the state is InitializingSystemsEnding and before
                 // the main view becomes visible.
                 AddExecutionContainersSystems(context);
 
@@ -396,7 +394,7 @@ namespace Welvoro.CoolSim
                 // subscribes itself to every container child it sees, so nested additions are
                 // reported too.
                 AddChild += container_AddChild;
-                ApplicationState = ApplicationStateType.Opened;
+                ApplicationState = ApplicationStateType.Running;
             }
             catch (Exception ex)
             {
@@ -431,8 +429,8 @@ namespace Welvoro.CoolSim
             // The alert is modal and centred on screen, with only a Close button. It is opened
             // through the main app spec and then activated.
             IStandardFormView dialog = GuiSpecManager.Instance.GetNewAlertDialog(message,
-                title, StandardFormSizeType.Small, StandardFormPositionType.CenterScreen, xtraData);
-            dialog.FormButtonType = StandardFormButtonType.Close;
+                title, StandardFormSizeType.Small, StandardFormPositionType.ScreenCentered, xtraData);
+            dialog.FormButtonType = StandardFormButtonType.CloseOnly;
             dialog.IsModal = true;
             dialog.Visible = true;
             m_appSpec.OpenDialog(dialog, context);
@@ -453,7 +451,7 @@ namespace Welvoro.CoolSim
             displayStartupMessage(context);
 
             // Snapshots in the recycle library resume only once startup is finished.
-            ILibraryComm recycleLibraryComm = context.CurrentApplication.GetRecycleLibrary();
+            RecycleLibrary recycleLibraryComm = context.CurrentApplication.GetRecycleLibrary();
             recycleLibraryComm.ResumeTakingSnapShots(context);
         }
 
@@ -539,7 +537,7 @@ namespace Welvoro.CoolSim
             else if (comm is IGeometryComm)
             {
                 // We need to not run this message until we finish busy
-                if (m_appGuiSystem.IsBusy)
+                if (((ApplicationViewSpec)AppSpec).IsBusy)
                     return;
 
                 var args = new Dictionary<string, object>();
@@ -557,7 +555,7 @@ namespace Welvoro.CoolSim
                     m_appGuiSystem.CurrentContext,
                     args,
                     "",
-                    CommandMode.RunOnlyRemote);
+                    CommandMode.Targeted);
                 m_appGuiSystem.RaiseEvent(comm, eo);
             }
         }
@@ -593,7 +591,7 @@ namespace Welvoro.CoolSim
                     m_appGuiSystem.CurrentContext,
                     args,
                     "",
-                    CommandMode.RunOnlyRemote);
+                    CommandMode.Targeted);
                 m_appGuiSystem.RaiseEvent(this, eo);
             }
         }

@@ -3,7 +3,6 @@ namespace Welvoro.CoolSim
     using System;
     using System.Collections.Generic;
     using System.Linq;
-    using Welvoro.RSFLib.XML;
     using Welvoro.Comm;
     using Welvoro.Comm.Atoms;
     using Welvoro.Comm.Base;
@@ -16,7 +15,6 @@ namespace Welvoro.CoolSim
     using Welvoro.Comm.Extensions;
     using Welvoro.Comm.Graphics;
     using Welvoro.Comm.Graphics.Interfaces;
-    using Welvoro.Comm.Context.States;
     using Welvoro.Graphics.Interfaces;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Graphics.Geometry;
@@ -25,13 +23,7 @@ namespace Welvoro.CoolSim
     using System.ComponentModel;
     using System.Windows.Forms;
     using Welvoro.Comm.Gui.Interfaces;
-    using Welvoro.Comm.Gui.Preferences;
     using Welvoro.CoolSim.Comms;
-    using Welvoro.Comm.Utils.Data;
-    using Welvoro.CoolSim.Comms.Tasks;
-    using Welvoro.CoolSim.Extensions.Compare;
-    using Welvoro.CoolSim.Comms.RackBuilderComms;
-    using Welvoro.Comm.Gui.Tasks;
 
     /// <summary>
     /// Root document comm of a CoolSim model
@@ -93,7 +85,7 @@ namespace Welvoro.CoolSim
         {
             // The container names below are paths, with sub-containers after a dot. They are
             // listed here and built further down in the constructor.
-            base.EditorHandlingHint = EditorHandlingHintType.BaseContainer;
+            base.EditorHandlingHint = EditorHandlingHintType.DefaultHandling;
             this.EditorPropertiesHint = "ModelDescription";
 
             // Local caches are kept per document
@@ -1314,7 +1306,7 @@ namespace Welvoro.CoolSim
         [LaunchableMethod("Graphics")]
         public override IGuiSpec GetNewBaseNode(Dictionary<string, object> data, IStateApplierContainer props, ICommContext context)
         {
-            ICommBase comm = CommFactory.GetComm(this.getNodeType(TreeInfoTypes.SpecificTree));
+            ICommBase comm = CommFactory.GetComm(this.getNodeType(TreeInfoTypes.Data));
 
             return comm as IGuiSpec ?? new NullProxyViewSpec();
         }
@@ -1386,7 +1378,7 @@ namespace Welvoro.CoolSim
         /// <returns></returns>
         protected override string getNodeType(TreeInfoTypes infoType)
         {
-            if (infoType.HasFlag(TreeInfoTypes.SpecificTree))
+            if (infoType.HasFlag(TreeInfoTypes.Data))
                 return "Welvoro.Comm.Gui.ViewSpecs.TreeNodeViewSpec";
             return base.getNodeType(infoType);
         }
@@ -1542,7 +1534,7 @@ namespace Welvoro.CoolSim
             ((ContainerComm)copy).MergeWith
                 (
                 this,
-                MergeTypes.Recursive,
+                MergeTypes.Unknown,
                 new List<string>(),
                 StringUtilities.SplitByComma(this.EditorPropertiesHint),
                 this,

@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using Welvoro.CoolSim.Lib;
 
 namespace Welvoro.CoolSim
 {

@@ -18,7 +18,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.ModelInterface;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim

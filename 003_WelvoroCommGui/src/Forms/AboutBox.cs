@@ -171,7 +171,7 @@ namespace Welvoro.Comm.Gui.Forms
         }
 
         // A logical (96-dpi) measure in the form's device units.
-        private int px(int logical) { return this.LogicalToDeviceUnits(logical); }
+        private int px(int logical) { return DpiUnits.Px(this, logical); }
 
         // The content column top to bottom — logo, the product name and version block, the
         // license agreement (when there's one) — over the footer; the window is that column plus

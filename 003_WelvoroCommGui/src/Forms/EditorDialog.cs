@@ -94,7 +94,7 @@ namespace Welvoro.Comm.Gui.Forms
                 return;
 
             // Eight logical pixels of slack, scaled for DPI; at 150% scaling this becomes 12.
-            int needed = LogicalToDeviceUnits(8);
+            int needed = DpiUnits.Px(this, 8);
             for (int j = 0; j < tabs.TabCount; j++)
                 needed += tabs.GetTabRect(j).Width;
 
@@ -130,7 +130,7 @@ namespace Welvoro.Comm.Gui.Forms
             // the selected page's measured content reach, plus a small margin
             int measured = contentBottom(selected, selected) - selected.AutoScrollPosition.Y;
             if (measured > 0)
-                tallest = Math.Max(tallest, measured + LogicalToDeviceUnits(12));
+                tallest = Math.Max(tallest, measured + DpiUnits.Px(this, 12));
             // Nothing was measurable, so the current height is kept.
             if (tallest <= 0)
                 return;

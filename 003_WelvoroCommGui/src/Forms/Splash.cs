@@ -89,7 +89,7 @@ namespace Welvoro.Comm.Gui.Forms
         }
 
         // The form is laid out in logical pixels and drawn at the screen's DPI.
-        private int S(int px) { return (int)Math.Round(px * DeviceDpi / 96.0); }
+        private int S(int px) { return DpiUnits.Px(this, px); }
 
         /// <summary>
         /// Example at 120 DPI: x 40, y 368, width 670, height 5. Max(2, ...) keeps the bar visible

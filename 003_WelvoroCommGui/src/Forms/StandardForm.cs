@@ -292,7 +292,7 @@ namespace Welvoro.Comm.Gui.Forms
         // window takes the wider of message and footer.
         int footer = m_footer.Padding.Horizontal + m_footer.Buttons.GetPreferredSize(Size.Empty).Width;
         if (m_checkShown)
-          footer += m_dontShowAgain.GetPreferredSize(Size.Empty).Width + LogicalToDeviceUnits(16);
+          footer += m_dontShowAgain.GetPreferredSize(Size.Empty).Width + DpiUnits.Px(this, 16);
 
         width = Math.Max(width, footer);
         height += m_footer.Height;

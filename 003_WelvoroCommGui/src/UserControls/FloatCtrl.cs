@@ -49,8 +49,8 @@ namespace Welvoro.Comm.Gui.UserControls
             m_unitCtrl.OnUnitsChanged += unitCtrl_OnUnitsChanged;
             m_unitCtrl.FittedWidthChanged += (o, e) => m_unitCtrl.Width = m_unitCtrl.FittedWidth;
             Controls.Add(m_row);
-            NumInputs = 1;
             m_row.Controls.Add(m_unitCtrl);
+            NumInputs = 1;
             AutoSize = true;
             AutoSizeMode = AutoSizeMode.GrowAndShrink;
         }

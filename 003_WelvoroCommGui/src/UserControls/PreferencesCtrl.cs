@@ -64,7 +64,7 @@ namespace Welvoro.Comm.Gui.UserControls {
 
             // Set after InitializeComponent so the row height follows the control's DPI rather
             // than a fixed pixel count.
-            m_treeView1.ItemHeight = LogicalToDeviceUnits(RowHeight);
+            m_treeView1.ItemHeight = DpiUnits.Px(this, RowHeight);
             m_treeView1.AfterSelect += new TreeViewEventHandler(m_treeView1_AfterSelect);
             m_treeView1.DrawNode += new DrawTreeNodeEventHandler(drawNode);
 
@@ -236,7 +236,7 @@ namespace Welvoro.Comm.Gui.UserControls {
         // rounded highlight, and the selected row an accent bar. Logical sizes
         // are scaled by the current DPI here.
         private int px(int logical) {
-            return LogicalToDeviceUnits(logical);
+            return DpiUnits.Px(this, logical);
         }
 
         /// <summary>
@@ -400,7 +400,7 @@ namespace Welvoro.Comm.Gui.UserControls {
         // page titles - the node name above the page and the parent above that
         private sealed class PageTitle : Label {
             protected override void OnPaint(PaintEventArgs e) {
-                int inset = LogicalToDeviceUnits(16);
+                int inset = DpiUnits.Px(this, 16);
                 // Inset 16 logical units on each side, clamped to zero width on narrow controls.
                 Rectangle bounds = new Rectangle(inset, 0, Math.Max(0, Width - 2 * inset), Height);
                 TextRenderer.DrawText(e.Graphics, Text, Font, bounds, ForeColor, TextFormatFlags.EndEllipsis | TextFormatFlags.NoPrefix | TextFormatFlags.SingleLine | TextFormatFlags.NoPadding);

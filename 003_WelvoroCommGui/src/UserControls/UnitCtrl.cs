@@ -157,7 +157,7 @@ namespace Welvoro.Comm.Gui.UserControls
         {
           comboWidth = Math.Max(comboWidth, TextRenderer.MeasureText(o.ToString(), this.m_unitsCombo.Font).Width);
         }
-        return comboWidth + SystemInformation.VerticalScrollBarWidth + LogicalToDeviceUnits(8); // combo borders
+        return comboWidth + SystemInformation.VerticalScrollBarWidth + DpiUnits.Px(this, 8); // combo borders
       }
     }
 

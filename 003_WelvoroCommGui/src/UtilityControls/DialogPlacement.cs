@@ -35,7 +35,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
             {
                 Rectangle client = owner.RectangleToScreen(owner.ClientRectangle);
                 // The gap is scaled to the form's DPI.
-                int gap = form.LogicalToDeviceUnits(Margin);
+                int gap = DpiUnits.Px(form, Margin);
                 // Beside the owner's toolbar when the owner is a top-level window and the dialog
                 // fits there, else on the owner's centre.
                 candidate = beside && owner.Owner == null && PlacementGeometry.FitsBeside(client, size)

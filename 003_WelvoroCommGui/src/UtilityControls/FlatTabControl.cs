@@ -46,7 +46,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
                 var pane = FlatTabGeometry.Pane(ClientSize, tabRects(), bottom);
                 // A 6-logical-pixel gap keeps page content clear of the divider; it is 12 device
                 // pixels at 200% scaling.
-                return FlatTabGeometry.Page(pane, bottom, LogicalToDeviceUnits(6));
+                return FlatTabGeometry.Page(pane, bottom, DpiUnits.Px(this, 6));
             }
         }
 
@@ -90,7 +90,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
             {
                 using (var bar = new SolidBrush(accent))
                     graphics.FillRectangle(bar, FlatTabGeometry.AccentBar(tab, bottom,
-                        LogicalToDeviceUnits(2), LogicalToDeviceUnits(4)));
+                        DpiUnits.Px(this, 2), DpiUnits.Px(this, 4)));
             }
 
             var foreground = enabled
@@ -103,7 +103,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
 
             if (selected && Focused && ShowFocusCues)
             {
-                var inset = LogicalToDeviceUnits(3);
+                var inset = DpiUnits.Px(this, 3);
                 ControlPaint.DrawFocusRectangle(graphics, Rectangle.Inflate(tab, -inset, -inset));
             }
         }

@@ -50,7 +50,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
             // An unconstrained or missing width proposal falls back to the current width, with a
             // minimum of 320 logical pixels.
             if (width <= 0 || width >= int.MaxValue / 2)
-                width = Math.Max(Width, LogicalToDeviceUnits(320));
+                width = Math.Max(Width, DpiUnits.Px(this, 320));
 
             return new Size(width, textHeight(width));
         }

@@ -76,7 +76,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
         }
 
         // Layout passes the control's own remembered scale, never the machine default.
-        private int px(int logical) { return LogicalToDeviceUnits(logical); }
+        private int px(int logical) { return DpiUnits.Px(this, logical); }
 
         protected override void OnTextChanged(EventArgs e)
         {

@@ -172,7 +172,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
         /// </summary>
         private int px(int logical)
         {
-            return LogicalToDeviceUnits(logical);
+            return DpiUnits.Px(this, logical);
         }
 
         private int textWidth()

@@ -76,7 +76,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
 
         private int px(int logical)
         {
-            return LogicalToDeviceUnits(logical);
+            return DpiUnits.Px(this, logical);
         }
 
         /// <summary>Icon, heading and detail rectangles, from the top inset.</summary>

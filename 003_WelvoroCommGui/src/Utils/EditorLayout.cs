@@ -191,7 +191,7 @@ namespace Welvoro.Comm.Gui.Utils
         public static void Button(ButtonBase button)
         {
             // Scaled to the control's DPI: 4 at 96 DPI, 6 at 144 DPI.
-            int pad = button.LogicalToDeviceUnits(RowPad);
+            int pad = DpiUnits.Px(button, RowPad);
 
             if (button is CheckBox box)
             {
@@ -200,7 +200,7 @@ namespace Welvoro.Comm.Gui.Utils
                 box.Margin = Padding.Empty;
                 box.Padding = Padding.Empty;
                 // A width of 0 leaves the width free; only the 30-unit row height is enforced.
-                box.MinimumSize = new Size(0, button.LogicalToDeviceUnits(30));
+                box.MinimumSize = new Size(0, DpiUnits.Px(button, 30));
             }
             else if (button is RadioButton)
             {
@@ -208,7 +208,7 @@ namespace Welvoro.Comm.Gui.Utils
                 ((RadioButton)button).CheckAlign = ContentAlignment.MiddleLeft;
                 // Half the pad above and below, rounded down for an odd pad, and 12 units before
                 // the next option on the row.
-                button.Margin = new Padding(0, pad / 2, button.LogicalToDeviceUnits(12), pad / 2);
+                button.Margin = new Padding(0, pad / 2, DpiUnits.Px(button, 12), pad / 2);
             }
             else
             {
@@ -233,7 +233,7 @@ namespace Welvoro.Comm.Gui.Utils
             // A height of 0 leaves the height unlimited; Size.Empty removes both limits once the
             // box has text.
             box.MaximumSize = string.IsNullOrEmpty(box.Text)
-                ? new Size(box.LogicalToDeviceUnits(LineHeight), 0) : Size.Empty;
+                ? new Size(DpiUnits.Px(box, LineHeight), 0) : Size.Empty;
         }
 
         /// <summary>
@@ -242,13 +242,13 @@ namespace Welvoro.Comm.Gui.Utils
         /// </summary>
         public static void PushButton(Button button)
         {
-            int pad = button.LogicalToDeviceUnits(12);
+            int pad = DpiUnits.Px(button, 12);
 
             // The maximum is cleared so auto-sizing can grow the button to long text.
             button.MaximumSize = Size.Empty;
             button.MinimumSize = new Size(
-                button.LogicalToDeviceUnits(SpinnerWidth),
-                button.LogicalToDeviceUnits(28));
+                DpiUnits.Px(button, SpinnerWidth),
+                DpiUnits.Px(button, 28));
             button.Padding = new Padding(pad, 0, pad, 0);
             // GrowAndShrink lets the button shrink back to its minimum size when its text gets
             // shorter.
@@ -430,12 +430,12 @@ namespace Welvoro.Comm.Gui.Utils
                 return;
 
             // Client width less the edge on both sides: 600 at 96 DPI leaves 568.
-            int client = page.ClientSize.Width - 2 * page.LogicalToDeviceUnits(Edge);
+            int client = page.ClientSize.Width - 2 * DpiUnits.Px(page, Edge);
             int label = EditorGeometry.LabelColumn(
                 widest,
                 client,
-                page.LogicalToDeviceUnits(LabelGap),
-                page.LogicalToDeviceUnits(MinimumLabel),
+                DpiUnits.Px(page, LabelGap),
+                DpiUnits.Px(page, MinimumLabel),
                 MaximumLabelShare);
 
             foreach (TableLayoutPanel row in rows)

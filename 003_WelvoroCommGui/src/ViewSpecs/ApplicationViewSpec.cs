@@ -540,7 +540,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // kept.
             if (!prefs.HasPreference("General", Name, context))
             {
-                var sa = (IStateApplierContainer)CreateStateApplier(context, true, false);
+                var sa = (IStateApplierContainer)CreateStateApplier(context, false, true);
                 sa.Name = Name;
                 prefs.AddPreferenceObject("General", sa, false, context);
             }
@@ -634,7 +634,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 
             // Replaces the stored state applier with a new snapshot of the current state.
-            var stateApplier = CreateStateApplier(context, true, false);
+            var stateApplier = CreateStateApplier(context, false, true);
             prefs.AddPreferenceObject("General", stateApplier, true, context);
         }
 

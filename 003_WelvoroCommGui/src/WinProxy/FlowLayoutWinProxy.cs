@@ -59,8 +59,8 @@ namespace Welvoro.Comm.Gui.WinProxy
                     }
                     // Margins are given in logical units and scaled to the device DPI: 4 on top
                     // and bottom and 6 on the right, so at 150% that becomes 6 and 9 pixels.
-                    int pad = c.LogicalToDeviceUnits(4);
-                    c.Margin = new Padding(0, pad, c.LogicalToDeviceUnits(6), pad);
+                    int pad = DpiUnits.Px(c, 4);
+                    c.Margin = new Padding(0, pad, DpiUnits.Px(c, 6), pad);
                 }
             }
         }

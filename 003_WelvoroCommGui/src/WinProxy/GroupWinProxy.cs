@@ -169,13 +169,13 @@ namespace Welvoro.Comm.Gui.WinProxy
     {
       // Spacing is scaled to device units, so at 150% scaling the 12-unit gap becomes 18 pixels
       // and each side of a bordered group gets 9.
-      int gap = m_layout.LogicalToDeviceUnits(SectionSpacing);
+      int gap = DpiUnits.Px(m_layout, SectionSpacing);
       m_layout.Padding = Padding.Empty;
       m_layout.Margin = Padding.Empty;
       if (((GroupViewSpec) ViewSpec).ShowBorder)
       {
         m_group.Margin = new Padding(0, gap / 2, 0, gap / 2); // Left, Top, Right, Bottom. Only includes the spacing.
-        m_group.Padding = new Padding(0, m_group.LogicalToDeviceUnits(6), 0, m_group.LogicalToDeviceUnits(4));
+        m_group.Padding = new Padding(0, DpiUnits.Px(m_group, 6), 0, DpiUnits.Px(m_group, 4));
       }
       else
       {

@@ -268,7 +268,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             Control control = (Control) m_control;
             // 12 logical units scaled to the device DPI; half of it (6 at 96 DPI) spaces groups
             // vertically.
-            int labelSpacing = control.LogicalToDeviceUnits(12);
+            int labelSpacing = DpiUnits.Px(control, 12);
 
             table.Margin = Padding.Empty;
             table.Padding = Padding.Empty;
@@ -283,7 +283,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             if (spec.ShowBorder)
             {
                 m_groupbox.Margin = new Padding( 0, labelSpacing / 2, 0, labelSpacing / 2);
-                m_groupbox.Padding = new Padding( 0, control.LogicalToDeviceUnits( 6 ), 0, control.LogicalToDeviceUnits(4));
+                m_groupbox.Padding = new Padding( 0, DpiUnits.Px(control, 6 ), 0, DpiUnits.Px(control, 4));
             }
             else
             {

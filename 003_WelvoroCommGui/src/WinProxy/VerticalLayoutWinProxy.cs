@@ -85,8 +85,8 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
         }
 
         protected static Padding rootPadding(Control control) {
-            int inset = control.LogicalToDeviceUnits(16);
-            return new Padding(inset, control.LogicalToDeviceUnits(12), inset, inset);
+            int inset = DpiUnits.Px(control, 16);
+            return new Padding(inset, DpiUnits.Px(control, 12), inset, inset);
         }
 
         
@@ -287,10 +287,10 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
                     // A control without children gets compact margins instead
                     // of filling its whole row.
                     if(control is HintText) {
-                        control.Margin = new Padding(0,0,0,control.LogicalToDeviceUnits(4));
+                        control.Margin = new Padding(0,0,0,DpiUnits.Px(control, 4));
                     }
                     else if(control is StatusBanner) {
-                        control.Margin = new Padding(0,control.LogicalToDeviceUnits(12),0,control.LogicalToDeviceUnits(12));
+                        control.Margin = new Padding(0,DpiUnits.Px(control, 12),0,DpiUnits.Px(control, 12));
                     }
                     else {
                         control.Margin=Padding.Empty;
@@ -325,7 +325,7 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
         }
 
         static void editorLabeledRow(Control label,Control control,InternalVerticalLayoutDynamicTable row) {
-            int gap = row.LogicalToDeviceUnits(4);
+            int gap = DpiUnits.Px(row, 4);
             row.Margin = Padding.Empty;
             row.Padding = new Padding(0,gap,0,gap);
             row.ColumnStyles[1] = new ColumnStyle(SizeType.Percent,100);
@@ -347,7 +347,7 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
             // full width of a narrow panel.
             if(control is NumericUpDown) {
                 // A maximum height of 0 leaves the height unlimited; only the width is capped.
-                control.MaximumSize=new System.Drawing.Size(row.LogicalToDeviceUnits(96),0);
+                control.MaximumSize=new System.Drawing.Size(DpiUnits.Px(row, 96),0);
             }
             var caption = label as Label;
             if(caption==null) {
@@ -361,8 +361,8 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
             }
             caption.TextAlign=System.Drawing.ContentAlignment.MiddleLeft;
             caption.Margin=Padding.Empty;
-            caption.Padding=new Padding(0,0,row.LogicalToDeviceUnits(12),0);
-            caption.Height=row.LogicalToDeviceUnits(22);
+            caption.Padding=new Padding(0,0,DpiUnits.Px(row, 12),0);
+            caption.Height=DpiUnits.Px(row, 22);
             // A fixed-height row pins its caption to the top; a compact row lets the caption
             // center vertically.
             caption.Anchor=honour

@@ -2,10 +2,8 @@ using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Graphics.Interfaces;
 using System.ComponentModel;
-using Welvoro.Typed;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Varieties;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Commands;
@@ -20,17 +18,17 @@ namespace Welvoro.Comm.Graphics.Commands
     /// </summary>
     public class AlignSelectedObjectsCommand : ModelCommand
     {
-        private AlignFaces m_alignAlong = AlignFaces.none;
+        private AlignFaces m_alignAlong = AlignFaces.None;
         private string m_selectedName = null;
 
-        [StateProperty(FieldTypes.FieldInt), CategoryAttribute("AlignSelected"), DescriptionAttribute("")]
+        [StateProperty(FieldTypes.Integer), CategoryAttribute("AlignSelected"), DescriptionAttribute("")]
         public virtual AlignFaces AlignAlong
         {
             get { return m_alignAlong; }
             set { m_alignAlong = value; }
         }
 
-        [StateProperty(FieldTypes.FieldString), CategoryAttribute("AlignSelected"), DescriptionAttribute("")]
+        [StateProperty(FieldTypes.Text), CategoryAttribute("AlignSelected"), DescriptionAttribute("")]
         public virtual string SelectionGroup
         {
             get { return m_selectedName; }

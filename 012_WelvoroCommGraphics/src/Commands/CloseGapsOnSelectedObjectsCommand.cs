@@ -1,10 +1,8 @@
 using System;
 using Welvoro.Comm.Graphics.Interfaces;
 using System.ComponentModel;
-using Welvoro.Typed;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Varieties;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Commands;
@@ -22,14 +20,14 @@ namespace Welvoro.Comm.Graphics.Commands
         private AxisDirection m_closeGapsAlongAxis = AxisDirection.X;
         private String m_selectedName = null;
 
-        [StateProperty(FieldTypes.FieldInt), CategoryAttribute("CloseGapsOnSelectedObjects"), DescriptionAttribute("Direction of gap closing.")]
+        [StateProperty(FieldTypes.Integer), CategoryAttribute("CloseGapsOnSelectedObjects"), DescriptionAttribute("Direction of gap closing.")]
         public virtual AxisDirection AlongAxis
         {
             get { return m_closeGapsAlongAxis; }
             set { m_closeGapsAlongAxis = value; }
         }
 
-        [StateProperty(FieldTypes.FieldString), CategoryAttribute("CloseGapsOnSelectedObjects"), DescriptionAttribute("")]
+        [StateProperty(FieldTypes.Text), CategoryAttribute("CloseGapsOnSelectedObjects"), DescriptionAttribute("")]
         public virtual String SelectionGroup
         {
             get { return m_selectedName; }

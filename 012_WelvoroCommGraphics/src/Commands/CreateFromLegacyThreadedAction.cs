@@ -1,7 +1,5 @@
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Typed;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Graphics.Setup;
@@ -10,7 +8,6 @@ using Welvoro.Graphics.Web;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Files;
 
 namespace Welvoro.Comm.Graphics.Commands
 {

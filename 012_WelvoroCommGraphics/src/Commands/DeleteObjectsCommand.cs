@@ -1,11 +1,7 @@
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Typed;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Varieties;
-using Welvoro.Comm.Messaging;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Messaging.Requests;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Graphics.Setup;

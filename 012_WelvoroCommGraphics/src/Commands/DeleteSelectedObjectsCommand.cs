@@ -2,17 +2,12 @@ using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Graphics.Interfaces;
 using System.ComponentModel;
-using Welvoro.Typed;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Varieties;
-using Welvoro.Comm.Messaging;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Messaging.Requests;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Graphics.Setup;
-using Welvoro.Comm.Files;
 using Welvoro.Comm.Base;
 
 namespace Welvoro.Comm.Graphics.Commands
@@ -25,7 +20,7 @@ namespace Welvoro.Comm.Graphics.Commands
     {
         private String m_deletedObjs = null;
 
-        [StateProperty(FieldTypes.FieldStringList),CategoryAttribute("DeleteSelectedObjects"), DescriptionAttribute("")]
+        [StateProperty(FieldTypes.Text),CategoryAttribute("DeleteSelectedObjects"), DescriptionAttribute("")]
         public virtual String DeletedObjects
         {
             get { return m_deletedObjs; }
@@ -172,7 +167,7 @@ namespace Welvoro.Comm.Graphics.Commands
                     String target = buildTarget("ObjectRemoved", this.CurrentContext);
                     // Each removal is announced with its type, name and GUID so that listeners can
                     // update related data.
-                    CommandEventArgs commandArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, docData, "", Welvoro.Comm.Commands.CommandMode.Modify);
+                    CommandEventArgs commandArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, docData, "", Welvoro.Comm.Commands.CommandMode.Targeted);
                     this.RaiseEvent(this, commandArgs);
                     ((IGeometryComm)icObj).DetachObject(true, args.Context);
                     ((IGeometryComm)icObj).CloseOut(args.Context);
@@ -186,7 +181,7 @@ namespace Welvoro.Comm.Graphics.Commands
                 docData["RemovedObjectName"] = icObj.Name;
                 docData["RemovedObjectGuid"] = icObj.GUID;
                 String target = buildTarget("ObjectRemoved", this.CurrentContext);
-            CommandEventArgs commandArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, docData, "", Welvoro.Comm.Commands.CommandMode.Modify);
+            CommandEventArgs commandArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, docData, "", Welvoro.Comm.Commands.CommandMode.Targeted);
                 this.RaiseEvent(this, commandArgs);
                 ((IGeometryComm)icObj).DetachObject(true, args.Context);
                 ((IGeometryComm)icObj).CloseOut(args.Context);

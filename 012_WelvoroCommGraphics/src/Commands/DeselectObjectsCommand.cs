@@ -1,8 +1,6 @@
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Typed;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Base;
 

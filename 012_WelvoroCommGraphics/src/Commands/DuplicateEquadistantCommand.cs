@@ -1,10 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Typed;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Geometry;
@@ -25,7 +23,7 @@ namespace Welvoro.Comm.Graphics.Commands
         private int m_numToCreate = 11;
         public virtual TripletComm Offset { get { return (TripletComm)Args["Offset"]; } }
 
-        [StateProperty(FieldTypes.FieldString), CategoryAttribute("UngroupSelectedObjects"), DescriptionAttribute("")]
+        [StateProperty(FieldTypes.Integer), CategoryAttribute("UngroupSelectedObjects"), DescriptionAttribute("")]
         public virtual int NumToCreate
         {
             get { return m_numToCreate; }

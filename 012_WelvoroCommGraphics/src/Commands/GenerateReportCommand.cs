@@ -1,11 +1,9 @@
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Settings;
 
 namespace Welvoro.Comm.Graphics.Commands
 {

@@ -2,18 +2,13 @@ using System;
 using System.ComponentModel;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Commands;
-using Welvoro.Typed;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Inputs;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Geometry;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Base;
-using Welvoro.Comm.Files;
 
 namespace Welvoro.Comm.Graphics.Commands
 {
@@ -26,7 +21,7 @@ namespace Welvoro.Comm.Graphics.Commands
         private bool m_wasModified;
         private String m_graphicsDoc;
 
-        [StateProperty(FieldTypes.FieldStringList), CategoryAttribute("GraphicsCommand"), DescriptionAttribute("")]
+        [StateProperty(FieldTypes.Text), CategoryAttribute("GraphicsCommand"), DescriptionAttribute("")]
         public virtual String GraphicsDocument
         {
             get { return m_graphicsDoc; }

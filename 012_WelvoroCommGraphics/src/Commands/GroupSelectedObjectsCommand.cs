@@ -1,9 +1,7 @@
 using System;
-using Welvoro.Typed;
 using System.ComponentModel;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Base;
 
@@ -16,7 +14,7 @@ namespace Welvoro.Comm.Graphics.Commands
     {
         private String m_selectedName = null;
 
-        [StateProperty(FieldTypes.FieldString), CategoryAttribute("UngroupSelectedObjects"), DescriptionAttribute("")]
+        [StateProperty(FieldTypes.Text), CategoryAttribute("UngroupSelectedObjects"), DescriptionAttribute("")]
         public virtual String SelectionGroup
         {
             get { return m_selectedName; }

@@ -1,4 +1,3 @@
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;

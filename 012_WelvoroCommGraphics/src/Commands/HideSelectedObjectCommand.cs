@@ -1,8 +1,6 @@
-using Welvoro.Comm.Varieties;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Messaging.Requests;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Base;
 

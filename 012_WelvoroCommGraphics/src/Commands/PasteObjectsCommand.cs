@@ -1,16 +1,13 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Data;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Messages;
 using Welvoro.Comm.Utils;
 using System.ComponentModel;
 using Welvoro.Comm.AtomLists;
@@ -32,8 +29,7 @@ namespace Welvoro.Comm.Graphics.Commands
             get { return (PairComm)Args["Paste Position"]; }
         }
 
-        [StateProperty(FieldTypes.Boolean,
-            new string[] { })]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("PasteObjectsCommand")]
         [Description("")]
         public virtual bool IsWaitingForPastePosition
@@ -42,8 +38,7 @@ namespace Welvoro.Comm.Graphics.Commands
             set { m_isWaiting = value; }
         }
 
-        [StateProperty(FieldTypes.Boolean,
-            new string[] { })]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("PasteObjectsCommand")]
         [Description("")]
         public virtual bool IsBeingHandled

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;

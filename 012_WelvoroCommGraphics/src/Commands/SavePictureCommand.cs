@@ -18,8 +18,7 @@ namespace Welvoro.Comm.Graphics.Commands
         private string m_chosenExt;
         private string m_viewToCapture;
 
-        [StateProperty(FieldTypes.String,
-            new string[] { })]
+        [StateProperty(FieldTypes.Text)]
         [Category("SavePicture")]
         [Description("")]
         public virtual string ChosenExt
@@ -28,8 +27,7 @@ namespace Welvoro.Comm.Graphics.Commands
             set { m_chosenExt = value; }
         }
 
-        [StateProperty(FieldTypes.String,
-            new string[] { })]
+        [StateProperty(FieldTypes.Text)]
         [Category("SavePicture")]
         [Description("")]
         public virtual string ViewToCaptureFrom
@@ -60,7 +58,7 @@ namespace Welvoro.Comm.Graphics.Commands
             // Names are split on commas, so a property name must not contain a comma.
             if (!String.IsNullOrEmpty(DataArgPropertyNames))
             {
-                string[] props = StringUtilities.SplitByComma(DataArgPropertyNames);
+                List<string> props = StringUtilities.SplitByComma(DataArgPropertyNames);
                 foreach (string prop in props)
                 {
                     dataStuff[prop] = GetPropertyOrAtomValue(prop);

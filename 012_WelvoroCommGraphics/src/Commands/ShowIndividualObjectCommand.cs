@@ -1,5 +1,4 @@
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.Interfaces;

@@ -1,6 +1,5 @@
 using System;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.Interfaces;
@@ -23,8 +22,7 @@ namespace Welvoro.Comm.Graphics.Commands
 
         [Category("UngroupSelectedObjects")]
         [Description("")]
-        [StateProperty(FieldTypes.String,
-            new string[] { })]
+        [StateProperty(FieldTypes.Text)]
         public virtual string SelectionGroup
         {
             get { return m_selectedName; }

@@ -1,6 +1,6 @@
 using System;
 using System.ComponentModel;
-using Welvoro.Comm.Varieties;
+using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;

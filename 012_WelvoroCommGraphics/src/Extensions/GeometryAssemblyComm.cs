@@ -1,4 +1,3 @@
-using Welvoro.Comm.VarietyCases;
 using Welvoro.Comm.Graphics.Geometry;
 
 namespace Welvoro.Comm.Graphics.Extensions

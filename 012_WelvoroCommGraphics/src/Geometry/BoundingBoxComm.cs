@@ -1,10 +1,8 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Serialization;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Base;
-using Welvoro.Comm.Base.Interfaces;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {

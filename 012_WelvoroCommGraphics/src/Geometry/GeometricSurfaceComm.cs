@@ -9,7 +9,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Utility;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
@@ -44,7 +43,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         public GeometricSurfaceComm()
         {
-            m_graphicsType = GraphicsObjectType.POLYGON;
+            m_graphicsType = GraphicsObjectType.Polygon;
             {
                 // Y is the default extrusion axis, so the polygon lies in the X–Z plane until
                 // ExtrusionAxis is changed.
@@ -68,7 +67,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         AxisDirection m_extrusionAxis;
         [Category("Block")]
         [Description("Direction of extrusion.")]
-        [StateProperty(FieldTypes.USER)]
+        [StateProperty(FieldTypes.Text)]
         public virtual AxisDirection ExtrusionAxis { get { return m_extrusionAxis; } set { m_extrusionAxis = value; } }
 
         public BoolComm DrawOutline => (BoolComm)this[geometricSurfaceCommDrawOutlineLabel];
@@ -151,7 +150,7 @@ namespace Welvoro.Comm.Graphics.Geometry
 
                 // Engine values are converted to single precision here, so very large coordinates
                 // lose precision in the drawing but not in the stored vertices.
-                polygon.TextFaces = AlignFaces.TOP_LEFT;
+                polygon.TextFaces = AlignFaces.Top | AlignFaces.Left;
                 #endregion
 
                 #region Display

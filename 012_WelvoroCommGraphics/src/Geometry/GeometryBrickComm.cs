@@ -3,7 +3,6 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
@@ -23,7 +22,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         public GeometryBrickComm()
         {
-            m_graphicsType = GraphicsObjectType.BOX;
+            m_graphicsType = GraphicsObjectType.Box;
         }
         /// <summary>
         /// Called to draw the object. 
@@ -83,7 +82,7 @@ namespace Welvoro.Comm.Graphics.Geometry
                 box.Scale.Set(Transform.Scale.X.Value,
                                       Transform.Scale.Y.Value,
                                       Transform.Scale.Z.Value);
-                box.TextFaces = AlignFaces.TOP_LEFT;
+                box.TextFaces = AlignFaces.Top | AlignFaces.Left;
                 #endregion
 
                 #region Display

@@ -3,7 +3,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
@@ -29,7 +28,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         protected bool m_isCreatingGeometry;
         [Category("GeometryCollectionComm")]
         [Description(".")]
-        [StateProperty(FieldTypes.SYSTEM)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsCreatingGeometry { get { return m_isCreatingGeometry; } set { m_isCreatingGeometry = value; } }
         /// <summary>
         /// Called to draw the object, but only while the collection is creating its geometry.

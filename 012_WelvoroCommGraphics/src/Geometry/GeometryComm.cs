@@ -18,9 +18,7 @@ using Welvoro.Comm.Extensions;
 using Welvoro.Graphics;
 using System.Drawing;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Gui.Views;
 using Welvoro.Comm.Graphics.Utility;
-using Welvoro.Comm.Base.Seriables;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {
@@ -46,19 +44,19 @@ namespace Welvoro.Comm.Graphics.Geometry
         public virtual TripletComm SnapStartOffset { get { return (TripletComm)this["SnapStartOffset"]; } }
         [Category("Geometry")]
         [Description("If true, this is an archival item.")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string GeometryFolders { get { return StringUtilities.JoinByComma(m_geometryContainers); } set { m_geometryContainers = StringUtilities.SplitByComma(value); } }
         protected Welvoro.Graphics.Base.Color m_baseColor;
         protected Welvoro.Graphics.Base.Color m_lineColor;
         [Category("Geometry")]
         [Description("If true, this object can be selected in viewer.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool CanBeSelectedInViewer { get { return m_canBeSelectedInViewer; }
             set { m_canBeSelectedInViewer = value; }
         }
         [Category("Geometry")]
         [Description("If true, automatic snap is enabled.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsAutoSnap
         {
             get
@@ -73,7 +71,7 @@ namespace Welvoro.Comm.Graphics.Geometry
 
         [Category("Geometry")]
         [Description("If true, automatic snap is enabled.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool UsePreferencesForSnap
         {
             get
@@ -90,7 +88,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         [Category("Geometry")]
         [Description("If true, add parent snap offset to this.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool AddParentToSnapOffset
         {
             get { return m_addParentToSnapOffset; }
@@ -102,7 +100,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         [Category("Geometry")]
         [Description("If true, objects will not be clipped or repositioned.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool AllowObjectOutOfBounds
         {
             get { return m_allowObjectOutOfBounds; }
@@ -111,11 +109,11 @@ namespace Welvoro.Comm.Graphics.Geometry
 
         [Category("Geometry")]
         [Description("If true, caching is enabled.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsGeometryCachingEnabled { get { return m_isGeometryCachingEnabled; } set { m_isGeometryCachingEnabled = value; } }
         [Category("Geometry")]
         [Description("If true, this node is parentable.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsParentableNode { get { return m_isParentableNode; } set { m_isParentableNode = value; } }
         public virtual bool doSnap { get { return m_doSnap; } set { m_doSnap = value; } }
         public virtual bool IsParentableGeom { get { return m_isParentableGeom; } set { m_isParentableGeom = value; } }
@@ -135,14 +133,14 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         [Category("Geometry")]
         [Description("If true, engine updates are on hold, and flagged for update.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsSuspendingEngineUpdates { get { return m_isSuspendingEngineUpdates; } set { m_isSuspendingEngineUpdates = value; } }
         /// <summary>
         /// If true, engine has pending updates.
         /// </summary>
         [Category("Geometry")]
         [Description("If true, engine has pending updates.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsEngineUpdatePending { get { return m_isEngineUpdatePending; } set { m_isEngineUpdatePending = value; } }
         [Browsable(false)]
         public virtual ILegacyContainer Legacy
@@ -242,7 +240,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         [Category("Geometry")]
         [Description("The default id for the object.")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string DefaultId { get 
         {
                 // With no stored id, one is computed from the current default test property values
@@ -256,7 +254,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         [Category("Geometry")]
         [Description("The tests for default properties for the object.")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string DefaultPropertyTests { get 
         {
                 return m_defaultPropertyTests;
@@ -266,7 +264,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         [Category("Geometry")]
         [Description("The default properties stored for the object.")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string DefaultPropertyNames { get 
         {
                 return m_defaultPropertyNames;
@@ -291,7 +289,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         [Category("Geometry")]
         [Description(".")]
         [SideChildren("Geometry Hierarchy")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ChildGeometries
         {
             get
@@ -317,7 +315,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         [Category("Geometry")]
         [Description(".")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string EditingChildGeometries
         {
             get
@@ -339,7 +337,7 @@ namespace Welvoro.Comm.Graphics.Geometry
                 m_editingChildGeometries = StringUtilities.SplitByComma(value);
             }
         }
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("Geometry")]
         [Description("If true, show object in viewer.")]
         public virtual bool IsGeometryVisible
@@ -358,7 +356,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// <summary>
         /// Like isActive. Will the object act as active in the context of the engine.
         /// </summary>
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("Geometry")]
         [Description("If false, object is ignored by application.")]
         public virtual bool IsGeometryActive
@@ -495,7 +493,7 @@ namespace Welvoro.Comm.Graphics.Geometry
             m_geometryContainers = new List<string>();
             m_methodsRun = new List<string>();
             m_childGeometries = new List<string>();
-            m_graphicsType = GraphicsObjectType.Component;
+            m_graphicsType = GraphicsObjectType.None;
             m_attachedObjectsList = new List<GeometryComm>();
             Add("Size", new TripletComm());
             Size.X.OnAtomValueChanged += SX_OnAtomValueChanged;
@@ -898,8 +896,8 @@ namespace Welvoro.Comm.Graphics.Geometry
         {
             base.PostChanges(context);
             base.PostUndo(next, context);
-            if (next.SnapType == SnapShotType.DataChange || next.SnapType == SnapShotType.Property
-                || next.SnapType==SnapShotType.StructureChange)
+            if (next.SnapType == SnapShotType.StateChange || next.SnapType == SnapShotType.PropertyValueList
+                || next.SnapType==SnapShotType.Add || next.SnapType==SnapShotType.Remove)
                 RefreshObject(context);
 
         }
@@ -1117,7 +1115,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         [LaunchableMethod("Geometry")]
         public virtual void ClipObject(ClipType clip, ICommContext context)
         {
-            if (!AllowObjectOutOfBounds && clip != ClipType.KeepExceedingBounds)
+            if (!AllowObjectOutOfBounds && clip != ClipType.DontClipOrMove)
             {
                 string parent = GeometryParent;
                 if (!string.IsNullOrEmpty(parent))
@@ -1129,7 +1127,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         }
         public virtual void ClipObject(CBTuple<DoubleTriple> maxBounds, ClipType clip, ICommContext context)
         {
-            if (!AllowObjectOutOfBounds && clip != ClipType.KeepExceedingBounds)
+            if (!AllowObjectOutOfBounds && clip != ClipType.DontClipOrMove)
             {
 
                 clipObject(maxBounds, clip, context);
@@ -1306,10 +1304,8 @@ namespace Welvoro.Comm.Graphics.Geometry
         }
 
         [LaunchableMethod("Geometry")]
-        public override void CreateEGUIDs()
+        public virtual void CreateEGUIDs()
         {
-            base.CreateEGUIDs();
-
             foreach (GeometryComm geo in GetGeometryChildren<GeometryComm>(CurrentContext))
             {
                 geo.CreateEGUIDs();
@@ -1569,17 +1565,17 @@ namespace Welvoro.Comm.Graphics.Geometry
             {
                 case AxisDirection.Y:
                 default:
-                    return Welvoro.Graphics.Base.Axis.Y_Axis;
+                    return Welvoro.Graphics.Base.Axis.Y;
                 case AxisDirection.X:
-                    return Welvoro.Graphics.Base.Axis.X_Axis;
+                    return Welvoro.Graphics.Base.Axis.X;
                 case AxisDirection.Z:
-                    return Welvoro.Graphics.Base.Axis.Z_Axis;
+                    return Welvoro.Graphics.Base.Axis.Z;
                 case AxisDirection.NegativeX:
-                    return Welvoro.Graphics.Base.Axis.negativeX_Axis;
+                    return Welvoro.Graphics.Base.Axis.NEG_X;
                 case AxisDirection.NegativeY:
-                    return Welvoro.Graphics.Base.Axis.negativeY_Axis;
+                    return Welvoro.Graphics.Base.Axis.NEG_Y;
                 case AxisDirection.NegativeZ:
-                    return Welvoro.Graphics.Base.Axis.negativeZ_Axis;
+                    return Welvoro.Graphics.Base.Axis.NEG_Z;
             }
         }
         /// <summary>
@@ -1591,18 +1587,18 @@ namespace Welvoro.Comm.Graphics.Geometry
         {
             switch (direction)
             {
-                case Welvoro.Graphics.Base.Axis.Y_Axis:
+                case Welvoro.Graphics.Base.Axis.Y:
                 default:
                     return Welvoro.Comm.Graphics.Interfaces.AxisDirection.Y;
-                case Welvoro.Graphics.Base.Axis.X_Axis:
+                case Welvoro.Graphics.Base.Axis.X:
                     return Welvoro.Comm.Graphics.Interfaces.AxisDirection.X;
-                case Welvoro.Graphics.Base.Axis.Z_Axis:
+                case Welvoro.Graphics.Base.Axis.Z:
                     return Welvoro.Comm.Graphics.Interfaces.AxisDirection.Z;
-                case Welvoro.Graphics.Base.Axis.negativeX_Axis:
+                case Welvoro.Graphics.Base.Axis.NEG_X:
                     return Welvoro.Comm.Graphics.Interfaces.AxisDirection.NegativeX;
-                case Welvoro.Graphics.Base.Axis.negativeY_Axis:
+                case Welvoro.Graphics.Base.Axis.NEG_Y:
                     return Welvoro.Comm.Graphics.Interfaces.AxisDirection.NegativeY;
-                case Welvoro.Graphics.Base.Axis.negativeZ_Axis:
+                case Welvoro.Graphics.Base.Axis.NEG_Z:
                     return Welvoro.Comm.Graphics.Interfaces.AxisDirection.NegativeZ;
             }
         }

@@ -28,7 +28,7 @@ namespace Welvoro.Comm.Graphics.Geometry {
 /// </summary>
     [Category("Block")]
     [Description("Direction of cylinder.")]
-    [StateProperty(FieldTypes.DesignState)]
+    [StateProperty(FieldTypes.Text)]
     public virtual AxisDirection CylinderAxis {
       get { return m_axisDirection; }
       set { m_axisDirection = value; }
@@ -68,7 +68,7 @@ namespace Welvoro.Comm.Graphics.Geometry {
     /// <param name="clip">Type of clipping to performm</param>
     protected override void clipObject(CBTuple<DoubleTriple> corners,
       ClipType clip, ICommContext context) {
-      if (clip == ClipType.NoClipping) {
+      if (clip == ClipType.DontClipOrMove) {
         return;
       }
       CBTuple<DoubleTriple> thisBounds = GetBounds(context);

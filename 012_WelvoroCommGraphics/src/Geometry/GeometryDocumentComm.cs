@@ -25,7 +25,7 @@ namespace Welvoro.Comm.Graphics.Geometry
 
         bool m_includeHidden;
 
-        [StateProperty(FieldTypes.Visualization)]
+        [StateProperty(FieldTypes.Boolean)]
         public bool IncludeHidden
         {
             get { return m_includeHidden; }
@@ -52,7 +52,7 @@ namespace Welvoro.Comm.Graphics.Geometry
             // "GraphicsEngine" list.
             if (null != context.CurrentApplication && context.CurrentApplication.Contains("GraphicsEngine"))
             {
-                context.CurrentApplication["GraphicsEngine"].Add(new GraphicsEngineLink(m_graphicsEngine, GUID));
+                ((GraphicsComm)context.CurrentApplication["GraphicsEngine"]).Add(new GraphicsEngineLink(m_graphicsEngine, GUID));
             }
             // Initialize runs after registration, so listeners of the application list see the
             // engine before it starts.
@@ -101,7 +101,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         {
             // The object is unlinked from its geometry parent and from its own parent before the
             // engine drops its graphics by GUID.
-            IGeometryContainer parent = geom.GetGeometryParent(context);
+            IGeometryComm parent = geom.GetGeometryParent(context);
             if (null != parent)
             {
                 parent.RemoveChildGeometry(geom.GUID);

@@ -13,7 +13,7 @@ namespace Welvoro.Comm.Graphics.Geometry
 
         bool m_isFilled;
 
-        [StateProperty(Base.FieldTypes.Visualization), Category("GeometryGridComm"), Description("If true, fill.")]
+        [StateProperty(Base.FieldTypes.Boolean), Category("GeometryGridComm"), Description("If true, fill.")]
         public virtual bool IsFilled
         {
             get { return m_isFilled; }

@@ -101,7 +101,7 @@ namespace Welvoro.Comm.Graphics.Geometry
             line.Translation.Set(Transform.Translation.X.Value + tr.First, Transform.Translation.Y.Value + tr.Second, Transform.Translation.Z.Value + tr.Third);
             line.Scale.Set(Transform.Scale.X.Value, Transform.Scale.Y.Value, Transform.Scale.Z.Value);
             line.Axis = GetGraphicsAxisDirection(LineAxis);
-            line.TextFaces = AlignFaces.Left | AlignFaces.TopAdded;
+            line.TextFaces = AlignFaces.Left | AlignFaces.Top;
             CreateObject(line);
         }
 

@@ -10,15 +10,11 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Utility;
 using Welvoro.Graphics.Base;
-using WelvoroGuiComponents;
 using Welvoro.Graphics.Interfaces;
-using RG=WelvoroGuiComponents.RadioGroup;
-using Label=WelvoroGuiComponents.Label;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {
@@ -62,7 +58,7 @@ namespace Welvoro.Comm.Graphics.Geometry
             get { return (DoubleComm)this["Extrusion Length"]; }
         }
 
-        [Category("Block"), Description("Direction of extrusion."), StatePropertyAttribute(FieldTypes.None)]
+        [Category("Block"), Description("Direction of extrusion."), StatePropertyAttribute(FieldTypes.Text)]
         public virtual AxisDirection ExtrusionAxis
         {
             get { return m_extrusionAxis; }
@@ -208,7 +204,7 @@ namespace Welvoro.Comm.Graphics.Geometry
                 polygon.Axis = GetGraphicsAxisDirection(this.ExtrusionAxis);
 
                 // always enable all faces
-                polygon.TextFaces = AlignFaces.All;
+                polygon.TextFaces = AlignFaces.Right | AlignFaces.Top | AlignFaces.Front | AlignFaces.Left | AlignFaces.Bottom | AlignFaces.Back;
                 CreateObject(polygon);
             }
 

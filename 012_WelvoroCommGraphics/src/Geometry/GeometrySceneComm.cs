@@ -3,24 +3,20 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Utility;
 using Welvoro.Graphics.Base;
-using WelvoroGuiComponents;
-using RG = WelvoroGuiComponents.RadioGroup;
-using Label = WelvoroGuiComponents.Label;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {
     public class GeometrySceneComm : GeometryComm
     {
         /// <summary>
-        /// A scene is tagged with the Scene graphics type.
+        /// A scene is tagged with no primitive graphics type.
         /// </summary>
         public GeometrySceneComm()
         {
-            base.m_graphicsType = GraphicsObjectType.Scene;
+            base.m_graphicsType = GraphicsObjectType.None;
         }
 
         /// <summary>

@@ -5,14 +5,10 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Utility;
 using Welvoro.Graphics.Base;
-using WelvoroGuiComponents;
 using Welvoro.Graphics.Interfaces;
-using RG=WelvoroGuiComponents.RadioGroup;
-using Label=WelvoroGuiComponents.Label;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {

@@ -4,14 +4,12 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Interfaces;
 
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 
-using WelvoroGuiComponents;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {

@@ -9,7 +9,6 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Library;
 
 using Welvoro.Graphics.Base;
 

@@ -5,7 +5,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Geometry;
@@ -13,7 +12,6 @@ using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 
-using WelvoroGuiComponents;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {

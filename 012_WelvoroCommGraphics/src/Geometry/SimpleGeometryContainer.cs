@@ -5,7 +5,6 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Interfaces;
@@ -15,9 +14,6 @@ using Welvoro.Comm.Extensions;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 
-using WelvoroGuiComponents;
-using RG = WelvoroGuiComponents.RadioGroup;
-using Label = WelvoroGuiComponents.Label;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {

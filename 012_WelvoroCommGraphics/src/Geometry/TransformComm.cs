@@ -6,7 +6,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Extensions;
@@ -14,9 +13,6 @@ using Welvoro.Comm.Extensions;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 
-using WelvoroGuiComponents;
-using RG = WelvoroGuiComponents.RadioGroup;
-using Label = WelvoroGuiComponents.Label;
 
 namespace Welvoro.Comm.Graphics.Geometry
 {

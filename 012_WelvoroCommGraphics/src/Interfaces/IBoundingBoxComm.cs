@@ -1,7 +1,6 @@
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 
 namespace Welvoro.Comm.Graphics.Interfaces
 {

@@ -301,18 +301,18 @@ namespace Welvoro.Comm.Graphics.Setup
                     return;
                 }
 
-                // invalidate clears the selection and unhooks while loading. partialcomplete
+                // OpenStart clears the selection and unhooks while loading. OpenEnd
                 // removes and re-adds the handlers, leaving them off during a long operation.
-                // complete hooks only if nothing has done so already, then clears the selection
+                // Idle hooks only if nothing has done so already, then clears the selection
                 // and redraws.
                 switch ((OpenStatus)args2["Status"])
                 {
-                    case OpenStatus.invalidate:
+                    case OpenStatus.OpenStart:
                         m_engine.DeselectAll();
                         removeHooks();
                         break;
 
-                    case OpenStatus.partialcomplete:
+                    case OpenStatus.OpenEnd:
                         removeHooks();
                         if (!m_insideLongOperation)
                         {
@@ -320,7 +320,7 @@ namespace Welvoro.Comm.Graphics.Setup
                         }
                         break;
 
-                    case OpenStatus.complete:
+                    case OpenStatus.Idle:
                         // if already hooked, ignore
                         // if not hooked add hooks on complete
                         if (!m_isHooked)
@@ -603,7 +603,7 @@ namespace Welvoro.Comm.Graphics.Setup
                     }
                 }
                 m_engine.GroupSelected();
-                m_engine.AlignSelected(Welvoro.Graphics.Base.AlignFaces.alignLeft);
+                m_engine.AlignSelected(Welvoro.Graphics.Base.AlignFaces.Left);
                 FireSimpleEvent("EndSuspendAllGraphicsViews", "");
                 return;
             }
@@ -977,7 +977,7 @@ namespace Welvoro.Comm.Graphics.Setup
                 // Y is not compared, since it is never taken from the view.
                 if (geomComm.Transform.Translation.X.Value != newTranslateX || geomComm.Transform.Translation.Z.Value != newTranslateZ)
                 {
-                    geomComm.UpdateEngine(args.Context);
+                    geomComm.UpdateEngine(args.Context, true);
                     ((IGeometryDocument)(args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument)).DocumentHasChanged(args.Context);
                 }
 
@@ -1072,7 +1072,7 @@ namespace Welvoro.Comm.Graphics.Setup
             // keys written last.
             Dictionary<string, object> makeTheArgs = new Dictionary<string, object>();
             makeTheArgs["Ids"] = ids;
-            CommandEventArgs preTransformArgs = new CommandEventArgs("GeometryTransformedBegin", this, this.CurrentContext, makeTheArgs, "", CommandMode.MODE_AUTOCOMM);
+            CommandEventArgs preTransformArgs = new CommandEventArgs("GeometryTransformedBegin", this, this.CurrentContext, makeTheArgs, "", CommandMode.Targeted);
             this.RaiseEvent(this, preTransformArgs);
             this.FireSimpleEvent("StartSuspendAllGraphicsViews", "");
             ICommContext context = this.CurrentContext.CurrentApplication.Session.CurrentContext;
@@ -1169,7 +1169,7 @@ namespace Welvoro.Comm.Graphics.Setup
                 makeTheArgs["Transform Z"] = groupCenter.First.Z;
                 makeTheArgs["Id"] = ((IGeometryComm)group).GUID;
                 makeTheArgs["UndoOperation"] = undoGroup;
-                CommandEventArgs arg = new CommandEventArgs("GeometryTransformed", this, this.CurrentContext, makeTheArgs, "", CommandMode.MODE_AUTOCOMM);
+                CommandEventArgs arg = new CommandEventArgs("GeometryTransformed", this, this.CurrentContext, makeTheArgs, "", CommandMode.Targeted);
                 this.RaiseEvent(this, arg);
                 // Removed so the group's undo operation is not attached to the single-object
                 // events that reuse this dictionary.
@@ -1197,7 +1197,7 @@ namespace Welvoro.Comm.Graphics.Setup
                     makeTheArgs["Transform Y"] = trans.Y;
                     makeTheArgs["Transform Z"] = trans.Z;
                     makeTheArgs["Id"] = singeId;
-                    CommandEventArgs arg = new CommandEventArgs("GeometryTransformed", this, this.CurrentContext, makeTheArgs, "", CommandMode.MODE_AUTOCOMM);
+                    CommandEventArgs arg = new CommandEventArgs("GeometryTransformed", this, this.CurrentContext, makeTheArgs, "", CommandMode.Targeted);
                     this.RaiseEvent(this, arg);
 
                     // The GeometryTransformed handler may adjust the position while repairing, so
@@ -1372,7 +1372,7 @@ namespace Welvoro.Comm.Graphics.Setup
                 }
             }
 
-            CommandEventArgs endTransformArgs = new CommandEventArgs("GeometryTransformedEnd", buildTarget("GeometryTransformedEnd", context), this.CurrentContext, makeTheArgs, "", CommandMode.MODE_AUTOCOMM);
+            CommandEventArgs endTransformArgs = new CommandEventArgs("GeometryTransformedEnd", buildTarget("GeometryTransformedEnd", context), this.CurrentContext, makeTheArgs, "", CommandMode.Targeted);
             this.RaiseEvent(this, endTransformArgs);
             this.FireSimpleEvent("EndSuspendAllGraphicsViews", "");
             this.FireSimpleEvent("InvalidateGraphicsView", "");
@@ -1452,7 +1452,7 @@ namespace Welvoro.Comm.Graphics.Setup
             Dictionary<string, object> makeTheArgs2 = new Dictionary<string, object>();
             makeTheArgs2["SelectedId"] = guid;
             var targ = buildTarget("RequestAddSelectObject", CurrentContext);
-            CommandEventArgs arg = new CommandEventArgs("RequestAddSelectObject", targ, this.CurrentContext, makeTheArgs2, "", CommandMode.MODE_AUTOCOMM);
+            CommandEventArgs arg = new CommandEventArgs("RequestAddSelectObject", targ, this.CurrentContext, makeTheArgs2, "", CommandMode.Targeted);
             this.RaiseEvent(this, arg);
         }
 
@@ -1465,7 +1465,7 @@ namespace Welvoro.Comm.Graphics.Setup
             {
                 return;
             }
-            FireSimpleEvent(nameId, value, CommandMode.MODE_AUTOCOMM);
+            FireSimpleEvent(nameId, value, CommandMode.Targeted);
         }
 
         public virtual void FireSimpleEvent(string nameId, string value, CommandMode mode)

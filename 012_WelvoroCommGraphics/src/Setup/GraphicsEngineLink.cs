@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Xml.Serialization;
 using System.Data;
-using Comm.Interface;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Base;
@@ -13,7 +12,6 @@ using System.Reflection;
 using System.ComponentModel;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.Comm.Serialization;
 using Color = Welvoro.Graphics.Base.Color;
 
 namespace Welvoro.Comm.Graphics.Setup
@@ -31,7 +29,7 @@ namespace Welvoro.Comm.Graphics.Setup
       /// </summary>
       System.WeakReference m_engine = null;
       string m_docId = null;
-      [StateProperty(FieldTypes.Bool)]
+      [StateProperty(FieldTypes.Boolean)]
       [Category("EngineLink")]
       [Description("")]
       public bool IsEngineAlive
@@ -43,7 +41,7 @@ namespace Welvoro.Comm.Graphics.Setup
             return (m_engine != null && m_engine.IsAlive);
          }
       }
-      [StateProperty(FieldTypes.String)]
+      [StateProperty(FieldTypes.Text)]
       [Category("EngineLink")]
       [Description("")]
       public string EngineId
@@ -72,7 +70,7 @@ namespace Welvoro.Comm.Graphics.Setup
          }
       }
 
-      [StateProperty(FieldTypes.Label)]
+      [StateProperty(FieldTypes.Text)]
       [Category("EngineLink")]
       [Description("")]
       public string DocumentId
@@ -81,7 +79,7 @@ namespace Welvoro.Comm.Graphics.Setup
          set { this.m_docId = value; }
       }
 
-      [StateProperty(FieldTypes.Bool)]
+      [StateProperty(FieldTypes.Boolean)]
       [Category("EngineLink_ThreadSafety")]
       [Description("")]
       public bool ThreadSafe
@@ -111,7 +109,7 @@ namespace Welvoro.Comm.Graphics.Setup
             return IntPtr.Zero;
          }
       }
-      [StateProperty(FieldTypes.Pointer)]
+      [StateProperty(FieldTypes.Integer)]
       [Category("EngineLink")]
       [Description("")]
       public IntPtr SceneRoot
@@ -124,7 +122,7 @@ namespace Welvoro.Comm.Graphics.Setup
          }
       }
 
-      [StateProperty(FieldTypes.Bool)]
+      [StateProperty(FieldTypes.Boolean)]
       [Category("EngineLink")]
       [Description("")]
       public bool ShowNames

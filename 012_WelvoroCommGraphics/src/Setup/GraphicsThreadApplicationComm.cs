@@ -1,5 +1,4 @@
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Serialization;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Interfaces;

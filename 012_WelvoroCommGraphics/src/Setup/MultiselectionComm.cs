@@ -1,9 +1,6 @@
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Serialization;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Events;
-using Welvoro.Comm.General.Interfaces;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.AtomLists;
 

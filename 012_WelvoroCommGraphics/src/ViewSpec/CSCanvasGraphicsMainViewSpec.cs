@@ -9,7 +9,6 @@ using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Specs.Interfaces;
 using Welvoro.Comm.Graphics.ViewSpecs;
 
 using System.Windows.Forms;
@@ -55,7 +54,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 		/// </summary>
 		[Category("GraphicsViewportViewSpec")]
 		[Description("The initial view type.")]
-		[StatePropertyAttribute(FieldTypes.Enum)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		public StandardView InitialView
 		{
 			get { return m_initialView; }
@@ -102,8 +101,8 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			}
 			m_view.InitialView = InitialView;
 			// Lighting is on only for the Composite view.
-			m_view.HasLighting = InitialView == StandardView.Composite;
-			m_view.Dock = AlignmentTypes.Fill;
+			m_view.HasLighting = InitialView == StandardView.Perspective;
+			m_view.Dock = AlignmentTypes.DockFill;
 			// Announces the viewport change on every build, including rebuilds that keep the
 			// existing viewport.
 			m_view.FireViewUpdatedEvent(true);
@@ -117,7 +116,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 				m_toolbar.Name = "ViewportToolbar";
 			}
 			m_toolbar.Visible = ShowToolbar;
-			m_toolbar.Dock = AlignmentTypes.Top;
+			m_toolbar.Dock = AlignmentTypes.DockTop;
 
 			//populate only once
 			if (!viewportAlreadyExisted)

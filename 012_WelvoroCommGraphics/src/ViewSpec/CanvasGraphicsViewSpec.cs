@@ -28,7 +28,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
         public CanvasGraphicsViewSpec()
         {
             m_aaSamples = 0;
-            m_type = ControlTypes.TabPanel;
+            m_type = ControlTypes.Tab;
         }
 
         public override void InitializeSpec(ICommContext context, bool recurse)

@@ -1,7 +1,5 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Meta.Properties;
-using Welvoro.Comm.Xml;
 using System;
 using System.Collections.Generic;
 using System.Linq;

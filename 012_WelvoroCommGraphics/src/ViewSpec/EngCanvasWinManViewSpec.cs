@@ -7,7 +7,6 @@ using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Specs.Interfaces;
 using Welvoro.Graphics.Interfaces;
 using System;
 using System.Collections.Generic;
@@ -47,7 +46,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 
 		[Category("GraphicsWinManViewSpec")]
 		[Description("The layout type.")]
-		[StatePropertyAttribute(FieldTypes.Enum)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		public GraphicsWindowLayouts Layout
 		{
 			get { return m_layout; }
@@ -94,7 +93,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 
 		public EngCanvasWinManViewSpec() : base()
 		{
-			m_type = ControlTypes.WindowManager;
+			m_type = ControlTypes.GraphicsWindowManager;
 
 			//Init attributes
 			m_layout = GraphicsWindowLayouts.OneWindow;
@@ -108,7 +107,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			// and UpdateSpec.
 			this.AppliersRunAt = "PostRebuild,UpdateSpec";
 			this.ApplierProperties = "Layout,ShowToolbar,HasSecondLayout";
-			this.Dock = AlignmentTypes.Fill;
+			this.Dock = AlignmentTypes.DockFill;
 		}
 		//Virtual functions for derived classes
 		protected virtual void addCustomBuild(ICommContext context)
@@ -162,7 +161,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			}
 
 			////viewGrouping
-			m_viewPanel = new PanelViewSpec() { Name = "ViewGrouping", Dock = AlignmentTypes.Fill };
+			m_viewPanel = new PanelViewSpec() { Name = "ViewGrouping", Dock = AlignmentTypes.DockFill };
 			// The view panel is added before the toolbars. It holds the viewports and is filled in
 			// updateSpec, not here.
 			Add(m_viewPanel);
@@ -171,7 +170,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			m_toolbar.Name = "MainToolbar";
 			m_toolbar.IsSmallSize = false;
 			m_toolbar.Visible = ShowToolbar;
-			m_toolbar.Dock = AlignmentTypes.Top;
+			m_toolbar.Dock = AlignmentTypes.DockTop;
 			Add(m_toolbar);
 
 			//This thing goes between main and viewgroup so it has custom build.
@@ -182,7 +181,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			m_secToolbar.Name = "SecToolbar";
 			m_secToolbar.IsSmallSize = true;
 			m_secToolbar.Visible = ShowToolbar;
-			m_secToolbar.Dock = AlignmentTypes.Top;
+			m_secToolbar.Dock = AlignmentTypes.DockTop;
 
 			ButtonViewSpec homeButton = new ButtonViewSpec()
 			{

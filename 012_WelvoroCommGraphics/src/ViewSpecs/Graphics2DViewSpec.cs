@@ -22,7 +22,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         protected float m_penWidth;
         private bool m_noDraw;
 
-        [StatePropertyAttribute(FieldTypes.Color),
+        [StatePropertyAttribute(FieldTypes.Text),
             CategoryAttribute("Graphics2DViewSpec"),
             DescriptionAttribute("This is the pen color.")]
         public virtual Color PenColor
@@ -52,7 +52,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
         public Graphics2DViewSpec()
         {
-            m_type = ControlTypes.Graphics; 
+            m_type = ControlTypes.Graphics2DWin; 
         }
 
         public override void Rebuild(ICommContext context, bool recurse)
@@ -64,7 +64,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         {
             base.HandleCommandEvent(sender, args);
 
-            // WillOpen suppresses drawing and DidOpen resumes it with one refresh. If DidOpen
+            // OpenStart suppresses drawing and OpenEnd resumes it with one refresh. If OpenEnd
             // never arrives, drawing stays off.
             if (args.CommandName == "OpenCommandEvent")
             {
@@ -75,11 +75,11 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     // InvalidCastException.
                     OpenStatus openStatus = (OpenStatus)data["OpenStatus"];
 
-                    if (openStatus == OpenStatus.WillOpen)
+                    if (openStatus == OpenStatus.OpenStart)
                     {
                         m_noDraw = true;
                     }
-                    else if (openStatus == OpenStatus.DidOpen)
+                    else if (openStatus == OpenStatus.OpenEnd)
                     {
                         m_noDraw = false;
                         m_control.Refresh();

@@ -25,13 +25,13 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         List<ICommBase> m_Comms;
         public GraphicsBoxSelectionViewSpec()
         {
-            FormButtonType = StandardFormButtonType.Close;
-            IsModal = Specs.BooleanType.True;
-            IsTopMost = Specs.BooleanType.False;
+            FormButtonType = StandardFormButtonType.CloseOnly;
+            IsModal = true;
+            IsTopMost = false;
             Name = "Selection Options";
             Label = "Selection Options";
-            FormSizeType = StandardFormSizeType.Fill;
-            FormType = StandardFormType.Tool;
+            FormSizeType = StandardFormSizeType.Manual;
+            FormType = StandardFormType.NoIcon;
         }
 
         /// <summary>
@@ -265,7 +265,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             // BoolComm just added.
             checkBox.DataPath = DataPath + "/" + ((ICommBase)m_package).Name + "/" + controlName;
             checkBox.Label = controlLabel;
-            ((IGuiSpec)checkBox).Alignment = AlignmentTypes.StretchH;
+            ((IGuiSpec)checkBox).Alignment = AlignmentTypes.AnchorLeftTopRight;
             ((IGuiSpec)checkBox).Height = 7; ((IGuiSpec)checkBox).MaximumHeight = 7;
             ((IGuiSpec)checkBox).BottomMargin = 0; ((IGuiSpec)checkBox).TopMargin = 0;
             ((IGuiSpec)checkBox).TopPadding = 0; ((IGuiSpec)checkBox).BottomPadding = 0;

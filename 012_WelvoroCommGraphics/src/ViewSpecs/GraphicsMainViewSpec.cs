@@ -44,12 +44,12 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         
         [Category("GraphicsViewportViewSpec")]
         [Description("The initial view type.")]
-        [StateProperty(FieldTypes.Enumeration)]
+        [StateProperty(FieldTypes.Text)]
         public StandardView InitialView { get { return m_initialView; } set { m_initialView = value; } }
         
         public GraphicsMainViewSpec()
         {
-            m_type = ControlTypes.GraphicsWinManViewSpec;
+            m_type = ControlTypes.GraphicsMainWin;
 
             m_initialView = StandardView.Top;
 
@@ -83,10 +83,10 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             m_view.InitialView = InitialView;
             // Only the isometric view uses perspective and lighting; every other standard view
             // starts orthographic and unlit.
-            m_view.IsOrtho = InitialView != StandardView.Isometric;
-            m_view.HasLighting = InitialView == StandardView.Isometric;
+            m_view.IsOrtho = InitialView != StandardView.Perspective;
+            m_view.HasLighting = InitialView == StandardView.Perspective;
             
-            m_view.Dock = AlignmentTypes.Fill;
+            m_view.Dock = AlignmentTypes.DockFill;
             // Children are added only on the first build; adding them again on a rebuild would
             // duplicate the viewport and the toolbar.
             if (!buildNew)
@@ -99,7 +99,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             // m_toolbar is only created on the first build; this line relies on the first build
             // having run before any rebuild.
             m_toolbar.Visible = ShowToolbar;
-            m_toolbar.Dock = AlignmentTypes.Top;
+            m_toolbar.Dock = AlignmentTypes.DockTop;
             if (!buildNew)
             {
                 Add(m_toolbar);
@@ -209,7 +209,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                 view.Add(persp);
                 // Each menu item's GUID is keyed by its StandardView so refreshValues can select
                 // the item matching InitialView.
-                m_orientationMap[StandardView.Isometric] = persp.GUID;
+                m_orientationMap[StandardView.Perspective] = persp.GUID;
 
                 var top = new MenuItemViewSpec();
                 top.Label = "Top";

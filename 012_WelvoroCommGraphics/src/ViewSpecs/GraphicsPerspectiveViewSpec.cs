@@ -16,7 +16,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
     {
         public GraphicsPerspectiveViewSpec()
         {
-            m_type = ControlTypes.GraphicsPerspectiveViewSpec;
+            m_type = ControlTypes.GraphicsPerspectiveWin;
         }
 
         /// <summary>

@@ -30,7 +30,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         public GraphicsViewSpec()
         {
             m_aaSamples = 0;
-            m_type = ControlTypes.TabPanel;
+            m_type = ControlTypes.Tab;
         }
 
         public override void InitializeSpec(ICommContext context, bool recurse)

@@ -11,18 +11,14 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.Gui.Menus;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
 using Welvoro.Graphics.Base;
-using Welvoro.Graphics.EngineSupport;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.Constants;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Graphics.Setup;
-using Welvoro.Comm.Configuration;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.ViewSpec;
@@ -152,7 +148,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             }
         }
 
-        [StateProperty(FieldTypes.Int)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("GraphicsViewportViewSpec")]
         [Description("Antialiasing samples.")]
         virtual public int AASamples
@@ -168,7 +164,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
         [Category("GraphicsViewportViewSpec")]
         [Description("The initial view type.")]
-        [StateProperty(FieldTypes.ObjectSelection)]
+        [StateProperty(FieldTypes.Text)]
         public StandardView InitialView
         {
             // The setter also applies the view at once when a proxy exists. The view-menu handler
@@ -750,33 +746,32 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     return;
 
                 }
-                else if (!Suspended && args.CommandName == "MouseAction" && sender == this && (MouseActions)args.Data["MouseType"] != MouseActions.MMove &&
-                                               (MouseActions)args.Data["MouseType"] != MouseActions.Wheel &&
-                                               (MouseActions)args.Data["MouseType"] != MouseActions.XButton1 &&
-                                               (MouseActions)args.Data["MouseType"] != MouseActions.XButton2 &&
-                                               (MouseActions)args.Data["MouseType"] != MouseActions.DoublePressed &&
-                                               (MouseActions)args.Data["MouseType"] != MouseActions.Released)
+                else if (!Suspended && args.CommandName == "MouseAction" && sender == this && (MouseActions)args.Data["MouseType"] != MouseActions.Move &&
+                                               (MouseActions)args.Data["MouseType"] != MouseActions.WheelUp &&
+                                               (MouseActions)args.Data["MouseType"] != MouseActions.WheelDown &&
+                                               (MouseActions)args.Data["MouseType"] != MouseActions.X1Release &&
+                                               (MouseActions)args.Data["MouseType"] != MouseActions.X2Release &&
+                                               (MouseActions)args.Data["MouseType"] != MouseActions.Leave)
                 {
 
                     bool mouseAction = false;
                     // Any button-down arms line mode for one click and records this viewport as
                     // the last pressed.
-                    if ((MouseActions)args.Data["MouseType"] == MouseActions.LDown ||
-                        (MouseActions)args.Data["MouseType"] == MouseActions.MDown ||
-                        (MouseActions)args.Data["MouseType"] == MouseActions.RDown ||
-                        (MouseActions)args.Data["MouseType"] == MouseActions.XDown1 ||
-                        (MouseActions)args.Data["MouseType"] == MouseActions.XDown2)
+                    if ((MouseActions)args.Data["MouseType"] == MouseActions.LeftDown ||
+                        (MouseActions)args.Data["MouseType"] == MouseActions.MiddleDown ||
+                        (MouseActions)args.Data["MouseType"] == MouseActions.RightDown ||
+                        (MouseActions)args.Data["MouseType"] == MouseActions.X1Down ||
+                        (MouseActions)args.Data["MouseType"] == MouseActions.X2Down)
                     {
                         m_isObjectSelected = true;
                         s_lastPressed = new WeakReference<GraphicsViewportViewSpec>(this);
                     }
 
-                    if ((MouseActions)args.Data["MouseType"] != MouseActions.Pressed)
                     {
-                        // OnPressing marks a drag in progress. Hit testing is skipped for it. Only
-                        // the first OnPressing of a drag (WasMoving false) clears the selection
+                        // MoveDown marks a drag in progress. Hit testing is skipped for it. Only
+                        // the first MoveDown of a drag (WasMoving false) clears the selection
                         // when Ctrl is held and announces that movement has started.
-                        if ((MouseActions)args.Data["MouseType"] == MouseActions.OnPressing)
+                        if ((MouseActions)args.Data["MouseType"] == MouseActions.MoveDown)
                         {
                             mouseAction = true;
                             if (!(bool)args.Data["WasMoving"])
@@ -789,8 +784,8 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
 
                         }
-                        else if ((MouseActions)args.Data["MouseType"] == MouseActions.LUp ||
-                                 (MouseActions)args.Data["MouseType"] == MouseActions.RUp)
+                        else if ((MouseActions)args.Data["MouseType"] == MouseActions.LeftRelease ||
+                                 (MouseActions)args.Data["MouseType"] == MouseActions.RightRelease)
                         {
                             // Releasing the left or right button after a drag signals the end of
                             // the move. A click with no movement sends nothing here.
@@ -1275,7 +1270,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     // A left click without movement: a non-selectable object clears the selection,
                     // Shift adds, Ctrl toggles, and with no modifier the selection is replaced.
                     // The clicked event is raised in every case.
-                    if ((MouseActions)args.Data["MouseType"] == MouseActions.LUp && !(bool)args.Data["WasMoving"])
+                    if ((MouseActions)args.Data["MouseType"] == MouseActions.LeftRelease && !(bool)args.Data["WasMoving"])
                     {
                         if (!retValue.First.CanBeSelectedInViewer)
                         {
@@ -1296,7 +1291,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                         
                         ((GraphicsComm)args.Context.CurrentApplication["GraphicsEngine"]).RaiseGeometryClicked(retValue.First);
                     }
-                    else if ((MouseActions)args.Data["MouseType"] == MouseActions.RUp && !(bool)args.Data["WasMoving"])
+                    else if ((MouseActions)args.Data["MouseType"] == MouseActions.RightRelease && !(bool)args.Data["WasMoving"])
                     {
                         if (!retValue.First.CanBeSelectedInViewer)
                         {
@@ -1332,11 +1327,11 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     }
                     // Any button-down on an object with a transform starts dynamic selection.
                     // Rooms clear the selection instead, so a room cannot be grabbed.
-                    if (((MouseActions)args.Data["MouseType"] == MouseActions.LDown ||
-                    (MouseActions)args.Data["MouseType"] == MouseActions.MDown ||
-                    (MouseActions)args.Data["MouseType"] == MouseActions.RDown ||
-                    (MouseActions)args.Data["MouseType"] == MouseActions.XDown1 ||
-                    (MouseActions)args.Data["MouseType"] == MouseActions.XDown2) && retValue.First.Transform != null)
+                    if (((MouseActions)args.Data["MouseType"] == MouseActions.LeftDown ||
+                    (MouseActions)args.Data["MouseType"] == MouseActions.MiddleDown ||
+                    (MouseActions)args.Data["MouseType"] == MouseActions.RightDown ||
+                    (MouseActions)args.Data["MouseType"] == MouseActions.X1Down ||
+                    (MouseActions)args.Data["MouseType"] == MouseActions.X2Down) && retValue.First.Transform != null)
                     {
                         if(retValue.First.Type != "Room")
                         FireObjectSelectDynamically(retValue, args.Context);
@@ -1497,8 +1492,8 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         {
             Dictionary<string, object> data = new Dictionary<string, object>();
             string target = buildTarget("ViewUpdated", CurrentContext);
-            // Events fired here are asynchronous, so handlers run after this method returns.
-            CommandEventArgs fireMe = new CommandEventArgs("ViewUpdated", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            // Events fired here go to the targets built for their name.
+            CommandEventArgs fireMe = new CommandEventArgs("ViewUpdated", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1510,7 +1505,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["PositionY"] = 0;
             data["PositionZ"] = z;
             string target = buildTarget("YZeroIntersected", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("YZeroIntersected", this, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("YZeroIntersected", this, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1532,7 +1527,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["PositionZ"] = coordinates.Third;
 
             string target = buildTarget("AddNewGraphicsObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("AddNewGraphicsObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("AddNewGraphicsObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1548,7 +1543,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["SelectedId"] = guid;
 
             string target = buildTarget("RequestSelectObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("RequestSelectObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("RequestSelectObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1561,7 +1556,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["SelectedId"] = guid;
 
             string target = buildTarget("RequestToggleSelectObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("RequestToggleSelectObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("RequestToggleSelectObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1579,7 +1574,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["SelectedId"] = guid;
 
             string target = buildTarget("RequestDeselectObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("RequestDeselectObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("RequestDeselectObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1595,7 +1590,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["SelectedId"] = guid;
 
             string target = buildTarget("RequestAddSelectObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("RequestAddSelectObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("RequestAddSelectObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1606,7 +1601,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["SelectedIds"] = guids;
 
             string target = buildTarget("RequestSelectMultipleObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("RequestSelectMultipleObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("RequestSelectMultipleObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1617,7 +1612,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["SelectedIds"] = guids;
 
             string target = buildTarget("RequestDeselectMultipleObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("RequestDeselectMultipleObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("RequestDeselectMultipleObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1639,7 +1634,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["PositionZ"] = coordinates.Third;
 
             string target = buildTarget("AddNewGraphicsObject", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("AddNewGraphicsObject", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("AddNewGraphicsObject", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1658,7 +1653,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["FromViewer"] = GUID;
 
             string target = buildTarget("RequestClearAllSelection", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("RequestClearAllSelection", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("RequestClearAllSelection", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1669,7 +1664,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["FromViewer"] = GUID;
 
             string target = buildTarget("SendMouseMovingStarted", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("SendMouseMovingStarted", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("SendMouseMovingStarted", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1680,7 +1675,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             data["FromViewer"] = GUID;
 
             string target = buildTarget("SendMouseRelease", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("SendMouseRelease", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("SendMouseRelease", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1697,7 +1692,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
 
             string target = buildTarget("SendMouseInViewerEvent", CurrentContext);
-            CommandEventArgs fireMe = new CommandEventArgs("SendMouseInViewerEvent", target, CurrentContext, data, "", CommandMode.Asynchronous);
+            CommandEventArgs fireMe = new CommandEventArgs("SendMouseInViewerEvent", target, CurrentContext, data, "", CommandMode.Targeted);
 
             FireEvent(fireMe, fireEvent);
         }
@@ -1713,13 +1708,13 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         }
 
         /// <summary>
-        /// The Down key stroke is swallowed. Every other key stroke goes to the base.
+        /// The KeyDown key stroke is swallowed. Every other key stroke goes to the base.
         /// </summary>
         override public void FireKeyStrokeAction(KeyStrokeActions actionType, Dictionary<string, object> data, bool fireEvent)
         {
             switch (actionType)
             {
-                case KeyStrokeActions.Down:
+                case KeyStrokeActions.KeyDown:
                     break;
 
                 default:
@@ -1730,7 +1725,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
         /// <summary>
         /// The base handler runs first. Move and drag-in-progress then record the position, and
-        /// Released resets it to -1,-1 so RequestMouseInViewerEvent does nothing.
+        /// Leave resets it to -1,-1 so RequestMouseInViewerEvent does nothing.
         /// </summary>
         override public void FireMouseAction(MouseActions mouseType, Dictionary<string, object> data, bool fireEvent)
         {
@@ -1738,13 +1733,13 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
             switch (mouseType)
             {
-                case MouseActions.MMove:
-                case MouseActions.OnPressing:
+                case MouseActions.Move:
+                case MouseActions.MoveDown:
                     m_mousePosX = (int)data["X"];
                     m_mousePosY = (int)data["Y"];
                     break;
 
-                case MouseActions.Released:
+                case MouseActions.Leave:
                     m_mousePosX = m_mousePosY = -1;
                     break;
 

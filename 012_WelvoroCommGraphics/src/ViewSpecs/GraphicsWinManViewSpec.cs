@@ -98,7 +98,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
         public GraphicsWinManViewSpec()
         {
-            m_type = ControlTypes.AnalysisGraphsPanel;
+            m_type = ControlTypes.GraphicsWindowManager;
             m_layout = GraphicsWindowLayouts.OneWindow;
             m_isDocked = true;
             m_showToolbar = true;
@@ -110,7 +110,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             AppliersRunAt = "PostRebuild,UpdateSpec";
             ApplierProperties = "Layout,ShowToolbar,HasSecondLayout";
 
-            Dock = AlignmentTypes.Fill;
+            Dock = AlignmentTypes.DockFill;
         }
 
         protected virtual void addCustomBuild(ICommContext context)
@@ -167,14 +167,14 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
             this.m_viewPanel = new PanelViewSpec();
             this.m_viewPanel.Name = "ViewGrouping";
-            this.m_viewPanel.Dock = AlignmentTypes.Fill;
+            this.m_viewPanel.Dock = AlignmentTypes.DockFill;
             Add(this.m_viewPanel);
 
             this.m_toolbar = new ToolBarViewSpec();
             this.m_toolbar.Name = "MainToolbar";
             this.m_toolbar.IsSmallSize = false;
             this.m_toolbar.Visible = this.ShowToolbar;
-            this.m_toolbar.Dock = AlignmentTypes.Left;
+            this.m_toolbar.Dock = AlignmentTypes.DockLeft;
             Add(m_toolbar);
 
             if (IsPrimaryLayout)
@@ -189,7 +189,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                 this.m_twoMon.BuddyId = this.GUID;
                 this.m_twoMon.CanToggle = true;
                 this.m_twoMon.HasImage = true;
-                this.m_twoMon.Alignment = AlignmentTypes.MiddleCenter;
+                this.m_twoMon.Alignment = AlignmentTypes.CenterMiddle;
                 this.m_twoMon.Checked = false;
                 this.m_twoMon.AppliersRunAt = "PostRebuild,UpdateSpec";
                 this.m_twoMon.ApplierProperties = "Checked";
@@ -209,7 +209,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             this.m_dualViewButton.AppliersRunAt = "UpdateSpec,RefreshValues";
             this.m_dualViewButton.ApplierProperties = "Checked";
             this.m_dualViewButton.Visible = true;
-            this.m_dualViewButton.Alignment = AlignmentTypes.MiddleCenter;
+            this.m_dualViewButton.Alignment = AlignmentTypes.CenterMiddle;
 
             // Both layout buttons are always created, since the event handlers use them, but only
             // the primary shows them on its toolbar.
@@ -230,7 +230,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             this.m_singleViewButton.AppliersRunAt = "UpdateSpec,RefreshValues";
             this.m_singleViewButton.ApplierProperties = "Checked";
             this.m_singleViewButton.Visible = true;
-            this.m_singleViewButton.Alignment = AlignmentTypes.MiddleCenter;
+            this.m_singleViewButton.Alignment = AlignmentTypes.CenterMiddle;
             if (IsPrimaryLayout)
             {
                 this.m_toolbar.Add(this.m_singleViewButton);
@@ -272,7 +272,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             this.m_viewPanel.Clear<IViewSpec>();
 
             bool hasMany = HasMultipleMonitors(context);
-            GraphicsMainViewSpec primaryViewport = getViewport(StandardView.Primary, "Primary");
+            GraphicsMainViewSpec primaryViewport = getViewport(StandardView.Perspective, "Primary");
 
             switch (Layout)
             {
@@ -289,7 +289,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                         split1.IsHorizontal = false;
                         this.m_viewPanel.Add(split1);
 
-                        GraphicsMainViewSpec primaryViewport2 = getViewport(StandardView.Primary, "Primary");
+                        GraphicsMainViewSpec primaryViewport2 = getViewport(StandardView.Perspective, "Primary");
                         split1.Add(primaryViewport2);
                         split1.Add(getViewport(StandardView.Front, "Secondary"));
 

@@ -5,10 +5,7 @@ using System.Windows.Forms;
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Attributes;
-using Welvoro.Comm.Gui.Exceptions;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Specs;
@@ -18,7 +15,6 @@ using Welvoro.Comm.Gui.UtilityControls;
 
 
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Graphics.Base;
 using Welvoro.Comm.Graphics.Interfaces;
 
 namespace Welvoro.Comm.Graphics.WinProxy

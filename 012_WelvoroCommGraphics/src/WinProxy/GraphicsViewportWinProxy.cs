@@ -8,10 +8,7 @@ using System.Windows.Forms;
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Attributes;
-using Welvoro.Comm.Gui.Exceptions;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Specs;
@@ -19,7 +16,6 @@ using Welvoro.Comm.Gui.WinProxy;
 using Welvoro.Comm.Gui.UtilityControls;
 
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Graphics.Base;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Graphics.Interfaces;
@@ -429,9 +425,9 @@ namespace Welvoro.Comm.Graphics.WinProxy
         {
             if (m_hasEngineBeenInitialized)
                 return;
-            // The Detach entry is pushed before the early return, so even a call without an engine
+            // The InitializeEngine entry is pushed before the early return, so even a call without an engine
             // records it.
-            m_methods.Push(new PairC(DateTime.Now, ControlProxyMethods.Detach));
+            m_methods.Push(new PairC(DateTime.Now, ControlProxyMethods.InitializeEngine));
             m_hasEngineBeenInitialized = true;
             if (m_engine == null)
                 return;

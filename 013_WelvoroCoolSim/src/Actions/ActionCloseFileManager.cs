@@ -28,7 +28,7 @@ namespace Welvoro.CoolSim.Actions
         {
             CoolSimApplication myApp = (CoolSimApplication)args.Context.CurrentApplication;
             GuiSpecSystem reportSystem1 = (GuiSpecSystem)myApp["FileManager"];
-            TabViewSpec myReportTab1 = (TabViewSpec)((LinkRootViewSpec)reportSystem1.Root)["FileManagerLink"]["FileManager Panel"];
+            TabViewSpec myReportTab1 = (TabViewSpec)((LinkRootViewSpec)reportSystem1.Root["FileManagerLink"])["FileManager Panel"];
             myReportTab1.Visible = false;
             myReportTab1.Reset(args.Context, true);
             CoolSimMenuStripViewSpec mainMenu = (CoolSimMenuStripViewSpec)((ApplicationViewSpec)myApp.AppSpec)["MainMenu"];

@@ -78,8 +78,8 @@ namespace Welvoro.CoolSim.Actions
                     while (!done)
                     {
                         IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Save changes to \"" + package.Name + "\" before closing?",
-                            "Confirm Close", StandardFormType.YesNoCancel, StandardFormSizeType.Default, StandardFormPositionType.Default, "");
-                        dialog.FormButtonType = StandardFormButtonType.YesNoCancel;
+                            "Confirm Close", StandardFormType.Question, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                        dialog.FormButtonType = StandardFormButtonType.Button1Button2Button3;
                         dialog.ButtonLabels = "Save,Don't Save,Cancel";
                        // The choice arrives as the button label, so these comparisons must match
                        // ButtonLabels exactly.
@@ -99,7 +99,7 @@ namespace Welvoro.CoolSim.Actions
                                else if (this.Contains("Dialogs"))
                                {
                                    FileDialogViewSpec savefile = ((this["Dialogs"] as IGuiSpecSystem).Root["CommonDialogs.SaveDialog"] as FileDialogViewSpec);
-                                   savefile.Activate(context);
+                                   savefile.Activate(context, false);
                                    ok = true;
                                    // A new, non-empty file name ends the loop. An empty name or an
                                    // existing file shows the prompt again.
@@ -111,7 +111,7 @@ namespace Welvoro.CoolSim.Actions
                                // When the package cannot be modified, the Save As dialog is shown
                                // even if a location is known.
                                FileDialogViewSpec savefile = ((this["Dialogs"] as IGuiSpecSystem).Root["CommonDialogs.SaveDialog"] as FileDialogViewSpec);
-                               savefile.Activate(context);
+                               savefile.Activate(context, false);
                                ok = true;
                                done = (!(string.IsNullOrEmpty(savefile.FileName) || System.IO.File.Exists(savefile.FileName)));
                            }

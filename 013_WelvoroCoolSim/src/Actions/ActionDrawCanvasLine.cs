@@ -12,7 +12,6 @@ using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.CoolSim.Model;
 using System;
 using System.Collections.Generic;
 

@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Actions
 
         #region Public Properties
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ActionOpenEditor")]
         [Description("The object id for which to edit.")]
         public virtual string EditingObjectId
@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Actions
             set { m_editingObjectId = value; }
         }
 
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         [Category("ActionOpenEditor")]
         [Description("The object id for which to edit.")]
         public virtual bool ActivateModal
@@ -52,7 +52,7 @@ namespace Welvoro.CoolSim.Actions
         }
 
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ActionOpenEditor")]
         [Description("The object id of editor view spec.")]
         public virtual string ViewSpecObjectId

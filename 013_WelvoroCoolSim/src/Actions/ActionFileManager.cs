@@ -5,7 +5,6 @@ using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Helper.Interfaces;
 using Welvoro.Comm.Specs;
 using Welvoro.CoolSim.Specs;
 using System;
@@ -35,7 +34,7 @@ namespace Welvoro.CoolSim.Actions
            
             GuiSpecSystem fileManagerSystem = (GuiSpecSystem)myApp["FileManager"];
 
-            TabViewSpec myFileManagerTab1 = (TabViewSpec)((LinkRootViewSpec)fileManagerSystem.Root)["FileManagerLink"]["FileManager Panel"];
+            TabViewSpec myFileManagerTab1 = (TabViewSpec)((LinkRootViewSpec)fileManagerSystem.Root["FileManagerLink"])["FileManager Panel"];
             WebBrowserViewSpec myBrowser = (WebBrowserViewSpec)myFileManagerTab1["FileManager Browser"];
             myFileManagerTab1.Selected = true;
 
@@ -71,7 +70,7 @@ namespace Welvoro.CoolSim.Actions
                 myBrowser.CloseOut(args.Context);
                 WebBrowserViewSpec fileManagerBrowser = new WebBrowserViewSpec();
                 fileManagerBrowser.Name = "File Manager";
-                fileManagerBrowser.Dock = AlignmentTypes.Fill;
+                fileManagerBrowser.Dock = AlignmentTypes.DockFill;
                 fileManagerBrowser.Address = "about:blank";
                 myFileManagerTab1.Add(fileManagerBrowser);
                 fileManagerBrowser.RedoAll(args.Context, true);

@@ -25,7 +25,7 @@ namespace Welvoro.CoolSim.Actions
             {
                 // Refreshes the calling view only when the data carries Status equal to Success.
                 // The caller has to be an IViewSpec, or the cast throws.
-                if((OpenStatus)data["Status"] == OpenStatus.Success)
+                if((OpenStatus)data["Status"] == OpenStatus.OpenEnd)
                 {
                     ((IViewSpec)caller).RefreshValues(args.Context, false);
                 }

@@ -2,9 +2,7 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.ElementUI.ElementSpecs;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Forms;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Singletons;
 using Welvoro.CoolSim.Comms;
@@ -23,7 +21,7 @@ namespace Welvoro.CoolSim.Actions
         {
             // Each call opens another modeless canvas window, and nothing here keeps a reference
             // to it.
-            CanvasForm canvasForm = new CanvasForm();
+            _2DCanvas canvasForm = new _2DCanvas();
 
             canvasForm.Show();
         }

@@ -2,9 +2,7 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.ElementUI.ElementSpecs;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Forms;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
@@ -51,12 +49,12 @@ namespace Welvoro.CoolSim.Actions
                 // With no geometry selected, a message is shown and the clone form never opens.
                 IStandardFormView standardForm = GuiSpecManager.Instance.GetNewMessageDialog("Nothing is selected.\nSelect at least one object to clone.", 
                                                                                             "Clone Objects", 
-                                                                                            StandardFormType.Ok, 
-                                                                                            StandardFormSizeType.Normal, 
-                                                                                            StandardFormPositionType.CenterScreen, 
+                                                                                            StandardFormType.NoIcon, 
+                                                                                            StandardFormSizeType.Medium, 
+                                                                                            StandardFormPositionType.ScreenCentered, 
                                                                                             "");
 
-                standardForm.FormButtonType = StandardFormButtonType.CloseCancel;
+                standardForm.FormButtonType = StandardFormButtonType.CancelOk;
 
 
                 appspec.OpenDialog(standardForm, args.Context);

@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Actions
         /// </summary>
         protected IEditorViewSpec m_lastEditor;
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string ResourceId
@@ -57,7 +57,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string ResultObjectCopyId
@@ -147,7 +147,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.ReferenceString)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string RuleApplyPath
@@ -162,7 +162,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.ReferenceString)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string RuleRebuildPath
@@ -177,7 +177,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.ReferenceString)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string RuleBuildSpecPath
@@ -192,7 +192,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.ReferenceString)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string RuleUpdateSpecPath
@@ -207,7 +207,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.ReferenceString)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string RuleRefreshPath
@@ -222,7 +222,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.ReferenceString)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string RuleValidatePath
@@ -237,7 +237,7 @@ namespace Welvoro.CoolSim.Actions
             }
         }
 
-        [StateProperty(FieldTypes.ReferenceString)]
+        [StateProperty(FieldTypes.Text)]
         [System.ComponentModel.Category("OpenEditor")]
         [System.ComponentModel.Description(".")]
         public virtual string RuleBeforeCommit

@@ -1,4 +1,5 @@
 using Welvoro.Comm.Gui.Actions;
+using Welvoro.CoolSim.Forms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Guids;

@@ -24,7 +24,7 @@ namespace Welvoro.CoolSim.Actions
 	{
 		protected string m_buttonName;
 
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		[Category("PressToolbarButton"), Description("Name of the Design toolbar button to press.")]
 		public virtual string ButtonName
 		{

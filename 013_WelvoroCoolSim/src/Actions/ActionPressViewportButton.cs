@@ -8,7 +8,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Gui.Graphics.ViewSpecs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Specs;
@@ -26,7 +25,7 @@ namespace Welvoro.CoolSim.Actions
 		protected string m_buttonName;
 		protected string m_viewName;
 
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		[Category("PressViewportButton"), Description("Name of the 3D view toolbar button to press.")]
 		public virtual string ButtonName
 		{
@@ -34,7 +33,7 @@ namespace Welvoro.CoolSim.Actions
 			set { m_buttonName = value; }
 		}
 
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		[Category("PressViewportButton"), Description("Standard view to pick from the View button instead (Top, Bottom, Front, Back, Left, Right, Perspective).")]
 		public virtual string ViewName
 		{

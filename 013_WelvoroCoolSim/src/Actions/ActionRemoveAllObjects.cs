@@ -26,7 +26,7 @@ namespace Welvoro.CoolSim.Actions
 		string m_removeTypes;
 		bool m_recurseChildren;
 
-		[StateProperty(FieldTypes.CommandName)]
+		[StateProperty(FieldTypes.Text)]
 		[Category("ActionRemoveAllObjects"), Description(".")]
 		public virtual string RemovedTypes
 		{
@@ -34,7 +34,7 @@ namespace Welvoro.CoolSim.Actions
 			set { m_removeTypes = value; }
 		}
 
-		[StateProperty(FieldTypes.Checked)]
+		[StateProperty(FieldTypes.Boolean)]
 		[Category("ActionRemoveAllObjects"), Description(".")]
 		public virtual bool RecurseChildren
 		{
@@ -60,8 +60,8 @@ namespace Welvoro.CoolSim.Actions
 			var targetObject = FindObject<ICommBase>(objectId, args.Context);
 			var showingObject = FindObject<IViewSpec>(viewSpecId, args.Context);
 			// The target lookup is dereferenced without a null check, so objectId must resolve.
-			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove every " + targetObject.Type + " in the model?", "Confirm Remove All Objects", StandardFormType.YesNo, StandardFormSizeType.Medium, StandardFormPositionType.CenterScreen, "");
-			dialog.FormButtonType = StandardFormButtonType.Yes | StandardFormButtonType.No;
+			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove every " + targetObject.Type + " in the model?", "Confirm Remove All Objects", StandardFormType.Question, StandardFormSizeType.Medium, StandardFormPositionType.ScreenCentered, "");
+			dialog.FormButtonType = StandardFormButtonType.YesNo;
 			// The answer is read from the "DialogClosingResults" atom; only the exact string "Yes"
 			// counts as consent.
 			bool ok = ((AtomComm<string>)((ApplicationViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec).OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";

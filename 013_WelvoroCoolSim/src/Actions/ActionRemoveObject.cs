@@ -40,8 +40,8 @@ namespace Welvoro.CoolSim.Actions
 		{
 			var targetObject = FindObject<ICommBase>(objectId, args.Context);
 			var showingObject = FindObject<IViewSpec>(viewSpecId, args.Context);
-			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove \"" + targetObject.Name + "\"?", "Confirm Remove Object", StandardFormType.YesNo, StandardFormSizeType.Medium, StandardFormPositionType.MouseCenter, "");
-			dialog.FormButtonType = StandardFormButtonType.Yes | StandardFormButtonType.No;
+			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove \"" + targetObject.Name + "\"?", "Confirm Remove Object", StandardFormType.Question, StandardFormSizeType.Medium, StandardFormPositionType.BeneathCursor, "");
+			dialog.FormButtonType = StandardFormButtonType.YesNo;
 			bool ok = ((AtomComm<string>)((ApplicationViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec).OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";
 			if (!ok)
 				return;
@@ -88,7 +88,7 @@ namespace Welvoro.CoolSim.Actions
 				removeData["RemovedObjectGuid"] = (object)"";
 			// Raised even for objects that were only reported, with the event data describing what
 			// was removed.
-			CommandEventArgs removedObjectEventArgs = new CommandEventArgs("ObjectRemoved", buildTarget("ObjectRemoved", args.Context), args.Context, removeData, "", CommandMode.Appended);
+			CommandEventArgs removedObjectEventArgs = new CommandEventArgs("ObjectRemoved", buildTarget("ObjectRemoved", args.Context), args.Context, removeData, "", CommandMode.Targeted);
 			RaiseEvent(this, removedObjectEventArgs);
 		}
 	}

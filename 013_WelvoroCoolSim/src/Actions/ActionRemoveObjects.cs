@@ -40,8 +40,8 @@ namespace Welvoro.CoolSim.Actions
 		{
 			var targetObject = FindObject<ICommBase>(objectId, args.Context);
 			var showingObject = FindObject<IViewSpec>(viewSpecId, args.Context);
-			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove \"" + targetObject.Name + "\"?", "Confirm Remove Object", StandardFormType.YesNo, StandardFormSizeType.Medium, StandardFormPositionType.CenterScreen, "");
-			dialog.FormButtonType = StandardFormButtonType.Yes | StandardFormButtonType.No;
+			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove \"" + targetObject.Name + "\"?", "Confirm Remove Object", StandardFormType.Question, StandardFormSizeType.Medium, StandardFormPositionType.ScreenCentered, "");
+			dialog.FormButtonType = StandardFormButtonType.YesNo;
 			ApplicationViewSpec appSpec = ((ApplicationViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec);
 			bool ok = ((AtomComm<string>)appSpec.OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";
 			if (!ok)
@@ -67,9 +67,9 @@ namespace Welvoro.CoolSim.Actions
 				data["RemovedObjectGuid"] = (object)((IGuidComm)targetObject).GUID;
 
 				if (targetObject as IGeometryComm != null)
-					args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotAdd((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)((IGeometryComm)targetObject).GetGeometryParent(args.Context), true);
+					args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotAdd((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)((IGeometryComm)targetObject).GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
 
-				args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)null);
+				args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)null, true, new Dictionary<string, object>(), args.Context);
 				((IDocumentComm)targetObject).DetachObject(true, args.Context);
 				((IGuidComm)targetObject).CloseOut(args.Context);
 

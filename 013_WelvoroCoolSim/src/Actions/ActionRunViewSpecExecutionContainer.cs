@@ -12,7 +12,6 @@ using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Gui.Singletons;
 using Welvoro.Comm.Specs;
 using System.Windows.Forms;
-using Welvoro.Comm.Graphics.StateFieldUI;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Specs;
 

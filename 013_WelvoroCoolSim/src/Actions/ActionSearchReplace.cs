@@ -28,7 +28,7 @@ namespace Welvoro.CoolSim.Actions
         /// <summary>
         /// Stored as atom state, so the search text is saved with the command and restored with it.
         /// </summary>
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ActionOpenSearchReplaceDialog")]
         [Description(".")]
         public virtual string SearchString
@@ -52,7 +52,7 @@ namespace Welvoro.CoolSim.Actions
         /// Stored as atom state alongside the search text; it is kept even when the command runs in
         /// search-only mode.
         /// </summary>
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ActionOpenSearchReplaceDialog")]
         [Description(".")]
         public virtual string ReplaceString
@@ -76,7 +76,7 @@ namespace Welvoro.CoolSim.Actions
         /// Local field: this flag is not saved with the atom state, so every new instance starts as
         /// search-only.
         /// </summary>
-        [StateProperty(FieldTypes.Local)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsSearchOnly
         {
             get
@@ -98,7 +98,7 @@ namespace Welvoro.CoolSim.Actions
         /// <summary>
         /// Local field, true by default: matches are selected unless a caller turns this off.
         /// </summary>
-        [StateProperty(FieldTypes.Local)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsSelectingMatches
         {
             get
@@ -121,7 +121,7 @@ namespace Welvoro.CoolSim.Actions
         /// Names the selection group the matches go into; stored as atom state with the search and
         /// replace text.
         /// </summary>
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ActionOpenSearchReplaceDialog")]
         [Description(".")]
         public virtual string SelectionGroupName
@@ -146,7 +146,7 @@ namespace Welvoro.CoolSim.Actions
         /// <summary>
         /// The parsing method of the search.
         /// </summary>
-        [StateProperty(FieldTypes.LocalState)]
+        [StateProperty(FieldTypes.String50)]
         [Category("Form")]
         [Description("The parsing method of the search.")]
         public virtual ParseTypes ReplaceParseType
@@ -174,7 +174,7 @@ namespace Welvoro.CoolSim.Actions
         /// </summary>
         [Category("Form")]
         [Description("The parsing method of the search.")]
-        [StateProperty(FieldTypes.LocalState)]
+        [StateProperty(FieldTypes.String50)]
         public virtual ParseTypes SearchParseType
         {
             get

@@ -38,7 +38,7 @@ namespace Welvoro.CoolSim.Actions
         /// </summary>
         [Category("ActionViewList")]
         [Description("")]
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ParentSearchPaths
         {
             get
@@ -62,7 +62,7 @@ namespace Welvoro.CoolSim.Actions
         /// </summary>
         [Category("ActionViewList")]
         [Description("")]
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ParentSearchFilterScript
         {
             get
@@ -87,7 +87,7 @@ namespace Welvoro.CoolSim.Actions
         /// </summary>
         [Category("ActionViewList")]
         [Description("")]
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ItemFilterScript
         {
             get
@@ -112,7 +112,7 @@ namespace Welvoro.CoolSim.Actions
         /// </summary>
         [Category("ActionViewList")]
         [Description("")]
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ItemFilterType
         {
             get

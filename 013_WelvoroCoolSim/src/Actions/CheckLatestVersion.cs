@@ -4,14 +4,12 @@ using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using System.Net;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Effects;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Actions;
-using Welvoro.CoolSim.Directories;
 
 namespace Welvoro.CoolSim.Actions
 {
@@ -34,7 +32,7 @@ namespace Welvoro.CoolSim.Actions
         //   LatestURL
         // ------------------------------------------------
         #region LatestURL
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string LatestURL
         {
             get

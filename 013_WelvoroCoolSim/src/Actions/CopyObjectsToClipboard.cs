@@ -11,11 +11,8 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Directories;
-using Welvoro.Comm.Effects;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Directories;
 using Microsoft.VisualBasic;
 using System.Windows.Forms;
 using Form = System.Windows.Forms.Form;
@@ -52,7 +49,7 @@ namespace Welvoro.CoolSim.Actions
             var result = new List<string>();
             var selections = document.GetSelections("Graphics", args.Context);
             // Expects at least one GeometryGroupContainer child; with none, indexing [0] throws.
-            var groups = (GeometryGroupContainer)document.GetCommChildrenByType("GeometryGroupContainer")[0];
+            var groups = (GeometryGroupContainer)document.GetCommChildrenByType("GeometryGroupContainer", true)[0];
             foreach (var key in selections.Keys)
             {
                 foreach (IDocumentComm item in selections[key])

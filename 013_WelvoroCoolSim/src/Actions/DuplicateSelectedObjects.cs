@@ -8,9 +8,7 @@ using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Effects;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.BoundaryConditions;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
@@ -35,7 +33,7 @@ namespace Welvoro.CoolSim.Actions
         // ------------------------------------------------
         #region SelectionGroup
         private string m_selectionGroup;
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         [Category("DuplicateCoolSimObjects")]
         [Description("")]
         public virtual string SelectionGroup

@@ -12,7 +12,6 @@ using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Containers;
 
 using Welvoro.CoolSim.Actions;
-using Welvoro.CoolSim.Directories;
 using Welvoro.CoolSim.Forms;
 
 
@@ -37,7 +36,7 @@ namespace Welvoro.CoolSim.Actions
         //   FilenameScripted
         // ------------------------------------------------
         #region FilenameScripted
-        [StateProperty(FieldTypes.AtomState)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string FilenameScripted
         {
             // Stored as atom state, so the scripted filename is saved with the command.

@@ -6,11 +6,8 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Directories;
-using Welvoro.Comm.Effects;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Commands;
-using Welvoro.CoolSim.Directories;
 using Microsoft.VisualBasic;
 using System.Windows.Forms;
 

@@ -1,6 +1,5 @@
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Interfaces;
 using System;
 using System.ComponentModel;
 using Welvoro.Comm.Context;
@@ -16,7 +15,6 @@ using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Atoms.Specs;
 using Welvoro.Comm.Singletons;
 
 namespace Welvoro.CoolSim.Commands
@@ -49,7 +47,7 @@ namespace Welvoro.CoolSim.Commands
             // These argument names are bound in order to the command's state properties.
             m_dataArgPropertyNames = "ForObjectType,AlignAlong,SelectionGroup,DataPath";
             // When no alignment is supplied, fronts are aligned.
-            m_alignAlong = AlignFaces.Fronts;
+            m_alignAlong = AlignFaces.Front;
         }
 
         //*********************************************************************
@@ -123,17 +121,17 @@ namespace Welvoro.CoolSim.Commands
 
         public static readonly (string label, AlignFaces value)[] AlignChoices =
           {
-            ("Left Sides",  AlignFaces.Lefts),
-            ("Right Sides", AlignFaces.Rights),
-            ("Front Sides", AlignFaces.Fronts),
-            ("Back Sides",  AlignFaces.Backs),
-            ("Bottoms",     AlignFaces.Bottoms),
-            ("Tops",        AlignFaces.Tops)
+            ("Left Sides",  AlignFaces.Left),
+            ("Right Sides", AlignFaces.Right),
+            ("Front Sides", AlignFaces.Front),
+            ("Back Sides",  AlignFaces.Back),
+            ("Bottoms",     AlignFaces.Bottom),
+            ("Tops",        AlignFaces.Top)
           };
         #region Properties
         [System.ComponentModel.Category("AlignSelected")]
         [System.ComponentModel.Description("")]
-        [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.EnumType)]
+        [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.String50)]
         public virtual AlignFaces AlignAlong { get { return m_alignAlong; } set { m_alignAlong = value; } }
         private AlignFaces m_alignAlong;
 
@@ -148,13 +146,13 @@ namespace Welvoro.CoolSim.Commands
             };
         [System.ComponentModel.Category("CloseGapsOnSelectedObjects")]
         [System.ComponentModel.Description("Direction of gap closing.")]
-        [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.EnumType)]
+        [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.String50)]
         public virtual AxisDirection AlongAxis { get { return m_closeGapsAlong; } set { m_closeGapsAlong = value; } }
         private AxisDirection m_closeGapsAlong;
 
         [System.ComponentModel.Category("OperationType")]
         [System.ComponentModel.Description("Positioning method")]
-        [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.EnumType)]
+        [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.String50)]
         public OperationType Operation { get { return m_operation; } set { m_operation = value; } }
         #endregion 
     }

@@ -2,7 +2,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Interfaces;
 using System;
 using System.Linq;
 using Welvoro.Comm.Singletons;

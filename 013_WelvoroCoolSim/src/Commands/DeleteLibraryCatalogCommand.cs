@@ -1,4 +1,5 @@
 using Welvoro.Comm.Commands;
+using Welvoro.Comm.Base;
 using System.Linq;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
@@ -8,8 +9,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Utility;
-using Welvoro.Comm.Interfaces;
-using Welvoro.CoolSim.Atoms;
 using Welvoro.Comm.Context;
 using Welvoro.CoolSim.Comms.Results;
 using Welvoro.Comm.Gui.ViewSpecs;
@@ -56,14 +55,14 @@ namespace Welvoro.CoolSim.Commands
         /// <summary>
         /// The LibraryName defines the property name of the library on the light Comms tree.
         /// </summary>
-        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.StringType)]
+        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.Text)]
         [System.ComponentModel.Category("ExportLibraryCommand")]
         [System.ComponentModel.Description("")]
         public virtual string LibraryName { get { return this.m_libraryName; } set { this.m_libraryName = value; } }
         /// <summary>
         /// The CatalogName defines the property name of the library catalog on the light Comms tree.
         /// </summary>
-        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.StringType)]
+        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.Text)]
         [System.ComponentModel.Category("ExportLibraryCommand")]
         [System.ComponentModel.Description("")]
         public virtual string CatalogName { get { return this.m_catalogName; } set { this.m_catalogName = value; } }

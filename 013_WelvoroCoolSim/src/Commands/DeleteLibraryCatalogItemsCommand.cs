@@ -1,4 +1,5 @@
 using Welvoro.Comm.Commands;
+using Welvoro.Comm.Base;
 using System.Collections.Generic;
 using System.Linq;
 using Welvoro.Comm.Singletons;
@@ -9,8 +10,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Utility;
-using Welvoro.Comm.Interfaces;
-using Welvoro.CoolSim.Atoms;
 using Welvoro.Comm.Context;
 using Welvoro.CoolSim.Comms.Results;
 using Welvoro.Comm.Gui.ViewSpecs;
@@ -74,28 +73,28 @@ namespace Welvoro.CoolSim.Commands
         /// <summary>
         /// The LibraryName defines the property name of the library on the light Comms tree.
         /// </summary>
-        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.StringType)]
+        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.Text)]
         [System.ComponentModel.Category("ExportLibraryCatalogCommand")]
         [System.ComponentModel.Description("")]
         public virtual string LibraryName { get { return this.m_libraryName; } set { this.m_libraryName = value; } }
         /// <summary>
         /// The CatalogName defines the property name of the library catalog on the light Comms tree.
         /// </summary>
-        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.StringType)]
+        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.Text)]
         [System.ComponentModel.Category("ExportLibraryCommand")]
         [System.ComponentModel.Description("")]
         public virtual string CatalogName { get { return this.m_catalogName; } set { this.m_catalogName = value; } }
         /// <summary>
         /// The WhereFields names the fields used to select the items.
         /// </summary>
-        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.StringType)]
+        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.Text)]
         [System.ComponentModel.Category("ExportLibraryCommand")]
         [System.ComponentModel.Description("")]
         public virtual string WhereFields { get { return this.m_whereFields; } set { this.m_whereFields = value; } }
         /// <summary>
         /// The WhereFieldValues holds the values of the fields used to select the items.
         /// </summary>
-        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.StringType)]
+        [Comm.Base.StatePropertyAttribute(Comm.Base.FieldTypes.Text)]
         [System.ComponentModel.Category("ExportLibraryCommand")]
         [System.ComponentModel.Description("")]
         public virtual string WhereFieldValues { get { return this.m_whereFieldValuess; } set { this.m_whereFieldValuess = value; } }

@@ -8,17 +8,11 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.States;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.Base;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms;
-using Welvoro.Comm.Utils.StateAttributes;
-using Welvoro.CoolSim.Lib;
-using Welvoro.WindLib;
 using Welvoro.Comm.Graphics.Interfaces;
 using System.IO.Compression;
 

@@ -3,15 +3,10 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Gui.Base;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Context;
-using Welvoro.CoolSim.Lib;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Utils.StateAttributes;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.Base.ViewObjs;
-using Welvoro.Comm.Graphics.Base;
 using Welvoro.CoolSim.Forms;
 
 namespace Welvoro.CoolSim.Commands

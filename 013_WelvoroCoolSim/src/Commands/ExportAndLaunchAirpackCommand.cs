@@ -6,7 +6,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Gui.Base;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Comms;
 using System.Diagnostics;
@@ -60,21 +59,21 @@ namespace Welvoro.CoolSim.Commands
                 string sessionDir = ((ApplicationComm)coolapp).GetSessionDirectory(args.Context);
                 // A random folder name gives each export its own directory, so earlier exports are
                 // not overwritten.
-                string airpakDir = Path.Combine(sessionDir, Path.GetRandomFileName());
-                string exportDir = Path.Combine(airpakDir, "Export");
+                string airpakDir = System.IO.Path.Combine(sessionDir, System.IO.Path.GetRandomFileName());
+                string exportDir = System.IO.Path.Combine(airpakDir, "Export");
 
                 Directory.CreateDirectory(exportDir);
 
                 string para;
                 if (currentCsoPackage.GeneratePara(out para, args.Context))
                 {
-                    string paraFile = Path.Combine(exportDir, "para.py");
+                    string paraFile = System.IO.Path.Combine(exportDir, "para.py");
                     writeStringToFile(paraFile, para);
 
                     string model;
                     if (currentCsoPackage.GenerateModel(out model, args.Context))
                     {
-                        string modelFile = Path.Combine(exportDir, "model");
+                        string modelFile = System.IO.Path.Combine(exportDir, "model");
 
                         writeStringToFile(modelFile, model);
 
@@ -105,8 +104,8 @@ namespace Welvoro.CoolSim.Commands
 
             if (String.IsNullOrEmpty(envVar))
             {
-                string dir = Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName);
-                airpakRoot = Path.Combine(dir, "Fluent.Inc", "Viewer");
+                string dir = System.IO.Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName);
+                airpakRoot = System.IO.Path.Combine(dir, "Fluent.Inc", "Viewer");
                 // The variable is set for this process so that the child process inherits it; it
                 // is reset once the launch is done.
                 Environment.SetEnvironmentVariable("AIRPAK_ROOT", airpakRoot);
@@ -116,7 +115,7 @@ namespace Welvoro.CoolSim.Commands
                 airpakRoot = envVar;
             }
 
-            string airpakPath = Path.Combine(airpakRoot, "bin.win40", "airpak.exe");
+            string airpakPath = System.IO.Path.Combine(airpakRoot, "bin.win40", "airpak.exe");
             if (!File.Exists(airpakPath))
             {
                 context.CurrentApplication.GetMessageLibrary().AddError("Airpak Execution Error", "Failed to execute " + airpakPath + ". Expected to find airpak.exe", context);

@@ -48,10 +48,10 @@ namespace Welvoro.CoolSim.Commands
 				FileGroupingComm report = (FileGroupingComm)package.GetChildByName("Report");
 				if (report == null)
 				{
-					IStandardFormView message = GuiSpecManager.Instance.GetNewMessageDialog("There's no report to export.\nRun the simulation and download its report first.", "CoolSim", StandardFormType.INFORMATION, StandardFormSizeType.Normal, StandardFormPositionType.CenterParent, "");
-					message.FormButtonType = StandardFormButtonType.CLOSE;
+					IStandardFormView message = GuiSpecManager.Instance.GetNewMessageDialog("There's no report to export.\nRun the simulation and download its report first.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+					message.FormButtonType = StandardFormButtonType.CloseOnly;
 					avp.OpenDialog(message, args.Context);
-					message.Activate(args.Context);
+					message.Activate(args.Context, false);
 				}
 				else
 				{
@@ -105,7 +105,7 @@ namespace Welvoro.CoolSim.Commands
 				{
 					// Both sources are file paths, so the dialog opens in their containing folder
 					// rather than on the file itself.
-					saveFileDialog.InitialDirectory = Path.GetDirectoryName(initialDirectory);
+					saveFileDialog.InitialDirectory = System.IO.Path.GetDirectoryName(initialDirectory);
 				}
 				return (saveFileDialog.ShowDialog() != DialogResult.OK) ? null : saveFileDialog.FileName;
 			}

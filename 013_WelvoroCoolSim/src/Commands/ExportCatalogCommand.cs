@@ -14,7 +14,7 @@ namespace Welvoro.CoolSim.Commands
     {
         private string m_catalogName;
 
-        [StateProperty(FieldTypes.ePureString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ExportLibraryCommand"), Description("")]
         public virtual string CatalogName { get { return m_catalogName; } set { m_catalogName = value; } }
 

@@ -11,7 +11,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm;
 using Welvoro.Comm.Containers;
 using System.IO.Compression;
-using Welvoro.Comm.Utils.StateAttributes;
 
 namespace Welvoro.CoolSim.Commands
 {
@@ -22,7 +21,7 @@ namespace Welvoro.CoolSim.Commands
     {
         protected string m_exportFilename = "${COOLSIM_WORKAREA}";
 
-        [StateProperty(FieldTypes.ePureString)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ExportCommand"), Description("")]
         public virtual string ExportFilename { get { return m_exportFilename; } set { m_exportFilename = value; } }
 
@@ -77,7 +76,7 @@ namespace Welvoro.CoolSim.Commands
 
                // State is taken from the object that was passed in, but a duct is then swapped for
                // its root duct, so what SaveComm writes is the root duct.
-               comm.GetState(sBuild, StateTypes.stFull, null, this.CurrentContext);
+               comm.GetState(sBuild, StateTypes.FullStorage, null, this.CurrentContext);
 
                 if (comm is NewDuct)
                 {

@@ -93,13 +93,13 @@ namespace Welvoro.CoolSim.Commands
 				}
 				if (flag)
 				{
-					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported EP_para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.INFORMATION, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Normal, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.CenterParent, "");
-					newMessageDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CLOSE;
+					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported EP_para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					newMessageDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
 					// The message is non-modal, so the user can keep working while it is open.
 					newMessageDialog.IsModal = false;
 					newMessageDialog.Visible = true;
 					applicationViewSpec.OpenDialog(newMessageDialog, args.Context);
-					newMessageDialog.Activate(args.Context);
+					newMessageDialog.Activate(args.Context, false);
 				}
 				else
 				{
@@ -116,12 +116,12 @@ namespace Welvoro.CoolSim.Commands
 					{
 						text2 += "EP_para.py.";
 					}
-					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(text2, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.WARNING, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Normal, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.CenterParent, "");
-					newMessageDialog2.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CLOSE;
+					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(text2, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					newMessageDialog2.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
 					newMessageDialog2.IsModal = false;
 					newMessageDialog2.Visible = true;
 					applicationViewSpec.OpenDialog(newMessageDialog2, args.Context);
-					newMessageDialog2.Activate(args.Context);
+					newMessageDialog2.Activate(args.Context, false);
 				}
 			}
 			base.RaiseEvent(this, args.Context);

@@ -34,7 +34,7 @@ namespace Welvoro.CoolSim.Commands
 			{
 				fileDialogViewSpec.FileName = guidComm.Name + ".cso";
 			}
-			fileDialogViewSpec.Activate(args.Context);
+			fileDialogViewSpec.Activate(args.Context, false);
 		}
 	}
 }

@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Commands
 
 		private bool m_exportRaw = false;
 
-		[StatePropertyAttribute(FieldTypes.String)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		[Category("ExportLibraryCommand")]
 		[Description("")]
 		public virtual string LibraryName
@@ -78,7 +78,7 @@ namespace Welvoro.CoolSim.Commands
 			}
 		}
 
-		[StatePropertyAttribute(FieldTypes.Bool)]
+		[StatePropertyAttribute(FieldTypes.Boolean)]
 		[Category("ExportLibraryCommand")]
 		[Description("")]
 		public virtual bool ExportRawData
@@ -93,7 +93,7 @@ namespace Welvoro.CoolSim.Commands
 			}
 		}
 
-		[StatePropertyAttribute(FieldTypes.String)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		[Category("ExportLibraryCommand")]
 		[Description("")]
 		public virtual string Filename
@@ -186,7 +186,7 @@ namespace Welvoro.CoolSim.Commands
 					// Values of this type that start with "-" are read as DateTime binary form;
 					// when a comma is present, only the part before it is parsed. Text that
 					// doesn't parse is written as it is.
-					if (dictionary[key].FieldType == FieldTypes.DateTimeOffset && formattedPropertyValue.StartsWith("-"))
+					if (dictionary[key].FieldType == FieldTypes.Date && formattedPropertyValue.StartsWith("-"))
 					{
 						if (long.TryParse(formattedPropertyValue.Contains(",") ? StringUtilities.SplitByComma(formattedPropertyValue)[0] : formattedPropertyValue, out var result))
 						{
@@ -217,7 +217,7 @@ namespace Welvoro.CoolSim.Commands
 				FileName = Filename,
 				Filter = "Comma Delimited File|*.csv"
 			};
-			((NodeViewSpec)obj).Activate(context, raiseViewChanged: false);
+			((NodeViewSpec)obj).Activate(context, false);
 			// An empty or null name means the dialog was cancelled, and run stops before creating
 			// any file.
 			return obj.FileName;

@@ -40,14 +40,14 @@ namespace Welvoro.CoolSim.Commands
 				FileGroupingComm fileGroupingComm = (FileGroupingComm)currentFile.GetChildByName("Report");
 				if (fileGroupingComm == null)
 				{
-					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("There's no report to export.\nRun the simulation and download its report first.", "CoolSim", StandardFormType.INFORMATION, StandardFormSizeType.Normal, StandardFormPositionType.CenterParent, "");
-					newMessageDialog.FormButtonType = StandardFormButtonType.CLOSE;
+					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("There's no report to export.\nRun the simulation and download its report first.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+					newMessageDialog.FormButtonType = StandardFormButtonType.CloseOnly;
 					applicationViewSpec.OpenDialog(newMessageDialog, args.Context);
-					newMessageDialog.Activate(args.Context);
+					newMessageDialog.Activate(args.Context, false);
 				}
 				else
 				{
-					string tempPath = Path.GetTempPath();
+					string tempPath = System.IO.Path.GetTempPath();
 					FileDialogViewSpec fileDialogViewSpec = new FileDialogViewSpec();
 					FolderBrowserDialog folderBrowserDialog = new FolderBrowserDialog();
 					folderBrowserDialog.Description = "Choose folder for export.";
@@ -58,7 +58,7 @@ namespace Welvoro.CoolSim.Commands
 					}
 					if (string.Empty != text3)
 					{
-						folderBrowserDialog.SelectedPath = Path.GetDirectoryName(text3);
+						folderBrowserDialog.SelectedPath = System.IO.Path.GetDirectoryName(text3);
 					}
 					if (folderBrowserDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
 					{
@@ -82,13 +82,13 @@ namespace Welvoro.CoolSim.Commands
 					if (recusivelyCopy(fileGroupingComm, text4, args.Context))
 					{
 						// The page is opened only when every copy succeeded.
-						Process.Start(text4 + Path.DirectorySeparatorChar + "data_center_report.html");
+						Process.Start(text4 + System.IO.Path.DirectorySeparatorChar + "data_center_report.html");
 					}
 					else
 					{
 						string text5 = "The report couldn't be exported.";
-						IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(text5, "CoolSim", StandardFormType.INFORMATION, StandardFormSizeType.Normal, StandardFormPositionType.CenterParent, "");
-						newMessageDialog2.FormButtonType = StandardFormButtonType.CLOSE;
+						IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(text5, "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+						newMessageDialog2.FormButtonType = StandardFormButtonType.CloseOnly;
 						applicationViewSpec.OpenDialog(newMessageDialog2, args.Context);
 					}
 				}
@@ -108,7 +108,7 @@ namespace Welvoro.CoolSim.Commands
 				{
 					if (child is IFileGroupingComm subReportGroup)
 					{
-						string text = Path.Combine(fullPath, ((FileGroupingComm)subReportGroup).GetSegment(context));
+						string text = System.IO.Path.Combine(fullPath, ((FileGroupingComm)subReportGroup).GetSegment(context));
 						if (!Directory.Exists(text))
 						{
 							try
@@ -125,7 +125,7 @@ namespace Welvoro.CoolSim.Commands
 					// Any child that is not a group is cast to FileComm; a different kind of child
 					// throws, and the copy counts as failed.
 					string fullPath2 = ((FileComm)child).FullPath;
-					string destFileName = fullPath + Path.DirectorySeparatorChar + ((AtomComm<string>)(FileComm)child).Value;
+					string destFileName = fullPath + System.IO.Path.DirectorySeparatorChar + ((AtomComm<string>)(FileComm)child).Value;
 					File.Copy(fullPath2, destFileName, overwrite: true);
 				}
 				return true;

@@ -10,8 +10,6 @@ using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Singletons;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Pseudo;
-using Welvoro.Comm.Report.Components;
 using System.Collections;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Interfaces;
@@ -84,8 +82,8 @@ namespace Welvoro.CoolSim.Commands
 
                 //show dialog
                 m_rsfDialog = GuiSpecManager.Instance.GetNewAlertDialog("Checking job status with the CoolSim Simulation Facility...",
-                    "Get RSF Status", StandardFormSizeType.Small, StandardFormPositionType.CenteredBestDefault, string.Empty);
-                m_rsfDialog.FormButtonType = StandardFormButtonType.Cancel;
+                    "Get RSF Status", StandardFormSizeType.Small, StandardFormPositionType.ApplicationCentered, string.Empty);
+                m_rsfDialog.FormButtonType = StandardFormButtonType.CancelOnly;
                 m_rsfDialog.IsTopMost = true;
                 m_appSpec  = (ApplicationViewSpec)((ApplicationComm)m_app).AppSpec;               
                 m_appSpec.OpenDialog(m_rsfDialog, m_context);                

@@ -5,14 +5,11 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Singletons;
-using Welvoro.Comm.Graphics.AccessPath;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Guids;
 using Welvoro.Comm.Containers;
-using Welvoro.CoolSim.Analysis;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Setup;
 using Welvoro.Graphics.Interfaces;
 
 namespace Welvoro.CoolSim.Commands

@@ -38,7 +38,7 @@ namespace Welvoro.CoolSim.Commands
             }
             catch (Exception exception) when (exception is IOException || exception is UnauthorizedAccessException)
             {
-                string fileName = Path.GetFileName(path);  // 'path' means the file to read.
+                string fileName = System.IO.Path.GetFileName(path);  // 'path' means the file to read.
                 DaylightMessageBox.Show($"Couldn't read {fileName}\n{exception.Message}", "Import Rack Heat Loads", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                 return;
             }

@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Commands
         {
             RunResultComm results = new RunResultComm();
             m_importInfo = new ImportComm();
-            m_importInfo.ImportInputType = ImportCommInputType.File;
+            m_importInfo.ImportInputType = ImportCommInputType.CSO;
 
             ICommBase app = args.Context.CurrentMainApplication;
 
@@ -69,7 +69,7 @@ namespace Welvoro.CoolSim.Commands
                         }
                         string objectFile = System.IO.Path.Combine(liveDir, "Object.xml");
                         m_importInfo.InputFilePath = objectFile;
-                        m_importInfo.ImportInputType = ImportCommInputType.Document;
+                        m_importInfo.ImportInputType = ImportCommInputType.XML;
                         
                     }
 
@@ -97,16 +97,16 @@ namespace Welvoro.CoolSim.Commands
         /// </summary>
         private static void ensureEntriesStayInside(ZipArchive zip, string directory)
         {
-            string basePath = Path.GetFullPath(directory);
-            if (!basePath.EndsWith(Path.DirectorySeparatorChar.ToString(), StringComparison.Ordinal))
+            string basePath = System.IO.Path.GetFullPath(directory);
+            if (!basePath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString(), StringComparison.Ordinal))
             {
                 // The trailing separator stops a sibling folder like "abc2" passing the prefix
                 // test for "abc".
-                basePath += Path.DirectorySeparatorChar;
+                basePath += System.IO.Path.DirectorySeparatorChar;
             }
             foreach (ZipArchiveEntry entry in zip.Entries)
             {
-                string target = Path.GetFullPath(Path.Combine(basePath, entry.FullName));
+                string target = System.IO.Path.GetFullPath(System.IO.Path.Combine(basePath, entry.FullName));
                 // Case is ignored because Windows paths are case-insensitive.
                 if (!target.StartsWith(basePath, StringComparison.OrdinalIgnoreCase))
                 {

@@ -6,8 +6,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Base.DataTypes;
-using Welvoro.Comm.Gui.ViewObjects;
 using System.IO;
 using System.Reflection;
 
@@ -16,7 +14,7 @@ namespace Welvoro.CoolSim.Commands
     public class ImportLegacyCommand : OpenCommand, ICommandHandler, IBasicCommandHandler
     {
         string m_givenId;
-        [StateProperty(FieldTypes.STRING)]
+        [StateProperty(FieldTypes.Text)]
         public string GivenId
         {
             get { return m_givenId; }
@@ -31,7 +29,7 @@ namespace Welvoro.CoolSim.Commands
         public ImportLegacyCommand()
         {
             CommandKey = "ImportFile";
-            m_currentStatus = OpenStatus.NOTOPENING;
+            m_currentStatus = OpenStatus.Idle;
             m_isAsync = true;
         }
 
@@ -59,9 +57,9 @@ namespace Welvoro.CoolSim.Commands
                 // cycle.
                 this.fireStartLongOperationEvent(args.Context);
                 PushReporter(args.Context);
-                Status = OpenStatus.OPENED;
+                Status = OpenStatus.OpenEnd;
                 RaiseEvent(this, args.Context);
-                Status = OpenStatus.NOTOPENING;
+                Status = OpenStatus.Idle;
                 RaiseEvent(this, args.Context);
                 DataPath = "";
                 ResultData = "";
@@ -88,9 +86,9 @@ namespace Welvoro.CoolSim.Commands
                         // empty result as when no file was chosen.
                         this.fireStartLongOperationEvent(args.Context);
                         PushReporter(args.Context);
-                        Status = OpenStatus.OPENED;
+                        Status = OpenStatus.OpenEnd;
                         RaiseEvent(this, args.Context);
-                        Status = OpenStatus.NOTOPENING;
+                        Status = OpenStatus.Idle;
                         RaiseEvent(this, args.Context);
                         DataPath = "";
                         ResultData = "";
@@ -110,7 +108,7 @@ namespace Welvoro.CoolSim.Commands
             // A fresh id for each run ties the process, its data item and its TaskCompleted event
             // together; dashes are stripped, so a value like "3f2a..." has 32 hex characters.
             m_givenId = Guid.NewGuid().ToString().Replace("-", "");
-            Status = OpenStatus.OPENING;
+            Status = OpenStatus.OpenStart;
             RaiseEvent(this, args.Context);
             // When the application is not a CoolSimApplication this returns after OPENING was
             // raised and the handler was added, with the long operation still started.
@@ -146,7 +144,7 @@ namespace Welvoro.CoolSim.Commands
             // process launcher to resolve.
             if (!string.IsNullOrEmpty(System.Environment.GetEnvironmentVariable("COOLSIM_RUNNING_EXE_DIRECTORY")))
             {
-                string newProcessFileName = Path.Combine(System.Environment.GetEnvironmentVariable("COOLSIM_RUNNING_EXE_DIRECTORY"), usingCommand.ProcessFileName);
+                string newProcessFileName = System.IO.Path.Combine(System.Environment.GetEnvironmentVariable("COOLSIM_RUNNING_EXE_DIRECTORY"), usingCommand.ProcessFileName);
                 if (File.Exists(newProcessFileName))
                 {
                     usingCommand.ProcessFileName = newProcessFileName;
@@ -156,7 +154,7 @@ namespace Welvoro.CoolSim.Commands
 
             if (!gotName)
             {
-                string filename = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location), usingCommand.ProcessFileName);
+                string filename = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location), usingCommand.ProcessFileName);
                 if (File.Exists(filename))
                 {
                     usingCommand.ProcessFileName = filename;
@@ -166,9 +164,9 @@ namespace Welvoro.CoolSim.Commands
             // Check if working directory exists
             if (!Directory.Exists(usingCommand.WorkingDir))
             {
-                var warning = MessageComm.CreateNewMessage(MessageKey.None,
+                var warning = MessageComm.CreateNewMessage(MessageKey.Notice,
                 "No Working Directory",
-                "Cannot find working directory:\n \"" + args.Context.CurrentApplication.GetWorkingDirectory(args.Context) + "\".", CommMessageLevel.Warning);
+                "Cannot find working directory:\n \"" + args.Context.CurrentApplication.GetWorkingDirectory(args.Context) + "\".", 5);
                 if (args.Context.CurrentApplication.Contains("Messages"))
                 {
                     ((MessageLibrary)args.Context.CurrentApplication["Messages"]).Add(warning);
@@ -179,14 +177,14 @@ namespace Welvoro.CoolSim.Commands
                 }
             }
             usingCommand.ProgressPercent = ProgressPercent;
-            var filenameWithoutExtension = Path.GetFileNameWithoutExtension(fileName);
-            m_tempFilename = Path.Combine(args.Context.CurrentApplication.GetSessionDirectory(args.Context), filenameWithoutExtension + ".csp");
+            var filenameWithoutExtension = System.IO.Path.GetFileNameWithoutExtension(fileName);
+            m_tempFilename = System.IO.Path.Combine(args.Context.CurrentApplication.GetSessionDirectory(args.Context), filenameWithoutExtension + ".csp");
             // For "model.xyz" the candidates are "model.csp", then "model_1.csp", "model_2.csp"
             // and so on, so an earlier session file is never overwritten.
             int i = 1;
             while (File.Exists(m_tempFilename))
             {
-                m_tempFilename = Path.Combine(args.Context.CurrentApplication.GetSessionDirectory(args.Context), filenameWithoutExtension + "_" + i.ToString() + ".csp");
+                m_tempFilename = System.IO.Path.Combine(args.Context.CurrentApplication.GetSessionDirectory(args.Context), filenameWithoutExtension + "_" + i.ToString() + ".csp");
                 i++;
             }
             m_originalImportName = fileName;
@@ -223,10 +221,10 @@ namespace Welvoro.CoolSim.Commands
             // counts as finished.
             if (args.Data.ContainsKey("ErrorString"))
             {
-                Status = OpenStatus.ERROR;
+                Status = OpenStatus.OpenFailed;
                 RaiseEvent(this, args.Context);
             }
-            Status = OpenStatus.OPENED;
+            Status = OpenStatus.OpenEnd;
             RaiseEvent(this, args.Context);
 
             // "Cancelled" is cast without a ContainsKey check, so every TaskCompleted event must
@@ -251,7 +249,7 @@ namespace Welvoro.CoolSim.Commands
 
             // NOTOPENING is raised last, after the placeholder package has been removed, so the
             // command is back at rest when Completed runs.
-            Status = OpenStatus.NOTOPENING;
+            Status = OpenStatus.Idle;
             RaiseEvent(this, args.Context);
             // All done tell everyone I'm finished.
             Completed(args.Context);

@@ -1,12 +1,10 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.ContentsNavigator;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Actions;
-using Welvoro.CoolSim.Views.Dialogs;
 using System.IO.Compression;
 using System.Linq;
 using System.Windows.Forms;
@@ -21,7 +19,7 @@ namespace Welvoro.CoolSim.Commands
         public LoadCracLibraryCommand()
         {
             CommandKey = "OpenLibrary";
-            m_currentStatus = OpenStatus.Hidden;
+            m_currentStatus = OpenStatus.Idle;
         }
 
         protected override void run(ICommBase sender, CommandEventArgs args)
@@ -30,7 +28,7 @@ namespace Welvoro.CoolSim.Commands
 
             // Raising Loading before any work lets listeners show progress while the archive is
             // read.
-            Status = OpenStatus.Loading;
+            Status = OpenStatus.OpenStart;
             RaiseEvent(this, args.Context);
 
             //internal resource 를 불러와야 한다.
@@ -40,7 +38,7 @@ namespace Welvoro.CoolSim.Commands
             var stream = context.CurrentApplication.GetResource("CRACLibrary.zip");
 
             //stream to file
-            string tempPath = Path.GetTempPath() + this.GUID;
+            string tempPath = System.IO.Path.GetTempPath() + this.GUID;
             // The archive comes from the application's embedded resource and is extracted into a
             // temp folder named after this command's GUID.
             using (ZipArchive zip = PackageZip.OpenRead(stream))
@@ -51,7 +49,7 @@ namespace Welvoro.CoolSim.Commands
             }
 
             // The archive must hold CRACLibrary.data at its root, or OpenRead below throws.
-            var filePath = tempPath + Path.DirectorySeparatorChar + "CRACLibrary.data";
+            var filePath = tempPath + System.IO.Path.DirectorySeparatorChar + "CRACLibrary.data";
 
             IApplicationLibraryComm appLibraryComm;
             // The stream is closed before the file is deleted below, since an open file cannot be
@@ -66,10 +64,10 @@ namespace Welvoro.CoolSim.Commands
 
             // Loaded is raised first so listeners see completion, then Hidden returns the command
             // to its idle state.
-            Status = OpenStatus.Loaded;
+            Status = OpenStatus.OpenEnd;
             RaiseEvent(this, args.Context);
 
-            Status = OpenStatus.Hidden;
+            Status = OpenStatus.Idle;
             RaiseEvent(this, args.Context);
         }
     }

@@ -1,8 +1,6 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Forms;
-using Welvoro.CoolSim.CustomForms;
 using Welvoro.CoolSim.Forms;
 
 namespace Welvoro.CoolSim.Commands

@@ -1,46 +1,24 @@
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Dialog2;
-using Welvoro.Comm.Dialog2.Controls;
-using Welvoro.Comm.Performance;
-using Welvoro.Comm.Queries;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.IO;
-using Welvoro.Comm.LanguageSupport;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.GraphicsPackage;
-using Welvoro.Comm.Graphics.Appliances;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.AtomLists;
 using Welvoro.CoolSimRSFLib;
 using Welvoro.RSFLib;
-using Welvoro.RSFLib.Utils;
 using RF = Welvoro.RSFLib;
 
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.MenuManagement;
-using Welvoro.Comm.Widgets;
-using RT = Welvoro.Comm.Runtime;
 using System.Windows.Forms;
-using Welvoro.Comm.Base.SummaryECUPdfGenerator;
-using Welvoro.Comm.ExportManager.PdfExport;
-using Welvoro.Comm.ExportManager;
 
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms;
-using Welvoro.Comm.CoreParser;
-using Welvoro.Comm.CoolSimBase.Help;
-using Welvoro.CoolSim.Comms.Outputs;
 using System.Windows;
-using Welvoro.Comm.Units;
-using Welvoro.Comm.Graphics.Base;
-using Welvoro.Comm.Events;
 using System.IO.Compression;
 
 namespace Welvoro.CoolSim.Commands

@@ -1,33 +1,20 @@
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.ExportManager;
-using Welvoro.Comm.ExportManager.PdfExport;
-using Welvoro.Comm.FormUtilities;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.View.Dockable;
-using Welvoro.Comm.Gui.View.Window;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Performance;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Widgets;
-using Welvoro.Comm.Widgets.DrawTool;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.GraphicsPackage;
 using Welvoro.Comm.Graphics.Geometry;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
 using System.Windows.Forms;
-using Welvoro.RSFLib.Utils;
-using Welvoro.Comm.IO;
 using Welvoro.Comm.Context;
 using System.IO.Compression;
-using Welvoro.Comm.Events;
 using Welvoro.CoolSim.Comms;
 
 namespace Welvoro.CoolSim.Commands
@@ -83,11 +70,11 @@ namespace Welvoro.CoolSim.Commands
       if (!Directory.Exists(sessionsBackupDirectory))
       {
         // No Sessions directory - create it and Backups directory
-        if (!Directory.Exists(Path.Combine(sessionsBackupDirectory, "Backups")))
+        if (!Directory.Exists(System.IO.Path.Combine(sessionsBackupDirectory, "Backups")))
         {
           // CreateDirectory also creates the missing Sessions parent, so Explorer below opens an
           // existing folder.
-          Directory.CreateDirectory(Path.Combine(sessionsBackupDirectory, "Backups"));
+          Directory.CreateDirectory(System.IO.Path.Combine(sessionsBackupDirectory, "Backups"));
         }
       }
       // Explorer opens the Sessions folder, not Backups, so the user sees every session subfolder.

@@ -2,39 +2,14 @@ using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Base.SummaryECUPdfGenerator;
-using Welvoro.Comm.CoolSimBase.Dialogs;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Dialog2;
-using Welvoro.Comm.Dialog2.Controls;
-using Welvoro.Comm.ExportManager;
-using Welvoro.Comm.ExportManager.PdfExport;
-using Welvoro.Comm.FormUtilities;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.View.Dockable;
-using Welvoro.Comm.Gui.View.Window;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.Views;
-using Welvoro.Comm.IO;
-using Welvoro.Comm.LanguageSupport;
-using Welvoro.Comm.Performance;
-using Welvoro.Comm.Queries;
-using Welvoro.Comm.Widgets;
-using Welvoro.Comm.Widgets.DrawTool;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.GraphicsPackage;
-using Welvoro.Comm.Kernel.Performance;
-using Welvoro.Comm.Kernel.ProductGroup;
-using Welvoro.Comm.Kernel.ProductDataSet;
 using Welvoro.Comm.Utils;
-using Welvoro.CoolSim.Comms.Mnemonices;
-using Welvoro.CoolSim.Comms.Scripting.HTML;
-using Welvoro.Comm.Graphics.Base;
-using Welvoro.CoolSim.Scripting;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
@@ -42,9 +17,6 @@ using System.IO;
 using System.IO.Compression;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
-using Welvoro.Comm.Graphics.Appliances;
-using Welvoro.CoolSim.Comms.Graphics;
-using Welvoro.CoolSim.Comms.DataCenter;
 namespace Welvoro.CoolSim.Commands
 {
   /// <summary>
@@ -158,9 +130,9 @@ namespace Welvoro.CoolSim.Commands
           completed = true;
           fireStartLongOperationEvent(args.Context);
           PushReporter(args.Context);
-          Status = OpenStatus.Complete;
+          Status = OpenStatus.OpenEnd;
           RaiseEvent(this, args.Context);
-          Status = OpenStatus.Ready;
+          Status = OpenStatus.OpenSuccess;
           RaiseEvent(this, args.Context);
           DataPath = "";
           ResultData = "";
@@ -195,9 +167,9 @@ namespace Welvoro.CoolSim.Commands
               {
                 fireStartLongOperationEvent(args.Context);
                 PushReporter(args.Context);
-                Status = OpenStatus.Complete;
+                Status = OpenStatus.OpenEnd;
                 RaiseEvent(this, args.Context);
-                Status = OpenStatus.Ready;
+                Status = OpenStatus.OpenSuccess;
                 RaiseEvent(this, args.Context);
                 DataPath = "";
                 ResultData = "";
@@ -244,7 +216,7 @@ namespace Welvoro.CoolSim.Commands
             }
 
             // Now indicate that we're about to open a package.
-            m_currentStatus = OpenStatus.Required;
+            m_currentStatus = OpenStatus.OpenStart;
             // The status is Required here, so listeners see the open starting before the long
             // operation begins.
             RaiseEvent(this, args.Context);
@@ -371,12 +343,12 @@ namespace Welvoro.CoolSim.Commands
             // Example: package "DC1" in process 4812 gives <working
             // dir>\Sessions\AVZServer\DC1_4812, which is deleted before the server is initialized.
             string workingDirectory = args.Context.CurrentApplication.GetWorkingDirectory(args.Context) + @"\Sessions";
-            string backupPathname = Path.Combine(workingDirectory, "AVZServer");
+            string backupPathname = System.IO.Path.Combine(workingDirectory, "AVZServer");
             // This reads args.Context.CurrentPackage, which throws when it is null, such as after
             // a missing-file error when no package was set.
             string name = args.Context.CurrentPackage.Name + "_{0}";
-            string directory = Path.Combine(backupPathname, string.Format(name, Process.GetCurrentProcess().Id.ToString()));
-            var avzSeverPath = new DirectoryInfo(Path.Combine(backupPathname, directory));
+            string directory = System.IO.Path.Combine(backupPathname, string.Format(name, Process.GetCurrentProcess().Id.ToString()));
+            var avzSeverPath = new DirectoryInfo(System.IO.Path.Combine(backupPathname, directory));
             if (avzSeverPath.Exists)
             {
               try
@@ -396,7 +368,7 @@ namespace Welvoro.CoolSim.Commands
 
 
             PopReporter(args.Context);
-            m_currentStatus = OpenStatus.Complete;
+            m_currentStatus = OpenStatus.OpenEnd;
             RaiseEvent(this, args.Context);
             fireEndLongOperationEvent(args.Context);
 
@@ -408,7 +380,7 @@ namespace Welvoro.CoolSim.Commands
             {
               args.Context.CurrentApplication.GetRecycleLibrary().ClearAllSnapShots(args.Context);
             }
-            m_currentStatus = OpenStatus.Ready;
+            m_currentStatus = OpenStatus.OpenSuccess;
             RaiseEvent(this, args.Context);
           }
         }

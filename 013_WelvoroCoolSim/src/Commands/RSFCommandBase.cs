@@ -98,8 +98,8 @@ namespace Welvoro.CoolSim.Commands
 					break;
 
 			}
-			IStandardFormView f = GuiSpecManager.Instance.GetNewMessageDialog(msg, "CoolSim", StandardFormType.Message, StandardFormSizeType.Medium, StandardFormPositionType.Center, "");
-			f.FormButtonType = StandardFormButtonType.Ok;
+			IStandardFormView f = GuiSpecManager.Instance.GetNewMessageDialog(msg, "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+			f.FormButtonType = StandardFormButtonType.OKOnly;
 			f.IsTopMost = true;
 			// m_appSpec and m_context are never set in this class. Derived commands must assign
 			// them before this method is called.

@@ -1,7 +1,6 @@
 using Welvoro.Comm.Commands;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Root;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 
@@ -25,7 +24,7 @@ namespace Welvoro.CoolSim.Commands
         protected override void run(ICommBase sender, CommandEventArgs args)
         {
             ICommContext ctx = args.Context;
-            ICommApplication cmnApp = ctx.CurrentApplication;
+            IApplicationComm cmnApp = ctx.CurrentApplication;
             
             if (cmnApp is CoolSimApplication)
             {

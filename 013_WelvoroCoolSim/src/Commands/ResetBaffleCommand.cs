@@ -1,4 +1,5 @@
 using Welvoro.Comm.Base;
+using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;

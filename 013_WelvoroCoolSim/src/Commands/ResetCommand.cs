@@ -6,7 +6,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Singletons;
-using Welvoro.Comm.Gui.DataModel;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Graphics.Interfaces;
 using static Welvoro.Comm.Utils.ArrayUtilities;
@@ -38,7 +37,7 @@ namespace Welvoro.CoolSim.Commands
         #region Properties
 
 
-        [StateProperty(FieldTypes.Enum)]
+        [StateProperty(FieldTypes.String50)]
         [Category("ResetCommand")]
         [Description("")]
         public ResetStatus Status
@@ -47,7 +46,7 @@ namespace Welvoro.CoolSim.Commands
             set { m_status = value; }
         }
         
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         [Category("OpenCommand")]
         [Description("")]
         public virtual string Section
@@ -67,13 +66,13 @@ namespace Welvoro.CoolSim.Commands
         protected override void run(ICommBase sender, CommandEventArgs args)
         {
             ICommContext ctx = args.Context;
-            ICommApplication cmnApp = ctx.CurrentApplication;
+            IApplicationComm cmnApp = ctx.CurrentApplication;
             Status = ResetStatus.ResetStart;
             RaiseEvent(this, ctx);
             if (cmnApp is CoolSimApplication)
             {
                 // oldDoc is fetched but not used by this method.
-                DocumentComm oldDoc = ((CommBase)(CoolSimApplication)cmnApp).CurrentContext.CurrentRootDocument;
+                DocumentComm oldDoc = (DocumentComm)((CommBase)(CoolSimApplication)cmnApp).CurrentContext.CurrentRootDocument;
                 Status = ResetStatus.BackingUpData;
                 RaiseEvent(this, ctx);
                 RaiseEvent(this, ctx);

@@ -6,7 +6,6 @@ using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Gui.Singletons;
-using Welvoro.Comm.Gui.DataModel;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.CoolSim.Forms;

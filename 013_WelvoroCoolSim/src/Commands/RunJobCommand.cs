@@ -6,27 +6,17 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Gui.Base;
-using Welvoro.Comm.Gui.Controls;
-using Welvoro.Comm.Gui.ControlSpecs;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Setup;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.License;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Comms;
 using System.Text;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
-using Welvoro.Comm.Support;
-using Welvoro.Comm.Support.Comm;
-using Welvoro.Comm.Support.Providers;
 using Welvoro.Graphics.Interfaces;
 using System.IO.Compression;
-using Welvoro.Comm.Gui.Support;
 using Welvoro.CoolSim.Extensions;
-using Welvoro.CoolSim.Enums;
 using Welvoro.CoolSim.Specs;
 
 namespace Welvoro.CoolSim.Commands

@@ -3,20 +3,11 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Diag;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Gui.Base;
-using Welvoro.Comm.Gui.Controls;
-using Welvoro.Comm.Gui.ControlSpecs;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Resources;
-using Welvoro.Comm.Setup;
-using Welvoro.Comm.Support.Comm;
-using Welvoro.Comm.Support.Providers;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms;
-using Welvoro.Comm.Gui.Support;
 
 namespace Welvoro.CoolSim.Commands
 {

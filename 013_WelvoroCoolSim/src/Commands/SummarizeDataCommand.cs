@@ -1,18 +1,12 @@
 using System.Collections.Generic;
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Support.Comm;
-using Welvoro.Comm.Support.Providers;
-using Welvoro.Comm.Support.Results;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Extensions;
-using Welvoro.RSFLib.Reporting;
-using Welvoro.CoolSimRSFLib.DataProvider;
 using System.ComponentModel;
 
 namespace Welvoro.CoolSim.Commands
@@ -31,7 +25,7 @@ namespace Welvoro.CoolSim.Commands
 
         [CategoryAttribute("SummarizeDataCommand"),
         DescriptionAttribute(""),
-        StateProperty(FieldTypes.FixedOption)]
+        StateProperty(FieldTypes.String50)]
         public SummarizeDataStatus Status
         {
             get { return m_status; }
@@ -41,7 +35,7 @@ namespace Welvoro.CoolSim.Commands
 
         [CategoryAttribute("SummarizeDataCommand"),
         DescriptionAttribute(""),
-        StateProperty(FieldTypes.TextSimple)]
+        StateProperty(FieldTypes.Text)]
         public virtual string Exclusions
         {
             // The lists are stored split and exposed as comma-joined text, so an item that
@@ -52,7 +46,7 @@ namespace Welvoro.CoolSim.Commands
 
         [CategoryAttribute("SummarizeDataCommand"),
         DescriptionAttribute(""),
-        StateProperty(FieldTypes.TextSimple)]
+        StateProperty(FieldTypes.Text)]
         public virtual string Inclusions
         {
             get { return (StringUtilities.JoinByComma(m_inclusions)); }

@@ -3,10 +3,7 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Gui.Base;
-using Welvoro.Comm.Gui.ControlSpecs;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Support.Providers;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms;
 

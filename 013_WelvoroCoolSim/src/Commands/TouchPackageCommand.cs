@@ -1,4 +1,3 @@
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
@@ -6,12 +5,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Extensions;
-using Welvoro.Comm.Support.Comm;
-using Welvoro.Comm.Support.Diagnostics;
-using Welvoro.Comm.Support.Providers;
-using Welvoro.Comm.Support.Results;
-using Welvoro.Comm.Server;
-using Welvoro.Comm.Commands.Interfaces;
 using Welvoro.Comm.Graphics.Interfaces;
 
 namespace Welvoro.CoolSim.Commands {

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Welvoro.Comm.Behaviors;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
@@ -11,9 +10,6 @@ using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Containers;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Geometry.Containers;
-using Welvoro.Comm.Support.Comm;
-using Welvoro.Comm.Support.Providers;
 using Welvoro.CoolSim.Comms;
 
 namespace Welvoro.CoolSim.Commands
@@ -65,11 +61,11 @@ namespace Welvoro.CoolSim.Commands
                         // first rack or tile. An empty row throws here.
                         if (childObject is RackRow)
                         {
-                            guidOfItem = ((RackRow)childObject).Racks[0].GUID;
+                            guidOfItem = ((IGuidComm)((RackRow)childObject).Racks[0]).GUID;
                         }
                         else if (childObject is TileRow)
                         {
-                            guidOfItem = ((TileRow)childObject).Tiles[0].GUID;
+                            guidOfItem = ((IGuidComm)((TileRow)childObject).Tiles[0]).GUID;
                         }
 
                         GeometryGroup group = null;
@@ -139,7 +135,7 @@ namespace Welvoro.CoolSim.Commands
                 {"RemovedObjectGuid", group.GUID}
             };
             string target = buildTarget("ObjectRemoved", this.CurrentContext);
-            CommandEventArgs eventArgs = new CommandEventArgs("ObjectRemoved", target, context, eventArgsData, "", CommandMode.UpdateOnly);
+            CommandEventArgs eventArgs = new CommandEventArgs("ObjectRemoved", target, context, eventArgsData, "", CommandMode.Targeted);
             this.RaiseEvent(this, eventArgs);
             group.DetachObject(true, context);
             group.CloseOut(context);

@@ -1,9 +1,6 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Gui.ControlSpecs;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Support.Providers;
-using Welvoro.Comm.Gui.Base;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Containers;
 using Welvoro.CoolSim.Forms;

@@ -8,21 +8,14 @@ using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Graphics.Atoms;
 using Welvoro.Comm.Graphics.Extensions;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.ModalGeometry;
-using Welvoro.Comm.Graphics.Composition;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Graphics.Composition.Interfaces;
 using Welvoro.Comm.Graphics.ViewSpecs;
-using Welvoro.Comm.Graphics.Utils;
 
 using Welvoro.RSFLib;
 
-using Welvoro.CoolSim.Model;
-using Welvoro.CoolSim.Forms.Dialogs;
 
 namespace Welvoro.CoolSim.Commands
 {
@@ -49,7 +42,7 @@ namespace Welvoro.CoolSim.Commands
                 CoolSimPackage mainPackage = mainApp.CurrentContext.CurrentPackage as CoolSimPackage;
 
                 //Check if the temp directory exists
-                string tempDirectory = Path.GetTempPath();
+                string tempDirectory = System.IO.Path.GetTempPath();
                 // The system temp path normally exists, but it is created here in case it was
                 // removed.
                 if(!Directory.Exists(tempDirectory))

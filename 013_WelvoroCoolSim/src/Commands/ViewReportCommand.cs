@@ -17,25 +17,18 @@ using Welvoro.Comm.Gui.Utils;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Graphics.Atoms;
 using Welvoro.Comm.Graphics.Extensions;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.ModalGeometry;
 using Welvoro.Comm.Graphics.Setup;
-using Welvoro.Comm.Graphics.Composition;
-using Welvoro.Comm.Graphics.Composition.Interfaces;
 using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Utils;
 
 using Welvoro.RSFLib;
 
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Extensions;
-using Welvoro.CoolSim.Forms.Dialogs;
-using Welvoro.CoolSim.Model;
 using Welvoro.CoolSim.Specs;
 
 
@@ -109,7 +102,7 @@ namespace Welvoro.CoolSim.Commands
             if (reportObj == null || !reportObj.SentToRSF || coolSimPackage.IsModified)
             {
                 // no simulation results yet
-                ((DocumentComm)args.Context.CurrentRootDocument).ReportStages = ReportStage.Drafting;                    
+                ((DocumentComm)args.Context.CurrentRootDocument).ReportStages = ReportStage.NotStarted;                    
                     
                 // delete old Report object
                 coolSimPackage.Remove(reportObj);
@@ -136,8 +129,8 @@ namespace Welvoro.CoolSim.Commands
                 reportObj = null;
             
                 // show message
-                IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been simulated yet.\nChoose Simulation > Run Simulation to submit it.", "CoolSim", StandardFormType.Message, StandardFormSizeType.Default, StandardFormPositionType.Default, "");
-                dialog.FormButtonType = StandardFormButtonType.Ok;
+                IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been simulated yet.\nChoose Simulation > Run Simulation to submit it.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                dialog.FormButtonType = StandardFormButtonType.OKOnly;
                 ApplicationViewSpec appSpec = m_appSpec as ApplicationViewSpec;
                 appSpec.OpenDialog(dialog, m_context);                                                                    
                 // Nothing is polled on this path, so the toolbar buttons stay enabled.

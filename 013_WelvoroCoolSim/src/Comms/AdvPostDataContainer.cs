@@ -3,8 +3,6 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Graphics.Contour;
-using Welvoro.Comm.Graphics.GeomView;
 
 namespace Welvoro.CoolSim.Comms
 {

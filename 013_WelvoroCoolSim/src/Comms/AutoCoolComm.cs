@@ -4,16 +4,9 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.Graphics.Camera;
-using Welvoro.Comm.Graphics.Topology;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.AtomGroups;
-using Welvoro.Comm.Graphics.Animation;
-using Welvoro.Comm.Graphics.CompoundShapes.Parametric;
 using Welvoro.Comm.Graphics.Resources;
-using Welvoro.Comm.Graphics.Shading;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Events;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Comms

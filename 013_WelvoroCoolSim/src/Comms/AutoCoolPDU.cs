@@ -1,15 +1,11 @@
 using System;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.AtomGroups;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.CoolSim.DataComms;
-using Welvoro.CoolSim.DataServices;
-using Welvoro.CoolSim.DataViews;
 using System.Windows.Forms;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.CompoundObjects;
 
 namespace Welvoro.CoolSim.Comms
 {

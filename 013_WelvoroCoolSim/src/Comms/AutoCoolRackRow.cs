@@ -4,8 +4,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.CoolSim.AltComms;
-using Welvoro.Comm.CompoundObjects;
 
 namespace Welvoro.CoolSim.Comms
 {

@@ -2,8 +2,6 @@ using System;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Graphics.Domain;
-using Welvoro.CoolSim.DataComms.Properties;
 
 namespace Welvoro.CoolSim.Comms
 {

@@ -2,7 +2,6 @@ using System;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.CoolSim.DataComms;
-using Welvoro.Comm.Graphics.Camera;
 
 namespace Welvoro.CoolSim.Comms
 {

@@ -4,7 +4,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists; 
 using Welvoro.Comm.Containers;
 using Welvoro.CoolSim.DataComms;
-using Welvoro.Comm.CompoundObjects;
 
 namespace Welvoro.CoolSim.Comms
 {

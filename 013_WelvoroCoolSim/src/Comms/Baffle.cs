@@ -10,14 +10,11 @@ using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.CoolSim.Comms.Utilities;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Gui.BaseControls;
-using Welvoro.CoolSim.Comms.Imports.Rsf;
 using System.Linq;
 
 namespace Welvoro.CoolSim.Comms
@@ -46,11 +43,11 @@ namespace Welvoro.CoolSim.Comms
             {
                 // The sign is fixed by the stored m_axis: +1 about X, -1 about Y. For other axes,
                 // the last assigned value is kept, which starts as -1.
-                if (m_axis == Axis.X || m_axis == Axis.X1 || m_axis == Axis.X2)
+                if (m_axis == Axis.X || m_axis == Axis.Y || m_axis == Axis.Z)
                 {
                     return m_rotateSign = 1;
                 }
-                else if (m_axis == Axis.Y || m_axis == Axis.Y1 || m_axis == Axis.Y2)
+                else if (m_axis == Axis.Y)
                 {
                     return m_rotateSign = -1;
                 }
@@ -76,7 +73,7 @@ namespace Welvoro.CoolSim.Comms
 		/// </summary>
 		[Category("Baffle"),
 		Description("The baffle location."),
-		StateProperty(FieldTypes.Instance)]
+		StateProperty(FieldTypes.Boolean)]
 		public virtual bool UseEndPoints
 		{
 			get { return m_useEndPoints; }
@@ -88,7 +85,7 @@ namespace Welvoro.CoolSim.Comms
 		/// </summary>
 		[Category("Baffle"),
 		Description("The baffle location."),
-		StateProperty(FieldTypes.Type)]
+		StateProperty(FieldTypes.Text)]
 		public virtual BaffleLocation Location
 		{
 			get { return m_baffleLocation; }
@@ -101,7 +98,7 @@ namespace Welvoro.CoolSim.Comms
 		/// </summary>
 		[Category("Baffle"),
 		Description("The baffle plane."),
-		StateProperty(FieldTypes.Type)]
+		StateProperty(FieldTypes.Text)]
 		public virtual BafflePlane Plane
 		{
 			get { return m_bafflePlane; }
@@ -114,7 +111,7 @@ namespace Welvoro.CoolSim.Comms
 		/// </summary>
 		[Category("Baffle"),
 		Description("The baffle Roatation Edge."),
-		StateProperty(FieldTypes.Type)]
+		StateProperty(FieldTypes.Text)]
 		public BaffleEdge RotationEdge
 		{
 			// Unrecognised stored text reads as Unknown_Edge, so a round trip normalises any such
@@ -842,7 +839,7 @@ namespace Welvoro.CoolSim.Comms
 
                 switch (Location)
                 {
-                    case BaffleLocation.AnyWhere:
+                    case BaffleLocation.Custom:
                         maxBounds = room.GetAllBounds(context);
                         break;
 
@@ -1139,9 +1136,9 @@ namespace Welvoro.CoolSim.Comms
         }
 
         /// <summary>
-        /// Maps the transform axis to Axis.X, X1 or X2 for the X, Y or Z unit direction. When no
+        /// Maps the transform axis to Axis.X, Y or Z for the X, Y or Z unit direction. When no
         /// single component is non-zero, it falls back to Axis.X. Later tests win, so a zero vector
-        /// yields X2.
+        /// yields Z.
         /// </summary>
         public Axis GetRotationAxis()
         {
@@ -1153,11 +1150,11 @@ namespace Welvoro.CoolSim.Comms
             }
             if (this.Transform.Axis.X.Value == 0 && this.Transform.Axis.Z.Value == 0)
             {
-                axis = Axis.X1;
+                axis = Axis.Y;
             }
             if (this.Transform.Axis.X.Value == 0 && this.Transform.Axis.Y.Value == 0)
             {
-                axis = Axis.X2;
+                axis = Axis.Z;
             }
             return axis;
         }
@@ -1422,7 +1419,7 @@ namespace Welvoro.CoolSim.Comms
         }
         
         /// <summary>
-        /// Builds a right-handed 4x4 rotation about X, Y or Z (as Axis.X, X1, X2) from the angle in
+        /// Builds a right-handed 4x4 rotation about X, Y or Z (as Axis.X, Y, Z) from the angle in
         /// degrees. For example, 90 degrees about Z sends the point (1,0,0) to (0,1,0).
         /// </summary>
         public double[,] GetRotationMatrix()
@@ -1445,7 +1442,7 @@ namespace Welvoro.CoolSim.Comms
 
                 rotMatrix = rotateAroundX;
             }
-            if (axis == Axis.X1)
+            if (axis == Axis.Y)
             {
                 double[,] rotateAroundY = new double[4, 4];
                 rotateAroundY[0, 0] = Math.Cos(angle);
@@ -1457,7 +1454,7 @@ namespace Welvoro.CoolSim.Comms
 
                 rotMatrix = rotateAroundY;
             }
-            if (axis == Axis.X2)
+            if (axis == Axis.Z)
             {
                 double[,] rotateAroundZ = new double[4, 4];
                 rotateAroundZ[0, 0] = Math.Cos(angle);
@@ -1979,7 +1976,7 @@ namespace Welvoro.CoolSim.Comms
                 room.AddChildGeometry(GUID);               
             }
             // Size is saved before clipping because clipObject can overwrite Size.Y for non-XZ
-            // baffles outside AnyWhere; for a rotated baffle the saved size is put back
+            // baffles outside Custom; for a rotated baffle the saved size is put back
             // afterwards.
             OldSize.X.Value = Size.X.Value;
             OldSize.Y.Value = Size.Y.Value;
@@ -1989,7 +1986,7 @@ namespace Welvoro.CoolSim.Comms
             switch (Location)
             {
 
-                case BaffleLocation.AnyWhere:
+                case BaffleLocation.Custom:
                     maxBounds = room.GetAllBounds(context);
                     break;
 
@@ -2014,7 +2011,7 @@ namespace Welvoro.CoolSim.Comms
                     break;
             }
             PerformSnap(context);
-            clipObject(maxBounds, ClipType.CLIP_POSITIVE, context);
+            clipObject(maxBounds, ClipType.KeepSize, context);
             // A rotated baffle keeps the size it had before the clip; only its position may have
             // moved.
             if (Transform.Angle.Value != 0)
@@ -2110,7 +2107,7 @@ namespace Welvoro.CoolSim.Comms
                 this.Transform.Translation.X.Value = bounds.First.X + 0.5 * Size.X.Value;
                 this.Transform.Translation.Y.Value = bounds.First.Y + 0.5 * Size.Y.Value;
                 this.Transform.Translation.Z.Value = bounds.First.Z + 0.5 * Size.Z.Value;
-                clipObject(maxBounds, ClipType.CLIP_POSITIVE, context);
+                clipObject(maxBounds, ClipType.KeepSize, context);
             }
             if (Transform.Angle.Value != 0)
             {
@@ -2175,9 +2172,9 @@ namespace Welvoro.CoolSim.Comms
             {
                 offset.Z.Value = maxBounds.Second.Z - bounds.Second.Z;
             }
-            // AnyWhere is tested before the plane, so an AnyWhere baffle is shifted freely on all
+            // Custom is tested before the plane, so a Custom baffle is shifted freely on all
             // three axes.
-            if (m_baffleLocation == BaffleLocation.AnyWhere)
+            if (m_baffleLocation == BaffleLocation.Custom)
             {
                 this.Transform.Translation.X.Value = this.Transform.Translation.X.Value + offset.X.Value;
                 this.Transform.Translation.Y.Value = this.Transform.Translation.Y.Value + offset.Y.Value;

@@ -1,14 +1,12 @@
 using System;
 using System.ComponentModel;
 using Welvoro.Comm;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Graphics.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Tables;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Graphics.Interfaces;
 
@@ -33,7 +31,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("Block")]
         [Description("The type of block.")]
-        [StateProperty(FieldTypes.Enum)]
+        [StateProperty(FieldTypes.Text)]
         public virtual BlockTypes BlockType
             {
             get
@@ -51,7 +49,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("Block")]
         [Description("The type of block.")]
-        [StateProperty(FieldTypes.Hidden)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string AvailableBlockTypes
             {
             get

@@ -1,13 +1,8 @@
 using Welvoro.Comm;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
-using Welvoro.Logging;
-using Welvoro.Messaging;
-using Welvoro.RslFunctions;
-using PvModelSim.Comm;
 using Welvoro.CoolSim.Comms;
 
 namespace Welvoro.CoolSim.Comms

@@ -2,7 +2,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Graphics.GL;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Extensions;

@@ -1,12 +1,10 @@
 using System;
 using Welvoro.Comm;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using CoolSimNet.GraphicsCore;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Graphics.Base;
 

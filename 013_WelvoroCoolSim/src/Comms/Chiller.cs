@@ -1,19 +1,13 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
-using Welvoro.Logging;
-using Welvoro.Messaging;
-using Welvoro.RslFunctions;
-using PvModelSim.Comm;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Graphics.Containers;
-using CoolSimNet.GraphicsCore;
+using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Base;
 
 namespace Welvoro.CoolSim.Comms
@@ -235,7 +229,7 @@ namespace Welvoro.CoolSim.Comms
 
                 BoxObject mainBox = new BoxObject();
                 mainBox.Name = Name;
-                mainBox.TextFaces = Welvoro.Graphics.Base.AlignFaces.Top_Back | Welvoro.Graphics.Base.AlignFaces.Front;
+                mainBox.TextFaces = Welvoro.Graphics.Base.AlignFaces.Top | Welvoro.Graphics.Base.AlignFaces.Back | Welvoro.Graphics.Base.AlignFaces.Front;
 
                 mainBox.Color = new Welvoro.Graphics.Base.Color(Color.R.Value,
                     Color.G.Value,
@@ -243,18 +237,18 @@ namespace Welvoro.CoolSim.Comms
                     Color.A.Value);
                 // The box uses the object's full size and is placed at its translation plus the
                 // display offset.
-                mainBox.Size.Set((double)Size.X, (double)Size.Y, (double)Size.Z);
+                mainBox.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
 
-                mainBox.Translation.Set((double)Transform.Translation.X + offset.First,
-                    (double)Transform.Translation.Y + offset.Second,
-                    (double)Transform.Translation.Z + offset.Third);
+                mainBox.Translation.Set(Transform.Translation.X.Value + offset.First,
+                    Transform.Translation.Y.Value + offset.Second,
+                    Transform.Translation.Z.Value + offset.Third);
 
                 if (HighlightChiller)
                     {
                     // Create Hilight Object
                     FrameObject highlightBox = new FrameObject();
                     //set size to be sure it displays correctly
-                    highlightBox.Size.Set((double)Size.X, (double)Size.Y, (double)Size.Z);
+                    highlightBox.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
                     // The frame is a child of the box, so a translation of zero places it on the
                     // box itself.
                     highlightBox.Translation.Set(0.0, 0.0, 0.0);

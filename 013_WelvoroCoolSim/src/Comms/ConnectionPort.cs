@@ -1,5 +1,4 @@
 using Welvoro.Comm;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;

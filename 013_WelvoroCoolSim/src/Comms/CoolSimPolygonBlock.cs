@@ -8,15 +8,9 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Mathematics;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
-using Welvoro.RSF.Coordinators.Enumerations;
-using Welvoro.RSF.Decomposition;
-using Welvoro.RSF.Simulation;
-using Welvoro.CoolSim.Rsf.Interfaces;
 using Welvoro.Comm.Extensions;
 
 
@@ -34,7 +28,7 @@ namespace Welvoro.CoolSim.Comms
 		#region Public Properties
 		[System.ComponentModel.Category("Block")]
 		[System.ComponentModel.Description("The maker of this model.")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual string MakerName
 		{
 			get
@@ -48,7 +42,7 @@ namespace Welvoro.CoolSim.Comms
 		}
 		[System.ComponentModel.Category("Block")]
 		[System.ComponentModel.Description("The model of this Block.")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual string ModelName
 		{
 			get
@@ -62,7 +56,7 @@ namespace Welvoro.CoolSim.Comms
 		}
 		[System.ComponentModel.Category("Block")]
 		[System.ComponentModel.Description("The types available to this block.")]
-		[StateProperty(FieldTypes.Enum)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual string AvailableBlockTypes
 		{
 			get
@@ -76,7 +70,7 @@ namespace Welvoro.CoolSim.Comms
 		}
 		[System.ComponentModel.Category("Block")]
 		[System.ComponentModel.Description("The type of block.")]
-		[StateProperty(FieldTypes.String)]
+		[StateProperty(FieldTypes.Text)]
 		public virtual BlockTypes BlockType
 		{
 			get
@@ -236,7 +230,7 @@ namespace Welvoro.CoolSim.Comms
 			UpdateVertices(context);
 			// Use current geometry to clip
 
-			clipObject(bounds, ClipType.InterSect, context);
+			clipObject(bounds, ClipType.KeepSize, context);
 
 			UpdateVertices(context);
 
@@ -329,22 +323,22 @@ namespace Welvoro.CoolSim.Comms
 			return elementBounds;
 		}
 		/// <summary>
-		/// Fits the block to the corners, which are in absolute terms. Perform leaves the block
-		/// untouched. InterSect first slides the block inside the corners and only shrinks it when
-		/// it is larger than the corners. Overlap replaces the block with the intersection box and
+		/// Fits the block to the corners, which are in absolute terms. DontClipOrMove leaves the block
+		/// untouched. KeepSize first slides the block inside the corners and only shrinks it when
+		/// it is larger than the corners. ClipAnySide replaces the block with the intersection box and
 		/// centres it on all three axes.
 		/// </summary>
 		protected override void clipObject(CBTuple<DoubleTriple> corners, ClipType clip, ICommContext context)
 		{
-			// When a model is created the clip type is Perform and for others it is InterSect
-			if (clip == ClipType.Perform)
+			// When a model is created the clip type is DontClipOrMove and for others it is KeepSize
+			if (clip == ClipType.DontClipOrMove)
 				return;
 
 			CBTuple<DoubleTriple> mycorners = GetBounds(AbsoluteVertices, context);
 			CBTuple<DoubleTriple> fencecorners = NumericUtilities.GetInnerIntersectionBoundingBox(mycorners, corners);
 			switch (clip)
 			{
-				case ClipType.InterSect:
+				case ClipType.KeepSize:
 					// Sliding keeps the block's extent where possible. With corners X 0..10 and
 					// block X -2..3, the block moves right by 2 to become 0..5.
 					if (mycorners.First.X < corners.First.X)
@@ -446,7 +440,7 @@ namespace Welvoro.CoolSim.Comms
 					}
 
 					break;
-				case ClipType.Overlap:
+				case ClipType.ClipAnySide:
 					Size.X.Value = fencecorners.Second.X - fencecorners.First.X;
 					Size.Y.Value = fencecorners.Second.Y - fencecorners.First.Y;
 					Size.Z.Value = fencecorners.Second.Z - fencecorners.First.Z;

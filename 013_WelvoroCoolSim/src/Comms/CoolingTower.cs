@@ -1,18 +1,15 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using CoolSimNet.GraphicsCore;
 using Welvoro.Comm.Graphics.Geometry;
+using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Base;
 using System.Drawing;
-using Welvoro.Comm.Tables;
-using Welvoro.Comm.Graphics.Containers;
 
 
 namespace Welvoro.CoolSim.Comms
@@ -85,25 +82,25 @@ namespace Welvoro.CoolSim.Comms
 
                 BoxObject mainBox = new BoxObject();
                 mainBox.Name = Name;
-                mainBox.TextFaces = Welvoro.Graphics.Base.AlignFaces.Top_Back | Welvoro.Graphics.Base.AlignFaces.Front;
+                mainBox.TextFaces = Welvoro.Graphics.Base.AlignFaces.Top | Welvoro.Graphics.Base.AlignFaces.Back | Welvoro.Graphics.Base.AlignFaces.Front;
 
                 mainBox.Color = new Welvoro.Graphics.Base.Color(Color.R.Value,
                     Color.G.Value,
                     Color.B.Value,
                     Color.A.Value);
-                mainBox.Size.Set((double)Size.X, (double)Size.Y, (double)Size.Z);
+                mainBox.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
 
                 // The stored translation plus the display offset gives the drawn position.
-                mainBox.Translation.Set((double)Transform.Translation.X + offset.First,
-                    (double)Transform.Translation.Y + offset.Second,
-                    (double)Transform.Translation.Z + offset.Third);
+                mainBox.Translation.Set(Transform.Translation.X.Value + offset.First,
+                    Transform.Translation.Y.Value + offset.Second,
+                    Transform.Translation.Z.Value + offset.Third);
 
                 if (HighlightCoolingTower)
                     {
                     // Create Hilight Object
                     FrameObject highlightBox = new FrameObject();
                     //set size to be sure it displays correctly
-                    highlightBox.Size.Set((double)Size.X, (double)Size.Y, (double)Size.Z);
+                    highlightBox.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
                     // The frame is a child of the box, so a translation of zero puts it on the box
                     // itself.
                     highlightBox.Translation.Set(0.0, 0.0, 0.0);

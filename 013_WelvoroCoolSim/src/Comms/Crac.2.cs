@@ -38,7 +38,7 @@ namespace Welvoro.CoolSim.Comms
                         // In debug mode a renamed duplicate is sent to the recycle library so the
                         // discarded unit can still be inspected.
                         var copy = Duplicate($"{Name} Copy");
-                        context.CurrentMainApplication.GetRecycleLibrary().RecycleObject(copy, context);
+                        context.CurrentMainApplication.GetRecycleLibrary().RecycleObject((IGuidComm)copy, context);
                     }
                     return;
                 }
@@ -386,7 +386,7 @@ namespace Welvoro.CoolSim.Comms
             {
                 // Archival items always end up using the heat exchanger method, overriding the
                 // legacy value read above.
-                CoolingMethod.Value = (int)CracCoolingMethod.HeatExchanger;
+                CoolingMethod.Value = (int)CracCoolingMethod.PerformanceData;
             }
         }
         #endregion

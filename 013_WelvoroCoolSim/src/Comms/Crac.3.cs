@@ -2,12 +2,8 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Enums;
 using Welvoro.Comm.Gui;
 using System.ComponentModel;
-using Welvoro.Comm.Attributes;
-using Welvoro.Comm.Tables;
-using Welvoro.Comm.Color;
 using Welvoro.Comm.Base;
 using Welvoro.CoolSim.Comms;
 using System;
@@ -15,14 +11,10 @@ using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Containers;
 using System.Runtime.Remoting.Contexts;
 using System.Security.Cryptography;
-using Welvoro.Comm.Base.Paging;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Messages;
 using Welvoro.Comm.AtomLists;
 using System.Windows.Controls;
 using Welvoro.RSFLib;
-using Welvoro.CoolSim.Houses;
-using Welvoro.Comm.History;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.CoolSim.Comms

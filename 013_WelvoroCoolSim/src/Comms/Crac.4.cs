@@ -3,13 +3,10 @@ using System.Collections.Generic;
 using Welvoro.Comm;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Exceptions;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Graphics.Materials;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Comms {
@@ -50,7 +47,7 @@ namespace Welvoro.CoolSim.Comms {
 
         [LaunchableMethod("CRAC Supply")]
         public virtual void RebuildSupplies(ICommContext context) {
-            ICommApplication currentApplication = context.CurrentApplication;
+            IApplicationComm currentApplication = context.CurrentApplication;
             bool flag1 = currentApplication.IsRunningInDebugMode(context);
             // A face size of (0, 0) from an invalid normal makes any opening with a positive
             // extent overflow, so each one is shortened to the remaining length.
@@ -200,7 +197,7 @@ namespace Welvoro.CoolSim.Comms {
             } else {
                 // A normal with no component close to ±1 matches no face. It is reported as an
                 // error, and the opening keeps its new normal but no size or placement change.
-                IMessageLibraryComm messageLibrary = context.CurrentApplication.GetMessageLibrary();
+                Welvoro.Comm.Extensions.MessageLibrary messageLibrary = context.CurrentApplication.GetMessageLibrary();
                 string description = String.Format("Name = {3}, Flow = {0}, Flow_1 = {1}, Flow_2 = {2} ", Flow.ToString(), FlowDirection.ToString(), FrontFlowDirection.ToString(), Name);
                 messageLibrary.AddError("Invalid normal for CRAC Supply", description, context);
             }

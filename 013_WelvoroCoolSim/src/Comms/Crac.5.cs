@@ -13,11 +13,7 @@ using Welvoro.Comm.Singletons;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms.Models;
-using Welvoro.CoolSim.Market;
-using Welvoro.CoolSim.Messages;
 using Welvoro.CoolSim.Singletons;
-using Welvoro.CoolSim.Localization;
-using Welvoro.CoolSim.SimResults.Graph;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 

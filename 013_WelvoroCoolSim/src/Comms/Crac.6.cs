@@ -1,14 +1,10 @@
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.ConverterInterchange;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Graphics.Attributes;
 using System.Collections.Generic;
 using Welvoro.Comm.Context;
 using System;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Graphics.CommTags;
-using Welvoro.Comm.Lists;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Comms

@@ -210,7 +210,7 @@ namespace Welvoro.CoolSim.Comms
                     // updraft and +1 otherwise.
                     supply.Normal.X.Value = 0;
                     supply.Normal.Z.Value = 0;
-                    supply.Normal.Y.Value = Flow == FlowType.Updraft ? -1 : 1;
+                    supply.Normal.Y.Value = Flow == FlowType.Upflow ? -1 : 1;
                     // At an angle other than 90, 180 or 270, the opening is written back at its
                     // old position and size.
                     double x = pos[0], y = pos[1], width=pos[2], length=pos[3];
@@ -249,7 +249,7 @@ namespace Welvoro.CoolSim.Comms
                     supply.Normal.X.Value = 0;
                     supply.Normal.Z.Value = 0;
                     // Returns face the opposite way to supplies: +1 for updraft and -1 otherwise.
-                    supply.Normal.Y.Value = Flow == FlowType.Updraft ? 1 : -1;
+                    supply.Normal.Y.Value = Flow == FlowType.Upflow ? 1 : -1;
 
                     double x = pos[0], y=pos[1], width=pos[2], length=pos[3];
                     if (angle == 180.0)
@@ -343,7 +343,7 @@ namespace Welvoro.CoolSim.Comms
 		[LaunchableMethod(CracMetatype + " Repair")]
 		public virtual void ResetSupplyDirectionFromType(ICommContext context)
 		{
-			if (Flow == FlowType.Updraft)
+			if (Flow == FlowType.Upflow)
 			{
 				FrontFlowDirection.X.Value = 0.0;
 				// For updraft, this sets the front direction, not the supply direction.
@@ -374,7 +374,7 @@ namespace Welvoro.CoolSim.Comms
 		[LaunchableMethod(CracMetatype + " Repair")]
 		public virtual void ResetReturnDirectionFromType(ICommContext context)
 		{
-			if (Flow == FlowType.Updraft)
+			if (Flow == FlowType.Upflow)
 			{
 				FlowDirection.X.Value = 0.0;
 				FlowDirection.Y.Value = -1.0;
@@ -411,7 +411,7 @@ namespace Welvoro.CoolSim.Comms
 			// When the directions are locked, the check always reports true.
 			if (!FlowDirectionsLocked.Value)
 			{
-				if (Flow == FlowType.Updraft)
+				if (Flow == FlowType.Upflow)
 				{                    
 					// For updraft, the front direction must be vertical, pointing either up or
 					// down.
@@ -450,7 +450,7 @@ namespace Welvoro.CoolSim.Comms
 			bool isok = true;
 			if (!FlowDirectionsLocked.Value)
 			{
-				if (Flow == FlowType.Updraft)
+				if (Flow == FlowType.Upflow)
 				{                    
 					isok = GeometryComm.compareIsClose(FlowDirection.X.Value, 0.0) &&
 					       GeometryComm.compareIsClose(FlowDirection.Y.Value, -1.0) &&

@@ -7,7 +7,6 @@ using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Variables;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Extensions;
 
@@ -15,8 +14,6 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 
-using AngleValueType = Welvoro.Comm.Variables.DoubleQuantity;
-using LengthValueType = Welvoro.Comm.Variables.DoubleQuantity;
 
 namespace Welvoro.CoolSim.Comms
 {
@@ -124,7 +121,7 @@ namespace Welvoro.CoolSim.Comms
                 this.PerformSnap(context);
 
                 // Clip against room
-                clipObject(roomBounds, ClipType.Room, context);
+                clipObject(roomBounds, ClipType.ClipAnySide, context);
 
                 // Create connection distributions automatically if by some mistake this is emptied. This should not happen
                 // unless it is in the internal library of parts and objects
@@ -310,8 +307,8 @@ namespace Welvoro.CoolSim.Comms
             if (!catalog.Contains("SIZE"))
             {
                 string expr = SizeExpression;
-                catalog.AddScriptableColumn("SIZE", "Size", FieldTypes.String, expr, "",
-                    CellExpressionParseType.EXCEL, "", "", CellExpressionParseType.CSHARP, new List<string>(new[] { "Size.X", "Size.Z" }), "", context);
+                catalog.AddScriptableColumn("SIZE", "Size", FieldTypes.Text, expr, "",
+                    CellExpressionParseType.ExpressionReturnValue, "", "", CellExpressionParseType.ExpressionReturnValue, new List<string>(new[] { "Size.X", "Size.Z" }), "", context);
             }
         }
 
@@ -384,7 +381,7 @@ namespace Welvoro.CoolSim.Comms
 
                     pf.CylinderRadius.Value = fanDiameter.Value / 2;
                     pf.CylinderHeight.Value = fanHeight.Value;
-                    pf.CylinderAxis = AxisDirection.Negative_Y;
+                    pf.CylinderAxis = AxisDirection.NegativeY;
                 }
             }
 

@@ -8,9 +8,7 @@ using System.Reflection;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.FileAtoms;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.FileContainers;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics;
@@ -19,10 +17,7 @@ using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm;
 using Welvoro.CoolSimRSFLib;
-using Welvoro.Comm.Resource;
-using Welvoro.CoolSim.Properties;
 using Welvoro.CoolSim.Interfaces;
-using Welvoro.CoolSim.Formulas;
 
 namespace Welvoro.CoolSim.Comms
 {
@@ -130,7 +125,7 @@ namespace Welvoro.CoolSim.Comms
         /// <summary>
 		/// The maker of this model.
 		/// </summary>
-		[StatePropertyAttribute(FieldTypes.Editable)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		[System.ComponentModel.Category("CRAC")]
 		[System.ComponentModel.Description("The maker of this model.")]
 		public virtual string MakerName
@@ -142,7 +137,7 @@ namespace Welvoro.CoolSim.Comms
         /// The fluid type of this model.
         /// Types can be simple like R134, R22, R12, etc. or more complicated with new blends.
         /// </summary>
-        [StatePropertyAttribute(FieldTypes.Editable)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [System.ComponentModel.Category("CRAC")]
         [System.ComponentModel.Description("The fluid type of this model.")]
         public virtual string FluidType
@@ -153,7 +148,7 @@ namespace Welvoro.CoolSim.Comms
         /// <summary>
 		/// The model of this CRAC.
 		/// </summary>
-		[StatePropertyAttribute(FieldTypes.Editable)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		[System.ComponentModel.Category("CRAC")]
 		[System.ComponentModel.Description("The model of this CRAC.")]
 		public virtual string ModelName
@@ -164,7 +159,7 @@ namespace Welvoro.CoolSim.Comms
         /// <summary>
 		/// The model group of this CRAC.
 		/// </summary>
-		[StatePropertyAttribute(FieldTypes.Editable)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		[System.ComponentModel.Category("CRAC")]
 		[System.ComponentModel.Description("The model group of this CRAC.")]
         public virtual string ModelGroupName
@@ -175,7 +170,7 @@ namespace Welvoro.CoolSim.Comms
         /// <summary>
         /// The revision id of this model.
         /// </summary>
-        [StatePropertyAttribute(FieldTypes.Editable)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [System.ComponentModel.Category("CRAC")]
         [System.ComponentModel.Description("The revision id of this model.")]
 		public virtual string ModelRevision
@@ -227,7 +222,7 @@ namespace Welvoro.CoolSim.Comms
 		/// <summary>
 		/// The crac plane.
 		/// </summary>
-		[StatePropertyAttribute(FieldTypes.Editable)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		[System.ComponentModel.Category("CRAC")]
 		[System.ComponentModel.Description("The crac plane.")]
 		public virtual CracPlane Plane
@@ -239,7 +234,7 @@ namespace Welvoro.CoolSim.Comms
 		/// <summary>
 		/// The flow type.
 		/// </summary>
-		[StatePropertyAttribute(FieldTypes.Editable)]
+		[StatePropertyAttribute(FieldTypes.Text)]
 		[System.ComponentModel.Category("CRAC")]
 		[System.ComponentModel.Description("The flow type.")]
 		public virtual FlowType Flow
@@ -396,7 +391,7 @@ namespace Welvoro.CoolSim.Comms
 
         public IntegerComm VFDSetPoint
         {
-            get { return (IntegerComm)this["VFD Set point"]; }
+            get { return (IntegerComm)this["VFD Set Point"]; }
         }
 
         /// <summary>
@@ -649,9 +644,6 @@ namespace Welvoro.CoolSim.Comms
             Add("VFD Data Item", new VariableFrequencyDriveDataItem());
 
             Add("Air Flow Specification Method", new IntegerComm(0));
-            // This key is "VFD Set Point", but the VFDSetPoint property reads "VFD Set point".
-            // Keys are matched by exact text, so the two must agree for that property to find this
-            // value.
             Add("VFD Set Point", new IntegerComm(0));
 
 			Add("Plug Fans", new PlugFanContainer());

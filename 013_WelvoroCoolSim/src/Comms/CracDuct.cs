@@ -4,10 +4,8 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Graphics.GL;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Variables;
 using Welvoro.CoolSimRSFLib;
 
 using Welvoro.Graphics.Interfaces;

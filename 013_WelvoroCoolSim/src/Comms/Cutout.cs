@@ -146,7 +146,7 @@ namespace Welvoro.CoolSim.Comms
                 brickObj.Translation.Set(Transform.Translation.X.Value + dispTrans.First, Transform.Translation.Y.Value + 2*CoolSimConstants.Instance.TileOffset.Value, Transform.Translation.Z.Value + dispTrans.Third);
                 brickObj.Rotation.Set(Transform.Axis.X.Value, Transform.Axis.Y.Value, Transform.Axis.Z.Value, Transform.Angle.Value);
                 brickObj.Scale.Set(Transform.Scale.X.Value, Transform.Scale.Y.Value, Transform.Scale.Z.Value);
-                brickObj.TextFaces = AlignFaces.Front_Back_Left_Right;
+                brickObj.TextFaces = AlignFaces.Front | AlignFaces.Back | AlignFaces.Left | AlignFaces.Right;
                 
                 CreateObject(brickObj);
             }
@@ -179,7 +179,7 @@ namespace Welvoro.CoolSim.Comms
             if(room!= null)
             {
                 CBTuple<DoubleTriple> boundsToClip = room.GetRoomBounds(context);
-                clipObject(boundsToClip, ClipType.Standard, context);
+                clipObject(boundsToClip, ClipType.ClipAnySide, context);
                 // Clipping may move the box, so it is put back on the floor plane afterwards.
                 Transform.Translation.Y.Value = 0;
             }

@@ -30,7 +30,7 @@ namespace Welvoro.CoolSim.Comms
         #region Attributes
         [System.ComponentModel.Category("Block")]
         [System.ComponentModel.Description("The maker of this model.")]        
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string MakerName
         {            
             get
@@ -45,7 +45,7 @@ namespace Welvoro.CoolSim.Comms
 
         [System.ComponentModel.Category("Block")]
         [System.ComponentModel.Description("The model of this Block.")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ModelName
         {
             get
@@ -60,7 +60,7 @@ namespace Welvoro.CoolSim.Comms
 
         [System.ComponentModel.Category("Block")]
         [System.ComponentModel.Description("The types available to this block.")]
-        [StateProperty(FieldTypes.ESV)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string AvailableBlockTypes
         {
             get
@@ -75,7 +75,7 @@ namespace Welvoro.CoolSim.Comms
 
         [System.ComponentModel.Category("Block")]
         [System.ComponentModel.Description("The type of block.")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual BlockTypes BlockType
         {
             get
@@ -166,14 +166,14 @@ namespace Welvoro.CoolSim.Comms
                 // 1 an X axis, and any other value throws.
                 if (((BoolComm)CylindricalBlockModule["Cylinder Vertical Flag"]).Value)
                 {
-                    CylinderAxis = AxisDirection.YAxis;
+                    CylinderAxis = AxisDirection.Y;
                 }
                 else
                 {
                     switch (((IntegerComm)CylindricalBlockModule["Cylinder Normal Plane"]).Value)
                     {
-                        case 0: CylinderAxis = AxisDirection.ZAxis; break;
-                        case 1: CylinderAxis = AxisDirection.XAxis; break;
+                        case 0: CylinderAxis = AxisDirection.Z; break;
+                        case 1: CylinderAxis = AxisDirection.X; break;
                         default: throw new NotImplementedException();
                     }
                 }
@@ -186,9 +186,9 @@ namespace Welvoro.CoolSim.Comms
                 // centre Y of 1.5.
                 switch (CylinderAxis)
                 {
-                    case AxisDirection.XAxis: Transform.Translation.X.Value += 0.5 * Size.X.Value; break;
-                    case AxisDirection.YAxis: Transform.Translation.Y.Value += 0.5 * Size.Y.Value; break;
-                    case AxisDirection.ZAxis: Transform.Translation.Z.Value += 0.5 * Size.Z.Value; break;
+                    case AxisDirection.X: Transform.Translation.X.Value += 0.5 * Size.X.Value; break;
+                    case AxisDirection.Y: Transform.Translation.Y.Value += 0.5 * Size.Y.Value; break;
+                    case AxisDirection.Z: Transform.Translation.Z.Value += 0.5 * Size.Z.Value; break;
                 }
 
             // Read for archival items too; the block type is derived from this location value.
@@ -228,7 +228,7 @@ namespace Welvoro.CoolSim.Comms
 
             // Every non-General vertical cylinder spans the full room height in unscaled units:
             // room height 10 at Y scale 2 gives a cylinder height of 5.
-            if ((BlockType != BlockTypes.General) && (CylinderAxis == AxisDirection.YAxis))
+            if ((BlockType != BlockTypes.General) && (CylinderAxis == AxisDirection.Y))
             {
                 CylinderHeight.Value = Size.Y.Value = (boundsFromDoc.Second.Y - boundsFromDoc.First.Y)/Transform.Scale.Y.Value;
             }
@@ -249,7 +249,7 @@ namespace Welvoro.CoolSim.Comms
                         boundsFromDoc = parRoom.GetAllBounds(context);
                         switch (CylinderAxis)
                         {
-                            case AxisDirection.XAxis:
+                            case AxisDirection.X:
                                 // A zero X scale is reset to 1 before dividing by it; the Y and Z
                                 // branches do no such check.
                                 if(Transform.Scale.X.Value == 0)
@@ -259,11 +259,11 @@ namespace Welvoro.CoolSim.Comms
                                 CylinderHeight.Value = Size.X.Value = (boundsFromDoc.Second.X - boundsFromDoc.First.X)/Transform.Scale.X.Value;
                                 Transform.Translation.X.Value = boundsFromDoc.First.X + CylinderHeight.Value*0.5;
                                 break;
-                            case AxisDirection.YAxis:
+                            case AxisDirection.Y:
                                 CylinderHeight.Value = Size.Y.Value = (boundsFromDoc.Second.Y - boundsFromDoc.First.Y) / Transform.Scale.Y.Value;
                                 Transform.Translation.Y.Value = boundsFromDoc.First.Y + CylinderHeight.Value * 0.5;
                                 break;
-                            case AxisDirection.ZAxis:
+                            case AxisDirection.Z:
                                 CylinderHeight.Value = Size.Z.Value = (boundsFromDoc.Second.Z - boundsFromDoc.First.Z) / Transform.Scale.Z.Value;
                                 Transform.Translation.Z.Value = boundsFromDoc.First.Z + CylinderHeight.Value * 0.5;
                                 break;
@@ -285,7 +285,7 @@ namespace Welvoro.CoolSim.Comms
             // Snapping happens before clipping so the snapped position is what gets fitted to the
             // bounds.
             this.PerformSnap(context);
-            this.clipObject(boundsFromDoc, Welvoro.Comm.Graphics.Geometry.ClipType.Standard, context);
+            this.clipObject(boundsFromDoc, Welvoro.Comm.Graphics.Geometry.ClipType.ClipAnySide, context);
             }
         #endregion
     }

@@ -94,7 +94,7 @@ namespace Welvoro.CoolSim.Comms
         DiffuserPlane m_Plane;
         [System.ComponentModel.Category("Diffuser")]
         [System.ComponentModel.Description("The diffuser location direction.")]
-        [StateProperty(FieldTypes.Request)]
+        [StateProperty(FieldTypes.Text)]
         public virtual DiffuserPlane Plane
         {
             get
@@ -141,26 +141,26 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         public Axis PlanePerpendicularAxis()
         {
-            Axis eRetVal = Axis.Unknown;
+            Axis eRetVal = Axis.UNKNOWN;
             switch (ConnectedFace)
             {
                 case DuctFace.XMinFace:
-                    eRetVal = Axis.Xmin;
+                    eRetVal = Axis.NEG_X;
                     break;
                 case DuctFace.YMinFace:
-                    eRetVal = Axis.Ymin;
+                    eRetVal = Axis.NEG_Y;
                     break;
                 case DuctFace.ZMinFace:
-                    eRetVal = Axis.Zmin;
+                    eRetVal = Axis.NEG_Z;
                     break;
                 case DuctFace.XMaxFace:
-                    eRetVal = Axis.Xmax;
+                    eRetVal = Axis.X;
                     break;
                 case DuctFace.YMaxFace:
-                    eRetVal = Axis.Ymax;
+                    eRetVal = Axis.Y;
                     break;
                 case DuctFace.ZMaxFace:
-                    eRetVal = Axis.Zmax;
+                    eRetVal = Axis.Z;
                     break;
             }
             return eRetVal;
@@ -196,7 +196,7 @@ namespace Welvoro.CoolSim.Comms
                 this.DebugOut("UpdateEngine foreach diffuser: Name=" + this.Name);
                 BoxObject box = new BoxObject();
                 box.Name = this.Name;
-                box.TextFaces = AlignFaces.ZMax;
+                box.TextFaces = AlignFaces.Front;
                 if (HighlightInGraphics)
                 {
                     // The highlight keeps the alpha of the shared "Duct" colour so it blends like
@@ -291,7 +291,7 @@ namespace Welvoro.CoolSim.Comms
                 }
                 tup.First = bP1;
                 tup.Second = bP2;
-                clipObject(tup, ClipType.Bounce, context);
+                clipObject(tup, ClipType.KeepSize, context);
             }
         }
         /// <summary>

@@ -3,20 +3,13 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Enumerations;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.MathObjects;
-using Welvoro.Comm.Graphics.Models;
-using Welvoro.Comm.Graphics.Primitives;
-using Welvoro.Comm.RSF;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.Thermal.Utils;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.RSFLib;
-using Welvoro.RSFLib.RSFGraphics;
 using Microsoft.VisualBasic.Devices;
 using Microsoft.VisualBasic.Logging;
 using Microsoft.Win32;
@@ -34,7 +27,6 @@ using System.Windows.Forms;
 using System.Windows.Input;
 using System.Windows.Media;
 using static Welvoro.Comm.Base.CommFactory;
-using static Welvoro.Comm.Graphics.Geometry.CompoundComm;
 
 namespace Welvoro.CoolSim.Comms
 {

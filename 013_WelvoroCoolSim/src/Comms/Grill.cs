@@ -1,6 +1,5 @@
 using System;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Base.Adapters;
 using System.ComponentModel;
 using Welvoro.Comm;
 using System.Windows.Forms;
@@ -14,7 +13,6 @@ using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Singletons;
-using Welvoro.CoolSim.Comms.IO;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
@@ -43,7 +41,7 @@ namespace Welvoro.CoolSim.Comms
 
         [Category("Baffle")]
         [Description("The baffle location.")]
-        [StateProperty(FieldTypes.Attribute)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool UseEndPoints
         {
             get { return m_useEndPoints; }
@@ -53,7 +51,7 @@ namespace Welvoro.CoolSim.Comms
 
         [Category("Grill")]
         [Description("The grill location direction.")]
-        [StateProperty(FieldTypes.Comm)]
+        [StateProperty(FieldTypes.Text)]
         public virtual GrillePlaneType GrillePlane 
         { 
             get { return m_grillePlane; }
@@ -62,7 +60,7 @@ namespace Welvoro.CoolSim.Comms
 
         [Category("Grill")]
         [Description("The grill location type.")]
-        [StateProperty(FieldTypes.Comm)]
+        [StateProperty(FieldTypes.Text)]
         public virtual GrilleLocationType GrilleLocation 
         { 
             get { return m_grilleLocationType; }
@@ -200,7 +198,7 @@ namespace Welvoro.CoolSim.Comms
             // GrillOffset lifts the drawn panel off the surface along Y.
             obj1.Translation.Set(Transform.Translation.X.Value + displayOff.First, Transform.Translation.Y.Value + displayOff.Second + CoolSimConstants.Instance.GrillOffset.Value, Transform.Translation.Z.Value + displayOff.Third);
             
-            obj1.TextFaces = AlignFaces.AllFaces;
+            obj1.TextFaces = AlignFaces.Right | AlignFaces.Top | AlignFaces.Front | AlignFaces.Left | AlignFaces.Bottom | AlignFaces.Back;
 
             Room roomGeo = (Room)SearchManager.Instance.GetGuidById<IGeometryComm>(GeometryParent, CurrentContext);
 
@@ -326,7 +324,7 @@ namespace Welvoro.CoolSim.Comms
                 CBTuple<DoubleTriple> roomBounds = roomGeo.GetRoomBounds(context);
 
 
-                clipObject(roomBounds, ClipType.Full, context);
+                clipObject(roomBounds, ClipType.ClipAnySide, context);
 
                 if (GrilleLocation == GrilleLocationType.Ceiling)
                 {
@@ -408,7 +406,7 @@ namespace Welvoro.CoolSim.Comms
 
                 // Snapping comes before clipping, so the final position stays inside finalBounds.
                 PerformSnap(context);
-                clipObject(finalBounds, ClipType.Full, context);
+                clipObject(finalBounds, ClipType.ClipAnySide, context);
 
                 if (GrilleLocation != GrilleLocationType.Custom)
                 {
@@ -515,7 +513,7 @@ namespace Welvoro.CoolSim.Comms
                     Transform.Translation.X.Value = bounds.First.X + 0.5 * Size.X.Value;
                     Transform.Translation.Y.Value = bounds.First.Y + 0.5 * Size.Y.Value;
                     Transform.Translation.Z.Value = bounds.First.Z + 0.5 * Size.Z.Value;
-                    clipObject(finalBounds, ClipType.Full, context);
+                    clipObject(finalBounds, ClipType.ClipAnySide, context);
                 }
 
 

@@ -1,5 +1,4 @@
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Base.Adapters;
 using System;
 using System.Windows.Forms;
 using Welvoro.Comm.Graphics.Geometry;

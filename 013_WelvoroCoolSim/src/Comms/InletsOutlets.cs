@@ -48,11 +48,11 @@ namespace Welvoro.CoolSim.Comms
         {
             get
             {
-                if (m_axis == Axis.X_Axis || m_axis == Axis.Y_Axis || m_axis == Axis.Z_Axis)
+                if (m_axis == Axis.X || m_axis == Axis.Y || m_axis == Axis.Z)
                 {
                     return m_rotateSign = 1;
                 }
-                if (m_axis == Axis.Negative_X_Axis || m_axis == Axis.Negative_Y_Axis || m_axis == Axis.Negative_Z_Axis)
+                if (m_axis == Axis.NEG_X || m_axis == Axis.NEG_Y || m_axis == Axis.NEG_Z)
                 {
                     return m_rotateSign = -1;
                 }
@@ -72,7 +72,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("InletsOutlets")]
         [Description("The InletsOutlets location.")]
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool UseEndPoints
         {
             get { return m_useEndPoints; }
@@ -84,7 +84,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("InletsOutlets")]
         [Description("The InletsOutlets location.")]
-        [StateProperty(FieldTypes.Int)]
+        [StateProperty(FieldTypes.Text)]
         public virtual InletsOutletsLocation Location
         {
             get { return m_inletsOutletsLocation; }
@@ -96,7 +96,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("InletsOutlets")]
         [Description("The InletsOutlets plane.")]
-        [StateProperty(FieldTypes.Int)]
+        [StateProperty(FieldTypes.Text)]
         public virtual InletsOutletsPlane Plane
         {
             get { return m_inletsOutletsPlane; }
@@ -108,7 +108,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("InletsOutlets")]
         [Description("The InletsOutlets Roatation Edge.")]
-        [StateProperty(FieldTypes.Int)]
+        [StateProperty(FieldTypes.Text)]
         public InletsOutletsEdge RotationEdge
         {
             get
@@ -331,7 +331,7 @@ namespace Welvoro.CoolSim.Comms
                 var displayOffset = getDisplayOffset(context);
                 var box = new BoxObject
                 {
-                    TextFaces = AlignFaces.MoY | AlignFaces.PoX | AlignFaces.PoZ
+                    TextFaces = AlignFaces.Bottom | AlignFaces.Right | AlignFaces.Front
                 };
                 var num = 0.0;
                 box.Name = Name;
@@ -759,9 +759,9 @@ namespace Welvoro.CoolSim.Comms
             if (roomComm != null)
             {
                 CBTuple<DoubleTriple> roomBounds;
-                // Location picks which region bounds the panel; any location other than InAir,
+                // Location picks which region bounds the panel; any location other than Custom,
                 // InRoom or InCeiling uses the plenum supply bounds.
-                if (Location == InletsOutletsLocation.InAir)
+                if (Location == InletsOutletsLocation.Custom)
                 {
                     roomBounds = roomComm.GetAllBounds(context);
                 }
@@ -1044,15 +1044,15 @@ namespace Welvoro.CoolSim.Comms
             // to default(Axis).
             if (Transform.Axis.Y.Value == 0.0 && Transform.Axis.Z.Value == 0.0)
             {
-                rotationAxis = Axis.X_Axis;
+                rotationAxis = Axis.X;
             }
             if (Transform.Axis.X.Value == 0.0 && Transform.Axis.Z.Value == 0.0)
             {
-                rotationAxis = Axis.Y_Axis;
+                rotationAxis = Axis.Y;
             }
             if (Transform.Axis.X.Value == 0.0 && Transform.Axis.Y.Value == 0.0)
             {
-                rotationAxis = Axis.Z_Axis;
+                rotationAxis = Axis.Z;
             }
             return rotationAxis;
         }
@@ -1236,7 +1236,7 @@ namespace Welvoro.CoolSim.Comms
             // 1.5708.
             var angleRads = Transform.Angle.Value * 0.017453292519943295;
             var rotationMatrix = new double[0, 0];
-            if (m_axis == Axis.X_Axis)
+            if (m_axis == Axis.X)
             {
                 rotationMatrix = new[,]
                 {
@@ -1246,7 +1246,7 @@ namespace Welvoro.CoolSim.Comms
                     { 0, 0, 0, 1 }
                 };
             }
-            if (m_axis == Axis.Y_Axis)
+            if (m_axis == Axis.Y)
             {
                 rotationMatrix = new[,]
                 {
@@ -1256,7 +1256,7 @@ namespace Welvoro.CoolSim.Comms
                     { 0, 0, 0, 1 }
                 };
             }
-            if (m_axis == Axis.Z_Axis)
+            if (m_axis == Axis.Z)
             {
                 rotationMatrix = new[,]
                 {
@@ -1800,7 +1800,7 @@ namespace Welvoro.CoolSim.Comms
             OldSize.Z.Value = Size.Z.Value;
             var geometryBounds = GetBounds(context);
             var maxBounds = default(CBTuple<DoubleTriple>);
-            if (Location == InletsOutletsLocation.InAir)
+            if (Location == InletsOutletsLocation.Custom)
             {
                 maxBounds = comm.GetAllBounds(context);
             }
@@ -1822,7 +1822,7 @@ namespace Welvoro.CoolSim.Comms
             }
             // The panel is snapped, then shrunk to fit the chosen region.
             PerformSnap(context);
-            clipObject(maxBounds, ClipType.Shrink, context);
+            clipObject(maxBounds, ClipType.KeepSize, context);
             if (Transform.Angle.Value != 0.0)
             {
                 Size.X.Value = OldSize.X.Value;
@@ -1910,7 +1910,7 @@ namespace Welvoro.CoolSim.Comms
                 Transform.Translation.Z.Value = geometryBounds.First.Z + 0.5 * Size.Z.Value;
                 // The fixed-up box is clipped again, as the added extent may push it past the
                 // region.
-                clipObject(maxBounds, ClipType.Shrink, context);
+                clipObject(maxBounds, ClipType.KeepSize, context);
             }
             if (Transform.Angle.Value != 0.0)
             {

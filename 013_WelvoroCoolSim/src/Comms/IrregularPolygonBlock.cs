@@ -5,10 +5,8 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.Graphics.Base;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Library;
 
 namespace Welvoro.CoolSim.Comms  //-------------START NAMESPACE -------------
 {
@@ -255,19 +253,19 @@ namespace Welvoro.CoolSim.Comms  //-------------START NAMESPACE -------------
       switch (ExtrusionAxis)
       {
         case AxisDirection.X:
-        case AxisDirection.NegX:
+        case AxisDirection.NegativeX:
           Size.X.Value = ExtrusionLength.Value / Transform.Scale.X.Value;
           Size.Y.Value = dX / Transform.Scale.Y.Value;
           Size.Z.Value = dZ / Transform.Scale.Z.Value;
           break;
         case AxisDirection.Y:
-        case AxisDirection.NegY:
+        case AxisDirection.NegativeY:
           Size.X.Value = dX / Transform.Scale.X.Value;
           Size.Y.Value = ExtrusionLength.Value / Transform.Scale.Y.Value;
           Size.Z.Value = dZ / Transform.Scale.Z.Value;
           break;
         case AxisDirection.Z:
-        case AxisDirection.NegZ:
+        case AxisDirection.NegativeZ:
           Size.X.Value = dX / Transform.Scale.X.Value;
           Size.Y.Value = dZ / Transform.Scale.Y.Value;
           Size.Z.Value = ExtrusionLength.Value / Transform.Scale.Z.Value;

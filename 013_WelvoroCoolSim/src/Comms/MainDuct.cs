@@ -6,12 +6,10 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.CoolSim.Commands;
-using Welvoro.CoolSim.Forms.Legacy.Geometry;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.Graphics;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.RSF.Library;
 using System;
 using System.ComponentModel;
 using System.Drawing;
@@ -105,7 +103,7 @@ namespace Welvoro.CoolSim.Comms
                     // legacy inline CRAC container must hold at least one entry whenever the duct
                     // runs along X. The duct centre is that unit's start Z plus half the duct
                     // width.
-                    double inlineCracCentreZ = ((DoubleComm)LegacyInlineCracContainer.GetChildByIndex(0)["Legacy.Inline CRAC Start Z"]).Value;
+                    double inlineCracCentreZ = ((DoubleComm)((IContainerComm)LegacyInlineCracContainer.GetChildByIndex(0))["Legacy.Inline CRAC Start Z"]).Value;
                     Transform.Translation.Z.Value = inlineCracCentreZ + 0.5 * Size.Z.Value;
                     RemovalDirection.X = 1.0;
                 }
@@ -120,7 +118,7 @@ namespace Welvoro.CoolSim.Comms
 
                     // As in the X branch, the first inline CRAC entry sets the cross position:
                     // start X plus half the duct width.
-                    double inlineCracCentreX = ((DoubleComm)LegacyInlineCracContainer.GetChildByIndex(0)["Legacy.Inline CRAC Start X"]).Value;
+                    double inlineCracCentreX = ((DoubleComm)((IContainerComm)LegacyInlineCracContainer.GetChildByIndex(0))["Legacy.Inline CRAC Start X"]).Value;
                     Transform.Translation.X.Value = inlineCracCentreX + 0.5 * Size.X.Value;
                     RemovalDirection.Z = 1.0;
                 }
@@ -233,7 +231,7 @@ namespace Welvoro.CoolSim.Comms
                         CoolSimColors.Instance["Duct"].A.Value);
             // Text appears on the top and side faces. Scribe draws the outline in the duct outline
             // colour.
-            bo.TextFaces = AlignFaces.Top | AlignFaces.Side;
+            bo.TextFaces = AlignFaces.Top | AlignFaces.Left | AlignFaces.Right;
             bo.Scribe = true;
             bo.ScribeColor.Set(CoolSimColors.Instance["Duct Outline"].R.Value,
                                 CoolSimColors.Instance["Duct Outline"].G.Value,

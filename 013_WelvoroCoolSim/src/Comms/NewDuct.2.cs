@@ -1,32 +1,17 @@
 using Welvoro.Comm;
-using Welvoro.Comm.Atom;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Graphics.Base;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Structures;
-using Welvoro.Comm.NodeBased;
-using Welvoro.Comm.NotifyTypes;
-using Welvoro.ComponentComm;
-using Welvoro.CoolSim.Comms.Sim;
-using Welvoro.CoolSim.Dialogs;
-using Welvoro.CoolSim.Graphics.Base;
-using Welvoro.CoolSim.Graphics.Geometry;
-using Welvoro.CoolSim.SimObjects.Sim;
 using Welvoro.CoolSimRSFLib;
 using Welvoro.Graphics.Base;
-using Welvoro.Graphics.Interfaces.Base;
-using Welvoro.Graphics.Interfaces.Structures;
-using Welvoro.Graphics.Structures;
 using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Windows.Media.Media3D;
-using static Welvoro.CoolSim.Comms.PressureProduceComm;
 
 namespace Welvoro.CoolSim.Comms
 {
@@ -53,7 +38,7 @@ namespace Welvoro.CoolSim.Comms
                 }
             }
             TripletComm translation = new TripletComm();
-            if (RepairMode == DuctRepairMode.Position)
+            if (RepairMode == DuctRepairMode.Translate)
             {
                 translation.X.Value = Transform.Translation.X.Value - OldTranslation.X.Value;
                 translation.Y.Value = Transform.Translation.Y.Value - OldTranslation.Y.Value;
@@ -95,7 +80,7 @@ namespace Welvoro.CoolSim.Comms
                 {
                     if (isOutSideParentBounds(out repair, context))
                     {
-                        if (RepairMode == DuctRepairMode.Position)
+                        if (RepairMode == DuctRepairMode.Translate)
                         {
                             translateObjectBy(this, repair, context);
                             translation.X.Value = Transform.Translation.X.Value - OldTranslation.X.Value;
@@ -157,7 +142,7 @@ namespace Welvoro.CoolSim.Comms
             TripletComm dettachOffset;
             if (isDettachFromChildrens(movingChildren, translation, out dettachOffset, context))
             {
-                if (RepairMode == DuctRepairMode.Position)
+                if (RepairMode == DuctRepairMode.Translate)
                 {
                     // The offset is returned unsigned relative to the movement. Positive axes
                     // subtract it and negative axes add it, so the correction always pulls back
@@ -172,7 +157,7 @@ namespace Welvoro.CoolSim.Comms
                         translation.Y.Value = translation.Y.Value - dettachOffset.Y.Value;
                         translation.Z.Value = translation.Z.Value - dettachOffset.Z.Value;
                     }
-                    else if (translateAxis == Axis.NegativeX || translateAxis == Axis.NegativeY || translateAxis == Axis.NegativeZ)
+                    else if (translateAxis == Axis.NEG_X || translateAxis == Axis.NEG_Y || translateAxis == Axis.NEG_Z)
                     {
                         Transform.Translation.X.Value = Transform.Translation.X.Value + dettachOffset.X.Value;
                         Transform.Translation.Y.Value = Transform.Translation.Y.Value + dettachOffset.Y.Value;
@@ -252,7 +237,7 @@ namespace Welvoro.CoolSim.Comms
                 TripletComm dettachValue = new TripletComm();
                 if (isViolatingLockedDuctSize(validLockedDucts, translation, out dettachValue, context))
                 {
-                    if (RepairMode == DuctRepairMode.Position)
+                    if (RepairMode == DuctRepairMode.Translate)
                     {
                         Axis translateAxis = getTranslationAxis();
                         if (translateAxis == Axis.X || translateAxis == Axis.Y || translateAxis == Axis.Z)
@@ -264,7 +249,7 @@ namespace Welvoro.CoolSim.Comms
                             translation.Y.Value = translation.Y.Value - dettachValue.Y.Value;
                             translation.Z.Value = translation.Z.Value - dettachValue.Z.Value;
                         }
-                        else if (translateAxis == Axis.NegativeX || translateAxis == Axis.NegativeY || translateAxis == Axis.NegativeZ)
+                        else if (translateAxis == Axis.NEG_X || translateAxis == Axis.NEG_Y || translateAxis == Axis.NEG_Z)
                         {
                             Transform.Translation.X.Value = Transform.Translation.X.Value + dettachValue.X.Value;
                             Transform.Translation.Y.Value = Transform.Translation.Y.Value + dettachValue.Y.Value;
@@ -336,7 +321,7 @@ namespace Welvoro.CoolSim.Comms
             //计算Bounds
             updateBounds(context);
             //判断Bounds是否在Room之外的
-            if (RepairMode == DuctRepairMode.Position)
+            if (RepairMode == DuctRepairMode.Translate)
             {
                 TripletComm boundsOffset = new TripletComm();
                 if (isBoundOutsideRoom(out boundsOffset, context))

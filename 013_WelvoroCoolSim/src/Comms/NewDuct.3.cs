@@ -1,11 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Welvoro.Comm.Gui.Container;
 using Welvoro.Comm.Containers;
 using c = Welvoro.Comm;
-using CoolSim.Engine;
-using Welvoro.CoolSim.Comms.Enums;
 using System.Windows.Forms;
 using System.Xml.Linq;
 using Welvoro.RSFLib;
@@ -17,7 +14,7 @@ namespace Welvoro.CoolSim.Comms
         private List<Welvoro.Comm.Graphics.Interfaces.IGeometryComm> getValidTranslableObjects(List<Welvoro.Comm.Graphics.Interfaces.IGeometryComm> allTranslableObjects, Welvoro.Comm.Context.ICommContext context)
         {
             List<Welvoro.Comm.Graphics.Interfaces.IGeometryComm> validTranslableObjects = new List<Welvoro.Comm.Graphics.Interfaces.IGeometryComm>();
-            if(RepairMode == DuctRepairMode.Reposition)
+            if(RepairMode == DuctRepairMode.Translate)
             {
                 foreach (Welvoro.Comm.Graphics.Interfaces.IGeometryComm geom in allTranslableObjects)
                     if (isAnyDuctLockedInParentHierarchy(geom, context) == false)
@@ -80,7 +77,7 @@ namespace Welvoro.CoolSim.Comms
         private List<NewDuct> getValidLockedDucts(List<NewDuct> allLockedDucts, List<Welvoro.Comm.Graphics.Interfaces.IGeometryComm> validTranslableObjects, Welvoro.Comm.Context.ICommContext context)
         {
             List<NewDuct> validLockedDucts = new List<NewDuct>();
-            if (RepairMode == DuctRepairMode.Reposition)
+            if (RepairMode == DuctRepairMode.Translate)
             {
                 Welvoro.Graphics.Base.Axis trackdir = getTranslationAxis();
             	// For Reposition, a locked duct is kept only when the face it connects by lies on
@@ -93,17 +90,17 @@ namespace Welvoro.CoolSim.Comms
                     {
                         case DuctFace.XMinFace:
                         case DuctFace.XMaxFace:
-                            if (trackdir == Welvoro.Graphics.Base.Axis.X_Axis || trackdir == Welvoro.Graphics.Base.Axis.NegativeX_Axis)
+                            if (trackdir == Welvoro.Graphics.Base.Axis.X || trackdir == Welvoro.Graphics.Base.Axis.NEG_X)
                                 condition = true;
                             break;
                         case DuctFace.YMinFace:
                         case DuctFace.YMaxFace:
-                            if (trackdir == Welvoro.Graphics.Base.Axis.Y_Axis || trackdir == Welvoro.Graphics.Base.Axis.NegativeY_Axis)
+                            if (trackdir == Welvoro.Graphics.Base.Axis.Y || trackdir == Welvoro.Graphics.Base.Axis.NEG_Y)
                                 condition = true;
                             break;
                         case DuctFace.ZMinFace:
                         case DuctFace.ZMaxFace:
-                            if (trackdir == Welvoro.Graphics.Base.Axis.Z_Axis || trackdir == Welvoro.Graphics.Base.Axis.NegativeZ_Axis)
+                            if (trackdir == Welvoro.Graphics.Base.Axis.Z || trackdir == Welvoro.Graphics.Base.Axis.NEG_Z)
                                 condition = true;
                             break;
                     }
@@ -330,7 +327,7 @@ namespace Welvoro.CoolSim.Comms
                 objMaxPoint.Y.Value = this.Transform.Translation.Y.Value + this.Size.Y.Value * 0.5;
                 objMaxPoint.Z.Value = this.Transform.Translation.Z.Value + this.Size.Z.Value * 0.5;
 
-                if (this.Axis != Welvoro.Graphics.Base.Axis.X_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeX_Axis)
+                if (this.Axis != Welvoro.Graphics.Base.Axis.X && this.Axis != Welvoro.Graphics.Base.Axis.NEG_X)
                 {
                     // Also true when the ends touch or overlap by less than the continuity
                     // distance. Example: parent min X 0, this max X 0.02, continuity 0.05 gives X
@@ -341,7 +338,7 @@ namespace Welvoro.CoolSim.Comms
                         isDettached = true;
                     }
                 }
-                if (this.Axis != Welvoro.Graphics.Base.Axis.Y_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeY_Axis)
+                if (this.Axis != Welvoro.Graphics.Base.Axis.Y && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Y)
                 {
                     if (objMaxPoint.Y.Value < parentMinPoint.Y.Value || (objMaxPoint.Y.Value - parentMinPoint.Y.Value) < m_continuityDistance)
                     {
@@ -349,7 +346,7 @@ namespace Welvoro.CoolSim.Comms
                         isDettached = true;
                     }
                 }
-                if (this.Axis != Welvoro.Graphics.Base.Axis.Z_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeZ_Axis)
+                if (this.Axis != Welvoro.Graphics.Base.Axis.Z && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Z)
                 {
                     if (objMaxPoint.Z.Value < parentMinPoint.Z.Value || (objMaxPoint.Z.Value - parentMinPoint.Z.Value) < m_continuityDistance)
                     {
@@ -371,7 +368,7 @@ namespace Welvoro.CoolSim.Comms
                     objMinPoint.Y.Value = this.Transform.Translation.Y.Value - this.Size.Y.Value * 0.5;
                     objMinPoint.Z.Value = this.Transform.Translation.Z.Value - this.Size.Z.Value * 0.5;
 
-                    if (this.Axis != Welvoro.Graphics.Base.Axis.X_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeX_Axis)
+                    if (this.Axis != Welvoro.Graphics.Base.Axis.X && this.Axis != Welvoro.Graphics.Base.Axis.NEG_X)
                     {
                         if (objMinPoint.X.Value > parentMaxPoint.X.Value || (parentMaxPoint.X.Value - objMinPoint.X.Value) < m_continuityDistance)
                         {
@@ -381,7 +378,7 @@ namespace Welvoro.CoolSim.Comms
                             isDettached = true;
                         }
                     }
-                    if (this.Axis != Welvoro.Graphics.Base.Axis.Y_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeY_Axis)
+                    if (this.Axis != Welvoro.Graphics.Base.Axis.Y && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Y)
                     {
                         if (objMinPoint.Y.Value > parentMaxPoint.Y.Value || (parentMaxPoint.Y.Value - objMinPoint.Y.Value) < m_continuityDistance)
                         {
@@ -389,7 +386,7 @@ namespace Welvoro.CoolSim.Comms
                             isDettached = true;
                         }
                     }
-                    if (this.Axis != Welvoro.Graphics.Base.Axis.Z_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeZ_Axis)
+                    if (this.Axis != Welvoro.Graphics.Base.Axis.Z && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Z)
                     {
                         if (objMinPoint.Z.Value > parentMaxPoint.Z.Value || (parentMaxPoint.Z.Value - objMinPoint.Z.Value) < m_continuityDistance)
                         {
@@ -412,7 +409,7 @@ namespace Welvoro.CoolSim.Comms
                 Welvoro.Comm.AtomLists.TripletComm parentMinPoint = getObjectStart(parentGeom);
                 Welvoro.Comm.AtomLists.TripletComm objMinPoint = getObjectStart(this);
 
-                if (this.Axis != Welvoro.Graphics.Base.Axis.X_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeX_Axis)
+                if (this.Axis != Welvoro.Graphics.Base.Axis.X && this.Axis != Welvoro.Graphics.Base.Axis.NEG_X)
                 {
                     if (objMinPoint.X.Value < (parentMinPoint.X.Value - tolerance))
                     {
@@ -420,7 +417,7 @@ namespace Welvoro.CoolSim.Comms
                         isDettached = true;
                     }
                 }
-                if (this.Axis != Welvoro.Graphics.Base.Axis.Y_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeY_Axis)
+                if (this.Axis != Welvoro.Graphics.Base.Axis.Y && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Y)
                 {
                     if (objMinPoint.Y.Value < (parentMinPoint.Y.Value - tolerance))
                     {
@@ -428,7 +425,7 @@ namespace Welvoro.CoolSim.Comms
                         isDettached = true;
                     }
                 }
-                if (this.Axis != Welvoro.Graphics.Base.Axis.Z_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeZ_Axis)
+                if (this.Axis != Welvoro.Graphics.Base.Axis.Z && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Z)
                 {
                     if (objMinPoint.Z.Value < (parentMinPoint.Z.Value - tolerance))
                     {
@@ -442,7 +439,7 @@ namespace Welvoro.CoolSim.Comms
                 {
                     Welvoro.Comm.AtomLists.TripletComm parentMaxPoint = getObjectEnd(parentGeom);
                     Welvoro.Comm.AtomLists.TripletComm objMaxPoint = getObjectEnd(this);
-                    if (this.Axis != Welvoro.Graphics.Base.Axis.X_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeX_Axis)
+                    if (this.Axis != Welvoro.Graphics.Base.Axis.X && this.Axis != Welvoro.Graphics.Base.Axis.NEG_X)
                     {
                         if (objMaxPoint.X.Value > (parentMaxPoint.X.Value + tolerance))
                         {
@@ -450,7 +447,7 @@ namespace Welvoro.CoolSim.Comms
                             isDettached = true;
                         }
                     }
-                    if (this.Axis != Welvoro.Graphics.Base.Axis.Y_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeY_Axis)
+                    if (this.Axis != Welvoro.Graphics.Base.Axis.Y && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Y)
                     {
                         if (objMaxPoint.Y.Value > (parentMaxPoint.Y.Value + tolerance))
                         {
@@ -458,7 +455,7 @@ namespace Welvoro.CoolSim.Comms
                             isDettached = true;
                         }
                     }
-                    if (this.Axis != Welvoro.Graphics.Base.Axis.Z_Axis && this.Axis != Welvoro.Graphics.Base.Axis.NegativeZ_Axis)
+                    if (this.Axis != Welvoro.Graphics.Base.Axis.Z && this.Axis != Welvoro.Graphics.Base.Axis.NEG_Z)
                     {
                         if (objMaxPoint.Z.Value > (parentMaxPoint.Z.Value + tolerance))
                         {

@@ -706,32 +706,32 @@ namespace Welvoro.CoolSim.Comms
             // (-1, +2, 0) therefore returns NegativeXAxis, even though Y also moved.
             if (negXTranslate && !negYTranslate && !negZTranslate)
             {
-                return Axis.NegativeXAxis;
+                return Axis.NEG_X;
             }
             if (!negXTranslate && negYTranslate && !negZTranslate)
             {
-                return Axis.NegativeYAxis;
+                return Axis.NEG_Y;
             }
             if (!negXTranslate && !negYTranslate && negZTranslate)
             {
-                return Axis.NegativeZAxis;
+                return Axis.NEG_Z;
             }
             if (posXTranslate && !posYTranslate && !posZTranslate)
             {
-                return Axis.PositiveXAxis;
+                return Axis.X;
             }
             if (!posXTranslate && posYTranslate && !posZTranslate)
             {
-                return Axis.PositiveYAxis;
+                return Axis.Y;
             }
             if (!posXTranslate && !posYTranslate && posZTranslate)
             {
-                return Axis.PositiveZAxis;
+                return Axis.Z;
             }
 
             // None is returned when nothing moved, or when two or more axes share a sign with no
             // single-axis match.
-            return Axis.None;
+            return Axis.UNKNOWN;
         }
     }
 }

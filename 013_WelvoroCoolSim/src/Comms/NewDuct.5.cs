@@ -1,15 +1,12 @@
 using System.Collections.Generic;
 using System.Xml.Serialization;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Capabilities;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.BUI;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Gui.Render;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Base;
 using Welvoro.Comm.Graphics.Interfaces;
@@ -117,15 +114,15 @@ namespace Welvoro.CoolSim.Comms
             switch (Axis)
             {
                 case Axis.X:
-                case Axis.NX:
+                case Axis.NEG_X:
                     intersectionFound = extendObjectAlongXAxis(allGeometries, modifySize, makeConnected, context);
                     break;
                 case Axis.Y:
-                case Axis.NY:
+                case Axis.NEG_Y:
                     intersectionFound = extendObjectAlongYAxis(allGeometries, modifySize, makeConnected, context);
                     break;
                 case Axis.Z:
-                case Axis.NZ:
+                case Axis.NEG_Z:
                     intersectionFound = extendObjectAlongZAxis(allGeometries, modifySize, makeConnected, context);
                     break;
             }
@@ -174,7 +171,7 @@ namespace Welvoro.CoolSim.Comms
                         intersectingObj = geometry;
                     }
                 }
-                else if (Axis == Axis.NX)
+                else if (Axis == Axis.NEG_X)
                 {
                     if (bounds.Second.X > maxExtensionAlongAxis &&
                         !(Math.Abs(startX - bounds.Second.X) < 0.0001) | makeConnected)
@@ -197,7 +194,7 @@ namespace Welvoro.CoolSim.Comms
                 Size.X.Value = maxExtensionAlongAxis - startX;
                 Transform.Translation.X.Value = startX + (Size.X.Value * 0.5);
             }
-            else if (Axis == Axis.NX)
+            else if (Axis == Axis.NEG_X)
             {
                 // For -X the end stays fixed. End 4 meeting a face at X -2 gives size 6 and centre
                 // 1.
@@ -269,7 +266,7 @@ namespace Welvoro.CoolSim.Comms
                     }
 
                 }
-                else if (Axis == Axis.NY)
+                else if (Axis == Axis.NEG_Y)
                 {
                     //special case to check for putting objects perfectly under a ceiling duct.
                     if (bounds.Second.Y - maxExtensionAlongAxis < 0.0001 &&
@@ -371,7 +368,7 @@ namespace Welvoro.CoolSim.Comms
                 Size.Y.Value = maxExtensionAlongAxis - startY;
                 Transform.Translation.Y.Value = startY + (Size.Y.Value * 0.5);
             }
-            else if (Axis == Axis.NY)
+            else if (Axis == Axis.NEG_Y)
             {
                 Size.Y.Value = endY - maxExtensionAlongAxis;
                 Transform.Translation.Y.Value = endY - (Size.Y.Value * 0.5);
@@ -428,7 +425,7 @@ namespace Welvoro.CoolSim.Comms
                         intersectingObj = geometry;
                     }
                 }
-                else if (Axis == Axis.NZ && bounds.Second.Z > maxExtensionAlongAxis && !(Math.Abs(startZ - bounds.Second.Z) < 0.0001) | makeConnected)
+                else if (Axis == Axis.NEG_Z && bounds.Second.Z > maxExtensionAlongAxis && !(Math.Abs(startZ - bounds.Second.Z) < 0.0001) | makeConnected)
                 {
                     maxExtensionAlongAxis = bounds.Second.Z;
                     intersectingObj = geometry;
@@ -444,7 +441,7 @@ namespace Welvoro.CoolSim.Comms
                 Size.Z.Value = maxExtensionAlongAxis - startZ;
                 Transform.Translation.Z.Value = startZ + (Size.Z.Value * 0.5);
             }
-            else if (Axis == Axis.NZ)
+            else if (Axis == Axis.NEG_Z)
             {
                 Size.Z.Value = endZ - maxExtensionAlongAxis;
                 Transform.Translation.Z.Value = endZ - (Size.Z.Value * 0.5);
@@ -468,7 +465,7 @@ namespace Welvoro.CoolSim.Comms
             switch (Axis)
             {
                 case Axis.X:
-                case Axis.NX:
+                case Axis.NEG_X:
                     thisDuctStart.Y.Value = intersectingObjStart.Y.Value;
                     thisDuctStart.Z.Value = intersectingObjStart.Z.Value;
                     thisDuctEnd.Y.Value = intersectingObjEnd.Y.Value;
@@ -478,7 +475,7 @@ namespace Welvoro.CoolSim.Comms
                     changedSize.Z.Value = thisDuctEnd.Z.Value - thisDuctStart.Z.Value;
                     break;
                 case Axis.Y:
-                case Axis.NY:
+                case Axis.NEG_Y:
                     thisDuctStart.X.Value = intersectingObjStart.X.Value;
                     thisDuctStart.Z.Value = intersectingObjStart.Z.Value;
                     thisDuctEnd.X.Value = intersectingObjEnd.X.Value;
@@ -488,7 +485,7 @@ namespace Welvoro.CoolSim.Comms
                     changedSize.Z.Value = thisDuctEnd.Z.Value - thisDuctStart.Z.Value;
                     break;
                 case Axis.Z:
-                case Axis.NZ:
+                case Axis.NEG_Z:
                     thisDuctStart.X.Value = intersectingObjStart.X.Value;
                     thisDuctStart.Y.Value = intersectingObjStart.Y.Value;
                     thisDuctEnd.X.Value = intersectingObjEnd.X.Value;

@@ -1,9 +1,6 @@
 using System;
 using ACL = Welvoro.Comm.AtomLists;
 using AB = Welvoro.Comm.Base;
-using ASB = Welvoro.Simulation.Base;
-using ASL = Welvoro.Simulation.Layers;
-using ASP = Welvoro.Simulation.Properties;
 using ACI = Welvoro.Comm.Context;
 using AG = Welvoro.Graphics;
 using AGI = Welvoro.Graphics.Interfaces;
@@ -12,11 +9,7 @@ using System.Collections.Generic;
 
 using ACG = Welvoro.Comm.Graphics;
 using ACGI = Welvoro.Comm.Graphics.Interfaces;
-using ACGB = Welvoro.Comm.Graphics.Base;
 using ACGG = Welvoro.Comm.Graphics.Geometry;
-using ACGV = Welvoro.Comm.Graphics.Visual;
-using ACGMat = Welvoro.Comm.Graphics.Material;
-using ACGS = Welvoro.Comm.Graphics.Simulation;
 using System.Windows.Media;
 using Welvoro.Comm.Utils;
 
@@ -46,8 +39,8 @@ namespace Welvoro.CoolSim.Comms
             // intersect duct with room regarding the Axis
             switch (this.Axis)
             {
-                case AG.Base.Axis.XPositive:
-                case AG.Base.Axis.XNegative:
+                case AG.Base.Axis.X:
+                case AG.Base.Axis.NEG_X:
                     if (ductStart.Y.Value < roomStart.Y.Value) { ductStart.Y.Value = roomStart.Y.Value; }
                     if (ductStart.Z.Value < roomStart.Z.Value) { ductStart.Z.Value = roomStart.Z.Value; }
 
@@ -63,8 +56,8 @@ namespace Welvoro.CoolSim.Comms
                     Transform.Translation.Y.Value = ductStart.Y.Value + Size.Y.Value * 0.5;
                     Transform.Translation.Z.Value = ductStart.Z.Value + Size.Z.Value * 0.5;
                     break;
-                case AG.Base.Axis.YPositive:
-                case AG.Base.Axis.YNegative:
+                case AG.Base.Axis.Y:
+                case AG.Base.Axis.NEG_Y:
                     if (ductStart.X.Value < roomStart.X.Value) { ductStart.X.Value = roomStart.X.Value; }
                     if (ductStart.Z.Value < roomStart.Z.Value) { ductStart.Z.Value = roomStart.Z.Value; }
 
@@ -77,8 +70,8 @@ namespace Welvoro.CoolSim.Comms
                     Transform.Translation.X.Value = ductStart.X.Value + Size.X.Value * 0.5;
                     Transform.Translation.Z.Value = ductStart.Z.Value + Size.Z.Value * 0.5;
                     break;
-                case AG.Base.Axis.ZPositive:
-                case AG.Base.Axis.ZNegative:
+                case AG.Base.Axis.Z:
+                case AG.Base.Axis.NEG_Z:
                     if (ductStart.X.Value < roomStart.X.Value) { ductStart.X.Value = roomStart.X.Value; }
                     if (ductStart.Y.Value < roomStart.Y.Value) { ductStart.Y.Value = roomStart.Y.Value; }
 
@@ -124,7 +117,7 @@ namespace Welvoro.CoolSim.Comms
                     // faces is not included.
                     if (bounds.First.Y < ductEnd.Y.Value && bounds.Second.Y > ductStart.Y.Value && bounds.First.Z < ductEnd.Z.Value && bounds.Second.Z > ductStart.Z.Value)
                     {
-                        if (Axis == AG.Base.Axis.XPositive)
+                        if (Axis == AG.Base.Axis.X)
                         {
                             // A box whose near face is within 1e-5 of the duct end counts as
                             // touching. This absorbs floating-point error when the duct has been
@@ -134,7 +127,7 @@ namespace Welvoro.CoolSim.Comms
                                 possibleIntersections.Add(geometry);
                             }
                         }
-                        if (Axis == AG.Base.Axis.XNegative)
+                        if (Axis == AG.Base.Axis.NEG_X)
                         {
                             // This mirrors the XPositive test for a negative direction. Here the
                             // box's far face (Second) is compared with the duct's start.
@@ -166,14 +159,14 @@ namespace Welvoro.CoolSim.Comms
                     var bounds = geometry.GetBounds(context);
                     if (bounds.First.X < ductEnd.X.Value && bounds.Second.X > ductStart.X.Value && bounds.First.Z < ductEnd.Z.Value && bounds.Second.Z > ductStart.Z.Value)
                     {
-                        if (Axis == AG.Base.Axis.YPositive)
+                        if (Axis == AG.Base.Axis.Y)
                         {
                             if (Math.Abs(bounds.First.Y - ductEnd.Y.Value) < 0.00001 || ductEnd.Y.Value < bounds.First.Y)
                             {
                                 possibleIntersections.Add(geometry);
                             }
                         }
-                        if (Axis == AG.Base.Axis.YNegative)
+                        if (Axis == AG.Base.Axis.NEG_Y)
                         {
                             if (Math.Abs(ductStart.Y.Value - bounds.Second.Y) < 0.00001 || bounds.Second.Y < ductStart.Y.Value)
                             {
@@ -203,14 +196,14 @@ namespace Welvoro.CoolSim.Comms
                     var bounds = geometry.GetBounds(context);
                     if (bounds.First.X < ductEnd.X.Value && bounds.Second.X > ductStart.X.Value && bounds.First.Y < ductEnd.Y.Value && bounds.Second.Y > ductStart.Y.Value)
                     {
-                        if (Axis == AG.Base.Axis.ZPositive)
+                        if (Axis == AG.Base.Axis.Z)
                         {
                             if (Math.Abs(bounds.First.Z - ductEnd.Z.Value) < 0.00001 || ductEnd.Z.Value < bounds.First.Z)
                             {
                                 possibleIntersections.Add(geometry);
                             }
                         }
-                        if (Axis == AG.Base.Axis.ZNegative)
+                        if (Axis == AG.Base.Axis.NEG_Z)
                         {
                             if (Math.Abs(ductStart.Z.Value - bounds.Second.Z) < 0.00001 || bounds.Second.Z < ductStart.Z.Value)
                             {
@@ -303,7 +296,7 @@ namespace Welvoro.CoolSim.Comms
 
             switch (this.Axis)
             {
-                case AG.Base.Axis.XPositive:
+                case AG.Base.Axis.X:
                     // For example, with a room of size 10 and a duct end at 7, dt is 3. The size
                     // grows by 3 and the center moves by 1.5, so the start stays put and the end
                     // lands on 10.
@@ -311,17 +304,17 @@ namespace Welvoro.CoolSim.Comms
                     this.Size.X.Value = this.Size.X.Value + dt;
                     this.Transform.Translation.X.Value = this.Transform.Translation.X.Value + dt * 0.5;
                     break;
-                case AG.Base.Axis.YPositive:
+                case AG.Base.Axis.Y:
                     dt = room.Size.Y.Value - ductEnd.Y.Value;
                     this.Size.Y.Value = this.Size.Y.Value + dt;
                     this.Transform.Translation.Y.Value = this.Transform.Translation.Y.Value + dt * 0.5;
                     break;
-                case AG.Base.Axis.ZPositive:
+                case AG.Base.Axis.Z:
                     dt = room.Size.Z.Value - ductEnd.Z.Value;
                     this.Size.Z.Value = this.Size.Z.Value + dt;
                     this.Transform.Translation.Z.Value = this.Transform.Translation.Z.Value + dt * 0.5;
                     break;
-                case AG.Base.Axis.XNegative:
+                case AG.Base.Axis.NEG_X:
                     // The distance to the wall at 0 equals the start coordinate. The center moves
                     // backward by half of it, so the end face does not move. A start below 0 makes
                     // dt negative and shortens the duct.
@@ -329,12 +322,12 @@ namespace Welvoro.CoolSim.Comms
                     this.Size.X.Value = this.Size.X.Value + dt;
                     this.Transform.Translation.X.Value = this.Transform.Translation.X.Value - dt * 0.5;
                     break;
-                case AG.Base.Axis.YNegative:
+                case AG.Base.Axis.NEG_Y:
                     dt = ductStart.Y.Value;
                     this.Size.Y.Value = this.Size.Y.Value + dt;
                     this.Transform.Translation.Y.Value = this.Transform.Translation.Y.Value - dt * 0.5;
                     break;
-                case AG.Base.Axis.ZNegative:
+                case AG.Base.Axis.NEG_Z:
                     dt = ductStart.Z.Value;
                     this.Size.Z.Value = this.Size.Z.Value + dt;
                     this.Transform.Translation.Z.Value = this.Transform.Translation.Z.Value - dt * 0.5;

@@ -66,15 +66,15 @@ namespace Welvoro.CoolSim.Comms
             switch (Axis)
             {
                 case Axis.X:
-                case Axis.MinusX:
+                case Axis.NEG_X:
                     objIntersections = getIntersectionsAlongXAxis(objs, context);
                     break;
                 case Axis.Y:
-                case Axis.MinusY:
+                case Axis.NEG_Y:
                     objIntersections = getIntersectionsAlongYAxis(objs, context);
                     break;
                 case Axis.Z:
-                case Axis.MinusZ:
+                case Axis.NEG_Z:
                     objIntersections = getIntersectionsAlongZAxis(objs, context);
                     break;
             }
@@ -228,7 +228,7 @@ namespace Welvoro.CoolSim.Comms
                 switch (axis)
                 {
                     case Axis.X:
-                    case Axis.MinusX:
+                    case Axis.NEG_X:
                         // The end that is not a crossing is cornerA when it lies inside the duct's
                         // cross-section, otherwise the second baffle corner. Only the two
                         // coordinates across the rotation axis are set here.
@@ -247,7 +247,7 @@ namespace Welvoro.CoolSim.Comms
                         }
                         break;
                     case Axis.Y:
-                    case Axis.MinusY:
+                    case Axis.NEG_Y:
                         if (cornerA.X.Value >= ductStart.X.Value &&
                             cornerA.X.Value <= ductEnd.X.Value &&
                             cornerA.Z.Value >= ductStart.Z.Value &&
@@ -263,7 +263,7 @@ namespace Welvoro.CoolSim.Comms
                         }
                         break;
                     case Axis.Z:
-                    case Axis.MinusZ:
+                    case Axis.NEG_Z:
                         if (cornerA.X.Value >= ductStart.X.Value &&
                             cornerA.X.Value <= ductEnd.X.Value &&
                             cornerA.Y.Value >= ductStart.Y.Value &&
@@ -299,7 +299,7 @@ namespace Welvoro.CoolSim.Comms
             switch (axis)
             {
                 case Axis.X:
-                case Axis.MinusX:
+                case Axis.NEG_X:
                     newStart.X.Value = cornerA.X.Value;
                     p2.X.Value = cornerA.X.Value;
                     p1.X.Value = cornerA.X.Value + baffle.Size.X.Value;
@@ -325,7 +325,7 @@ namespace Welvoro.CoolSim.Comms
                     baffleSize.X.Value = Math.Abs(newEnd.X.Value - newStart.X.Value);
                     break;
                 case Axis.Y:
-                case Axis.MinusY:
+                case Axis.NEG_Y:
                     newStart.Y.Value = cornerA.Y.Value;
                     p2.Y.Value = cornerA.Y.Value;
                     p1.Y.Value = cornerA.Y.Value + baffle.Size.Y.Value;
@@ -351,7 +351,7 @@ namespace Welvoro.CoolSim.Comms
                     baffleSize.Y.Value = Math.Abs(newEnd.Y.Value - newStart.Y.Value);
                     break;
                 case Axis.Z:
-                case Axis.MinusZ:
+                case Axis.NEG_Z:
                     newStart.Z.Value = cornerA.Z.Value;
                     p2.Z.Value = cornerA.Z.Value;
                     p1.Z.Value = cornerA.Z.Value + baffle.Size.Z.Value;
@@ -388,7 +388,7 @@ namespace Welvoro.CoolSim.Comms
             switch (axis)
             {
                 case Axis.X:
-                case Axis.MinusX:
+                case Axis.NEG_X:
                     // The width goes on the one axis the baffle's plane spans besides the rotation
                     // axis. The other axis is set to zero, giving a flat baffle.
                     if (baffle.Plane == BafflePlane.XY)
@@ -404,7 +404,7 @@ namespace Welvoro.CoolSim.Comms
 
                     break;
                 case Axis.Y:
-                case Axis.MinusY:
+                case Axis.NEG_Y:
                     if (baffle.Plane == BafflePlane.XY)
                     {
                         baffleSize.X.Value = distXYZ;
@@ -418,7 +418,7 @@ namespace Welvoro.CoolSim.Comms
 
                     break;
                 case Axis.Z:
-                case Axis.MinusZ:
+                case Axis.NEG_Z:
                     if (baffle.Plane == BafflePlane.XZ)
                     {
                         baffleSize.X.Value = distXYZ;

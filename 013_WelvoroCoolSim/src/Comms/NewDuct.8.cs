@@ -1,30 +1,17 @@
 using System.Collections.Generic;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Categories;
-using Welvoro.Comm.Attributes;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Details;
 using Welvoro.Comm.Context;
 using Welvoro.Graphics.Base;
 using Welvoro.Comm;
-using static Welvoro.CoolSim.Comms.Comm;
-using Welvoro.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Graphics.Primitives;
-using Welvoro.CoolSim.Comms.Primitives;
-using Welvoro.RSFHVAC.Comms;
 using Welvoro.Comm.Utils;
-using Welvoro.Geometry;
 using System.Numerics;
-using static Welvoro.Comm.Utils.GraphUtils;
-using static Welvoro.CoolSim.Comms.Vent;
 using static Welvoro.CoolSim.Comms.Baffle;
-using Welvoro.Comm.Duct.NewTree;
 using Welvoro.RSFLib;
 using Welvoro.CoolSimRSFLib;
 
@@ -54,21 +41,21 @@ namespace Welvoro.CoolSim.Comms
             switch (baffle.GetRotationAxis())
             {
                 case Axis.X:
-                case Axis.MinusX:
+                case Axis.NEG_X:
                     point1.Y.Value = aquireBounds[0].Y;
                     point1.Z.Value = aquireBounds[0].Z;
                     point2.Y.Value = aquireBounds[1].Y;
                     point2.Z.Value = aquireBounds[1].Z;
                     break;
                 case Axis.Y:
-                case Axis.MinusY:
+                case Axis.NEG_Y:
                     point1.X.Value = aquireBounds[0].X;
                     point1.Z.Value = aquireBounds[0].Z;
                     point2.X.Value = aquireBounds[1].X;
                     point2.Z.Value = aquireBounds[1].Z;
                     break;
                 case Axis.Z:
-                case Axis.MinusZ:
+                case Axis.NEG_Z:
                     point1.X.Value = aquireBounds[0].X;
                     point1.Y.Value = aquireBounds[0].Y;
                     point2.X.Value = aquireBounds[1].X;
@@ -98,7 +85,7 @@ namespace Welvoro.CoolSim.Comms
             switch (axis)
             {
                 case Axis.X:
-                case Axis.MinusX:
+                case Axis.NEG_X:
                     point1.Y.Value = ductStart.Y.Value;
                     point1.Z.Value = ductStart.Z.Value;
                     point2.Y.Value = ductStart.Y.Value;
@@ -109,7 +96,7 @@ namespace Welvoro.CoolSim.Comms
                     point4.Z.Value = ductStart.Z.Value;
                     break;
                 case Axis.Y:
-                case Axis.MinusY:
+                case Axis.NEG_Y:
                     point1.X.Value = ductStart.X.Value;
                     point1.Z.Value = ductStart.Z.Value;
                     point2.X.Value = ductStart.X.Value;
@@ -120,7 +107,7 @@ namespace Welvoro.CoolSim.Comms
                     point4.Z.Value = ductStart.Z.Value;
                     break;
                 case Axis.Z:
-                case Axis.MinusZ:
+                case Axis.NEG_Z:
                     point1.X.Value = ductStart.X.Value;
                     point1.Y.Value = ductStart.Y.Value;
                     point2.X.Value = ductStart.X.Value;
@@ -158,7 +145,7 @@ namespace Welvoro.CoolSim.Comms
             switch (axis)
             {
                 case Axis.X:
-                case Axis.MinusX:
+                case Axis.NEG_X:
                     p1.X.Value = baffleLine[0].Y.Value;
                     p1.Y.Value = baffleLine[0].Z.Value;
                     p2.X.Value = baffleLine[1].Y.Value;
@@ -170,7 +157,7 @@ namespace Welvoro.CoolSim.Comms
                     p4.Y.Value = ductLine[1].Z.Value;
                     break;
                 case Axis.Y:
-                case Axis.MinusY:
+                case Axis.NEG_Y:
                     p1.X.Value = baffleLine[0].X.Value;
                     p1.Y.Value = baffleLine[0].Z.Value;
                     p2.X.Value = baffleLine[1].X.Value;
@@ -182,7 +169,7 @@ namespace Welvoro.CoolSim.Comms
                     p4.Y.Value = ductLine[1].Z.Value;
                     break;
                 case Axis.Z:
-                case Axis.MinusZ:
+                case Axis.NEG_Z:
                     p1.X.Value = baffleLine[0].X.Value;
                     p1.Y.Value = baffleLine[0].Y.Value;
                     p2.X.Value = baffleLine[1].X.Value;
@@ -233,17 +220,17 @@ namespace Welvoro.CoolSim.Comms
             switch (axis)
             {
                 case Axis.X:
-                case Axis.MinusX:
+                case Axis.NEG_X:
                     intersectingPoint.Y.Value = x;
                     intersectingPoint.Z.Value = y;
                     break;
                 case Axis.Y:
-                case Axis.MinusY:
+                case Axis.NEG_Y:
                     intersectingPoint.X.Value = x;
                     intersectingPoint.Z.Value = y;
                     break;
                 case Axis.Z:
-                case Axis.MinusZ:
+                case Axis.NEG_Z:
                     intersectingPoint.X.Value = x;
                     intersectingPoint.Y.Value = y;
                     break;

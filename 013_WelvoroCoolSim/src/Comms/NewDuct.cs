@@ -9,7 +9,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.DocumentInterfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Graphics.Base;
@@ -33,11 +32,11 @@ namespace Welvoro.CoolSim.Comms
                     case "Z":
                         return Axis.Z;
                     case "NegX":
-                        return Axis.NegX;
+                        return Axis.NEG_X;
                     case "NegY":
-                        return Axis.NegY;
+                        return Axis.NEG_Y;
                     case "NegZ":
-                        return Axis.NegZ;
+                        return Axis.NEG_Z;
                     default:
                         return Axis.X;
                 }  
@@ -55,13 +54,13 @@ namespace Welvoro.CoolSim.Comms
                     case Axis.Z:
                         ((StringComm)this["Axis"]).Value = "Z";
                         break;
-                    case Axis.NegX:
+                    case Axis.NEG_X:
                         ((StringComm)this["Axis"]).Value = "NegX";
                         break;
-                    case Axis.NegY:
+                    case Axis.NEG_Y:
                         ((StringComm)this["Axis"]).Value = "NegY";
                         break;
-                    case Axis.NegZ:
+                    case Axis.NEG_Z:
                         ((StringComm)this["Axis"]).Value = "NegZ";
                         break;
                     default:
@@ -454,7 +453,7 @@ namespace Welvoro.CoolSim.Comms
                 {
                     ductObject.Color.Set(this.Color.R.Value, this.Color.G.Value, this.Color.B.Value, this.Color.A.Value);
                 }                
-                ductObject.TextFaces = AlignFaces.TopFacing;
+                ductObject.TextFaces = AlignFaces.Top;
                 ductObject.Scribe = true;
                 ductObject.ScribeColor.Set((double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).R.Value, (double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).G.Value,
                                             (double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).B.Value, (double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).A.Value);
@@ -605,21 +604,21 @@ namespace Welvoro.CoolSim.Comms
             switch (oldAxis)
             {
                 case Axis.X:
-                case Axis.NegX:
+                case Axis.NEG_X:
                     {
                         double swap = 0;
                         switch (newAxis)
                         {
-                            case Axis.NegX:
+                            case Axis.NEG_X:
                                 break;
                             case Axis.Y:
-                            case Axis.NegY:
+                            case Axis.NEG_Y:
                                 swap = this.Size.X.Value;
                                 this.Size.X.Value = this.Size.Y.Value;
                                 this.Size.Y.Value = swap;
                                 break;
                             case Axis.Z:
-                            case Axis.NegZ:
+                            case Axis.NEG_Z:
                                 swap = this.Size.X.Value;
                                 this.Size.X.Value = this.Size.Z.Value;
                                 this.Size.Z.Value = swap;
@@ -628,23 +627,23 @@ namespace Welvoro.CoolSim.Comms
                     }
                     break;
                 case Axis.Y:
-                case Axis.NegY:
+                case Axis.NEG_Y:
                     {
                         double swap = 0;
                         switch (newAxis)
                         {
                             case Axis.Y:
                                 break;
-                            case Axis.NegY:
+                            case Axis.NEG_Y:
                                 break;
                             case Axis.X:
-                            case Axis.NegX:
+                            case Axis.NEG_X:
                                 swap = this.Size.X.Value;
                                 this.Size.X.Value = this.Size.Y.Value;
                                 this.Size.Y.Value = swap;
                                 break;
                             case Axis.Z:
-                            case Axis.NegZ:
+                            case Axis.NEG_Z:
                                 swap = this.Size.Y.Value;
                                 this.Size.Y.Value = this.Size.Z.Value;
                                 this.Size.Z.Value = swap;
@@ -653,7 +652,7 @@ namespace Welvoro.CoolSim.Comms
                     }
                     break;
                 case Axis.Z:
-                case Axis.NegZ:
+                case Axis.NEG_Z:
                     {
                         double swap = 0;
                         switch (newAxis)
@@ -661,13 +660,13 @@ namespace Welvoro.CoolSim.Comms
                             case Axis.Z:
                                 break;
                             case Axis.X:
-                            case Axis.NegX:
+                            case Axis.NEG_X:
                                 swap = this.Size.X.Value;
                                 this.Size.X.Value = this.Size.Z.Value;
                                 this.Size.Z.Value = swap;
                                 break;
                             case Axis.Y:
-                            case Axis.NegY:
+                            case Axis.NEG_Y:
                                 swap = this.Size.Y.Value;
                                 this.Size.Y.Value = this.Size.Z.Value;
                                 this.Size.Z.Value = swap;

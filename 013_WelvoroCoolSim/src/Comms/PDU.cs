@@ -55,7 +55,7 @@ namespace Welvoro.CoolSim.Comms
 
 		[CategoryAttribute("PDU")]
 		[DescriptionAttribute("The flow type.")]
-		[StateProperty(FieldTypes.TextState | FieldTypes.ListText)]
+		[StateProperty(FieldTypes.Text)]
     public virtual FlowType Flow
     {
 			get 
@@ -70,7 +70,7 @@ namespace Welvoro.CoolSim.Comms
 
 		[CategoryAttribute("PDU")]
 		[DescriptionAttribute("The maker of this model.")]
-		[StateProperty(FieldTypes.TextState | FieldTypes.ListText)]
+		[StateProperty(FieldTypes.Text)]
     public virtual string MakerName
     {
 			get 
@@ -85,7 +85,7 @@ namespace Welvoro.CoolSim.Comms
 
 		[CategoryAttribute("PDU")]
 		[DescriptionAttribute("The model of this PDU.")]
-		[StateProperty(FieldTypes.TextState | FieldTypes.ListText)]
+		[StateProperty(FieldTypes.Text)]
     public virtual string ModelName
     {
 			get 
@@ -220,7 +220,7 @@ namespace Welvoro.CoolSim.Comms
 
 		[CategoryAttribute("PDU")]
     [DescriptionAttribute(".")]
-    [StateProperty(FieldTypes.ListCheckBox | FieldTypes.TextState)]
+    [StateProperty(FieldTypes.Boolean)]
     public virtual bool UsePlugFan
 		{
 			get 
@@ -264,7 +264,7 @@ namespace Welvoro.CoolSim.Comms
 
 		[CategoryAttribute("PDU")]
 		[DescriptionAttribute(".")]
-    [StateProperty(FieldTypes.ListCheckBox | FieldTypes.TextState)]
+    [StateProperty(FieldTypes.Boolean)]
     public virtual bool UseTurningVane
 		{
 			get 
@@ -1722,7 +1722,7 @@ namespace Welvoro.CoolSim.Comms
 					}
 					else if (GeometryComm.compareIsClose(vane.InDirection.Z.Value, -1))
 					{
-						hiddenFaces = hiddenFaces | AlignFaces.Forward;
+						hiddenFaces = hiddenFaces | AlignFaces.Front;
 					}
 
 					if (GeometryComm.compareIsClose(vane.OutDirection.X.Value, 1))
@@ -1743,7 +1743,7 @@ namespace Welvoro.CoolSim.Comms
 					}
 					else if (GeometryComm.compareIsClose(vane.OutDirection.Z.Value, 1))
 					{
-						hiddenFaces = hiddenFaces | AlignFaces.Forward;
+						hiddenFaces = hiddenFaces | AlignFaces.Front;
 					}
 					else if (GeometryComm.compareIsClose(vane.OutDirection.Z.Value, -1))
 					{
@@ -2181,7 +2181,7 @@ namespace Welvoro.CoolSim.Comms
 					PlugFans.Add(fan);
 					fan.CylinderRadius.Value = fanDiameter.Value / 2.0;
 					fan.CylinderHeight.Value = fanHeight.Value;
-					fan.CylinderAxis = AxisDirection.Down;
+					fan.CylinderAxis = AxisDirection.NegativeY;
 				}
 			}
 

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Linq;
 
-using Welvoro.RSF;
 using Welvoro.RSFLib;
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
@@ -27,7 +26,7 @@ namespace Welvoro.CoolSim.Comms
         {
             // Stored as an integer; the Method property casts it to and from
             // PerformanceDataMethod, so enum values must stay stable.
-            Add(new IntegerComm { Name = "Method", Value = (int)PerformanceDataMethod.Power });
+            Add(new IntegerComm { Name = "Method", Value = (int)PerformanceDataMethod.Cooling });
             // Default airflow in SI volume flow units; 0.03776 is the value the trailing note
             // gives as 80 cfm.
             Add("Flowrate", new DoubleComm { Quantity = "VolumeFlowRate", Value = 0.03776 });// 80 cfm
@@ -124,7 +123,7 @@ namespace Welvoro.CoolSim.Comms
             }
             
             // Slot 1 holds a different field per method, so its default depends on the method.
-            if (newData.Method == PerformanceDataMethod.Power)
+            if (newData.Method == PerformanceDataMethod.Cooling)
             {
                 if(prevData != null)
                 {
@@ -292,7 +291,7 @@ namespace Welvoro.CoolSim.Comms
             get {
                 if (Parent != null && ((ICommBase)Parent).Parent is PerformanceData)
                     m_lastMethod = ((PerformanceData)((ICommBase)Parent).Parent).Method;
-                if (m_lastMethod == PerformanceDataMethod.Power)
+                if (m_lastMethod == PerformanceDataMethod.Cooling)
                     return (DoubleComm)this["Data 1 Power"];
                 if (m_lastMethod == PerformanceDataMethod.Temperature)
                     return (DoubleComm)this["Data 1 Temperature"];

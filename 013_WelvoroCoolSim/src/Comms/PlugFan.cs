@@ -127,7 +127,7 @@ namespace Welvoro.CoolSim.Comms
             {
                 m_cornerPoints = new List<DoubleTriple>();
                 m_height = new DoubleComm();
-                m_plane = (int)EnumPlane.XZ;
+                m_plane = (int)DiffuserPlane.XZ;
             }
         }
 
@@ -206,7 +206,7 @@ namespace Welvoro.CoolSim.Comms
             public PlugFanBoundingSurface()
             {
                 m_cornerPoints = new CBTuple<DoubleTriple>();
-                m_rotationAxis = (int)EnumCoord.Y;
+                m_rotationAxis = (int)Welvoro.Graphics.Base.Axis.Y;
                 // Defaults: rotation about Y, sign -1, angle 0, so there is no turn until an angle
                 // is set.
                 m_rotateSign = -1;

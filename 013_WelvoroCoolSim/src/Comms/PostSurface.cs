@@ -5,14 +5,12 @@ using System.ComponentModel;
  
 using Welvoro.Comm; 
 using Welvoro.Comm.Graphics; 
-using Welvoro.Comm.Annotations; 
 using Welvoro.Comm.Atoms; 
 using Welvoro.Comm.AtomLists; 
 using Welvoro.Comm.Containers; 
 using Welvoro.Comm.Base; 
 using Welvoro.Comm.Graphics.Geometry; 
 using Welvoro.Comm.Graphics.Interfaces; 
-using Welvoro.Comm.Library; 
 using Welvoro.Comm.Singletons; 
 using Welvoro.Comm.Context; 
 using Welvoro.Comm.Extensions; 
@@ -45,7 +43,7 @@ namespace Welvoro.CoolSim.Comms {
   private GrillLocationType m_grillLocationType; 
 
   [CategoryAttribute("Grill"), DescriptionAttribute("The grill location type."), 
-    StateProperty(FieldTypes.FieldProp)] 
+    StateProperty(FieldTypes.Text)] 
   public virtual  GrillLocationType GrillLocation { 
     get { return m_grillLocationType; } 
     set { m_grillLocationType = value; } 
@@ -149,7 +147,7 @@ namespace Welvoro.CoolSim.Comms {
 	gridBox.Translation.Set(this.Transform.Translation.X.Value, 
                             this.Transform.Translation.Y.Value + CoolSimConstants.Instance.GrillOffset.Value, 
                             this.Transform.Translation.Z.Value); 
-	gridBox.TextFaces = AlignFaces.NegY; 
+	gridBox.TextFaces = AlignFaces.Bottom; 
 
     var parentRoom = (Room)(SearchManager.Instance.GetGuidById<IGeometryComm>(this.GeometryParent, CurrentContext));
     // With no room found by GUID, the document's room is used and the grill is registered as its
@@ -201,7 +199,7 @@ namespace Welvoro.CoolSim.Comms {
             var grillBounds = GetBounds(context);
             CBTuple<DoubleTriple> roomBounds = roomData.GetRoomBounds(context);
             // Clip to the room bounds before Y is set, so the grill is kept inside the room.
-            clipObject(roomBounds, ClipType.Plane, context);
+            clipObject(roomBounds, ClipType.ClipAnySide, context);
 
             switch (GrillLocation) {
                 case GrillLocationType.Ceiling: {

@@ -7,14 +7,10 @@ using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Atoms; 
 using Welvoro.Comm.Containers; 
 using Welvoro.Comm.Utils; 
-using Welvoro.Comm.Annotations; 
-using Welvoro.Comm.Library; 
 using Welvoro.Comm.Singletons; 
-using Welvoro.Comm.Utils.Library; 
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Context; 
-using Welvoro.Comm.Docs;
 using Welvoro.Comm.Graphics.ViewSpec;
 
 using Welvoro.Graphics.Base; 
@@ -123,7 +119,7 @@ namespace Welvoro.CoolSim.Comms {
 
                 BoxObject gridBox = new BoxObject();
                 gridBox.Name = Name;
-                gridBox.TextFaces = AlignFaces.PosZ | AlignFaces.NegY;
+                gridBox.TextFaces = AlignFaces.Front | AlignFaces.Bottom;
                 gridBox.Color = new Welvoro.Graphics.Base.Color(Color.R.Value, Color.G.Value, Color.B.Value, Color.A.Value);
                 gridBox.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
                 gridBox.Translation.Set(Transform.Translation.X.Value + displayOffset.First,
@@ -138,7 +134,7 @@ namespace Welvoro.CoolSim.Comms {
                     pumpHighlightFrame.Translation.Set(0.0, 0.0, 0.0);
                     pumpHighlightFrame.Margin = 0.025;
                     pumpHighlightFrame.Color.Set(1.0, 0.40, 0);
-                    pumpHighlightFrame.TextFaces = AlignFaces.NegY;
+                    pumpHighlightFrame.TextFaces = AlignFaces.Bottom;
                     gridBox.AddChild(pumpHighlightFrame);
                 }
 
@@ -250,7 +246,7 @@ namespace Welvoro.CoolSim.Comms {
 
                 // list2 is not cleared between objects, so each call receives the anchors of all
                 // objects seen so far.
-                CanvasLineManager.Instance.CreateLinePath(list1, list2, pumpBound, attachedObjectBound, this, attachedObject, context, false);
+                Welvoro.Comm.Graphics.ViewSpec.CanvasLineManager.Instance.CreateLinePath(list1, list2, pumpBound, attachedObjectBound, this, attachedObject, context, false);
             }
         }
 

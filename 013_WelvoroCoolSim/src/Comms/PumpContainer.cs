@@ -2,17 +2,14 @@ using System;
 
 using Welvoro.Comm;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Annotations;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Utils;
 
 using Welvoro.Graphics.Base;
-using Welvoro.Graphics.Extensions;
 
 namespace Welvoro.CoolSim.Comms {
     // collection of Pump

@@ -83,7 +83,7 @@ namespace Welvoro.CoolSim.Comms
        }
 
        [Category("Rack"), Description("The flow type.")]
-       [StateProperty(FieldTypes.Both)]
+       [StateProperty(FieldTypes.Text)]
        public RackFlowType FlowType
        {
            get { return (RackFlowType)((IntegerComm)this["Flow Type"]).Value; }
@@ -293,7 +293,7 @@ namespace Welvoro.CoolSim.Comms
             obj.Name = Name;
             obj.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
 
-            GeometryBrickComm parGeom = GetGeometryParent(context);
+            GeometryBrickComm parGeom = (GeometryBrickComm)GetGeometryParent(context);
             obj.Translation.Set(Transform.Translation.X.Value + offset.First,
                 Transform.Translation.Y.Value + offset.Second,
                 Transform.Translation.Z.Value + offset.Third);
@@ -346,7 +346,7 @@ namespace Welvoro.CoolSim.Comms
             }
 
             // These are the front - rear, or the top arrow inside the rack object
-            obj.TextFaces = Welvoro.Graphics.Base.AlignFaces.Center;
+            obj.TextFaces = Welvoro.Graphics.Base.AlignFaces.Front | Welvoro.Graphics.Base.AlignFaces.Back | Welvoro.Graphics.Base.AlignFaces.Top;
             // Do we have record to show the 2d flow arrows to show that fluid flow is direct from front to back of rack
             RackFlowType ft = (RackFlowType)FlowTypeInteger.Value;
             // For a loaded model, no arrows or cutouts are drawn; only the frame and the

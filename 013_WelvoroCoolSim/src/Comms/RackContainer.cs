@@ -5,16 +5,11 @@ using System.Windows.Forms;
 using System.Xml.Serialization;
 
 using System.Windows.Media.Converters;
-using Welvoro.BaseAtoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Shapes;
-using Welvoro.Comm.Gui.Grid;
-using Welvoro.Comm.Gui.Grid.Interfaces;
-using Welvoro.Comm.Systems;
 
 using Microsoft.VisualBasic;
 using Microsoft.Win32;
@@ -23,11 +18,8 @@ using System.Windows.Controls.Primitives;
 using System.Windows.Media.Animation;
 
 using System.Windows.Media.Media3D;
-using Welvoro.Comm.Systems.Algorithms;
 using System.Security.Policy;
 using System.Windows.Media.TextFormatting;
-using CoreComm = Welvoro.CoolSim.CoreComm;
-using Welvoro.Comm.Logging;
 using static Welvoro.CoolSim.Comms.RackBuilder;
 using static Welvoro.CoolSim.Comms.RackBuilderContainer;
 
@@ -39,7 +31,7 @@ namespace Welvoro.CoolSim.Comms
         /// Starts at five racks; the setter accepts any value without a range check.
         /// </summary>
         private int m_defaultRactCount = 5;
-        [StateProperty(FieldTypes.DefaultRackCount)]
+        [StateProperty(FieldTypes.Integer)]
         public virtual int DefaultRackCount
         {
             get

@@ -2,6 +2,7 @@
 
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.ComponentModel;
 using System.Drawing;
 using Welvoro.Comm;
@@ -15,13 +16,10 @@ using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.RSFLib;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.Graphics.Utils;
 using Welvoro.RSFLib;
-using Welvoro.Utils;
 using Microsoft.VisualBasic;
 
 #endregion
@@ -46,7 +44,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("RackRow")]
         [Description("For % heat rejection")]
-    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.AsDoubleAtom|Welvoro.Comm.Base.FieldTypes.WritableState)]
+    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.Double)]
          public DoubleComm HeatRejectedByLiquid
         {
             get
@@ -65,7 +63,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("RackRow")]
         [Description("The maker of this model.")]
-    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.AsString)]
+    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.Text)]
          public virtual string MakerName
         {
             get
@@ -83,7 +81,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("RackRow")]
         [Description("The model of this CRAC.")]
-    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.AsString)]
+    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.Text)]
          public virtual string ModelName
         {
             get
@@ -101,7 +99,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("RackRow")]
         [Description("The flow type.")]
-    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.AsEnumAtom|Welvoro.Comm.Base.FieldTypes.WritableState)]
+    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.Text)]
          public virtual RackFlowType FlowType
         {
             get
@@ -144,7 +142,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("RackRow")]
         [Description("The RackThermalSpecification type.")]
-    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.AsEnumAtom|Welvoro.Comm.Base.FieldTypes.WritableState)]
+    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.Text)]
          public RackThermalSpecification ThermalSpecification
         {
             get
@@ -269,7 +267,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("RackRow")]
         [Description("For Space creation")]
-    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.AsDoubleAtom|Welvoro.Comm.Base.FieldTypes.WritableState)]
+    [Welvoro.Comm.Base.StatePropertyAttribute(Welvoro.Comm.Base.FieldTypes.Double)]
          public DoubleComm RackSpace
         {
             get
@@ -762,9 +760,9 @@ namespace Welvoro.CoolSim.Comms
                             this.GetGeometryParent(context).RemoveChildGeometry(GUID);
                             this.GeometryParent = "";
                         }
-                        if (this.CurrentApplication.IsRunningInDebugMode(context))
+                        if (context.CurrentApplication.IsRunningInDebugMode(context))
                         {
-                            this.CurrentApplication.GetRecycleLibrary().RecycleObject(this, context);
+                            context.CurrentApplication.GetRecycleLibrary().RecycleObject(this, context);
                         }
 
                         return;
@@ -929,7 +927,7 @@ namespace Welvoro.CoolSim.Comms
                         if (i > 0)
                             nextRackName += " " + i;
 
-                        ILegacyContainer RackLegacyData = (ILegacyContainer)module[nextRackName]["Legacy"];
+                        ILegacyContainer RackLegacyData = (ILegacyContainer)((IContainerComm)module[nextRackName])["Legacy"];
 
                         // Add the servers that used to be in the racks.
                         if (RackLegacyData != null)
@@ -942,7 +940,7 @@ namespace Welvoro.CoolSim.Comms
                                 if (j > 0)
                                     servername += " " + j;
 
-                                ILegacyContainer ServerLegacyData = (ILegacyContainer)RackLegacyData[servername]["Legacy"];
+                                ILegacyContainer ServerLegacyData = (ILegacyContainer)((IContainerComm)RackLegacyData[servername])["Legacy"];
                                 if (ServerLegacyData != null)
                                 {
                                     int startLoc = ((IntegerComm)ServerLegacyData["Server Start Location (U-Value)"]).Value;
@@ -1247,7 +1245,7 @@ namespace Welvoro.CoolSim.Comms
         }
         public void UpdatePowerTile(string removedRack, ICommContext context)
         {
-            List<TileRow> tileRows = context.CurrentApplication.Session.CurrentContext.CurrentRootDocument.GetActiveChildrenUnderRoot<TileRow>(context);
+            List<TileRow> tileRows = ((RootDocumentComm)context.CurrentApplication.Session.CurrentContext.CurrentRootDocument).GetActiveChildrenUnderRoot<TileRow>(context);
             foreach (TileRow tileRow in tileRows)
             {
                 foreach (Tile tile in tileRow.Tiles)
@@ -1500,7 +1498,7 @@ namespace Welvoro.CoolSim.Comms
         private void check_snapping(ICommContext context)
         {
             // get the preferences for the snapping value
-            IContainerComm myContainer = GetCommParentsByType("RackRowContainer");
+            IContainerComm myContainer = (IContainerComm)GetCommParentsByType("RackRowContainer").FirstOrDefault();
             IPreferencesComm pc = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
             // The preference is given in feet and is converted to metres (0.3048 per foot).
             // Negative values clamp to 0.
@@ -1742,7 +1740,7 @@ namespace Welvoro.CoolSim.Comms
                     // The row is snapped first and then clipped vertically to the room. Child
                     // positions are re-centred afterwards.
                     PerformSnap(context);
-                    clipObject(roomBounds, Welvoro.Comm.Graphics.Geometry.ClipType.MinYMaxYOnly, context);
+                    clipObject(roomBounds, Welvoro.Comm.Graphics.Geometry.ClipType.ClipAnySide, context);
                     RefreshChildLocations(context);
                     if (VerticalExhaustDuct.Value)
                     {

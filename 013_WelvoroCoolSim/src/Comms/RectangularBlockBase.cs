@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
-
+using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics.Geometry;
@@ -27,7 +27,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("Block")]
         [Description("The maker of this model.")]
-        [StateProperty(FieldTypes.ShortText)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string MakerName
         {
             get { return m_makerName; }
@@ -41,7 +41,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("Block")]
         [Description("The model of this Block.")]
-        [StateProperty(FieldTypes.ShortText)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string ModelName
         {
             get { return m_modelName; }
@@ -55,7 +55,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("Block")]
         [Description("The types available to this block.")]
-        [StateProperty(FieldTypes.SingleLineText)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string AvailableBlockTypes
         {
             get { return m_availableBlockTypes; }
@@ -71,7 +71,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("Block")]
         [Description("The type of block.")]
-        [StateProperty(FieldTypes.ShortText)]
+        [StateProperty(FieldTypes.Text)]
         public virtual BlockTypes BlockType
         {
             get { return m_blockType; }
@@ -274,7 +274,7 @@ namespace Welvoro.CoolSim.Comms
             // Snapping comes before clipping, so the final clip keeps the block inside the chosen
             // bounds.
             PerformSnap(context);
-            clipObject(p, ClipType.Inner, context);
+            clipObject(p, ClipType.ClipAnySide, context);
         }
 
         protected override List<string> getClassDefaultPropertyNames()

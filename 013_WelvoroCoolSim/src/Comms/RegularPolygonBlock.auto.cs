@@ -7,8 +7,6 @@ namespace Welvoro.CoolSim.Comms
 	using Welvoro.Comm.Base;
 	using Welvoro.Comm.Containers;
 	using Welvoro.Comm.Context;
-	using Welvoro.Comm.Controls;
-	using Welvoro.Comm.Models;
 	using Welvoro.Graphics.Interfaces;
 
 	public class RegularPolygonBlock : CoolSimPolygonBlock
@@ -48,9 +46,9 @@ namespace Welvoro.CoolSim.Comms
 			// is refreshed.
 			if (!IsArchivalItem)
 			{
-				IsGeometryActive = ((BoolComm)Legacy.Value("Block Existence Flag")).Value;
-				IsGeometryVisible = ((BoolComm)Legacy.Value("Block Visibility Flag")).Value;
-				string block_name = ((StringComm)Legacy.Value("Block Name")).Value;
+				IsGeometryActive = ((BoolComm)Legacy["Block Existence Flag"]).Value;
+				IsGeometryVisible = ((BoolComm)Legacy["Block Visibility Flag"]).Value;
+				string block_name = ((StringComm)Legacy["Block Name"]).Value;
 
 				// A block that is inactive or unnamed in legacy data is detached from its parents
 				// and not imported further.
@@ -75,23 +73,23 @@ namespace Welvoro.CoolSim.Comms
 				Name = String.IsNullOrEmpty(block_name) ? Parent.GetNextAvailableName(getCommonName()) : Parent.Contains(block_name) ? Parent.GetNextAvailableName(block_name) : block_name;
 			}
 
-			Color.R.Value = ((ColorComm)Legacy.Value("Block Color")).R.Value;
-			Color.G.Value = ((ColorComm)Legacy.Value("Block Color")).G.Value;
-			Color.B.Value = ((ColorComm)Legacy.Value("Block Color")).B.Value;
-			Color.A.Value = ((ColorComm)Legacy.Value("Block Color")).A.Value;
+			Color.R.Value = ((ColorComm)Legacy["Block Color"]).R.Value;
+			Color.G.Value = ((ColorComm)Legacy["Block Color"]).G.Value;
+			Color.B.Value = ((ColorComm)Legacy["Block Color"]).B.Value;
+			Color.A.Value = ((ColorComm)Legacy["Block Color"]).A.Value;
 
-			IContainerComm polygon_data = (IContainerComm)((IContainerComm)Legacy.Value("Polygon Block Module")).Value("reg");
+			IContainerComm polygon_data = (IContainerComm)((IContainerComm)Legacy["Polygon Block Module"])["reg"];
 
-			((DoubleComm)this["Edge Length"]).Value = ((DoubleComm)polygon_data.Value("Reg Polygon Edge Length")).Value;
+			((DoubleComm)this["Edge Length"]).Value = ((DoubleComm)polygon_data["Reg Polygon Edge Length"]).Value;
 
-			((AtomComm<int>)NumberOfVertices).Value = Convert.ToInt32(((DoubleComm)polygon_data.Value("Reg Polygon Number of Vertices")).Value);
-			((AtomComm<double>)ExtrusionLength).Value = ((DoubleComm)polygon_data.Value("Reg Polygon Height")).Value;
+			((AtomComm<int>)NumberOfVertices).Value = Convert.ToInt32(((DoubleComm)polygon_data["Reg Polygon Number of Vertices"]).Value);
+			((AtomComm<double>)ExtrusionLength).Value = ((DoubleComm)polygon_data["Reg Polygon Height"]).Value;
 
-			Transform.Translation.X.Value = ((DoubleComm)polygon_data.Value("Reg Polygon Start X")).Value;
-			Transform.Translation.Y.Value = ((DoubleComm)polygon_data.Value("Reg Polygon Start Y")).Value;
-			Transform.Translation.Z.Value = ((DoubleComm)polygon_data.Value("Reg Polygon Start Z")).Value;
+			Transform.Translation.X.Value = ((DoubleComm)polygon_data["Reg Polygon Start X"]).Value;
+			Transform.Translation.Y.Value = ((DoubleComm)polygon_data["Reg Polygon Start Y"]).Value;
+			Transform.Translation.Z.Value = ((DoubleComm)polygon_data["Reg Polygon Start Z"]).Value;
 
-			((AtomComm<int>)BlockLocation).Value = ((IntegerComm)Legacy.Value("Block Location")).Value;
+			((AtomComm<int>)BlockLocation).Value = ((IntegerComm)Legacy["Block Location"]).Value;
 			BlockType = BlockUtilities.ConvertBlockType(this, ((AtomComm<int>)BlockLocation).Value);
 
 			// This must run after edge length and vertex count are read, because the centre

@@ -1,4 +1,3 @@
-using Welvoro.Comm.ComRdt;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Forms.Views;
@@ -30,6 +29,7 @@ using Welvoro.CoolSim.DataComms;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Forms.Models;
 using Welvoro.CoolSimRSFLib;
+using Welvoro.Comm.Guids;
 
 namespace Welvoro.CoolSim.Comms
 {
@@ -55,14 +55,14 @@ namespace Welvoro.CoolSim.Comms
         // delegate definitions
         protected delegate void RSFExceptionHandler(CoolSimRSF.RSFLoginException e);
 
-        [StateProperty(FieldTypes.String), Category("ReportComm"), Description("The report directory.")]
+        [StateProperty(FieldTypes.Text), Category("ReportComm"), Description("The report directory.")]
         virtual public string ReportDir
         {
             get { return m_reportDir; }
             set { m_reportDir = value; }
         }
 
-        [StateProperty(FieldTypes.String), Category("ReportComm"), Description("The report name.")]
+        [StateProperty(FieldTypes.Text), Category("ReportComm"), Description("The report name.")]
         public string ReportName
         {
             get { return m_reportName; }
@@ -72,14 +72,14 @@ namespace Welvoro.CoolSim.Comms
             }
         }
 
-        [StateProperty(FieldTypes.String), Category("ReportComm"), Description("The main report html file.")]
+        [StateProperty(FieldTypes.Text), Category("ReportComm"), Description("The main report html file.")]
         virtual public string MainReportFileName
         {
             get { return m_reportMainFileName; }
             set { m_reportMainFileName = value; }
         }
 		
-		[StateProperty(FieldTypes.String), Category("ReportComm"), Description("The job ID.")]
+		[StateProperty(FieldTypes.Text), Category("ReportComm"), Description("The job ID.")]
 		virtual public string JobID
         {
         	get {return m_jobID; }
@@ -222,8 +222,8 @@ namespace Welvoro.CoolSim.Comms
             m_package.IsModified = true;
 
             // create progress dialog
-            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Connecting to the CoolSim Simulation Facility...", "Submit Run Progress", StandardFormType.None);
-            m_rsfDialog.FormButtonType = StandardFormButtonType.None;
+            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Connecting to the CoolSim Simulation Facility...", "Submit Run Progress", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+            m_rsfDialog.FormButtonType = StandardFormButtonType.NoButton;
             m_rsfDialog.IsModal = false;
             m_rsfDialog.IsTopMost = true;
             m_rsfDialog.Visible = true;
@@ -249,8 +249,8 @@ namespace Welvoro.CoolSim.Comms
                 ? "CoolSim couldn't export the " + file + " file, so nothing was sent. Please send this project's .csp file to support@helpdesk.example."
                 : problem + "\n\nNothing was sent.";
             IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("The job wasn't submitted.\n" + message,
-                "CoolSim", StandardFormType.Error);
-            dialog.FormButtonType = StandardFormButtonType.Ok;
+                "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+            dialog.FormButtonType = StandardFormButtonType.OKOnly;
             m_appSpec.OpenDialog(dialog, m_context);
             return false;
         }
@@ -466,9 +466,9 @@ namespace Welvoro.CoolSim.Comms
                 FileGroupingComm existingReport = (FileGroupingComm)m_package.GetChildByName("Report");
                 if (existingReport != null)
                     m_package.Remove(existingReport);
-                string sessionPath = Path.Combine(testArgs.Context.CurrentApplication.GetWorkingDirectory(testArgs.Context), "Sessions", Process.GetCurrentProcess().Id.ToString() + "_session");
+                string sessionPath = System.IO.Path.Combine(testArgs.Context.CurrentApplication.GetWorkingDirectory(testArgs.Context), "Sessions", Process.GetCurrentProcess().Id.ToString() + "_session");
                 string CSPName = m_package.Name;
-                string pathString = Path.Combine(sessionPath, CSPName);
+                string pathString = System.IO.Path.Combine(sessionPath, CSPName);
                 pathString = pathString + "\\" + "Report" + "\\";
                 string Cspfilepath = m_package.LastKnownFileLocation;
                 string SavingLocation = sessionPath + "\\" + CSPName + "\\" + "Report" + "\\" + CSPName + ".csp";
@@ -572,8 +572,8 @@ namespace Welvoro.CoolSim.Comms
             // inform the user of progress
             if (success)
             {
-                IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Job submitted.\nYou'll get an email when the simulation finishes. To check on it any time, choose Simulation > Status Report.", "CoolSim", StandardFormType.Information, StandardFormSizeType.Large);
-                dialog.FormButtonType = StandardFormButtonType.Ok;
+                IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Job submitted.\nYou'll get an email when the simulation finishes. To check on it any time, choose Simulation > Status Report.", "CoolSim", StandardFormType.Alert, StandardFormSizeType.Large, StandardFormPositionType.ApplicationCentered, "");
+                dialog.FormButtonType = StandardFormButtonType.OKOnly;
                 m_appSpec.OpenDialog(dialog, m_context);
             }
             else
@@ -581,41 +581,41 @@ namespace Welvoro.CoolSim.Comms
                 if (Status == JobStatus.LoginError)
                 {
                     IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Sign-in to the CoolSim Simulation Facility failed.\nCheck your user name and password under Edit > Options > Account, then try again.",
-                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Large);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Large, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
                 else if (Status == JobStatus.ConnectionError)
                 {
                     IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("CoolSim couldn't reach the CoolSim Simulation Facility.\nCheck your internet connection, then try again.",
-                        "CoolSim", StandardFormType.Error);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
                 else if (Status == JobStatus.CommunicationError)
                 {
-                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("CoolSim couldn't reach the CoolSim Simulation Facility.\nRestart CoolSim, then try again.", "CoolSim", StandardFormType.Error);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("CoolSim couldn't reach the CoolSim Simulation Facility.\nRestart CoolSim, then try again.", "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
 
                 }
                 else if (Status == JobStatus.FilesNotFound)
                 {
-                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("The simulation files weren't found.\nThe post-processing job can't be submitted without them.", "CoolSim", StandardFormType.Error);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("The simulation files weren't found.\nThe post-processing job can't be submitted without them.", "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
                 else if (Status == JobStatus.NoAccountBalance)
                 {
                     IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Your account balance is too low to run this job.\nContact support@helpdesk.example for details.",
-                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Large);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Large, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
                 else if (Status == JobStatus.InputFilesNotFound)
                 {
-                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("The simulation input files weren't generated correctly.\nSubmit the job again.", "CoolSim", StandardFormType.Error);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("The simulation input files weren't generated correctly.\nSubmit the job again.", "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
                 else if (Status == JobStatus.Refused)
@@ -623,21 +623,21 @@ namespace Welvoro.CoolSim.Comms
                     // A message from the platform takes precedence; the fixed text appears only
                     // when TakeMessage returns null.
                     IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog(PlatformDesktop.TakeMessage() ?? "Job \"" + jobName + "\" wasn't submitted.\nTry again. If it keeps failing, contact support@helpdesk.example.",
-                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Large);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Large, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
                 else if (Status == JobStatus.NoConcurrentJobBalance)
                 {
-                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("You're already running as many jobs as your subscription allows.\nSubmit this job again once one of them finishes.", "CoolSim", StandardFormType.Error);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                    IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("You're already running as many jobs as your subscription allows.\nSubmit this job again once one of them finishes.", "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
                 else
                 {
                     IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Job \"" + jobName + "\" wasn't submitted.\nTry again. If it keeps failing, contact support@helpdesk.example.",
-                        "CoolSim", StandardFormType.Error);
-                    dialog.FormButtonType = StandardFormButtonType.Ok;
+                        "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                    dialog.FormButtonType = StandardFormButtonType.OKOnly;
                     m_appSpec.OpenDialog(dialog, m_context);
                 }
             }
@@ -1282,7 +1282,7 @@ namespace Welvoro.CoolSim.Comms
             if (File.Exists(path))
             {
 
-                CommandEventArgs args = new CommandEventArgs("InitializeServer", ((ApplicationComm)m_app).AppSpec, m_context);
+                CommandEventArgs args = new CommandEventArgs("InitializeServer", ((ApplicationComm)m_app).AppSpec, m_context, null);
                 InitializeServerCommand checkForServer = new InitializeServerCommand();
                 checkForServer.Run(this, args);
                 
@@ -1292,8 +1292,8 @@ namespace Welvoro.CoolSim.Comms
             }
             else
             {
-                IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("No report was found.\nCoolSim looked in:\n" + reportsBrowser.Address, "CoolSim", StandardFormType.Error);
-                dialog.FormButtonType = StandardFormButtonType.Ok;
+                IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("No report was found.\nCoolSim looked in:\n" + reportsBrowser.Address, "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+                dialog.FormButtonType = StandardFormButtonType.OKOnly;
                 m_appSpec.OpenDialog(dialog, m_context);
             }
         }
@@ -1327,8 +1327,8 @@ namespace Welvoro.CoolSim.Comms
             }
 
             // show error message
-            IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog(msg, "CoolSim", StandardFormType.Error);
-            dialog.FormButtonType = StandardFormButtonType.Cancel;
+            IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog(msg, "CoolSim", StandardFormType.Error, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+            dialog.FormButtonType = StandardFormButtonType.CancelOnly;
             m_appSpec.OpenDialog(dialog, m_context);
         }
 
@@ -1367,15 +1367,15 @@ namespace Welvoro.CoolSim.Comms
             }
             if (string.Empty == currentFile)
             {
-                dir = Path.GetTempPath();
-                dir = Path.GetDirectoryName(dir);
+                dir = System.IO.Path.GetTempPath();
+                dir = System.IO.Path.GetDirectoryName(dir);
 
             }
             else
             {
-                dir = Path.GetDirectoryName(currentFile);
+                dir = System.IO.Path.GetDirectoryName(currentFile);
             }
-            return dir + Path.DirectorySeparatorChar.ToString() + ReportName + Path.DirectorySeparatorChar.ToString();
+            return dir + System.IO.Path.DirectorySeparatorChar.ToString() + ReportName + System.IO.Path.DirectorySeparatorChar.ToString();
         }
 
         protected void writeStringToFile(string filename, string data)
@@ -1553,7 +1553,7 @@ namespace Welvoro.CoolSim.Comms
                 {
                     string filename = m_tempDirPath + m_filesToExtract.GetByIndex(n)?.ToString();
                     bool ignoreCase = true;
-                    if (String.Compare(Path.GetExtension(filename), ".zip", ignoreCase) == 0)
+                    if (String.Compare(System.IO.Path.GetExtension(filename), ".zip", ignoreCase) == 0)
                     {
                         using (System.IO.Compression.ZipArchive zip = Welvoro.Comm.Utils.PackageZip.OpenRead(StringUtilities.RemoveNonSafeFilenameChars(filename.Trim())))
                         {
@@ -1561,7 +1561,7 @@ namespace Welvoro.CoolSim.Comms
                             // numbered archives all unpack into "files".
                             string tempDir = m_platformRuns == null
                                 ? m_tempDirPath + "files"
-                                : m_tempDirPath + Path.GetFileNameWithoutExtension(filename);
+                                : m_tempDirPath + System.IO.Path.GetFileNameWithoutExtension(filename);
                             Directory.CreateDirectory(tempDir);
                             Welvoro.Comm.Utils.PackageZip.ExtractAll(zip, tempDir);
                         }
@@ -1621,14 +1621,14 @@ namespace Welvoro.CoolSim.Comms
 
                 string localPath = "";
             string localsessionpath = "";
-            localsessionpath = Path.Combine(m_context.CurrentApplication.GetWorkingDirectory(m_context), "Sessions", Process.GetCurrentProcess().Id.ToString() + "_session");
+            localsessionpath = System.IO.Path.Combine(m_context.CurrentApplication.GetWorkingDirectory(m_context), "Sessions", Process.GetCurrentProcess().Id.ToString() + "_session");
             string localcspName = "";
             localcspName = m_package.Name;
                 // The unit figures are read from the session copy of the report, not from the temp
                 // folder.
-                localPath = Path.Combine(localsessionpath, localcspName) + "\\" + "Report" + "\\" + "CFD_Data";
-                string filePath = Path.Combine(localPath, "cracConvData.csv");
-                string prefUnitsPath = Path.Combine(localPath, "userPrefUnits.csv");
+                localPath = System.IO.Path.Combine(localsessionpath, localcspName) + "\\" + "Report" + "\\" + "CFD_Data";
+                string filePath = System.IO.Path.Combine(localPath, "cracConvData.csv");
+                string prefUnitsPath = System.IO.Path.Combine(localPath, "userPrefUnits.csv");
 
                 try
                 {

@@ -13,16 +13,13 @@ using System.Windows.Forms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.RSF.Container.Root;
 using Welvoro.CoolSim.Interfaces;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.CoolSim.Comms.Utils;
 using Welvoro.Comm.Utils;
 
 
@@ -41,11 +38,11 @@ namespace Welvoro.CoolSim.Comms
 		private const string c_base26Chars = @"ABCDEFGHIJKLMNOPQRSTUVWXYZ";
 		#endregion
 		#region Fields
-		private AxisLabelType m_xAxisLabelType = AxisLabelType.Numeric;
+		private AxisLabelType m_xAxisLabelType = AxisLabelType.Integer;
 
 		private int m_xAxisLabelStartIndex = 0;
 
-		private AxisLabelType m_zAxisLabelType = AxisLabelType.Numeric;
+		private AxisLabelType m_zAxisLabelType = AxisLabelType.Integer;
 
 		private int m_zAxisLabelStartIndex = 0;
 
@@ -102,7 +99,7 @@ namespace Welvoro.CoolSim.Comms
 		}
 
 		private string m_rs_triggerCriteria = "";
-		[StateProperty(FieldTypes.FTString), Category("Room"),Description("How reference sensor readings combine: Avg, Rms, Max or Min")]
+		[StateProperty(FieldTypes.Text), Category("Room"),Description("How reference sensor readings combine: Avg, Rms, Max or Min")]
 		public string RSTriggerCriteria_string
 		{
 			get { return m_rs_triggerCriteria; }
@@ -143,16 +140,16 @@ namespace Welvoro.CoolSim.Comms
 		public BoolComm UseVolumetricFlowratePerArea { get { return (BoolComm)this["Use Volumetric Flowrate Per Area"]; } }
 		public DoubleComm PercentOfTotalFlowrate { get { return (DoubleComm)this["Percent Of Total Flowrate"]; } }
 		public DoubleComm VolumetricFlowratePerArea { get { return (DoubleComm)this["Volumetric Flowrate Per Area"]; } }
-		[StateProperty(FieldTypes.FTString), Category("Room"), Description("Type of label")]
+		[StateProperty(FieldTypes.Text), Category("Room"), Description("Type of label")]
 		public AxisLabelType XAxisLabelType { get { return this.m_xAxisLabelType; } set { m_xAxisLabelType = value; } }
 
-		[StateProperty(FieldTypes.FTInteger), Category("Room"), Description("")]
+		[StateProperty(FieldTypes.Integer), Category("Room"), Description("")]
 		public int XAxisLabelStartIndex { get { return this.m_xAxisLabelStartIndex; } set { this.m_xAxisLabelStartIndex = value; } }
 
-		[StateProperty(FieldTypes.FTString), Category("Room"), Description("Type of label")]
+		[StateProperty(FieldTypes.Text), Category("Room"), Description("Type of label")]
 		public AxisLabelType ZAxisLabelType { get { return this.m_zAxisLabelType; } set { m_zAxisLabelType = value; } }
 
-		[StateProperty(FieldTypes.FTInteger), Category("Room"), Description("")]
+		[StateProperty(FieldTypes.Integer), Category("Room"), Description("")]
 		public int ZAxisLabelStartIndex { get { return this.m_zAxisLabelStartIndex; } set { this.m_zAxisLabelStartIndex = value; } }
 		#endregion
 		#region IDataAssessmentUser Implementation
@@ -316,9 +313,9 @@ namespace Welvoro.CoolSim.Comms
 			mRenderComponents = RoomComponent.All;
 			// The X axis defaults to Base (letter) labels and Z to Numeric, replacing the Numeric
 			// default set in the field initialiser.
-			m_xAxisLabelType = AxisLabelType.Base;
+			m_xAxisLabelType = AxisLabelType.Alphabet;
 			this.XAxisLabelStartIndex = 0;
-			this.ZAxisLabelType = AxisLabelType.Numeric;
+			this.ZAxisLabelType = AxisLabelType.Integer;
 			this.ZAxisLabelStartIndex = 0;
 			m_xLabels = new List<string>(1);
 			m_zLabels = new List<string>(1);
@@ -1108,8 +1105,8 @@ namespace Welvoro.CoolSim.Comms
 
 			List<string> result = new List<string>(quantity);
 
-			if ((type == AxisLabelType.Numeric)
-				|| (type == AxisLabelType.NumericReverse))
+			if ((type == AxisLabelType.Integer)
+				|| (type == AxisLabelType.IntegerReverse))
 			{
 				// Numeric labels are 1-based: a start index of 0 produces "1", "2", and so on.
 				for (int i = start; i < quantity + start; i++)
@@ -1129,8 +1126,8 @@ namespace Welvoro.CoolSim.Comms
 
 			// Reversed types build the list in forward order and then flip it, so the first tile
 			// gets the highest label.
-			if ((type == AxisLabelType.NumericReverse)
-				|| (type == AxisLabelType.BaseReverse))
+			if ((type == AxisLabelType.IntegerReverse)
+				|| (type == AxisLabelType.AlphabetReverse))
 			{
 				result.Reverse();
 			}

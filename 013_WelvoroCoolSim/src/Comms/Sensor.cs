@@ -10,7 +10,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Classifications;
 using Welvoro.Graphics.Base;
 using Welvoro.Comm;
 
@@ -79,7 +78,7 @@ namespace Welvoro.CoolSim.Comms
 
 				BoxObject sensor = new BoxObject();
 				sensor.Name = Name;
-				sensor.TextFaces = AlignFaces.POSITIVE_Y | AlignFaces.POSITIVE_Z;
+				sensor.TextFaces = AlignFaces.Top | AlignFaces.Front;
 				sensor.Color = new Color(Color.R.Value, Color.G.Value, Color.B.Value, Color.A.Value);
 				sensor.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
 				// Once initialised, the drawn height comes from initY, so a later change to the
@@ -103,7 +102,7 @@ namespace Welvoro.CoolSim.Comms
 					highlight.Translation.Set(0, 0, 0);
 					highlight.Margin = (double)(0.025);
 					highlight.Color.Set((1), 0.4, (0));
-					highlight.TextFaces = AlignFaces.POSITIVE_Y;
+					highlight.TextFaces = AlignFaces.Top;
 					sensor.AddChild(highlight);
 				}
 
@@ -145,7 +144,7 @@ namespace Welvoro.CoolSim.Comms
 				PerformSnap(context);
 
 				//clip to bounding box of the room
-				clipObject(roomBase, ClipType.Clip, context);
+				clipObject(roomBase, ClipType.ClipAnySide, context);
 			}
 
 			base.repair(data, context);

@@ -7,7 +7,6 @@ using Welvoro.Graphics.Interfaces;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Graphics.Geometry.GeometryOperations;
 
 namespace Welvoro.CoolSim.Comms
 {
@@ -115,11 +114,11 @@ namespace Welvoro.CoolSim.Comms
             // flow has neither X nor Z, TextFaces is left at its default.
             if(FlowDirection.X.Value!=0)
             {
-                server.TextFaces = AlignFaces.POSITIVE_X | AlignFaces.NEGATIVE_X;
+                server.TextFaces = AlignFaces.Right | AlignFaces.Left;
             }
             else if(FlowDirection.Z.Value!=0)
             {
-                server.TextFaces = AlignFaces.POSITIVE_Z | AlignFaces.NEGATIVE_Z;
+                server.TextFaces = AlignFaces.Front | AlignFaces.Back;
             }
 
             CreateObject(server);

@@ -42,11 +42,11 @@ namespace Welvoro.CoolSim.Comms
 
 				if (FrontDirection.X.Value != 0)
 				{
-					serverBlank.TextFaces = AlignFaces.POSITIVE_X | AlignFaces.NEGATIVE_X;
+					serverBlank.TextFaces = AlignFaces.Right | AlignFaces.Left;
 				}
 				else if (FrontDirection.Z.Value != 0)
 				{
-					serverBlank.TextFaces = AlignFaces.POSITIVE_Z | AlignFaces.NEGATIVE_Z;
+					serverBlank.TextFaces = AlignFaces.Front | AlignFaces.Back;
 				}
 
 

@@ -30,17 +30,17 @@ namespace Welvoro.CoolSim.Comms
 				serverBlank.Rotation.Set(Transform.Axis.X.Value, Transform.Axis.Y.Value, Transform.Axis.Z.Value, Transform.Angle.Value);
 				serverBlank.Scale.Set(Transform.Scale.X.Value, Transform.Scale.Y.Value, Transform.Scale.Z.Value);
 
-				serverBlank.TextFaces = AlignFaces.NONE;
+				serverBlank.TextFaces = AlignFaces.None;
 				// Rounding to 2 places treats tiny components such as 0.004 as zero, so only a
 				// real X or Z front picks the hidden faces. Only the faces facing front and back
 				// stay visible.
 				if (Math.Round(FrontDirection.X.Value, 2) != 0)
 				{
-					serverBlank.HiddenFaces = AlignFaces.POSITIVE_X | AlignFaces.POSITIVE_Y | AlignFaces.NEGATIVE_X | AlignFaces.NEGATIVE_Y;
+					serverBlank.HiddenFaces = AlignFaces.Right | AlignFaces.Top | AlignFaces.Left | AlignFaces.Bottom;
 				}
 				else if (Math.Round(FrontDirection.Z.Value, 2) != 0)
 				{
-					serverBlank.HiddenFaces = AlignFaces.POSITIVE_Y | AlignFaces.POSITIVE_Z | AlignFaces.NEGATIVE_Y | AlignFaces.NEGATIVE_Z;
+					serverBlank.HiddenFaces = AlignFaces.Top | AlignFaces.Front | AlignFaces.Bottom | AlignFaces.Back;
 				}
 
 				CreateObject(serverBlank);

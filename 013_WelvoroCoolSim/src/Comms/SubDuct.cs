@@ -210,7 +210,7 @@ namespace Welvoro.CoolSim.Comms
 				this.Transform.Translation.Y.Value,
 				this.Transform.Translation.Z.Value);
 			bo.Color.Set(this.Color.R.Value, this.Color.G.Value, this.Color.B.Value, this.Color.A.Value);
-			bo.TextFaces = Welvoro.Graphics.Base.AlignFaces.XPos | Welvoro.Graphics.Base.AlignFaces.XNeg;
+			bo.TextFaces = Welvoro.Graphics.Base.AlignFaces.Right | Welvoro.Graphics.Base.AlignFaces.Left;
 			bo.Scribe = true;
 			bo.ScribeColor.Set(((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct Outline"]).R.Value,
 				((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct Outline"]).G.Value,

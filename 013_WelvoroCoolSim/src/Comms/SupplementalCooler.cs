@@ -86,14 +86,10 @@ namespace Welvoro.CoolSim.Comms
             get { return this["Coil On"] as BoolComm; }   
         }
 
-        /// <summary>
-        /// The getter reads "Specification Method" but the setter writes "Cooling Method", so a
-        /// value set here is not read back through this getter.
-        /// </summary>
         public SpecificationMethods Method
         {   
             get { return (SpecificationMethods)(this["Specification Method"] as IntegerComm).Value; }
-            set { (this["Cooling Method"] as IntegerComm).Value = (int)value; }
+            set { (this["Specification Method"] as IntegerComm).Value = (int)value; }
         }
         
         public DoubleComm FlowRate
@@ -264,25 +260,25 @@ namespace Welvoro.CoolSim.Comms
             // diffX = 0.3556 and diffY = 0.9906.
             float diffX = largestX - smallestX;
             float diffY = largestY - smallestY;
-            if(go.Axis == Welvoro.Graphics.Base.Axis.Back)
+            if(go.Axis == Welvoro.Graphics.Base.Axis.Z)
             {
                 this.Size.X.Value = this.ExtrusionLength.Value;
                 this.Size.Y.Value = diffX;
                 this.Size.Z.Value = diffY;
             }
-            else if(go.Axis == Welvoro.Graphics.Base.Axis.Right)
+            else if(go.Axis == Welvoro.Graphics.Base.Axis.NEG_X)
             {
                 this.Size.X.Value = diffY;
                 this.Size.Y.Value = diffX;
                 this.Size.Z.Value = this.ExtrusionLength.Value;
             }
-            else if(go.Axis == Welvoro.Graphics.Base.Axis.Front)
+            else if(go.Axis == Welvoro.Graphics.Base.Axis.NEG_Z)
             {
                 this.Size.X.Value = this.ExtrusionLength.Value;
                 this.Size.Y.Value = diffX;
                 this.Size.Z.Value = diffY;
             }
-            else if(go.Axis == Welvoro.Graphics.Base.Axis.Left)
+            else if(go.Axis == Welvoro.Graphics.Base.Axis.X)
             {
                 this.Size.X.Value = diffY;
                 this.Size.Y.Value = diffX;
@@ -337,7 +333,7 @@ namespace Welvoro.CoolSim.Comms
             go.Scale.Set(Transform.Scale.X.Value, Transform.Scale.Y.Value, Transform.Scale.Z.Value);
             go.Length = Convert.ToSingle(ExtrusionLength.Value);
             go.Axis = GeometryComm.GetGraphicsAxisDirection(ExtrusionAxis);
-            go.TextFaces = AlignFaces.All;
+            go.TextFaces = AlignFaces.Right | AlignFaces.Top | AlignFaces.Front | AlignFaces.Left | AlignFaces.Bottom | AlignFaces.Back;
             
             // Must run after Axis and Length are set on go, since the size mapping branches on
             // go.Axis and uses ExtrusionLength.
@@ -480,7 +476,7 @@ namespace Welvoro.CoolSim.Comms
                     // before it is dropped.
                     if (context.CurrentMainApplication.IsRunningInDebugMode(context))
                     {
-                        context.CurrentMainApplication.GetRecycleLibrary().RecycleObject(this.Duplicate(this.Name + " Copy"), context);
+                        context.CurrentMainApplication.GetRecycleLibrary().RecycleObject((IGuidComm)this.Duplicate(this.Name + " Copy"), context);
                     }
                     return;
                 }
@@ -552,22 +548,22 @@ namespace Welvoro.CoolSim.Comms
                 // exactly for the negative normals.
                 if (normal.X == 1.0)
                 {
-                    ExtrusionAxis = AxisDirection.Left;
+                    ExtrusionAxis = AxisDirection.X;
                     ReverseFlow.Value = false;
                 }
                 else if (normal.X == -1.0)
                 {
-                    ExtrusionAxis = AxisDirection.Right;
+                    ExtrusionAxis = AxisDirection.NegativeX;
                     ReverseFlow.Value = true;
                 }
                 else if (normal.Z == 1.0)
                 {
-                    ExtrusionAxis = AxisDirection.Back;
+                    ExtrusionAxis = AxisDirection.Z;
                     ReverseFlow.Value = false;
                 }
                 else if (normal.Z == -1.0)
                 {
-                    ExtrusionAxis = AxisDirection.Front;
+                    ExtrusionAxis = AxisDirection.NegativeZ;
                     ReverseFlow.Value = true;
                 }
                 else
@@ -604,10 +600,10 @@ namespace Welvoro.CoolSim.Comms
                         // put.
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front:
+                            case AxisDirection.NegativeZ:
                                 this.Transform.Translation.Z.Value += 1651/1000.0*0.6; // Translation.Z is essentially the same as 'Render Height'
                                 break;
-                            case AxisDirection.Right:
+                            case AxisDirection.NegativeX:
                                 this.Transform.Translation.X.Value += 1651/1000.0*0.6;
                                 break;
                         }
@@ -647,12 +643,12 @@ namespace Welvoro.CoolSim.Comms
                         // Right.
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front: 
-                            case AxisDirection.Back:
+                            case AxisDirection.NegativeZ: 
+                            case AxisDirection.Z:
                                 flow.Size.X.Value = ExtrusionLength.Value;
                                 break;
-                            case AxisDirection.Left: 
-                            case AxisDirection.Right:
+                            case AxisDirection.X: 
+                            case AxisDirection.NegativeX:
                                 flow.Size.Z.Value = ExtrusionLength.Value;
                                 break;
                         }
@@ -670,7 +666,7 @@ namespace Welvoro.CoolSim.Comms
 
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front: 
+                            case AxisDirection.NegativeZ: 
                                 ret.Size.X.Value = ExtrusionLength.Value;
                                 ret.Size.Y.Value = 396.76/1000;
                                 ret.Normal.X.Value = 0;
@@ -679,7 +675,7 @@ namespace Welvoro.CoolSim.Comms
                                 ret.Transform.Translation.X.Value = 0;
                                 ret.Transform.Translation.Z.Value = -0.8382999999999999;
                                 break;
-                            case AxisDirection.Back: 
+                            case AxisDirection.Z: 
                                 ret.Size.X.Value = ExtrusionLength.Value;
                                 ret.Size.Y.Value = 396.76/1000;
                                 ret.Normal.X.Value = 0;
@@ -688,7 +684,7 @@ namespace Welvoro.CoolSim.Comms
                                 ret.Transform.Translation.X.Value = 0;
                                 ret.Transform.Translation.Z.Value = 0.8382;
                                 break;
-                            case AxisDirection.Left: 
+                            case AxisDirection.X: 
                                 ret.Size.Y.Value = ExtrusionLength.Value;
                                 ret.Size.X.Value = 396.76/1000;
                                 ret.Normal.X.Value = 0.6228;
@@ -697,7 +693,7 @@ namespace Welvoro.CoolSim.Comms
                                 ret.Transform.Translation.X.Value = 0.8382;
                                 ret.Transform.Translation.Z.Value = 0;
                                 break;
-                            case AxisDirection.Right: 
+                            case AxisDirection.NegativeX: 
                                 ret.Size.Y.Value = ExtrusionLength.Value;
                                 ret.Size.X.Value = 396.76/1000;
                                 ret.Normal.X.Value = -0.6228;
@@ -726,10 +722,10 @@ namespace Welvoro.CoolSim.Comms
                         ExtrusionLength.Value = 609.6/1000;
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front:
+                            case AxisDirection.NegativeZ:
                                 this.Transform.Translation.Z.Value += 1828.8/1000.0; // Translation.Z is essentially the same as 'Render Height'
                                 break;
-                            case AxisDirection.Right:
+                            case AxisDirection.NegativeX:
                                 this.Transform.Translation.X.Value += 1828.8/1000.0;
                                 break;
                         }
@@ -774,22 +770,22 @@ namespace Welvoro.CoolSim.Comms
                         ret.Size.Y.Value = 0;
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front:
+                            case AxisDirection.NegativeZ:
                                 ret.Size.X.Value = ExtrusionLength.Value;
                                 ret.Size.Z.Value = 0.3048;   // 12 Inches
                                 ret.Transform.Translation.Z.Value = 0 - (0.5 * ret.Size.Z.Value + 0.9144);   // 36 Inches
                                 break;
-                            case AxisDirection.Back:
+                            case AxisDirection.Z:
                                 ret.Size.X.Value = ExtrusionLength.Value;
                                 ret.Size.Z.Value = 0.3048;   // 12 Inches
                                 ret.Transform.Translation.Z.Value = 0.5 * ret.Size.Z.Value + 0.9144;   // 36 Inches
                                 break;
-                            case AxisDirection.Left:
+                            case AxisDirection.X:
                                 ret.Size.X.Value = 0.3048;   // 12 Inches
                                 ret.Size.Z.Value = ExtrusionLength.Value;
                                 ret.Transform.Translation.X.Value = 0.5 * ret.Size.X.Value + 0.9144;   // 36 Inches
                                 break;
-                            case AxisDirection.Right:
+                            case AxisDirection.NegativeX:
                                 ret.Size.X.Value = 0.3048;   // 12 Inches
                                 ret.Size.Z.Value = ExtrusionLength.Value;
                                 ret.Transform.Translation.X.Value = 0 - (0.5 * ret.Size.X.Value + 0.9144);   // 36 Inches
@@ -809,22 +805,22 @@ namespace Welvoro.CoolSim.Comms
                         ret.Size.Y.Value = 0;
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front:
+                            case AxisDirection.NegativeZ:
                                 ret.Size.X.Value = ExtrusionLength.Value;
                                 ret.Size.Z.Value = 0.3048;   // 12 Inches
                                 ret.Transform.Translation.Z.Value = 0 - (0.5 * ret.Size.Z.Value + 0.6096);   // 24 Inches
                                 break;
-                            case AxisDirection.Back:
+                            case AxisDirection.Z:
                                 ret.Size.X.Value = ExtrusionLength.Value;
                                 ret.Size.Z.Value = 0.3048;   // 12 Inches
                                 ret.Transform.Translation.Z.Value = 0.5 * ret.Size.Z.Value + 0.6096;   // 24 Inches
                                 break;
-                            case AxisDirection.Left:
+                            case AxisDirection.X:
                                 ret.Size.X.Value = 0.3048;   // 12 Inches
                                 ret.Size.Z.Value = ExtrusionLength.Value;
                                 ret.Transform.Translation.X.Value = 0.5 * ret.Size.X.Value + 0.6096;   // 24 Inches
                                 break;
-                            case AxisDirection.Right:
+                            case AxisDirection.NegativeX:
                                 ret.Size.X.Value = 0.3048;   // 12 Inches
                                 ret.Size.Z.Value = ExtrusionLength.Value;
                                 ret.Transform.Translation.X.Value = 0 - (0.5 * ret.Size.X.Value + 0.6096);   // 24 Inches
@@ -842,7 +838,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Size.Z.Value = 0;
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front: 
+                            case AxisDirection.NegativeZ: 
                                 // Size:
                                 flow.Size.X.Value = ExtrusionLength.Value;
                                 flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -856,7 +852,7 @@ namespace Welvoro.CoolSim.Comms
                                 flow.Transform.Translation.Y.Value = 0.25465;
                                 flow.Transform.Translation.Z.Value = -0.1905;        // 7.5 Inches
                                 break;
-                            case AxisDirection.Back: 
+                            case AxisDirection.Z: 
                                 // Size:
                                 flow.Size.X.Value = ExtrusionLength.Value;
                                 flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -868,7 +864,7 @@ namespace Welvoro.CoolSim.Comms
                                 flow.Transform.Translation.Y.Value = 0.25465;
                                 flow.Transform.Translation.Z.Value = 0.1905;        // 7.5 Inches
                                 break;
-                            case AxisDirection.Left: 
+                            case AxisDirection.X: 
                                 // Size:
                                 flow.Size.X.Value = 0.42652; // 16.79 inches
                                 flow.Size.Y.Value = ExtrusionLength.Value;
@@ -880,7 +876,7 @@ namespace Welvoro.CoolSim.Comms
                                 flow.Transform.Translation.Y.Value = 0.25465;
                                 flow.Transform.Translation.X.Value = 0.1905;        // 7.5 Inches
                                 break;
-                            case AxisDirection.Right: 
+                            case AxisDirection.NegativeX: 
                                 // Size:
                                 flow.Size.X.Value = 0.42652; // 16.79 inches
                                 flow.Size.Y.Value = ExtrusionLength.Value;
@@ -902,7 +898,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Size.Z.Value = 0;
                         switch (ExtrusionAxis)
                         {
-                            case AxisDirection.Front: 
+                            case AxisDirection.NegativeZ: 
                                 // Size:
                                 flow.Size.X.Value = ExtrusionLength.Value;
                                 flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -917,7 +913,7 @@ namespace Welvoro.CoolSim.Comms
                                 flow.Transform.Translation.Z.Value = -1.6383;      // 64.5 Inches
 
                                 break;
-                            case AxisDirection.Back: 
+                            case AxisDirection.Z: 
                                 // Size:
                                 flow.Size.X.Value = ExtrusionLength.Value;
                                 flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -929,7 +925,7 @@ namespace Welvoro.CoolSim.Comms
                                 flow.Transform.Translation.Y.Value = 0.25465;
                                 flow.Transform.Translation.Z.Value = 1.6383;
                                 break;
-                            case AxisDirection.Left: 
+                            case AxisDirection.X: 
                                 // Size:
                                 flow.Size.X.Value = 0.42652; // 16.79 inches
                                 flow.Size.Y.Value = ExtrusionLength.Value;
@@ -941,7 +937,7 @@ namespace Welvoro.CoolSim.Comms
                                 flow.Transform.Translation.Y.Value = 0.25465;
                                 flow.Transform.Translation.X.Value = 1.6383;
                                 break;
-                            case AxisDirection.Right: 
+                            case AxisDirection.NegativeX: 
                                 // Size:
                                 flow.Size.X.Value = 0.42652; // 16.79 inches
                                 flow.Size.Y.Value = ExtrusionLength.Value;
@@ -1177,7 +1173,7 @@ namespace Welvoro.CoolSim.Comms
             // For Back the unit runs from Z up to Z + Size.Z and is centred in X. Lower bounds are
             // checked first and the room's far bounds after, so with a unit larger than the room
             // the far clamp wins.
-            if (ExtrusionAxis == AxisDirection.Back)
+            if (ExtrusionAxis == AxisDirection.Z)
             {
                 if (this.Transform.Translation.X.Value - this.Size.X.Value * 0.5 < 0)
                 {
@@ -1200,7 +1196,7 @@ namespace Welvoro.CoolSim.Comms
                     this.Transform.Translation.Z.Value = room.Size.Z.Value - this.Size.Z.Value;
                 }
             }
-            else if (ExtrusionAxis == AxisDirection.Right)
+            else if (ExtrusionAxis == AxisDirection.NegativeX)
             {
                 // For Right the reference point is on the far X side. The unit spans X - Size.X to
                 // X, and it is centred in Z.
@@ -1225,7 +1221,7 @@ namespace Welvoro.CoolSim.Comms
                     this.Transform.Translation.Z.Value = room.Size.Z.Value - this.Size.Z.Value * 0.5;
                 }
             }
-            else if(ExtrusionAxis == AxisDirection.Front)
+            else if(ExtrusionAxis == AxisDirection.NegativeZ)
             {
                 // For Front the reference point is on the far Z side, so the unit spans Z - Size.Z
                 // to Z.
@@ -1250,7 +1246,7 @@ namespace Welvoro.CoolSim.Comms
                     this.Transform.Translation.Z.Value = room.Size.Z.Value;
                 }
             }
-            else if(ExtrusionAxis == AxisDirection.Left)
+            else if(ExtrusionAxis == AxisDirection.X)
             {
                 // For Left the unit spans X to X + Size.X and is centred in Z.
                 if (this.Transform.Translation.X.Value < 0)
@@ -1323,22 +1319,22 @@ namespace Welvoro.CoolSim.Comms
 
             if (normal.X == 1.0)
             {
-                cooler.ExtrusionAxis = AxisDirection.Left;
+                cooler.ExtrusionAxis = AxisDirection.X;
                 cooler.ReverseFlow.Value = false;
             }
             else if (normal.X == -1.0)
             {
-                cooler.ExtrusionAxis = AxisDirection.Right;
+                cooler.ExtrusionAxis = AxisDirection.NegativeX;
                 cooler.ReverseFlow.Value = true;
             }
             else if (normal.Z == 1.0)
             {
-                cooler.ExtrusionAxis = AxisDirection.Back;
+                cooler.ExtrusionAxis = AxisDirection.Z;
                 cooler.ReverseFlow.Value = false;
             }
             else if (normal.Z == -1.0)
             {
-                cooler.ExtrusionAxis = AxisDirection.Front;
+                cooler.ExtrusionAxis = AxisDirection.NegativeZ;
                 cooler.ReverseFlow.Value = true;
             }
             else
@@ -1396,10 +1392,10 @@ namespace Welvoro.CoolSim.Comms
             cooler.ExtrusionLength.Value = 609.6 / 1000;
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
+                case AxisDirection.NegativeZ:
                     cooler.Transform.Translation.Z.Value += 1828.8 / 1000.0; // Translation.Z is essentially the same as 'Render Height'
                     break;
-                case AxisDirection.Right:
+                case AxisDirection.NegativeX:
                     cooler.Transform.Translation.X.Value += 1828.8 / 1000.0;
                     break;
             }
@@ -1449,22 +1445,22 @@ namespace Welvoro.CoolSim.Comms
 
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
+                case AxisDirection.NegativeZ:
                     outlet.Size.X.Value = cooler.ExtrusionLength.Value;
                     outlet.Size.Z.Value = 0.3048;   // 12 Inches
                     outlet.Transform.Translation.Z.Value = 0 - (0.5 * outlet.Size.Z.Value + 0.6096);   // 24 Inches
                     break;
-                case AxisDirection.Back:
+                case AxisDirection.Z:
                     outlet.Size.X.Value = cooler.ExtrusionLength.Value;
                     outlet.Size.Z.Value = 0.3048;   // 12 Inches
                     outlet.Transform.Translation.Z.Value = 0.5 * outlet.Size.Z.Value + 0.6096;   // 24 Inches
                     break;
-                case AxisDirection.Left:
+                case AxisDirection.X:
                     outlet.Size.X.Value = 0.3048;   // 12 Inches
                     outlet.Size.Z.Value = cooler.ExtrusionLength.Value;
                     outlet.Transform.Translation.X.Value = 0.5 * outlet.Size.X.Value + 0.6096;   // 24 Inches
                     break;
-                case AxisDirection.Right:
+                case AxisDirection.NegativeX:
                     outlet.Size.X.Value = 0.3048;   // 12 Inches
                     outlet.Size.Z.Value = cooler.ExtrusionLength.Value;
                     outlet.Transform.Translation.X.Value = 0 - (0.5 * outlet.Size.X.Value + 0.6096);   // 24 Inches
@@ -1479,7 +1475,7 @@ namespace Welvoro.CoolSim.Comms
             flow.Size.Z.Value = 0;
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
+                case AxisDirection.NegativeZ:
                     // Size:
                     flow.Size.X.Value = cooler.ExtrusionLength.Value;
                     flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -1493,7 +1489,7 @@ namespace Welvoro.CoolSim.Comms
                     flow.Transform.Translation.Y.Value = 0.25465;
                     flow.Transform.Translation.Z.Value = -0.1905;        // 7.5 Inches
                     break;
-                case AxisDirection.Back:
+                case AxisDirection.Z:
                     // Size:
                     flow.Size.X.Value = cooler.ExtrusionLength.Value;
                     flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -1505,7 +1501,7 @@ namespace Welvoro.CoolSim.Comms
                     flow.Transform.Translation.Y.Value = 0.25465;
                     flow.Transform.Translation.Z.Value = 0.1905;        // 7.5 Inches
                     break;
-                case AxisDirection.Left:
+                case AxisDirection.X:
                     // Size:
                     flow.Size.X.Value = 0.42652; // 16.79 inches
                     flow.Size.Y.Value = cooler.ExtrusionLength.Value;
@@ -1517,7 +1513,7 @@ namespace Welvoro.CoolSim.Comms
                     flow.Transform.Translation.Y.Value = 0.25465;
                     flow.Transform.Translation.X.Value = 0.1905;        // 7.5 Inches
                     break;
-                case AxisDirection.Right:
+                case AxisDirection.NegativeX:
                     // Size:
                     flow.Size.X.Value = 0.42652; // 16.79 inches
                     flow.Size.Y.Value = cooler.ExtrusionLength.Value;
@@ -1539,7 +1535,7 @@ namespace Welvoro.CoolSim.Comms
             flow.Size.Z.Value = 0;
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
+                case AxisDirection.NegativeZ:
                     // Size:
                     flow.Size.X.Value = cooler.ExtrusionLength.Value;
                     flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -1554,7 +1550,7 @@ namespace Welvoro.CoolSim.Comms
                     flow.Transform.Translation.Z.Value = -1.6383;      // 64.5 Inches
 
                     break;
-                case AxisDirection.Back:
+                case AxisDirection.Z:
                     // Size:
                     flow.Size.X.Value = cooler.ExtrusionLength.Value;
                     flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -1566,7 +1562,7 @@ namespace Welvoro.CoolSim.Comms
                     flow.Transform.Translation.Y.Value = 0.25465;
                     flow.Transform.Translation.Z.Value = 1.6383;
                     break;
-                case AxisDirection.Left:
+                case AxisDirection.X:
                     // Size:
                     flow.Size.X.Value = 0.42652; // 16.79 inches
                     flow.Size.Y.Value = cooler.ExtrusionLength.Value;
@@ -1578,7 +1574,7 @@ namespace Welvoro.CoolSim.Comms
                     flow.Transform.Translation.Y.Value = 0.25465;
                     flow.Transform.Translation.X.Value = 1.6383;
                     break;
-                case AxisDirection.Right:
+                case AxisDirection.NegativeX:
                     // Size:
                     flow.Size.X.Value = 0.42652; // 16.79 inches
                     flow.Size.Y.Value = cooler.ExtrusionLength.Value;
@@ -1621,11 +1617,11 @@ namespace Welvoro.CoolSim.Comms
             cooler.ExtrusionLength.Value = 609.6 / 1000;
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
+                case AxisDirection.NegativeZ:
                     cooler.Transform.Translation.Z.Value += 1651 / 1000.0 * 0.6; // Translation.Z is essentially the same as 'Render Height'
                     break;
 
-                case AxisDirection.Right:
+                case AxisDirection.NegativeX:
                     cooler.Transform.Translation.X.Value += 1651 / 1000.0 * 0.6;
                     break;
             }
@@ -1646,14 +1642,14 @@ namespace Welvoro.CoolSim.Comms
 
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
-                case AxisDirection.Back:
+                case AxisDirection.NegativeZ:
+                case AxisDirection.Z:
                     cooler.Size.X.Value = cooler.ExtrusionLength.Value;
                     cooler.Size.Y.Value = 0;
                     cooler.Size.Z.Value = 1651 / 1000.0 * 0.6;
                     break;
-                case AxisDirection.Left:
-                case AxisDirection.Right:
+                case AxisDirection.X:
+                case AxisDirection.NegativeX:
                     cooler.Size.X.Value = 0;
                     cooler.Size.Y.Value = 0;
                     cooler.Size.Z.Value = cooler.ExtrusionLength.Value;
@@ -1669,12 +1665,12 @@ namespace Welvoro.CoolSim.Comms
             flow.Size.Y.Value = 355.6 / 1000;// 14.0 inches  to meters
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
-                case AxisDirection.Back:
+                case AxisDirection.NegativeZ:
+                case AxisDirection.Z:
                     flow.Size.X.Value = cooler.ExtrusionLength.Value;
                     break;
-                case AxisDirection.Left:
-                case AxisDirection.Right:
+                case AxisDirection.X:
+                case AxisDirection.NegativeX:
                     flow.Size.Z.Value = cooler.ExtrusionLength.Value;
                     break;
             }
@@ -1689,7 +1685,7 @@ namespace Welvoro.CoolSim.Comms
 
             switch (cooler.ExtrusionAxis)
             {
-                case AxisDirection.Front:
+                case AxisDirection.NegativeZ:
                     outlet.Size.X.Value = cooler.ExtrusionLength.Value;
                     outlet.Size.Y.Value = 396.76 / 1000;
                     outlet.Normal.X.Value = 0;
@@ -1698,7 +1694,7 @@ namespace Welvoro.CoolSim.Comms
                     outlet.Transform.Translation.X.Value = 0;
                     outlet.Transform.Translation.Z.Value = -0.8382999999999999;
                     break;
-                case AxisDirection.Back:
+                case AxisDirection.Z:
                     outlet.Size.X.Value = cooler.ExtrusionLength.Value;
                     outlet.Size.Y.Value = 396.76 / 1000;
                     outlet.Normal.X.Value = 0;
@@ -1707,7 +1703,7 @@ namespace Welvoro.CoolSim.Comms
                     outlet.Transform.Translation.X.Value = 0;
                     outlet.Transform.Translation.Z.Value = 0.8382;
                     break;
-                case AxisDirection.Left:
+                case AxisDirection.X:
                     outlet.Size.Y.Value = cooler.ExtrusionLength.Value;
                     outlet.Size.X.Value = 396.76 / 1000;
                     outlet.Normal.X.Value = 0.6228;
@@ -1716,7 +1712,7 @@ namespace Welvoro.CoolSim.Comms
                     outlet.Transform.Translation.X.Value = 0.8382;
                     outlet.Transform.Translation.Z.Value = 0;
                     break;
-                case AxisDirection.Right:
+                case AxisDirection.NegativeX:
                     outlet.Size.Y.Value = cooler.ExtrusionLength.Value;
                     outlet.Size.X.Value = 396.76 / 1000;
                     outlet.Normal.X.Value = -0.6228;
@@ -1757,7 +1753,7 @@ namespace Welvoro.CoolSim.Comms
             }   
             // Translation gets dicked up by the rotate-object method unless we do things kind of clunky
             double posX = 0, posY = 0, posZ = 0;
-            if (this.ExtrusionAxis == AxisDirection.Back)
+            if (this.ExtrusionAxis == AxisDirection.Z)
             {
                 posX = this.Transform.Translation.X.Value;
                 posY = this.Transform.Translation.Y.Value;
@@ -1767,7 +1763,7 @@ namespace Welvoro.CoolSim.Comms
             }
             rotateObject(rotVec, angle, context);
 
-            if (this.ExtrusionAxis == AxisDirection.Right)
+            if (this.ExtrusionAxis == AxisDirection.NegativeX)
             {
                 this.Transform.Translation.X.Value = posX + this.Size.X.Value * 0.5;
                 this.Transform.Translation.Y.Value = posY;
@@ -1792,13 +1788,13 @@ namespace Welvoro.CoolSim.Comms
             string model = Model.Value;
             Vec3<double> normal = new Vec3<double>();
             SupplementalCooler parent = (SupplementalCooler)Coolers.GetParentGeometry(context);
-            if(parent.ExtrusionAxis == AxisDirection.Back)
+            if(parent.ExtrusionAxis == AxisDirection.Z)
                 normal.Z = 1;
-            else if (parent.ExtrusionAxis == AxisDirection.Right)
+            else if (parent.ExtrusionAxis == AxisDirection.NegativeX)
                 normal.X = 1;
-            else if (parent.ExtrusionAxis == AxisDirection.Front)
+            else if (parent.ExtrusionAxis == AxisDirection.NegativeZ)
                 normal.Z = -1;
-            else if (parent.ExtrusionAxis == AxisDirection.Left)
+            else if (parent.ExtrusionAxis == AxisDirection.X)
                 normal.X = -1;
             switch (this.Make.Value)
             {
@@ -2012,31 +2008,31 @@ namespace Welvoro.CoolSim.Comms
             SupplementalCooler myParent = (SupplementalCooler) Coolers.GetParentGeometry(context);
 
             Vec3<double> normal = new Vec3<double>();
-            if(myParent.ExtrusionAxis == AxisDirection.Back)
+            if(myParent.ExtrusionAxis == AxisDirection.Z)
             {
                 RowDirection.X.Value = 0;
                 RowDirection.Y.Value = 0;
                 RowDirection.Z.Value = 1;
 
-                myParent.ExtrusionAxis = AxisDirection.Right;
+                myParent.ExtrusionAxis = AxisDirection.NegativeX;
                 normal.Set(-1, 0, 0);
             }
-            else if(myParent.ExtrusionAxis == AxisDirection.Right)
+            else if(myParent.ExtrusionAxis == AxisDirection.NegativeX)
             {
                 RowDirection.X.Value = 1;
                 RowDirection.Y.Value = 0;
                 RowDirection.Z.Value = 0;
 
-                myParent.ExtrusionAxis = AxisDirection.Front;
+                myParent.ExtrusionAxis = AxisDirection.NegativeZ;
                 normal.Set(0, 0, -1);
             }
-            else if(myParent.ExtrusionAxis == AxisDirection.Front)
+            else if(myParent.ExtrusionAxis == AxisDirection.NegativeZ)
             {
                 RowDirection.X.Value = 0;
                 RowDirection.Y.Value = 0;
                 RowDirection.Z.Value = 1;
 
-                myParent.ExtrusionAxis = AxisDirection.Left;
+                myParent.ExtrusionAxis = AxisDirection.X;
                 normal.Set(1, 0, 0);
             }
             else
@@ -2045,7 +2041,7 @@ namespace Welvoro.CoolSim.Comms
                 RowDirection.Y.Value = 0;
                 RowDirection.Z.Value = 0;
 
-                myParent.ExtrusionAxis = AxisDirection.Back;
+                myParent.ExtrusionAxis = AxisDirection.Z;
                 normal.Set(0, 0, 1);
             }
 
@@ -2054,22 +2050,22 @@ namespace Welvoro.CoolSim.Comms
             // so the only effect here is ReverseFlow: true for Right and Front.
             if (normal.X == 1.0)
             {
-                myParent.ExtrusionAxis = AxisDirection.Left;
+                myParent.ExtrusionAxis = AxisDirection.X;
                 myParent.ReverseFlow.Value = false;
             }
             else if (normal.X == -1.0)
             {
-                myParent.ExtrusionAxis = AxisDirection.Right;
+                myParent.ExtrusionAxis = AxisDirection.NegativeX;
                 myParent.ReverseFlow.Value = true;
             }
             else if (normal.Z == 1.0)
             {
-                myParent.ExtrusionAxis = AxisDirection.Back;
+                myParent.ExtrusionAxis = AxisDirection.Z;
                 myParent.ReverseFlow.Value = false;
             }
             else if (normal.Z == -1.0)
             {
-                myParent.ExtrusionAxis = AxisDirection.Front;
+                myParent.ExtrusionAxis = AxisDirection.NegativeZ;
                 myParent.ReverseFlow.Value = true;
             }
             else
@@ -2086,12 +2082,12 @@ namespace Welvoro.CoolSim.Comms
                 flow.Size.Y.Value = 355.6 / 1000;// 14.0 inches  to meters
                 switch (myParent.ExtrusionAxis)
                 {
-                    case AxisDirection.Front:
-                    case AxisDirection.Back:
+                    case AxisDirection.NegativeZ:
+                    case AxisDirection.Z:
                         flow.Size.X.Value = myParent.ExtrusionLength.Value;
                         break;
-                    case AxisDirection.Left:
-                    case AxisDirection.Right:
+                    case AxisDirection.X:
+                    case AxisDirection.NegativeX:
                         flow.Size.Z.Value = myParent.ExtrusionLength.Value;
                         break;
                 }
@@ -2110,7 +2106,7 @@ namespace Welvoro.CoolSim.Comms
 
                 switch (myParent.ExtrusionAxis)
                 {
-                    case AxisDirection.Front: 
+                    case AxisDirection.NegativeZ: 
                         ret.Size.X.Value = myParent.ExtrusionLength.Value;
                         ret.Size.Y.Value = 396.76/1000;
                         ret.Normal.X.Value = 0;
@@ -2119,7 +2115,7 @@ namespace Welvoro.CoolSim.Comms
                         ret.Transform.Translation.X.Value = 0;
                         ret.Transform.Translation.Z.Value = -0.8382999999999999;
                         break;
-                    case AxisDirection.Back: 
+                    case AxisDirection.Z: 
                         ret.Size.X.Value = myParent.ExtrusionLength.Value;
                         ret.Size.Y.Value = 396.76/1000;
                         ret.Normal.X.Value = 0;
@@ -2128,7 +2124,7 @@ namespace Welvoro.CoolSim.Comms
                         ret.Transform.Translation.X.Value = 0;
                         ret.Transform.Translation.Z.Value = 0.8382;
                         break;
-                    case AxisDirection.Left: 
+                    case AxisDirection.X: 
                         ret.Size.Y.Value = myParent.ExtrusionLength.Value;
                         ret.Size.X.Value = 396.76/1000;
                         ret.Normal.X.Value = 0.6228;
@@ -2137,7 +2133,7 @@ namespace Welvoro.CoolSim.Comms
                         ret.Transform.Translation.X.Value = 0.8382;
                         ret.Transform.Translation.Z.Value = 0;
                         break;
-                    case AxisDirection.Right: 
+                    case AxisDirection.NegativeX: 
                         ret.Size.Y.Value = myParent.ExtrusionLength.Value;
                         ret.Size.X.Value = 396.76/1000;
                         ret.Normal.X.Value = -0.6228;
@@ -2167,22 +2163,22 @@ namespace Welvoro.CoolSim.Comms
                 ret.Size.Y.Value = 0;
                 switch (myParent.ExtrusionAxis)
                 {
-                    case AxisDirection.Front:
+                    case AxisDirection.NegativeZ:
                         ret.Size.X.Value = myParent.ExtrusionLength.Value;
                         ret.Size.Z.Value = 0.3048;   // 12 Inches
                         ret.Transform.Translation.Z.Value = 0 - (0.5 * ret.Size.Z.Value + 0.9144);   // 36 Inches
                         break;
-                    case AxisDirection.Back:
+                    case AxisDirection.Z:
                         ret.Size.X.Value = myParent.ExtrusionLength.Value;
                         ret.Size.Z.Value = 0.3048;   // 12 Inches
                         ret.Transform.Translation.Z.Value = 0.5 * ret.Size.Z.Value + 0.9144;   // 36 Inches
                         break;
-                    case AxisDirection.Left:
+                    case AxisDirection.X:
                         ret.Size.X.Value = 0.3048;   // 12 Inches
                         ret.Size.Z.Value = myParent.ExtrusionLength.Value;
                         ret.Transform.Translation.X.Value = 0.5 * ret.Size.X.Value + 0.9144;   // 36 Inches
                         break;
-                    case AxisDirection.Right:
+                    case AxisDirection.NegativeX:
                         ret.Size.X.Value = 0.3048;   // 12 Inches
                         ret.Size.Z.Value = myParent.ExtrusionLength.Value;
                         ret.Transform.Translation.X.Value = 0 - (0.5 * ret.Size.X.Value + 0.9144);   // 36 Inches
@@ -2203,22 +2199,22 @@ namespace Welvoro.CoolSim.Comms
                 ret.Size.Y.Value = 0;
                 switch (myParent.ExtrusionAxis)
                 {
-                    case AxisDirection.Front:
+                    case AxisDirection.NegativeZ:
                         ret.Size.X.Value = myParent.ExtrusionLength.Value;
                         ret.Size.Z.Value = 0.3048;   // 12 Inches
                         ret.Transform.Translation.Z.Value = 0 - (0.5 * ret.Size.Z.Value + 0.6096);   // 24 Inches
                         break;
-                    case AxisDirection.Back:
+                    case AxisDirection.Z:
                         ret.Size.X.Value = myParent.ExtrusionLength.Value;
                         ret.Size.Z.Value = 0.3048;   // 12 Inches
                         ret.Transform.Translation.Z.Value = 0.5 * ret.Size.Z.Value + 0.6096;   // 24 Inches
                         break;
-                    case AxisDirection.Left:
+                    case AxisDirection.X:
                         ret.Size.X.Value = 0.3048;   // 12 Inches
                         ret.Size.Z.Value = myParent.ExtrusionLength.Value;
                         ret.Transform.Translation.X.Value = 0.5 * ret.Size.X.Value + 0.6096;   // 24 Inches
                         break;
-                    case AxisDirection.Right:
+                    case AxisDirection.NegativeX:
                         ret.Size.X.Value = 0.3048;   // 12 Inches
                         ret.Size.Z.Value = myParent.ExtrusionLength.Value;
                         ret.Transform.Translation.X.Value = 0 - (0.5 * ret.Size.X.Value + 0.6096);   // 24 Inches
@@ -2233,7 +2229,7 @@ namespace Welvoro.CoolSim.Comms
                 flow.Size.Z.Value = 0;
                 switch (myParent.ExtrusionAxis)
                 {
-                    case AxisDirection.Front: 
+                    case AxisDirection.NegativeZ: 
                         // Size:
                         flow.Size.X.Value = myParent.ExtrusionLength.Value;
                         flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -2247,7 +2243,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Transform.Translation.Y.Value = 0.25465;
                         flow.Transform.Translation.Z.Value = -0.1905;        // 7.5 Inches
                         break;
-                    case AxisDirection.Back: 
+                    case AxisDirection.Z: 
                         // Size:
                         flow.Size.X.Value = myParent.ExtrusionLength.Value;
                         flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -2259,7 +2255,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Transform.Translation.Y.Value = 0.25465;
                         flow.Transform.Translation.Z.Value = 0.1905;        // 7.5 Inches
                         break;
-                    case AxisDirection.Left: 
+                    case AxisDirection.X: 
                         // Size:
                         flow.Size.X.Value = 0.42652; // 16.79 inches
                         flow.Size.Y.Value = myParent.ExtrusionLength.Value;
@@ -2271,7 +2267,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Transform.Translation.Y.Value = 0.25465;
                         flow.Transform.Translation.X.Value = 0.1905;        // 7.5 Inches
                         break;
-                    case AxisDirection.Right: 
+                    case AxisDirection.NegativeX: 
                         // Size:
                         flow.Size.X.Value = 0.42652; // 16.79 inches
                         flow.Size.Y.Value = myParent.ExtrusionLength.Value;
@@ -2294,7 +2290,7 @@ namespace Welvoro.CoolSim.Comms
                 flow.Size.Z.Value = 0;
                 switch (myParent.ExtrusionAxis)
                 {
-                    case AxisDirection.Front: 
+                    case AxisDirection.NegativeZ: 
                         // Size:
                         flow.Size.X.Value = myParent.ExtrusionLength.Value;
                         flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -2309,7 +2305,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Transform.Translation.Z.Value = -1.6383;      // 64.5 Inches
 
                         break;
-                    case AxisDirection.Back: 
+                    case AxisDirection.Z: 
                         // Size:
                         flow.Size.X.Value = myParent.ExtrusionLength.Value;
                         flow.Size.Y.Value = 0.42652; // 16.79 inches
@@ -2321,7 +2317,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Transform.Translation.Y.Value = 0.25465;
                         flow.Transform.Translation.Z.Value = 1.6383;
                         break;
-                    case AxisDirection.Left: 
+                    case AxisDirection.X: 
                         // Size:
                         flow.Size.X.Value = 0.42652; // 16.79 inches
                         flow.Size.Y.Value = myParent.ExtrusionLength.Value;
@@ -2333,7 +2329,7 @@ namespace Welvoro.CoolSim.Comms
                         flow.Transform.Translation.Y.Value = 0.25465;
                         flow.Transform.Translation.X.Value = 1.6383;
                         break;
-                    case AxisDirection.Right: 
+                    case AxisDirection.NegativeX: 
                         // Size:
                         flow.Size.X.Value = 0.42652; // 16.79 inches
                         flow.Size.Y.Value = myParent.ExtrusionLength.Value;

@@ -10,8 +10,6 @@ using Welvoro.Comm.Singletons;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.RSF.Lib;
-using Welvoro.Comm.RmlBase;
 
 namespace Welvoro.CoolSim.Comms
 {

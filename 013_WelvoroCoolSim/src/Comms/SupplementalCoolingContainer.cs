@@ -11,10 +11,7 @@ using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Comm.Xml;
-using Welvoro.Comm.Defaults;
 using Welvoro.Comm.Singletons;
-using Welvoro.RSF.Lib;
 
 
 
@@ -47,7 +44,7 @@ namespace Welvoro.CoolSim.Comms
         /// Starts at one; stored as an attribute through StateProperty.
         /// </summary>
         private int m_defaultSupCoolerCount = 1;
-        [StateProperty(FieldTypes.Attribute)]
+        [StateProperty(FieldTypes.Integer)]
         public virtual int DefaultSupCoolerCount
         {
             get

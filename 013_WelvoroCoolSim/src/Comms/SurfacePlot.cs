@@ -7,13 +7,10 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Xml;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Base;
 using Welvoro.Comm.Utils;
-using Welvoro.Graphics.Interfaces.Collections;
-using Welvoro.Comm.RmlBase;
 using System.Linq;
 
 namespace Welvoro.CoolSim.Comms

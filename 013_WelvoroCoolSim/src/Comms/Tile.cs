@@ -9,15 +9,11 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.RmlBase;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Xml;
 using Welvoro.CoolSim.Singletons;
-using Welvoro.Game.Geometry;
 using Welvoro.Graphics.Base;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.Graphics.Interfaces.Collections;
 using System; 
 namespace Welvoro.CoolSim.Comms
 {
@@ -88,7 +84,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         [Category("DocumentComm")]
         [Description("If true, this object can be individually selected.")]
-        [StateProperty(FieldTypes.Attribute | FieldTypes.Library)]
+        [StateProperty(FieldTypes.Boolean)]
         public override bool CanBeSelectedIndividually
         {
             get
@@ -220,7 +216,7 @@ namespace Welvoro.CoolSim.Comms
             // translation is not changed.
             go.Translation.Set(Transform.Translation.X.Value + visualOffset.First, Transform.Translation.Y.Value + visualOffset.Second, Transform.Translation.Z.Value + visualOffset.Third);
 
-            go.TextFaces = AlignFaces.PosY;
+            go.TextFaces = AlignFaces.Top;
 
             this.CreateObject(go);
         }
@@ -257,7 +253,7 @@ namespace Welvoro.CoolSim.Comms
                 CBTuple<DoubleTriple> roomBounds = room.GetRoomBounds(context);
                 // The tile is clipped to the room floor and snapped, and then Y is forced back to
                 // 0 in case the snap moved it.
-                this.clipObject(roomBounds, ClipType.FloorOnly, context);
+                this.clipObject(roomBounds, ClipType.ClipAnySide, context);
                 PerformSnap(context);
                   Transform.Translation.Y.Value = 0 ;
 

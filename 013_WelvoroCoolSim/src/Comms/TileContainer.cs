@@ -5,7 +5,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using System;
-using Welvoro.Comm.Xml;
 using Welvoro.Comm.Atoms; 
 
 namespace Welvoro.CoolSim.Comms
@@ -26,7 +25,7 @@ namespace Welvoro.CoolSim.Comms
 
 
 		private int m_defaultTileCount = 1;
-        [StateProperty(FieldTypes.Attribute)]
+        [StateProperty(FieldTypes.Integer)]
         public virtual int DefaultTileCount
         {
             get

@@ -7,8 +7,8 @@ using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Graphics.Geometry;
+using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.Comm.Singletons;
@@ -475,7 +475,7 @@ namespace Welvoro.CoolSim.Comms
                 // Clipping runs after alignment so the row is cut to the room at its final grid
                 // position; the second child refresh then recentres tiles on the clipped
                 // transform.
-                ClipObject(rbb, ClipType.ClipBoth, context);
+                ClipObject(rbb, ClipType.ClipAnySide, context);
 
                 RefreshChildLocations(context);
             }

@@ -13,7 +13,6 @@ using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Singletons;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Containers;
-using Welvoro.CoolSim.RSFLib;
 using Welvoro.RSFLib;
 using Welvoro.CoolSimRSFLib;
 
@@ -28,7 +27,7 @@ namespace Welvoro.CoolSim.Comms
   {
     bool m_isInlet = true;
 
-    [Category("VelocityIO"), Description("."), StateProperty(FieldTypes.FieldInfo)]
+    [Category("VelocityIO"), Description("."), StateProperty(FieldTypes.Boolean)]
     public bool IsInlet
     {
       get { return m_isInlet; }
@@ -43,14 +42,14 @@ namespace Welvoro.CoolSim.Comms
           get { return m_highlightVelocityIO; }
           set { m_highlightVelocityIO = value; }
       }
-    [Category("VelocityIO"), Description("."), StateProperty(FieldTypes.FieldInfo)]
+    [Category("VelocityIO"), Description("."), StateProperty(FieldTypes.Boolean)]
     public bool IsOnRoom
       {
           get { return m_isOnRoom; }
           set { m_isOnRoom = value; }
       }
 
-    [Category("VelocityIO"), Description("."), StateProperty(FieldTypes.FieldInfo)]
+    [Category("VelocityIO"), Description("."), StateProperty(FieldTypes.Boolean)]
     public bool IsNormalToSurface
     {
       get { return m_isNormalToSurface; }
@@ -139,7 +138,7 @@ namespace Welvoro.CoolSim.Comms
         get { return (BoolComm)this["Fill Supplies"]; }
     }
 
-    [Category("VelocityIO"), Description("The VelocityIO plane."), StateProperty(FieldTypes.Position)]
+    [Category("VelocityIO"), Description("The VelocityIO plane."), StateProperty(FieldTypes.Text)]
     public virtual VelocityIOPlane Plane
     {
       get { return m_velocityIOPlane; }
@@ -338,13 +337,13 @@ namespace Welvoro.CoolSim.Comms
                     case VelocityIOPlane.YZ:
                         // A flipped arrow points toward the centre: a position below the centre
                         // gives the positive axis.
-                        supflowarrow.Axis = (Transform.Translation.X.Value < centerPoint.X.Value) ? Axis.XPositive : Axis.XNegative;
+                        supflowarrow.Axis = (Transform.Translation.X.Value < centerPoint.X.Value) ? Axis.X : Axis.NEG_X;
                         break;
                     case VelocityIOPlane.XY:
-                        supflowarrow.Axis = (Transform.Translation.Z.Value < centerPoint.Z.Value) ? Axis.ZPositive : Axis.ZNegative;
+                        supflowarrow.Axis = (Transform.Translation.Z.Value < centerPoint.Z.Value) ? Axis.Z : Axis.NEG_Z;
                         break;
                     case VelocityIOPlane.XZ:
-                        supflowarrow.Axis = (Transform.Translation.Y.Value < centerPoint.Y.Value) ? Axis.YPositive : Axis.YNegative;
+                        supflowarrow.Axis = (Transform.Translation.Y.Value < centerPoint.Y.Value) ? Axis.Y : Axis.NEG_Y;
                         break;
                 }
             }
@@ -355,13 +354,13 @@ namespace Welvoro.CoolSim.Comms
                     case VelocityIOPlane.YZ:
                         // The unflipped case uses >=, so an opening exactly on the centre
                         // coordinate points along the positive axis.
-                        supflowarrow.Axis = (Transform.Translation.X.Value >= centerPoint.X.Value) ? Axis.XPositive : Axis.XNegative;
+                        supflowarrow.Axis = (Transform.Translation.X.Value >= centerPoint.X.Value) ? Axis.X : Axis.NEG_X;
                         break;
                     case VelocityIOPlane.XY:
-                        supflowarrow.Axis = (Transform.Translation.Z.Value >= centerPoint.Z.Value) ? Axis.ZPositive : Axis.ZNegative;
+                        supflowarrow.Axis = (Transform.Translation.Z.Value >= centerPoint.Z.Value) ? Axis.Z : Axis.NEG_Z;
                         break;
                     case VelocityIOPlane.XZ:
-                        supflowarrow.Axis = (Transform.Translation.Y.Value >= centerPoint.Y.Value) ? Axis.YPositive : Axis.YNegative;
+                        supflowarrow.Axis = (Transform.Translation.Y.Value >= centerPoint.Y.Value) ? Axis.Y : Axis.NEG_Y;
                         break;
                 }
             }
@@ -374,14 +373,14 @@ namespace Welvoro.CoolSim.Comms
                     switch (Plane)
                     {
                         case VelocityIOPlane.YZ:
-                            supflowarrow.Axis = Axis.XNegative;
+                            supflowarrow.Axis = Axis.NEG_X;
                             break;
                         case VelocityIOPlane.XY:
-                            supflowarrow.Axis = Axis.ZNegative;
+                            supflowarrow.Axis = Axis.NEG_Z;
                             break;
                         // Any plane other than YZ or XY, including XZ, falls to the Y axis.
                         default:
-                            supflowarrow.Axis = Axis.YNegative;
+                            supflowarrow.Axis = Axis.NEG_Y;
                             break;
                     }
                 }
@@ -390,13 +389,13 @@ namespace Welvoro.CoolSim.Comms
                     switch (Plane)
                     {
                         case VelocityIOPlane.YZ:
-                            supflowarrow.Axis = Axis.XPositive;
+                            supflowarrow.Axis = Axis.X;
                             break;
                         case VelocityIOPlane.XY:
-                            supflowarrow.Axis = Axis.ZPositive;
+                            supflowarrow.Axis = Axis.Z;
                             break;
                         default:
-                            supflowarrow.Axis = Axis.YPositive;
+                            supflowarrow.Axis = Axis.Y;
                             break;
                     }
                 }
@@ -431,7 +430,7 @@ namespace Welvoro.CoolSim.Comms
       double supflowarrowTailningRatio = 0.55;
 
       Transform.Name = this.Name;
-      Transform.TextFaces = AlignFaces.YNegative;
+      Transform.TextFaces = AlignFaces.Bottom;
       Transform.Color = new Color(this.Color.R.Value, this.Color.G.Value, this.Color.B.Value, this.Color.A.Value);
       // The box uses the element size and the position offset for display. The frame child below
       // is placed at the box origin.
@@ -448,7 +447,7 @@ namespace Welvoro.CoolSim.Comms
         basicFrame.Translation.Set(0, 0, 0);
         basicFrame.Margin = .025;
         basicFrame.Color.Set(1, .4, 0);
-        basicFrame.TextFaces = AlignFaces.YStemRotatedFour;
+        basicFrame.TextFaces = AlignFaces.Front | AlignFaces.Back | AlignFaces.Left | AlignFaces.Right;
         Transform.AddChild(basicFrame);
      }
 
@@ -528,27 +527,27 @@ namespace Welvoro.CoolSim.Comms
                     // with a room Z size of 3 m, Z = 1.0 gives ZNegative.
                     if ((Plane == VelocityIOPlane.XY) && (this.Transform.Translation.Z.Value < m_room.Size.Z.Value / 2))
                     {
-                        supflowarrow.Axis = Axis.ZNegative;
+                        supflowarrow.Axis = Axis.NEG_Z;
                     }
                     else if ((Plane == VelocityIOPlane.XY) && (this.Transform.Translation.Z.Value >= m_room.Size.Z.Value / 2))
                     {
-                        supflowarrow.Axis = Axis.ZPositive;
+                        supflowarrow.Axis = Axis.Z;
                     }
                     else if ((Plane == VelocityIOPlane.YZ) && (this.Transform.Translation.X.Value < m_room.Size.X.Value / 2))
                     {
-                        supflowarrow.Axis = Axis.XNegative;
+                        supflowarrow.Axis = Axis.NEG_X;
                     }
                     else if ((Plane == VelocityIOPlane.YZ) && (this.Transform.Translation.X.Value >= m_room.Size.X.Value / 2))
                     {
-                        supflowarrow.Axis = Axis.XPositive;
+                        supflowarrow.Axis = Axis.X;
                     }
                     else if ((Plane == VelocityIOPlane.XZ) && (this.Transform.Translation.Y.Value < m_room.Size.Y.Value / 2))
                     {
-                        supflowarrow.Axis = Axis.YNegative;
+                        supflowarrow.Axis = Axis.NEG_Y;
                     }
                     else
                     {
-                        supflowarrow.Axis = Axis.YPositive;
+                        supflowarrow.Axis = Axis.Y;
                     }
 
                 }
@@ -560,27 +559,27 @@ namespace Welvoro.CoolSim.Comms
                 supflowarrow.Color.Set(NormalColor.R.Value, NormalColor.G.Value, NormalColor.B.Value, NormalColor.A.Value);
                 if ((Plane == VelocityIOPlane.XY) && (this.Transform.Translation.Z.Value < m_room.Size.Z.Value / 2))
                 {
-                    supflowarrow.Axis = Axis.ZNegative;
+                    supflowarrow.Axis = Axis.NEG_Z;
                 }
                 else if ((Plane == VelocityIOPlane.XY) && (this.Transform.Translation.Z.Value >= m_room.Size.Z.Value / 2))
                 {
-                    supflowarrow.Axis = Axis.ZPositive;
+                    supflowarrow.Axis = Axis.Z;
                 }
                 else if ((Plane == VelocityIOPlane.YZ) && (this.Transform.Translation.X.Value < m_room.Size.X.Value / 2))
                 {
-                    supflowarrow.Axis = Axis.XNegative;
+                    supflowarrow.Axis = Axis.NEG_X;
                 }
                 else if ((Plane == VelocityIOPlane.YZ) && (this.Transform.Translation.X.Value >= m_room.Size.X.Value / 2))
                 {
-                    supflowarrow.Axis = Axis.XPositive;
+                    supflowarrow.Axis = Axis.X;
                 }
                 else if ((Plane == VelocityIOPlane.XZ) && (this.Transform.Translation.Y.Value >= m_room.Size.Y.Value / 2))
                 {
-                    supflowarrow.Axis = Axis.YPositive;
+                    supflowarrow.Axis = Axis.Y;
                 }
                 else
                 {
-                    supflowarrow.Axis = Axis.YNegative;
+                    supflowarrow.Axis = Axis.NEG_Y;
                 }
             }
             else
@@ -913,7 +912,7 @@ namespace Welvoro.CoolSim.Comms
       {
         CBTuple<DoubleTriple> cb = room.GetAllBounds(context);
         PerformSnap(context);
-        clipObject(cb, ClipType.ClipOutside, context);
+        clipObject(cb, ClipType.ClipAnySide, context);
       }
 
       base.repair(data, context);

@@ -1,16 +1,8 @@
 using System;
 using Welvoro.Comm;
-using Welvoro.Comm.ToolBox;
-using Welvoro.Comm.Rsf;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Graphics.Request;
-using Welvoro.Comm.Graphics.Load;
-using Welvoro.Comm.Graphics.ToolBox;
-using Welvoro.Comm.Graphics.Render;
-using Welvoro.Graphics.Interfaces.Actions;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.Graphics.Interfaces.Events;
 using Welvoro.RSFLib;
 
 namespace Welvoro.CoolSim.Comms

@@ -34,7 +34,7 @@ namespace Welvoro.CoolSim.DataComms
         /// <summary>
         /// Gets/sets whether CRAC failure analysis is used
         /// </summary>
-        [StatePropertyAttribute(FieldTypes.SolutionField)]
+        [StatePropertyAttribute(FieldTypes.Boolean)]
         public bool UseCracFailureAnalysis
         {
             get { return m_useCracFailureAnalysis; }

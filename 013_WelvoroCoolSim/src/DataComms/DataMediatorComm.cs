@@ -1,7 +1,6 @@
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Symbols;
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Utils;

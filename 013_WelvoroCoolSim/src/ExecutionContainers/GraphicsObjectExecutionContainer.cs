@@ -7,7 +7,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Panels.Lists;
 using Welvoro.Comm.Gui.ViewSpecs;
 
 namespace Welvoro.CoolSim.ExecutionContainers

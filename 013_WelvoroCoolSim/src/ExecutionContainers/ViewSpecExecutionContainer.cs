@@ -12,8 +12,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Panels;
-using Welvoro.Comm.Gui.Panels.Lists;
 using Welvoro.Comm.Gui.ViewSpecs;
 
 namespace Welvoro.CoolSim.ExecutionContainers
@@ -92,7 +90,7 @@ namespace Welvoro.CoolSim.ExecutionContainers
             if (currentTask is IActionGuiCommand)
             {
                 IActionGuiCommand viewCommand = (IActionGuiCommand)currentTask;
-                objContainer.Label = viewCommand.ParseField("FriendlyLabel", ParseTypes.Controller, args.Context);
+                objContainer.Label = viewCommand.ParseField("FriendlyLabel", ParseTypes.VariableReplaceOnly, args.Context);
                 viewCommand.ViewSpecPath = ((IViewSpec)viewSpecContainer).GUID;
                 // Action editors also record the parent view spec, so "ForObjectId" must have been
                 // supplied for them.

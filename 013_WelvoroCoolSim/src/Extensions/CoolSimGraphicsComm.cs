@@ -4,110 +4,35 @@ using System.Linq;
 using Welvoro.Comm;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
-using Welvoro.Comm.Selections;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Document;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Dataflow;
 using Welvoro.Comm.Base;
-using Welvoro.CoolSim.Comms.Factory;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Comms.Rules.Tasks;
 using Welvoro.CoolSim;
-using Welvoro.Comm.Containers.TreeContainers;
-using Welvoro.Comm.DocumentContainer.TreeDocumentContainer;
-using Welvoro.Comm.Operations;
-using Welvoro.Comm.Utils.Wrappings;
 
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Graphics.ImageSettings;
-using Welvoro.Comm.Graphics.Setup.Literatures;
 
-using Welvoro.Comm.Graphics.Geometry.Base;
 
-using Welvoro.Comm.Foundation.Atoms;
-using Welvoro.Comm.Foundation.CommFactory;
-using Welvoro.Comm.Foundation.Containers;
 
-using Welvoro.Comm.Gui.Setup;
 
-using Welvoro.Comm.Interface;
-using Welvoro.Comm.Graphics.Setup.Libraries;
 
-using Welvoro.Comm.Geom;
-using Welvoro.Comm.Geom.Setup.GeometryReferences;
 
-using Welvoro.Comm.Extensions.Graphics;
 
-using Welvoro.Comm.Atoms.Geometry;
-using Welvoro.Comm.Atoms.BaseList;
-using Welvoro.Comm.DocumentContainer;
 
 using Welvoro.Comm.AtomLists;
 
-using Welvoro.Comm.Gui.Components;
-using Welvoro.Comm.Rendering;
-using Welvoro.Comm.CommManagers;
-using Welvoro.Comm.Gui.Dialogs;
-using Welvoro.Comm.Interface.MenuBuild;
-using Welvoro.Comm.Licensing;
-using Welvoro.Comm.Utils.Wrappings.TreeUtils;
-using Welvoro.Comm.Database.DataManager;
-using Welvoro.Comm.Container_Dialogs;
-using Welvoro.Comm.Gui.Components.TreeComponent;
-using Welvoro.Comm.Foundation.Containers.Viewspec;
-using Welvoro.Comm.ParserReports.wget;
-using Welvoro.Comm.Database;
-using Welvoro.Comm.Foundation.Help;
-using Welvoro.Comm.Inheritance;
-using Welvoro.Comm.GeometryListeners;
-using Welvoro.Comm.Gui.CommandMenus;
 
-using Welvoro.Graphics.Cameras;
-using Welvoro.Graphics.Scenes;
-using Welvoro.Comm.Dictionaries;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.MenuSetup;
-using Welvoro.Comm.Foundation.Indexes;
-using Welvoro.Comm.Rules;
-using Welvoro.Comm.TableUtils.TableImport;
-using Welvoro.Comm.Foundation.Setup;
-using Welvoro.Comm.CorpComponents;
-using Welvoro.Comm.Signature;
-using Welvoro.Comm.Compiler;
-using Welvoro.Comm.Database.Services;
-using Welvoro.CoolSim.Comms.Rules.Tasks.ListValidation;
 
-using Welvoro.Comm.Cache;
-using Welvoro.Comm.Cache.Containers;
-using Welvoro.Comm.Cache.Indexes;
-using Welvoro.Comm.Commands.DataFlowQueryCommands;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Graphics.Tools;
-using Welvoro.Comm.Extensions.Export;
-using Welvoro.Comm.ActionGlobalizer;
-using Welvoro.Comm.ClipboardUtils;
-using Welvoro.Comm.GeometryTraverser;
-using Welvoro.Comm.BarGraph;
-using Welvoro.Comm.Extensions.Gui.Dialogs;
-using Welvoro.Comm.Help;
-using Welvoro.Comm.TableUtils;
-using Welvoro.Comm.MathUtils;
-using Welvoro.Comm.Parsers.Launch;
-using Welvoro.Comm.Caches;
-using Welvoro.Comm.Files;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.CD2.Commands;
-using Welvoro.Comm.UndoRedo;
-using Welvoro.Comm.ElementParser;
 using Welvoro.CoolSim.ExecutionContainers;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.CoolSim.Actions;
 using Welvoro.Comm.Commands;
 using Welvoro.Graphics;
-using Welvoro.Comm.Geom.Setup;
 
 
 namespace Welvoro.CoolSim.Extensions

@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Specs;
+using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 using Welvoro.CoolSim.Interfaces;
@@ -53,41 +54,52 @@ namespace Welvoro.CoolSim.Extensions
         /// The StatePropertyAttribute field type tells the state handling how to treat each value:
         /// TString for fonts and text, TColor for colours.
         /// </summary>
-        [StatePropertyAttribute(FieldTypes.TString), Category("DataAssessmentComm"), Description("")]
+        [StatePropertyAttribute(FieldTypes.Text), Category("DataAssessmentComm"), Description("")]
         public virtual String LabelFont
         {
             get { return m_labelFont; }
             set { m_labelFont = value; }
         }
-        [StatePropertyAttribute(FieldTypes.TString), Category("DataAssessmentComm"), Description("")]
+        [StatePropertyAttribute(FieldTypes.Text), Category("DataAssessmentComm"), Description("")]
         public virtual String LabelText
         {
             get { return m_labelText; }
             set { m_labelText = value; }
         }
-        [StatePropertyAttribute(FieldTypes.TColor), Category("DataAssessmentComm"), Description("")]
+        [StatePropertyAttribute(FieldTypes.String50), Category("DataAssessmentComm"), Description("")]
         public virtual Color LabelColor
         {
             get { return m_labelColor; }
             set { m_labelColor = value; }
         }
-        [StatePropertyAttribute(FieldTypes.TString), Category("DataAssessmentComm"), Description("")]
+        [StatePropertyAttribute(FieldTypes.Text), Category("DataAssessmentComm"), Description("")]
         public virtual String ValueFont
         {
             get { return m_valueFont; }
             set { m_valueFont = value; }
         }
-        [StatePropertyAttribute(FieldTypes.TString), Category("DataAssessmentComm"), Description("")]
+        [StatePropertyAttribute(FieldTypes.Text), Category("DataAssessmentComm"), Description("")]
         public virtual String ValueText
         {
             get { return m_valueText; }
             set { m_valueText = value; }
         }
-        [StatePropertyAttribute(FieldTypes.TColor), Category("DataAssessmentComm"), Description("")]
+        [StatePropertyAttribute(FieldTypes.String50), Category("DataAssessmentComm"), Description("")]
         public virtual Color ValueColor
         {
             get { return m_valueColor; }
             set { m_valueColor = value; }
+        }
+
+        /// <summary>
+        /// The assessment as a label and its value, side by side.
+        /// </summary>
+        public virtual IGuiSpec GetAssessmentView(ICommContext context)
+        {
+            PanelViewSpec view = new PanelViewSpec() { Name = Name };
+            view.Add(new LabelViewSpec() { Name = "Label", Label = LabelText });
+            view.Add(new LabelViewSpec() { Name = "Value", Label = ValueText });
+            return view;
         }
     }
 }

@@ -990,19 +990,19 @@ namespace Welvoro.CoolSim.Extensions
 
                 switch (duct.Axis)
                 {
-                    case Axis.NX:
+                    case Axis.NEG_X:
                     case Axis.X:
                         newPosition.X.Value = duct.OldTranslation.X.Value;
                         newPosition.Y.Value = relativePosition.X.Value + parentStart.Y.Value;
                         newPosition.Z.Value = relativePosition.Y.Value + parentStart.Z.Value;
                         break;
-                    case Axis.NY:
+                    case Axis.NEG_Y:
                     case Axis.Y:
                         newPosition.X.Value = relativePosition.X.Value + parentStart.X.Value;
                         newPosition.Y.Value = duct.OldTranslation.Y.Value;
                         newPosition.Z.Value = relativePosition.Y.Value + parentStart.Z.Value;
                         break;
-                    case Axis.NZ:
+                    case Axis.NEG_Z:
                     case Axis.Z:
                         newPosition.X.Value = relativePosition.X.Value + parentStart.X.Value;
                         newPosition.Y.Value = relativePosition.Y.Value + parentStart.Y.Value;
@@ -1052,9 +1052,9 @@ namespace Welvoro.CoolSim.Extensions
             // toward +axis. "Negative" moves the centre the other way, so the high end stays
             // fixed. For example, lengthening by 0.2 moves the centre +0.1 or −0.1. Any other
             // direction string leaves the centre unmoved while the size still changes.
-            if ((changeX && (duct.Axis == Axis.X || duct.Axis == Axis.NX)) ||
-                (changeY && (duct.Axis == Axis.Y || duct.Axis == Axis.NY)) ||
-                (changeZ && (duct.Axis == Axis.Z || duct.Axis == Axis.NZ)))
+            if ((changeX && (duct.Axis == Axis.X || duct.Axis == Axis.NEG_X)) ||
+                (changeY && (duct.Axis == Axis.Y || duct.Axis == Axis.NEG_Y)) ||
+                (changeZ && (duct.Axis == Axis.Z || duct.Axis == Axis.NEG_Z)))
             {
                 if (lengthDirection == "Positive")
                 {
@@ -1293,7 +1293,7 @@ namespace Welvoro.CoolSim.Extensions
             switch (lengthDirection)
             {
                 case "Positive":
-                    if ((duct.Axis == Axis.NX || duct.Axis == Axis.NY || duct.Axis == Axis.NZ))
+                    if ((duct.Axis == Axis.NEG_X || duct.Axis == Axis.NEG_Y || duct.Axis == Axis.NEG_Z))
                     {
                         toggleSubDuctAxis(duct);
                     }
@@ -1328,25 +1328,25 @@ namespace Welvoro.CoolSim.Extensions
             {
                 case Axis.X:
                     duct.Transform.Translation.X.Value -= duct.Size.X.Value;
-                    duct.Axis = Axis.NX;
+                    duct.Axis = Axis.NEG_X;
                     break;
                 case Axis.Y:
                     duct.Transform.Translation.Y.Value -= duct.Size.Y.Value;
-                    duct.Axis = Axis.NY;
+                    duct.Axis = Axis.NEG_Y;
                     break;
                 case Axis.Z:
                     duct.Transform.Translation.Z.Value -= duct.Size.Z.Value;
-                    duct.Axis = Axis.NZ;
+                    duct.Axis = Axis.NEG_Z;
                     break;
-                case Axis.NX:
+                case Axis.NEG_X:
                     duct.Transform.Translation.X.Value += duct.Size.X.Value;
                     duct.Axis = Axis.X;
                     break;
-                case Axis.NY:
+                case Axis.NEG_Y:
                     duct.Transform.Translation.Y.Value += duct.Size.Y.Value;
                     duct.Axis = Axis.Y;
                     break;
-                case Axis.NZ:
+                case Axis.NEG_Z:
                     duct.Transform.Translation.Z.Value += duct.Size.Z.Value;
                     duct.Axis = Axis.Z;
                     break;
@@ -2140,13 +2140,13 @@ namespace Welvoro.CoolSim.Extensions
                         case Axis.Z:
                             position.Z.Value = position.Z.Value - geometry.Size.Z.Value * 0.5;
                             break;
-                        case Axis.NX:
+                        case Axis.NEG_X:
                             position.X.Value = position.X.Value + geometry.Size.X.Value * 0.5;
                             break;
-                        case Axis.NY:
+                        case Axis.NEG_Y:
                             position.Y.Value = position.Y.Value + geometry.Size.Y.Value * 0.5;
                             break;
-                        case Axis.NZ:
+                        case Axis.NEG_Z:
                             position.Z.Value = position.Z.Value + geometry.Size.Z.Value * 0.5;
                             break;
                         default:
@@ -2185,13 +2185,13 @@ namespace Welvoro.CoolSim.Extensions
                         case Axis.Z:
                             position.Z.Value = position.Z.Value - geometry.Size.X.Value * 0.5;
                             break;
-                        case Axis.NX:
+                        case Axis.NEG_X:
                             position.X.Value = position.X.Value + geometry.Size.X.Value * 0.5;
                             break;
-                        case Axis.NY:
+                        case Axis.NEG_Y:
                             position.Y.Value = position.Y.Value + geometry.Size.Y.Value * 0.5;
                             break;
-                        case Axis.NZ:
+                        case Axis.NEG_Z:
                             position.Z.Value = position.Z.Value + geometry.Size.X.Value * 0.5;
                             break;
                         default:
@@ -2394,7 +2394,7 @@ namespace Welvoro.CoolSim.Extensions
             {
                 case "X-Min":
                     ductTranslation.X.Value = parentDuct.Transform.Translation.X.Value - parentDuct.Size.X.Value * 0.5 - ductSize.X.Value * 0.5;
-                    ductAxis = Axis.NX;
+                    ductAxis = Axis.NEG_X;
                     break;
                 case "X-Max":
                     ductTranslation.X.Value = parentDuct.Transform.Translation.X.Value + parentDuct.Size.X.Value * 0.5 + ductSize.X.Value * 0.5;
@@ -2402,7 +2402,7 @@ namespace Welvoro.CoolSim.Extensions
                     break;
                 case "Y-Min":
                     ductTranslation.Y.Value = parentDuct.Transform.Translation.Y.Value - parentDuct.Size.Y.Value * 0.5 - ductSize.Y.Value * 0.5;
-                    ductAxis = Axis.NY;
+                    ductAxis = Axis.NEG_Y;
                     break;
                 case "Y-Max":
                     ductTranslation.Y.Value = parentDuct.Transform.Translation.Y.Value + parentDuct.Size.Y.Value * 0.5 + ductSize.Y.Value * 0.5;
@@ -2410,7 +2410,7 @@ namespace Welvoro.CoolSim.Extensions
                     break;
                 case "Z-Min":
                     ductTranslation.Z.Value = parentDuct.Transform.Translation.Z.Value - parentDuct.Size.Z.Value * 0.5 - ductSize.Z.Value * 0.5;
-                    ductAxis = Axis.NZ;
+                    ductAxis = Axis.NEG_Z;
                     break;
                 case "Z-Max":
                     ductTranslation.Z.Value = parentDuct.Transform.Translation.Z.Value + parentDuct.Size.Z.Value * 0.5 + ductSize.Z.Value * 0.5;

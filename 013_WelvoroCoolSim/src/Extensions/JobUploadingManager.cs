@@ -292,8 +292,8 @@ namespace Welvoro.CoolSim.Extensions
             }
             else
             {
-                IStandardFormView form = GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", StandardFormType.OK, StandardFormSizeType.Autosize, StandardFormPositionType.Center, "");
-                form.FormButtonType = StandardFormButtonType.OK;
+                IStandardFormView form = GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Manual, StandardFormPositionType.ApplicationCentered, "");
+                form.FormButtonType = StandardFormButtonType.OKOnly;
                 ((ApplicationViewSpec)m_context.CurrentApplication.AppSpec).OpenDialog(form, m_context);
             }
         }

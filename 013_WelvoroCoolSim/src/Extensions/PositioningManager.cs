@@ -204,16 +204,16 @@ namespace Welvoro.CoolSim.Extensions
             switch (this.m_alignFace)
             {
                 // An AlignFaces value not listed here leaves the object unmoved.
-                case AlignFaces.AlongXAxis:
-                case AlignFaces.FrontFace:
+                case AlignFaces.Back:
+                case AlignFaces.Front:
                     objectToAlign.Transform.Translation.X.Value += alignExtent;
                     break;
-                case AlignFaces.AlongYAxis:
-                case AlignFaces.TopFace:
+                case AlignFaces.Bottom:
+                case AlignFaces.Top:
                     objectToAlign.Transform.Translation.Y.Value += alignExtent;
                     break;
-                case AlignFaces.AlongZAxis:
-                case AlignFaces.RightFace:
+                case AlignFaces.Left:
+                case AlignFaces.Right:
                     objectToAlign.Transform.Translation.Z.Value += alignExtent;
                     break;
             }
@@ -230,27 +230,27 @@ namespace Welvoro.CoolSim.Extensions
             double alignExtent = 0d;
             switch (this.m_alignFace)
             {
-                // The Along*Axis cases line up maximum faces. For example, a master max X of 10
+                // The Back, Bottom and Left cases line up maximum faces. For example, a master max X of 10
                 // and an object max X of 7 give +3, so the object's max face lands on 10.
-                case AlignFaces.AlongXAxis:
+                case AlignFaces.Back:
                     alignExtent = (m_masterBound.MaxCorner.X.Value - bounds.Second.X);
                     break;
-                case AlignFaces.AlongYAxis:
+                case AlignFaces.Bottom:
                     alignExtent = (m_masterBound.MaxCorner.Y.Value - bounds.Second.Y);
                     break;
-                case AlignFaces.AlongZAxis:
+                case AlignFaces.Left:
                     alignExtent = (m_masterBound.MaxCorner.Z.Value - bounds.Second.Z);
                     break;
 
                 // The face cases line up minimum faces. For example, a master min X of 2 and an
                 // object min X of 5 give -3.
-                case AlignFaces.FrontFace:
+                case AlignFaces.Front:
                     alignExtent = (m_masterBound.MinCorner.X.Value - bounds.First.X);
                     break;
-                case AlignFaces.TopFace:
+                case AlignFaces.Top:
                     alignExtent = (m_masterBound.MinCorner.Y.Value - bounds.First.Y);
                     break;
-                case AlignFaces.RightFace:
+                case AlignFaces.Right:
                     alignExtent = (m_masterBound.MinCorner.Z.Value - bounds.First.Z);
                     break;
             }

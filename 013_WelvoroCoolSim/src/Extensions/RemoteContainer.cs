@@ -4,7 +4,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Comms;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;

@@ -24,7 +24,7 @@ namespace Welvoro.CoolSim.Extensions
         /// started or stopped still persists cleanly.
         /// </summary>
         string m_startDate = string.Empty;
-        [StateProperty(FieldTypes.DateTimeString)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string StartDate
         {
             get { return m_startDate; }
@@ -32,7 +32,7 @@ namespace Welvoro.CoolSim.Extensions
         }
 
         string m_stoppedDate = string.Empty;
-        [StateProperty(FieldTypes.DateTimeString)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string StoppedDate
         {
             get { return m_stoppedDate; }
@@ -51,7 +51,7 @@ namespace Welvoro.CoolSim.Extensions
         /// A job id of -1 marks a session not yet known to the remote facility.
         /// </summary>
         int m_jobId = -1;
-        [StateProperty(FieldTypes.Int)]
+        [StateProperty(FieldTypes.Integer)]
         public virtual int JobId
         {
             get { return m_jobId; }
@@ -62,8 +62,8 @@ namespace Welvoro.CoolSim.Extensions
         /// Status starts as Unknown until the facility reports otherwise; the setter stores the
         /// value without raising any change notice.
         /// </summary>
-        RemoteStatus m_sessionStatus = RemoteStatus.Unknown;
-        [StateProperty(FieldTypes.Enum)]
+        RemoteStatus m_sessionStatus = RemoteStatus.NotStarted;
+        [StateProperty(FieldTypes.String50)]
         public virtual RemoteStatus SessionStatus
         {
             get { return m_sessionStatus; }

@@ -25,7 +25,7 @@ namespace Welvoro.CoolSim.Extensions
         /// nested loop in addContainer, so it only serves as a container root.
         /// </summary>
         bool m_isContainerViewSpec = false;
-        [StateProperty(FieldTypes.Bool)]
+        [StateProperty(FieldTypes.Boolean)]
         public virtual bool IsContainerViewSpec
         {
             get { return m_isContainerViewSpec; }

@@ -17,8 +17,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Forms;
-using Welvoro.Comm.GuiLink;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Utils;
@@ -58,7 +56,7 @@ namespace Welvoro.CoolSim.Forms
         /// <summary>
         /// a dir for getting results if not downloaded.
         /// </summary>
-        [StateProperty(FieldTypes.Protect)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ReportComm"), Description("The report directory.")]
         public virtual string ReportDir
         {
@@ -66,7 +64,7 @@ namespace Welvoro.CoolSim.Forms
             get { return m_reportDir; }
         }
 
-        [StateProperty(FieldTypes.Protect)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ReportComm"), Description("The report name.")]
         public String ReportName
         {
@@ -74,7 +72,7 @@ namespace Welvoro.CoolSim.Forms
             set { m_reportName = value; }
         }
 
-        [StateProperty(FieldTypes.Protect)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ReportComm"), Description("The main report html file.")]
         public virtual string MainReportFileName
         {
@@ -82,7 +80,7 @@ namespace Welvoro.CoolSim.Forms
             get { return m_reportMainFileName; }
         }
 
-        [StateProperty(FieldTypes.Protect)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ReportComm"), Description("The job ID.")]
         public virtual string JobID
         {

@@ -1,8 +1,6 @@
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Forms;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.Models;

@@ -1,9 +1,7 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Forms;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.Models;

@@ -6,16 +6,14 @@ using Welvoro.CoolSim.Forms.Models;
 using System.Windows.Forms;
 using System.Data;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Session;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.UnitAndQuantity;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm.Context;
 using Welvoro.Graphics;
-using Welvoro.Comm.Actions;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.Comm.Extensions;
 
 namespace Welvoro.CoolSim.Forms
 {
@@ -130,7 +128,7 @@ namespace Welvoro.CoolSim.Forms
             }
             catch (Exception e)
             {
-                CoolSimApplication.Messages.AddException(e, Context);
+                ((MessageLibrary)CoolSimApplication["Messages"]).AddException(e, Context);
             }
         }
         #endregion

@@ -62,6 +62,7 @@ namespace Welvoro.CoolSim.Forms
             this.elementHost1.Size = new System.Drawing.Size(1093, 670);
             this.elementHost1.TabIndex = 0;
             this.elementHost1.Text = "elementHost1";
+            this.elementHost1.Child = this.energyCanvas;
             // 
             // _2DCanvas
             // 

@@ -10,18 +10,12 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Tables;
-using Welvoro.FileIO;
-using Welvoro.File;
 using Welvoro.Comm.AtomLists;
 using WInform = System.Windows.Forms.Form;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.RSFLib.Geometry;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
-using Welvoro.Comm.Format;
-using LOC = Welvoro.Comm.LocalizedText.CoolSimText;
 
 
 namespace Welvoro.CoolSim.Legacy {

@@ -268,7 +268,7 @@ namespace Welvoro.CoolSim.Legacy
                     // Only newly created containers are added to the parent. A container found by
                     // name in the document is already in the tree, so adding it again is not done.
                     if (infoPacket.ParentPacket != null && infoPacket.ParentPacket.ParentComm != null)
-                        ((CommBase)infoPacket.ParentPacket.ParentComm).Add((ICommBase)(CommBase)infoPacket.ParentComm);
+                        ((IContainerComm)infoPacket.ParentPacket.ParentComm).Add((ICommBase)(CommBase)infoPacket.ParentComm);
                 }
 
                 m_parseStatus.Push(infoPacket);
@@ -314,7 +314,7 @@ namespace Welvoro.CoolSim.Legacy
             infoPacket.ParentComm = new SimpleContainerComm();
             ((ICommBase)infoPacket.ParentComm).Name = name;
             ((ICommBase)infoPacket.ParentComm).Description = "Inserted";
-            ((CommBase)infoPacket.ParentPacket.ParentComm).Add((ICommBase)(CommBase)infoPacket.ParentComm);
+            ((IContainerComm)infoPacket.ParentPacket.ParentComm).Add((ICommBase)(CommBase)infoPacket.ParentComm);
             m_parseStatus.Push(infoPacket);
 
             return m_parseStatus.Count;
@@ -330,7 +330,7 @@ namespace Welvoro.CoolSim.Legacy
             packet.Status = LocalAction.InsideArray;
             packet.ParentComm = new SimpleContainerComm();
             packet.ParentPacket = m_parseStatus.Peek();
-            ((CommBase)packet.ParentPacket.ParentComm).Add(name, (ICommBase)(CommBase)packet.ParentComm);
+            ((IContainerComm)packet.ParentPacket.ParentComm).Add(name, (ICommBase)(CommBase)packet.ParentComm);
             packet.Count = numItems;
             packet.Pos = pos;
             m_parseStatus.Push(packet);

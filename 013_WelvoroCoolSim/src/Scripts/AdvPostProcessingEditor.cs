@@ -206,7 +206,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 Name = "General",
                 Label = "General",
-                ScrollType = ScrollTypes.AsNeeded
+                ScrollType = ScrollTypes.Both
             };
 
             target.Add(groupGeneral);
@@ -215,7 +215,7 @@ namespace Welvoro.CoolSim.Scripts
             var vThermalPropertiesLayout = new VerticalLayoutViewSpec
             {
                 Name = "ThermalPropertiesLayout",
-                Dock = AlignmentTypes.Fill
+                Dock = AlignmentTypes.DockFill
             };
 
             groupGeneral.Add(vThermalPropertiesLayout);
@@ -279,7 +279,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 Name = "Temperature Contour",
                 Label = "Temperature",
-                ScrollType = ScrollTypes.AsNeeded
+                ScrollType = ScrollTypes.Both
             };
 
             target.Add(groupTemp);
@@ -310,7 +310,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 Name = "Pressure Contour",
                 Label = "Pressure",
-                ScrollType = ScrollTypes.AsNeeded
+                ScrollType = ScrollTypes.Both
             };
 
             target.Add(groupPressure);
@@ -341,7 +341,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 Name = "Air Velocity Contour",
                 Label = "Air velocity",
-                ScrollType = ScrollTypes.AsNeeded
+                ScrollType = ScrollTypes.Both
             };
 
             target.Add(groupVelocity);
@@ -382,7 +382,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 Name = "Contour Plots and Pathlines",
                 Label = "Color scales",
-                ScrollType = ScrollTypes.AsNeeded
+                ScrollType = ScrollTypes.Both
             };
 
             target.Add(group);

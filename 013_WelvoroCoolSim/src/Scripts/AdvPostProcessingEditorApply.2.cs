@@ -3,8 +3,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Graphics.Common;
-using Welvoro.Comm.Graphics.PostProcessing;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.RSFLib;

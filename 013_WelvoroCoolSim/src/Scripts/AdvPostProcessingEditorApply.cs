@@ -1,14 +1,9 @@
 using System.Windows.Forms;
 
 using Welvoro;
-using Welvoro.RSF;
-using Welvoro.RSF.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Gui.Base;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Repo;
-using Welvoro.Comm.Repo.Base;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.Comm.Graphics;

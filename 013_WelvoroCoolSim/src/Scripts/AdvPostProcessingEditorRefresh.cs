@@ -39,5 +39,61 @@ namespace Welvoro.CoolSim.Scripts
             // True only when all three checks passed.
             return !result;
         }
+
+        /// <summary>
+        /// Shows the front copy's slices in the editor: each contour count and, per slice, its
+        /// axis, position and visibility; the scale limits are editable only without auto scale,
+        /// and the slice tabs only with advanced post-processing on.
+        /// </summary>
+        public override void DoWork(ICommContext context)
+        {
+            dynamic target = context.GetObject("Target");
+            IGuiSetupAid guiSetupAid = target.GetGuiAid();
+            dynamic frontCopy = guiSetupAid.GetFrontCopy(context);
+            if (!CommFactory.IsOfType(frontCopy.GetType(), "AdvPostProcessingComm"))
+                return;
+
+            refreshSlices(guiSetupAid, frontCopy, "Temprature", "NumberOfTempContour", "tempNumberOfTempContour", "T", context);
+            refreshSlices(guiSetupAid, frontCopy, "Pressure", "NumberOfPressureContour", "tempNumberOfPressureContour", "P", context);
+            refreshSlices(guiSetupAid, frontCopy, "Velocity", "NumberOfAirVelocityContour", "tempNumberOfAirVelocityContour", "V", context);
+
+            bool advanced = Py.Truth(frontCopy.UseAdvancePostProcessing.Value);
+            EditorAid.Enable(guiSetupAid, "MinTemperature", !Py.Truth(frontCopy.TemperatureAutoScale.Value), context);
+            EditorAid.Enable(guiSetupAid, "MaxTemperature", !Py.Truth(frontCopy.TemperatureAutoScale.Value), context);
+            EditorAid.Enable(guiSetupAid, "MinPressure", !Py.Truth(frontCopy.PressureAutoScale.Value), context);
+            EditorAid.Enable(guiSetupAid, "MaxPressure", !Py.Truth(frontCopy.PressureAutoScale.Value), context);
+            EditorAid.Enable(guiSetupAid, "MinVelocity", !Py.Truth(frontCopy.AirVelocityAutoScale.Value), context);
+            EditorAid.Enable(guiSetupAid, "MaxVelocity", !Py.Truth(frontCopy.AirVelocityAutoScale.Value), context);
+            EditorAid.Enable(guiSetupAid, "CloudON", advanced, context);
+            EditorAid.Enable(guiSetupAid, "AnimationON", advanced, context);
+
+            foreach (string name in new[] { "Temperature Contour", "Pressure Contour", "Air Velocity Contour" })
+            {
+                dynamic group = guiSetupAid.GetContainerViewSpec(name, context);
+                if (group == null)
+                    continue;
+                // The velocity tab also needs its own switch.
+                group.Visible = advanced && (name != "Air Velocity Contour" || Py.Truth(frontCopy.VelocityContourON.Value));
+                group.RefreshValues(context, true);
+            }
+        }
+
+        private static void refreshSlices(IGuiSetupAid guiSetupAid, dynamic frontCopy, string dataType, string countName, string tempCountName, string suffix, ICommContext context)
+        {
+            if (!guiSetupAid.HasTemp(tempCountName, context))
+                return;
+            int count = (int)frontCopy[countName].Value;
+            EditorAid.Temp(guiSetupAid, tempCountName, context).Value = count;
+            for (int i = 0; i < count; i++)
+            {
+                dynamic data = frontCopy.GetContourData(dataType, i, context);
+                if (data == null || !guiSetupAid.HasTemp("Axis" + suffix + "_" + i.ToString(), context))
+                    continue;
+                EditorAid.Temp(guiSetupAid, "Axis" + suffix + "_" + i.ToString(), context).Value = data.Axis.Value;
+                EditorAid.Temp(guiSetupAid, "Value" + suffix + "_" + i.ToString(), context).Value = data.SliceValue.Value;
+                EditorAid.Temp(guiSetupAid, "visible" + suffix + "_" + i.ToString(), context).Value = data.Visible.Value;
+            }
+        }
+
     }
 }

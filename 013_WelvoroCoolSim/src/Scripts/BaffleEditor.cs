@@ -39,7 +39,7 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         public override void DoWork(ICommContext context)
         {
-            var targetDyn = context.GetObject("Target");    
+            dynamic targetDyn = context.GetObject("Target");    
             IGuiSetupAid guiAid = targetDyn.GetGuiAid();
             var editable = guiAid.GetFrontCopy(context);
 
@@ -91,11 +91,11 @@ namespace Welvoro.CoolSim.Scripts
             
             // The Geometry tab is added to the target before its contents are built, which makes
             // it the first tab.
-            var grp1ViewSpec = new EditorGroupViewSpec() { Name = "Geometry", Label = "Geometry", ScrollType = ScrollTypes.Automatic };
+            var grp1ViewSpec = new EditorGroupViewSpec() { Name = "Geometry", Label = "Geometry", ScrollType = ScrollTypes.Both };
             targetDyn.Add(grp1ViewSpec);
             guiAid.UpdateContainerViewSpec(grp1ViewSpec, context);
 
-            var masterviewspec = new VerticalLayoutViewSpec() { Name = "GeneralVertLayout", Dock = AlignmentTypes.Top, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 5 };
+            var masterviewspec = new VerticalLayoutViewSpec() { Name = "GeneralVertLayout", Dock = AlignmentTypes.DockTop, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 5 };
             grp1ViewSpec.Add(masterviewspec);
             var g1 = new LineGroupViewSpec() { Name = "Group1", Label = "", ShowBorder = false };
     
@@ -175,7 +175,7 @@ namespace Welvoro.CoolSim.Scripts
             // The "Rotate 90" button is built and bound but hidden, so the control exists in the
             // layout without being offered to the user.
             button1.Visible = false;
-            var advanced0 = new EditorGroupViewSpec() { Name = "Air Flow", Label = "Air Flow", ScrollType = ScrollTypes.Automatic };
+            var advanced0 = new EditorGroupViewSpec() { Name = "Air Flow", Label = "Air Flow", ScrollType = ScrollTypes.Both };
             targetDyn.Add(advanced0);
             guiAid.UpdateContainerViewSpec(advanced0, context);
             var advVertLayout0 = new VerticalLayoutViewSpec() { Name = "GeometryVertLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding=20};
@@ -191,7 +191,7 @@ namespace Welvoro.CoolSim.Scripts
             masterviewspec.Add(grp);
             guiAid.GetViewSpecForPath("Color", grp, true, context);
             bool isBetaMode = ((IPreferencesComm)context.CurrentApplication["Preferences"]).GetPreferenceAsBool("Advanced/Beta", "Beta Mode", context);
-            var advanced = new EditorGroupViewSpec() { Name = "Advanced", Label = "Advanced", ScrollType = ScrollTypes.Automatic };
+            var advanced = new EditorGroupViewSpec() { Name = "Advanced", Label = "Advanced", ScrollType = ScrollTypes.Both };
             // The Advanced tab is attached to the target only in beta mode, but the tab and its
             // snap controls are still built every time; outside beta mode they are simply never
             // shown.
@@ -200,7 +200,7 @@ namespace Welvoro.CoolSim.Scripts
                 targetDyn.Add(advanced);
             }
             guiAid.UpdateContainerViewSpec(advanced, context);
-            var advVertLayout = new VerticalLayoutViewSpec() { Name = "AdvancedVertLayout", Dock = AlignmentTypes.Top };
+            var advVertLayout = new VerticalLayoutViewSpec() { Name = "AdvancedVertLayout", Dock = AlignmentTypes.DockTop };
             advanced.Add(advVertLayout);
             guiAid.UpdateContainerViewSpec(advVertLayout, context);
             EditorSnap.Build(guiAid, advVertLayout,units, context);

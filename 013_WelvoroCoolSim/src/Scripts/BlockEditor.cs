@@ -9,7 +9,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.DataBinder;
 using Welvoro.Graphics.Interfaces;
 
 namespace Welvoro.CoolSim.Scripts
@@ -173,7 +172,7 @@ namespace Welvoro.CoolSim.Scripts
              TopPadding = 5,
              LeftPadding = 5,
              RightPadding = 5,
-             Dock = AlignmentTypes.Fill
+             Dock = AlignmentTypes.DockFill
             };
             EditorGroupViewSpec.Add(VertLayout);
             target1.UpdateContainerViewSpec(VertLayout, context);
@@ -219,13 +218,13 @@ namespace Welvoro.CoolSim.Scripts
             RadioButtonDirection.Add(RadioButtonDirectionHLayout);
             // The two 40% spacers at the edges squeeze the radio buttons toward the centre, and
             // the 100/50/50 relative sizes then share whatever width is left.
-            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer1", ColumnType = ColumnSizeType.Percentage, ColumnSize = 40});
-            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "VertCol", ColumnType = ColumnSizeType.Relative, ColumnSize = 100 });
-            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "HorizCol1", ColumnType = ColumnSizeType.Relative, ColumnSize = 50 });
-            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "HorizCol2", ColumnType = ColumnSizeType.Relative, ColumnSize = 50 });
-            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer2", ColumnType = ColumnSizeType.Percentage, ColumnSize = 40 });
-            RadioButtonDirectionHLayout.Add(new RowViewSpec() { Name = "Row1", RowType = RowSizeType.Relative, RowSize = 30 });
-            RadioButtonDirectionHLayout.Add(new RowViewSpec() { Name = "Row2", RowType = RowSizeType.Relative, RowSize = 30 });
+            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer1", ColumnType = ColumnSizeType.Percent, ColumnSize = 40});
+            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "VertCol", ColumnType = ColumnSizeType.Percent, ColumnSize = 100 });
+            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "HorizCol1", ColumnType = ColumnSizeType.Percent, ColumnSize = 50 });
+            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "HorizCol2", ColumnType = ColumnSizeType.Percent, ColumnSize = 50 });
+            RadioButtonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer2", ColumnType = ColumnSizeType.Percent, ColumnSize = 40 });
+            RadioButtonDirectionHLayout.Add(new RowViewSpec() { Name = "Row1", RowType = RowSizeType.Percent, RowSize = 30 });
+            RadioButtonDirectionHLayout.Add(new RowViewSpec() { Name = "Row2", RowType = RowSizeType.Percent, RowSize = 30 });
             RadioButtonViewSpec VerticalRadioButton = new RadioButtonViewSpec { Name = "Vertical" };
             RadioButtonDirectionHLayout.Add(VerticalRadioButton);
             target1.UpdateViewSpecForPath("Vertical", VerticalRadioButton, context);
@@ -282,13 +281,13 @@ namespace Welvoro.CoolSim.Scripts
             };
             PolygonDisplayLineGroup.Add(PolygonDirectionHLayout);
             // Five columns at 20% each add up to 100%, giving the polygon row an even split.
-            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer1", ColumnType = ColumnSizeType.Percentage, ColumnSize = 20 });
-            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Poly1", ColumnType = ColumnSizeType.Percentage, ColumnSize = 20 });
-            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Poly2", ColumnType = ColumnSizeType.Percentage, ColumnSize = 20 });
-            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer2", ColumnType = ColumnSizeType.Percentage, ColumnSize = 20 });
-            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer3", ColumnType = ColumnSizeType.Percentage, ColumnSize = 20 });
-            PolygonDirectionHLayout.Add(new RowViewSpec() { Name = "Row1", RowType = RowSizeType.Relative, RowSize = 30 });
-            PolygonDirectionHLayout.Add(new RowViewSpec() { Name = "Row2", RowType = RowSizeType.Relative, RowSize = 30 });
+            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer1", ColumnType = ColumnSizeType.Percent, ColumnSize = 20 });
+            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Poly1", ColumnType = ColumnSizeType.Percent, ColumnSize = 20 });
+            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Poly2", ColumnType = ColumnSizeType.Percent, ColumnSize = 20 });
+            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer2", ColumnType = ColumnSizeType.Percent, ColumnSize = 20 });
+            PolygonDirectionHLayout.Add(new ColumnViewSpec() { Name = "Spacer3", ColumnType = ColumnSizeType.Percent, ColumnSize = 20 });
+            PolygonDirectionHLayout.Add(new RowViewSpec() { Name = "Row1", RowType = RowSizeType.Percent, RowSize = 30 });
+            PolygonDirectionHLayout.Add(new RowViewSpec() { Name = "Row2", RowType = RowSizeType.Percent, RowSize = 30 });
 
             //Regular Radio Button
             RadioButtonViewSpec RegularRadioButton = new RadioButtonViewSpec { Name = "Regular", Dock = AlignmentTypes.None };
@@ -424,7 +423,7 @@ namespace Welvoro.CoolSim.Scripts
                 Name = "AdvancedVertLayout",
                 Width = -1,
                 Height = -1,
-                Dock = AlignmentTypes.Fill,
+                Dock = AlignmentTypes.DockFill,
             };
             liveEditorViewSpec.Add(VertLayoutAdvanced);
             VertLayoutAdvanced.LeftPadding = VertLayoutAdvanced.RightPadding = VertLayoutAdvanced.TopPadding = VertLayoutAdvanced.BottomPadding = 5;

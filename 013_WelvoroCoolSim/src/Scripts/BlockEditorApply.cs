@@ -1,15 +1,9 @@
 #region
 
 using Welvoro.Comm;
-using Welvoro.Comm.Adapters;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Constructs;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Enums;
-using Welvoro.Comm.FileSystem;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.ScriptAPI;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Interfaces;
 using Microsoft.CSharp.RuntimeBinder;

@@ -1,16 +1,7 @@
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Data;
-using Welvoro.Comm.Db;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Widgets;
-using Welvoro.Comm.Gui.Widgets.Panels;
-using Welvoro.Comm.Model;
-using Welvoro.Comm.Object;
-using Welvoro.Comm.Security;
-using Welvoro.Comm.Service;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts {

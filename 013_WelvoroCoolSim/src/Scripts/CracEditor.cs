@@ -257,14 +257,14 @@ namespace Welvoro.CoolSim.Scripts
             EditorGroupViewSpec generalGroup = new EditorGroupViewSpec();
             generalGroup.Name = "General";
             generalGroup.Label = "General";
-            generalGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.VERTICAL;
+            generalGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.Vertical;
             target.Add(generalGroup);
 
             // The container spec is updated after the group is added to the target.
             guiAid.UpdateContainerViewSpec(generalGroup, context);
 
             VerticalLayoutViewSpec generalPropertiesVertLayout = new VerticalLayoutViewSpec();
-            generalPropertiesVertLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.FILL;
+            generalPropertiesVertLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
             generalPropertiesVertLayout.Name = "GeneralVertLayout";
 
             generalPropertiesVertLayout.LeftPadding = 0;
@@ -355,13 +355,13 @@ namespace Welvoro.CoolSim.Scripts
             EditorGroupViewSpec geometryGroup = new EditorGroupViewSpec();
             geometryGroup.Name = "Geometry";
             geometryGroup.Label = "Geometry";
-            geometryGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.VERTICAL;
+            geometryGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.Vertical;
             target.Add(geometryGroup);
 
             guiAid.UpdateContainerViewSpec(geometryGroup, context);
 
             VerticalLayoutViewSpec geometryVertLayout = new VerticalLayoutViewSpec();
-            geometryVertLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.FILL;
+            geometryVertLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
             geometryVertLayout.Name = "GeometryVertLayout";
 
             // The chained assignment gives the top, bottom and left margins 5; the right margin
@@ -454,7 +454,7 @@ namespace Welvoro.CoolSim.Scripts
 
             // Makes "Standard" the initial supply type. GetData needs the temp added just above to
             // exist first.
-            guiAid.GetData("Standard", context).Value = true;
+            EditorAid.Data(guiAid, "Standard", context).Value = true;
 
             supplyGroup.Add(stdRadio);
 
@@ -502,7 +502,7 @@ namespace Welvoro.CoolSim.Scripts
             LineGroupViewSpec returnGroup = new LineGroupViewSpec();            
             // The return button sits in a horizontal layout inside the group, unlike the supply
             // button, which is added to the group directly.
-            LayoutViewSpec horzLineGroup = new HorizontalLayoutViewSpec();
+            GridLayoutViewSpec horzLineGroup = new HorizontalLayoutViewSpec();
             returnGroup.Add(horzLineGroup);
             returnGroup.Name = "SupplyReturnInputs";
             returnGroup.Width = 110;
@@ -547,13 +547,13 @@ namespace Welvoro.CoolSim.Scripts
             EditorGroupViewSpec thermalGroup = new EditorGroupViewSpec();
             thermalGroup.Name = "Thermal Properties";
             thermalGroup.Label = "Thermal";
-            thermalGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.VERTICAL;
+            thermalGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.Vertical;
             target.Add(thermalGroup);
 
             guiAid.UpdateContainerViewSpec(thermalGroup, context);
 
             VerticalLayoutViewSpec thermalPropertiesVertLayout = new VerticalLayoutViewSpec();
-            thermalPropertiesVertLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.FILL;
+            thermalPropertiesVertLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
             thermalPropertiesVertLayout.Name = "ThermalPropertiesLayout";
 
             thermalPropertiesVertLayout.LeftPadding = 0;
@@ -670,7 +670,7 @@ namespace Welvoro.CoolSim.Scripts
             thermalPropertiesVertLayout.Add(groupTPosLayout);
 
 
-            LayoutViewSpec vertLayoutTPos = new HorizontalLayoutViewSpec();
+            GridLayoutViewSpec vertLayoutTPos = new HorizontalLayoutViewSpec();
             vertLayoutTPos.Name = "ThermostatPositionHorizontalLayout";
             vertLayoutTPos.Width = -1;
             ((GridLayoutViewSpec)vertLayoutTPos).NumCols = 4;
@@ -715,20 +715,20 @@ namespace Welvoro.CoolSim.Scripts
             //First Column - Coil On 
             ColumnViewSpec coilOn = new ColumnViewSpec();
             coilOn.Name = "CoilOnColumn";
-            coilOn.ColumnType = Welvoro.Comm.Base.ColumnSizeType.FIXED;
+            coilOn.ColumnType = Welvoro.Comm.Base.ColumnSizeType.Absolute;
             coilOn.ColumnSize = digitalColWidth;
             coilOnOffLayout.Add(coilOn);
 
             ColumnViewSpec coilOff = new ColumnViewSpec();
             coilOff.Name = "CoilOffColumn";
-            coilOff.ColumnType = Welvoro.Comm.Base.ColumnSizeType.FIXED;
+            coilOff.ColumnType = Welvoro.Comm.Base.ColumnSizeType.Absolute;
             coilOff.ColumnSize = digitalColWidth;
             coilOnOffLayout.Add(coilOff);
 
             //Third Column - Fan Only 
             ColumnViewSpec fanOn = new ColumnViewSpec();
             fanOn.Name = "FanOnColumn";
-            fanOn.ColumnType = Welvoro.Comm.Base.ColumnSizeType.FIXED;
+            fanOn.ColumnType = Welvoro.Comm.Base.ColumnSizeType.Absolute;
             fanOn.ColumnSize = 30f;
             coilOnOffLayout.Add(fanOn);
 
@@ -781,7 +781,7 @@ namespace Welvoro.CoolSim.Scripts
             EditorGroupViewSpec performanceGroup = new EditorGroupViewSpec();
             performanceGroup.Name = "Performance";
             performanceGroup.Label = "Performance";
-            performanceGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.VERTICAL;
+            performanceGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.Vertical;
             target.Add(performanceGroup);
 
             guiAid.UpdateContainerViewSpec(performanceGroup, context);
@@ -843,7 +843,7 @@ namespace Welvoro.CoolSim.Scripts
             EditorGroupViewSpec advancedGroup = new EditorGroupViewSpec();
             advancedGroup.Name = "Advanced";
             advancedGroup.Label = "Advanced";
-            advancedGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.VERTICAL;
+            advancedGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.Vertical;
 
             // The Advanced page is only added to the target in beta, but its contents are still
             // built and registered in every case.
@@ -855,7 +855,7 @@ namespace Welvoro.CoolSim.Scripts
             guiAid.UpdateContainerViewSpec(advancedGroup, context);
 
             VerticalLayoutViewSpec advancedLayout = new VerticalLayoutViewSpec();
-            advancedLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.FILL;
+            advancedLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
             advancedLayout.Name = "AdvancedVertLayout";
 
             advancedGroup.Add(advancedLayout);

@@ -1,10 +1,8 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.CustDb;
 using Welvoro.CoolSim.Scripts;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.SessionBase;
 using Welvoro.Comm.Utils;
 using System.Windows.Forms;
 

@@ -10,26 +10,12 @@ using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Scene;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Units;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Boundaries;
-using Welvoro.Comm.Exceptions;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Extensions.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Graphics.Styles;
-using Welvoro.Comm.Graphics.GraphicalInterfaces;
-using Welvoro.Comm.Base.Interfaces;
-using Welvoro.IO;
-using Welvoro.Rsf;
-using Welvoro.Rsf.Elements;
-using Welvoro.UI;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Interfaces;
 
@@ -136,7 +122,7 @@ namespace Welvoro.CoolSim.Scripts
       {
         Name = "General",
         Label = "General",
-        ScrollType = ScrollTypes.ScrollBoth
+        ScrollType = ScrollTypes.Both
       };
       ((dynamic)target).Add(generalGroup);
       aid.UpdateContainerViewSpec(generalGroup, context);
@@ -302,7 +288,7 @@ namespace Welvoro.CoolSim.Scripts
       {
         Name = RunTab(run),
         Label = label,
-        ScrollType = ScrollTypes.ScrollBoth
+        ScrollType = ScrollTypes.Both
       };
       view.Add(group);
       aid.UpdateContainerViewSpec(group, context);

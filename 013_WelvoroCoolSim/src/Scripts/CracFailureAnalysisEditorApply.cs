@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Comms;
 

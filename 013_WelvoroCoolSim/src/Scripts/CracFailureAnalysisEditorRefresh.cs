@@ -5,10 +5,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.WinFormsControlsDev;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Output;
-using Welvoro.CoolSim.Utils;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Utils;
 

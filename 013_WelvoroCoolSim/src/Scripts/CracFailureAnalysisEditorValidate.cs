@@ -1,12 +1,8 @@
 using System;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Gui;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Geometry;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Network;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Gui.Interfaces;
 using static Welvoro.Comm.Utils.Py;
@@ -42,11 +38,11 @@ namespace Welvoro.CoolSim.Scripts
         {
             var currentApp = context.CurrentApplication;
             var currentMainApp = context.CurrentMainApplication;
-            var rootDocument = currentApp.Session.CurrentContext.CurrentRootDocument;
-            var target = context.GetObject("Target");
+            dynamic rootDocument = currentApp.Session.CurrentContext.CurrentRootDocument;
+            dynamic target = context.GetObject("Target");
             IGuiSetupAid guiAid = target.GetGuiAid();
             context.GetObject("MainView");
-            var editorView = context.GetObject("ViewThatChanged");
+            dynamic editorView = context.GetObject("ViewThatChanged");
             var frontCopy = guiAid.GetFrontCopy(context);
 
             // Changes from editors whose front copy is another type are ignored.

@@ -6,7 +6,6 @@ using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Units;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts
@@ -83,7 +82,7 @@ namespace Welvoro.CoolSim.Scripts
             VerticalLayoutViewSpec generalVertLayout = new VerticalLayoutViewSpec
             {
                 Name = "GeneralVertLayout",
-                Dock = AlignmentTypes.Fill, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 5
+                Dock = AlignmentTypes.DockFill, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 5
             };
             geometryGroup.Add(generalVertLayout);
 

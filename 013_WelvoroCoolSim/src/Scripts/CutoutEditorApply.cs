@@ -2,24 +2,13 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using Welvoro.Comm;
-using Welvoro.Comm.Action;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Command;
-using Welvoro.Comm.Content;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Data;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Forms;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Languages;
-using Welvoro.Comm.Math;
-using Welvoro.Comm.Math.PropertySets;
-using Welvoro.Comm.Outcome;
-using Welvoro.Comm.Script;
-using Welvoro.Comm.Types;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Versioning;
 using Welvoro.Graphics.Interfaces;
 
 namespace Welvoro.CoolSim.Scripts
@@ -32,7 +21,7 @@ namespace Welvoro.CoolSim.Scripts
             var err = false;
 	        var action = context.GetDataItem("RuleAction");
             if (!(Equals(action, "ApplyValues"))) err = true;
-	        var o = context.GetObject("Target");
+	        dynamic o = context.GetObject("Target");
 	        // The checks run in order and each needs the one before it to have passed.
 	        if (!err && !CommFactory.IsOfType(o.GetType(), "EditorViewSpec")) err = true;
 	        IGuiSetupAid setupAid = o.GetGuiAid();
@@ -43,9 +32,9 @@ namespace Welvoro.CoolSim.Scripts
 
         public override void DoWork(ICommContext context)
         {
-            var o = context.GetObject("Target");
+            dynamic o = context.GetObject("Target");
 	        IGuiSetupAid setupAid = o.GetGuiAid();
-	        var addIn = setupAid.GetFrontCopy(context);
+	        dynamic addIn = setupAid.GetFrontCopy(context);
 	        if (!CommFactory.IsOfType(addIn.GetType(), "Cutout")) return;
 	        
             //Apply values in Cutout editor script here:

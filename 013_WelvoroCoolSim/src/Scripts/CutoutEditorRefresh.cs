@@ -1,7 +1,6 @@
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Obj;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;
 

@@ -4,8 +4,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Scripting;
-using Welvoro.Comm.Maths;
 using Welvoro.Comm.Utils;
 
 using System;
@@ -46,12 +44,44 @@ public class CutoutEditorValidate : CompiledScriptEntry
 /// </summary>
 internal static class EditorAid
 {
-	public static Object Data(this IGuiSetupAid aid, String path, ICommContext context)
+	public static dynamic Data(this IGuiSetupAid aid, String path, ICommContext context)
 	{
 		return aid.GetData(path, context);
 	}
-	public static Object Temp(this IGuiSetupAid aid, String name, ICommContext context)
+	public static dynamic Temp(this IGuiSetupAid aid, String name, ICommContext context)
 	{
 		return aid.GetFromTemp(name, context);
+	}
+	/// <summary>
+	/// Enables or disables the view of a path, when the editor has one.
+	/// </summary>
+	public static void Enable(this IGuiSetupAid aid, String path, Boolean enabled, ICommContext context)
+	{
+		dynamic spec = aid.GetCachedViewSpec(path, context);
+		if(spec != null) spec.Enabled = enabled;
+	}
+	/// <summary>
+	/// Shows the current values in each named tab the editor has.
+	/// </summary>
+	public static void RefreshGroups(this IGuiSetupAid aid, ICommContext context, params String[] names)
+	{
+		foreach(String name in names)
+		{
+			dynamic group = aid.GetContainerViewSpec(name, context);
+			if(group != null) group.RefreshValues(context, true);
+		}
+	}
+	/// <summary>
+	/// The axis a unit vector points along, as "+X", "-Z" and so on; empty for a slanted one.
+	/// </summary>
+	public static String Direction(double x, double y, double z)
+	{
+		if(x > 0.5) return "+X";
+		if(x < -0.5) return "-X";
+		if(y > 0.5) return "+Y";
+		if(y < -0.5) return "-Y";
+		if(z > 0.5) return "+Z";
+		if(z < -0.5) return "-Z";
+		return "";
 	}
 }

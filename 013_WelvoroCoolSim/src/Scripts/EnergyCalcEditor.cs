@@ -93,8 +93,8 @@ namespace Welvoro.CoolSim.Scripts
             vl.Add(ums);
             GridLayoutViewSpec gl = new GridLayoutViewSpec(){Name="Energy Type", Height = -1, NumRows = 1, NumCols = 2};
             ums.Add(gl);
-            gl.Add(new ColumnViewSpec() { Name = "Column 1", ColumnType = Comm.Base.ColumnSizeType.Percentage, ColumnSize = 50 });
-            gl.Add(new ColumnViewSpec() { Name = "Column 2", ColumnType = Comm.Base.ColumnSizeType.Percentage, ColumnSize = 50 });
+            gl.Add(new ColumnViewSpec() { Name = "Column 1", ColumnType = Comm.Base.ColumnSizeType.Percent, ColumnSize = 50 });
+            gl.Add(new ColumnViewSpec() { Name = "Column 2", ColumnType = Comm.Base.ColumnSizeType.Percent, ColumnSize = 50 });
             RadioButtonViewSpec nrv = new RadioButtonViewSpec() { Name = "NoRadio", TopPadding = 0 };
             gl.Add(nrv);
             nrv.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 0});

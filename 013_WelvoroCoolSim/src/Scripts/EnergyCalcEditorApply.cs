@@ -1,19 +1,9 @@
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Base.Interfaces;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Forms;
-using Welvoro.Comm.Gui.WinForms;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.CommDb;
 using Welvoro.Comm.Utils;
-using Welvoro.CoolSimRsfLib;
-using Welvoro.CoolSimRsfLib.Models;
-using Welvoro.CoolSimRsfLib.Comms;
-using Welvoro.Comm.Gui.Controls;
-using Welvoro.CoolSimRsfLib.Controls;
-using Welvoro.CoolSimRsfLib.Controls.Comm;
-using Welvoro.CoolSimRsfLib.EnergyCalcsNamespace;
 
 namespace Welvoro.CoolSim.Scripts
 {

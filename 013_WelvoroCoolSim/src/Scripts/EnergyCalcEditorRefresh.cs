@@ -1,17 +1,10 @@
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Specs.Proto;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Yarn;
-using Welvoro.Comm.Types;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Model;
-using Welvoro.Comm.Exceptions;
 using Welvoro.Comm.Graphics;
-using Welvoro.Infra.Specs;
-using Welvoro.Infra;
 using Welvoro.CoolSimRSFLib;
 namespace Welvoro.CoolSim.Scripts
 {

@@ -1,7 +1,5 @@
 using Welvoro.Comm.Utils;
 
-using FrmBase = Welvoro.Comm.Gui.FormBase;
-using Welvoro.CoolSim.Lib;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -24,7 +24,7 @@ namespace Welvoro.CoolSim.Scripts
 				throw new InvalidOperationException(string.Format(CultureInfo.InvariantCulture, "GenerateEnergyPara.py: Empty name of type: {0}, child number {1}", inputType, inputNum));
 			}
 
-			return ScriptNames.Convert(inputName);
+			return Welvoro.CoolSim.Forms.Models.RackLayout.SolverName(inputName);
 		}
 
 		/// <summary>
@@ -52,7 +52,7 @@ namespace Welvoro.CoolSim.Scripts
 			output.Add("# " + Py.Str(target));
 			// The target is checked only when the action already matched, so one refusal reason is
 			// logged per call.
-			if (!bNotForMe && ((dynamic)target).Name != "Send To RSF")
+			if (!bNotForMe && !(target is CoolSimPackage) && ((dynamic)target).Name != "Send To RSF")
 			{
 				bNotForMe = true;
 				output.Add("--- NOT FOR ME - I ONLY WANT 'Send To RSF' ---");

@@ -6,9 +6,6 @@ namespace Welvoro.CoolSim.Scripts
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Graphics;
     using Welvoro.Comm.Graphics.Interfaces;
-    using Welvoro.CoolSim.Interface;
-    using Welvoro.RSF;
-    using Welvoro.RSF.Triangulation;
 
     /// <summary>
     /// The class containing the execute function to be evaluated.

@@ -1,8 +1,6 @@
 using System;
 using Welvoro.Comm;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Utils.Expressions;
-using Welvoro.Comm.Data;
 using Welvoro.Graphics.Interfaces;
 
 namespace Welvoro.CoolSim.Scripts

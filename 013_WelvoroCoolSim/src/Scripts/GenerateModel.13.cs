@@ -3,12 +3,6 @@ using Welvoro.Comm;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Db;
-using Welvoro.Comm.Expr;
-using Welvoro.Comm.Gs3d;
-using Welvoro.Comm.Measure;
-using Welvoro.Comm.Objs;
-using Welvoro.Comm.Scs;
 
 namespace Welvoro.CoolSim.Scripts {
 public partial class GenerateModel: CompiledScriptEntry {

@@ -2,7 +2,6 @@ using System;
 using System.Linq;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Geometry;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Utils;
@@ -822,7 +821,7 @@ namespace Welvoro.CoolSim.Scripts
 
             // Vertex keys start at vert1, not vert0.
             var index = 1;
-            foreach (var nVert in polyVertices)
+            foreach (PairComm nVert in polyVertices)
             {
 
                 if (axis == AxisDirection.X)

@@ -1,14 +1,10 @@
-using Welvoro.CoolSimRSF;
 using System.Windows.Media.Media3D;
 using System.Runtime.CompilerServices;
 using Microsoft.CSharp.RuntimeBinder;
 using System.Windows.Forms;
 using Welvoro.Comm.Utils;
-using Welvoro.RSF.Comm;
 using System.Drawing;
 using Welvoro.Comm;
-using Welvoro.RSF.Graphics;
-using Welvoro.RSF.CFD.Wb;
 
 namespace Welvoro.CoolSim.Scripts
 {   

@@ -6,9 +6,7 @@ using Welvoro.Comm.Gui;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Widgets;
 using Welvoro.CoolSim;
-using Welvoro.CoolSimRSFLib.Rsf;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.RSFLib;
 namespace Welvoro.CoolSim.Scripts

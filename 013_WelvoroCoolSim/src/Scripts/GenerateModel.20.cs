@@ -1,6 +1,5 @@
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
-using Welvoro.CoolSim.Comms.HSE.Geometry;
 using Welvoro.CoolSim.Scripts;
 using Welvoro.Comm.Containers;
 using Welvoro.CoolSim.Comms;

@@ -1,11 +1,6 @@
 using Welvoro.Comm;
-using Welvoro.Comm.Data;
 using Welvoro.Comm.Utils;
-using Welvoro.CoolSim.Properties;
 using Welvoro.CoolSimRSFLib;
-using Welvoro.RSFLib.DrawingExport;
-using Welvoro.RSFLib.Drawing;
-using Welvoro.RSFLib.Stream;
 using System;
 
 namespace Welvoro.CoolSim.Scripts

@@ -3,7 +3,6 @@ using Welvoro.Comm;
 using Welvoro.Comm.Gui;
 using System.Windows.Forms;
 using Welvoro.Comm.Utils;
-using Welvoro.Units;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
 using static Welvoro.CoolSim.Comms.Crac;

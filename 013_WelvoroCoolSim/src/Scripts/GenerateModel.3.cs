@@ -25,7 +25,7 @@ namespace Welvoro.CoolSim.Scripts
             dynamic esdlInst = context.GetObject("Target");
             scriptInfo.Add("# " + Py.Str(esdlInst));
 
-            if (!runProcessScript && (esdlInst.Name != "Send To RSF"))
+            if (!runProcessScript && !(esdlInst is CoolSimPackage) && (esdlInst.Name != "Send To RSF"))
             {
                 runProcessScript = true;
                 scriptInfo.Add("# --- NOT FOR ME - I ONLY WANT 'Send To RSF' ---");

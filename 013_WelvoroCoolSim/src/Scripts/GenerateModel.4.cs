@@ -102,7 +102,7 @@ namespace Welvoro.CoolSim.Scripts
 
         static string ConvertName(string inputName)
         {
-            return ScriptNames.Convert(inputName);
+            return Welvoro.CoolSim.Forms.Models.RackLayout.SolverName(inputName);
         }
         
         void PrintLevel(int level, string value)

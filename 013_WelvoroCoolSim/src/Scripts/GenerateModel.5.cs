@@ -1,6 +1,5 @@
 using Welvoro.Comm.Utils;
 
-using CoolSimRSF;
 
 namespace Welvoro.CoolSim.Scripts
 {

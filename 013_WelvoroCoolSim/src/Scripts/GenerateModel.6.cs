@@ -4,9 +4,6 @@ using Welvoro.CoolSim;
 using Welvoro.RSFLib;
 using Welvoro.Comm;
 using Welvoro.Comm.Utils;
-using Welvoro.AmoMod;
-using Welvoro.ControlCore.LibBasic;
-using Welvoro.ControlCore.Fb;
 using Welvoro.CoolSim.Scripts;
 
 namespace Welvoro.CoolSim.Scripts

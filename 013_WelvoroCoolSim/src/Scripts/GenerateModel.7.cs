@@ -2,18 +2,8 @@ using Welvoro.Comm;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics;
-using Welvoro.CoolSim.Utils;
-using Welvoro.CoolSim.Plugins.GraphICSModels;
-using Welvoro.CoolSim.Plugins.Material;
 using System.Linq;
-using Welvoro.Comm.Arguments;
-using Welvoro.Comm.Plugins.GraphICSModels.GeometryCommandPlugins;
-using Welvoro.Comm.Graphics.GeometryCommand;
-using Welvoro.CoolSim.FormatFilters;
-using Welvoro.Comm.Graphics.Xaml;
 using Welvoro.CoolSim;
-using Welvoro.CoolSim.Samples;
-using Welvoro.CoolSim.Enums;
 namespace Welvoro.CoolSim.Scripts
 {
     public partial class GenerateModel : CompiledScriptEntry

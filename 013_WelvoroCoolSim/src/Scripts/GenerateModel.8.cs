@@ -2,8 +2,6 @@ using System.Diagnostics.CodeAnalysis;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 using Welvoro.Comm;
-using Welvoro.Comm.Property;
-using Welvoro.Comm.Registry;
 using Welvoro.Comm.Utils;
 using Welvoro.RSFLib;
 using Microsoft.VisualBasic;

@@ -1,7 +1,4 @@
 using System.CodeDom.Compiler;
-using Welvoro.CoolSimRSFLib.Data;
-using Welvoro.CoolSimRSFLib.Extra;
-using Welvoro.Comm.Gui.IntegratedForm;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Scripts

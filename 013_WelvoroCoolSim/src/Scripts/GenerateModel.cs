@@ -5,7 +5,6 @@ namespace Welvoro.CoolSim.Scripts
 {
     using Welvoro.Comm;
     using Welvoro.Comm.Utils;
-    using Welvoro.Comm.Layout;
     using Welvoro.Comm.Gui;
 
     [CompiledScript("GenerateModel")]

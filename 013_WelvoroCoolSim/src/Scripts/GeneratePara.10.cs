@@ -1,5 +1,3 @@
-using Welvoro.Comm.Structs;
-using Welvoro.Comm.Tables;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.RSFLib;

@@ -2,14 +2,8 @@ using System;
 using Welvoro;
 using Welvoro.Comm;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.DataStruct;
-using Welvoro.Comm.Geom;
-using Welvoro.Comm.IO;
 using System.Windows.Forms;
 using Welvoro.RSFLib;
-using Welvoro.RSFLib.InitTube;
-using Welvoro.RSFLib.MGR;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -3,8 +3,6 @@ using Welvoro.RSFLib;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui;
 using Microsoft.CSharp.RuntimeBinder;
-using Welvoro.CoolSim.CoolSimPersist;
-using Ses.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {

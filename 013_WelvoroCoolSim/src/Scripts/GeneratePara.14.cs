@@ -1,20 +1,11 @@
 using System;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Util;
 using Welvoro.Comm.Context;
 using Welvoro.Comm;
-using Welvoro.Comm.Config;
-using Welvoro.Comm.Geometry;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Filesystem;
 using Welvoro.Comm.Graphics;
 using System.Linq;
-using Welvoro.CoolSim.Gui;
-using Welvoro.CoolSim.Geometry;
 using Welvoro.RSFLib;
-using Welvoro.CoolSim.Solver;
-using Welvoro.CoolSim.RsfExport;
-using Welvoro.CoolSim.Reporter;
 
 namespace Welvoro.CoolSim.Scripts {
     public partial class GeneratePara : CompiledScriptEntry {

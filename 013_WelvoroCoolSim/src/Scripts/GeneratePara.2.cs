@@ -4,14 +4,8 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows;
 using Welvoro.Comm.Context;
-using Welvoro.Interfaces.Global;
-using Welvoro.Interfaces.CoolSimRS;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Graphics.DisplayCtrl;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Dialog.Gui;
-using Welvoro.Comm.Projects.CoolSim.Project;
-using Welvoro.Comm.Utils.Excel;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -54,7 +54,7 @@ namespace Welvoro.CoolSim.Scripts
                     // collide.
                     if (comm.IsGeometryActive && !string.IsNullOrEmpty(((ICommBase)comm).Name))
                     {
-                        string converted = ScriptNames.Convert(((ICommBase)comm).Name);
+                        string converted = Welvoro.CoolSim.Forms.Models.RackLayout.SolverName(((ICommBase)comm).Name);
                         if (!convertedNameToOriginalNames.TryGetValue(converted, out var originalSet))
                         {
                             convertedNameToOriginalNames[converted] = originalSet = new HashSet<string>();

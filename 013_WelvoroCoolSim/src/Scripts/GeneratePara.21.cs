@@ -4,23 +4,12 @@ using System.Windows.Forms;
 using System.Drawing.Printing;
 using Welvoro;
 using Welvoro.Comm;
-using Welvoro.Comm.Control;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Display;
-using Welvoro.Comm.Export;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Menu;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.XMLInfo;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Database;
-using Welvoro.Comm.Undo;
-using Welvoro.Comm.Semantic;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
-using Welvoro.Comm.LocalMesh.Actions;
-using Welvoro.Comm.LocalMesh;
-using Welvoro.Comm.Project;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -1,10 +1,7 @@
 using Welvoro.Comm;
-using Welvoro.Comm.Const;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Prop;
 using Welvoro.Comm.Utils;
-using Welvoro.CoolSimRSF;
 using System.ComponentModel.Design;
 using static Welvoro.Comm.Utils.Py;
 

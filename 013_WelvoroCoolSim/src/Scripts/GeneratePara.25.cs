@@ -1,11 +1,8 @@
 namespace Welvoro.CoolSim.Scripts {
     using System.Runtime.CompilerServices;
     using System.Timers;
-    using Welvoro.Comm.Data;
     using Welvoro.Comm.Graphics;
     using Welvoro.Comm.Gui;
-    using Welvoro.Comm.Object;
-    using Welvoro.Comm.Specifications;
     using Welvoro.Comm.Utils;
 
     /// <summary>

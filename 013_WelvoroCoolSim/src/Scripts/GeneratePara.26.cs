@@ -1,13 +1,9 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Math;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Graphics;
-using Welvoro.CoolSim.Graphics.Forms;
-using Welvoro.CoolSim.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -24,8 +24,9 @@ namespace Welvoro.CoolSim.Scripts
             strList.Add("# " + Py.Str(target));
 
             // The target's Name is read only when the action check passed, so a non-Activate
-            // action never touches Name and yields a single decline reason.
-            if (!notForMeFlag && ((dynamic)target).Name != "Send To RSF")
+            // action never touches Name and yields a single decline reason. CoolSimPackage runs
+            // the rule with itself as the target.
+            if (!notForMeFlag && !(target is CoolSimPackage) && ((dynamic)target).Name != "Send To RSF")
             {
                 notForMeFlag = true; strList.Add("--- NOT FOR ME - I ONLY WANT 'Send To RSF' ---");
             }

@@ -19,7 +19,7 @@ namespace Welvoro.CoolSim.Scripts
             if (inputName.Length == 0) {
                 throw new ParaFileDataError(string.Format(CultureInfo.InvariantCulture, "GeneratePara.py: Empty name of type: {0}, child number {1}", inputType, inputNum));
             }
-            return ScriptNames.Convert(inputName);
+            return Welvoro.CoolSim.Forms.Models.RackLayout.SolverName(inputName);
         }
         private static object MetersToFeet(object length)
         {

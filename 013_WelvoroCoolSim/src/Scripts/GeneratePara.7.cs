@@ -1,5 +1,4 @@
 using System;
-using Welvoro.CoolSim.RSFLib;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.RSFLib;
@@ -15,8 +14,8 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         private static string FindRow(dynamic z, dynamic room)
         {
-            double floor_size = room.GetValueInUnits(room.FloorTileSize, "ft");
-            double room_size = room.GetValueInUnits(room["Size"][2], "ft");
+            double floor_size = GetValueInUnits(room.FloorTileSize, "ft");
+            double room_size = GetValueInUnits(room["Size"][2], "ft");
             // r is the depth covered by whole tiles: a 10 ft room with 3 ft tiles gives r = 9.
             double r = Py.Int(Math.Floor(Py.Div(room_size, floor_size))) * floor_size;
 
@@ -24,7 +23,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 AxisLabelType type = room.ZAxisLabelType;
                 int nz;
-                if (type == AxisLabelType.Number || type == AxisLabelType.Letter)
+                if (type == AxisLabelType.Integer || type == AxisLabelType.Alphabet)
                 {
                     nz = Py.Int(Math.Floor(Py.Div(z, floor_size)));
                 }
@@ -48,7 +47,7 @@ namespace Welvoro.CoolSim.Scripts
                 }
                 nz += room.ZAxisLabelStartIndex;
 
-                if (type == AxisLabelType.Number || type == AxisLabelType.NumberReverse)
+                if (type == AxisLabelType.Integer || type == AxisLabelType.IntegerReverse)
                 {
                     return Py.Str(nz + 1);
                 }

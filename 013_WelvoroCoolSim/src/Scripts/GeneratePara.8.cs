@@ -18,7 +18,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 AxisLabelType labelType = room.XAxisLabelType;
                 int num2;
-                if (labelType == AxisLabelType.Numeric || labelType == AxisLabelType.Alphabetic)
+                if (labelType == AxisLabelType.Integer || labelType == AxisLabelType.Alphabet)
                 {
                     num2 = Py.Int(Math.Floor(Py.Div(x, val)));
                 }
@@ -39,7 +39,7 @@ namespace Welvoro.CoolSim.Scripts
                     num2 = 0;
                 }
                 num2 = (int)(num2 += room.XAxisLabelStartIndex);
-                if (labelType == AxisLabelType.Numeric || labelType == AxisLabelType.NumericReversed)
+                if (labelType == AxisLabelType.Integer || labelType == AxisLabelType.IntegerReverse)
                 {
                     // Labels are one-based, so index 0 shows as "1" or the first letter.
                     return Py.Str(num2 + 1);

@@ -5,7 +5,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.AtomLists;
-using Welvoro.RSFLib.RSF;
 using Welvoro.Graphics.Interfaces;
 using System.Collections.Generic;
 using System.Linq;
@@ -14,24 +13,19 @@ using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.RSFLib;
 using Welvoro.CoolSim.Forms;
-using Welvoro.CoolSim.Forms.Terminal;
-using Welvoro.CoolSim.Forms.Units;
 using Welvoro.CoolSim.Forms.Models;
 using Welvoro.Comm.Gui;
 using Welvoro.CoolSim;
-using XmlReaderWriter = Welvoro.RSFLib.RSF.XmlReaderWriter;
-using CoolSetupParam = Welvoro.RSFLib.RSF.CoolSetupParam;
-using CoolSimDoc = Welvoro.CoolSim.Forms.CoolSimDoc;
 using System.Windows.Forms;
 
 namespace Welvoro.CoolSim.Scripts
 {
     public partial class GeneratePara : CompiledScriptEntry
     {
-        private object m_app;
+        private dynamic m_app;
         private CoolSimDoc m_doc;
-        private object m_package;
-        private object m_room;
+        private dynamic m_package;
+        private dynamic m_room;
         private List<IBlock> m_blockContainer;
         private List<Crac> m_cracContainer;
         private List<GeometryGroup> m_geometryGroupContainer;
@@ -52,8 +46,8 @@ namespace Welvoro.CoolSim.Scripts
         private bool m_plenumSupply = false;
         private object m_mesh;
         private Dictionary<string, object> m_grid = new Dictionary<string, object>();
-        private object m_density = null;
-        private object m_cnt = null;
+        private dynamic m_density = null;
+        private dynamic m_cnt = null;
         private string m_strTotalCracs = "0|0|0|0|0|0";
         private int m_tileAdTileCount = 0;
 
@@ -106,7 +100,7 @@ namespace Welvoro.CoolSim.Scripts
             {
                 // Only speed-controlled units are checked; units with any other airflow method are
                 // skipped.
-                if (crac.AirFlowSpecificationMethod.Value != (int)CracAirflowControl.VFD)
+                if (crac.AirFlowSpecificationMethod.Value != (int)AirFlowMethod.VariableFrequencyDrive)
                     continue;
                 var active = new List<string>();
                 var inactive = new List<string>();

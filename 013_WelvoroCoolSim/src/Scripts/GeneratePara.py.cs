@@ -2,13 +2,8 @@ using Welvoro.Comm.Utils;
 using IronPython.Runtime;
 using System.Windows.Forms;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Assets;
 using Welvoro.RSFLib;
-using Welvoro.Comm.Solution;
-using Welvoro.Comm.Assets.Managers;
-using Welvoro.Comm.Assets.Managers.Def;
 using System.Runtime.Serialization.Formatters.Binary;
-using Welvoro.Comm.Graphics.Form;
 
 namespace Welvoro.CoolSim.Scripts
 {

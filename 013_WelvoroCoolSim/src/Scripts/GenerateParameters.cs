@@ -4,7 +4,6 @@ using Welvoro.CoolSim.Comms;
 using System;
 using System.Collections.Generic;
 using System.Globalization;
-using Welvoro.Comm.InputOutput;
 
 
 

@@ -2,12 +2,9 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Base;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Preferences;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.View;
 using System.Windows.Forms;
 using Welvoro.Comm.Gui.Interfaces;
 
@@ -49,8 +46,8 @@ namespace Welvoro.CoolSim.Scripts
 
         public override void DoWork(ICommContext context)
         {
-            var app = context.CurrentApplication;
-            var tCommBase = context.GetObject("Target");
+            dynamic app = context.CurrentApplication;
+            dynamic tCommBase = context.GetObject("Target");
 
             IGuiSetupAid aidInfo = (IGuiSetupAid)tCommBase.GetGuiAid();
             var commBase = aidInfo.GetFrontCopy(context);
@@ -151,7 +148,7 @@ namespace Welvoro.CoolSim.Scripts
 
             VerticalLayoutViewSpec myVert = new VerticalLayoutViewSpec();
 
-            myVert.Dock = AlignmentTypes.FillContainer;
+            myVert.Dock = AlignmentTypes.DockFill;
             myVert.Name = "GeneralVertLayout";
             myGroup.Add(myVert);
 

@@ -1,11 +1,8 @@
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Boundary;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Comps;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Graphics.Lib;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim;
 using Welvoro;

@@ -1,7 +1,5 @@
 using Welvoro.Comm;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Control;
-using Welvoro.Comm.Data;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;

@@ -106,7 +106,7 @@ namespace Welvoro.CoolSim.Scripts
 			EditorGroupViewSpec advancedGroup = new EditorGroupViewSpec();
 			advancedGroup.Name = "Import";
 			advancedGroup.Label = "Import Objects";
-			advancedGroup.ScrollType = ScrollTypes.Auto;
+			advancedGroup.ScrollType = ScrollTypes.Both;
 			// The group is added to the target before UpdateContainerViewSpec is called, and the
 			// "Advanced" group later follows the same order.
 			target.Add(advancedGroup);
@@ -154,7 +154,7 @@ namespace Welvoro.CoolSim.Scripts
 			FileViewSpec tempSpec0 = new FileViewSpec();
 			tempSpec0.Name = "Input File";
 			tempSpec0.Label = "...";
-			tempSpec0.FileViewType = FileViewSpecType.ForGet;
+			tempSpec0.FileViewType = FileViewSpecType.OpenFile;
 			csvGroup.Add(tempSpec0);
 
 			// Input file settings
@@ -199,7 +199,7 @@ namespace Welvoro.CoolSim.Scripts
 			EditorGroupViewSpec advFileSpec2 = new EditorGroupViewSpec();
 			advFileSpec2.Name = "Advanced";
 			advFileSpec2.Label = "Advanced";
-			advFileSpec2.ScrollType = ScrollTypes.Auto;
+			advFileSpec2.ScrollType = ScrollTypes.Both;
 			target.Add(advFileSpec2);
 			guiLibrarySetupAid.UpdateContainerViewSpec(advFileSpec2, context);
 			VerticalLayoutViewSpec completeAdvance = new VerticalLayoutViewSpec();
@@ -238,7 +238,7 @@ namespace Welvoro.CoolSim.Scripts
 			FileViewSpec tempSpec10 = new FileViewSpec();
 			tempSpec10.Name = "Transform File";
 			tempSpec10.Label = "...";
-			tempSpec10.FileViewType = FileViewSpecType.ForGet;
+			tempSpec10.FileViewType = FileViewSpecType.OpenFile;
 			csvTransformation.Add(tempSpec10);
 
 			// Transform file settings
@@ -303,7 +303,7 @@ namespace Welvoro.CoolSim.Scripts
 				List<ILibraryTableComm> tables = new List<ILibraryTableComm>();
 				// The tables are filled through a ref list. A library with no tables gets a node
 				// with no children.
-				lib.GetChildDocuments(ref tables);
+				lib.GetChildDocuments(ref tables, false);
 				foreach (ILibraryTableComm table in tables) {
 					NullProxyViewSpec tableView = new NullProxyViewSpec();
 					tableView.Name = table.Name;
@@ -322,7 +322,7 @@ namespace Welvoro.CoolSim.Scripts
 		void AddDocumentsToPath(ICommContext context, dynamic parent)
 		{
 			List<IPackageComm> packages = new List<IPackageComm>();
-			context.CurrentMainApplication.GetChildDocuments(ref packages);
+			context.CurrentMainApplication.GetChildDocuments(ref packages, false);
 			foreach (IPackageComm package in packages)
 			{
 				NullProxyViewSpec p = new NullProxyViewSpec();
@@ -345,7 +345,7 @@ namespace Welvoro.CoolSim.Scripts
 		void AddChildrenToPath(ICommContext context, IDocumentComm obj, dynamic parent)
 		{
 			List<IRootDocumentComm> subDocuments = new List<IRootDocumentComm>();
-			obj.GetChildDocuments(ref subDocuments);
+			obj.GetChildDocuments(ref subDocuments, false);
 			foreach (var doc in subDocuments)
 			{
 				NullProxyViewSpec c = new NullProxyViewSpec();

@@ -1,52 +1,12 @@
 using System.Windows.Forms;
 using Welvoro.RSFLib;
-using Welvoro.RSFLib.Repository.Enums;
-using Welvoro.RSFLib.Repository.Interfaces;
-using Welvoro.RSFLib.NetWelvoro.RSFCustomLibrary;
-using Welvoro.RSFLib.NetWelvoro.RSFCustomLibrary.BaseInterfaces;
-using Welvoro.RSFLib.RSFMiddleWareLookUp.Factories;
-using Welvoro.RSFLib.RSFMiddleWareLookUp.Interfaces;
-using Welvoro.RSFLib.RSFSessionCalcAssign.Interfaces;
-using Welvoro.RSFLib.RSFSessionCalcAssign.Factories;
-using Welvoro.RSFLib.RSFMiddleWareProcessing.Factories;
-using Welvoro.RSFLib.RSFMiddleWareProcessing.Interfaces;
-using Welvoro.RSFLib.RSFMiddleWareProcessing.Custom;
-using Welvoro.RSFLib.RSFMiddleWareProcessing.Generated;
-using Welvoro.RSFLib.RSFMiddleWareProcessing.Delegates;
-using Welvoro.RSFLib.RSFAssign.IdentifierExtraction;
 using Welvoro.Comm;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Guids;
-using Welvoro.Comm.Roots;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Logging;
-using Welvoro.Comm.Context.Concrete;
-using Welvoro.Comm.Context.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Concrete;
-using Welvoro.Comm.Gui.Delegates;
-using Welvoro.CoolSim.Gui;
-using Welvoro.CoolSim.Gui.Graphics;
-using Welvoro.CoolSim.Gui.Editor;
-using Welvoro.CoolSim.Base;
-using Welvoro.CoolSim.Repositories;
-using Welvoro.CoolSim.Repositories.Generated;
-using Welvoro.CoolSim.Repositories.Interfaces;
-using Welvoro.CoolSim.Mdl.UserExtensions;
-using Welvoro.CoolSim.Mdl.Generated;
-using Welvoro.CoolSim.Mdl.Concrete;
-using Welvoro.CoolSim.Mdl.Services;
-using Welvoro.CoolSim.Mdl.Resolvers;
-using Welvoro.CoolSim.Mdl;
-using Welvoro.CoolSim.Mdl.Interfaces;
-using Welvoro.CoolSim.Mdl.Transformation;
-using Welvoro.Comm.Trans;
-using Welvoro.Comm.Trans.Interfaces;
-using Welvoro.CoolSim.Mdl.RST;
-using Welvoro.CoolSim.Mdl.RST.Interfaces;
-using Welvoro.CoolSim.Mdl.RST.Providers;
 			
 namespace Welvoro.CoolSim.Scripts
 {			
@@ -139,7 +99,7 @@ namespace Welvoro.CoolSim.Scripts
 			// Direct and CSV are each a single flag, so any state other than true falls to XSL and
 			// XML.
 			if(isDirect) {
-			frontCopy.TransformType=ImportCommTransformType.DIRECT;
+			frontCopy.TransformType=ImportCommTransformType.Direct;
 			} else {
 			frontCopy.TransformType=ImportCommTransformType.XSL;
 			}

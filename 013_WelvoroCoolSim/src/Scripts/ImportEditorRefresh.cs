@@ -1,16 +1,9 @@
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Variables;
-using Welvoro.Comm.Common;
-using Welvoro.Comm.Rules;
-using Welvoro.Comm.Variables.Definitions;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Layout;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Npv;
-using Welvoro.Comm.Settings;
 namespace Welvoro.CoolSim.Scripts { 
     [CompiledScript("ImportEditorRefresh")]
     public class ImportEditorRefresh : CompiledScriptEntry
@@ -26,7 +19,7 @@ namespace Welvoro.CoolSim.Scripts {
             if (!Equals(context.GetDataItem("RuleAction"), "PostRefreshValues")) {
                 ruleResult = true;
             }
-            var target = context.GetObject("Target");
+            dynamic target = context.GetObject("Target");
             if (!ruleResult && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
             {
                 ruleResult = true;
@@ -44,11 +37,11 @@ namespace Welvoro.CoolSim.Scripts {
         }
         public override void DoWork(ICommContext context)
         {
-            var target = context.GetObject("Target");
+            dynamic target = context.GetObject("Target");
             var helperApplication = context.CurrentApplication;
             var rootDocument = helperApplication.Session.CurrentContext.CurrentRootDocument;
             var guiSetupAid = ((IGuiSetupAid)target.GetGuiAid());
-            var importComm = guiSetupAid.GetFrontCopy(context);
+            dynamic importComm = guiSetupAid.GetFrontCopy(context);
             // Any other front copy type leaves the editor unchanged.
             if (!CommFactory.IsOfType(importComm.GetType(), "ImportComm"))
             {

@@ -3,15 +3,9 @@ using System.Collections.Generic;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.EventInfo;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Layouts;
-using Welvoro.Comm.Gui.Specifiers;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Layouts;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.Viewers;
 using Raph = Welvoro.RSFLib;
 
 namespace Welvoro.CoolSim.Scripts {

@@ -2,15 +2,10 @@ using System;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.StdLib.Comms.UtilityComms;
-using Welvoro.Comm.StdLib.Comms.GuiComms;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Misc;
-using Welvoro.Comm.StdLib.Comms.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {
@@ -73,12 +68,12 @@ public class MacroEditor : CompiledScriptEntry
 
         // The tabs are added to the target in this order: General, Inputs, Variables, Results,
         // Script, Advanced.
-        EditorGroupViewSpec generalContainer = new EditorGroupViewSpec { Name = "General", Label = "General", ScrollType = ScrollTypes.Automatic };
+        EditorGroupViewSpec generalContainer = new EditorGroupViewSpec { Name = "General", Label = "General", ScrollType = ScrollTypes.Both };
         currentTarget.Add(generalContainer);
         // Each container is added to its parent before UpdateContainerViewSpec is called on it.
         // The same pattern repeats for every tab and layout below.
         setupAid.UpdateContainerViewSpec(generalContainer, context); 
-        VerticalLayoutViewSpec generalVertLayout = new VerticalLayoutViewSpec { Name = "GeneralVertLayout", Width = -1, Height = -1, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 5, Dock = AlignmentTypes.FillAll };
+        VerticalLayoutViewSpec generalVertLayout = new VerticalLayoutViewSpec { Name = "GeneralVertLayout", Width = -1, Height = -1, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 5, Dock = AlignmentTypes.DockFill };
         generalContainer.Add(generalVertLayout);
         setupAid.UpdateContainerViewSpec(generalVertLayout, context); 
         LineGroupViewSpec mainLineGroup = new LineGroupViewSpec { Name = "MainControls", Label = "", ShowBorder = false };
@@ -118,10 +113,10 @@ public class MacroEditor : CompiledScriptEntry
         setupAid.GetViewSpecForPath("IsGuiAvailable", macroTypeOptionsGroup, true, context);
 
 
-        EditorGroupViewSpec inputsGroup = new EditorGroupViewSpec { Name = "Inputs", Label = "Inputs", ScrollType = ScrollTypes.Automatic };
+        EditorGroupViewSpec inputsGroup = new EditorGroupViewSpec { Name = "Inputs", Label = "Inputs", ScrollType = ScrollTypes.Both };
         currentTarget.Add(inputsGroup);
         setupAid.UpdateContainerViewSpec(inputsGroup, context); 
-        VerticalLayoutViewSpec inputsVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.FillAll, Name="InputsVertLayout"};
+        VerticalLayoutViewSpec inputsVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.DockFill, Name="InputsVertLayout"};
         inputsGroup.Add(inputsVertLayout);
         setupAid.UpdateContainerViewSpec(inputsVertLayout, context); 
 
@@ -133,24 +128,24 @@ public class MacroEditor : CompiledScriptEntry
         setupAid.GetViewSpecForPath("IsToGenerateViewSpecInputForm", macroInputsOptionsGroup, true, context);
 
 
-        EditorGroupViewSpec variablesGroup = new EditorGroupViewSpec { Name = "Variables", Label = "Variables", ScrollType = ScrollTypes.Automatic };
+        EditorGroupViewSpec variablesGroup = new EditorGroupViewSpec { Name = "Variables", Label = "Variables", ScrollType = ScrollTypes.Both };
         currentTarget.Add(variablesGroup);
         setupAid.UpdateContainerViewSpec(variablesGroup, context); 
-        VerticalLayoutViewSpec variablesVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.FillAll, Name="VariablesVertLayout"};
+        VerticalLayoutViewSpec variablesVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.DockFill, Name="VariablesVertLayout"};
         variablesGroup.Add(variablesVertLayout);
         setupAid.UpdateContainerViewSpec(variablesVertLayout, context); 
 
-        EditorGroupViewSpec resultsGroup = new EditorGroupViewSpec { Name = "Results", Label = "Results", ScrollType = ScrollTypes.Automatic };
+        EditorGroupViewSpec resultsGroup = new EditorGroupViewSpec { Name = "Results", Label = "Results", ScrollType = ScrollTypes.Both };
         currentTarget.Add(resultsGroup);
         setupAid.UpdateContainerViewSpec(resultsGroup, context); 
-        VerticalLayoutViewSpec resultsVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.FillAll, Name="ResultsVertLayout"};
+        VerticalLayoutViewSpec resultsVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.DockFill, Name="ResultsVertLayout"};
         resultsGroup.Add(resultsVertLayout);
         setupAid.UpdateContainerViewSpec(resultsVertLayout, context); 
 
-        EditorGroupViewSpec scriptGroup = new EditorGroupViewSpec { Name = "Script", Label = "Script", ScrollType = ScrollTypes.Automatic };
+        EditorGroupViewSpec scriptGroup = new EditorGroupViewSpec { Name = "Script", Label = "Script", ScrollType = ScrollTypes.Both };
         currentTarget.Add(scriptGroup);
         setupAid.UpdateContainerViewSpec(scriptGroup, context); 
-        VerticalLayoutViewSpec scriptVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.FillAll, Name="ScriptVertLayout" };
+        VerticalLayoutViewSpec scriptVertLayout = new VerticalLayoutViewSpec { Dock = AlignmentTypes.DockFill, Name="ScriptVertLayout" };
         scriptGroup.Add(scriptVertLayout);
         setupAid.UpdateContainerViewSpec(scriptVertLayout, context); 
 
@@ -163,10 +158,10 @@ public class MacroEditor : CompiledScriptEntry
         setupAid.GetViewSpecForPath("ScriptPaths", pathsGroup, true, context);
 
 
-        EditorGroupViewSpec advancedGroup = new EditorGroupViewSpec { Name = "Advanced", Label = "Advanced", ScrollType = ScrollTypes.Automatic };
+        EditorGroupViewSpec advancedGroup = new EditorGroupViewSpec { Name = "Advanced", Label = "Advanced", ScrollType = ScrollTypes.Both };
         currentTarget.Add(advancedGroup);
         setupAid.UpdateContainerViewSpec(advancedGroup, context); 
-        VerticalLayoutViewSpec advancedVertLayout = new VerticalLayoutViewSpec { Name="AdvancedVertLayout", Dock = AlignmentTypes.FillAll };
+        VerticalLayoutViewSpec advancedVertLayout = new VerticalLayoutViewSpec { Name="AdvancedVertLayout", Dock = AlignmentTypes.DockFill };
         advancedGroup.Add(advancedVertLayout);
         setupAid.UpdateContainerViewSpec(advancedVertLayout, context); 
 

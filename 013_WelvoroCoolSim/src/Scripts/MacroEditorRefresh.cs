@@ -1,20 +1,7 @@
-using Welvoro.Comm.Basic;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Interfaces;
-using Welvoro.Comm.Interfaces.Objects;
-using Welvoro.Comm.Utils.Attributes;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Factories;
-using Welvoro.Comm.Attributes.DataDef;
-using Welvoro.Comm.Attributes.ValueObserving;
-using Welvoro.Comm.Attributes.Rule;
-using Welvoro.Comm.Attributes.Permissions;
-using Welvoro.Comm.Attributes.GuiDef;
-using Welvoro.Comm.Attributes.GuiDef.Layouts;
-using Welvoro.Comm.Attributes.GuiDef.Actions;
-using Welvoro.Comm.Constants.GuiDef;
 
 
 namespace Welvoro.CoolSim.Scripts

@@ -5,7 +5,6 @@ using Welvoro.Comm.Utils;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.RT;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -5,9 +5,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.CoolSim.RSFLib;
-using Welvoro.Comm.DataModels.Stream;
-using Welvoro.Comm.DataModels.Generic;
 
 namespace Welvoro.CoolSim.Scripts
 {
@@ -132,14 +129,14 @@ namespace Welvoro.CoolSim.Scripts
 
             myGeneralGroup.Name = "General";
             myGeneralGroup.Label = "General";
-            myGeneralGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.AsNeeded;
+            myGeneralGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.Both;
 
             item.Add(myGeneralGroup);
 
             myAid.UpdateContainerViewSpec(myGeneralGroup, context);
 
             VerticalLayoutViewSpec myGeneralVert = new VerticalLayoutViewSpec();
-            myGeneralVert.Dock = AlignmentTypes.Filled;
+            myGeneralVert.Dock = AlignmentTypes.DockFill;
             myGeneralVert.Name = "GeneralVertLayout";
             // A height of -1 is used on every tab's vertical layout. It is left to the layout
             // engine rather than given as a fixed size.
@@ -187,7 +184,7 @@ namespace Welvoro.CoolSim.Scripts
 
             myGeomGroup.Name = "Geometry";
             myGeomGroup.Label = "Geometry";
-            myGeomGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.AsNeeded;
+            myGeomGroup.ScrollType = Welvoro.Comm.Specs.ScrollTypes.Both;
 
             item.Add(myGeomGroup);
 

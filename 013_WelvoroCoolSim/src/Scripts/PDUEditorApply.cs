@@ -3,7 +3,6 @@ using Welvoro.Comm.Utils;
 using Welvoro.Comm;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Rules;
 using Welvoro.Graphics;
 
 namespace Welvoro.CoolSim.Scripts

@@ -3,6 +3,7 @@ namespace Welvoro.CoolSim.Scripts
     using Welvoro.Comm.Base;
     using Welvoro.Comm.Context;
     using Welvoro.Comm.Gui.Interfaces;
+    using Welvoro.Comm.Gui.ViewSpecs;
     using Welvoro.Comm.Graphics.Extensions;
     using Welvoro.Comm.Graphics.Interfaces;
     using Welvoro.Comm.Utils;
@@ -210,7 +211,7 @@ namespace Welvoro.CoolSim.Scripts
                     
                 }
 
-                var referenceIdView = guiAid.GetCachedViewSpec("ReferenceId", context);
+                var referenceIdView = (LibraryReferenceViewSpec)guiAid.GetCachedViewSpec("ReferenceId", context);
                 // The reference lookup is filtered on Type equal to "PDU", so only matching units
                 // can be picked as a reference. The listed columns are what the picker shows.
                 referenceIdView.WhereFields = "Type";

@@ -1,11 +1,8 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.Controls;
-using Welvoro.Comm.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.RSFLib;
-using Welvoro.CoolSim.DocsAndViews;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Singletons;
 using Welvoro.CoolSim.Forms;

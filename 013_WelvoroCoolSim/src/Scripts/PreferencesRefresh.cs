@@ -1,7 +1,6 @@
 using System;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Data;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.ViewSpecs;
 

@@ -1,21 +1,15 @@
 using System;
 using System.Collections.Generic;
-using Welvoro.Access.Interfaces;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.GuiPickers;
-using Welvoro.Comm.Gui.Containers;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Gui.Menus;
-using Welvoro.Precision;
-using Welvoro.Units.Context;
 namespace Welvoro.CoolSim.Scripts
 {
     // Creates the Rack Editor GUI layout that is shown when someone clicks on a CPM Rack in the model tree
@@ -154,12 +148,12 @@ namespace Welvoro.CoolSim.Scripts
             // A row holds 1 to 200 racks and starts at one. The cable-cutout table further down
             // shows only five rows whatever this value is.
             setterUIAid.AddToTemp(new IntegerComm() { Name = "NumberOfRacks", RangeMax = 200, RangeMin = 1, Value = 1 }, context);
-            EditorGroupViewSpec generalEditor = new EditorGroupViewSpec() { Name = "General", Label = "General", ScrollType = ScrollTypes.Auto };
+            EditorGroupViewSpec generalEditor = new EditorGroupViewSpec() { Name = "General", Label = "General", ScrollType = ScrollTypes.Both };
             Target.Add(generalEditor);
             // UpdateContainerViewSpec is called after the tab is attached to Target, as it is for
             // the other tabs.
             setterUIAid.UpdateContainerViewSpec(generalEditor, context);
-            VerticalLayoutViewSpec vertLayout = new VerticalLayoutViewSpec() { Name = "GeneralVertLayout", Dock = AlignmentTypes.Fill, RightPadding = 15, LeftPadding = 5, TopPadding = 5, BottomPadding = 5 };
+            VerticalLayoutViewSpec vertLayout = new VerticalLayoutViewSpec() { Name = "GeneralVertLayout", Dock = AlignmentTypes.DockFill, RightPadding = 15, LeftPadding = 5, TopPadding = 5, BottomPadding = 5 };
             generalEditor.Add(vertLayout);
             LineGroupViewSpec group11 = new LineGroupViewSpec() { Name = "Group1", Label = "", ShowBorder = false };
             vertLayout.Add(group11);
@@ -191,10 +185,10 @@ namespace Welvoro.CoolSim.Scripts
             dynamic tipRatioView = setterUIAid.GetViewSpecForPath("Top Arrow Tip Tail Ratio", arrowGroup, true, context);
             tipRatioView.MaximumWidth = 200;
             setterUIAid.GetViewSpecForPath("Top Arrow Restrain Length", arrowGroup, true, context);
-            EditorGroupViewSpec geometryEditor = new EditorGroupViewSpec() { Name = "Geometry", Label = "Geometry", ScrollType = ScrollTypes.Auto };
+            EditorGroupViewSpec geometryEditor = new EditorGroupViewSpec() { Name = "Geometry", Label = "Geometry", ScrollType = ScrollTypes.Both };
             Target.Add(geometryEditor);
             setterUIAid.UpdateContainerViewSpec(geometryEditor, context);
-            VerticalLayoutViewSpec geometryVertLayout = new VerticalLayoutViewSpec() { Name = "GeometryVertLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightMargin = 10, RightPadding = 10, Dock = AlignmentTypes.Fill };
+            VerticalLayoutViewSpec geometryVertLayout = new VerticalLayoutViewSpec() { Name = "GeometryVertLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightMargin = 10, RightPadding = 10, Dock = AlignmentTypes.DockFill };
             geometryEditor.Add(geometryVertLayout);
             setterUIAid.UpdateContainerViewSpec(geometryVertLayout, context);
             LineGroupViewSpec numberOfRacksGroup = new LineGroupViewSpec() { Name = "NumberOfRacksGroup", Label = "", ShowBorder = false };
@@ -235,13 +229,13 @@ namespace Welvoro.CoolSim.Scripts
             geometryVertLayout.Add(vertExhaustDuctGroup);
             setterUIAid.GetViewSpecForPath("Vertical Exhaust Duct", vertExhaustDuctGroup, true, context);
             setterUIAid.GetViewSpecForPath("Vertical Exhaust Duct Height", vertExhaustDuctGroup, true, context);
-            EditorGroupViewSpec thermalPropertiesEditor = new EditorGroupViewSpec() { Name = "Thermal Properties", Label = "Specifications", ScrollType = ScrollTypes.Auto };
+            EditorGroupViewSpec thermalPropertiesEditor = new EditorGroupViewSpec() { Name = "Thermal Properties", Label = "Specifications", ScrollType = ScrollTypes.Both };
             Target.Add(thermalPropertiesEditor);
             setterUIAid.UpdateContainerViewSpec(thermalPropertiesEditor, context);
             VerticalLayoutViewSpec thermalPropertiesVertLayout = new VerticalLayoutViewSpec() { Name = "ThermalPropertiesLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 20 };
             // This sets the General layout's dock again, not the thermal layout's. The thermal
             // layout keeps its default dock.
-            vertLayout.Dock = AlignmentTypes.Fill;
+            vertLayout.Dock = AlignmentTypes.DockFill;
             thermalPropertiesEditor.Add(thermalPropertiesVertLayout);
             // Specification group
             LineGroupViewSpec thermalGroup = new LineGroupViewSpec() { Name = "ThermalGroup", Label = "", ShowBorder = false };
@@ -284,7 +278,7 @@ namespace Welvoro.CoolSim.Scripts
             }
             // The Cable Cutouts tab is always built but only attached outside beta mode is
             // skipped: it goes onto Target only in beta mode.
-            EditorGroupViewSpec cableCutoutsEditor = new EditorGroupViewSpec() { Name = "Cable Cutouts", Label = "Cable Cutouts", ScrollType = ScrollTypes.Auto };
+            EditorGroupViewSpec cableCutoutsEditor = new EditorGroupViewSpec() { Name = "Cable Cutouts", Label = "Cable Cutouts", ScrollType = ScrollTypes.Both };
             if (showBeta)
             {
                 Target.Add(cableCutoutsEditor);
@@ -316,7 +310,7 @@ namespace Welvoro.CoolSim.Scripts
             // Advanced tab and the repair button follow the preference rather than the
             // application's beta mode.
             showBeta = ((IPreferencesComm)context.CurrentApplication["Preferences"]).GetPreferenceAsBool("Advanced/Beta", "Beta Mode", context);
-            EditorGroupViewSpec AdvancedEditor = new EditorGroupViewSpec() { Name = "Advanced", Label = "Advanced", Visible = true, ScrollType = ScrollTypes.Auto };
+            EditorGroupViewSpec AdvancedEditor = new EditorGroupViewSpec() { Name = "Advanced", Label = "Advanced", Visible = true, ScrollType = ScrollTypes.Both };
             if (showBeta)
             {
                 Target.Add(AdvancedEditor);

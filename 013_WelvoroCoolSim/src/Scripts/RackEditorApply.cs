@@ -1,16 +1,9 @@
 using System.Windows.Forms;
 using Welvoro.Comm;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.Forms;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Const;
-using Welvoro.RSFLib.Comm.Const;
-using Welvoro.Comm.Gui.Items;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Shared.Items;
-using Welvoro.Comm.Planning;
-using Welvoro.Comm.Collections;
 namespace Welvoro.CoolSim.Scripts
 {
     [CompiledScript("RackEditorApply")]

@@ -3,23 +3,11 @@ using Welvoro.Comm.Utils;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Runtime.Log;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.UI.Interfaces;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Base.Interfaces;
 using System.Windows.Forms.Design;
-using Welvoro.Comm.Runtime.Settings;
-using Welvoro.Comm.Fortran;
-using Welvoro.Comm.Execution;
-using Welvoro.Comm.Execution.Interfaces;
-using Welvoro.Comm.Serialization.Interfaces;
-using Welvoro.Comm.Runtime.Diagnostics;
 using Welvoro.CoolSimRSFLib;
-using Welvoro.CoolSimRSFLib.Interfaces;
-using Welvoro.RSFLib.Interfaces;
 using Welvoro.RSFLib;
-using Welvoro.Comm.Serialization.SpecObjects;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -1,15 +1,12 @@
 using System.Drawing;
 
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.ExceptionUtils;
 
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Producer;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics;
 
 using Welvoro.Comm.Context;
-using Welvoro.CoolSim.CableCutout;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -241,7 +241,7 @@ namespace Welvoro.CoolSim.Scripts
                 EditorGroupViewSpec beg = new EditorGroupViewSpec();
                 beg.Name = "General";
                 beg.Label = "General";
-                beg.ScrollType = ScrollTypes.AsNeeded;
+                beg.ScrollType = ScrollTypes.Both;
                 
 
                 // Each page is added to the target before its container spec is updated, so the
@@ -249,7 +249,7 @@ namespace Welvoro.CoolSim.Scripts
                 data.Add(beg);
                 ga.UpdateContainerViewSpec(beg, context);
                 VerticalLayoutViewSpec vlGM = new VerticalLayoutViewSpec();
-                vlGM.Dock = Welvoro.Comm.Specs.AlignmentTypes.Fill;
+                vlGM.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
                 vlGM.Name = "GeneralVertLayout";
                 vlGM.LeftPadding = 0;
                 vlGM.RightPadding = 15;
@@ -294,12 +294,12 @@ namespace Welvoro.CoolSim.Scripts
                 EditorGroupViewSpec beg2 = new EditorGroupViewSpec();
                 beg2.Name = "Geometry";
                 beg2.Label = "Geometry";
-                beg2.ScrollType = ScrollTypes.AsNeeded;
+                beg2.ScrollType = ScrollTypes.Both;
                 data.Add(beg2);
                 ga.UpdateContainerViewSpec(beg2, context);
                 
                 VerticalLayoutViewSpec vlGeo = new VerticalLayoutViewSpec();
-                vlGeo.Dock = Welvoro.Comm.Specs.AlignmentTypes.Fill;
+                vlGeo.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
                 vlGeo.Name = "GeometryVertLayout";
                 // Chained assignment sets three sides to 5. The right side is set apart with 15
                 // padding and 20 margin.
@@ -335,13 +335,13 @@ namespace Welvoro.CoolSim.Scripts
                 EditorGroupViewSpec beg3 = new EditorGroupViewSpec();
                 beg3.Name = "Thermal Properties";
                 beg3.Label = "Specifications";
-                beg3.ScrollType = ScrollTypes.AsNeeded;
+                beg3.ScrollType = ScrollTypes.Both;
                 data.Add(beg3);
                 ga.UpdateContainerViewSpec(beg3, context);
                 
                 VerticalLayoutViewSpec vlTPC = new VerticalLayoutViewSpec();
                 vlTPC.Name = "ThermalPropertiesLayout";
-                vlGM.Dock = Welvoro.Comm.Specs.AlignmentTypes.Fill;
+                vlGM.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
                 vlTPC.TopMargin = vlTPC.BottomMargin = vlTPC.LeftMargin = vlTPC.RightMargin = 5;
                 vlTPC.TopPadding = vlTPC.BottomPadding = vlTPC.LeftPadding = 5;
                 vlTPC.RightPadding = 20; 
@@ -400,11 +400,11 @@ namespace Welvoro.CoolSim.Scripts
                 gridperfStat.NumCols = 3;
                 lineTPC2.Add(gridperfStat);
                 
-                ColumnViewSpec colCoilOn = new ColumnViewSpec { Name = "CoilOnColumn", ColumnType = ColumnSizeType.Pixels, ColumnSize = 35 };
+                ColumnViewSpec colCoilOn = new ColumnViewSpec { Name = "CoilOnColumn", ColumnType = ColumnSizeType.Absolute, ColumnSize = 35 };
                 gridperfStat.Add(colCoilOn);
-                ColumnViewSpec colCoilOff = new ColumnViewSpec { Name = "CoilOffColumn", ColumnType = ColumnSizeType.Pixels, ColumnSize = 35 };
+                ColumnViewSpec colCoilOff = new ColumnViewSpec { Name = "CoilOffColumn", ColumnType = ColumnSizeType.Absolute, ColumnSize = 35 };
                 gridperfStat.Add(colCoilOff);
-                ColumnViewSpec colFanOn = new ColumnViewSpec { Name = "FanOnColumn", ColumnType = ColumnSizeType.Pixels, ColumnSize = 30 };
+                ColumnViewSpec colFanOn = new ColumnViewSpec { Name = "FanOnColumn", ColumnType = ColumnSizeType.Absolute, ColumnSize = 30 };
                 gridperfStat.Add(colFanOn);
 
                 // The three radio buttons share the status group. The grid cells place them left
@@ -456,14 +456,14 @@ namespace Welvoro.CoolSim.Scripts
                 EditorGroupViewSpec beg4 = new EditorGroupViewSpec();
                 beg4.Name = "Performance";
                 beg4.Label = "Performance";
-                beg4.ScrollType = ScrollTypes.AsNeeded;
+                beg4.ScrollType = ScrollTypes.Both;
                 data.Add(beg4);
                 ga.UpdateContainerViewSpec(beg4, context);
 
                 VerticalLayoutViewSpec vlPerf = new VerticalLayoutViewSpec();
                 vlPerf.Name = "PerformanceVertLayout";
                 vlPerf.IgnoreLabels = true;
-                vlPerf.ScrollType = ScrollTypes.AsNeeded;
+                vlPerf.ScrollType = ScrollTypes.Both;
                 beg4.Add(vlPerf);
 
                 LineGroupViewSpec linePerf = new LineGroupViewSpec();
@@ -517,7 +517,7 @@ namespace Welvoro.CoolSim.Scripts
                 EditorGroupViewSpec egv14 = new EditorGroupViewSpec();
                 egv14.Name = "Advanced";
                 egv14.Label = "Advanced";
-                egv14.ScrollType = ScrollTypes.AsNeeded;
+                egv14.ScrollType = ScrollTypes.Both;
                 
                 // The Advanced page is always built but is only added to the editor in beta mode.
                 if (Beta == true)
@@ -528,7 +528,7 @@ namespace Welvoro.CoolSim.Scripts
                 //Update Viewspecs
                 ga.UpdateContainerViewSpec(egv14, context);
                 VerticalLayoutViewSpec vlShh = new VerticalLayoutViewSpec();
-                vlShh.Dock = Welvoro.Comm.Specs.AlignmentTypes.Fill;
+                vlShh.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
                 vlShh.Name = "AdvancedVertLayout";
                 egv14.Add(vlShh);
                 

@@ -1,3 +1,8 @@
+using System;
+using System.Collections.Generic;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;
 using Microsoft.CSharp.RuntimeBinder;
 using Binder = Microsoft.CSharp.RuntimeBinder.Binder;
@@ -5,11 +10,7 @@ using System.Linq.Expressions;
 using System.Reflection;
 using System.Runtime.CompilerServices;
 using Welvoro.Comm;
-using Welvoro.Comm.CRI;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Renderers;
-using Welvoro.Comm.Rsf;
-using Welvoro.Gui;
 using Welvoro.CoolSimRSFLib;
 using Welvoro.RSFLib;
 using Welvoro.Graphics;
@@ -25,6 +26,109 @@ namespace Welvoro.CoolSim.Scripts
         public SupplementalCoolerEditorApply()
         {
             // default constructor
+        }
+
+        /// <summary>
+        /// Writes the editor's values back to the cooler row: size and centre from the start and
+        /// end points, the cooler count, on/off state, make and model, fans, the specification
+        /// method and thermal values, and the performance rows; then repairs when asked and
+        /// refreshes the editor from the edited copy.
+        /// </summary>
+        public override void DoWork(ICommContext context)
+        {
+            dynamic target = context.GetObject("Target");
+            IGuiSetupAid ga = target.GetGuiAid();
+            dynamic cooler = ga.GetFrontCopy(context);
+            if (!CommFactory.IsOfType(cooler.GetType(), "SupplementalCooler"))
+                return;
+
+            EditorSnap.Apply(ga, cooler, context);
+
+            string[] axes = { "X", "Y", "Z" };
+            foreach (string axis in axes)
+            {
+                double start = EditorAid.Temp(ga, "Start Point " + axis, context).Value;
+                double end = EditorAid.Temp(ga, "End Point " + axis, context).Value;
+                double length = Math.Abs(end - start);
+                if (length > 0)
+                {
+                    EditorAid.Data(ga, "Size." + axis, context).Value = length;
+                    EditorAid.Data(ga, "Transform.Translation." + axis, context).Value = 0.5 * (start + end);
+                }
+            }
+
+            // A new cooler is a copy of the last one; the repair lays the row out again.
+            int count = (int)EditorAid.Temp(ga, "NumberOfSupCools", context).Value;
+            if (count >= 1 && count != cooler.Coolers.Count && cooler.Coolers.Count > 0)
+            {
+                while (cooler.Coolers.Count < count)
+                {
+                    dynamic last = cooler.Coolers[cooler.Coolers.Count - 1];
+                    cooler.Coolers.Add(last.Duplicate(last.Name));
+                }
+                while (cooler.Coolers.Count > count)
+                    cooler.Coolers.Remove(cooler.Coolers[cooler.Coolers.Count - 1]);
+                EditorAid.Temp(ga, "DoRepair", context).Value = true;
+            }
+
+            // "SupCool Off" stops fan and coil, "Fan Only" runs the fan alone, "SupCool On" runs both.
+            if (Py.Truth(EditorAid.Temp(ga, "Local Coil Off", context).Value))
+            {
+                cooler.FanOn.Value = false;
+                cooler.CoilOn.Value = false;
+            }
+            else if (Py.Truth(EditorAid.Temp(ga, "Local Fan On", context).Value))
+            {
+                cooler.FanOn.Value = true;
+                cooler.CoilOn.Value = false;
+            }
+            else if (Py.Truth(EditorAid.Temp(ga, "Local Coil On", context).Value))
+            {
+                cooler.FanOn.Value = true;
+                cooler.CoilOn.Value = true;
+            }
+
+            cooler.Make.Value = Py.Str(EditorAid.Temp(ga, "MakerName", context).Value);
+            cooler.Model.Value = Py.Str(EditorAid.Temp(ga, "ModelName", context).Value);
+            int frequency;
+            if (int.TryParse(Py.Str(EditorAid.Temp(ga, "RatedFrequency", context).Value), out frequency))
+                cooler.Frequency.Value = frequency;
+            cooler.NumFans.Value = (int)EditorAid.Temp(ga, "NumberOfFans", context).Value;
+            cooler.ThermostatTemperature.Value = EditorAid.Temp(ga, "ThermostatSetting", context).Value;
+            cooler.TempDrop.Value = EditorAid.Temp(ga, "Temperature Drop", context).Value;
+            cooler.SupplyTemp.Value = EditorAid.Temp(ga, "Supply Temperature", context).Value;
+            cooler.CoolingCapacity.Value = EditorAid.Temp(ga, "Cooling Capacity", context).Value;
+            cooler.FlowRate.Value = EditorAid.Temp(ga, "PerformanceFlow", context).Value;
+            int method = Array.IndexOf(SupplementalCoolerEditorRefresh.CoolingMethods, Py.Str(EditorAid.Temp(ga, "Cooling Method Choice", context).Value));
+            if (method >= 0)
+                cooler.SpecificationMethod.Value = method;
+
+            int points = (int)EditorAid.Temp(ga, "NumberOfPerformanceDataPoints", context).Value;
+            int existing = cooler.Performance.GetNumDataPoints();
+            if (existing > points)
+                cooler.Performance.TrimPerformanceDataItems(points);
+            else if (existing < points)
+                cooler.Performance.ExpandPerformanceDataItems(points);
+            for (int i = 0; i < points; i++)
+            {
+                if (!ga.HasTemp("PerformanceReturnTemperature_" + Py.Str(i), context))
+                    break;
+                dynamic item = cooler.Performance.GetItem(i);
+                item.Data0.Value = EditorAid.Temp(ga, "PerformanceReturnTemperature_" + Py.Str(i), context).Value;
+                if (item.Data1 != null)
+                    item.Data1.Value = EditorAid.Temp(ga, "PerformanceData_" + Py.Str(i), context).Value;
+            }
+
+            if (Py.Truth(EditorAid.Temp(ga, "DoRepair", context).Value) || Py.Truth(EditorAid.Temp(ga, "DoFullRepair", context).Value))
+            {
+                // The flags are cleared before the repair runs.
+                EditorAid.Temp(ga, "DoRepair", context).Value = false;
+                EditorAid.Temp(ga, "DoFullRepair", context).Value = false;
+                cooler.Repair(new Dictionary<string, dynamic>(), context);
+            }
+            EditorAid.Temp(ga, "RefreshAll", context).Value = false;
+            ga.ScriptRequestsRefresh = false;
+            ga.ScriptRequestsRefreshFromCopy = true;
         }
     }
 }

@@ -2,7 +2,6 @@ namespace Welvoro.CoolSim.Scripts {
     using Microsoft.VisualBasic;
     using Welvoro.Comm.Context;
     using Welvoro.Comm.Base;
-    using Welvoro.Comm.Entities;
     using Welvoro.Comm.Utils;
     using Welvoro.Comm.Graphics;
     

@@ -1,12 +1,7 @@
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
-using Welvoro.RSFLib.General;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui;
-using Welvoro.CoolSim.SimObj;
-using Welvoro.CoolSim.Utils;
-using Welvoro.CoolSimRSFLib.General;
-using Welvoro.RSFLib.Utils;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -1,25 +1,17 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.VarsInterface;
-using Welvoro.Thermal.Interfaces;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Binders;
 using Welvoro.Comm.Atoms;
-using Welvoro.Comm.Springs;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.ConvertInterfaces;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.AtomLists;
-using Welvoro.Thermal.Base;
 using Welvoro.Comm.Gui;
 using System.Windows.Forms;
 using System.Windows.Media;
 using Welvoro.Comm.Graphics;
 
-using Welvoro.Comm.RSFDataInterfaces;
-using Welvoro.Comm.LibraryInterfaces;
 
 namespace Welvoro.CoolSim.Scripts
 {
@@ -153,7 +145,7 @@ namespace Welvoro.CoolSim.Scripts
 			VerticalLayoutViewSpec grp1 = new VerticalLayoutViewSpec()
 			{
 				Name = "GeometryVertLayout",
-				Dock = AlignmentTypes.DockAll,
+				Dock = AlignmentTypes.DockFill,
 				RightPadding = 30
 			};
 			specGeom.Add( grp1 );
@@ -273,7 +265,7 @@ namespace Welvoro.CoolSim.Scripts
 
 			VerticalLayoutViewSpec grp0 = new VerticalLayoutViewSpec()
 			{
-				Dock = AlignmentTypes.DockAll,
+				Dock = AlignmentTypes.DockFill,
 				Name = "TilePropertiesLayout"
 			};
 			specText.Add( grp0 );
@@ -389,7 +381,7 @@ namespace Welvoro.CoolSim.Scripts
 			VerticalLayoutViewSpec grp2adv = new VerticalLayoutViewSpec()
 			{
 				Name = "AdvancedVertLayout",
-				Dock = AlignmentTypes.DockAll,
+				Dock = AlignmentTypes.DockFill,
 			};
 			specAdvanced.Add( grp2adv );
 

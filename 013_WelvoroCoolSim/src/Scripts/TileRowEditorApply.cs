@@ -1,18 +1,8 @@
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Con;
-using Welvoro.Comm.Geometry;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Cli.CliInterfaces;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.UI;
-using Welvoro.Comm.UI.Gui;
-using Welvoro.Comm.UI.Gui.WinForms;
-using Welvoro.Comm.UI.Gui.WinForms.SampleCtls;
-using Welvoro.Comm.UI.Gui.WinForms.SharedGuiHost;
 using Welvoro.Comm.Utils;
-using Welvoro.Comm.UI.WPF;
-using Welvoro.Comm.UI.WPF.WpfViews;
 using Welvoro.Comm.Context;
 
 namespace Welvoro.CoolSim.Scripts

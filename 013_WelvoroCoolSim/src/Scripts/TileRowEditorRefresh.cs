@@ -1,11 +1,8 @@
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;
-using Welvoro.CoolSimRSFLib.Asts;
-using Welvoro.RSFLib.Exps;
 using System.Linq;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Ast;
 using System;
 
 namespace Welvoro.CoolSim.Scripts {

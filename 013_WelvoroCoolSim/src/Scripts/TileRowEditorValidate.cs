@@ -3,13 +3,8 @@ using Welvoro.Comm.Base;
 using System.Windows.Forms;
 using Welvoro.Comm;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Gui.GridView;
-using Welvoro.Comm.Settings;
-using Welvoro.Comm.Gui.Builders;
-using Welvoro.Cool;
 
 namespace Welvoro.CoolSim.Scripts
 {

@@ -4,16 +4,12 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.General;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Graphics.Atoms;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Atoms;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Dual.Scripts;
 using Welvoro.CoolSim.Forms.Models;
 
 namespace Welvoro.CoolSim.Scripts

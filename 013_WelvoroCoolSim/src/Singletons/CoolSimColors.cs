@@ -30,6 +30,14 @@ namespace Welvoro.CoolSim.Singletons
 			}
 		}
 
+		/// <summary>
+		/// Every entry is a ColorComm, so a named colour is handed out as one.
+		/// </summary>
+		public new ColorComm this[string name]
+		{
+			get { return (ColorComm)base[name]; }
+		}
+
 		private CoolSimColors()
 		{
 			// The four arguments are red, green, blue and alpha, each from 0 to 1; an alpha of .5

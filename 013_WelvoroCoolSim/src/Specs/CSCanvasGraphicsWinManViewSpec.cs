@@ -1,28 +1,22 @@
 using System.Collections.Generic;
+using Welvoro.Comm.Graphics.Interfaces;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Xml.Serialization;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Command.Actions;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.ViewSpec;
-using Welvoro.Comm.Graphics.ViewSpec.GraphicsViewSpecs;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Gui.ViewSpecs.MainMenu;
-using Welvoro.Comm.Gui.ViewSpecs.WinMan;
-using Welvoro.Comm.Messaging;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.State.Items;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Actions;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Utils;
 using Welvoro.Graphics.Interfaces;
 
 

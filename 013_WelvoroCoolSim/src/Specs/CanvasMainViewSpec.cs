@@ -6,7 +6,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.ViewSpec;
 using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Input;
 
 namespace Welvoro.CoolSim.Specs
 {

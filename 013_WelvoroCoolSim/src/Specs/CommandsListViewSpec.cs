@@ -9,7 +9,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Commands;
 
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Graphics.Graphics3d;
 
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
@@ -18,9 +17,6 @@ using Welvoro.Comm.Specs;
 
 
 
-using Welvoro.Graphics.Graphics3d;
-using Welvoro.Comm.Messaging.Message;
-using Welvoro.Comm.Messaging;
 
 
 namespace Welvoro.CoolSim.Specs
@@ -71,14 +67,14 @@ namespace Welvoro.CoolSim.Specs
         /// </summary>
         [Category("Command Listing")]
         [Description(".")]
-        [StatePropertyAttribute(FieldTypes.FieldTypeString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public string ColumnFieldNames
         {
             get { return m_columnNames; }
             set { m_columnNames = value; }
         }
 
-        [StatePropertyAttribute(FieldTypes.FieldTypeBool)]
+        [StatePropertyAttribute(FieldTypes.Boolean)]
         [Category("Command Listing")]
         [Description(".")]
         public virtual bool ShowBuildTab
@@ -89,7 +85,7 @@ namespace Welvoro.CoolSim.Specs
 
         [Category("Command Listing")]
         [Description("")]
-        [StatePropertyAttribute(FieldTypes.FieldTypeString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public virtual string ParentSearchPaths
         {
             get { return m_parentSearchPaths; }
@@ -98,7 +94,7 @@ namespace Welvoro.CoolSim.Specs
 
         [Category("Command Listing")]
         [Description("")]
-        [StatePropertyAttribute(FieldTypes.FieldTypeString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public virtual string ParentSearchFilterScript
         {
             get { return m_parentSearchFilterScript; }
@@ -107,7 +103,7 @@ namespace Welvoro.CoolSim.Specs
 
         [Category("Command Listing")]
         [Description("")]
-        [StatePropertyAttribute(FieldTypes.FieldTypeString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public virtual string ItemFilterScript
         {
             get { return m_itemFilterScript; }
@@ -116,7 +112,7 @@ namespace Welvoro.CoolSim.Specs
 
         [Category("Command Listing")]
         [Description("")]
-        [StatePropertyAttribute(FieldTypes.FieldTypeString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         public virtual string ItemFilterType
         {
             get { return m_itemFilterType; }
@@ -143,8 +139,8 @@ namespace Welvoro.CoolSim.Specs
             m_tabToitemTabMap = new Dictionary<TabViewSpec, string>();
 
 
-            FormButtonType = StandardFormButtonType.StdFormButtonOk;
-            FormSizeType = StandardFormSizeType.StdFormMedium;
+            FormButtonType = StandardFormButtonType.OKOnly;
+            FormSizeType = StandardFormSizeType.Medium;
         }
 
 
@@ -219,7 +215,7 @@ namespace Welvoro.CoolSim.Specs
 
             m_tabs.Height = -1;
           
-            m_tabs.TabsStyle = TabDisplayStyles.ExpandFillAll;
+            m_tabs.TabsStyle = TabDisplayStyles.Default;
             m_tabs.IsRightToLeft = true;
             m_tabs.UsePreferenceStyle = false;
             m_tabs.UseSimple = false;
@@ -270,7 +266,7 @@ namespace Welvoro.CoolSim.Specs
 
                 ColumnViewSpec col = new ColumnViewSpec();
                 col.Name = "Key";
-                col.ColumnType = ColumnSizeType.RelativeColumn;
+                col.ColumnType = ColumnSizeType.Percent;
                 // The relative widths add up to 100: 33.4 + 33.3 + 33.3. The extra tenth on the
                 // first column absorbs the rounding.
                 col.ColumnSize = 33.4F;
@@ -278,14 +274,14 @@ namespace Welvoro.CoolSim.Specs
 
                 col = new ColumnViewSpec();
                 col.Name = "Date";
-                col.ColumnType = ColumnSizeType.RelativeColumn;
+                col.ColumnType = ColumnSizeType.Percent;
                 col.ColumnSize = 33.3F;
-                col.DataType = FieldTypes.FieldTypeDateTime;            
+                col.DataType = FieldTypes.Date;            
                 table.Add(col);
 
                 col = new ColumnViewSpec();
                 col.Name = "Message";
-                col.ColumnType = ColumnSizeType.RelativeColumn;
+                col.ColumnType = ColumnSizeType.Percent;
                 col.ColumnSize = 33.3F;           
                 table.Add(col);
 
@@ -293,14 +289,14 @@ namespace Welvoro.CoolSim.Specs
                 row.Name = "Row1";
                 // The header row is fixed at 30. Row2 is the only relative row, so it takes all
                 // remaining height.
-                row.RowType = RowSizeType.AbsoluteRow;
+                row.RowType = RowSizeType.Absolute;
                 row.RowSize = 30;
                 table.Add(row);
 
 
                 row = new RowViewSpec();
                 row.Name = "Row2";
-                row.RowType = RowSizeType.RelativeRow;
+                row.RowType = RowSizeType.Percent;
                 row.RowSize = 100;
                 table.Add(row);
 

@@ -19,12 +19,7 @@ namespace Welvoro.CoolSim.Specs
     using Welvoro.Comm.Gui.Extensions;
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.ViewSpecs;
-    using Welvoro.Comm.Preferences.PrefAtoms;
     using Welvoro.Comm.Specs;
-    using Welvoro.Plot;
-    using Welvoro.Reporting.Design;
-    using Welvoro.Comm.Modes;
-    using Welvoro.Comm.Statics;
     using Welvoro.CoolSim;
     using Welvoro.CoolSim.Commands;
     using Welvoro.CoolSim.Extensions;
@@ -102,7 +97,7 @@ namespace Welvoro.CoolSim.Specs
             this.PassEventsToActions = true;
             this.Visible = false;
 
-            this.Dock = AlignmentTypes.Fill;
+            this.Dock = AlignmentTypes.DockFill;
             this.Width = this.Height = -1;
 
             m_timerMark = System.DateTime.Now;
@@ -218,7 +213,7 @@ namespace Welvoro.CoolSim.Specs
             DockableContainerViewSpec root = new DockableContainerViewSpec();
             root.Name = "Dockable";
             root.IsTopLevelDock = true;
-            root.Dock = AlignmentTypes.Fill;
+            root.Dock = AlignmentTypes.DockFill;
             this.Add(root);
 
             //////////////////
@@ -232,7 +227,7 @@ namespace Welvoro.CoolSim.Specs
             ////////////////
             // configure the menu strip
             CoolSimMenuStripViewSpec menu = new CoolSimMenuStripViewSpec();
-            menu.Dock = AlignmentTypes.Top;
+            menu.Dock = AlignmentTypes.DockTop;
             menu.Name = "MainMenu";
             this.Add(menu);
 
@@ -242,7 +237,7 @@ namespace Welvoro.CoolSim.Specs
             // their size.
             spec.Distance = 300;
             spec.IsDistancePercent = false;
-            spec.Dock = AlignmentTypes.Fill;
+            spec.Dock = AlignmentTypes.DockFill;
             spec.IsHorizontal = false;
             // Collapsed states start from the visibility flags. Only the viewer flag starts true,
             // so the tree, tasks and message panels begin collapsed.
@@ -255,7 +250,7 @@ namespace Welvoro.CoolSim.Specs
             rightSplit.Distance = 0.5f;
             rightSplit.IsDistancePercent = true;
             rightSplit.IsHorizontal = true;
-            rightSplit.Dock = AlignmentTypes.Fill;
+            rightSplit.Dock = AlignmentTypes.DockFill;
             rightSplit.LeftPadding = 2;
             rightSplit.RightPadding = 2;
             rightSplit.TopPadding = 2;
@@ -267,7 +262,7 @@ namespace Welvoro.CoolSim.Specs
             TabsViewSpec tabsRightUpper = new TabsViewSpec();
             tabsRightUpper.Name = "RightTabs";
             tabsRightUpper.ShowTabsAtBottom = true;
-            tabsRightUpper.Dock = AlignmentTypes.Fill;
+            tabsRightUpper.Dock = AlignmentTypes.DockFill;
             spec.Add(tabsRightUpper);
 
             LinkerViewSpec linker = new LinkerViewSpec();
@@ -300,7 +295,7 @@ namespace Welvoro.CoolSim.Specs
             innerSpec.Distance = 0.5f;
             innerSpec.IsDistancePercent = true;
             innerSpec.IsHorizontal = true;
-            innerSpec.Dock = AlignmentTypes.Fill;
+            innerSpec.Dock = AlignmentTypes.DockFill;
             innerSpec.ScrollType = ScrollTypes.None;
             innerSpec.ScrollTypePanel1 = ScrollTypes.Vertical;
             innerSpec.ScrollTypePanel2 = ScrollTypes.Vertical;
@@ -456,7 +451,7 @@ namespace Welvoro.CoolSim.Specs
                 else if (args.CommandName == "SaveFile")
                 {
                     //1. check for open database:
-                    if (((Dictionary<string, object>)args.Data).ContainsKey("Status") && (SaveStatus)((Dictionary<string, object>)args.Data)["Status"] == SaveStatus.StealDatabaseFailed &&
+                    if (((Dictionary<string, object>)args.Data).ContainsKey("Status") && (SaveStatus)((Dictionary<string, object>)args.Data)["Status"] == SaveStatus.SaveFailed &&
                         args.Context.CurrentPackage is CoolSimPackage)
                     {
                         CoolSimPackage thePackage = (CoolSimPackage)args.Context.CurrentPackage;
@@ -561,7 +556,7 @@ namespace Welvoro.CoolSim.Specs
                         if (args.Context.CurrentApplication is CoolSimApplication)
                             ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent Import List", (string)((Dictionary<string, object>)args.Data)["FileName"], args.Context);
                     }
-                    else if (openStatus == OpenStatus.OpenProceed)
+                    else if (openStatus == OpenStatus.OpenSuccess)
                     {
                         this.RefreshValues(args.Context, true);
                         this.UpdateCurrentTitle(args.Context);
@@ -668,7 +663,7 @@ namespace Welvoro.CoolSim.Specs
 
                             ((IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Graphics"]).ApplyState(args.Context);
                         }
-                        else if (openStatus == OpenStatus.OpenProceed)
+                        else if (openStatus == OpenStatus.OpenSuccess)
                         {
                             TabViewSpec gui = (TabViewSpec)((Welvoro.Comm.Gui.ViewSpecs.LinkRootViewSpec)((ContainerComm)((IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Reports"]).Root)["ReportsLink"])["Reports Panel"];
                             this.RefreshValues(args.Context, true);
@@ -917,7 +912,7 @@ namespace Welvoro.CoolSim.Specs
             // cleared, not only the one given.
             string target = this.buildTarget("RequestClearAllSelection", this.CurrentContext);
             CommandEventArgs args = new CommandEventArgs("RequestClearAllSelection", target, this.CurrentContext, dataItems,
-                string.Empty, CommandMode.Preview);
+                string.Empty, CommandMode.Targeted);
             this.FireEvent(args, fireEvent);
         }
 
@@ -932,7 +927,7 @@ namespace Welvoro.CoolSim.Specs
             dataItems["SelectedId"] = guid;
             string target = this.buildTarget("RequestSelectObject", this.CurrentContext);
             CommandEventArgs args = new CommandEventArgs("RequestSelectObject", target, this.CurrentContext, dataItems,
-                string.Empty, CommandMode.Preview);
+                string.Empty, CommandMode.Targeted);
             this.FireEvent(args, fireEvent);
         }
 
@@ -947,7 +942,7 @@ namespace Welvoro.CoolSim.Specs
             dataItems["PackageId"] = guid;
             string target = this.buildTarget("Package.ClearReportData", this.CurrentContext);
             CommandEventArgs args = new CommandEventArgs("ClearReportData", target, this.CurrentContext, dataItems,
-                string.Empty, CommandMode.Preview);
+                string.Empty, CommandMode.Targeted);
             this.FireEvent(args, fireEvent);
         }
         #endregion

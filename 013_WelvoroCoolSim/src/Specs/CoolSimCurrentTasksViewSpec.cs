@@ -3,7 +3,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Span;
 
 namespace Welvoro.CoolSim.Specs
 {

@@ -3,7 +3,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.ViewSpecs;
-using Welvoro.Comm.Units;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Gui.Interfaces;
@@ -92,7 +91,7 @@ namespace Welvoro.CoolSim.Specs
 			if (!string.IsNullOrEmpty(BuddyId))
 				toGuid += "," + BuddyId;
 			// The status strip always receives the event, besides this view and its buddy if set.
-			toGuid += "," + CurrentContext.CurrentApplication.AppSpec["Status Strip"].GUID;
+			toGuid += "," + ((IGuidComm)CurrentContext.CurrentApplication.AppSpec["Status Strip"]).GUID;
 
 			Welvoro.Comm.Commands.CommandEventArgs args = new Welvoro.Comm.Commands.CommandEventArgs(
 			  eCommandNames.YZeroIntersected.ToString(),
@@ -100,7 +99,7 @@ namespace Welvoro.CoolSim.Specs
 			  CurrentContext,
 			  data,
 			  "",
-			  Welvoro.Comm.Commands.CommandMode.Command);
+			  Welvoro.Comm.Commands.CommandMode.Targeted);
 
 			// The cast throws if the current root document is not a CoolSimDoc; a null document
 			// just drops the event.
@@ -191,7 +190,7 @@ namespace Welvoro.CoolSim.Specs
 					   context,
 					   data,
 					   "",
-					   Welvoro.Comm.Commands.CommandMode.Command);
+					   Welvoro.Comm.Commands.CommandMode.Targeted);
 
 					FireEvent(args, fireEvent);
 				}
@@ -258,9 +257,9 @@ namespace Welvoro.CoolSim.Specs
 				// crac's geometry parent when that parent is a room.
 				IContainerComm parentDoc = GetNextCommParentByType("CoolSimDoc");
 				Comms.Room roomParent = null;
-				if (parentDoc is Comms.CoolSimDoc)
+				if (parentDoc is CoolSimDoc)
 				{
-					roomParent = ((Comms.CoolSimDoc)parentDoc).GetRoom();
+					roomParent = ((CoolSimDoc)parentDoc).GetRoom();
 				}
 				else if (!string.IsNullOrEmpty(crac.GeometryParent))
 				{//is pulled from a low level

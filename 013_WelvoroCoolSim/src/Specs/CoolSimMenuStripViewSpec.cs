@@ -2,9 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using Welvoro.Comm.Actions;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Comms;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
@@ -22,7 +20,6 @@ using Welvoro.Graphics.Base;
 using Welvoro.CoolSim.Actions;
 using Welvoro.CoolSim.Commands;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Specs.Comms;
 
 namespace Welvoro.CoolSim.Specs
 {
@@ -69,17 +66,17 @@ namespace Welvoro.CoolSim.Specs
                         m_saveMenu.Enabled = package.IsModified;
                         // The reset is needed for the new Enabled value to reach the displayed
                         // item.
-                        m_saveMenu.MinimalReset(args.Context);
+                        m_saveMenu.MinimalReset(args.Context, true);
                     }
                     else
                     {
                         m_saveMenu.Enabled = false;
-                        m_saveMenu.MinimalReset(args.Context);
+                        m_saveMenu.MinimalReset(args.Context, true);
                     }
                     // Refresh and layout run after the save item changes, so the strip shows its
                     // new state.
-                    RefreshValues(args.Context);
-                    PerformLayout(args.Context);
+                    RefreshValues(args.Context, true);
+                    PerformLayout(args.Context, true);
                 }
             }
             else if (args.CommandName == "EndAllBusy")
@@ -92,15 +89,15 @@ namespace Welvoro.CoolSim.Specs
                     if (package.CanModify)
                     {
                         m_saveMenu.Enabled = package.IsModified;
-                        m_saveMenu.MinimalReset(args.Context);
+                        m_saveMenu.MinimalReset(args.Context, true);
                     }
                     else
                     {
                         m_saveMenu.Enabled = false;
-                        m_saveMenu.MinimalReset(args.Context);
+                        m_saveMenu.MinimalReset(args.Context, true);
                     }
-                    RefreshValues(args.Context);
-                    PerformLayout(args.Context);
+                    RefreshValues(args.Context, true);
+                    PerformLayout(args.Context, true);
                 }
             }
 

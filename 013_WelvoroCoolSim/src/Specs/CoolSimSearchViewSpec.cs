@@ -7,7 +7,6 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Specs;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.CoolSim.Specs.Comms;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Specs

@@ -15,18 +15,14 @@ using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Specs;
 using Welvoro.RSFLib;
-using Welvoro.Comm.Specs.Gui;
 using Welvoro.Comm.Context;
 using System.Reflection;
 using Welvoro.Comm.Extensions;
 using System.Runtime.ExceptionServices;
-using Welvoro.Comm.Gui.Data;
-using Welvoro.Comm.Gui.Structures;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Atoms;
 using System.Diagnostics;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Graphics.Lib;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.CoolSim.Comms;
 using System.IO.Compression;
@@ -64,7 +60,7 @@ namespace Welvoro.CoolSim.Specs
          }
       }
 
-      [StateProperty(FieldTypes.Bool)]
+      [StateProperty(FieldTypes.String50)]
       [Category("Timer")]
       [Description("")]
       public virtual System.Boolean IsTimerActive
@@ -562,7 +558,7 @@ namespace Welvoro.CoolSim.Specs
                   m_isShift = (Boolean)args.Data["KeyShift"];
                   m_isAlt = (Boolean)args.Data["KeyAlt"];
                   break;
-               case KeyStrokeActions.Clear:
+               case KeyStrokeActions.KeyAllUp:
                   // m_keysSequence is never shortened on KeyUp, so the echo keeps growing until a
                   // Clear, trigger or stale-modifier reset.
                   m_keysSequence.Clear();
@@ -1044,7 +1040,7 @@ namespace Welvoro.CoolSim.Specs
             data["RunningTimeMinutes"] = (DateTime.Now - m_startTime).TotalMinutes;
          }
          string target = this.buildTarget("Application.TimerNotification", this.CurrentContext);
-         CommandEventArgs eventArgs = new CommandEventArgs("TimerNotification", target, this.CurrentContext, data, "", CommandMode.TunnelDown | CommandMode.ObjectOnly);
+         CommandEventArgs eventArgs = new CommandEventArgs("TimerNotification", target, this.CurrentContext, data, "", CommandMode.Targeted | CommandMode.Targeted);
          this.FireEvent(eventArgs, fireEvent);
       }
 
@@ -1055,7 +1051,7 @@ namespace Welvoro.CoolSim.Specs
          data["Checked"] = this.m_toggleMsgView.Checked;
 
          string target = this.buildTarget("StatusStrip.ToggleMessageView", this.CurrentContext);
-         CommandEventArgs eventArgs = new CommandEventArgs("ToggleMessageView", target, this.CurrentContext, data, "", CommandMode.TunnelDown | CommandMode.ObjectOnly);
+         CommandEventArgs eventArgs = new CommandEventArgs("ToggleMessageView", target, this.CurrentContext, data, "", CommandMode.Targeted | CommandMode.Targeted);
          this.FireEvent(eventArgs, fireEvent);
       }
 
@@ -1065,7 +1061,7 @@ namespace Welvoro.CoolSim.Specs
          data["Checked"] = this.m_toggleTreeView.Checked;
 
          string target = this.buildTarget("StatusStrip.ToggleTreeView", this.CurrentContext);
-         CommandEventArgs eventArgs = new CommandEventArgs("ToggleTreeView", target, this.CurrentContext, data, "", CommandMode.TunnelDown | CommandMode.ObjectOnly);
+         CommandEventArgs eventArgs = new CommandEventArgs("ToggleTreeView", target, this.CurrentContext, data, "", CommandMode.Targeted | CommandMode.Targeted);
          this.FireEvent(eventArgs, fireEvent);
 
       }
@@ -1076,7 +1072,7 @@ namespace Welvoro.CoolSim.Specs
          data["Checked"] = this.m_toggleTasksView.Checked;
 
          string target = this.buildTarget("StatusStrip.ToggleTasksView", this.CurrentContext);
-         CommandEventArgs eventArgs = new CommandEventArgs("ToggleTasksView", target, this.CurrentContext, data, "", CommandMode.TunnelDown | CommandMode.ObjectOnly);
+         CommandEventArgs eventArgs = new CommandEventArgs("ToggleTasksView", target, this.CurrentContext, data, "", CommandMode.Targeted | CommandMode.Targeted);
          this.FireEvent(eventArgs, fireEvent);
       }
 

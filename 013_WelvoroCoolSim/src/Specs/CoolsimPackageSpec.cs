@@ -1,7 +1,6 @@
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.CoolSim.Comms.Models;
 
 namespace Welvoro.CoolSim.Specs
 {

@@ -28,13 +28,13 @@ namespace Welvoro.CoolSim.Specs
     {
         public CopyPanelViewSpec()
         {
-            FormButtonType = StandardFormButtonType.ApplyCancel;
+            FormButtonType = StandardFormButtonType.CancelOk;
             IsModal = true;
             IsTopMost = true;
             Name = "Clone Objects";
             Label = "Clone Objects";
-            FormSizeType = StandardFormSizeType.Custom;
-            FormType = StandardFormType.Dialog;
+            FormSizeType = StandardFormSizeType.Manual;
+            FormType = StandardFormType.NoIcon;
             // This must run at construction, before any control is built, so the clipboard holds
             // the selection as it was when the dialog opened. Both getPasteState and pasteObjects
             // read that list back later.
@@ -96,7 +96,7 @@ namespace Welvoro.CoolSim.Specs
 
 
                             ApplicationViewSpec viewSpec = (ApplicationViewSpec)((ApplicationComm)args.Context.CurrentApplication).AppSpec;
-                            IStandardFormView dialogSpec = GuiSpecManager.Instance.GetNewMessageDialog("\nObjects are overlaping!" + "\nClick Yes to continue, No to Cancel!", "Clone Objects", Welvoro.Comm.Gui.Interfaces.StandardFormType.Dialog, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Small, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.CenterParent, "");
+                            IStandardFormView dialogSpec = GuiSpecManager.Instance.GetNewMessageDialog("\nObjects are overlaping!" + "\nClick Yes to continue, No to Cancel!", "Clone Objects", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Small, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
                             dialogSpec.FormButtonType = StandardFormButtonType.YesNo;
                             dialogSpec.IsTopMost = true;
                             IContainerComm returnData = viewSpec.OpenDialog(dialogSpec, args.Context);
@@ -114,7 +114,7 @@ namespace Welvoro.CoolSim.Specs
                             // case. Only the wording differs.
                             this.Visible = false;
                             ApplicationViewSpec app = (ApplicationViewSpec)((ApplicationComm)args.Context.CurrentApplication).AppSpec;
-                            IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("\nObjects are going outside the room! They will be snapped." + "\nClick Yes to continue, No to Cancel!", "Clone Objects", Welvoro.Comm.Gui.Interfaces.StandardFormType.Dialog, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Small, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.CenterParent, "");
+                            IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("\nObjects are going outside the room! They will be snapped." + "\nClick Yes to continue, No to Cancel!", "Clone Objects", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Small, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
                             dialog.FormButtonType = StandardFormButtonType.YesNo;
                             dialog.IsTopMost = true;
                             IContainerComm receivedData = app.OpenDialog(dialog, args.Context);
@@ -249,7 +249,7 @@ namespace Welvoro.CoolSim.Specs
             viewSpec.DataPath = DataPath + "/" + m_package.Name + "/" + controlName;
             viewSpec.BuddyId = GUID;
             viewSpec.Label = controlLabel;
-            viewSpec.Alignment = AlignmentTypes.Middle;
+            viewSpec.Alignment = AlignmentTypes.CenterMiddle;
             return viewSpec;
         }
 
@@ -273,7 +273,7 @@ namespace Welvoro.CoolSim.Specs
             viewSpec.DataPath = DataPath + "/" + m_package.Name + "/" + controlName;
             viewSpec.BuddyId = GUID;
             viewSpec.Label = controlLabel;
-            viewSpec.Alignment = AlignmentTypes.Middle;
+            viewSpec.Alignment = AlignmentTypes.CenterMiddle;
             return viewSpec;
         }
 

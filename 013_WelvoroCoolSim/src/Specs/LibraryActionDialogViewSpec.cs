@@ -8,7 +8,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.ViewSpecGroups;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.CoolSim.Utils;
 
 
 namespace Welvoro.CoolSim.Specs
@@ -23,7 +22,7 @@ namespace Welvoro.CoolSim.Specs
         /// <summary>
         /// Holds the library name for the dialog. It is read and written through the state system.
         /// </summary>
-        [StatePropertyAttribute(FieldTypes.ftString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [Category("LibraryTableActionDialogViewSpec")]
         [Description(".")]
         public virtual string CurrentLibraryName
@@ -44,7 +43,7 @@ namespace Welvoro.CoolSim.Specs
         public LibraryActionDialogViewSpec()
         {
             // Modal OK/Cancel dialog that stays hidden until Activate.
-            FormButtonType = Comm.Gui.Interfaces.StandardFormButtonType.OkCancelButton;
+            FormButtonType = Comm.Gui.Interfaces.StandardFormButtonType.CancelOk;
             IsModal = true;
             Visible = false;
         }

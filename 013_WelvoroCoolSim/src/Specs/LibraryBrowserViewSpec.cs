@@ -39,7 +39,7 @@ namespace Welvoro.CoolSim.Specs {
         private MenuStripViewSpec m_libMenu;
 
         /// <summary>The library types to browse in, as a semicolon-split list.</summary>
-        [StatePropertyAttribute(FieldTypes.ftString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [Category("LibraryBrowserViewSpec")]
         [Description(".")]
         public virtual string AllowedTypes {
@@ -47,7 +47,7 @@ namespace Welvoro.CoolSim.Specs {
             set { m_allowedTypes = value; }
         }
 
-        [StatePropertyAttribute(FieldTypes.ftString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [Category("LibraryBrowserViewSpec")]
         [Description(".")]
         public virtual string CurrentLibraryName {
@@ -55,7 +55,7 @@ namespace Welvoro.CoolSim.Specs {
             set { m_currentLibraryName = value; }
         }
 
-        [StatePropertyAttribute(FieldTypes.ftString)]
+        [StatePropertyAttribute(FieldTypes.Text)]
         [Category("LibraryBrowserViewSpec")]
         [Description(".")]
         public virtual string CurrentTableName {
@@ -72,10 +72,10 @@ namespace Welvoro.CoolSim.Specs {
         /// Tool box window that disables all other windows while it is open.
         /// </summary>
         public LibraryBrowserViewSpec() {
-            FormType = StandardFormType.ToolBoxForm;
-            FormLayout = StandardFormLayout.DisableAllOtherWindows;
-            FormButtonType = StandardFormButtonType.CloseButton;
-            ((GuiSpec)this).Dock = AlignmentTypes.Fill;
+            FormType = StandardFormType.NoIcon;
+            FormLayout = StandardFormLayout.Manual;
+            FormButtonType = StandardFormButtonType.CloseOnly;
+            ((GuiSpec)this).Dock = AlignmentTypes.DockFill;
             Label = "Library Browser";
             m_dontCheckTriggers = false;
         }
@@ -128,7 +128,7 @@ namespace Welvoro.CoolSim.Specs {
             reload(context);
             // The parent is laid out again so the newly attached view gets sized.
             if (Parent != null) {
-                Parent.PerformLayout(context, true);
+                ((IViewSpec)Parent).PerformLayout(context, true);
             }
             return true;
         }
@@ -146,7 +146,7 @@ namespace Welvoro.CoolSim.Specs {
             // host
             m_host = new PanelViewSpec();
             m_host.Name = "LibraryBrowserHost";
-            m_host.Dock = AlignmentTypes.Fill;
+            m_host.Dock = AlignmentTypes.DockFill;
             Add(m_host);
         }
 
@@ -297,7 +297,7 @@ namespace Welvoro.CoolSim.Specs {
 
             // Options Menu
             m_libMenu = new MenuStripViewSpec();
-            m_libMenu.Dock = AlignmentTypes.TopLeft;
+            m_libMenu.Dock = AlignmentTypes.DockTop;
             m_libMenu.TopMargin = 2;
             m_libMenu.TopPadding = 2;
             m_libMenu.LeftMargin = 2;

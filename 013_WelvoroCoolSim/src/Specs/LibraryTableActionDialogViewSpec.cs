@@ -1,4 +1,5 @@
 using System;
+using Welvoro.Comm.Containers;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
@@ -10,7 +11,6 @@ using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Singletons;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Commands;
-using Welvoro.CoolSim.Gui;
 
 namespace Welvoro.CoolSim.Specs
 {
@@ -24,8 +24,8 @@ namespace Welvoro.CoolSim.Specs
         public LibraryTableActionDialogViewSpec()
             : base()
         {
-            FormButtonType = StandardFormButtonType.OKCancel;
-            FormSizeType = StandardFormSizeType.SmallExtra;
+            FormButtonType = StandardFormButtonType.CancelOk;
+            FormSizeType = StandardFormSizeType.SmallSmall;
             Width = 350;
             Height = 200;
             IsModal = true;
@@ -38,7 +38,7 @@ namespace Welvoro.CoolSim.Specs
         private LabelViewSpec m_removeCur;
         private PanelViewSpec m_renameCur;
 
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.String)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Text)]
         [Category("LibraryTableActionDialogViewSpec")]
         [Description(".")]
         public virtual string CurrentLibraryName
@@ -47,7 +47,7 @@ namespace Welvoro.CoolSim.Specs
             set { m_currentLibraryName = value; }
         }
 
-        [StateProperty(Welvoro.Comm.Base.FieldTypes.String)]
+        [StateProperty(Welvoro.Comm.Base.FieldTypes.Text)]
         [Category("LibraryTableActionDialogViewSpec")]
         [Description(".")]
         public virtual string CurrentCatalogName
@@ -86,7 +86,7 @@ namespace Welvoro.CoolSim.Specs
                 if (cLibrary == null) return;                
                 // SelectedIndex both picks the child spec here and picks the action in the switch,
                 // so the order of children added in buildSpec has to match the case numbers.
-                IViewSpec cSpec = m_choices[m_choices.SelectedIndex];
+                IViewSpec cSpec = (IViewSpec)m_choices[m_choices.SelectedIndex];
                 List<IValueSpec> valueSpecs = cSpec.GetCommChildren<IValueSpec>();
                 switch (m_choices.SelectedIndex)
                 {
@@ -102,8 +102,8 @@ namespace Welvoro.CoolSim.Specs
                             ApplicationViewSpec appSpecWarn = (ApplicationViewSpec)((CoolSimApplication)args.Context.CurrentApplication).AppSpec;
                             IStandardFormView dialogWarn = GuiSpecManager.Instance.GetNewMessageDialog(
                             "Catalog names can't contain spaces.\nChoose a name without spaces.",
-                            "Catalog Warning", StandardFormType.MessageInformation, StandardFormSizeType.Small, StandardFormPositionType.Screen, "");
-                            dialogWarn.FormButtonType = StandardFormButtonType.OK;
+                            "Catalog Warning", StandardFormType.NoIcon, StandardFormSizeType.Small, StandardFormPositionType.ScreenCentered, "");
+                            dialogWarn.FormButtonType = StandardFormButtonType.OKOnly;
                             dialogWarn.IsTopMost = true;
                             appSpecWarn.OpenDialog(dialogWarn, args.Context);
                             // Showing this dialog again after the warning lets the user correct
@@ -132,8 +132,8 @@ namespace Welvoro.CoolSim.Specs
                                 ApplicationViewSpec appSpecWarn = (ApplicationViewSpec)((CoolSimApplication)args.Context.CurrentApplication).AppSpec;
                                 IStandardFormView dialogWarn = GuiSpecManager.Instance.GetNewMessageDialog(
                                 "A catalog with this name already exists.\nChoose a different name.",
-                                "Catalog Warning", StandardFormType.MessageInformation, StandardFormSizeType.Small, StandardFormPositionType.Screen, "");
-                                dialogWarn.FormButtonType = StandardFormButtonType.OK;
+                                "Catalog Warning", StandardFormType.NoIcon, StandardFormSizeType.Small, StandardFormPositionType.ScreenCentered, "");
+                                dialogWarn.FormButtonType = StandardFormButtonType.OKOnly;
                                 dialogWarn.IsTopMost = true;
                                 appSpecWarn.OpenDialog(dialogWarn, args.Context);
                                 this.Visible = true;
@@ -157,8 +157,8 @@ namespace Welvoro.CoolSim.Specs
                             ApplicationViewSpec appSpecWarn = (ApplicationViewSpec)((CoolSimApplication)args.Context.CurrentApplication).AppSpec;
                             IStandardFormView dialogWarn = GuiSpecManager.Instance.GetNewMessageDialog(
                             "Catalog names can't contain spaces.\nChoose a name without spaces.",
-                            "Catalog Warning", StandardFormType.MessageInformation, StandardFormSizeType.Small, StandardFormPositionType.Screen, "");
-                            dialogWarn.FormButtonType = StandardFormButtonType.OK;
+                            "Catalog Warning", StandardFormType.NoIcon, StandardFormSizeType.Small, StandardFormPositionType.ScreenCentered, "");
+                            dialogWarn.FormButtonType = StandardFormButtonType.OKOnly;
                             dialogWarn.IsTopMost = true;
                             appSpecWarn.OpenDialog(dialogWarn, args.Context);
                             this.Visible = true;
@@ -173,8 +173,8 @@ namespace Welvoro.CoolSim.Specs
                             ApplicationViewSpec appSpecWarn = (ApplicationViewSpec)((CoolSimApplication)args.Context.CurrentApplication).AppSpec;
                             IStandardFormView dialogWarn = GuiSpecManager.Instance.GetNewMessageDialog(
                             "That catalog wasn't found.",
-                            "Catalog Warning", StandardFormType.MessageInformation, StandardFormSizeType.Small, StandardFormPositionType.Screen, "");
-                            dialogWarn.FormButtonType = StandardFormButtonType.OK;
+                            "Catalog Warning", StandardFormType.NoIcon, StandardFormSizeType.Small, StandardFormPositionType.ScreenCentered, "");
+                            dialogWarn.FormButtonType = StandardFormButtonType.OKOnly;
                             dialogWarn.IsTopMost = true;
                             appSpecWarn.OpenDialog(dialogWarn, args.Context);
                             this.Visible = true;
@@ -332,7 +332,7 @@ namespace Welvoro.CoolSim.Specs
             exportCatalogDef.Name = "ExportCatalogDef";
             exportCatalogDef.Label = "Export Catalog Definition:";
             exportCatalogDef.DataPath = GUID;
-            exportCatalogDef.FileViewType = FileViewSpecType.Save;
+            exportCatalogDef.FileViewType = FileViewSpecType.SaveFile;
             exportCatalogDef.FileName = "catalog_def.xml";
             exportCatalogDef.FilterString = "Library Catalog Descriptors (*.xml)|*.xml";
             
@@ -340,7 +340,7 @@ namespace Welvoro.CoolSim.Specs
             FileViewSpec exportCatalogData = new FileViewSpec();
             exportCatalogData.Name = "ExportCatalogData";
             exportCatalogData.Label = "Export Catalog Data:";
-            exportCatalogData.FileViewType = FileViewSpecType.Save;
+            exportCatalogData.FileViewType = FileViewSpecType.SaveFile;
             exportCatalogData.FileName = "catalog_data.csv";
             exportCatalogData.DataPath = GUID;
             exportCatalogData.FilterString = "Formatted Catalog Snapshot (*.csv)|*.csv";
@@ -348,7 +348,7 @@ namespace Welvoro.CoolSim.Specs
             m_removeCur = new LabelViewSpec();
             m_removeCur.Name = "RemoveCatalog";
             m_removeCur.Label = "Remove Catalog:";
-            m_removeCur.Alignment = Welvoro.Comm.Specs.AlignmentTypes.Center;
+            m_removeCur.Alignment = Welvoro.Comm.Specs.AlignmentTypes.CenterMiddle;
             m_removeCur.Enabled = CanRemoveCurrentCatalog;
             m_removeCur.IsAvailable = CanRemoveCurrentCatalog;
         }

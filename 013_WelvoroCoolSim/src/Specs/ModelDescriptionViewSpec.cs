@@ -1,4 +1,3 @@
-using CommPropGrid = Welvoro.Comm.Gui.ViewSpecs.PropertyGridViewSpec;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
@@ -10,7 +9,6 @@ using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Utils;
 using Welvoro.Graphics.Interfaces;
-using Welvoro.CoolSim.Gui;
 
 namespace Welvoro.CoolSim.Specs
 {
@@ -22,7 +20,7 @@ namespace Welvoro.CoolSim.Specs
         public ModelDescriptionViewSpec()
             : base()
         {
-            m_type =     ControlTypes.MODEL_DESCRIPTION;
+            m_type =     ControlTypes.Form;
         }
 
         protected override bool activate(ICommContext context)

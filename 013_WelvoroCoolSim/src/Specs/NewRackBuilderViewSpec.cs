@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Specs
             this.Label = "Edit Server";
 
             this.FormSizeType = StandardFormSizeType.Medium;
-            this.FormType = StandardFormType.Normal;
+            this.FormType = StandardFormType.NoIcon;
         }
 
         #region CommCommands
@@ -193,7 +193,7 @@ namespace Welvoro.CoolSim.Specs
                 heatLoadVS.Label = "Server Heat Load";
                 heatLoadVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(heatLoadVS.Quantity, context));
                 heatLoadVS.DataPath = DataPath + package.Name + "/heatLoadRB"+serverName.Name;
-                heatLoadVS.Alignment = AlignmentTypes.TopLeft;
+                heatLoadVS.Alignment = AlignmentTypes.LeftTop;
                 line0.Add(heatLoadVS);
 
                 FloatViewSpec tempRiseVS = new FloatViewSpec();
@@ -201,7 +201,7 @@ namespace Welvoro.CoolSim.Specs
                 tempRiseVS.Label = "Expctd Temp Rise";
                 tempRiseVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(tempRiseVS.Quantity, context));
                 tempRiseVS.DataPath = DataPath + package.Name + "/expctdTempRiseRB"+serverName.Name;
-                tempRiseVS.Alignment = AlignmentTypes.TopLeft;
+                tempRiseVS.Alignment = AlignmentTypes.LeftTop;
                 line0.Add(tempRiseVS);
 
                 FloatViewSpec flowRateVS = new FloatViewSpec();
@@ -209,7 +209,7 @@ namespace Welvoro.CoolSim.Specs
                 flowRateVS.Label = "Flow Rate";
                 flowRateVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(flowRateVS.Quantity, context));
                 flowRateVS.DataPath = DataPath + package.Name + "/flowRateRB"+serverName.Name;
-                flowRateVS.Alignment = AlignmentTypes.TopLeft;
+                flowRateVS.Alignment = AlignmentTypes.LeftTop;
                 line0.Add(flowRateVS);
 
             }

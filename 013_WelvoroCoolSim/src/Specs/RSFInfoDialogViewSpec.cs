@@ -7,8 +7,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Specs;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Units;
-using Welvoro.Comm.Messages.Workflow;
 using Welvoro.Comm.Atoms;
 
 
@@ -26,8 +24,8 @@ namespace Welvoro.CoolSim.Specs
 
             this.SmallIconResource = "RSFStatus.png";
             this.TitleIconResourceId = "prirolio.ico";
-            this.FormSizeType = StandardFormSizeType.HorizontalWide;
-            this.FormType = StandardFormType.Normal;
+            this.FormSizeType = StandardFormSizeType.LargeMedium;
+            this.FormType = StandardFormType.NoIcon;
         }
 
         #region CommCommands
@@ -87,14 +85,14 @@ namespace Welvoro.CoolSim.Specs
             // The fixed height keeps the job list as the dominant part of the wide form, with the
             // balance field beneath it.
             rsJob.Height = 500;
-            rsJob.Alignment = AlignmentTypes.Center;
+            rsJob.Alignment = AlignmentTypes.CenterMiddle;
             outerlayout.Add(rsJob);
 
             FloatViewSpec rsCPU = new FloatViewSpec();
             rsCPU.Name = "CPU Balance";
             rsCPU.Label = "CPU Hour Balance";
             rsCPU.DataPath = DataPath + package.Name + "/CPUHours";
-            rsCPU.Alignment = AlignmentTypes.TopLeft;
+            rsCPU.Alignment = AlignmentTypes.LeftTop;
             outerlayout.Add(rsCPU);
 
         }

@@ -2,11 +2,9 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Core;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
-using Welvoro.CoolSim.Analytics.Simulation.SimulationPostProcessor;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Interfaces;
@@ -41,7 +39,7 @@ namespace Welvoro.CoolSim.Specs
 						DownloadReport(args);
 
 						RefreshValues(args.Context, true);
-						FireValueChanged();
+						FireValueChanged(true);
 					}
 				}
 				else if (args.CommandName == "Pressed" && sender.Name == "Refresh")
@@ -49,7 +47,7 @@ namespace Welvoro.CoolSim.Specs
 					getListData(args.Context);
 					RefreshList(args);
 					RefreshValues(args.Context, true);
-					FireValueChanged();
+					FireValueChanged(true);
 				}
 				else if (args.CommandName == "Pressed" && sender.Name == "Kill")
 				{
@@ -60,7 +58,7 @@ namespace Welvoro.CoolSim.Specs
 					var index = m_selMap[SelectedId];
 
 					RefreshValues(args.Context, true);
-					FireValueChanged();
+					FireValueChanged(true);
 				}
 				else if (args.CommandName == "Pressed" && sender.Name == "Delete")
 				{
@@ -71,7 +69,7 @@ namespace Welvoro.CoolSim.Specs
 					DeleteReport(args);
 
 					RefreshValues(args.Context, true);
-					FireValueChanged();
+					FireValueChanged(true);
 				}
 				else
 				{
@@ -235,7 +233,7 @@ namespace Welvoro.CoolSim.Specs
 			};
 
 			// Download Report
-			return sim.DownloadReport();
+			return sim.DownloadReport(true);
 		}
 		protected bool DeleteReport(CommandEventArgs args)
 		{

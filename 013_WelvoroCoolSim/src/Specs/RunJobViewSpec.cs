@@ -4,13 +4,10 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Core;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Containers;
-using RSFLib;
 
 namespace Welvoro.CoolSim.Specs
 {
@@ -39,7 +36,7 @@ namespace Welvoro.CoolSim.Specs
 			#region Add Constructors
 			// Modal, always on top and hidden until shown; Run and Cancel return the Analysis and
 			// Simulation Name values named in PropertiesForResults.
-			this.FormButtonType = StandardFormButtonType.OSLC;
+			this.FormButtonType = StandardFormButtonType.CancelOk;
 			this.Width = 320;
 			this.Height = 325;
 			this.IsModal = true;
@@ -47,8 +44,8 @@ namespace Welvoro.CoolSim.Specs
 			this.Visible = false;
 			this.Name = "Send To RSF";
 			this.Label = "Coolsim Simulation Setup";
-			this.FormSizeType = StandardFormSizeType.FixedLarge;
-			this.FormType = StandardFormType.TitleBar;
+			this.FormSizeType = StandardFormSizeType.Large;
+			this.FormType = StandardFormType.NoIcon;
 			this.ButtonLabels = "Run, Cancel";
 			// These keys must match the DataPath values set in buildSpec and the names read by the
 			// properties above.
@@ -104,7 +101,7 @@ namespace Welvoro.CoolSim.Specs
             // value and behave as a single choice.
             btnCoarse.DataPath = "Analysis";
             btnCoarse.Label = "Coarse";
-            btnCoarse.Alignment = AlignmentTypes.Left;
+            btnCoarse.Alignment = AlignmentTypes.LeftMiddle;
             analysisGrp.Add(btnCoarse);
 
             var btnMedium = new RadioButtonViewSpec();
@@ -112,7 +109,7 @@ namespace Welvoro.CoolSim.Specs
             btnMedium.BuddyId = this.GUID;
             btnMedium.Label = "Medium";
             btnMedium.DataPath = "Analysis";
-            btnMedium.Alignment = AlignmentTypes.Left;
+            btnMedium.Alignment = AlignmentTypes.LeftMiddle;
             analysisGrp.Add(btnMedium);
 
             var btnFine = new RadioButtonViewSpec();
@@ -120,7 +117,7 @@ namespace Welvoro.CoolSim.Specs
             btnFine.BuddyId = this.GUID;
             btnFine.Label = "Fine";
             btnFine.DataPath = "Analysis";
-            btnFine.Alignment = AlignmentTypes.Left;
+            btnFine.Alignment = AlignmentTypes.LeftMiddle;
             analysisGrp.Add(btnFine);
 
             // simulation name input
@@ -129,7 +126,7 @@ namespace Welvoro.CoolSim.Specs
             simName.Label = "Simulation Name";
             simName.DataPath = "Simulation Name";
             simName.BuddyId = this.GUID;
-            simName.Alignment = AlignmentTypes.Client;
+            simName.Alignment = AlignmentTypes.DockFill;
             // Shown read-only, so the name can be displayed here but not typed in.
             simName.Enabled = false;
             layout.Add(simName);
@@ -141,7 +138,7 @@ namespace Welvoro.CoolSim.Specs
 							 "- Review CRAC Parameter Variation setup\n\n ";
             postNote.TopPadding = 5;
             postNote.LeftPadding = 10;
-            postNote.Alignment = AlignmentTypes.Client;
+            postNote.Alignment = AlignmentTypes.DockFill;
             layout.Add(postNote);
 
             var preSimButton = new ButtonViewSpec();

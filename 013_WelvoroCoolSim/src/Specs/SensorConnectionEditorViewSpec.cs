@@ -1,7 +1,6 @@
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Core;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Atoms;
 using Microsoft.VisualBasic;

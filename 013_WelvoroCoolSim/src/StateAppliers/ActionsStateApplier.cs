@@ -2,10 +2,7 @@ using System;
 using System.ComponentModel;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Properties;
-using Welvoro.Comm.Utility;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Exceptions;
-using Welvoro.Comm.Utility.MessageBoxEx;
 using Welvoro.Comm.Graphics.ViewSpecs;
 using System.Drawing.Drawing2D;
 
@@ -30,7 +27,7 @@ namespace Welvoro.CoolSim.StateAppliers
 
 		//local properties
 		#region Local Properties
-		[CategoryAttribute("ActionsStateApplier"), DescriptionAttribute("Name of the object"), StatePropertyAttribute(FieldTypes.String)]
+		[CategoryAttribute("ActionsStateApplier"), DescriptionAttribute("Name of the object"), StatePropertyAttribute(FieldTypes.Text)]
 		//the following defines the type of property for state. See CommBase.Cs
 		public virtual string ActionType
 		{
@@ -44,7 +41,7 @@ namespace Welvoro.CoolSim.StateAppliers
 			}
 		}
 
-		[CategoryAttribute("ActionsStateApplier"), DescriptionAttribute("Name of the object"), StatePropertyAttribute(FieldTypes.StringM)]
+		[CategoryAttribute("ActionsStateApplier"), DescriptionAttribute("Name of the object"), StatePropertyAttribute(FieldTypes.Text)]
 		//the following defines the type of property for state. See CommBase.Cs
 		public virtual string ActionData
 		{
@@ -58,7 +55,7 @@ namespace Welvoro.CoolSim.StateAppliers
 			}
 		}
 
-		[CategoryAttribute("ActionsStateApplier"), DescriptionAttribute("Name of the object"), StatePropertyAttribute(FieldTypes.StringM)]
+		[CategoryAttribute("ActionsStateApplier"), DescriptionAttribute("Name of the object"), StatePropertyAttribute(FieldTypes.Text)]
 		//the following defines the type of property for state. See CommBase.Cs
 		public virtual string AcceptableViewSpecTypes
 		{

@@ -1,18 +1,15 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Comms.GeometryEvaluator;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Document.Relationship;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.Interfaces;
-using Welvoro.Comm.Application;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Utility

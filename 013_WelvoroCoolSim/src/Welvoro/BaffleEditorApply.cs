@@ -1,13 +1,7 @@
-using Welvoro.Comm.Comm;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Comm.Interfaces;
-using Welvoro.Comm.Comm.Links;
-using Welvoro.Comm.Debugging;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;
-using RsfLib.ExpressionParsing;
-using RsfLib;
 
 namespace Welvoro
 {

@@ -42,7 +42,7 @@ public class DebugPluginSystem : GuiSpecSystem
         base.BringUpToAppState(appState, context);
 
         // play the spec system
-        if (appState == ApplicationStateType.Build && !this.m_isPlaying)
+        if (appState == ApplicationStateType.BuildingSystems && !this.m_isPlaying)
         {
             // The four steps run in this order only when the Build state is reached and
             // m_isPlaying is false, so a repeated Build notification does not run them a second

@@ -35,8 +35,8 @@ namespace Welvoro.Comm.Develop.Startup
             if (asNew)
             {
                 m_objectView.Name = "Object Item Info";
-                m_objectView.FormButtonType = StandardFormButtonType.CloseButton;
-                m_objectView.FormSizeType = StandardFormSizeType.Dialog_BR;
+                m_objectView.FormButtonType = StandardFormButtonType.CloseOnly;
+                m_objectView.FormSizeType = StandardFormSizeType.Medium;
 
                 m_objectPanel = new Welvoro.Comm.Gui.ViewSpecs.ObjectItemViewSpec();
                 m_objectView.Add(m_objectPanel);

@@ -13,7 +13,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
 
         [Category("ObjectInfoItemDialogViewSpec")]
         [Description("...")]
-        [StateProperty(FieldTypes.String)]
+        [StateProperty(FieldTypes.Text)]
         public virtual string AssemblyName
         {
             get { return this.m_assemblyName; }

@@ -9,7 +9,7 @@ namespace Welvoro.CoolSim.Forms.CanvasCtrl
 
         Rectangle ClientRectangle { get; }
 
-        Graphics Graphics { get; }
+        System.Drawing.Graphics Graphics { get; }
 
         UnitPoint ScreenTopLeftToUnitPoint();
 

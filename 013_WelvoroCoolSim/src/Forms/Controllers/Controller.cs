@@ -2,7 +2,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Messaging;
 
 namespace Welvoro.CoolSim.Forms.Controllers
 {

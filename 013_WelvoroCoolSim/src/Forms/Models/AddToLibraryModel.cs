@@ -243,7 +243,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 copy.SetFieldValue<string>("MakerName", makerName);
                 addedGuid = copy.GUID;
 
-                libComm.InsertInLibrary(catalog, (IDocumentComm)copy, false, InsertIntoLibraryAction.LibraryItems, Context);
+                libComm.InsertInLibrary(catalog, (IDocumentComm)copy, false, InsertIntoLibraryAction.InsertOrFail, Context);
             }
             else if (selectionInLibrary)
             {
@@ -251,7 +251,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 IGeometryComm copy = (IGeometryComm)m_object.Duplicate(m_object.Name);
                 addedGuid = copy.GUID;
 
-                libComm.InsertInLibrary(catalog, (IDocumentComm)copy, false, InsertIntoLibraryAction.LibraryItems, Context);
+                libComm.InsertInLibrary(catalog, (IDocumentComm)copy, false, InsertIntoLibraryAction.InsertOrFail, Context);
             }
             else
             {
@@ -277,7 +277,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
                 // Here the selection itself is inserted, so addedGuid stays m_object.GUID for the
                 // check after Publish.
-                libComm.InsertInLibrary(catalog, (IDocumentComm)m_object, false, InsertIntoLibraryAction.LibraryItems, Context);
+                libComm.InsertInLibrary(catalog, (IDocumentComm)m_object, false, InsertIntoLibraryAction.InsertOrFail, Context);
 
                 // The selection is replaced in the scene by the copy.
                 GeometryDocument.RemoveObject(m_object, Context);

@@ -9,7 +9,6 @@ using Welvoro.Comm.Graphics.Commands;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Graphics.ViewSpecs;
-using Welvoro.Comm.Setup;
 using System;
 using System.Collections.Generic;
 using System.Linq;

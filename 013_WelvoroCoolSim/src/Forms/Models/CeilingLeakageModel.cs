@@ -4,9 +4,7 @@ using System.Collections.Generic;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Messaging;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Setup;
 using Welvoro.Comm.Properties;
 
 using Welvoro.Comm.Gui;

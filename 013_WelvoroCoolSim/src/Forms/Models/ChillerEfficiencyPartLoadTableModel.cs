@@ -2,10 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using Welvoro.Comm.Comms;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
-using Welvoro.CoolSim.Forms.Services;
 using Welvoro.Comm.AtomLists;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms.Views;

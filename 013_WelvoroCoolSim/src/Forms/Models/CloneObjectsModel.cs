@@ -440,7 +440,7 @@ namespace Welvoro.CoolSim.Forms.Models
         {
           if (geometryObj.CanBeSelectedIndividually)
           {
-            Double[] offset = geometryObj.LocalOffset;
+            var offset = geometryObj.LocalOffset;
 
             if (!(geometryObj is NewDuct))
             {

@@ -7,11 +7,8 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Messages;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.General.BaseClasses;
 using Welvoro.CoolSim.Comms;
-using CoolSimRSFLib;
 
 namespace Welvoro.CoolSim.Forms.Models
 {

@@ -11,10 +11,8 @@ namespace Welvoro.CoolSim.Forms.Models
 	using Welvoro.Comm.Graphics.Interfaces;
 	using Welvoro.Comm.Graphics.Setup;
 	using Welvoro.Comm.Gui.UtilityControls;
-	using Welvoro.Comm.Scripts;
 	using Welvoro.Comm.Singletons;
 	using Welvoro.CoolSim.Comms;
-	using Welvoro.CoolSim.Controls;
 	using Welvoro.CoolSim.DataComms;
 	using Welvoro.CoolSim.Forms.Controllers;
 	using Welvoro.CoolSim.Scripts;
@@ -411,7 +409,7 @@ namespace Welvoro.CoolSim.Forms.Models
 				string blockedBy = null;
 				if (comm.IndividualRackSpecification.Value)
 					blockedBy = "Set rack by rack; open the row in Rack Builder.";
-				else if (comm.ThermalSpecification != ThermalSpecificationMethods.AirFlowRateAndTemperatureRise)
+				else if (comm.ThermalSpecification != RackThermalSpecification.HeatLoad)
 					blockedBy = "Set by temperature rise in the rack row's editor.";
 				if (blockedBy != null)
 				{
@@ -933,7 +931,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			var room = ((CoolSimDoc)Context.CurrentRootDocument).GetRoom();
 			var edits = m_changes.All().ToList();
 			// Objects are handled in the order they first show up among the pending changes.
-			var objects = edits.Select(ab => ab.guid).Distinct().ToList();
+			var objects = edits.Select(ab => ab.Guid).Distinct().ToList();
 			var skipped = new List<string>();
 			var failed = new List<string>();
 			var applied = 0;
@@ -947,25 +945,25 @@ namespace Welvoro.CoolSim.Forms.Models
 				var anyApplied = false;
 				try
 				{
-					foreach (var edit in edits.Where(ab => ab.guid == guid))
+					foreach (var edit in edits.Where(ab => ab.Guid == guid))
 					{
-						if (edit.key == "Name")
+						if (edit.Key == "Name")
 						{
 							// The model may change a name as it sets it. When it does, the name
 							// that was saved is reported.
-							comm.Name = edit.cell.Text;
-							if (comm.Name != edit.cell.Text)
-								skipped.Add("“" + edit.cell.Text + "” was saved as “" + comm.Name + "”.");
+							comm.Name = edit.Cell.Text;
+							if (comm.Name != edit.Cell.Text)
+								skipped.Add("“" + edit.Cell.Text + "” was saved as “" + comm.Name + "”.");
 							applied++;
 							continue;
 						}
-						var target = atom(comm, edit.key);
+						var target = atom(comm, edit.Key);
 						// A key that has no backing double for this object type is skipped.
 						if (target == null)
 							continue;
 						// The value is converted back into base units using the quantity it was
 						// shown in, which is the object's own quantity or else the column's.
-						target.Value = toBase(edit.cell.Value.GetValueOrDefault(), cellQuantity(guid, edit.key));
+						target.Value = toBase(edit.Cell.Value.GetValueOrDefault(), cellQuantity(guid, edit.Key));
 						anyApplied = true;
 						applied++;
 					}
@@ -1000,7 +998,7 @@ namespace Welvoro.CoolSim.Forms.Models
 		{
 			if (comm is RackRow r)
 			{
-				if (!r.IndividualRackSpecification.Value && r.ThermalSpecification == ThermalSpecificationMethods.AirFlowRateAndTemperatureRise)
+				if (!r.IndividualRackSpecification.Value && r.ThermalSpecification == RackThermalSpecification.HeatLoad)
 					r.RefreshRackValue(room);
 			}
 			else if (comm is PDU p)
@@ -1083,7 +1081,7 @@ namespace Welvoro.CoolSim.Forms.Models
 					// them already selected.
 					foreach (var rack in geometry.GetGeometryChildren<IGeometryComm>(Context))
 						Context.CurrentApplication.AppSpec.SelectObject(((IGuidComm)rack).GUID, Context);
-					new RackBuilder(Context).Load();
+					new Welvoro.CoolSim.Forms.RackBuilder(Context).Load();
 				}
 				else if (geometry is TileRow)
 				{
@@ -1122,14 +1120,14 @@ namespace Welvoro.CoolSim.Forms.Models
 			var shown = 0;
 			foreach (var change in kept)
 			{
-				var row = m_sheet.Row(change.guid)?[change.key];
+				var row = m_sheet.Row(change.Guid)?[change.Key];
 				// The cell is gone or can no longer be typed into.
-				if (row == null || !row.Editable || (m_sheet.Column(change.key)?.Computed ?? false))
+				if (row == null || !row.Editable || (m_sheet.Column(change.Key)?.Computed ?? false))
 				{
 					shown++;
 					continue;
 				}
-				m_changes.Set(change.guid, change.key, row, change.cell);
+				m_changes.Set(change.Guid, change.Key, row, change.Cell);
 			}
 			publish(shown == 0 ? null : shown + (shown == 1 ? " change no longer had a cell to go in and was dropped." : " changes no longer had a cell to go in and were dropped."),
 			    shown > 0);

@@ -7,7 +7,6 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Forms.Controllers;
-using Welvoro.CoolSim.Forms.Controllers.CAD_Forms;
 using Welvoro.Graphics;
 using Welvoro.Graphics.Interfaces;
 

@@ -4,11 +4,9 @@ using System.Drawing;
 
 
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Automator;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Commands;
 using Welvoro.RSFLib;
-using Welvoro.Comm.RSFLib;
 
 using Welvoro.CoolSim.Comms;
 

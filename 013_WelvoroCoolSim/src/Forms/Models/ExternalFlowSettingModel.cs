@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Welvoro.CoolSim.Comms.Utils;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
@@ -11,10 +10,7 @@ using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.ViewSpecs;
 using System.Windows.Forms;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Comms.Walls;
-using Welvoro.Comm.Implementation;
 using Welvoro.CoolSim.Forms.Controllers;
-using Welvoro.RSFLib.Units;
 
 namespace Welvoro.CoolSim.Forms.Models
 {

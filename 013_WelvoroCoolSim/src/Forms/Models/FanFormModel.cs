@@ -8,16 +8,9 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Messages;
-using Welvoro.Comm.Log;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Util;
 
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Forms.Reports;
-using Welvoro.CoolSim.Forms.Extensions;
-using Welvoro.CoolSim.Env;
-using Welvoro.CoolSim.Forms.Controllers.FormControllers;
 using Welvoro.CoolSim.Forms.Controllers;
 using System.Linq;
 
@@ -95,7 +88,7 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             catch (Exception ex)
             {
-                CoolSimApplication["Messages"].AddException(ex, Context);
+                ((Welvoro.Comm.Extensions.MessageLibrary)CoolSimApplication["Messages"]).AddException(ex, Context);
             }
         }
 
@@ -185,7 +178,7 @@ namespace Welvoro.CoolSim.Forms.Models
             if (m_fanData.Rows.Count > 0)
             {
                 Dictionary<string, object> data = new Dictionary<string, object>() { { "DataTable", m_fanData } , {"FanUnit" , getFanUnitString(m_funit)}};
-                CommandEventArgs cea = this.CreateCommandEventArgs(CommandNames.UpdateAndShowDialog, data);
+                CommandEventArgs cea = this.CreateCommandEventArgs("UpdateAndShowDialog", data);
                 this.FireModelPropertyChanged(this, cea);
             }
         }

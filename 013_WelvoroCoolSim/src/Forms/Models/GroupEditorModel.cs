@@ -10,7 +10,6 @@ using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms.Controllers;
-using Welvoro.CoolSim.Forms.Forms;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -614,7 +613,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 _viewer.Load();
                 // The report is rebuilt only when the viewer ends with Apply, and other endings
                 // leave it as it was.
-                if (_viewer.getEndType() == DataViewer.EndPoint.Apply)
+                if (_viewer.getEndType() == EndType.Ok)
                 {
                     this.loadModelData();
                 }

@@ -1,4 +1,4 @@
-using Welvoro.RSF;
+using Welvoro.Comm.Base;
 using System.Collections.Generic;
 using Welvoro.Comm;
 using Welvoro.Comm.Atoms;
@@ -9,45 +9,18 @@ using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Gui.Singletons;
 using System;
-using Welvoro.Comm.Scripting;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.AtomLists;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Specs.CoolSimViewSpec_Names;
-using Welvoro.CoolSim.Controllers;
-using Welvoro.CoolSim.RSFLib.DesignPackage;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.Views;
-using Welvoro.CoolSim.SimModelLib.DesignPackage;
 using System.IO;
 using System.IO.Compression;
 using System.Windows.Forms;
-using Welvoro.CoolSim.Forms.Contracts;
 using static Welvoro.CoolSim.Extensions.JobUploadingManager;
-using Welvoro.CoolSim.SimModelLib.Model;
 using Welvoro.CoolSim.Specs;
 using Welvoro.CoolSim.Commands;
-using Welvoro.CoolSim.Regions;
-using Welvoro.CoolSim.Regions.Helpers;
-using Welvoro.CoolSim.RSFLib.Remote;
-using Welvoro.CoolSim.RSFLib.Packaging;
-using Welvoro.CoolSim.SimModelLib.Contracts;
-using Welvoro.CoolSim.Forms.Controllers.Packaging;
-using Welvoro.CoolSim.Comms.GroupingComms;
-using Welvoro.CoolSim.Comms.ContractsAffined;
-using Welvoro.CoolSim.Licensing.ServicesContracts;
-using Welvoro.CoolSim.Parts.Coils;
-using Welvoro.CoolSim.Parts;
-using Welvoro.CoolSim.SimModelLib.SimData;
-using Welvoro.CoolSim.Parts.Multizone;
-using Welvoro.CoolSim.Parts.Multizone.Data;
 using System.Collections.Concurrent;
-using Welvoro.CoolSim.Studies;
-using Welvoro.CoolSim.Studies.ElementsContracts;
-using Welvoro.CoolSim.Studies.Elements;
-using Welvoro.CoolSim.Forms.Helpers;
-using Welvoro.CoolSim.Reports;
-using Welvoro.CoolSim.Dialogs.TaskDialogs;
 using Welvoro.Comm.Gui.UtilityControls;
 
 namespace Welvoro.CoolSim.Forms.Models
@@ -129,7 +102,7 @@ namespace Welvoro.CoolSim.Forms.Models
         {
             try
             {
-                ((DocumentComm)Context.CurrentRootDocument).ReportStages = ReportStage.NewRun;
+                ((DocumentComm)Context.CurrentRootDocument).ReportStages = ReportStage.NotStarted;
                 // Fire property changed (Dictionary<string,object>) viewData.
                 JobData viewData = Context.GetDataItem("JobData") as JobData;
                 Dictionary<string, object> data = new Dictionary<string, object>
@@ -194,12 +167,12 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 case 0://Package has never been Sent to Remote Simulation.
                     {
-                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save your changes and run?\nOnly a saved model can be run. Choose No to go back without running.", "Model Changed", StandardFormType.MessageDialog2Button,
-                                StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                        m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save your changes and run?\nOnly a saved model can be run. Choose No to go back without running.", "Model Changed", StandardFormType.Question,
+                                StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                        m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
                         object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -273,12 +246,12 @@ namespace Welvoro.CoolSim.Forms.Models
                 case 2://Package's Remote Simulation File is not up to date or does not exist, a model has never been saved. (Make sure a model has been save at least once).
                     {
                         {
-                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save this run as a new model?\nYes opens Save As, so the run gets its own file. No saves over the current model.", "CoolSim", StandardFormType.MessageDialog2Button,
-                                StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                            m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save this run as a new model?\nYes opens Save As, so the run gets its own file. No saves over the current model.", "CoolSim", StandardFormType.Question,
+                                StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                            m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
                             object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                            StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
 
                             int answerSave = 0;
                             // Yes passes 1 and No passes 0 to the save; both results 1 and -1 then
@@ -372,13 +345,13 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 case 2:
                     {
-                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save your changes and run?\nOnly a saved model can be run. Choose No to go back without running.", "Model Changed", StandardFormType.MessageDialog2Button,
-                               StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                        m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Save your changes and run?\nOnly a saved model can be run. Choose No to go back without running.", "Model Changed", StandardFormType.Question,
+                               StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                        m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
                         object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -388,13 +361,13 @@ namespace Welvoro.CoolSim.Forms.Models
 
                             // This dialog is created as a one-button form but given "Yes,No"
                             // labels; solve is called only if "Yes" comes back.
-                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been run yet.\nRun the full simulation instead?", "Model Changed", StandardFormType.MessageDialog1Button,
-                                StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                            m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been run yet.\nRun the full simulation instead?", "Model Changed", StandardFormType.NoIcon,
+                                StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                            m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
 
                             object obj2 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults2 = (StringComm)((AppAtomObjectComm)obj2)["DialogClosingResults"];
+                            StringComm dialogClosingResults2 = (StringComm)((IContainerComm)obj2)["DialogClosingResults"];
 
                             if (dialogClosingResults2.Value == "Yes")
                             {
@@ -410,13 +383,13 @@ namespace Welvoro.CoolSim.Forms.Models
                     {
                         if (m_jobType == JobType.Post)
                         {
-                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been run yet.\nRun the full simulation instead?", "Model Changed", StandardFormType.MessageDialog1Button,
-                                StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                            m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been run yet.\nRun the full simulation instead?", "Model Changed", StandardFormType.NoIcon,
+                                StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                            m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
 
                             object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                            StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
 
                             if (dialogClosingResults.Value == "Yes")
                             {
@@ -433,13 +406,13 @@ namespace Welvoro.CoolSim.Forms.Models
                         RunJobCommand.saveModel_jobUpload(0, m_package);
                         try
                         {
-                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Re-run post-processing only?\nPost-processing reuses the last solution, so changes to the model itself are ignored. Continue only if you changed post-processing settings.", "Re-run Post-Processing", StandardFormType.MessageDialog1Button,
-                              StandardFormSizeType.ExtraTall, StandardFormPositionType.MainWindowCenter, "");
-                            m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                            m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("Re-run post-processing only?\nPost-processing reuses the last solution, so changes to the model itself are ignored. Continue only if you changed post-processing settings.", "Re-run Post-Processing", StandardFormType.NoIcon,
+                              StandardFormSizeType.Large, StandardFormPositionType.ApplicationCentered, "");
+                            m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
 
                             object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                            StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
                             if (dialogClosingResults.Value == "Yes")
                             {
                                 m_package = (CoolSimPackage)Context.CurrentPackage;
@@ -561,13 +534,13 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 case -2:
                     {
-                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("There are no post-processing changes.\nRun the full simulation instead?", "Model Changed", StandardFormType.MessageDialog1Button,
-                           StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                        m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("There are no post-processing changes.\nRun the full simulation instead?", "Model Changed", StandardFormType.NoIcon,
+                           StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                        m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
                         object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -577,13 +550,13 @@ namespace Welvoro.CoolSim.Forms.Models
                     }
                 case -1:
                     {
-                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been run yet.\nRun the full simulation instead?", "Model Changed", StandardFormType.MessageDialog1Button,
-                           StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                        m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been run yet.\nRun the full simulation instead?", "Model Changed", StandardFormType.NoIcon,
+                           StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                        m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
                         object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -595,13 +568,13 @@ namespace Welvoro.CoolSim.Forms.Models
                 case 2:
                     {
 
-                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model can't be run as a post-processing job.\nRun the full simulation instead?", "Model Changed", StandardFormType.MessageDialog1Button,
-                           StandardFormSizeType.Tall, StandardFormPositionType.MainWindowCenter, "");
-                        m_rsfDialog.FormButtonType = StandardFormButtonType.CommandButtons;
+                        m_rsfDialog = GuiSpecManager.Instance.GetNewMessageDialog("This model can't be run as a post-processing job.\nRun the full simulation instead?", "Model Changed", StandardFormType.NoIcon,
+                           StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
+                        m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
                         object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((AppAtomObjectComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {

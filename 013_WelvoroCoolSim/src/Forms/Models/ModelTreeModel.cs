@@ -1,20 +1,16 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Media;
+using GeometryGroup = Welvoro.CoolSim.Comms.GeometryGroup;
 
-using Welvoro.Units;
-using Welvoro.Math;
 using Welvoro.Comm;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Units;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Comm.Graphics.Interfaces;
-using Welvoro.Comm.Synchronizations;
-using Welvoro.Comm.Tasks;
 
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms.Models;

@@ -399,7 +399,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     m_originalData.Columns.Add("Dimension(X)");
                     m_originalData.Columns.Add("Dimension(Y)");
                 }
-                else if (m_pdu.Flow == PDU.FlowType.TopVal || m_pdu.Flow == PDU.FlowType.BottomVal)
+                else if (m_pdu.Flow == PDU.FlowType.Upflow || m_pdu.Flow == PDU.FlowType.Downflow)
                 {
                     m_supplyReturnData.Columns.Add("Sr. No.");
                     m_supplyReturnData.Columns.Add("Offset(X)");

@@ -8,14 +8,9 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Gui.Dialogs;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Constants;
-using Welvoro.CoolSim.Controls;
 using Welvoro.CoolSim.DataComms;
 using Welvoro.CoolSim.Forms.Controllers;
-using Welvoro.CoolSim.Forms.Properties;
-using Welvoro.CoolSim.Tools.Functions;
 using System.IO;
 using System.Data;
 
@@ -172,7 +167,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 dv.Load();
                 // The report is rebuilt only when the editor ends as done, so a cancelled edit
                 // leaves the current rows in place.
-                if (dv.getEndType() == DataViewer.endType.done)
+                if (dv.getEndType() == EndType.Ok)
                 {
                     loadModelData();
                 }

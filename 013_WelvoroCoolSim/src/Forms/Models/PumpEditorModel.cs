@@ -1,11 +1,9 @@
 using Welvoro.CoolSim.Comms;
-using Welvoro.Comm.PropManagement.Data;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Graphics.Geometry;
-using Welvoro.Comm.Constants;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
@@ -13,10 +11,9 @@ using Welvoro.Comm.Graphics.ViewSpec;
 using Welvoro.Comm.Graphics.Interfaces;
 using System;
 using System.Collections.Generic;
-using Welvoro.Comm.Util;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.Extensions;
+using CanvasLineManager = Welvoro.Comm.Graphics.ViewSpec.CanvasLineManager;
 
 namespace Welvoro.CoolSim.Forms.Models
 {

@@ -1,23 +1,16 @@
 using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Util;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm.Commands;
 using Welvoro.CoolSim.Comms;
 using Welvoro.Comm.Atoms;
-using Welvoro.CoolSim.Forms.Areas;
-using Welvoro.Comm.Constants;
-using Welvoro.Comm.Documents;
-using Welvoro.Comm.PropManagement.Data;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Graphics;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
 using System.Data;
 using System.Windows.Forms;
-using Welvoro.Comm.Util.GeneralSettingSupports;
-using Welvoro.Comm.Util.GeneralSettingSupports.Defaults;
 
 namespace Welvoro.CoolSim.Forms.Models
 {

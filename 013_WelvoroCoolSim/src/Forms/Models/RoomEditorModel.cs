@@ -11,8 +11,6 @@ using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Specs;
 using Welvoro.CoolSim.Comms;
-using Welvoro.CoolSim.Comms.ExternalFlow;
-using Welvoro.CoolSim.Comms.Utils;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Specs;
 using Welvoro.Graphics.Interfaces;
@@ -759,22 +757,22 @@ namespace Welvoro.CoolSim.Forms.Models
         }
 
         /// <summary>
-        /// Used for both the X and Z axes. Any unrecognised text becomes ALPHABET.
+        /// Used for both the X and Z axes. Any unrecognised text becomes Alphabet.
         /// </summary>
         private AxisLabelType getxaxisLabelEnumType(string axisType)
         {
             switch (axisType)
             {
                 case "Alphabet":
-                    return AxisLabelType.ALPHABET;
+                    return AxisLabelType.Alphabet;
                 case "AlphabetReverse":
-                    return AxisLabelType.ALPHABET_REVERSE;
+                    return AxisLabelType.AlphabetReverse;
                 case "IntegerReverse":
-                    return AxisLabelType.INTEGER_REVERSE;
+                    return AxisLabelType.IntegerReverse;
                 case "Integer":
-                    return AxisLabelType.INTEGER;
+                    return AxisLabelType.Integer;
                 default:
-                    return AxisLabelType.ALPHABET;
+                    return AxisLabelType.Alphabet;
             }
         }
 

@@ -148,22 +148,22 @@ namespace Welvoro.CoolSim.Forms.Models
 
                     break;
 
-                case ReportStage.CreateInputFile:
+                case ReportStage.InputFileGeneration:
                     retVal = "InputFileGeneration";
 
                     break;
 
-                case ReportStage.MeshGeeration:
+                case ReportStage.MeshGeneration:
                     retVal = "MeshGeneration";
 
                     break;
 
-                case ReportStage.CFDGeneration:
+                case ReportStage.CFDSimulation:
                     retVal = "CFDGeneration";
 
                     break;
 
-                case ReportStage.CreateGraphicFiles:
+                case ReportStage.GraphicsGeneration:
                     retVal = "GraphicsGeneration";
 
                     break;
@@ -204,22 +204,22 @@ namespace Welvoro.CoolSim.Forms.Models
                     break;
 
                 case "InputFileGeneration":
-                    retVal = ReportStage.CreateInputFile;
+                    retVal = ReportStage.InputFileGeneration;
 
                     break;
 
                 case "MeshGeneration":
-                    retVal = ReportStage.MeshGeeration;
+                    retVal = ReportStage.MeshGeneration;
 
                     break;
 
                 case "CFDGeneration":
-                    retVal = ReportStage.CFDGeneration;
+                    retVal = ReportStage.CFDSimulation;
 
                     break;
 
                 case "GraphicsGeneration":
-                    retVal = ReportStage.CreateGraphicFiles;
+                    retVal = ReportStage.GraphicsGeneration;
 
                     break;
 
@@ -353,7 +353,7 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 browser = new WebBrowserViewSpec();
                 browser.Name = "Reports";
-                browser.Dock = AlignmentTypes.MW_FC_BDOCK;
+                browser.Dock = AlignmentTypes.DockFill;
                 tabReports.Add(browser);
             }
 

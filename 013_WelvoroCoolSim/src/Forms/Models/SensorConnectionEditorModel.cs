@@ -534,7 +534,7 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             // A CRAC already on VFD with no sensors left is switched back to method 0, and the
             // editor does not open.
-            if (crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecificationMethod.VariableFrequencyDrive)
+            if (crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecification.VFDDataGenerator)
             {
                 if (crac.AttachedSensorsGUID.Count == 0)
                 {
@@ -544,7 +544,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 }
                 // The VFD editor reads the CRAC from this context item.
                 this.Context.AddDataItem("SelectedCRAC", crac);
-                crac.CoolingMethod.Value = (int)CoolingMethod.DescentControl;
+                crac.CoolingMethod.Value = (int)CracCoolingMethod.SupplyTemperature;
                 new VFDEditor(this.Context).Load();
                 return;
             }
@@ -560,8 +560,8 @@ namespace Welvoro.CoolSim.Forms.Models
             editor.Load();
             if (editor.View.DialogResult == System.Windows.Forms.DialogResult.OK)
             {
-                crac.AirFlowSpecificationMethod.Value = (int)AirFlowSpecificationMethod.VariableFrequencyDrive;
-                crac.CoolingMethod.Value = (int)CoolingMethod.DescentControl;
+                crac.AirFlowSpecificationMethod.Value = (int)AirFlowSpecification.VFDDataGenerator;
+                crac.CoolingMethod.Value = (int)CracCoolingMethod.SupplyTemperature;
             }
         }
 
@@ -579,7 +579,7 @@ namespace Welvoro.CoolSim.Forms.Models
             // A VFD copy needs the source to still be on VFD. A sensor copy needs it to still have
             // connections.
             return needsVFD
-                ? crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecificationMethod.VariableFrequencyDrive ? crac : null
+                ? crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecification.VFDDataGenerator ? crac : null
                 : crac.AttachedSensorsGUID.Count == 0 ? null : crac;
         }
 
@@ -594,7 +594,7 @@ namespace Welvoro.CoolSim.Forms.Models
         private void copyVFDData(Dictionary<string, object> data)
         {
             // Copying is only allowed from a CRAC on VFD whose set point or flow rate is non-zero.
-            if (single(data) is Crac crac && crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecificationMethod.VariableFrequencyDrive && (crac.VariableFrequencyDriveDataItem.PreTempUnit.Value != 0.0 || crac.VariableFrequencyDriveDataItem.FlowRate.Value != 0.0))
+            if (single(data) is Crac crac && crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecification.VFDDataGenerator && (crac.VariableFrequencyDriveDataItem.PreTempUnit.Value != 0.0 || crac.VariableFrequencyDriveDataItem.FlowRate.Value != 0.0))
             {
                 s_copiedVFD = crac.GUID;
             }
@@ -660,15 +660,15 @@ namespace Welvoro.CoolSim.Forms.Models
                 return;
             }
             List<Crac> targets = picked(data).Where(t => t != crac).ToList();
-            bool replace = replaceOwn(crac, targets, t => t.AirFlowSpecificationMethod.Value == (int)AirFlowSpecificationMethod.VariableFrequencyDrive, "VFD settings");
+            bool replace = replaceOwn(crac, targets, t => t.AirFlowSpecificationMethod.Value == (int)AirFlowSpecification.VFDDataGenerator, "VFD settings");
             foreach (Crac target in targets)
             {
                 // Targets not on VFD are always switched to VFD and given the source's drive
                 // settings.
-                if (target.AirFlowSpecificationMethod.Value != (int)AirFlowSpecificationMethod.VariableFrequencyDrive)
+                if (target.AirFlowSpecificationMethod.Value != (int)AirFlowSpecification.VFDDataGenerator)
                 {
-                    target.AirFlowSpecificationMethod.Value = (int)AirFlowSpecificationMethod.VariableFrequencyDrive;
-                    target.CoolingMethod.Value = (int)CoolingMethod.DescentControl;
+                    target.AirFlowSpecificationMethod.Value = (int)AirFlowSpecification.VFDDataGenerator;
+                    target.CoolingMethod.Value = (int)CracCoolingMethod.SupplyTemperature;
                     target.VariableFrequencyDriveDataItem = crac.VariableFrequencyDriveDataItem.Duplicate();
                     target.SensorsType = crac.SensorsType;
                     target.TrigCriteria = crac.TrigCriteria;

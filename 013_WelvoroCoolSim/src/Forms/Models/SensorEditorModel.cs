@@ -80,7 +80,7 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             catch (Exception ex)
             {
-                CoolSimApplication.Messages.AddException(ex, Context);
+                ((MessageLibrary)CoolSimApplication["Messages"]).AddException(ex, Context);
             }
         }
 

@@ -6,7 +6,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Library;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Singletons;
 using System;
@@ -80,7 +79,7 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             catch (Exception ex)
             {
-                CoolSimApplication.Messages.AddException(ex, Context);
+                ((MessageLibrary)CoolSimApplication["Messages"]).AddException(ex, Context);
             }
         }
 

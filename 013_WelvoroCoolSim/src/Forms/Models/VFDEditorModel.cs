@@ -7,15 +7,10 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Geom3d;
-using Welvoro.Comm.Geometry.Types;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Graphics.Types;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Messaging;
 using Welvoro.Comm.Singletons;
-using Welvoro.Comm.Tables;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms;
@@ -184,7 +179,7 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 // Errors from either command are reported through the message list and are not
                 // rethrown to the view.
-                CoolSimApplication.Messages.AddException(ex, Context);
+                ((MessageLibrary)CoolSimApplication["Messages"]).AddException(ex, Context);
             }
         }
 
@@ -225,7 +220,7 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 { "CracName", m_crac.Name },
                 { "TurningOn", TurningOn },
-                { "AirflowName", m_crac.AirFlowSpecificationMethod.Value == (int)AirFlowContainer.FanCurveData ? "Fan Curve Data" : "Constant" },
+                { "AirflowName", m_crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecification.FanCurveGenerator ? "Fan Curve Data" : "Constant" },
                 { "SensorType", pressureSensor ? "Pressure" : "Temperature" },
                 { "SensorNames", sensorNames },
                 { "TriggerCriteria", TriggerToString(m_trigCriteria) },

@@ -2,21 +2,16 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Tables;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms.Models;
 using System;
 using System.Collections.Generic;
-using Welvoro.Comm.Messaging;
 using System.Drawing;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Graphics;
 using System.Windows.Forms;
-using Welvoro.Comm.Geom3d;
-using Welvoro.Comm.Geometry.Types;
 using Welvoro.Comm.Extensions;
-using Welvoro.Comm.Graphics.Types;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Forms;
@@ -136,7 +131,7 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             catch (Exception ex)
             {
-                CoolSimApplication.Messages.AddException(ex, Context);
+                ((MessageLibrary)CoolSimApplication["Messages"]).AddException(ex, Context);
             }
         }
 
@@ -188,7 +183,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 m_sensorType = m_crac.SensorsType;
 
                 //Set Temperature and Pressure data if exists.
-                if (m_crac.AirFlowSpecificationMethod.Value == (int)AirFlowContainer.VariableVFD)
+                if (m_crac.AirFlowSpecificationMethod.Value == (int)AirFlowSpecification.VFDDataGenerator)
                 {
                     if (m_sensorType == SensorType.PressureType)
                     {

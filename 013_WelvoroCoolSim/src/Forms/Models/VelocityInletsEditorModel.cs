@@ -3,16 +3,13 @@ namespace Welvoro.CoolSim.Forms.Models
   using System;
   using System.Collections.Generic;
   using Welvoro.Comm;
-  using Welvoro.Comm.Atoms.Base;
   using Welvoro.Comm.AtomLists;
   using Welvoro.Comm.Base;
   using Welvoro.Comm.Commands;
   using Welvoro.Comm.Context;
   using Welvoro.Comm.Containers;
-  using Welvoro.Comm.Objects;
   using Welvoro.CoolSim.Comms;
   using Welvoro.CoolSim.Forms.Controllers;
-  using Welvoro.CoolSim.Forms.Models.Base;
   /// <summary>
   /// The VelocityInletsEditorModel class.
   /// </summary>

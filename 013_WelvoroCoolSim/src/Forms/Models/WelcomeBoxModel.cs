@@ -3,8 +3,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Tables;
-using Welvoro.Comm.Messaging;
 
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm.Context;

@@ -315,7 +315,7 @@ namespace Welvoro.CoolSim.Forms.Views
 		/// <summary>A logical pixel scaled to this monitor's DPI.</summary>
 		private int px(int logical)
 		{
-			return LogicalToDeviceUnits(logical);
+			return DpiUnits.Px(this, logical);
 		}
 
 		/// <summary>Places every control, sizes the banner so its height never shrinks, and grows the dialog to fit.</summary>

@@ -804,7 +804,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
         private int px( int logical )
         {
-            return this.LogicalToDeviceUnits( logical );
+            return DpiUnits.Px(this, logical );
         }
 
         //The status line grows with the banner, and whatever is left is the

@@ -9,7 +9,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.Graphics.Base;
-using Welvoro.Graphics.Base.GUI;
 using Welvoro.Graphics.Interfaces;
 using Welvoro.CoolSim.Forms.Controllers;
 using static Welvoro.CoolSim.Extensions.DuctSystemManager;
@@ -145,13 +144,13 @@ namespace Welvoro.CoolSim.Forms.Views
             diffuserPercentageOpening.Value = (decimal)m_viewData.DiffuserPercentageOpening;
 
             // The diffuser lies in the plane normal to its axis, so the two sliders stand for the
-            // two remaining coordinates. For Axis.X or mX they map to Y and Z, for Y or mY to X
-            // and Z, and for Z or mZ to X and Y. A negative axis maps the same way as its positive
+            // two remaining coordinates. For Axis.X or NEG_X they map to Y and Z, for Y or NEG_Y to X
+            // and Z, and for Z or NEG_Z to X and Y. A negative axis maps the same way as its positive
             // one. An Axis value outside these six leaves the sliders as they were.
             switch (m_viewData.Axis)
             {
                 case Axis.X:
-                case Axis.mX:
+                case Axis.NEG_X:
                     center1DfSlider.Label = "Center Y :";
                     center2DfSlider.Label = "Center Z :";
                     dimension1DfSlider.Label = "Dimension Y :";
@@ -193,7 +192,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     dimension2DfSlider.SetValue(m_viewData.CurrentSize.Z.Value);
                     break;
                 case Axis.Y:
-                case Axis.mY:
+                case Axis.NEG_Y:
                     center1DfSlider.Label = "Center X :";
                     center2DfSlider.Label = "Center Z :";
                     dimension1DfSlider.Label = "Dimension X :";
@@ -232,7 +231,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     dimension2DfSlider.SetValue(m_viewData.CurrentSize.Z.Value);
                     break;
                 case Axis.Z:
-                case Axis.mZ:
+                case Axis.NEG_Z:
                     center1DfSlider.Label = "Center X :";
                     center2DfSlider.Label = "Center Y :";
                     dimension1DfSlider.Label = "Dimension X :";
@@ -329,19 +328,19 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (m_viewData.Axis)
             {
                 case Axis.X:
-                case Axis.mX:
+                case Axis.NEG_X:
                     pc.X.Value = 0.0;
                     pc.Y.Value = dimension1DfSlider.Value;
                     pc.Z.Value = dimension2DfSlider.Value;
                     break;
                 case Axis.Y:
-                case Axis.mY:
+                case Axis.NEG_Y:
                     pc.X.Value = dimension1DfSlider.Value;
                     pc.Y.Value = 0.0;
                     pc.Z.Value = dimension2DfSlider.Value;
                     break;
                 case Axis.Z:
-                case Axis.mZ:
+                case Axis.NEG_Z:
                     pc.X.Value = dimension1DfSlider.Value;
                     pc.Y.Value = dimension2DfSlider.Value;
                     pc.Z.Value = 0.0;

@@ -15,6 +15,7 @@ namespace Welvoro.CoolSim.Forms.Views
     using System.Diagnostics;
     using System.Drawing;
     using System.Windows.Forms;
+    using Color = System.Drawing.Color;
     using static Welvoro.CoolSim.Forms.UserControls.SliderControl;
 
     public class DuctDesignerView : ViewBase
@@ -373,19 +374,19 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (this.m_viewData.Axis)
             {
                 case Axis.X:
-                case Axis.NX:
+                case Axis.NEG_X:
                     size.X.Value = this.lengthSDSlider.Value;
                     size.Y.Value = this.dimension1SDSlider.Value;
                     size.Z.Value = this.dimension2SDSlider.Value;
                     break;
                 case Axis.Y:
-                case Axis.NY:
+                case Axis.NEG_Y:
                     size.X.Value = this.dimension1SDSlider.Value;
                     size.Y.Value = this.lengthSDSlider.Value;
                     size.Z.Value = this.dimension2SDSlider.Value;
                     break;
                 case Axis.Z:
-                case Axis.NZ:
+                case Axis.NEG_Z:
                     size.X.Value = this.dimension1SDSlider.Value;
                     size.Y.Value = this.dimension2SDSlider.Value;
                     size.Z.Value = this.lengthSDSlider.Value;
@@ -467,19 +468,19 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (this.m_viewData.Axis)
             {
                 case Axis.X:
-                case Axis.NX:
+                case Axis.NEG_X:
                     size.X.Value = 0.0;
                     size.Y.Value = this.dimension1DfSlider.Value;
                     size.Z.Value = this.dimension2DfSlider.Value;
                     break;
                 case Axis.Y:
-                case Axis.NY:
+                case Axis.NEG_Y:
                     size.X.Value = this.dimension1DfSlider.Value;
                     size.Y.Value = 0.0;
                     size.Z.Value = this.dimension2DfSlider.Value;
                     break;
                 case Axis.Z:
-                case Axis.NZ:
+                case Axis.NEG_Z:
                     size.X.Value = this.dimension1DfSlider.Value;
                     size.Y.Value = this.dimension2DfSlider.Value;
                     size.Z.Value = 0.0;
@@ -1015,7 +1016,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 // Centre sliders take the two coordinates across the axis; the direction combo
                 // shows Positive for X and Negative for NX.
                 case Axis.X:
-                case Axis.NX:
+                case Axis.NEG_X:
                     this.center1SDSlider.Label = "Center Y :";
                     this.center2SDSlider.Label = "Center Z :";
                     this.dimension1SDSlider.Label = "Dimension Y :";
@@ -1056,7 +1057,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     this.sdCBDirection.Text = (this.m_viewData.Axis == Axis.X ? "Positive" : "Negative");
                     break;
                 case Axis.Y:
-                case Axis.NY:
+                case Axis.NEG_Y:
                     this.center1SDSlider.Label = "Center X :";
                     this.center2SDSlider.Label = "Center Z :";
                     this.dimension1SDSlider.Label = "Dimension X :";
@@ -1096,7 +1097,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     this.sdCBDirection.Text = (this.m_viewData.Axis == Axis.Y ? "Positive" : "Negative");
                     break;
                 case Axis.Z:
-                case Axis.NZ:
+                case Axis.NEG_Z:
                     this.center1SDSlider.Label = "Center X :";
                     this.center2SDSlider.Label = "Center Y :";
                     this.dimension1SDSlider.Label = "Dimension X :";
@@ -1150,7 +1151,7 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (this.m_viewData.Axis)
             {
                 case Axis.X:
-                case Axis.NX:
+                case Axis.NEG_X:
                     this.center1DfSlider.Label = "Center Y :";
                     this.center2DfSlider.Label = "Center Z :";
                     this.dimension1DfSlider.Label = "Dimension Y :";
@@ -1183,7 +1184,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     this.dimension2DfSlider.SetValue(this.m_viewData.CurrentSize.Z.Value);
                     break;
                 case Axis.Y:
-                case Axis.NY:
+                case Axis.NEG_Y:
                     this.center1DfSlider.Label = "Center X :";
                     this.center2DfSlider.Label = "Center Z :";
                     this.dimension1DfSlider.Label = "Dimension X :";
@@ -1216,7 +1217,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     this.dimension2DfSlider.SetValue(this.m_viewData.CurrentSize.Z.Value);
                     break;
                 case Axis.Z:
-                case Axis.NZ:
+                case Axis.NEG_Z:
                     this.center1DfSlider.Label = "Center X :";
                     this.center2DfSlider.Label = "Center Y :";
                     this.dimension1DfSlider.Label = "Dimension X :";

@@ -3,12 +3,9 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
-using Welvoro.Comm.Elements;
-using Welvoro.CoolSim.Elements.Runtime;
 using static Welvoro.CoolSim.Extensions.DuctSystemManager;
 using Welvoro.Graphics.Base;
 using Welvoro.Comm.Commands;
-using Welvoro.RSF;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.AtomLists;
 using Welvoro.CoolSim.Forms.UserControls;
@@ -163,8 +160,8 @@ namespace Welvoro.CoolSim.Forms.Views
             // and values they had before.
             switch (m_viewData.Axis)
             {
-                case Axis.PositiveX:
-                case Axis.NegativeX:
+                case Axis.X:
+                case Axis.NEG_X:
 
                     center1SDSlider.Label = @"Center Y :";
                     center2SDSlider.Label = @"Center Z :";
@@ -213,10 +210,10 @@ namespace Welvoro.CoolSim.Forms.Views
 
                     // Only the sign of the axis is shown. The axis letter is implied by which size
                     // component feeds the length slider.
-                    sdCBDirection.Text = m_viewData.Axis == Axis.PositiveX ? "Positive" : "Negative";
+                    sdCBDirection.Text = m_viewData.Axis == Axis.X ? "Positive" : "Negative";
                     break;
-                case Axis.PositiveY:
-                case Axis.NegativeY:
+                case Axis.Y:
+                case Axis.NEG_Y:
 
                     center1SDSlider.Label = @"Center X :";
                     center2SDSlider.Label = @"Center Z :";
@@ -256,10 +253,10 @@ namespace Welvoro.CoolSim.Forms.Views
                     lengthSDSlider.SetValue(m_viewData.CurrentSize.Y.Value);
                     dimension2SDSlider.SetValue(m_viewData.CurrentSize.Z.Value);
 
-                    sdCBDirection.Text = m_viewData.Axis == Axis.PositiveY ? "Positive" : "Negative";
+                    sdCBDirection.Text = m_viewData.Axis == Axis.Y ? "Positive" : "Negative";
                     break;
-                case Axis.PositiveZ:
-                case Axis.NegativeZ:
+                case Axis.Z:
+                case Axis.NEG_Z:
                     center1SDSlider.Label = @"Center X :";
                     center2SDSlider.Label = @"Center Y :";
                     dimension1SDSlider.Label = @"Dimension X :";
@@ -298,7 +295,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     dimension2SDSlider.SetValue(m_viewData.CurrentSize.Y.Value);
                     lengthSDSlider.SetValue(m_viewData.CurrentSize.Z.Value);
 
-                    sdCBDirection.Text = m_viewData.Axis == Axis.PositiveZ ? "Positive" : "Negative";
+                    sdCBDirection.Text = m_viewData.Axis == Axis.Z ? "Positive" : "Negative";
                     break;
             }
 
@@ -368,20 +365,20 @@ namespace Welvoro.CoolSim.Forms.Views
             TripletComm data = new TripletComm();
             switch (m_viewData.Axis)
             {
-                case Axis.PositiveX:
-                case Axis.NegativeX:
+                case Axis.X:
+                case Axis.NEG_X:
                     data.X.Value = lengthSDSlider.Value;
                     data.Y.Value = dimension1SDSlider.Value;
                     data.Z.Value = dimension2SDSlider.Value;
                     break;
-                case Axis.PositiveY:
-                case Axis.NegativeY:
+                case Axis.Y:
+                case Axis.NEG_Y:
                     data.X.Value = dimension1SDSlider.Value;
                     data.Y.Value = lengthSDSlider.Value;
                     data.Z.Value = dimension2SDSlider.Value;
                     break;
-                case Axis.PositiveZ:
-                case Axis.NegativeZ:
+                case Axis.Z:
+                case Axis.NEG_Z:
                     data.X.Value = dimension1SDSlider.Value;
                     data.Y.Value = dimension2SDSlider.Value;
                     data.Z.Value = lengthSDSlider.Value;

@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 
-using Welvoro.Comm.Gui.UtilityViews;
 using Welvoro.Comm.Gui.UtilityControls;
 
 namespace Welvoro.CoolSim.Forms.Views

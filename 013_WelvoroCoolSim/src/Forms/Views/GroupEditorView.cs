@@ -7,14 +7,10 @@ using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Graphics;
-using Welvoro.Comm.Enums;
-using Welvoro.Comm.Events;
 using Welvoro.Comm.AtomLists;
-using Welvoro.CoolSim.Forms.Utilities;
 using Welvoro.CoolSim.Forms.Models;
 using System.Drawing;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Gui.Controls;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.Views;
 using System.Globalization;
@@ -119,7 +115,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     // throws and stops the rest of the list from filling.
                     switch (model.Type)
                     {
-                        case ReportPropertyType.HyperLink:
+                        case GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL:
                             insertHyperLinkItem(model.Value);
                             break;
                         default:

@@ -126,9 +126,9 @@ namespace Welvoro.CoolSim.Forms.Views
         public ReportStage CurrentStage
         {
             // ReportStage numbers stages one higher than their index in Keys, so Current 0 becomes
-            // stage 1, and −1 (nothing left undone) becomes COMPLETED. Line 202 undoes the same
+            // stage 1, and −1 (nothing left undone) becomes Completed. Line 202 undoes the same
             // offset, so the two have to change together.
-            get { return Current < 0 ? ReportStage.COMPLETED : (ReportStage)(Current + 1); }
+            get { return Current < 0 ? ReportStage.Completed : (ReportStage)(Current + 1); }
         }
 
         public bool CanStop { get { return Outcome == JobOutcome.Running; } }
@@ -227,10 +227,10 @@ namespace Welvoro.CoolSim.Forms.Views
 
             // A job counts as stopped if the caller names the stage it was cancelled at, or if the
             // status carries the stopped key.
-            bool stopped = stoppedAt != ReportStage.NOSTAGE || status.ContainsKey(StoppedKey);
+            bool stopped = stoppedAt != ReportStage.NotStarted || status.ContainsKey(StoppedKey);
 
             int running = -1;
-            if (stoppedAt != ReportStage.NOSTAGE)
+            if (stoppedAt != ReportStage.NotStarted)
             {
                 // The Platform names the one it cancelled, and everything after it never ran.
                 running = (int)stoppedAt - 1;

@@ -6,6 +6,7 @@ using Welvoro.Comm.Gui.UtilityControls;
 
 namespace Welvoro.CoolSim.Forms.Views
 {
+    using Graphics = System.Drawing.Graphics;
     /// <summary>
     /// A vertical record of a job's stages; all paint, no controls.
     /// </summary>
@@ -99,7 +100,7 @@ namespace Welvoro.CoolSim.Forms.Views
         /// <summary>Where the bar begins: past the name.</summary>
         private int barLeft
         {
-            get { return LogicalToDeviceUnits(StatusWidth); }
+            get { return DpiUnits.Px(this, StatusWidth); }
         }
 
         /// <summary>The bar's width: what is left of <paramref name="width"></paramref> beside the name and the status.</summary>
@@ -107,19 +108,19 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             // Never below 1, so the edge maths and the rectangles stay positive on a narrow
             // control.
-            return System.Math.Max(1, width - barLeft - LogicalToDeviceUnits(120));
+            return System.Math.Max(1, width - barLeft - DpiUnits.Px(this, 120));
         }
 
         /// <summary>How tall the column heads are.</summary>
         private int scaleHeight
         {
-            get { return DaylightTheme.Strong.Height + LogicalToDeviceUnits(ScaleGap); }
+            get { return DaylightTheme.Strong.Height + DpiUnits.Px(this, ScaleGap); }
         }
 
         /// <summary>How tall a title is: the taller of it and the segment bar.</summary>
         private int headHeight
         {
-            get { return System.Math.Max(m_name.Height, LogicalToDeviceUnits(BarHeight + 4)); }
+            get { return System.Math.Max(m_name.Height, DpiUnits.Px(this, BarHeight + 4)); }
         }
 
         /// <summary>How tall the stacked list of rows wants to be at this <paramref name="width"></paramref>.</summary>
@@ -145,13 +146,13 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             // Painting and PreferredHeight both step rows by this sum, so the two must stay in
             // agreement.
-            return headHeight + LogicalToDeviceUnits(CaptionGap) + captionHeight(row, width) + LogicalToDeviceUnits(RowGap);
+            return headHeight + DpiUnits.Px(this, CaptionGap) + captionHeight(row, width) + DpiUnits.Px(this, RowGap);
         }
 
         /// <summary>The cell edges: five weighted cells with a small gap between them.</summary>
         private int[] edges(int width)
         {
-            int gap = LogicalToDeviceUnits(SegmentGap);
+            int gap = DpiUnits.Px(this, SegmentGap);
             float usable = width - gap * (s_weights.Length - 1);
             float total = 0F;
             foreach (float weight in s_weights) total += weight;
@@ -192,11 +193,11 @@ namespace Welvoro.CoolSim.Forms.Views
 
             int top = scaleHeight;
             int head = headHeight;
-            int bar = LogicalToDeviceUnits(BarHeight);
-            int status = LogicalToDeviceUnits(StatusWidth);
+            int bar = DpiUnits.Px(this, BarHeight);
+            int status = DpiUnits.Px(this, StatusWidth);
             foreach (StageRow row in m_rows)
             {
-                int right = LogicalToDeviceUnits(NameWidth);
+                int right = DpiUnits.Px(this, NameWidth);
                 Rectangle title = new Rectangle(0, top, right, head);
                 TextRenderer.DrawText(graphics, nameOf(row), m_name, title,
                     DaylightTheme.Ink, backdrop, OneLine);
@@ -208,7 +209,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 for (int i = 0; i < edges.Length / 2; i++)
                 {
                     // With no segments, every cell is drawn as pending.
-                    StageState state = (row.Segments != null ? row.Segments[i] : StageState.Pending);
+                    StageState state = (row.Segments != null ? row.Segments[i] : StageState.Waiting);
                     int right2 = edges[2 * i + 1];
                     // A joined row draws cell 1 out to the right edge of cell 2, in cell 2's
                     // state.
@@ -233,7 +234,7 @@ namespace Welvoro.CoolSim.Forms.Views
                         backdrop, OneLine | TextFormatFlags.Right);
                 }
 
-                int y2 = top + head + LogicalToDeviceUnits(CaptionGap);
+                int y2 = top + head + DpiUnits.Px(this, CaptionGap);
                 if (!string.IsNullOrEmpty(row.Caption))
                 {
                     Rectangle word = new Rectangle(left, y2, Width - left, captionHeight(row, Width));
@@ -250,7 +251,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             // Cells that round to no width are skipped rather than drawn as degenerate paths.
             if (r.Width <= 0) return;
-            using (GraphicsPath path = DaylightTheme.RoundedRectangle(r, LogicalToDeviceUnits(Radius)))
+            using (GraphicsPath path = DaylightTheme.RoundedRectangle(r, DpiUnits.Px(this, Radius)))
             {
                 Color fill;
                 switch (state)
@@ -270,7 +271,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 // afterwards, so later rows and text are drawn unclipped.
                 Region clip = graphics.Clip;
                 graphics.SetClip(path, CombineMode.Intersect);
-                int stripe = LogicalToDeviceUnits(Stripe);
+                int stripe = DpiUnits.Px(this, Stripe);
                 // TickCount is masked to non-negative, so the offset sweeps one stripe width each
                 // second. With a 17 px stripe and a tick ending in 500, the offset is 8.5 px.
                 float offset = (System.Environment.TickCount & int.MaxValue) % 1000F / 1000F * stripe;

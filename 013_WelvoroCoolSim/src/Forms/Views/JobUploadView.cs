@@ -8,7 +8,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.UtilityControls;
-using Welvoro.CoolSim.Base;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Forms.Controllers;
 
@@ -258,7 +257,7 @@ namespace Welvoro.CoolSim.Forms.Views
             dataView.Rows.Clear();
             // Row height is set in device units so the layout's rows × RowTemplate.Height matches
             // the scaled grid.
-            dataView.RowTemplate.Height = LogicalToDeviceUnits(24);
+            dataView.RowTemplate.Height = DpiUnits.Px(this, 24);
 
             // Slots are numbered from 1 in list order. Cell 2 is the Status column.
             int slot = 1;
@@ -321,7 +320,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 string detail = "Checking your subscription and free processor slots.";
                 if (m_waited >= SlowAfter)
                     detail += " Still waiting after " + plural(m_waited, "second") + ".";
-                banner.Set(MessageIcon.Working, true, "Connecting to the CoolSim Simulation Facility…", detail);
+                banner.Set(MessageIcon.Info, true, "Connecting to the CoolSim Simulation Facility…", detail);
             }
             else
             {
@@ -451,7 +450,7 @@ namespace Welvoro.CoolSim.Forms.Views
         /// <summary>
         /// Converts layout constants given at 96 DPI into device pixels for the current DPI.
         /// </summary>
-        private int px(int logical) { return LogicalToDeviceUnits(logical); }
+        private int px(int logical) { return DpiUnits.Px(this, logical); }
 
         // Places a control at its preferred size and returns the y below it.
         private static int placeLine(Control control, int x, int y)

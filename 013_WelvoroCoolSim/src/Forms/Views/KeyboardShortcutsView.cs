@@ -6,6 +6,7 @@ using Welvoro.Comm.Gui.UtilityControls;
 
 namespace Welvoro.CoolSim.Forms.Views
 {
+    using Graphics = System.Drawing.Graphics;
     /// <summary>
     /// Every keyboard shortcut in the program, laid out in the way the keys are held:
     /// the key in a box and what it does after it. Ctrl+H opens it and closes it.
@@ -148,7 +149,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             SuspendLayout();
 
-            // Designed at 96 DPI; every length in layout passes through LogicalToDeviceUnits, so
+            // Designed at 96 DPI; every length in layout passes through DpiUnits.Px, so
             // it scales with the monitor.
             AutoScaleDimensions = new System.Drawing.SizeF(96F, 96F);
             AutoScaleMode = AutoScaleMode.Dpi;
@@ -249,14 +250,14 @@ namespace Welvoro.CoolSim.Forms.Views
         private Size layout(Graphics g)
         {
             int pad = TextRenderer.MeasureText("M", Font).Height;
-            int gap = LogicalToDeviceUnits(20);
+            int gap = DpiUnits.Px(this, 20);
             // A row is 9/5 of a text line high; with a 15-pixel line that is 27 pixels, in
             // whole-pixel integer arithmetic.
             int rowHeight = pad * 9 / 5;
-            int columnGap = LogicalToDeviceUnits(40);
-            int between = LogicalToDeviceUnits(24);
-            int capPad = LogicalToDeviceUnits(5);
-            int capGap = LogicalToDeviceUnits(4);
+            int columnGap = DpiUnits.Px(this, 40);
+            int between = DpiUnits.Px(this, 24);
+            int capPad = DpiUnits.Px(this, 5);
+            int capGap = DpiUnits.Px(this, 4);
 
             // Measured, not guessed: the label column is the width of its longest
             // label, and the keys are as wide as they really are in this font.
@@ -415,7 +416,7 @@ namespace Welvoro.CoolSim.Forms.Views
         private void drawCap(Graphics g, Rectangle r)
         {
             using (GraphicsPath path = DaylightTheme.RoundedRectangle(
-                new Rectangle(r.X, r.Y, r.Width - 1, r.Height - 1), LogicalToDeviceUnits(4)))
+                new Rectangle(r.X, r.Y, r.Width - 1, r.Height - 1), DpiUnits.Px(this, 4)))
             using (SolidBrush wash = new SolidBrush(DaylightTheme.Ground))
             using (Pen edge = new Pen(DaylightTheme.Border))
             {

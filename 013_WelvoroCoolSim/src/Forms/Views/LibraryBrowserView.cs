@@ -749,7 +749,7 @@ namespace Welvoro.CoolSim.Forms.Views
         /// <summary>
         /// Every layout constant is in 96-DPI units and scaled to the control's current DPI here.
         /// </summary>
-        private int px(int logical) { return LogicalToDeviceUnits(logical); }
+        private int px(int logical) { return DpiUnits.Px(this, logical); }
 
         // ----- Library, catalog and filters ---------------------------------
 
@@ -989,7 +989,12 @@ namespace Welvoro.CoolSim.Forms.Views
 
             searchBox = new TextBox { Name = "searchBox", AccessibleName = "Search", TabIndex = 2 };
             searchBox.HandleCreated += (a, b) =>
-                SendMessage(searchBox.Handle, EM_SETCUEBANNER, (IntPtr)1, "Search model, manufacturer or any value");
+            {
+                // Mono has no user32: the box then simply shows no cue banner.
+                try { SendMessage(searchBox.Handle, EM_SETCUEBANNER, (IntPtr)1, "Search model, manufacturer or any value"); }
+                catch (EntryPointNotFoundException) { }
+                catch (DllNotFoundException) { }
+            };
             searchBox.TextChanged += search_TextChanged;
             searchBox.KeyDown += search_KeyDown;
 

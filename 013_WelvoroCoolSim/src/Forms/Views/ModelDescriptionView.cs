@@ -151,8 +151,8 @@ namespace Welvoro.CoolSim.Forms.Views
 
             // Sizes are laid out from the bottom up: count row, then note, then the editor fills
             // what is left. At 96 DPI and a 560-wide client, width = 560 - 2 * 16 = 528.
-            int edge = LogicalToDeviceUnits(Edge);
-            int gap = LogicalToDeviceUnits(8);
+            int edge = DpiUnits.Px(this, Edge);
+            int gap = DpiUnits.Px(this, 8);
             int width = Math.Max(1, ClientSize.Width - edge * 2);
             int contentBottom = ClientSize.Height - footer.Height - edge;
 
@@ -170,13 +170,13 @@ namespace Welvoro.CoolSim.Forms.Views
                     TextFormatFlags.WordBreak | TextFormatFlags.NoPadding).Height
                 : 0;
             int noteTop = noteLabel.Visible
-                ? bottomRow - LogicalToDeviceUnits(4) - noteHeight
+                ? bottomRow - DpiUnits.Px(this, 4) - noteHeight
                 : bottomRow;
 
             int boxTop = hint.Bottom + gap;
             // Minimum height for the text area.
-            int boxHeight = Math.Max(LogicalToDeviceUnits(48),
-                noteTop - LogicalToDeviceUnits(6) - boxTop);
+            int boxHeight = Math.Max(DpiUnits.Px(this, 48),
+                noteTop - DpiUnits.Px(this, 6) - boxTop);
             descriptionBox.SetBounds(edge, boxTop, width, boxHeight);
 
             noteLabel.SetBounds(edge, noteTop, width, noteHeight);

@@ -49,12 +49,17 @@ public class ModelTreeStructureView : ViewBase {
 		KeyPreview = true;
 		MinimizeBox = false;
 		MaximizeBox = false;
-		MinimumSize = new Size(LogicalToDeviceUnits(220), LogicalToDeviceUnits(240));
+		MinimumSize = new Size(DpiUnits.Px(this, 220), DpiUnits.Px(this, 240));
 
 		m_filter.Dock = DockStyle.Fill;
 		// The cue banner is sent on every handle creation, since a re-created handle loses it.
 		m_filter.HandleCreated += (_, _) =>
-			SendMessage(m_filter.Handle, EM_SETCUEBANNER, 1, "Filter by name or type (Ctrl+F)");
+		{
+			// Mono has no user32: the box then simply shows no cue banner.
+			try { SendMessage(m_filter.Handle, EM_SETCUEBANNER, 1, "Filter by name or type (Ctrl+F)"); }
+			catch (EntryPointNotFoundException) { }
+			catch (DllNotFoundException) { }
+		};
 		m_filter.TextChanged += (_, _) => { m_list.Filter = m_filter.Text; updateEmptyText(); updateFooter(); };
 		m_filter.KeyDown += filterKeyDown;
 
@@ -113,13 +118,13 @@ public class ModelTreeStructureView : ViewBase {
 	}
 
 	void layoutChrome() {
-		var pad = LogicalToDeviceUnits(8);
-		m_top.Padding = new Padding(pad, pad, pad, LogicalToDeviceUnits(6));
+		var pad = DpiUnits.Px(this, 8);
+		m_top.Padding = new Padding(pad, pad, pad, DpiUnits.Px(this, 6));
 		// The band height follows the text box's preferred height plus the padding, so the filter
 		// is not clipped at any DPI.
 		m_top.Height = m_filter.PreferredHeight + m_top.Padding.Vertical;
 		m_footer.Padding = new Padding(pad, 0, pad, 0);
-		m_footer.Height = m_footer.Font.Height + LogicalToDeviceUnits(12);
+		m_footer.Height = m_footer.Font.Height + DpiUnits.Px(this, 12);
 	}
 
 	// The panel intercepts both keys before the focused control sees them.
@@ -214,7 +219,7 @@ public class ModelTreeStructureView : ViewBase {
 			? Screen.FromRectangle(main.Bounds).WorkingArea
 			: Screen.PrimaryScreen.WorkingArea;
 		var size = s_bounds.IsEmpty
-			? new Size(LogicalToDeviceUnits(300), LogicalToDeviceUnits(520))
+			? new Size(DpiUnits.Px(this, 300), DpiUnits.Px(this, 520))
 			: s_bounds.Size;
 		size = new Size(Math.Min(size.Width, workArea.Width), Math.Min(size.Height, workArea.Height));
 
@@ -225,9 +230,9 @@ public class ModelTreeStructureView : ViewBase {
 			var anchor = main != null && main.WindowState != FormWindowState.Minimized
 				? main.Bounds
 				: workArea;
-			at = new Point(anchor.Right - size.Width - LogicalToDeviceUnits(24),
-				anchor.Top + LogicalToDeviceUnits(270));
-			int room = Math.Min(anchor.Bottom, workArea.Bottom) - at.Y - LogicalToDeviceUnits(48);
+			at = new Point(anchor.Right - size.Width - DpiUnits.Px(this, 24),
+				anchor.Top + DpiUnits.Px(this, 270));
+			int room = Math.Min(anchor.Bottom, workArea.Bottom) - at.Y - DpiUnits.Px(this, 48);
 			// With no saved bounds the height shrinks to fit between the anchor top plus its
 			// offset and the lower of the anchor and work area bottoms, less a 48 logical margin,
 			// but never below the minimum height. For example, with a work area and anchor bottom

@@ -5,8 +5,6 @@ using System.Windows.Forms;
 
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
-using Welvoro.Comm.Gui.Input;
-using Welvoro.Comm.Gui.Output;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.UserControls;
 
@@ -30,7 +28,7 @@ namespace Welvoro.CoolSim.Forms.Views
 		private List<TreeNode> m_checkableNodes = new List<TreeNode>();
 		private TreeNode m_lastHighlightedNode;
 		private TreeNode m_activeNode;
-		private MixedCheckBoxesTreeView treeView = new MixedCheckBoxesTreeView();
+		private BoxSelectionView.MixedCheckBoxesTreeView treeView = new BoxSelectionView.MixedCheckBoxesTreeView();
 		private CommandGroupControl m_commandGroup = new CommandGroupControl();
 		#endregion
 

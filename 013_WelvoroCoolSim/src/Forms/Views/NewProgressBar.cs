@@ -4,6 +4,7 @@ using System.Drawing.Drawing2D;
 
 namespace Welvoro.CoolSim.Forms.Views
 {
+    using Graphics = System.Drawing.Graphics;
 	/// <summary>
 	/// Progress bar drawn by the control itself, so BackColor to ForeColor appears as a vertical
 	/// gradient.

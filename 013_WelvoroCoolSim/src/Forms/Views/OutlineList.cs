@@ -7,6 +7,7 @@ using Welvoro.Comm.Gui.UtilityControls;
 
 namespace Welvoro.CoolSim.Forms.Views
 {
+    using Graphics = System.Drawing.Graphics;
     /// <summary>
     /// Persistent multi-select. The anchor is the row id, not an index, because
     /// expanding or collapsing would otherwise silently re-point every shift-click range.
@@ -221,10 +222,10 @@ namespace Welvoro.CoolSim.Forms.Views
             }
         }
 
-        // Metrics scale with the control's DPI through LogicalToDeviceUnits.
-        private int rowHeight { get { return Math.Max(LogicalToDeviceUnits(24), Font.Height + LogicalToDeviceUnits(8)); } }
-        private int indent { get { return LogicalToDeviceUnits(16); } }
-        private int pad { get { return LogicalToDeviceUnits(6); } }
+        // Metrics scale with the screen's DPI through DpiUnits.Px.
+        private int rowHeight { get { return Math.Max(DpiUnits.Px(this, 24), Font.Height + DpiUnits.Px(this, 8)); } }
+        private int indent { get { return DpiUnits.Px(this, 16); } }
+        private int pad { get { return DpiUnits.Px(this, 6); } }
         /// <summary>
         /// Scrolling is in whole rows. The scroll value is the index of the first painted row, not
         /// a pixel offset.
@@ -264,7 +265,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             // Categories are not collapsed while a filter is active, so filtered matches stay
             // visible.
-            if (row == null || !row.Expandable || (row.Kind == RowKind.Category && !string.IsNullOrWhiteSpace(m_filter)))
+            if (row == null || !row.Expandable || (row.Kind == OutlineRowKind.Category && !string.IsNullOrWhiteSpace(m_filter)))
                 return;
             if (row.Expanded)
                 Expanded.Remove(row.Key);
@@ -443,7 +444,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 if (EyeClicked != null) EyeClicked(this, new OutlineRowEventArgs(row, e.Location));
                 return;
             }
-            if (row.Kind == RowKind.Category)
+            if (row.Kind == OutlineRowKind.Category)
             {
                 // A category toggles from a click anywhere on its row, not just on the chevron. A
                 // right click on a category requests a menu without touching the selection.
@@ -652,7 +653,7 @@ namespace Welvoro.CoolSim.Forms.Views
             Rectangle row = RowBounds(Math.Max(0, m_focus));
             // This point is the fallback for keyboard events, placed just below the focused row
             // and slightly in from its left edge.
-            return new Point(row.Left + LogicalToDeviceUnits(48), row.Bottom);
+            return new Point(row.Left + DpiUnits.Px(this, 48), row.Bottom);
         }
 
         private void moveFocus(int index, KeyEventArgs e)
@@ -684,9 +685,9 @@ namespace Welvoro.CoolSim.Forms.Views
                 if (!string.IsNullOrEmpty(EmptyText))
                 {
                     Rectangle area = ClientRectangle;
-                    area.Inflate(-LogicalToDeviceUnits(16), 0);
-                    area.Y += LogicalToDeviceUnits(24);
-                    area.Height = LogicalToDeviceUnits(64);
+                    area.Inflate(-DpiUnits.Px(this, 16), 0);
+                    area.Y += DpiUnits.Px(this, 24);
+                    area.Height = DpiUnits.Px(this, 64);
                     TextRenderer.DrawText(g, EmptyText, Font, area, DaylightTheme.InkSecondary,
                         TextFormatFlags.HorizontalCenter | TextFormatFlags.NoPrefix | TextFormatFlags.WordBreak);
                 }
@@ -726,18 +727,18 @@ namespace Welvoro.CoolSim.Forms.Views
 
             // A category's eye shows the consensus of its children - painting a plain
             // 'all on' button the moment the first child is hidden misreports the scene.
-            OutlineVisibility visibility = row.Kind == RowKind.Category
+            OutlineVisibility visibility = row.Kind == OutlineRowKind.Category
                 ? Outline.Combine(visibilities(row.Entries))
                 : row.Entry.Visibility;
             if (row.Expandable)
                 paintChevron(g, chevronBounds(index), row.Expanded);
 
             Rectangle eye = eyeBounds(index);
-            int labelLeft = pad + (row.Depth + 1) * indent + LogicalToDeviceUnits(2);
+            int labelLeft = pad + (row.Depth + 1) * indent + DpiUnits.Px(this, 2);
             Rectangle label = new Rectangle(labelLeft, bounds.Top, Math.Max(0, eye.Left - labelLeft - pad), bounds.Height);
 
-            Font font = row.Kind == RowKind.Category ? DaylightTheme.Strong : Font;
-            string text = row.Kind == RowKind.Category ? row.Category.Label : row.Entry.Name;
+            Font font = row.Kind == OutlineRowKind.Category ? DaylightTheme.Strong : Font;
+            string text = row.Kind == OutlineRowKind.Category ? row.Category.Label : row.Entry.Name;
             // The label ink mirrors the visibility state, so hidden and ghosted rows read as
             // dimmed even when their eye is not drawn.
             Color ink = visibility == OutlineVisibility.Ghosted ? DaylightTheme.InkSecondary
@@ -746,8 +747,8 @@ namespace Welvoro.CoolSim.Forms.Views
 
             // The occurrence count is its own column after the label, not appended to
             // it: a long IES name must not push it off the row or past the eye.
-            string count = row.Kind == RowKind.Category || row.Entry.IsGroup ? row.Count.ToString() : null;
-            int countWidth = count == null ? 0 : TextRenderer.MeasureText(g, count, Font, Size.Empty, flags).Width + LogicalToDeviceUnits(8);
+            string count = row.Kind == OutlineRowKind.Category || row.Entry.IsGroup ? row.Count.ToString() : null;
+            int countWidth = count == null ? 0 : TextRenderer.MeasureText(g, count, Font, Size.Empty, flags).Width + DpiUnits.Px(this, 8);
             // The name takes only the width the count leaves free, and is cut with an ellipsis.
             // The count is then drawn right after the name's actual width, not at a fixed column.
             int nameWidth = Math.Min(TextRenderer.MeasureText(g, text, font, Size.Empty, flags).Width, Math.Max(0, label.Width - countWidth));
@@ -755,15 +756,15 @@ namespace Welvoro.CoolSim.Forms.Views
                 new Rectangle(label.Left, label.Top, nameWidth, label.Height), ink, flags | TextFormatFlags.EndEllipsis);
             if (count != null && countWidth > 0)
             {
-                Rectangle countRect = new Rectangle(label.Left + nameWidth + LogicalToDeviceUnits(8), label.Top, countWidth, label.Height);
+                Rectangle countRect = new Rectangle(label.Left + nameWidth + DpiUnits.Px(this, 8), label.Top, countWidth, label.Height);
                 TextRenderer.DrawText(g, count, Font, countRect, DaylightTheme.InkMuted, flags);
             }
 
             // Unselected shown rows draw no eye unless hovered.
-            if (visibility != OutlineVisibility.Shown || hover || selected)
+            if (visibility != OutlineVisibility.Visible || hover || selected)
             {
                 bool pointed = hover && m_hoverEye;
-                Color eyeInk = pointed ? DaylightTheme.Ink : visibility == OutlineVisibility.Shown ? DaylightTheme.InkMuted : DaylightTheme.InkSecondary;
+                Color eyeInk = pointed ? DaylightTheme.Ink : visibility == OutlineVisibility.Visible ? DaylightTheme.InkMuted : DaylightTheme.InkSecondary;
                 // The eye's ground matches the row fill, so the gap behind the hidden slash blends
                 // with the selected or hovered background.
                 Color eyeGround = selected ? DaylightTheme.AccentDim : hover ? DaylightTheme.Ground : BackColor;
@@ -787,13 +788,13 @@ namespace Welvoro.CoolSim.Forms.Views
             float cy = box.Top + box.Height / 2f;
             // Adding half a pixel keeps the chevron strokes off exact pixel boundaries, which
             // softens the anti-aliasing at small scales.
-            float size = LogicalToDeviceUnits(3) + 0.5f;
+            float size = DpiUnits.Px(this, 3) + 0.5f;
             PointF[] points = expanded
                 ? new[] { new PointF(cx - size, cy - size / 2), new PointF(cx, cy + size / 2), new PointF(cx + size, cy - size / 2) }
                 : new[] { new PointF(cx - size / 2, cy - size), new PointF(cx + size / 2, cy), new PointF(cx - size / 2, cy + size) };
             SmoothingMode previous = g.SmoothingMode;
             g.SmoothingMode = SmoothingMode.AntiAlias;
-            using (Pen pen = new Pen(DaylightTheme.InkSecondary, LogicalToDeviceUnits(1) * 1.5f))
+            using (Pen pen = new Pen(DaylightTheme.InkSecondary, DpiUnits.Px(this, 1) * 1.5f))
             {
                 pen.StartCap = LineCap.Round;
                 pen.EndCap = LineCap.Round;
@@ -811,9 +812,9 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             float cx = box.Left + box.Width / 2f;
             float cy = box.Top + box.Height / 2f;
-            float width = LogicalToDeviceUnits(14);
-            float height = LogicalToDeviceUnits(9);
-            float stroke = LogicalToDeviceUnits(1) * 1.4f;
+            float width = DpiUnits.Px(this, 14);
+            float height = DpiUnits.Px(this, 9);
+            float stroke = DpiUnits.Px(this, 1) * 1.4f;
             SmoothingMode previous = g.SmoothingMode;
             g.SmoothingMode = SmoothingMode.AntiAlias;
 

@@ -257,13 +257,13 @@ namespace Welvoro.CoolSim.Forms.Views
 
             if (withLoad == 0)
             {
-                banner.Set(MessageIcon.Information, false, "No rack has a heat load yet", "Racks show grey until one has a heat load.");
+                banner.Set(MessageIcon.Info, false, "No rack has a heat load yet", "Racks show grey until one has a heat load.");
                 return;
             }
 
             if (fit)
             {
-                banner.Set(MessageIcon.Information, false, "Fits all " + racks(withLoad), "Follows changes to rack loads while Power View is on.");
+                banner.Set(MessageIcon.Info, false, "Fits all " + racks(withLoad), "Follows changes to rack loads while Power View is on.");
                 return;
             }
 
@@ -275,7 +275,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
             if (clamped == 0)
             {
-                banner.Set(MessageIcon.Information, false, "All " + racks(withLoad) + " are in this range", "Racks with no heat load show grey.");
+                banner.Set(MessageIcon.Info, false, "All " + racks(withLoad) + " are in this range", "Racks with no heat load show grey.");
                 return;
             }
 
@@ -304,7 +304,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
         int px(int logical)
         {
-            return LogicalToDeviceUnits(logical);
+            return DpiUnits.Px(this, logical);
         }
 
         void layoutContent()
@@ -590,13 +590,13 @@ namespace Welvoro.CoolSim.Forms.Views
             // The height of the colour swatch.
             public int SwatchHeight
             {
-                get { return LogicalToDeviceUnits(16); }
+                get { return DpiUnits.Px(this, 16); }
             }
 
             // The swatch, four pixels of air and a line of Data text.
             public int Wanted
             {
-                get { return SwatchHeight + LogicalToDeviceUnits(4) + DaylightTheme.Data.Height; }
+                get { return SwatchHeight + DpiUnits.Px(this, 4) + DaylightTheme.Data.Height; }
             }
 
             protected override void OnPaint(PaintEventArgs e)
@@ -639,8 +639,8 @@ namespace Welvoro.CoolSim.Forms.Views
                     }
                 }
 
-                var textTop = swatch + LogicalToDeviceUnits(4);
-                var gap = LogicalToDeviceUnits(8);
+                var textTop = swatch + DpiUnits.Px(this, 4);
+                var gap = DpiUnits.Px(this, 8);
                 // Starting at int.MinValue lets the first label always pass the overlap test.
                 var rightEdge = int.MinValue;
 

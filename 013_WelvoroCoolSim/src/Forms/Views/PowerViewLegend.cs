@@ -6,6 +6,7 @@ using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.CoolSim.Forms.Models;
 
 namespace Welvoro.CoolSim.Forms.Views {
+    using Graphics = System.Drawing.Graphics;
 
     /// <summary>
     /// Floating key for the design tab; it keeps itself in the parent's bottom-right corner and
@@ -84,7 +85,7 @@ namespace Welvoro.CoolSim.Forms.Views {
         /// "1,500 racks" in the current culture.
         /// </summary>
         private static string racks(int n) { return n == 0 ? string.Empty : n.ToString("N0") + (n == 1 ? " rack" : " racks"); }
-        private int px(int logical) { return LogicalToDeviceUnits(logical); }
+        private int px(int logical) { return DpiUnits.Px(this, logical); }
         /// <summary>
         /// A row is as tall as the larger of the swatch and a line of data text, plus 6 logical
         /// pixels of spacing.

@@ -297,7 +297,7 @@ namespace Welvoro.CoolSim.Forms.Views
         // Converts 96-DPI logical units to device pixels for the form's current DPI.
         private int px(int logical)
         {
-            return LogicalToDeviceUnits(logical);
+            return DpiUnits.Px(this, logical);
         }
 
         // Re-fit the heading, intro, list and its columns to the current client size

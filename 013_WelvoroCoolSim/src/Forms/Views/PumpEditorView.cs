@@ -5,7 +5,6 @@ using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.UtilityControls;
-using Welvoro.Comm.Helpers;
 
 namespace Welvoro.CoolSim.Forms.Views
 {

@@ -9,6 +9,7 @@ using System.Windows.Forms;
 
 namespace Welvoro.CoolSim.Forms.Views
 {
+    using Graphics = System.Drawing.Graphics;
     /// <summary>The vertical elevation — every rack side by side, U1 at the bottom.</summary>
     public sealed class RackElevation : Control
     {
@@ -185,7 +186,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
         #region Geometry
 
-        private int px(int logical) => LogicalToDeviceUnits(logical);
+        private int px(int logical) => DpiUnits.Px(this, logical);
 
         private int slotHeight => px(c_slot);
         private int bodyTop => px(c_pad) + px(c_header) + px(c_rail);

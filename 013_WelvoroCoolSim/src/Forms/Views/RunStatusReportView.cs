@@ -98,8 +98,8 @@ namespace Welvoro.CoolSim.Forms.Views
             {
                 Welvoro.Comm.Containers.DocumentComm document = Context.CurrentRootDocument as Welvoro.Comm.Containers.DocumentComm;
                 // Without a current root document, the stopped-at stage falls back to
-                // ReportStage.NoStage.
-                return (document == null) ? ReportStage.NoStage : document.ReportStages;
+                // ReportStage.NotStarted.
+                return (document == null) ? ReportStage.NotStarted : document.ReportStages;
             }
         }
 
@@ -122,11 +122,11 @@ namespace Welvoro.CoolSim.Forms.Views
                 case JobOutcome.Ready:
                 case JobOutcome.Downloaded: return MessageIcon.Success;
                 case JobOutcome.Failed:
-                case JobOutcome.Disconnected: return MessageIcon.Blocked;
+                case JobOutcome.Disconnected: return MessageIcon.Error;
                 case JobOutcome.Stopped:
                 case JobOutcome.Offline:
                 case JobOutcome.Partial: return MessageIcon.Warning;
-                default: return MessageIcon.Progress;
+                default: return MessageIcon.Info;
             }
         }
 
@@ -165,7 +165,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
             if (m_stopping)
             {
-                banner.Set(MessageIcon.Progress, true, "Stopping the job", "Asking the simulation facility to stop it.");
+                banner.Set(MessageIcon.Info, true, "Stopping the job", "Asking the simulation facility to stop it.");
                 return;
             }
 
@@ -181,7 +181,7 @@ namespace Welvoro.CoolSim.Forms.Views
         /// </summary>
         private int px(int logical)
         {
-            return LogicalToDeviceUnits(logical);
+            return DpiUnits.Px(this, logical);
         }
 
         private void layoutContent()

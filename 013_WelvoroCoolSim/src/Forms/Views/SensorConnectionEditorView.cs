@@ -6,7 +6,6 @@ using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Forms.Controllers;
-using Welvoro.Comm.Assemblies;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
@@ -340,7 +339,7 @@ namespace Welvoro.CoolSim.Forms.Views
     // These place the pages' children from the page width.
     private int px(int logical)
     {
-      return LogicalToDeviceUnits(logical);
+      return DpiUnits.Px(this, logical);
     }
 
     private static int wrapped(Label label, int width)
@@ -693,7 +692,7 @@ namespace Welvoro.CoolSim.Forms.Views
       base.Dispose(disposing);
     }
 
-    private static void DrawTickBox(Graphics g, Rectangle box, bool on, bool enabled, Control scale)
+    private static void DrawTickBox(System.Drawing.Graphics g, Rectangle box, bool on, bool enabled, Control scale)
     {
       // The smoothing mode is restored at the end so the rest of the row draws as before.
       var smoothing = g.SmoothingMode;
@@ -704,7 +703,7 @@ namespace Welvoro.CoolSim.Forms.Views
           : (enabled ? DaylightTheme.Surface : DaylightTheme.Well);
       Color edge = on ? fill : (enabled ? DaylightTheme.InkMuted : DaylightTheme.Border);
 
-      using (GraphicsPath path = DaylightTheme.RoundedRectangle(box, scale.LogicalToDeviceUnits(3)))
+      using (GraphicsPath path = DaylightTheme.RoundedRectangle(box, DpiUnits.Px(scale, 3)))
       {
         using (var brush = new SolidBrush(fill)) g.FillPath(brush, path);
         using (var pen = new Pen(edge, 1)) g.DrawPath(pen, path);
@@ -713,7 +712,7 @@ namespace Welvoro.CoolSim.Forms.Views
       if (on)
       {
         // The tick is at least 1.5 pixels wide at any scale.
-        using (var mark = new Pen(Color.White, Math.Max(1.5f, scale.LogicalToDeviceUnits(2)))
+        using (var mark = new Pen(Color.White, Math.Max(1.5f, DpiUnits.Px(scale, 2)))
         {
           StartCap = LineCap.Round, EndCap = LineCap.Round, LineJoin = LineJoin.Round
         })
@@ -828,8 +827,8 @@ namespace Welvoro.CoolSim.Forms.Views
                 ? DaylightTheme.AccentDim : DaylightTheme.Surface))
           e.Graphics.FillRectangle(back, bounds);
 
-        int margin = LogicalToDeviceUnits(8);
-        int box = LogicalToDeviceUnits(14);
+        int margin = DpiUnits.Px(this, 8);
+        int box = DpiUnits.Px(this, 14);
         var mark = new Rectangle(bounds.X + margin, bounds.Y + (bounds.Height - box) / 2, box, box);
         DrawTickBox(e.Graphics, mark, row.Checked, row.Enabled, this);
 

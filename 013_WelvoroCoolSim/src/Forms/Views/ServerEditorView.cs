@@ -74,7 +74,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 return;
             txt_name.Text = data["ServerName"] as string;
 
-            if (m_serverType == ServerType.Vertical)
+            if (m_serverType == ServerType.Server)
             {
                 heatLoadControl.Value = (double)data["HeatLoad"];
                 double expTemp = Math.Round((double)data["ExpectedTemperatureRise"],3);
@@ -127,7 +127,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 // shown. Before a successful load it holds the enum's default.
                 m_serverType = (ServerType)data["ServerType"];
 
-                if (m_serverType == ServerType.Vertical)
+                if (m_serverType == ServerType.Server)
                 {
                     heatLoadControl.Label = "HeatLoad";
                     heatLoadControl.Quantity = (QuantityEnum)data["HeatLoadQuantity"];
@@ -202,7 +202,7 @@ namespace Welvoro.CoolSim.Forms.Views
             // and after each pick.
             data.Add("ServerColor", colorDialogEditor.Color);
 
-            if (m_serverType == ServerType.Vertical)
+            if (m_serverType == ServerType.Server)
             {
                 data.Add("HeatLoad", heatLoadControl.Value);
                 data.Add("ExpectedTemperatureRise", expectedTemperatureRiseControl.Value);
@@ -241,7 +241,7 @@ namespace Welvoro.CoolSim.Forms.Views
             data.Add("ServerHeight", sizeControl.Value);
             data.Add("ServerColor", colorDialogEditor.Color);
 
-            if (m_serverType == ServerType.Vertical)
+            if (m_serverType == ServerType.Server)
             {
                 data.Add("HeatLoad", heatLoadControl.Value);
                 data.Add("ExpectedTemperatureRise", expectedTemperatureRiseControl.Value);

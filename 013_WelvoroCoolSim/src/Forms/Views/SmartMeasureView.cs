@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
-using Welvoro.Comm.Controllers;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.Models;
@@ -199,7 +198,7 @@ namespace Welvoro.CoolSim.Forms.Views {
       layoutContent();
     }
 
-    private int px(int logical) => LogicalToDeviceUnits(logical);
+    private int px(int logical) => DpiUnits.Px(this, logical);
 
     /// <summary>
     /// Lays the whole dialog out to the width of the content, then resizes it to fit.
@@ -324,18 +323,16 @@ namespace Welvoro.CoolSim.Forms.Views {
       }
       // Checking this radio unchecks the other one too, and the handler then runs for both.
       if (((RadioButton)sender).Checked) {
-        FireViewPropertyChanged(this, CreateCommandEventArgs("Mode", new Dictionary<string, object>(
-            new KeyValuePair<string, object>[] {
-                new KeyValuePair<string, object>("Corners",  cornerRadio.Checked)
-            })));
+        FireViewPropertyChanged(this, CreateCommandEventArgs("Mode", new Dictionary<string, object>() {
+                { "Corners",  cornerRadio.Checked }
+            }));
       }
     }
 
     private void change_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e) {
-      FireViewPropertyChanged(this, CreateCommandEventArgs("Change", new Dictionary<string, object>(
-          new KeyValuePair<string, object>[] {
-              new KeyValuePair<string, object>("Slot",  sender == changes[1] ? 1 : 0)
-          })));
+      FireViewPropertyChanged(this, CreateCommandEventArgs("Change", new Dictionary<string, object>() {
+              { "Slot",  sender == changes[1] ? 1 : 0 }
+          }));
     }
 
     private void copyLink_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e) {

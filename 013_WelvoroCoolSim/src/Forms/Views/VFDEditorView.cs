@@ -321,7 +321,7 @@ namespace Welvoro.CoolSim.Forms.Views
             note.Text = text;
         }
 
-        private int px(int logical) => this.LogicalToDeviceUnits(logical);
+        private int px(int logical) => DpiUnits.Px(this, logical);
 
         /// <summary>
         /// Lays out top to bottom in logical units scaled to the current DPI, then sizes the client

@@ -8,7 +8,6 @@ using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Gui;
-using Welvoro.Comm.Util;
 using Welvoro.Comm.Base;
 
 namespace Welvoro.CoolSim.Forms.Views

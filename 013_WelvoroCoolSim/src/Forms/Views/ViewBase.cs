@@ -59,14 +59,14 @@ namespace Welvoro.CoolSim.Forms.Views
             {
                 // CurrentMainApplication is dereferenced without a null check, so a context
                 // lacking it throws here.
-                if (context.CurrentMainApplication.AppSpec != null)
+                if (context.CurrentMainApplication.AppSpec is Welvoro.Comm.Gui.Interfaces.IViewSpec appSpec)
                 {
-                    if (context.CurrentMainApplication.AppSpec.ControlProxy != null)
+                    if (appSpec.ControlProxy != null)
                     {
                         // Owning the application's main form keeps this view above it and ties its
                         // minimising and closing to that form. The cast throws if RawControl is
                         // not a Form.
-                        Owner = (Form)context.CurrentMainApplication.AppSpec.ControlProxy.RawControl;   // this is a form passed from the App
+                        Owner = (Form)appSpec.ControlProxy.RawControl;   // this is a form passed from the App
                     }
                 }
             }

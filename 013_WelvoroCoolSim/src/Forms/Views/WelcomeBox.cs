@@ -108,7 +108,7 @@ namespace Welvoro.CoolSim.Forms.Views
         private int px(int logical)
         {
             // Example: at 144 dpi, an Edge of 24 becomes 36 device pixels.
-            return this.LogicalToDeviceUnits(logical);
+            return DpiUnits.Px(this, logical);
         }
 
         /// <summary>

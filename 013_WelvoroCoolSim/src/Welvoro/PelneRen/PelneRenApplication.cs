@@ -1,6 +1,5 @@
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Collections;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Containers;
@@ -10,10 +9,8 @@ using Welvoro.Comm.Gui.Actions;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
-using Welvoro.Comm.Scripts;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Specs;
-using Welvoro.Comm.Utilities;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Specs;
 using Welvoro.Graphics.Interfaces;
@@ -230,7 +227,7 @@ namespace Welvoro.CoolSim
             {
                 // Something catastrophic happened; issue a message with more information.
                 IMessageComm message = MessageComm.CreateNewMessage
-                    (Welvoro.Comm.Extensions.MessageKey.ApplicationWarning,
+                    (Welvoro.Comm.Extensions.MessageKey.Warning,
                     "Cannot find library", "Cannot find " + path2 + ".", 5);
 
                 // Messages go to the Messages library when it exists; otherwise they are held in
@@ -483,7 +480,7 @@ namespace Welvoro.CoolSim
                                 else
                                 {
                                     IMessageComm message = MessageComm.CreateNewMessage
-                                        (Welvoro.Comm.Extensions.MessageKey.ApplicationWarning,
+                                        (Welvoro.Comm.Extensions.MessageKey.Warning,
                                         "Library Failed To Load", "Cannot find library file:\n \"" + path + "\".", 8);
 
                                     if (this.Contains("Messages"))
@@ -566,7 +563,7 @@ namespace Welvoro.CoolSim
                                     // The folder is moved into a uniquely named temp location
                                     // rather than deleted. If the move throws, the folder stays
                                     // where it is and a warning is queued instead.
-                                    string temp = System.IO.Path.GetTempPath() + Path.GetRandomFileName();
+                                    string temp = System.IO.Path.GetTempPath() + System.IO.Path.GetRandomFileName();
                                     try
                                     {
                                         Directory.Move(dirpath, temp);
@@ -579,7 +576,7 @@ namespace Welvoro.CoolSim
                                     catch (Exception e)
                                     {
                                         IMessageComm message = Welvoro.Comm.Extensions.MessageComm.CreateNewMessage
-                                            (Welvoro.Comm.Extensions.MessageKey.ApplicationWarning,
+                                            (Welvoro.Comm.Extensions.MessageKey.Warning,
                                             "Library Failed To Load", "Cannot find library file:\n \"" + filepath +
                                             "\".\n" + e.Message + "\n", 5);
 
@@ -647,7 +644,7 @@ namespace Welvoro.CoolSim
             {
                 Name = "TasksGroup",
                 Label = "Tasks",
-                Dock = AlignmentTypes.Fill
+                Dock = AlignmentTypes.DockFill
             });
 
             app.Add(tasks);

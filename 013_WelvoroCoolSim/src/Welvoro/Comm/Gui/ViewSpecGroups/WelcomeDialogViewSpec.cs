@@ -7,7 +7,6 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Gui;
 using Welvoro.Comm.Gui.Actions;
-using Welvoro.Comm.Gui.Effects;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 
@@ -15,10 +14,7 @@ using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim;
 using Welvoro.CoolSim.Actions;
 using Welvoro.CoolSim.Commands;
-using Welvoro.CoolSim.Directories;
 using Welvoro.CoolSim.Forms;
-using Welvoro.CoolSim.Help;
-using Welvoro.CoolSim.Services;
 
 
 namespace Welvoro.Comm.Gui.ViewSpecGroups
@@ -47,7 +43,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
         #region Constructor
         public WelcomeDialogViewSpec() : base()
         {
-            m_type = ControlTypes.WelcomeDialog;
+            m_type = ControlTypes.Form;
         }
         #endregion
 

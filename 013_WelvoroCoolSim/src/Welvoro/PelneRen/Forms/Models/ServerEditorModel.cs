@@ -6,7 +6,6 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Singletons;
-using Welvoro.Comm.Annotations;
 using Welvoro.Comm.Utils;
 
 namespace Welvoro.CoolSim.Forms.Models

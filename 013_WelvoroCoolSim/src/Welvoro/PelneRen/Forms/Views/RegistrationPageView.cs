@@ -99,9 +99,9 @@ namespace Welvoro.CoolSim.Forms.Views
 		private void render()
 		{
 			if (m_busy)
-				banner.Set(MessageIcon.Progress, true, "Signing in", "Checking your account with the simulation facility.");
+				banner.Set(MessageIcon.Info, true, "Signing in", "Checking your account with the simulation facility.");
 			else if (m_check != null && !m_check.Allowed)
-				banner.Set(m_check.Problem == CoolSim.Forms.Models.SignInProblem.Connection ? MessageIcon.Warning : MessageIcon.Problem,
+				banner.Set(m_check.Problem == CoolSim.Forms.Models.SignInProblem.Connection ? MessageIcon.Warning : MessageIcon.Error,
 				           false, m_check.Heading, m_check.Detail);
 
 			banner.Visible = showsBanner();
@@ -145,7 +145,7 @@ namespace Welvoro.CoolSim.Forms.Views
 		/// </summary>
 		private int px(int logical)
 		{
-			return LogicalToDeviceUnits(logical);
+			return DpiUnits.Px(this, logical);
 		}
 
 		/// <summary>
@@ -317,7 +317,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
 			// The controls, in reading order: the logo, the heading, the intro, the banner, the two
 			// fields with their captions, the pricing link and the footer.
-			m_logo = PelneRenMark.Load();
+			m_logo = CoolSimMark.Load();
 			logo = new PictureBox()
 			{
 				SizeMode = PictureBoxSizeMode.Normal,

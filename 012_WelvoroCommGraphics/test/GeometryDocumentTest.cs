@@ -1,0 +1,150 @@
+using System.Collections.Generic;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.AtomLists;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Graphics.Geometry;
+using Welvoro.Comm.Graphics.Interfaces;
+using Welvoro.Comm.Graphics.Setup;
+using Welvoro.Comm.Graphics.ViewSpecs;
+using Welvoro.Comm.Gui.Extensions;
+using Welvoro.Comm.Singletons;
+using Welvoro.Graphics.Base;
+using Welvoro.Graphics.Web;
+
+namespace Welvoro.Comm.Graphics.Test
+{
+    /// <summary>
+    /// The jobs of a graphics document as the program joins them: the application holds the
+    /// GraphicsComm "GraphicsEngine", the document creates its engine on InitializeDocument and
+    /// its geometry reaches that engine on RefreshGeometry.
+    /// </summary>
+    [TestClass]
+    public class GeometryDocumentTest
+    {
+        /// <summary>
+        /// The smallest document the program's own documents stand for: its geometric root is a
+        /// box holding the geometry added to it.
+        /// </summary>
+        private class RoomDocument : GeometryDocumentComm
+        {
+            public GeometryBrickComm Room;
+
+            public override IDocumentComm GetRoot(ICommContext context) { return GetGeometricRoot(context); }
+
+            public override IGeometryComm GetGeometricRoot(ICommContext context) { return Room; }
+
+            public override void AddGeometryObject(IGeometryComm geom, bool addToRoot, bool autoFix, bool isCopy, ICommContext context)
+            {
+                Add(geom);
+                Room.AddChildGeometry(geom.GUID);
+                geom.GeometryParent = Room.GUID;
+            }
+        }
+
+        /// <summary>
+        /// The document's container of geometry groups, looked up by its type name when a
+        /// selection is made.
+        /// </summary>
+        private class GeometryGroupContainer : ContainerComm
+        {
+        }
+
+        private ICommContext m_context;
+        private RoomDocument m_doc;
+        private GraphicsViewportViewSpec m_view;
+
+        [TestInitialize]
+        public void Setup()
+        {
+            new LocalCommHandler();
+            IApplicationComm app = ApplicationManager.Instance.CurrentApplication;
+            m_context = app.Session.CurrentContext;
+            app.InitializeMessageLibrary(m_context);
+            if (!app.Contains("GraphicsEngine"))
+            {
+                GraphicsComm graphics = new GraphicsComm();
+                app.AddSystem(graphics);
+                graphics.InitializeSystem(m_context);
+                GuiSpecSystem views = new GuiSpecSystem { ManualSetup = true, Name = "Graphics" };
+                app.AddSystem(views);
+                views.Root.Add("Viewport", new GraphicsViewportViewSpec());
+            }
+            m_view = (GraphicsViewportViewSpec)((GuiSpecSystem)app["Graphics"]).Root["Viewport"];
+            PackageComm package = new PackageComm();
+            app.AddPackage(package);
+            m_doc = new RoomDocument();
+            package.AddDocument(m_doc);
+            m_doc.Add(new GeometryGroupContainer { Name = "Geometry Group Container" });
+            m_doc.Room = new GeometryBrickComm { Name = "Room" };
+            m_doc.Add(m_doc.Room);
+            SetBox(m_doc.Room, 20, 4, 20, 0, 2, 0);
+            m_context.CurrentDocument = m_doc;
+            m_context.CurrentRootDocument = m_doc;
+            m_context.CurrentPackage = package;
+            m_doc.InitializeDocument(m_context);
+        }
+
+        private static void SetBox(IGeometryComm geom, double sx, double sy, double sz, double x, double y, double z)
+        {
+            geom.Size.X.Value = sx; geom.Size.Y.Value = sy; geom.Size.Z.Value = sz;
+            geom.Transform.Translation.X.Value = x; geom.Transform.Translation.Y.Value = y; geom.Transform.Translation.Z.Value = z;
+        }
+
+        private WebGraphicsEngine Engine { get { return (WebGraphicsEngine)m_doc.GraphicsEngine; } }
+
+        private void AssertBounds(string id, params double[] want)
+        {
+            Assert.IsTrue(Engine.GetObjectBoundingBox(id, out Vec3<double> lo, out Vec3<double> hi), "no engine object " + id);
+            double[] got = { lo.X, lo.Y, lo.Z, hi.X, hi.Y, hi.Z };
+            for (int i = 0; i < 6; i++)
+                Assert.AreEqual(want[i], got[i], 1e-6, id + " bound " + i);
+        }
+
+        [TestMethod]
+        public void AddedGeometryReachesTheEngineWithItsSizeAndPlace()
+        {
+            GeometryBrickComm box = new GeometryBrickComm { Name = "Box" };
+            SetBox(box, 2, 1, 3, 5, 0.5, -1);
+            m_doc.AddGeometryObject(box, true, false, m_context);
+
+            GeometryCylinderComm cyl = new GeometryCylinderComm { Name = "Cylinder" };
+            cyl.CylinderRadius.Value = 0.5;
+            cyl.CylinderHeight.Value = 2;
+            cyl.Transform.Translation.X.Value = -5;
+            cyl.Transform.Translation.Y.Value = 1;
+            m_doc.AddGeometryObject(cyl, true, false, m_context);
+
+            GeometryPolygonComm prism = new GeometryPolygonComm { Name = "Prism" };
+            prism.ExtrusionLength.Value = 3;
+            foreach (PairComm v in new[] { new PairComm(0, 0), new PairComm(2, 0), new PairComm(2, 1), new PairComm(0, 1) })
+                prism.Vertices.Add(v);
+            prism.UpdateVertices(m_context);
+            m_doc.AddGeometryObject(prism, true, false, m_context);
+
+            Assert.IsTrue(m_doc.RefreshGeometry(m_context));
+
+            AssertBounds(box.GUID, 4, 0, -2.5, 6, 1, 0.5);
+            AssertBounds(cyl.GUID, -5.5, 0, -0.5, -4.5, 2, 0.5);
+            AssertBounds(prism.GUID, 0, -1.5, -2, 1, 1.5, 0);
+        }
+    
+        [TestMethod]
+        public void SelectingFromTheViewReachesTheDocumentAndTheEngine()
+        {
+            GeometryBrickComm box = new GeometryBrickComm { Name = "Box" };
+            SetBox(box, 2, 1, 3, 5, 0.5, -1);
+            m_doc.AddGeometryObject(box, true, false, m_context);
+            m_doc.RefreshGeometry(m_context);
+            List<string> selected = new List<string>();
+            Engine.ObjectSelected += id => selected.Add(id);
+
+            m_view.FireSelectGraphicsObject(box.GUID, true);
+            foreach (ICommBase m in (IContainerComm)((IContainerComm)m_context.CurrentApplication)["Messages"]) System.Console.WriteLine("MSG " + m.Name + " " + m.GetPropertyOrAtomValue("Description") + " " + m.GetPropertyOrAtomValue("DebugInfo"));
+
+            Assert.IsTrue(m_doc.GetIsSelected(box, "Graphics", m_context));
+            CollectionAssert.Contains(selected, box.GUID);
+        }
+    }
+}

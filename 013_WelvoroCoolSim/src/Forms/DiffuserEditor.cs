@@ -1,0 +1,49 @@
+namespace Welvoro.CoolSim.Forms
+{
+    using Welvoro.Comm.Context;
+    using Welvoro.CoolSim.Forms.Models;
+    using Welvoro.CoolSim.Forms.Views;
+
+    internal class DiffuserEditor : DirectEditDialog
+    {
+        public DiffuserEditorModel Model { set; get; }
+        public DiffuserEditorView View { set; get; }
+
+        public DiffuserEditor(ICommContext context)
+        {
+            this.Model = new DiffuserEditorModel(context);
+            this.View = new DiffuserEditorView(context);
+
+            new Controllers.Controller(this.Model, this.View).AttachEvents();
+
+            // The dialog system owns this instance, so the close handler removes it from the
+            // dialog system.
+            this.View.OnViewClosed += this.view_OnViewClosed;
+        }
+
+        public void Load()
+        {
+            this.Model.Load();
+        }
+
+        public override void Invalidate()
+        {
+            this.Model.RefreshData();
+            this.View.Focus();
+        }
+
+        public override void CloseOut(ICommContext context)
+        {
+            this.View.Close();
+        }
+
+        /// <summary>
+        /// Handles the OnViewClosed event of the View comm.
+        /// </summary>
+        private void view_OnViewClosed()
+        {
+            //remove it from the DialogSystem, since it is the owner of this instance...
+            this.RemoveFromDialogSystem(this, this.Model.Context);
+        }
+    }
+}
