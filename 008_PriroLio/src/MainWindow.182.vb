@@ -112,6 +112,8 @@ Partial Public Class MainWindow
             Return False
         End Try
         If Not Doc Is Nothing Then
+            ' The document is the root that ExecConvertLine adds the model's containers to.
+            Welvoro.CoolSim.Legacy.ConverterUtils.AtStartOfReadDocument(Doc, Nothing)
             save2file()
         End If
         Return True

@@ -40,6 +40,9 @@ Partial Public Class MainWindow
         Next
         nfi = New Globalization.NumberFormatInfo
         nfi.NumberDecimalSeparator = "."
+        ' The model goes into a document only when one was made for it (File > Import). A design
+        ' made here is saved by save3file alone.
+        If m_coolSimCommDoc Is Nothing Then Exit Sub
         ' Container entries such as this one are written with the literal string "null" as
         ' their value. The field entries that follow use the container's path as their prefix.
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "GlobalVariables", "out", "assignment", "Global Variables", "null", "Root,GlobalVariables", "")

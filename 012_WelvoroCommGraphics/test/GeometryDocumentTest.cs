@@ -1,4 +1,6 @@
 using System.Collections.Generic;
+using System.Reflection;
+using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Base;
@@ -9,8 +11,10 @@ using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
 using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Comm.Gui.Extensions;
+using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Singletons;
 using Welvoro.Graphics.Base;
+using Welvoro.Graphics.Interfaces;
 using Welvoro.Graphics.Web;
 
 namespace Welvoro.Comm.Graphics.Test
@@ -47,13 +51,15 @@ namespace Welvoro.Comm.Graphics.Test
         /// The document's container of geometry groups, looked up by its type name when a
         /// selection is made.
         /// </summary>
-        private class GeometryGroupContainer : ContainerComm
+        private class GeometryGroupContainer : GeometryContainer
         {
+            public override System.Type GetGroupType() { return typeof(GeometryComm); }
         }
 
         private ICommContext m_context;
         private RoomDocument m_doc;
         private GraphicsViewportViewSpec m_view;
+        private GraphicsComm m_graphics;
 
         [TestInitialize]
         public void Setup()
@@ -70,7 +76,13 @@ namespace Welvoro.Comm.Graphics.Test
                 GuiSpecSystem views = new GuiSpecSystem { ManualSetup = true, Name = "Graphics" };
                 app.AddSystem(views);
                 views.Root.Add("Viewport", new GraphicsViewportViewSpec());
+                // The editors open on geometry, which follow the moves made in the view.
+                GuiSpecSystem dialogs = new GuiSpecSystem { ManualSetup = true, Name = "Dialogs" };
+                app.AddSystem(dialogs);
+                dialogs.Root.Add("EditorDialogs", new NullProxyViewSpec());
+                dialogs.Root.Add("DirectEditDialogs", new NullProxyViewSpec());
             }
+            m_graphics = (GraphicsComm)app["GraphicsEngine"];
             m_view = (GraphicsViewportViewSpec)((GuiSpecSystem)app["Graphics"]).Root["Viewport"];
             PackageComm package = new PackageComm();
             app.AddPackage(package);
@@ -129,22 +141,70 @@ namespace Welvoro.Comm.Graphics.Test
             AssertBounds(cyl.GUID, -5.5, 0, -0.5, -4.5, 2, 0.5);
             AssertBounds(prism.GUID, 0, -1.5, -2, 1, 1.5, 0);
         }
-    
+
         [TestMethod]
         public void SelectingFromTheViewReachesTheDocumentAndTheEngine()
         {
             GeometryBrickComm box = new GeometryBrickComm { Name = "Box" };
             SetBox(box, 2, 1, 3, 5, 0.5, -1);
             m_doc.AddGeometryObject(box, true, false, m_context);
-            m_doc.RefreshGeometry(m_context);
+            // A new project hands the document's engine to the application's GraphicsComm.
+            m_graphics.FireSimpleEvent("NewProject", "");
             List<string> selected = new List<string>();
             Engine.ObjectSelected += id => selected.Add(id);
 
             m_view.FireSelectGraphicsObject(box.GUID, true);
-            foreach (ICommBase m in (IContainerComm)((IContainerComm)m_context.CurrentApplication)["Messages"]) System.Console.WriteLine("MSG " + m.Name + " " + m.GetPropertyOrAtomValue("Description") + " " + m.GetPropertyOrAtomValue("DebugInfo"));
 
             Assert.IsTrue(m_doc.GetIsSelected(box, "Graphics", m_context));
             CollectionAssert.Contains(selected, box.GUID);
+        }
+
+        [TestMethod]
+        public void MovingRotatingAndScalingThroughTheEngineChangeTheObject()
+        {
+            GeometryBrickComm box = new GeometryBrickComm { Name = "Box" };
+            SetBox(box, 2, 1, 3, 5, 0.5, -1);
+            m_doc.AddGeometryObject(box, true, false, m_context);
+            m_graphics.FireSimpleEvent("NewProject", "");
+            GraphicsEngineLink link = m_graphics.GetCommChildren<GraphicsEngineLink>(false).Find(l => l.DocumentId == m_doc.GUID);
+
+            // A drag in the view moves the selection and the engine reports the moved ids.
+            Assert.IsTrue(link.Select(box.GUID));
+            Assert.IsTrue(link.TranslateSelected(new Vec3<double>(3, 0, 1)));
+            link.InvalidateSelected();
+            Assert.AreEqual(8, box.Transform.Translation.X.Value, 1e-9);
+            Assert.AreEqual(0, box.Transform.Translation.Z.Value, 1e-9);
+            AssertBounds(box.GUID, 7, 0, -1.5, 9, 1, 1.5);
+
+            Assert.IsTrue(link.SetRotation(box.GUID, new Vec3<double>(0, 90, 0)));
+            AssertBounds(box.GUID, 6.5, 0, -1, 9.5, 1, 1);
+            Assert.IsTrue(link.Scale(box.GUID, new Vec3<double>(1, 2, 1)));
+            AssertBounds(box.GUID, 6.5, -0.5, -1, 9.5, 1.5, 1);
+        }
+
+        [TestMethod]
+        public void StandardViewsAndFitReachTheViewWhichShowsItsNotice()
+        {
+            if (System.Environment.OSVersion.Platform == System.PlatformID.Unix && string.IsNullOrEmpty(System.Environment.GetEnvironmentVariable("DISPLAY")))
+                Assert.Inconclusive("Windows Forms under Mono needs an X display: run under xvfb-run.");
+            m_view.Rebuild(m_context, false);
+            m_view.Engine = m_doc.GraphicsEngine;
+            Control panel = (Control)m_view.ControlProxy.RawControl;
+            WebViewGraphicsControl control = (WebViewGraphicsControl)panel.Controls["GraphicsViewport3D"];
+
+            m_view.InitialView = StandardView.Front;
+            m_view.FitView();
+            string batch = typeof(WebViewGraphicsControl).GetField("local", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control).ToString();
+            StringAssert.Contains(batch, "{\"o\":\"std\",\"v\":\"Front\",\"anim\":false}");
+            StringAssert.Contains(batch, "{\"o\":\"fit\",\"anim\":false}");
+
+            // Without the WebView2 runtime the view starts with its notice instead of failing.
+            panel.CreateControl();
+            Control notice = null;
+            foreach (Control c in control.Controls)
+                if (c is Label) notice = c;
+            Assert.IsTrue(notice.Visible);
+            StringAssert.Contains(notice.Text, "3D view");
         }
     }
 }

@@ -309,7 +309,7 @@ namespace Welvoro.CoolSim
         /// <returns></returns>
         public override IDocumentComm GetRoot(ICommContext context)
         {
-            return base.GetGeometricRoot(context);
+            return GetGeometricRoot(context);
         }
 
         /// <summary>

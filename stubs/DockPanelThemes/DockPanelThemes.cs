@@ -1,7 +1,8 @@
 // Stands for the DockPanelSuite theme packages (ThemeVS2005 and ThemeVS2015), which are not served
 // here. A DockPanel shows no content until its theme has set every factory of its extender; these
-// themes take the plain tab strips, captions and auto-hide strips that the DockPanelSuite core
-// carries itself, and the VS2015 one reads its colours from a .vstheme file.
+// themes take the factories of the DockPanelSuite core's own plain theme, with tab strips,
+// captions and auto-hide strips of their own (PlainStrips.cs), and the VS2015 one reads its
+// colours from a .vstheme file.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -28,11 +29,26 @@ namespace WeifenLuo.WinFormsUI.Docking
                 if (p.CanRead && p.CanWrite)
                     p.SetValue(Extender, p.GetValue(plain.Extender, null), null);
             }
+            // The core's own strips and captions are empty placeholders; these draw tabs and titles.
+            PlainStripFactory strips = new PlainStripFactory();
+            Extender.AutoHideStripFactory = strips;
+            Extender.DockPaneCaptionFactory = strips;
+            Extender.DockPaneStripFactory = strips;
             ColorPalette = plain.ColorPalette;
             PaintingService = plain.PaintingService;
             ImageService = plain.ImageService;
             Skin = plain.Skin;
         }
+
+        /// <summary>Ground of the strips.</summary>
+        public Color StripBack { get; set; } = SystemColors.ControlLight;
+        public Color CaptionActiveBack { get; set; } = SystemColors.ActiveCaption;
+        public Color CaptionActiveText { get; set; } = SystemColors.ActiveCaptionText;
+        public Color CaptionInactiveBack { get; set; } = SystemColors.InactiveCaption;
+        public Color CaptionInactiveText { get; set; } = SystemColors.InactiveCaptionText;
+        public Color TabActiveBack { get; set; } = SystemColors.Window;
+        public Color TabInactiveBack { get; set; } = SystemColors.Control;
+        public Color TabText { get; set; } = SystemColors.ControlText;
     }
 
     /// <summary>The classic (Visual Studio 2005 look) theme.</summary>
@@ -55,47 +71,13 @@ namespace WeifenLuo.WinFormsUI.ThemeVS2015
                 return;
             Dictionary<string, Color> colors = ReadColors(themeXml);
             Color c;
-            DockPanelColorPalette p = ColorPalette;
-            if (p == null)
-                return;
-            if (colors.TryGetValue("Background", out c))
-            {
-                p.MainWindowActive.Background = c;
-                Skin.DockPaneStripSkin.DocumentGradient.DockStripGradient.StartColor = c;
-                Skin.DockPaneStripSkin.DocumentGradient.DockStripGradient.EndColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.DockStripGradient.StartColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.DockStripGradient.EndColor = c;
-                Skin.AutoHideStripSkin.DockStripGradient.StartColor = c;
-                Skin.AutoHideStripSkin.DockStripGradient.EndColor = c;
-            }
-            if (colors.TryGetValue("ToolWindowCaptionActive", out c))
-            {
-                Skin.DockPaneStripSkin.ToolWindowGradient.ActiveCaptionGradient.StartColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.ActiveCaptionGradient.EndColor = c;
-            }
-            if (colors.TryGetValue("ToolWindowCaptionInactive", out c))
-            {
-                Skin.DockPaneStripSkin.ToolWindowGradient.InactiveCaptionGradient.StartColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.InactiveCaptionGradient.EndColor = c;
-            }
-            if (colors.TryGetValue("ToolWindowCaptionActiveText", out c))
-                Skin.DockPaneStripSkin.ToolWindowGradient.ActiveCaptionGradient.TextColor = c;
-            if (colors.TryGetValue("ToolWindowCaptionInactiveText", out c))
-                Skin.DockPaneStripSkin.ToolWindowGradient.InactiveCaptionGradient.TextColor = c;
-            if (colors.TryGetValue("FileTabSelected", out c))
-            {
-                Skin.DockPaneStripSkin.DocumentGradient.ActiveTabGradient.StartColor = c;
-                Skin.DockPaneStripSkin.DocumentGradient.ActiveTabGradient.EndColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.ActiveTabGradient.StartColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.ActiveTabGradient.EndColor = c;
-            }
-            if (colors.TryGetValue("FileTabInactive", out c))
-            {
-                Skin.DockPaneStripSkin.DocumentGradient.InactiveTabGradient.StartColor = c;
-                Skin.DockPaneStripSkin.DocumentGradient.InactiveTabGradient.EndColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.InactiveTabGradient.StartColor = c;
-                Skin.DockPaneStripSkin.ToolWindowGradient.InactiveTabGradient.EndColor = c;
-            }
+            if (colors.TryGetValue("Background", out c)) StripBack = c;
+            if (colors.TryGetValue("ToolWindowCaptionActive", out c)) CaptionActiveBack = c;
+            if (colors.TryGetValue("ToolWindowCaptionActiveText", out c)) CaptionActiveText = c;
+            if (colors.TryGetValue("ToolWindowCaptionInactive", out c)) CaptionInactiveBack = c;
+            if (colors.TryGetValue("ToolWindowCaptionInactiveText", out c)) CaptionInactiveText = c;
+            if (colors.TryGetValue("FileTabSelected", out c)) TabActiveBack = c;
+            if (colors.TryGetValue("FileTabInactive", out c)) TabInactiveBack = c;
         }
 
         /// <summary>

@@ -9,7 +9,6 @@ namespace Welvoro.Comm.Gui.Interfaces {
 		WindowsLite,
 		ASPNetLite,
 		Custom,
-		Unknown,
 		WinForms = WindowsForms
 	}
 }

@@ -1,5 +1,8 @@
+using Welvoro.Comm.AtomLists;
+using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Gui.WinProxy;
 
 namespace Welvoro.Comm.Gui.Singletons
@@ -135,10 +138,21 @@ namespace Welvoro.Comm.Gui.Singletons
         }
 
         /// <summary>
-        /// Views are built from specs only, so no view is made from data here.
+        /// The editing view of an atom: its value kind picks the view (a file or a link before the
+        /// plain text it derives from). Other data gives null, for the plugins' factories.
         /// </summary>
         public IViewSpec GetView(ICommBase data, IViewSpec parent)
         {
+            if (data is BoolComm) return new BooleanViewSpec();
+            if (data is IntegerComm) return new IntegerViewSpec();
+            if (data is DoubleComm) return new FloatViewSpec();
+            if (data is TripletComm) return new TripletViewSpec();
+            if (data is PairComm) return new FloatPairViewSpec();
+            if (data is ColorComm) return new ColorPickerViewSpec();
+            if (data is FileComm) return new FileViewSpec();
+            if (data is CommLink) return new CommLinkViewSpec();
+            if (data is PathComm) return new PathViewSpec();
+            if (data is StringComm) return new StringViewSpec();
             return null;
         }
     }

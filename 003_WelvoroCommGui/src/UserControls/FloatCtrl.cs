@@ -27,6 +27,7 @@ namespace Welvoro.Comm.Gui.UserControls
         private string m_formatStringSpecial = "G10";
         private bool m_showUnits = true;
         private bool m_updating;
+        private bool m_showing;
 
         public event ValueChanged OnValueChanged;
         public event UnitsChanged OnUnitsChanged;
@@ -69,6 +70,7 @@ namespace Welvoro.Comm.Gui.UserControls
                 {
                     Label label = new Label { AutoSize = true, Margin = new Padding(0, 4, 2, 0), Visible = false };
                     TextBox box = new TextBox { Width = 70, Margin = new Padding(0, 0, 3, 0), TextAlign = HorizontalAlignment.Right };
+                    box.TextChanged += box_TextChanged;
                     box.Validating += box_Validating;
                     box.KeyDown += box_KeyDown;
                     m_labels.Add(label);
@@ -117,7 +119,10 @@ namespace Welvoro.Comm.Gui.UserControls
             }
         }
 
-        /// <summary>Allowed (minimum, maximum) of each value; the last one holds for the values after it.</summary>
+        /// <summary>
+        /// Allowed (minimum, maximum) of each value; the last one holds for the values after it, and
+        /// a pair whose minimum is not below its maximum sets no limit.
+        /// </summary>
         [Browsable(false)]
         public List<CBPair<double, double>> Ranges
         {
@@ -211,10 +216,18 @@ namespace Welvoro.Comm.Gui.UserControls
 
         private void updateText()
         {
-            for (int i = 0; i < m_boxes.Count; i++)
+            m_showing = true;
+            try
             {
-                m_boxes[i].Text = i < m_values.Count ? format(m_values[i]) : string.Empty;
-                m_boxes[i].BackColor = SystemColors.Window;
+                for (int i = 0; i < m_boxes.Count; i++)
+                {
+                    m_boxes[i].Text = i < m_values.Count ? format(m_values[i]) : string.Empty;
+                    m_boxes[i].BackColor = SystemColors.Window;
+                }
+            }
+            finally
+            {
+                m_showing = false;
             }
         }
 
@@ -223,11 +236,18 @@ namespace Welvoro.Comm.Gui.UserControls
             if (m_ranges.Count == 0)
                 return true;
             CBPair<double, double> range = m_ranges[Math.Min(index, m_ranges.Count - 1)];
+            // A range whose minimum is not below its maximum (an atom without limits gives 0..0)
+            // sets no limit.
+            if (range.First >= range.Second)
+                return true;
             return value >= range.First && value <= range.Second;
         }
 
-        /// <summary>Takes the text of a box; returns false when it is no number in range.</summary>
-        private bool commit(TextBox box)
+        /// <summary>
+        /// Takes the text of a box; returns false when it is no number in range. While typing the
+        /// text is kept as typed, when leaving the box it is shown in the value's format.
+        /// </summary>
+        private bool commit(TextBox box, bool reformat)
         {
             int index = m_boxes.IndexOf(box);
             double value;
@@ -242,22 +262,33 @@ namespace Welvoro.Comm.Gui.UserControls
             if (m_values[index] != value)
             {
                 m_values[index] = value;
-                box.Text = format(value);
                 OnValueChanged?.Invoke();
+            }
+            if (reformat)
+            {
+                m_showing = true;
+                box.Text = format(value);
+                m_showing = false;
             }
             return true;
         }
 
+        private void box_TextChanged(object sender, EventArgs e)
+        {
+            if (!m_showing)
+                commit((TextBox)sender, false);
+        }
+
         private void box_Validating(object sender, CancelEventArgs e)
         {
-            commit((TextBox)sender);
+            commit((TextBox)sender, true);
         }
 
         private void box_KeyDown(object sender, KeyEventArgs e)
         {
             if (e.KeyCode == Keys.Enter)
             {
-                commit((TextBox)sender);
+                commit((TextBox)sender, true);
                 e.SuppressKeyPress = true;
             }
             else if (e.KeyCode == Keys.Escape)

@@ -2697,7 +2697,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 {
                     // Non-isolated specs pass the event to a command-handling parent, unless the
                     // event itself is Isolated. Otherwise it goes straight to the spec system.
-                    if (Parent is ICommandHandler && args.Mode != CommandMode.Targeted)
+                    if (Parent is ICommandHandler && args.Mode != CommandMode.Isolated)
                     {
                         ((ICommandHandler)Parent).RaiseEvent(sender, args);
                     }
@@ -2761,7 +2761,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
             // Mouse actions are always fired as Isolated, which makes runChildren accept them from
             // any sender.
-            CommandMode mode = CommandMode.Targeted;
+            CommandMode mode = CommandMode.Isolated;
             string target = buildTarget("MouseAction", SpecSystem.CurrentContext);
             CommandEventArgs args2 = new CommandEventArgs("MouseAction", target, SpecSystem.CurrentContext, args, "", mode);
             FireEvent(args2, fireEvent);
@@ -2787,7 +2787,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             args["RuleName"] = name;
             args["RuleAction"] = action;
             string target = buildTarget("RunRule", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RunRule", target, CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("RunRule", target, CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -2796,7 +2796,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             Dictionary<string, object> args = new Dictionary<string, object>();
             args["RuleAction"] = action;
             string target = buildTarget("RunRules", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RunRules", target, CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("RunRules", target, CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
 
         }
@@ -2864,7 +2864,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["PressedAtY"] = screenCoords.Y;
             }
             string target = buildTarget("Checked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Checked", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("Checked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -2883,7 +2883,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("Selected", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Selected", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("Selected", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -2904,7 +2904,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("DoubleClicked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -2924,7 +2924,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("DoubleClicked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, data, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -2940,7 +2940,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["DraggedToY"] = screenCoords.Y;
             }
             string target = buildTarget("DragStarted", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DragStarted", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("DragStarted", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -2952,7 +2952,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["DraggedFrom"] = this.GUID;
             }
             string target = buildTarget("DragEnded", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DragEnded", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("DragEnded", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -2965,7 +2965,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             args["DraggedToX"] = screenCoords.X;
             args["DraggedToY"] = screenCoords.Y;
             string target = buildTarget("GuidsDropped", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("GuidsDropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("GuidsDropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
 
         }
@@ -2982,7 +2982,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["ReferenceTypeId"] = from.ReferenceTypeId;
             }
             string target = buildTarget("Dropped", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Dropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("Dropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -3124,7 +3124,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             // Events from other senders reach the children only when PassEventsToActions is set or
             // the event is Isolated. An event the spec fired itself always reaches them.
-            if (sender != this && m_passEventsToActions == false && args.Mode != CommandMode.Targeted)
+            if (sender != this && m_passEventsToActions == false && args.Mode != CommandMode.Isolated)
             {
                 return;
             }
@@ -3657,7 +3657,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             newContext.AddDataItem("OriginatingPositionY", coordinates.Second);
             newContext.AddObjectItem("OriginatingViewSpec", from);
             string target = buildTarget("Application.RequestShowTasks", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RequestShowTasks", target, SpecSystem.CurrentContext, args, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("RequestShowTasks", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 
@@ -3675,7 +3675,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             SpecSystem.CurrentContext.AddObjectItem("OriginatingViewSpec", this);
             string target = buildTarget("Application.WatcherUpdate", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("WatcherUpdate", target, SpecSystem.CurrentContext, data, "", CommandMode.Targeted);
+            CommandEventArgs args2 = new CommandEventArgs("WatcherUpdate", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
             FireEvent(args2, fireEvent);
         }
 

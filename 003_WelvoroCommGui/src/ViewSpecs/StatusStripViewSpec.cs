@@ -16,5 +16,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
     {
       m_type = ControlTypes.StatusStrip;
     }
+
+    /// <summary>
+    /// The text a status label shows when it has nothing to say: one blank, so the label keeps
+    /// its height.
+    /// </summary>
+    public virtual string EmptyText
+    {
+      get { return " "; }
+    }
   }
 }

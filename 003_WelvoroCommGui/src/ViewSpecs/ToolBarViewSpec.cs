@@ -43,7 +43,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         public ToolBarViewSpec()
         {
             m_type = ControlTypes.Toolbar;
-            Dock = AlignmentTypes.DockFill;
+            Dock = AlignmentTypes.DockTop;
             // Zero margins and position keep the toolbar flush against the edges of its container.
             TopMargin = BottomMargin = RightMargin = LeftMargin = 0;
             TopPadding = BottomPadding = RightPadding = LeftPadding = 2;

@@ -21,6 +21,11 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         public override bool CanHaveLabel { get { return true; } }
 
+        /// <summary>
+        /// The debug view is a window of its own, so its parent does not take it as a child control.
+        /// </summary>
+        public override bool IsTopLevelObject() { return true; }
+
         public override bool HasVisible { get { return true; } }
 
         public override bool HasEnabled { get { return true; } }

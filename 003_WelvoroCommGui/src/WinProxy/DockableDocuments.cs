@@ -85,6 +85,15 @@ namespace Welvoro.Comm.Gui.WinProxy
         return true;
       }
     }
+
+    /// <summary>
+    /// The document is a dock content form: the dock container shows it, so its parent does not
+    /// take it as a child control.
+    /// </summary>
+    public override bool IsTopLevelObject()
+    {
+      return true;
+    }
     
     protected override void constructControls()
     {
@@ -98,9 +107,6 @@ namespace Welvoro.Comm.Gui.WinProxy
 
     protected override void initializeControls()
     {
-      // The cast throws if the view spec is not an EditorViewSpec.
-      EditorViewSpec spec = (EditorViewSpec)ViewSpec;
-
       m_doccontent.Dock = System.Windows.Forms.DockStyle.None;
       m_doccontent.Anchor = System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Left | System.Windows.Forms.AnchorStyles.Right;
       m_doccontent.DockAreas = WeifenLuo.WinFormsUI.Docking.DockAreas.Float | WeifenLuo.WinFormsUI.Docking.DockAreas.DockLeft | WeifenLuo.WinFormsUI.Docking.DockAreas.DockRight;

@@ -143,6 +143,14 @@ namespace Welvoro.Comm.Gui.WinProxy
 
 
         /// <summary>
+        /// The dialog is a window of its own, so its parent does not take it as a child control.
+        /// </summary>
+        public override bool IsTopLevelObject()
+        {
+            return true;
+        }
+
+        /// <summary>
         /// Constructs the controls.
         /// </summary>
         protected override void constructControls()

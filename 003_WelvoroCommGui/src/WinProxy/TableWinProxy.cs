@@ -460,7 +460,9 @@ namespace Welvoro.Comm.Gui.WinProxy
 				   (columnSpec.ColumnType ==  ColumnSizeType.Absolute && 
 				    columnSpec.ColumnSize == 0))
 				{
-					dgColumn.Width = 0;
+					// The narrowest width a column takes (Mono's grid refuses less, where .NET
+					// raises it to this minimum).
+					dgColumn.Width = dgColumn.MinimumWidth;
 					dgColumn.Visible = false;
 				}
 				else if(columnSpec.ColumnType == 

@@ -70,7 +70,7 @@ namespace Welvoro.Comm.Develop
     {
         public IControlProxy GetNewControl(IViewSpec spec)
         {
-            ControlTargets target = spec.SpecSystem?.ControlTarget ?? ControlTargets.Unknown;
+            ControlTargets target = spec.SpecSystem?.ControlTarget ?? ControlTargets.WindowsForms;
             IControlProxy control
                 = this.GetNewControl(spec.ControlType, target);
             if (control != null)
@@ -83,9 +83,9 @@ namespace Welvoro.Comm.Develop
         public IControlProxy GetNewControl(ControlTypes controlType, ControlTargets target)
         {
             IControlProxy res = null;
-            // Only the Unknown target gets the panel; other targets return null so other factories
+            // Only the Windows Forms target gets the panel; other targets return null so other factories
             // can answer.
-            if (target == ControlTargets.Unknown &&
+            if (target == ControlTargets.WindowsForms &&
                 controlType == ControlTypes.ObjectItemInfoPanel)
             {
                 res = new Gui.WinProxy.ObjectItemInfoPanelWinProxy();

@@ -293,7 +293,7 @@ namespace Welvoro.CoolSim.Comms
             obj.Name = Name;
             obj.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
 
-            GeometryBrickComm parGeom = (GeometryBrickComm)GetGeometryParent(context);
+            Welvoro.Comm.Graphics.Interfaces.IGeometryComm parGeom = GetGeometryParent(context);
             obj.Translation.Set(Transform.Translation.X.Value + offset.First,
                 Transform.Translation.Y.Value + offset.Second,
                 Transform.Translation.Z.Value + offset.Third);

@@ -374,7 +374,9 @@ namespace Welvoro.CoolSim.Legacy
             packet.ParentName = "";
             m_parseStatus.Push(packet);
 
-            return new InputStreamIntercept(reader);
+            // PriroLio passes no reader when it writes a model it has already read into the
+            // document; there is then no stream to intercept.
+            return reader == null ? null : new InputStreamIntercept(reader);
         }
     }
 }

@@ -17,9 +17,9 @@ namespace Welvoro.CoolSim.Scripts
         }
 
         /// <summary>
-        /// Checks the value the user just changed in a CRAC editor: an empty name is refused and a
-        /// negative flow, capacity or temperature drop becomes zero; a changed count or end point
-        /// asks the apply step for a refresh or repair, and the flow buttons act on the edited copy.
+        /// Checks the value the user just changed in a CRAC editor: a negative flow, capacity or
+        /// temperature drop becomes zero; a changed count or end point asks the apply step for a
+        /// refresh or repair, and the flow buttons act on the edited copy.
         /// </summary>
         public override void DoWork(ICommContext context)
         {
@@ -31,18 +31,7 @@ namespace Welvoro.CoolSim.Scripts
                 return;
 
             string name = viewThatChanged.Name;
-            if (name == "Name")
-            {
-                dynamic nameData = EditorAid.Data(guiAid, "Name", context);
-                if (string.IsNullOrWhiteSpace(Py.Str(nameData.Value)))
-                {
-                    // The name the unit had before the edit comes back.
-                    dynamic original = guiAid.GetOriginalObject(context);
-                    nameData.Value = original != null ? original.Name : "CRAC";
-                    viewThatChanged.RefreshValues(context, true);
-                }
-            }
-            else if (name == "Flow Rate" || name == "Cooling Capacity" || name == "Temperature Drop")
+            if (name == "Flow Rate" || name == "Cooling Capacity" || name == "Temperature Drop")
             {
                 dynamic data = EditorAid.Data(guiAid, name, context);
                 if (data.Value < 0)

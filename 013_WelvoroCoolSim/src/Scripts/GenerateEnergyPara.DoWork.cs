@@ -32,7 +32,6 @@ namespace Welvoro.CoolSim.Scripts
 			Print("CS_ep_cooling_type = " + FormatNumber(energy["Cooling Type"].Value));
 			Print("CS_ep_total_fan_power = " + FormatNumber(energy["Total Fan Power"].GetValueInUnits("kW")));
 			Print("CS_ep_cost_of_electricity = " + FormatNumber(energy["Cost Of Electricity"].Value));
-			Print("CS_ep_currency_symbol = " + Py.Repr(Py.Str(energy["Currency Symbol"].Value)));
 			Print("CS_ep_chiller_efficiency = " + FormatNumber(energy["Chiller Efficiency"].Value));
 
 			// Each pump and fan row holds its quantity, the power of one unit and its maximum flow.

@@ -86,7 +86,6 @@ namespace Welvoro.CoolSim.Scripts
             PrintIndented(Units);
             EndShape();
             PlenumWallThermal(room);
-            PrintIndented("ambient_temp " + Py.Str(room.Temperature.Value));
             EndObject();
         }
 
@@ -156,6 +155,11 @@ namespace Welvoro.CoolSim.Scripts
                 dynamic lastRack = racks[racks.Count - 1];
                 foreach (dynamic rack in racks)
                 {
+                    if (rack.Servers.Count == 0)
+                    {
+                        ExportRack(rack, m_density);
+                        continue;
+                    }
                     int n = 1;
                     foreach (dynamic server in rack.Servers)
                     {
@@ -183,6 +187,39 @@ namespace Welvoro.CoolSim.Scripts
         }
 
         /// <summary>
+        /// A rack without servers is one heat source: a hollow block with an opening that takes
+        /// air in on one face across its flow direction and blows it out, heated, on the other.
+        /// </summary>
+        void ExportRack(dynamic rack, double density)
+        {
+            string name = rack.Name;
+            StartObject("block", name, "Rack");
+            PrintIndented("block_type hollow");
+            StartShape("body_shape", "shape_hexa");
+            SetValues(rack, "volume_flag {0}");
+            PrintIndented(Units);
+            EndShape();
+            EndObject();
+
+            int plane = GetPlaneFromNormalComm(rack["Flow Direction"]);
+            bool positive = rack["Flow Direction"][plane].Value > 0;
+            StartObject("opening", "opening_" + name, "Rack");
+            StartShape("supply_shape", "shape_quad");
+            SetFaceValues(rack, plane, positive ? GetPoint2(rack, plane) : GetPoint1(rack, plane), "plane {" + Py.Str(plane) + "}");
+            PrintIndented(Units);
+            EndShape();
+            StartShape("extract_shape", "shape_quad");
+            SetFaceValues(rack, plane, positive ? GetPoint1(rack, plane) : GetPoint2(rack, plane), "plane {" + Py.Str(plane) + "}");
+            PrintIndented(Units);
+            EndShape();
+            PrintIndented("current_genus recirc");
+            PrintIndented("heat_type input");
+            PrintIndented("heat_input " + Py.Str(rack.HeatLoad.GetValueInUnits("W")));
+            PrintIndented("mass_total " + Py.Str(density * rack.FlowRate.Value));
+            EndObject();
+        }
+
+        /// <summary>
         /// Each cooler of a row is a hollow block with a fan on its outlet side that blows the
         /// row's flow per cooler at its supply temperature.
         /// </summary>
@@ -192,8 +229,12 @@ namespace Welvoro.CoolSim.Scripts
             {
                 if (!row.IsGeometryActive) continue;
                 bool on = Py.Truth(row["Fan On"].Value);
+                // A row without separate coolers is itself the one cooler.
+                List<dynamic> coolers = new List<dynamic>();
+                foreach (dynamic cooler in row.Coolers) coolers.Add(cooler);
+                if (coolers.Count == 0) coolers.Add(row);
                 int n = 1;
-                foreach (dynamic cooler in row.Coolers)
+                foreach (dynamic cooler in coolers)
                 {
                     string name = row.Name + "_" + Py.Str(n);
                     StartObject("block", name, "SupCool");

@@ -107,7 +107,6 @@ namespace Welvoro.CoolSim.Scripts
             Print("CS_wall_coeff = " + FormatNumber(room.WallThermalResistance.Value));
             Print("CS_air_density = " + FormatNumber(m_density));
             Print("CS_air_op_pressure = " + FormatNumber(room.Pressure.GetValueInUnits("Pa")));
-            Print("CS_external_flow = \"" + (room.ExternalFlowSimulation.Value ? "yes" : "no") + "\"");
             Print("");
         }
 
@@ -306,7 +305,11 @@ namespace Welvoro.CoolSim.Scripts
             foreach (dynamic row in m_supCoolContainer)
             {
                 PrintItem("CS_supcoolrow_name", i, ConvertName(row.Name, "Supplemental Cooler", i));
-                PrintItem("CS_supcoolrow_grp_indv_count", i, row["Coolers"].Count);
+                // A row without separate coolers is itself the one cooler.
+                List<dynamic> coolers = new List<dynamic>();
+                foreach (dynamic cooler in row["Coolers"]) coolers.Add(cooler);
+                if (coolers.Count == 0) coolers.Add(row);
+                PrintItem("CS_supcoolrow_grp_indv_count", i, coolers.Count);
                 PrintItem("CS_supcoolrow_make", i, Py.Str(row["Make"].Value));
                 PrintItem("CS_supcoolrow_model", i, Py.Str(row["Model"].Value));
                 // A cooler blows along its extrusion axis.
@@ -321,7 +324,7 @@ namespace Welvoro.CoolSim.Scripts
                 PrintItem("CS_supcoolrow_fan_status", i, Py.Truth(row["Fan On"].Value) ? "on" : "off");
                 PrintItem("CS_supcoolrow_coil_status", i, Py.Truth(row["Coil On"].Value) ? "on" : "off");
                 int k = 1;
-                foreach (dynamic cooler in row["Coolers"])
+                foreach (dynamic cooler in coolers)
                 {
                     string slot = "[" + Py.Str(i) + "][" + Py.Str(k) + "]";
                     Print("CS_supcool_wd" + slot + " = " + FormatNumber(cooler["Size"][0].GetValueInUnits("ft")));

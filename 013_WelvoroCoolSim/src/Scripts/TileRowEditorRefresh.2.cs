@@ -64,8 +64,8 @@ namespace Welvoro.CoolSim.Scripts
 				EditorAid.Temp(aid, "Local Sensor Height", context).Value = tile.SensorHeight.Value;
 				EditorAid.Temp(aid, "Local Size X", context).Value = tile.Size.X.Value;
 				EditorAid.Temp(aid, "Local Size Z", context).Value = tile.Size.Z.Value;
-				// Without individual specification every tile has the row's open area.
-				EditorAid.Temp(aid, "Local Percent Open Area", context).Value = individual ? tile.PercentOpenArea.Value : row.PercentOpenAreaPerTile.Value;
+				// Without individual specification the first tile's open area stands for the row.
+				EditorAid.Temp(aid, "Local Percent Open Area", context).Value = tile.PercentOpenArea.Value;
 			}
 			// A power assist tile names the rack it serves; the rack fields mean nothing otherwise.
 			bool adaptive = Py.Truth(EditorAid.Temp(aid, "Local Adaptive Tile", context).Value);

@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using Welvoro.Comm;
 using Welvoro.Comm.Atoms;
@@ -59,12 +60,44 @@ namespace Welvoro.Comm.AtomLists
             }
         }
 
+        /// <summary>
+        /// The Euclidean length of the triplet, sqrt(X² + Y² + Z²), in base units.
+        /// </summary>
+        public virtual double Length
+        {
+            get { return Math.Sqrt(X.Value * X.Value + Y.Value * Y.Value + Z.Value * Z.Value); }
+        }
+
+        /// <summary>
+        /// The three base-unit values in brief, such as "(1, 0, 0)".
+        /// </summary>
+        public virtual string ShortString
+        {
+            get { return string.Format(Singletons.Config.Instance.NumberProvider, "({0}, {1}, {2})", X.Value, Y.Value, Z.Value); }
+        }
+
+        /// <summary>
+        /// The display values of X, Y and Z, such as "1.2 m, 0 m, 3 m".
+        /// </summary>
+        public virtual string DisplayValue
+        {
+            get { return X.DisplayValue + ", " + Y.DisplayValue + ", " + Z.DisplayValue; }
+        }
+
         public TripletComm()
             : base()
         {
             this.Add("X", new DoubleComm());
             this.Add("Y", new DoubleComm());
             this.Add("Z", new DoubleComm());
+        }
+
+        public TripletComm(double x, double y, double z)
+            : this()
+        {
+            X.Value = x;
+            Y.Value = y;
+            Z.Value = z;
         }
 
         public TripletComm(CBTriple<double> values)

@@ -4,13 +4,15 @@ namespace Welvoro.Comm.Commands
     using Welvoro.Comm.Containers;
 
     /// <summary>
-    /// How a command is sent: to all listeners, to named groups, or to a specific target.
+    /// How a command is sent: to all listeners, to named groups, to a specific target, or to the
+    /// sender's own handlers only (Isolated: not passed on to its parent).
     /// </summary>
     public enum CommandMode
     {
         Broadcast,
         Groups,
-        Targeted
+        Targeted,
+        Isolated
     }
 
     #region ObjectSearchType

@@ -372,6 +372,7 @@ namespace Welvoro.Comm.Containers
             foreach (IPluginableSystem plugin in m_undefinedPlugins.ToList())
             {
                 plugin.BringUpToAppState(ApplicationStateType.InitializingSystems, context);
+                plugin.BringUpToAppState(ApplicationStateType.BuildingSystems, context);
                 if (state == ApplicationStateType.Playing)
                     plugin.BringUpToAppState(ApplicationStateType.Playing, context);
             }

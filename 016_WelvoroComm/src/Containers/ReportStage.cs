@@ -1,7 +1,8 @@
 namespace Welvoro.Comm.Containers
 {
 	/// <summary>
-	/// Stages are numbered in run order, so the ordinal comparisons follow job progress.
+	/// Stages are numbered in run order, so the ordinal comparisons follow job progress; Completed
+	/// follows the last stage, once every stage is done.
 	/// </summary>
 	public enum ReportStage
 	{
@@ -12,6 +13,7 @@ namespace Welvoro.Comm.Containers
 		CFDSimulation = 4,
 		GraphicsGeneration = 5,
 		ReportGeneration = 6,
-		DownloadReport = 7
+		DownloadReport = 7,
+		Completed = 8
 	}
 }

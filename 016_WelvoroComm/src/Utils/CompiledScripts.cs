@@ -45,8 +45,17 @@ namespace Welvoro.Comm.Utils
 
             foreach (Type type in types)
             {
-                if (type == null || type.IsAbstract || !typeof(ScriptEntry).IsAssignableFrom(type))
+                try
                 {
+                    if (type == null || type.IsAbstract || !typeof(ScriptEntry).IsAssignableFrom(type))
+                    {
+                        continue;
+                    }
+                }
+                catch (TypeLoadException)
+                {
+                    // A type with a field whose type cannot load here (Mono has no
+                    // WindowsFormsIntegration, for one) is no script entry.
                     continue;
                 }
                 CompiledScriptAttribute attr = type.GetCustomAttribute<CompiledScriptAttribute>();

@@ -53,6 +53,9 @@ public class DebugPluginSystem : GuiSpecSystem
             // Play runs last, after FinalInitialize, so that playing starts only once setup, build
             // and final initialization have all finished.
             this.Play(context);
+            // The plugin's panel: the object item info dialog, added to the common dialogs and
+            // shown.
+            new Startup.MergeViewSpecs().AddDialogs(context);
         }
     }
 

@@ -1,0 +1,217 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Context;
+using Welvoro.Comm.Singletons;
+using Welvoro.Comm.Gui.Extensions;
+using Welvoro.Comm.Gui.Forms;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.Singletons;
+using Welvoro.Comm.Gui.UserControls;
+using Welvoro.Comm.Gui.UtilityControls;
+using Welvoro.Comm.Gui.ViewSpecs;
+
+namespace Welvoro.Comm.Gui.Test
+{
+    /// <summary>
+    /// The GUI jobs as the program joins them: a spec tree under a GUI spec system of the
+    /// application becomes live Windows Forms controls through GuiSpecManager, edits reach the
+    /// atoms behind the controls, and the suite's message box and error report show.
+    /// </summary>
+    [TestClass]
+    public class GuiJobsTest
+    {
+        private static IApplicationComm s_app;
+        private static ICommContext s_context;
+        private static GuiSpecSystem s_system;
+        private static ApplicationViewSpec s_form;
+        private static StringComm s_title;
+        private static DoubleComm s_width;
+        private static string s_dir;
+        private static PreferenceDialogViewSpec s_preferences;
+
+        [ClassInitialize]
+        public static void Build(TestContext testContext)
+        {
+            // The manager registers the GUI assembly's types, as a plugin's handler does at start.
+            GuiSpecManager manager = GuiSpecManager.Instance;
+            s_app = ApplicationManager.Instance.CurrentApplication;
+            s_context = s_app.Session.CurrentContext;
+            s_app.InitializeMessageLibrary(s_context);
+            s_dir = Path.Combine(Path.GetTempPath(), "WelvoroGuiTest-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(s_dir);
+            if (!((IContainerComm)s_app).Contains("Preferences"))
+            {
+                PreferencesComm prefs = new PreferencesComm();
+                prefs.PreferencePath = Path.Combine(s_dir, "Preferences.xml");
+                ((IContainerComm)s_app).Add("Preferences", prefs);
+            }
+
+            IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)s_app)["Preferences"];
+            preferences.AddGroup("General/Units", true, s_context);
+            preferences.AddPreferenceStringValue("General/Units", "Default Unit System", "US", true, s_context);
+
+            DocumentComm room = new DocumentComm();
+            room.Name = "Room";
+            s_title = new StringComm();
+            room.Add("Title", s_title);
+            s_title.Value = "Lab";
+            s_width = new DoubleComm();
+            room.Add("Width", s_width);
+            s_width.Value = 3.5;
+            ((IContainerComm)s_app).Add("Room", room);
+
+            s_system = new GuiSpecSystem();
+            s_system.Name = "Test Gui";
+            s_app.AddSystem(s_system);
+            s_system.InitializeSystem(s_context);
+
+            s_form = new ApplicationViewSpec { Name = "Main", Title = "Test" };
+            s_system.Root.Add(s_form);
+            MenuStripViewSpec menu = new MenuStripViewSpec { Name = "Menu" };
+            s_form.Add(menu);
+            MenuItemViewSpec file = new MenuItemViewSpec { Name = "File", Label = "File" };
+            menu.Add(file);
+            file.Add(new MenuItemViewSpec { Name = "Open", Label = "Open" });
+            ToolBarViewSpec tools = new ToolBarViewSpec { Name = "Tools" };
+            s_form.Add(tools);
+            tools.Add(new ButtonViewSpec { Name = "Run", Label = "Run" });
+            DockableContainerViewSpec dock = new DockableContainerViewSpec { Name = "Dock" };
+            s_form.Add(dock);
+            DockableDocumentViewSpec panel = new DockableDocumentViewSpec { Name = "Panel", Label = "Panel" };
+            dock.Add(panel);
+            panel.Add(new LabelViewSpec { Name = "Note", Label = "Docked" });
+            VerticalLayoutViewSpec fields = new VerticalLayoutViewSpec { Name = "Fields" };
+            s_form.Add(fields);
+            fields.Add(new StringViewSpec { Name = "Title", Label = "Title", DataPath = "$(CurrentApplication)/Room/Title" });
+            fields.Add(new FloatViewSpec { Name = "Width", Label = "Width", DataPath = "$(CurrentApplication)/Room/Width" });
+            fields.Add(new TreeViewSpec { Name = "Tree" });
+            fields.Add(new TableViewSpec { Name = "Table" });
+            s_preferences = new PreferenceDialogViewSpec { Name = "Preferences" };
+            s_form.Add(s_preferences);
+
+            s_system.Setup(s_context);
+            s_system.Build(s_context);
+            s_system.FinalInitialize(s_context);
+            s_system.Play(s_context);
+            s_system.ApplyDefaults(s_context);
+            s_form.Activate(s_context, true);
+            panel.FireDockDocument(true);
+            Application.DoEvents();
+        }
+
+        [ClassCleanup]
+        public static void Close()
+        {
+            ((Form)s_form.ControlProxy.RawControl).Hide();
+            Directory.Delete(s_dir, true);
+        }
+
+        private static T control<T>(string path) where T : class
+        {
+            IViewSpec spec = (IViewSpec)((IContainerComm)s_form).FindObject<ICommBase>(path, s_context);
+            Assert.IsNotNull(spec, path);
+            Assert.IsNotNull(spec.ControlProxy, path + " has no control");
+            Assert.IsInstanceOfType(spec.ControlProxy.RawControl, typeof(T), path);
+            return (T)(object)spec.ControlProxy.RawControl;
+        }
+
+        [TestMethod]
+        public void SpecTreeBecomesLiveControls()
+        {
+            // A proxy that fails while it is built or placed leaves its exception in the messages.
+            List<Welvoro.Comm.Extensions.IMessageComm> messages = s_app.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true);
+            Assert.AreEqual(0, messages.Count, string.Join("\n", messages.Select(m => m.DebugInfo)));
+            Form form = (Form)s_form.ControlProxy.RawControl;
+            Assert.IsTrue(form.Visible);
+            MenuStrip menu = control<MenuStrip>("Menu");
+            Assert.AreSame(form, menu.FindForm());
+            ToolStripMenuItem file = control<ToolStripMenuItem>("Menu/File");
+            Assert.IsTrue(file.DropDownItems.Cast<ToolStripItem>().Any(i => i.Text == "Open"));
+            Assert.AreEqual("Run", control<ToolStripButton>("Tools/Run").Text);
+            DockablePanel dock = control<DockablePanel>("Dock");
+            Assert.IsTrue(dock.Contents.Count > 0, "the panel is docked");
+            Assert.AreEqual("Lab", control<TextBox>("Fields/Title").Text);
+            CollectionAssert.AreEqual(new List<double> { 3.5 }, control<FloatCtrl>("Fields/Width").Values);
+            control<DocumentTree>("Fields/Tree");
+            control<DataGridView>("Fields/Table");
+        }
+
+        [TestMethod]
+        public void EditInControlReachesAtom()
+        {
+            control<TextBox>("Fields/Title").Text = "Office";
+            Assert.AreEqual("Office", s_title.Value);
+
+            FloatCtrl width = control<FloatCtrl>("Fields/Width");
+            TextBox box = width.Controls[0].Controls.OfType<TextBox>().First();
+            box.Text = "4.25";
+            Assert.AreEqual(4.25, s_width.Value);
+            // Text that is no number is not taken.
+            box.Text = "wide";
+            Assert.AreEqual(4.25, s_width.Value);
+        }
+
+        [TestMethod]
+        public void PreferencesDialogOpensAndSaves()
+        {
+            IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)s_app)["Preferences"];
+            s_preferences.Activate(s_context, true);
+            PreferencesDialog dialog = (PreferencesDialog)s_preferences.ControlProxy.RawControl;
+            Application.DoEvents();
+            Assert.IsTrue(dialog.Visible);
+
+            StringViewSpec unitSystem = s_preferences.GetCommChildren<StringViewSpec>(true).First(v => v.Name == "Default Unit System");
+            ((TextBox)unitSystem.ControlProxy.RawControl).Text = "SI";
+            dialog.Controls.OfType<DialogFooter>().First().Buttons.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
+            Assert.AreEqual("SI", preferences.GetPreferenceAsString("General/Units", "Default Unit System", s_context));
+
+            preferences.SavePreferences(s_context);
+            StringAssert.Contains(File.ReadAllText(((PreferencesComm)preferences).PreferencePath), "SI");
+        }
+
+        [TestMethod]
+        public void MessageBoxReturnsPressedButton()
+        {
+            Timer press = new Timer { Interval = 300 };
+            press.Tick += (s, e) =>
+            {
+                press.Stop();
+                Form box = Application.OpenForms.Cast<Form>().First(f => f.Text == "Question");
+                box.Controls.OfType<DialogFooter>().First().Buttons.Controls.OfType<Button>().First(b => b.Text == "&No").PerformClick();
+            };
+            press.Start();
+            DialogResult result = DaylightMessageBox.Show("Save the changes?", "Question", MessageBoxButtons.YesNo, MessageBoxIcon.Question);
+            Assert.AreEqual(DialogResult.No, result);
+        }
+
+        [TestMethod]
+        public void ErrorReportShowsDetails()
+        {
+            using (MessageViewer report = new MessageViewer())
+            {
+                report.MessageLabel = "CoolSim exited with an exception.";
+                report.TitleText = "Severe Error Report";
+                report.MessageText = "Details:" + Environment.NewLine + "System.Exception: boom";
+                Timer close = new Timer { Interval = 300 };
+                string shownText = null;
+                close.Tick += (s, e) =>
+                {
+                    close.Stop();
+                    shownText = report.Controls.OfType<TextBox>().First().Text;
+                    report.Close();
+                };
+                close.Start();
+                report.ShowDialog();
+                Assert.AreEqual(report.MessageText, shownText);
+                Assert.AreEqual("Severe Error Report", report.Text);
+            }
+        }
+    }
+}

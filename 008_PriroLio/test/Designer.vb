@@ -1,0 +1,94 @@
+''' <summary>
+''' Opens MainWindow the way the login form's offline choice does, behind the login check, with
+''' the program's data files (CoolSim_Files beside this assembly) as the working folder. A
+''' background thread answers the message boxes the jobs show, so a test never waits on one.
+''' </summary>
+Module Designer
+    Public Messages As New List(Of String)
+    Public NextFile As String
+    Private closer As Threading.Thread
+
+    Public Function OpenMainWindow() As MainWindow
+        Environment.SetEnvironmentVariable("COOLSIM_LEGECY_WORKING_DIR", Path.GetDirectoryName(GetType(Designer).Assembly.Location))
+        Dim m As New MainWindow
+        m.Show()
+        Application.DoEvents()
+        If closer Is Nothing Then
+            closer = New Threading.Thread(AddressOf AnswerDialogs)
+            closer.IsBackground = True
+            closer.Start(m)
+        End If
+        Return m
+    End Function
+
+    ''' <summary>Runs a private handler or method of the window, as its menu or button would.</summary>
+    Public Function Run(ByVal m As Form, ByVal name As String, ParamArray args() As Object) As Object
+        Dim mi As MethodInfo = m.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        Try
+            Return mi.Invoke(m, args)
+        Catch ex As TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Function
+
+    Public Function Field(ByVal m As Object, ByVal name As String) As Object
+        Return m.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(m)
+    End Function
+
+    ''' <summary>Drops a palette item on the design surface at a point of the surface.</summary>
+    Public Sub Drop(ByVal m As MainWindow, ByVal item As Object, ByVal x As Integer, ByVal y As Integer)
+        Dim p As Point = m.DesignSurface1.PointToScreen(New Point(x, y))
+        Run(m, "designsurface1_DragDrop", m.DesignSurface1, New DragEventArgs(New DataObject(item), 0, p.X, p.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+    End Sub
+
+    Public Function Slot(ByVal m As MainWindow, ByVal arrayName As String, ByVal countName As String) As Object
+        Return CType(Field(m, arrayName), Array).GetValue(CInt(Field(m, countName)))
+    End Function
+
+    Private Sub AnswerDialogs(ByVal owner As Object)
+        Dim m As Form = owner
+        Do
+            Threading.Thread.Sleep(300)
+            Try
+                m.BeginInvoke(New MethodInvoker(AddressOf AnswerOpenDialogs))
+            Catch
+            End Try
+        Loop
+    End Sub
+
+    Private Sub AnswerOpenDialogs()
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not f.Visible OrElse TypeOf f Is MainWindow Then Continue For
+            Dim fields = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            If fields IsNot Nothing Then
+                Messages.Add(CStr(fields.GetValue(f)))
+                Press(f, "OK", "Yes")
+            ElseIf f.GetType().Name = "DialogForm" AndAlso NextFile IsNot Nothing Then
+                For Each c As Control In AllControls(f)
+                    If c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("(*.") Then c.Text = NextFile
+                Next
+                NextFile = Nothing
+                Press(f, "Open", "Save")
+            End If
+        Next
+    End Sub
+
+    Private Sub Press(ByVal f As Form, ByVal ParamArray texts() As String)
+        For Each c As Control In AllControls(f)
+            If TypeOf c Is Button AndAlso texts.Contains(c.Text.Replace("&", "")) Then
+                CType(c, Button).PerformClick()
+                Exit Sub
+            End If
+        Next
+        f.Close()
+    End Sub
+
+    Private Function AllControls(ByVal p As Control) As List(Of Control)
+        Dim l As New List(Of Control)
+        For Each c As Control In p.Controls
+            l.Add(c)
+            l.AddRange(AllControls(c))
+        Next
+        Return l
+    End Function
+End Module
