@@ -8,7 +8,7 @@ namespace Welvoro.CoolSim
         /// Builds, initializes and opens the application's systems for the signed-in user, so
         /// that App.AppSpec holds the main window Main runs.
         /// </summary>
-        internal void StartApp(string[] args, ICommContext context, CoolSimPackage package, CoolSimDoc document, CoolSimApplication app)
+        private void StartApp(string[] args, ICommContext context, CoolSimPackage package, CoolSimDoc document, CoolSimApplication app)
         {
             app.PrepareToBuildSystems(context);
             app.BuildSystems(context);

@@ -54,6 +54,7 @@ Partial Public Class MainWindow
             ' Each band is cut to the bounds of reg1 before the regions meet. The overlap is the same,
             ' and the region stays small enough for the graphics library to combine.
             Dim box As RectangleF = reg1.GetBounds(gTest)
+            Dim clip = Function(band As RectangleF) IIf(band.IntersectsWith(box), RectangleF.Intersect(band, box), New RectangleF(box.Location, SizeF.Empty))
 
             ' Four bands surround the room, each five room widths or heights deep. For a room at
             ' X=100, Y=50, 200 wide and 100 high, this top band runs from x=-900 to 1100 and from
@@ -64,7 +65,7 @@ Partial Public Class MainWindow
 
             ' rect is not reset between bands, so regout(1) to regout(3) each also contain the
             ' bands added before them.
-            rect.AddRectangle(RectangleF.Intersect(box, New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
             regout(0) = New Region(rect)
 
             ' Right band: starts at the room's right edge, level with its top.
@@ -72,21 +73,21 @@ Partial Public Class MainWindow
             y_out = roomGraphicobject.Y
             rt_out = New RectangleGraphic(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)
 
-            rect.AddRectangle(RectangleF.Intersect(box, New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
             regout(1) = New Region(rect)
 
             ' Bottom band: starts at the room's bottom edge and is as wide as the top band.
             x_out = roomGraphicobject.X - 5 * roomGraphicobject.Width
             y_out = roomGraphicobject.Y + roomGraphicobject.Height
 
-            rect.AddRectangle(RectangleF.Intersect(box, New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
             regout(2) = New Region(rect)
 
             ' Left band: ends at the room's left edge, level with its top.
             x_out = roomGraphicobject.X - 5 * roomGraphicobject.Width
             y_out = roomGraphicobject.Y
 
-            rect.AddRectangle(RectangleF.Intersect(box, New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
             regout(3) = New Region(rect)
 
             ' regout(4) declares slots 0 to 4, and only 0 to 3 are filled, so the loop stops at

@@ -10,14 +10,16 @@ Module Designer
 
     Public Function OpenMainWindow() As MainWindow
         Environment.SetEnvironmentVariable("COOLSIM_LEGECY_WORKING_DIR", Path.GetDirectoryName(GetType(Designer).Assembly.Location))
+        If closer Is Nothing Then
+            Dim pump As New Control
+            pump.CreateControl()
+            closer = New Threading.Thread(AddressOf AnswerDialogs)
+            closer.IsBackground = True
+            closer.Start(pump)
+        End If
         Dim m As New MainWindow
         m.Show()
         Application.DoEvents()
-        If closer Is Nothing Then
-            closer = New Threading.Thread(AddressOf AnswerDialogs)
-            closer.IsBackground = True
-            closer.Start(m)
-        End If
         Return m
     End Function
 
@@ -46,7 +48,7 @@ Module Designer
     End Function
 
     Private Sub AnswerDialogs(ByVal owner As Object)
-        Dim m As Form = owner
+        Dim m As Control = owner
         Do
             Threading.Thread.Sleep(300)
             Try

@@ -20,9 +20,8 @@ namespace Welvoro.CoolSimUtility
     using Welvoro.Comm.Gui.Extensions;
     using Welvoro.Comm.Gui.Interfaces;
     using Welvoro.Comm.Gui.ViewSpecs;
-    using Welvoro.Comm.ImportExport;
     using Welvoro.Comm.Specs;
-    using Welvoro.Comm.Utilities;
+    using Welvoro.CoolSim;
     using Welvoro.CoolSim.Commands;
     using Welvoro.CoolSim.Comms;
     using Welvoro.CoolSim.Extensions;
@@ -618,7 +617,7 @@ namespace Welvoro.CoolSimUtility
         /// </summary>
         public override void BuildSystems(ICommContext context)
         {
-            this.ApplicationState = ApplicationStateType.BuildSystems;
+            this.ApplicationState = ApplicationStateType.BuildingSystems;
             m_graphicsEngine = new CoolSimGraphicsComm();
             base.AddSystem(m_graphicsEngine);
 
@@ -681,7 +680,7 @@ namespace Welvoro.CoolSimUtility
             this.runScripts(m_scriptsBeforePlay, context);
 
             //PLAY:
-            this.ApplicationState = ApplicationStateType.PlaySystems;
+            this.ApplicationState = ApplicationStateType.Playing;
             m_generalCommands.Play(context);
             m_reportSystem.Play(context);
             this.runScripts(this.m_scriptsLate, context);
@@ -787,7 +786,7 @@ namespace Welvoro.CoolSimUtility
 
                 if(string.IsNullOrEmpty(wdir))
                 {
-                    wdir = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + Path.DirectorySeparatorChar + projectName;                    
+                    wdir = Environment.GetFolderPath(Environment.SpecialFolder.Personal) + System.IO.Path.DirectorySeparatorChar + projectName;                    
                 }
             }
 

@@ -44,7 +44,7 @@ namespace Welvoro.CoolSimUtility
             if (File.Exists(v))
                 fileName = v;
             fireStartLongOperationEvent(args.Context);
-            Status = OpenStatus.Started;
+            Status = OpenStatus.OpenStart;
             RaiseEvent(this, args.Context);
             if (args.Context.CurrentApplication is CoolSimApplication)
             {
@@ -66,7 +66,7 @@ namespace Welvoro.CoolSimUtility
                     ResultData = args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument.GUID;
                 }
             }
-            Status = OpenStatus.Finished;
+            Status = OpenStatus.OpenEnd;
             RaiseEvent(this, args.Context);
             Status = OpenStatus.Idle;
             RaiseEvent(this, args.Context);

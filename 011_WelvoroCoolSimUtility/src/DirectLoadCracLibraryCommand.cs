@@ -3,7 +3,6 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Expressions;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Containers.Collections;
 using Welvoro.CoolSim;
 using CoolSimLegacy.Utility;
 namespace Welvoro.CoolSimUtility
@@ -21,7 +20,7 @@ namespace Welvoro.CoolSimUtility
 		protected override void run(ICommBase sender, CommandEventArgs args)
 		{
 			fireStartLongOperationEvent(args.Context);
-			Status = OpenStatus.Started;
+			Status = OpenStatus.OpenStart;
 			RaiseEvent(this, args.Context);
 			if (args.Context.CurrentApplication is CoolSimApplication)
 			{
@@ -34,7 +33,7 @@ namespace Welvoro.CoolSimUtility
 				// No document is produced, so the result is an empty string.
 				ResultData = "";
 			}
-			Status = OpenStatus.Finished;
+			Status = OpenStatus.OpenEnd;
 			RaiseEvent(this, args.Context);
 			Status = OpenStatus.Idle;
 			RaiseEvent(this, args.Context);

@@ -70,12 +70,16 @@ namespace Welvoro.Comm.Graphics.Test
             app.InitializeMessageLibrary(m_context);
             if (!app.Contains("GraphicsEngine"))
             {
+                // The viewport reads its antialiasing and object-name preferences.
+                if (!app.Contains("Preferences"))
+                    app.Add(new PreferencesComm { Name = "Preferences", PreferencePath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "WelvoroCommGraphicsTest-Preferences.xml") });
                 GraphicsComm graphics = new GraphicsComm();
                 app.AddSystem(graphics);
                 graphics.InitializeSystem(m_context);
                 GuiSpecSystem views = new GuiSpecSystem { ManualSetup = true, Name = "Graphics" };
                 app.AddSystem(views);
                 views.Root.Add("Viewport", new GraphicsViewportViewSpec());
+                views.InitializeSystem(m_context);
                 // The editors open on geometry, which follow the moves made in the view.
                 GuiSpecSystem dialogs = new GuiSpecSystem { ManualSetup = true, Name = "Dialogs" };
                 app.AddSystem(dialogs);
@@ -188,7 +192,10 @@ namespace Welvoro.Comm.Graphics.Test
             if (System.Environment.OSVersion.Platform == System.PlatformID.Unix && string.IsNullOrEmpty(System.Environment.GetEnvironmentVariable("DISPLAY")))
                 Assert.Inconclusive("Windows Forms under Mono needs an X display: run under xvfb-run.");
             m_view.Rebuild(m_context, false);
-            m_view.Engine = m_doc.GraphicsEngine;
+            m_view.InitializeSpec(m_context, false);
+            // The document's engine is announced to the application's GraphicsComm and the views.
+            m_graphics.FireSimpleEvent("GraphicsDocumentReady", m_doc.GUID);
+            Assert.AreSame(m_doc.GraphicsEngine, m_view.Engine);
             Control panel = (Control)m_view.ControlProxy.RawControl;
             WebViewGraphicsControl control = (WebViewGraphicsControl)panel.Controls["GraphicsViewport3D"];
 

@@ -11,7 +11,6 @@ namespace Welvoro.Comm.Gui.UserControls
         public DockablePanel()
         {
             Theme = new DaylightDockTheme();
-            DocumentStyle = DocumentStyle.DockingWindow;
         }
     }
 }

@@ -24,9 +24,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         public override void InitializeSpec(Welvoro.Comm.Context.ICommContext context, bool recurse)
         {
             initializeSpec(context);
-            // Initialization goes straight to the SpecBase version, then the root adds itself as a
-            // handler, and then the base initializes all children no matter what recurse is.
-            AddEventHandler(this);
+            // Initialization goes straight to the SpecBase version, then the root is put in its
+            // spec system's handler cache, and then the base initializes all children no matter
+            // what recurse is (registering the root with the spec system). The root is not put in
+            // its own handler list, where every event not targeted would reach it again without end.
+            if (SpecSystem != null)
+            {
+                ((Welvoro.Comm.Containers.ISpecSystem)SpecSystem).AddEventHandlerToCache(this);
+            }
 
             base.InitializeSpec(context, true);
         }
