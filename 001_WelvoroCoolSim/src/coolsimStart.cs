@@ -1,4 +1,5 @@
 using Welvoro.Comm.Context;
+using Welvoro.Comm.Graphics.Setup;
 
 namespace Welvoro.CoolSim
 {
@@ -13,6 +14,9 @@ namespace Welvoro.CoolSim
             app.PrepareToBuildSystems(context);
             app.BuildSystems(context);
             app.InitializeSystems(context);
+            // The start document was initialized before the systems were built, so the graphics
+            // system and the 3D view learn of it here.
+            ((GraphicsComm)app["GraphicsEngine"]).FireSimpleEvent("GraphicsDocumentReady", document.GUID);
             app.ShutdownStartup(context);
         }
     }

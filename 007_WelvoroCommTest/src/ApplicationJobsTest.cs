@@ -124,5 +124,18 @@ namespace Welvoro.Comm.Test
 
 			Assert.AreEqual(1, ((IntegerComm)((IContainerComm)document["Rack"])["Width"]).Value);
 		}
+
+		[TestMethod]
+		public void ProcessRunsOnTheApplicationsThreadHandler()
+		{
+			string file = Path.Combine(m_dir, "done.txt");
+			RunProcessCommand command = new RunProcessCommand() { ProcessFileName = "/bin/sh", ProcessArgs = "-c \"echo done > '" + file + "'\"" };
+			command.Run(m_app, new CommandEventArgs("RunProcess", m_app, m_context, new System.Collections.Generic.Dictionary<string, object>()));
+
+			for (int wait = 0; wait < 300 && m_app.ThreadHandler.HasRunningThreads(); wait++)
+				System.Threading.Thread.Sleep(100);
+			Assert.IsFalse(m_app.ThreadHandler.HasRunningThreads());
+			Assert.AreEqual("done", File.ReadAllText(file).Trim());
+		}
 	}
 }

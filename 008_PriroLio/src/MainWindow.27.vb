@@ -61,7 +61,12 @@ Partial Public Class MainWindow
         ' The new document joins the package before the dialog opens. m_NoUpdates is cleared only
         ' at the end of this method, after a load that reached the success message.
         m_coolSimCommDoc = New CoolSimDoc 
-        If m_currentPackage Is Nothing Then m_currentPackage = New CoolSimPackage
+        If m_currentPackage Is Nothing Then
+            ' The CoolSim comms convert their values through the units table, loaded as CoolSim
+            ' itself does at its start.
+            Welvoro.Comm.Singletons.UnitsManager.Instance.ReloadUnitsFromResource()
+            m_currentPackage = New CoolSimPackage
+        End If
         m_currentPackage.Add(m_coolSimCommDoc)
         m_NoUpdates = True
         With OpenFilename

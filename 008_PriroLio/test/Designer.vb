@@ -23,6 +23,14 @@ Module Designer
         Return m
     End Function
 
+    ''' <summary>Lets the forms a job shows open and be answered.</summary>
+    Public Sub Settle()
+        For i As Integer = 1 To 10
+            Application.DoEvents()
+            Threading.Thread.Sleep(100)
+        Next
+    End Sub
+
     ''' <summary>Runs a private handler or method of the window, as its menu or button would.</summary>
     Public Function Run(ByVal m As Form, ByVal name As String, ParamArray args() As Object) As Object
         Dim mi As MethodInfo = m.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
@@ -65,6 +73,17 @@ Module Designer
             If fields IsNot Nothing Then
                 Messages.Add(CStr(fields.GetValue(f)))
                 Press(f, "OK", "Yes")
+            ElseIf f.GetType().Assembly Is GetType(MainWindow).Assembly Then
+                ' A form of the program: its title and list rows are kept, then it is closed.
+                Messages.Add(f.Text)
+                For Each c As Control In AllControls(f)
+                    If TypeOf c Is ListView Then
+                        For Each it As ListViewItem In CType(c, ListView).Items
+                            Messages.Add(String.Join(";", it.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(x) x.Text)))
+                        Next
+                    End If
+                Next
+                f.Close()
             ElseIf f.GetType().Name = "DialogForm" AndAlso NextFile IsNot Nothing Then
                 For Each c As Control In AllControls(f)
                     If c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("(*.") Then c.Text = NextFile

@@ -1,16 +1,127 @@
+''' <summary>
+''' The jobs of the design window, each done as its menu, button or palette drop does it.
+''' </summary>
 <TestClass>
 Public Class JobsTest
 
+    Private m As MainWindow
+    Private ReadOnly designs As String = Path.Combine(Path.GetTempPath(), "PriroLioTest")
+
+    <TestInitialize>
+    Public Sub Open()
+        Messages.Clear()
+        m = OpenMainWindow()
+        Directory.CreateDirectory(designs)
+    End Sub
+
+    <TestCleanup>
+    Public Sub Close()
+        m.Dispose()
+    End Sub
+
+    Private Function Count(ByVal name As String) As Integer
+        Return CInt(Field(m, name))
+    End Function
+
+    Private Sub DropCracAndRack()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+    End Sub
+
+    Private Sub Edit(ByVal kind As String)
+        m.editobjTypeInput.SelectedItem = kind
+    End Sub
+
     <TestMethod>
     Public Sub OfflineStartOpensTheDesignWithItsRoom()
-        Dim m As MainWindow = OpenMainWindow()
+        Assert.AreEqual("", String.Join(" | ", Messages))
+        Assert.AreEqual(1, Count("room_count"))
+        Assert.IsTrue(m.DesignSurface1.Visible AndAlso m.DesignSurface1.FindForm() Is m)
+    End Sub
+
+    <TestMethod>
+    Public Sub PaletteDropsCreateCracRackAndTiles()
+        DropCracAndRack()
+        Drop(m, Slot(m, "tileobject", "tile_count"), 300, 420)
+        Assert.AreEqual(1, Count("crack_count"))
+        Assert.AreEqual(1, Count("rack_count"))
+        Assert.AreEqual(1, Count("tile_count"))
+    End Sub
+
+    <TestMethod>
+    Public Sub SaveWritesGdsAndDtcThatOpenReadsBack()
+        DropCracAndRack()
+        m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "hall.jou"))
+        Run(m, "saveMenu_Click", Nothing, EventArgs.Empty)
+        Assert.IsTrue(File.Exists(Path.Combine(designs, "hall.gds")))
+        Assert.IsTrue(File.Exists(Path.Combine(designs, "hall.dtc")))
+        m.newMenu.PerformClick()
+        Assert.AreEqual(0, Count("crack_count"))
+        NextFile = Path.Combine(designs, "hall.gds")
+        m.openMenu.PerformClick()
+        Assert.AreEqual(1, Count("crack_count"))
+        Assert.AreEqual(1, Count("rack_count"))
+    End Sub
+
+    <TestMethod>
+    Public Sub SaveAsDefaultGivesTheNextDesignTheEditedCrac()
+        Dim def As String = Path.Combine(Path.GetDirectoryName(GetType(JobsTest).Assembly.Location), "CoolSim_Files", "CoolSim_Def", "CRAC.def")
+        Dim shipped As String = File.ReadAllText(def)
         Try
-            Assert.AreEqual("", String.Join(" | ", Messages))
-            Assert.AreEqual(1, CInt(Field(m, "room_count")))
-            Assert.IsTrue(m.DesignSurface1.Visible AndAlso m.DesignSurface1.FindForm() Is m)
+            Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+            Edit("CRAC")
+            m.editCrackHghInput.Text = "7.5"
+            m.editSaveasDefBttn.PerformClick()
+            Dim nextDesign As MainWindow = OpenMainWindow()
+            Assert.AreEqual(7.5, CDbl(nextDesign.crackHeight.Text))
+            nextDesign.Dispose()
         Finally
-            m.Dispose()
+            File.WriteAllText(def, shipped)
         End Try
     End Sub
+
+    <TestMethod>
+    Public Sub AssessmentReportCountsTheDesign()
+        DropCracAndRack()
+        m.checkDataCenter.PerformClick()
+        Settle()
+        Assert.IsTrue(Messages.Contains("Number of downflow CRAC units;1"), String.Join(" | ", Messages))
+        Assert.IsTrue(Messages.Contains("Total number of racks;5"))
+    End Sub
+
+    <TestMethod>
+    Public Sub WriteModelWritesTheSolverScript()
+        DropCracAndRack()
+        Dim name As String = Path.Combine(designs, "model.jou")
+        m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, name)
+        m.GetType().GetField("airPakName").SetValue(m, "")
+        m.airpakMod.PerformClick()
+        Assert.IsTrue(File.ReadAllText(Path.Combine(designs, "model_py")).Contains("import os"))
+    End Sub
+
+    <TestMethod>
+    Public Sub CopyAndPasteAddsARackRow()
+        DropCracAndRack()
+        Edit("ROW OF RACK")
+        m.copyMenu.PerformClick()
+        Cursor.Position = m.DesignSurface1.PointToScreen(New Point(600, 420))
+        m.PasteMenu.PerformClick()
+        Assert.AreEqual(2, Count("rack_count"))
+    End Sub
+
+    <TestMethod>
+    Public Sub DeleteRemovesTheRowAndUndoBringsItBack()
+        DropCracAndRack()
+        Edit("ROW OF RACK")
+        Run(m, "editDeleteBttn_Click", Nothing, EventArgs.Empty)
+        Assert.IsFalse(RackKept())
+        Run(m, "editUndo_Click", Nothing, EventArgs.Empty)
+        Assert.IsTrue(RackKept())
+    End Sub
+
+    Private Function RackKept() As Boolean
+        Dim row As Object = CType(Field(m, "rackObject"), Array).GetValue(0)
+        Return CBool(row.GetType().GetField("flag").GetValue(row))
+    End Function
 
 End Class

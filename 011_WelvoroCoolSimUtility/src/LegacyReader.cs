@@ -44,10 +44,11 @@ namespace CoolSimLegacy.Utility
             context.CurrentPackage.AddDocument(doc);
             context.CurrentDocument = doc;
             context.CurrentRootDocument = doc;
-            if (!File.Exists(dtc) || !getReader(context).read2fileEx(doc, dtc))
-            {
-                m_app.GetMessageLibrary().AddError("Failed to load legacy project", "Could not read " + dtc + ".", context);
-            }
+            // The messages are those PriroLio's own import shows.
+            if (!File.Exists(dtc))
+                m_app.GetMessageLibrary().AddError("File failed to load.", "File does not exist at the specified path: " + dtc, context);
+            else if (!getReader(context).read2fileEx(doc, dtc))
+                m_app.GetMessageLibrary().AddError("File failed to load.", dtc, context);
         }
 
         public void LoadCracLibrary(string folder)

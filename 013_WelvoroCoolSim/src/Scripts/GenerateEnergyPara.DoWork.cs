@@ -65,7 +65,7 @@ namespace Welvoro.CoolSim.Scripts
 			double heat = 0.0;
 			foreach (dynamic row in doc.GetActiveChildrenUnderRoot<RackRow>(context))
 			{
-				heat += (double)row["Heat Load"].GetValueInUnits("kW");
+				heat += (double)row.OverAllHeatLoadValue() / 1000.0;
 			}
 			Print("CS_rack_total_heat_load = " + FormatNumber(heat));
 			Print("#END OF PARA----------------------------");

@@ -272,13 +272,13 @@ namespace Welvoro.Comm.Commands
         }
 
         /// <summary>
-        /// Targeted events are not passed to registered handlers; only broadcast and other modes
+        /// Targeted and Isolated events are not passed to registered handlers; only broadcast and groups
         /// fan out. The loop reads Count on each pass, so handlers added during dispatch are also
         /// called.
         /// </summary>
         public virtual void HandleCommandEvent(ICommBase sender, CommandEventArgs args)
         {
-            if (args.Mode != CommandMode.Targeted)
+            if (args.Mode != CommandMode.Targeted && args.Mode != CommandMode.Isolated)
             {
                 for (int index = 0; index < m_eventHandlers.Count; index++)
                 {

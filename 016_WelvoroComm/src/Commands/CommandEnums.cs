@@ -4,8 +4,8 @@ namespace Welvoro.Comm.Commands
     using Welvoro.Comm.Containers;
 
     /// <summary>
-    /// How a command is sent: to all listeners, to named groups, to a specific target, or to the
-    /// sender's own handlers only (Isolated: not passed on to its parent).
+    /// How a command is sent: to all listeners, to named groups, to a specific target, or to its
+    /// targets without being passed on to the sender's parent (Isolated).
     /// </summary>
     public enum CommandMode
     {

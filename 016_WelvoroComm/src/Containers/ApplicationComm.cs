@@ -141,8 +141,8 @@ namespace Welvoro.Comm.Containers
         #region Constructors
 
         /// <summary>
-        /// Creates the application for a thread, with its session as the child "Session" and its
-        /// message library as "Messages".
+        /// Creates the application for a thread, with its session as the child "Session", its
+        /// message library as "Messages" and its thread handler as "ThreadHandler".
         /// </summary>
         protected ApplicationComm(string threadId)
         {
@@ -158,6 +158,10 @@ namespace Welvoro.Comm.Containers
             this.Add("Session", session);
             // Containers report refused additions to the "Messages" library from the start.
             this.Add("Messages", new MessageLibrary());
+            // Runs the worker threads of commands and workflows; it reports through the session.
+            ThreadHandlerComm threadHandler = new ThreadHandlerComm();
+            this.Add("ThreadHandler", threadHandler);
+            m_threadHandler = threadHandler;
         }
 
         #endregion

@@ -164,7 +164,7 @@ namespace Welvoro.Comm.Containers
         {
             lock (m_lock)
             {
-                if (args.Mode == CommandMode.Targeted)
+                if (args.Mode == CommandMode.Targeted || args.Mode == CommandMode.Isolated)
                 {
                     HandleTargetedEvent(args.Targets, sender, args);
                 }

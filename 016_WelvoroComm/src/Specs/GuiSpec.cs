@@ -215,18 +215,13 @@ namespace Welvoro.Comm.Specs
 		#region Play and events
 
 		/// <summary>
-		/// Runs this spec, then, when recurse is set, its direct child GUI specs in turn.
+		/// Records the call; each derived spec plays itself and, when recurse is set, its children
+		/// (as NodeViewSpec and SimpleGuiSpec do), so they are played once.
 		/// </summary>
 		[LaunchableMethod("SystemBase")]
 		public virtual void Play(ICommContext context, bool recurse)
 		{
 			m_methodsRun.Add("Play");
-			if (!recurse)
-				return;
-			foreach (IGuiSpec spec in this.GetCommChildren<IGuiSpec>(false))
-			{
-				spec.Play(context, recurse);
-			}
 		}
 
 		/// <summary>
