@@ -38,13 +38,11 @@ namespace Welvoro.CoolSim.Test
             m_editor?.CloseOut(Context);
         }
 
-        /// <summary>A value typed into the flow field, as the field and the editor take it.</summary>
+        /// <summary>A value typed into the flow field (in its units, cfm): the field reports the change.</summary>
         void Type(string value)
         {
             ((IValue)m_flow.ControlProxy).StringValue = value;
-            m_flow.ApplyValues(Context, false);
-            Context.AddObjectItem("ViewThatChanged", m_flow);
-            m_editor.ValidateValues(Context, true);
+            m_flow.FireValueChanged(true);
         }
 
         [TestMethod]
@@ -52,13 +50,13 @@ namespace Welvoro.CoolSim.Test
         {
             Type("-5");
             Assert.AreEqual(0.0, ((Crac)m_editor.GetGuiAid().GetFrontCopy(Context)).FlowRate.Value);
+            Assert.AreEqual(0.0, m_crac.FlowRate.Value);
         }
 
         [TestMethod]
         public void ApplyWritesAnAcceptedFlowBackToTheCrac()
         {
             Type("2500");
-            m_editor.ApplyValues(Context, true);
             Assert.AreEqual(2500, m_crac.FlowRate.GetValueInUnits("cfm"), 1e-6);
         }
     }

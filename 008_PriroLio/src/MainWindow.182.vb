@@ -112,9 +112,12 @@ Partial Public Class MainWindow
             Return False
         End Try
         If Not Doc Is Nothing Then
-            ' The document is the root that ExecConvertLine adds the model's containers to.
+            ' The document is the root that ExecConvertLine adds the model's containers to;
+            ' save2file writes into m_coolSimCommDoc.
+            m_coolSimCommDoc = Doc
             Welvoro.CoolSim.Legacy.ConverterUtils.AtStartOfReadDocument(Doc, Nothing)
             save2file()
+            Welvoro.CoolSim.Legacy.ConverterUtils.AtDocumentLoaded(Doc)
         End If
         Return True
     End Function

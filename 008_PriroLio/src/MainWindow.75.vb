@@ -46,6 +46,7 @@ Partial Public Class MainWindow
         ' Container entries such as this one are written with the literal string "null" as
         ' their value. The field entries that follow use the container's path as their prefix.
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "GlobalVariables", "out", "assignment", "Global Variables", "null", "Root,GlobalVariables", "")
+        ConverterUtils.AtStartOfObject()
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "RoomTempModule", "out", "assignment", "Room Wall Thermal Module", "null", "Root,RoomTempModule", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "RoomTempModule.AdroomTemp", "out", "assignment", "Adjacent Room Temp", RoomTempModule.AdroomTemp, "Root,RoomTempModule,AdroomTemp", "")
         ' For unit entries, the last argument names the value the unit belongs to. Here that
@@ -53,6 +54,7 @@ Partial Public Class MainWindow
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "RoomTempModule.AdroomTempUnit", "out", "unit_assignment", "Adjacent Room Temp Unit", RoomTempModule.AdroomTempUnit, "Root,RoomTempModule,AdroomTempUnit", "RoomTempModule.AdroomTemp")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "RoomTempModule.WallRes", "out", "assignment", "Wall Heat Trans Coeff", RoomTempModule.WallRes, "Root,RoomTempModule,WallRes", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "RoomTempModule.wallResUnit", "out", "unit_assignment", "Wall Heat Trans Coeff Unit", RoomTempModule.wallResUnit, "Root,RoomTempModule,wallResUnit", "RoomTempModule.WallRes")
+        ConverterUtils.AtEndOfBlock()
         ' These totals are the same counters that bound the object loops below. Each written
         ' count therefore matches the number of objects written for that kind, the grille
         ' count included.
@@ -83,9 +85,12 @@ Partial Public Class MainWindow
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "convertGraphLength", "out", "assignment", "Convert Graphics Length", convertGraphLength, "Root,convertGraphLength", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "Origin_x", "out", "assignment", "Origin_x", Origin_x, "Root,Origin_x", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "Origin_y", "out", "assignment", "Origin_y", Origin_y, "Root,Origin_y", "")
+        ConverterUtils.AtStartOfObject()
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SimUserModule", "out", "assignment", "Simulation User Module", "null", "Root,SimUserModule", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SimUserModule.SimName", "out", "assignment", "Simulation Name", SimUserModule.SimName, "Root,SimUserModule,SimName", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SimUserModule.SimLoc", "out", "assignment", "Simulation Location", SimUserModule.SimLoc, "Root,SimUserModule,SimLoc", "")
+        ConverterUtils.AtEndOfBlock()
+        ConverterUtils.AtStartOfObject()
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objRoom", "out", "assignment", "Room Module", objRoom, "Root,objRoom", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objRoom.RoomName", "out", "assignment", "Room Name", objRoom.RoomName, "Root,objRoom,RoomName", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objRoom.RoomLength", "out", "assignment", "Room Length", objRoom.RoomLength, "Root,objRoom,RoomLength", "")
@@ -111,18 +116,23 @@ Partial Public Class MainWindow
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objRoom.Tileoffsetxunit", "out", "unit_assignment", "Tile Offset X Unit", objRoom.Tileoffsetxunit, "Root,objRoom,Tileoffsetxunit", "objRoom.Tileoffsetx")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objRoom.Tileoffsetz", "out", "assignment", "Tile Offset Z", objRoom.Tileoffsetz, "Root,objRoom,Tileoffsetz", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objRoom.Tileoffsetzunit", "out", "unit_assignment", "Tile Offset Z Unit", objRoom.Tileoffsetzunit, "Root,objRoom,Tileoffsetzunit", "objRoom.Tileoffsetz")
+        ConverterUtils.AtStartOfObject()
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "UnitModule", "out", "assignment", "UnitModule", "null", "Root,UnitModule", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "UnitModule.tileszId", "out", "assignment", "Tile Size Type", UnitModule.tileszId, "Root,UnitModule,tileszId", "")
         ' The tile size is stored twice: as the size type in UnitModule and as TILE_SIZE at
         ' the root.
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "TILE_SIZE", "out", "assignment", "Floor Tile Size", TILE_SIZE, "Root,TILE_SIZE", "")
+        ConverterUtils.AtEndOfBlock()
+        ConverterUtils.AtEndOfBlock()
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "DO_TILE_SNAP", "out", "assignment", "Tile Snap flag", DO_TILE_SNAP, "Root,DO_TILE_SNAP", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "OFF_X", "out", "assignment", "Tile Offset X", OFF_X, "Root,OFF_X", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "OFF_Z", "out", "assignment", "Tile Offset Z", OFF_Z, "Root,OFF_Z", "")
         Dim dts, l As Integer
         ' crack_count bounds this loop, not the length of crackObject. The array must hold at
         ' least crack_count entries. A count of zero or less writes no CRAC entries at all.
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Crac Container")
         For i = 0 To crack_count - 1
+            ConverterUtils.AtStartOfIteration(i, crack_count)
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i)", "out", "list", "crackObject(i)", crackObject(i), "Root,crackObject," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).name", "out", "assignment", "Crac Name", crackObject(i).name, "Root,CRAC Object Container," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).remove_ext", "out", "assignment", "CRAC Ceiling Extensions Flag", crackObject(i).remove_ext, "Root,CRAC Object Container," & i.ToString() & ",remove_ext", "")
@@ -228,9 +238,13 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libcool", "out", "assignment", "CRAC Library Cooling Capacity Flag", crackObject(i).libcool, "Root,CRAC Object Container," & i.ToString() & ",libcool", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libtempdrop", "out", "assignment", "CRAC Library Temp Drop Flag", crackObject(i).libtempdrop, "Root,CRAC Object Container," & i.ToString() & ",libtempdrop", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libsuptemp", "out", "assignment", "CRAC Library Supply Temp Flag", crackObject(i).libsuptemp, "Root,CRAC Object Container," & i.ToString() & ",libsuptemp", "")
+            ConverterUtils.AtEndOfBlock()
         Next
+        ConverterUtils.AtEndOfBlock()
         Dim dtsi, j As Integer
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Rack Container")
         For i = 0 To rack_count - 1
+            ConverterUtils.AtStartOfIteration(i, rack_count)
             ' Each rack row writes its size and position first, then its cable cutouts, then
             ' its per-rack values.
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i)", "out", "assignment", "Rack Object Module", rackObject(i), "Root,Rack Object Module," & i.ToString(), "")
@@ -294,9 +308,13 @@ Partial Public Class MainWindow
                 End If
             Next
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).flag", "out", "assignment", "Rack Existence Flag", rackObject(i).flag, "Root,Rack Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.AtEndOfBlock()
         Next
+        ConverterUtils.AtEndOfBlock()
         ' tile_count bounds this loop, so tileobject must hold at least that many entries.
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Tile Container")
         For i = 0 To tile_count - 1
+            ConverterUtils.AtStartOfIteration(i, tile_count)
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i)", "out", "assignment", "Tile Object Module", tileobject(i), "Root,Tile Object Module," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).name", "out", "assignment", "Tile Name", tileobject(i).name, "Root,Tile Object Module," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).xunit", "out", "unit_assignment", "Tile X Units", tileobject(i).xunit, "Root,Tile Object Module," & i.ToString() & ",xunit", "tileobject(i).xdist")
@@ -316,12 +334,16 @@ Partial Public Class MainWindow
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).tileModel(j)", "out", "assignment", "Tile Model", tileobject(i).tileModel(j), "Root,Tile Object Module," & i.ToString() & ",Tile Model," & j.ToString(), "")
             Next
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).flag", "out", "assignment", "Tile Existence Flag", tileobject(i).flag, "Root,Tile Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.AtEndOfBlock()
         Next
+        ConverterUtils.AtEndOfBlock()
         Dim t As Integer
         ' The rectangular, cylindrical and polygon shapes are all written for every block,
         ' whatever blockObject(i).type holds. Each block must therefore carry cub, cyl and
         ' poly values, including poly.reg and poly.irreg, even when only one shape is in use.
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Block Container")
         For i = 0 To block_count - 1
+            ConverterUtils.AtStartOfIteration(i, block_count)
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i)", "out", "assignment", "Block Object Module(i)", blockObject(i), "Root,Block Object Module," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).name", "out", "assignment", "Block Name", blockObject(i).name, "Root,Block Object Module," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).loc", "out", "assignment", "Block Location", blockObject(i).loc, "Root,Block Object Module," & i.ToString() & ",loc", "")
@@ -395,7 +417,9 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).visible", "out", "assignment", "Block Visibility Flag", blockObject(i).visible, "Root,Block Object Module," & i.ToString() & ",visible", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).fill", "out", "assignment", "Block Fill Flag", blockObject(i).fill, "Root,Block Object Module," & i.ToString() & ",fill", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).flag", "out", "assignment", "Block Existence Flag", blockObject(i).flag, "Root,Block Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.AtEndOfBlock()
         Next
+        ConverterUtils.AtEndOfBlock()
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i)", "out", "assignment", "Baffle Object Module", arlBaffleObject(i), "Root,Baffle Object Module," & i.ToString(), "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject", "out", "object", "arlBaffleObject", arlBaffleObject, DirectCast(CObj(CType(m_coolSimCommDoc, CommBase).GetChildByName("arlBaffleObject")), String), "")
         ' This loop is bounded by the list's own Count, unlike the other object loops, which
@@ -426,7 +450,9 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).flag", "out", "assignment", "Baffle Existence Flag", arlBaffleObject(i).flag, "Root,Baffle Object Module," & i.ToString() & ",flag", "")
         Next
         ' cable_count bounds this loop, so cableObject must hold at least cable_count entries.
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Cable Container")
         For i = 0 To cable_count - 1
+            ConverterUtils.AtStartOfIteration(i, cable_count)
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i)", "out", "assignment", "Cable Cutout Object Module(i)", cableObject(i), "Root,Cable Cutout Object Module," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).name", "out", "assignment", "Cable Cutout Name", cableObject(i).name, "Root,Cable Cutout Object Module," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).xunit", "out", "unit_assignment", "Cable Cutout X Start Units", cableObject(i).xunit, "Root,Cable Cutout Object Module," & i.ToString() & ",xunit", "cableObject(i).x")
@@ -441,10 +467,14 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).openunit", "out", "unit_assignment", "Cable Cutout Percent Open Area Units", cableObject(i).openunit, "Root,Cable Cutout Object Module," & i.ToString() & ",openunit", "cableObject(i).open")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).clr", "out", "assignment", "Cable Cutout Color", cableObject(i).clr, "Root,Cable Cutout Object Module," & i.ToString() & ",clr", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).flag", "out", "assignment", "Cable Cutout Existence Flag", cableObject(i).flag, "Root,Cable Cutout Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.AtEndOfBlock()
         Next
+        ConverterUtils.AtEndOfBlock()
         ' If the raised-floor check near the top reset gril_count, this loop writes no
         ' grilles.
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Grill Container")
         For i = 0 To gril_count - 1
+            ConverterUtils.AtStartOfIteration(i, gril_count)
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "grilobject(i)", "out", "assignment", "Ceiling Grill Object Module(i)", grilobject(i), "Root,Ceiling Grill Object Module," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "grilobject(i).name", "out", "assignment", "Grill Name", grilobject(i).name, "Root,Ceiling Grill Object Module," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "grilobject(i).xunit", "out", "unit_assignment", "Grill X Start Units", grilobject(i).xunit, "Root,Ceiling Grill Object Module," & i.ToString() & ",xunit", "grilobject(i).xdist")
@@ -459,10 +489,14 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "grilobject(i).color", "out", "assignment", "Grill Color", grilobject(i).color, "Root,Ceiling Grill Object Module," & i.ToString() & ",color", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "grilobject(i).flag", "out", "assignment", "Grill Existence Flag", grilobject(i).flag, "Root,Ceiling Grill Object Module," & i.ToString() & ",flag", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "grilobject(i).flag2", "out", "assignment", "Grill Existence Flag (2)", grilobject(i).flag2, "Root,Ceiling Grill Object Module," & i.ToString() & ",flag2", "")
+            ConverterUtils.AtEndOfBlock()
         Next
+        ConverterUtils.AtEndOfBlock()
         ' SupCool_count bounds this loop, so SupCoolobject must hold at least that many
         ' entries. The supcoolOn flag written at the top does not affect it.
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Supplemental Cooling Container")
         For i = 0 To SupCool_count - 1
+            ConverterUtils.AtStartOfIteration(i, SupCool_count)
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i)", "out", "list", "SupCoolobject(i)", SupCoolobject(i), "Root,SupCoolobject," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).name", "out", "assignment", "SupCool Name", SupCoolobject(i).name, "Root,Supplemental Cooling Object Module," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).num", "out", "assignment", "Number of SupCool Units in Row", SupCoolobject(i).num, "Root,Supplemental Cooling Object Module," & i.ToString() & ",num", "")
@@ -565,17 +599,22 @@ Partial Public Class MainWindow
             Next
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).flag", "out", "assignment", "SupCool Existence Flag", SupCoolobject(i).flag, "Root,Supplemental Cooling Object Module," & i.ToString() & ",flag", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).visibility", "out", "assignment", "SupCool Visibility Flag", SupCoolobject(i).visibility, "Root,Supplemental Cooling Object Module," & i.ToString() & ",visibility", "")
+            ConverterUtils.AtEndOfBlock()
         Next
+        ConverterUtils.AtEndOfBlock()
         ' Air density settings: the specification method, the density value with its unit, and
         ' the altitude with its unit.
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "density", "out", "assignment", "Density Module", density, "Root,density", "")
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "density.method", "out", "assignment", "Density Specification Method", density.method, "Root,density,method", "")
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "density.density", "out", "assignment", "Density", density.density, "Root,density,density", "")
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "density.denunit", "out", "unit_assignment", "Density Units", density.denunit, "Root,density,denunit", "DensityModule.density")
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "density.height", "out", "assignment", "Altitude from Sea Level", density.height, "Root,density,height", "")
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "density.hghunit", "out", "unit_assignment", "hghunit", density.hghunit, "Root,density,hghunit", "DensityModule.height")
+        ConverterUtils.AtStartOfObject()
+        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "DensityModule", "out", "assignment", "Density Module", density, "Root,density", "")
+        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "DensityModule.method", "out", "assignment", "Density Specification Method", density.method, "Root,density,method", "")
+        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "DensityModule.density", "out", "assignment", "Density", density.density, "Root,density,density", "")
+        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "DensityModule.denunit", "out", "unit_assignment", "Density Units", density.denunit, "Root,density,denunit", "DensityModule.density")
+        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "DensityModule.height", "out", "assignment", "Altitude from Sea Level", density.height, "Root,density,height", "")
+        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "DensityModule.hghunit", "out", "unit_assignment", "hghunit", density.hghunit, "Root,density,hghunit", "DensityModule.height")
+        ConverterUtils.AtEndOfBlock()
         ' Post-processing options. The temperature and pressure ranges are written together
         ' with their auto-range flags.
+        ConverterUtils.AtStartOfObject()
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "AdvPostProModule", "out", "assignment", "Advanced Postprocessing Module", "null", "Root,AdvPostProModule", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "AdvPostProModule.DefaultTemprature", "out", "assignment", "DefaultTemprature Range (Auto Scale) Flag", AdvPostProModule.DefaultTemprature, "Root,AdvPostProModule,DefaultTemprature", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "AdvPostProModule.ZDirection", "out", "assignment", "Animations in Z-Direction Flag", AdvPostProModule.ZDirection, "Root,AdvPostProModule,ZDirection", "")
@@ -587,9 +626,11 @@ Partial Public Class MainWindow
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "AdvPostProModule.Pressure_Auto", "out", "assignment", "Pressure AutoRange Flag", AdvPostProModule.Pressure_Auto, "Root,AdvPostProModule,Pressure_Auto", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "AdvPostProModule.MaxPressure", "out", "assignment", "Maximum Pressure", AdvPostProModule.MaxPressure, "Root,AdvPostProModule,MaxPressure", "")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "AdvPostProModule.MinPressure", "out", "assignment", "Minimum Pressure", AdvPostProModule.MinPressure, "Root,AdvPostProModule,MinPressure", "")
+        ConverterUtils.AtEndOfBlock()
         ' Rack builder data. An empty Catch ends this section at the first exception, and
         ' nothing reports it. Entries written before the failure stay in the document, and any
         ' racks after it are not written.
+        ConverterUtils.AtStartOfObject()
         Try
             Dim rbIndex As Integer = 0
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "ArrAllRackInfo", "out", "assignment", "Rack Builder Information Array", ArrAllRackInfo, "Root,ArrAllRackInfo", "")
@@ -604,7 +645,7 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "RackInfo", "out", "assignment", "RackInfo", arrRackInfo, "Root,RackInfo", "")
             ' The number of rack builder entries is written before the per-rack data, and the
             ' loop below runs over exactly that many.
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "RackInfo.Count", "out", "assignment", "Count", arrRackInfo.Count, "Root,RackInfo,Count", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "t_AllRackcount", "out", "assignment", "Count", arrRackInfo.Count, "Root,RackInfo,Count", "")
             For rackIndex = 0 To arrRackInfo.Count - 1
                 Dim rackUnitCount As Integer = 0
                 If arrRackInfo IsNot Nothing Then
@@ -690,6 +731,7 @@ Partial Public Class MainWindow
             Next
         Catch ex As Exception
         End Try
+        ConverterUtils.AtEndOfBlock()
         Try
             ' Adaptive tile fields are written in a separate pass with its own Try. The tile
             ' data written earlier therefore stays in place even if this pass fails partway
@@ -900,6 +942,7 @@ Partial Public Class MainWindow
         End Try
         ' If objTileLeakage is Nothing, the container entry is still written, and reading
         ' LeakageFlag then throws. The Catch stops the section there.
+        ConverterUtils.AtStartOfObject()
         Try
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objTileLeakage", "out", "object", "Tile Leakage object Module", objTileLeakage, "Root,objTileLeakage", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objTileLeakage.LeakageFlag", "out", "assignment", "Tile Leakage Flag", objTileLeakage.LeakageFlag, "Root,objTileLeakage,LeakageFlag", "")
@@ -910,6 +953,7 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "objTileLeakage.VolumetricFlowrateUnit", "out", "assignment", "Tile Leakage Volumetric Flowrate Unit", objTileLeakage.VolumetricFlowrateUnit, "Root,objTileLeakage,VolumetricFlowrateUnit", "")
         Catch ex As Exception
         End Try
+        ConverterUtils.AtEndOfBlock()
         ' This is a second pass over the failure-analysis trials. It writes each trial's names
         ' again, followed by its ArrSup entries. Nothing elements are skipped, and so is a
         ' trial whose ArrSup is Nothing.

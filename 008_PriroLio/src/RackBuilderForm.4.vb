@@ -154,7 +154,7 @@ Partial Public Class RackBuilderForm
                 Dim FilName As String = fi.Name.Substring(0, fi.Name.LastIndexOf("."))
                 Dim obj As New ServerVO
                 Dim filLoad As String
-                filLoad = Path & "\" & fi.ToString
+                filLoad = Path & "\" & fi.Name
                 fnmArry = New FileStream(filLoad, FileMode.Open)
 
                 Dim sr As New StreamReader(fnmArry)

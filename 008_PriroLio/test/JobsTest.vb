@@ -49,6 +49,13 @@ Public Class JobsTest
     End Sub
 
     <TestMethod>
+    Public Sub CeilingGrilleDropOnACeilingReturnRoom()
+        m.celReturn.Checked = True
+        Drop(m, Slot(m, "grilobject", "gril_count"), 800, 500)
+        Assert.AreEqual(1, Count("gril_count"))
+    End Sub
+
+    <TestMethod>
     Public Sub SaveWritesGdsAndDtcThatOpenReadsBack()
         DropCracAndRack()
         m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "hall.jou"))
@@ -78,6 +85,16 @@ Public Class JobsTest
         Finally
             File.WriteAllText(def, shipped)
         End Try
+    End Sub
+
+    <TestMethod>
+    Public Sub CheckModelNamesTheOverlappingObjects()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "blockObject", "block_count"), 120, 260)
+        m.CheckModelBttn.PerformClick()
+        Settle()
+        CollectionAssert.Contains(Messages, "Intersection Check Failure")
+        CollectionAssert.Contains(Messages, "CRAC_0;CRAC;;")
     End Sub
 
     <TestMethod>

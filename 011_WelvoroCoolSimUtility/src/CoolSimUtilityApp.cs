@@ -790,8 +790,9 @@ namespace Welvoro.CoolSimUtility
                 }
             }
 
-            // Publishes the chosen directory to this process and any child processes it starts.
-            Environment.SetEnvironmentVariable("COOLSIM_UTIL_RUNNING_WORKING_DIR", wdir);
+            // Publishes the chosen directory to this process and any child processes it starts;
+            // the legacy reader (PriroLio getUserWorkingDir) finds its CoolSim_Files there.
+            Environment.SetEnvironmentVariable("COOLSIM_LEGECY_WORKING_DIR", wdir);
             return wdir;
         }
         #endregion

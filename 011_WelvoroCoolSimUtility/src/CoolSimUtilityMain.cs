@@ -73,6 +73,9 @@ namespace Welvoro.CoolSimUtility
                     Console.WriteLine(message.Name + ": " + message.Message);
             }
             app.CloseOut(context);
+            // The embedded library engine keeps pooled attachments; under Mono the process can
+            // hang at exit while they are open.
+            FirebirdSql.Data.FirebirdClient.FbConnection.ClearAllPools();
         }
     }
 }

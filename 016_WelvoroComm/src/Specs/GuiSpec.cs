@@ -225,6 +225,14 @@ namespace Welvoro.Comm.Specs
 		}
 
 		/// <summary>
+		/// A GUI spec passes no event up by itself: the derived spec (NodeViewSpec) sends it to its
+		/// parent or its spec system, so an event climbs each level of the view tree once.
+		/// </summary>
+		public override void RaiseEvent(ICommBase sender, CommandEventArgs args)
+		{
+		}
+
+		/// <summary>
 		/// Hook for a spec that fires events from its control; a derived spec raises the event
 		/// (fireEvent) or handles it itself. A plain GUI spec has no control, so nothing is fired.
 		/// </summary>
