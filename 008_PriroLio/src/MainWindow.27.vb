@@ -61,13 +61,28 @@ Partial Public Class MainWindow
         ' The new document joins the package before the dialog opens. m_NoUpdates is cleared only
         ' at the end of this method, after a load that reached the success message.
         m_coolSimCommDoc = New CoolSimDoc 
-        If m_currentPackage Is Nothing Then
-            ' The CoolSim comms convert their values through the units table, loaded as CoolSim
-            ' itself does at its start.
+        Dim app As CoolSimApplication = TryCast(Welvoro.Comm.Singletons.ApplicationManager.Instance.CurrentApplication, CoolSimApplication)
+        If app Is Nothing Then
+            ' The CoolSim comms read the current CoolSim application, its package and the units
+            ' table, so the application is made and registered as CoolSim itself does at its start.
+            app = New CoolSimApplication
+            app.Name = Welvoro.CoolSim.Singletons.CoolSimConstants.Instance.ApplicationName.Value
+            Welvoro.Comm.Singletons.ApplicationManager.Instance.AddApplication(app, Nothing)
+            Welvoro.Comm.Singletons.ApplicationManager.Instance.CurrentApplication = app
             Welvoro.Comm.Singletons.UnitsManager.Instance.ReloadUnitsFromResource()
-            m_currentPackage = New CoolSimPackage
+            app.PreInitializeApplication(app.Session.CurrentContext)
+            app.InitializeApplication(app.Session.CurrentContext)
         End If
+        Dim context As ICommContext = app.Session.CurrentContext
+        If m_currentPackage Is Nothing Then
+            m_currentPackage = New CoolSimPackage
+            app.AddPackage(m_currentPackage)
+        End If
+        context.CurrentPackage = m_currentPackage
         m_currentPackage.Add(m_coolSimCommDoc)
+        context.CurrentDocument = m_coolSimCommDoc
+        context.CurrentRootDocument = m_coolSimCommDoc
+        m_coolSimCommDoc.InitializeDocument(context)
         m_NoUpdates = True
         With OpenFilename
             '
@@ -130,7 +145,7 @@ Partial Public Class MainWindow
                     Return
                 End If 
 
-                If Not m_coolSimCommDoc.CreateFromLegacy(True, Nothing) Then
+                If Not m_coolSimCommDoc.CreateFromLegacy(True, context) Then
                     MsgBox("Failed to create graphics.", MsgBoxStyle.Critical)
                     Return
                 End If 

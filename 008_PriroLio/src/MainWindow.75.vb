@@ -167,6 +167,7 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).supTempUnit", "out", "unit_assignment", "CRAC Supply Temperature Units", crackObject(i).supTempUnit, "Root,CRAC Object Container," & i.ToString() & ",supTempUnit", "crackObject(i).supTemp")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).thermoStat", "out", "assignment", "CRAC Thermostat Temperature", crackObject(i).thermoStat, "Root,CRAC Object Container," & i.ToString() & ",thermoStat", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).thermoStatUnit", "out", "unit_assignment", "CRAC Thermostat Temperature Units", crackObject(i).thermoStatUnit, "Root,CRAC Object Container," & i.ToString() & ",thermoStatUnit", "crackObject(i).thermoStat")
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve", "out", "object", "CRAC Performance Curve Module", crackObject(i).pCurve, "Root,CRAC Object Container," & i.ToString() & ",pCurve", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.flowRate", "out", "assignment", "CRAC PCurve Flowrate", crackObject(i).pCurve.flowRate, "Root,CRAC Object Container," & i.ToString() & ",pCurve,flowRate", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.flowRateUnit", "out", "unit_assignment", "CRAC PCurve Flowrate Units", crackObject(i).pCurve.flowRateUnit, "Root,CRAC Object Container," & i.ToString() & ",pCurve,flowRateUnit", "crackObject(i).pCurve.flowRate")
@@ -194,6 +195,7 @@ Partial Public Class MainWindow
                 If crackObject(i).pCurve.method = 1 Then ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.stu(dts)", "out", "assignment", "stu(dts)", crackObject(i).pCurve.stu(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,stu," & dts.ToString(), "")
                 If crackObject(i).pCurve.method = 2 Then ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.tdu(dts)", "out", "assignment", "tdu(dts)", crackObject(i).pCurve.tdu(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,tdu," & dts.ToString(), "")
             Next
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).loc", "out", "assignment", "CRAC Location", crackObject(i).loc, "Root,CRAC Object Container," & i.ToString() & ",loc", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).cracLibType", "out", "assignment", "CRAC Library Type", crackObject(i).cracLibType, "Root,CRAC Object Container," & i.ToString() & ",cracLibType", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).cracLib", "out", "assignment", "CRAC Library Name", crackObject(i).cracLib, "Root,CRAC Object Container," & i.ToString() & ",cracLib", "")
@@ -202,6 +204,7 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).Fill", "out", "assignment", "CRAC Fill", crackObject(i).Fill, "Root,CRAC Object Container," & i.ToString() & ",Fill", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).Visible", "out", "assignment", "CRAC Visibility Flag", crackObject(i).Visible, "Root,CRAC Object Container," & i.ToString() & ",Visible", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).flag", "out", "assignment", "CRAC Active Flag", crackObject(i).flag, "Root,CRAC Object Container," & i.ToString() & ",flag", "")
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl", "out", "object", "inl", crackObject(i).inl, "Root,inl", "")
             ' Inlet size and its units are written once per CRAC. The per-opening offsets
             ' follow in the loop below.
@@ -218,6 +221,8 @@ Partial Public Class MainWindow
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl.offz(l)", "out", "assignment", "offz(l)", crackObject(i).inl.offz(l), "Root,CRAC Object Container," & i.ToString() & ",inl,offz," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl.offzu(l)", "out", "assignment", "offzu(l)", crackObject(i).inl.offzu(l), "Root,CRAC Object Container," & i.ToString() & ",inl,offzu," & l.ToString(), "")
             Next
+            ConverterUtils.AtEndOfBlock()
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out", "out", "object", "out", crackObject(i).out, "Root,out", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.num", "out", "assignment", "num", crackObject(i).out.num, "Root,CRAC Object Container," & i.ToString() & ",out,num", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.len", "out", "assignment", "len", crackObject(i).out.len, "Root,CRAC Object Container," & i.ToString() & ",out,len", "")
@@ -232,6 +237,7 @@ Partial Public Class MainWindow
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.offz(l)", "out", "assignment", "offz(l)", crackObject(i).out.offz(l), "Root,CRAC Object Container," & i.ToString() & ",out,offz," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.offzu(l)", "out", "assignment", "offzu(l)", crackObject(i).out.offzu(l), "Root,CRAC Object Container," & i.ToString() & ",out,offzu," & l.ToString(), "")
             Next
+            ConverterUtils.AtEndOfBlock()
             ' These four flags record whether the performance curve, cooling capacity,
             ' temperature drop and supply temperature come from the CRAC library.
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libperform", "out", "assignment", "CRAC Library Performance Curve Flag", crackObject(i).libperform, "Root,CRAC Object Container," & i.ToString() & ",libperform", "")
@@ -249,6 +255,7 @@ Partial Public Class MainWindow
             ' its per-rack values.
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i)", "out", "assignment", "Rack Object Module", rackObject(i), "Root,Rack Object Module," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).name", "out", "assignment", "Rack Name", rackObject(i).name, "Root,Rack Object Module," & i.ToString() & ",name", "")
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable", "out", "object", "Rack Cable Cutouts Module", rackObject(i).cable, "Root,Rack Object Module," & i.ToString() & ",cable", "")
             ' cable.num bounds the cutout loop below. cable, perflow, lofcab and wofcab must
             ' each hold at least num entries.
@@ -260,6 +267,7 @@ Partial Public Class MainWindow
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.lofcab(dtsi)", "out", "assignment", "Rack Cable Cutout Length(dtsi)", rackObject(i).cable.lofcab(dtsi), "Root,Rack Object Module," & i.ToString() & ",cable,Rack Cable Cutout Length," & dtsi.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.wofcab(dtsi)", "out", "assignment", "Rack Cable Cutout Width(dtsi)", rackObject(i).cable.wofcab(dtsi), "Root,Rack Object Module," & i.ToString() & ",cable,Rack Cable Cutout Width," & dtsi.ToString(), "")
             Next
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).xunit", "out", "unit_assignment", "Rack Start X Units", rackObject(i).xunit, "Root,Rack Object Module," & i.ToString() & ",xunit", "rackObject(i).xPos")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).zunit", "out", "unit_assignment", "Rack Start Z Units", rackObject(i).zunit, "Root,Rack Object Module," & i.ToString() & ",zunit", "rackObject(i).zPos")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).lunit", "out", "unit_assignment", "Rack Length Units", rackObject(i).lunit, "Root,Rack Object Module," & i.ToString() & ",lunit", "rackObject(i).length")
@@ -349,6 +357,7 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).loc", "out", "assignment", "Block Location", blockObject(i).loc, "Root,Block Object Module," & i.ToString() & ",loc", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).new_loc", "out", "assignment", "new_loc", blockObject(i).new_loc, "Root,Block Object Module," & i.ToString() & ",new_loc", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).type", "out", "assignment", "Block Type", blockObject(i).type, "Root,Block Object Module," & i.ToString() & ",type", "")
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub", "out", "object", "Rectangular Block Module", blockObject(i).cub, "Root,Block Object Module," & i.ToString() & ",cub", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.lUnit", "out", "unit_assignment", "Rect Block Length Units", blockObject(i).cub.lUnit, "Root,Block Object Module," & i.ToString() & ",cub,lUnit", "blockObject(i).cub.length")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.wUnit", "out", "unit_assignment", "Rect Block Width Units", blockObject(i).cub.wUnit, "Root,Block Object Module," & i.ToString() & ",cub,wUnit", "blockObject(i).cub.width")
@@ -363,6 +372,8 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.Xdist", "out", "assignment", "Rect Block Start X", blockObject(i).cub.Xdist, "Root,Block Object Module," & i.ToString() & ",cub,Xdist", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.Ydist", "out", "assignment", "Rect Block Start Y", blockObject(i).cub.Ydist, "Root,Block Object Module," & i.ToString() & ",cub,Ydist", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.Zdist", "out", "assignment", "Rect Block Start Z", blockObject(i).cub.Zdist, "Root,Block Object Module," & i.ToString() & ",cub,Zdist", "")
+            ConverterUtils.AtEndOfBlock()
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cyl", "out", "object", "Cylindrical Block Module", blockObject(i).cyl, "Root,Block Object Module," & i.ToString() & ",cyl", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cyl.vert", "out", "assignment", "Cylinder Vertical Flag", blockObject(i).cyl.vert, "Root,Block Object Module," & i.ToString() & ",cyl,vert", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cyl.plane", "out", "assignment", "Cylinder Normal Plane", blockObject(i).cyl.plane, "Root,Block Object Module," & i.ToString() & ",cyl,plane", "")
@@ -380,7 +391,10 @@ Partial Public Class MainWindow
             ' zcent and Zcent are the same member, because Visual Basic ignores case in
             ' identifiers.
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cyl.Zcent", "out", "assignment", "Cylinder Z Center Position", blockObject(i).cyl.zcent, "Root,Block Object Module," & i.ToString() & ",cyl,Zcent", "")
+            ConverterUtils.AtEndOfBlock()
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly", "out", "object", "Polygon Block Module", blockObject(i).poly, "Root,Block Object Module," & i.ToString() & ",poly", "")
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.reg", "out", "object", "Regular Polygon Module", blockObject(i).poly.reg, "Root,Block Object Module," & i.ToString() & ",poly,reg", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.reg.hUnit", "out", "unit_assignment", "Reg Polygon Height Units", blockObject(i).poly.reg.hUnit, "Root,Block Object Module," & i.ToString() & ",poly,reg,hUnit", "blockObject(i).poly.reg.height")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.reg.lUnit", "out", "unit_assignment", "Reg Polygon Length Units", blockObject(i).poly.reg.lUnit, "Root,Block Object Module," & i.ToString() & ",poly,reg,lUnit", "blockObject(i).poly.reg.length")
@@ -393,7 +407,9 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.reg.StartY", "out", "assignment", "Reg Polygon Start Y", blockObject(i).poly.reg.StartY, "Root,Block Object Module," & i.ToString() & ",poly,reg,StartY", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.reg.startz", "out", "assignment", "Reg Polygon Start Z", blockObject(i).poly.reg.startz, "Root,Block Object Module," & i.ToString() & ",poly,reg,startz", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.reg.num", "out", "assignment", "Reg Polygon Number of Vertices", blockObject(i).poly.reg.num, "Root,Block Object Module," & i.ToString() & ",poly,reg,num", "")
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.type", "out", "assignment", "Polygon type", blockObject(i).poly.type, "Root,Block Object Module," & i.ToString() & ",poly,type", "")
+            ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.irreg", "out", "object", "Irregular Polygon Block Module", blockObject(i).poly.irreg, "Root,Block Object Module," & i.ToString() & ",poly,irreg", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.irreg.num", "out", "assignment", "Irreg Polygon Number of Vertices", blockObject(i).poly.irreg.num, "Root,Block Object Module," & i.ToString() & ",poly,irreg,num", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.irreg.height", "out", "assignment", "Irreg Polygon Height", blockObject(i).poly.irreg.height, "Root,Block Object Module," & i.ToString() & ",poly,irreg,height", "")
@@ -409,6 +425,8 @@ Partial Public Class MainWindow
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.irreg.vert(t).yunit", "out", "unit_assignment", "Irr Poly Vertex Y Units", blockObject(i).poly.irreg.vert(t).yunit, "Root,Block Object Module," & i.ToString() & ",poly,irreg,Irreg Polygon Vertices," & t.ToString() & ",yunit", "blockObject(i).poly.irreg.vert(t).y")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).poly.irreg.vert(t).zunit", "out", "unit_assignment", "Irr Poly Vertex Z Units", blockObject(i).poly.irreg.vert(t).zunit, "Root,Block Object Module," & i.ToString() & ",poly,irreg,Irreg Polygon Vertices," & t.ToString() & ",zunit", "blockObject(i).poly.irreg.vert(t).z")
             Next
+            ConverterUtils.AtEndOfBlock()
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).heat", "out", "assignment", "Block (PDU) Heat Load", blockObject(i).heat, "Root,Block Object Module," & i.ToString() & ",heat", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).heatUnit", "out", "unit_assignment", "Block (PDU) Heat Load Units", blockObject(i).heatUnit, "Root,Block Object Module," & i.ToString() & ",heatUnit", "blockObject(i).heat")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).flow", "out", "assignment", "Block (PDU) Flowrate", blockObject(i).flow, "Root,Block Object Module," & i.ToString() & ",flow", "")
@@ -420,12 +438,13 @@ Partial Public Class MainWindow
             ConverterUtils.AtEndOfBlock()
         Next
         ConverterUtils.AtEndOfBlock()
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i)", "out", "assignment", "Baffle Object Module", arlBaffleObject(i), "Root,Baffle Object Module," & i.ToString(), "")
+        ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Baffle Container")
         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject", "out", "object", "arlBaffleObject", arlBaffleObject, DirectCast(CObj(CType(m_coolSimCommDoc, CommBase).GetChildByName("arlBaffleObject")), String), "")
         ' This loop is bounded by the list's own Count, unlike the other object loops, which
         ' use a stored count. The baffle_count written near the top is a separate value, and
         ' nothing in this method ties the two together.
         For i = 0 To arlBaffleObject.Count - 1
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i)", "out", "assignment", "Baffle Object Module", arlBaffleObject(i), "Root,Baffle Object Module," & i.ToString(), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).name", "out", "assignment", "Baffle Name", arlBaffleObject(i).name, "Root,Baffle Object Module," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).loc", "out", "assignment", "Baffle Location", arlBaffleObject(i).loc, "Root,Baffle Object Module," & i.ToString() & ",loc", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).plane", "out", "assignment", "Baffle Plane", arlBaffleObject(i).plane, "Root,Baffle Object Module," & i.ToString() & ",plane", "")
@@ -449,6 +468,7 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Visible", "out", "assignment", "Baffle Visibility Flag", arlBaffleObject(i).Visible, "Root,Baffle Object Module," & i.ToString() & ",Visible", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).flag", "out", "assignment", "Baffle Existence Flag", arlBaffleObject(i).flag, "Root,Baffle Object Module," & i.ToString() & ",flag", "")
         Next
+        ConverterUtils.AtEndOfBlock()
         ' cable_count bounds this loop, so cableObject must hold at least cable_count entries.
         ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Cable Container")
         For i = 0 To cable_count - 1
@@ -507,6 +527,7 @@ Partial Public Class MainWindow
             ' XDO, and every other value, including negative ones, writes the diffuser block
             ' Diff. Only one of the three is ever written for a given row.
             If SupCoolobject(i).make = 0 Then
+                ConverterUtils.AtStartOfObject()
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV", "out", "object", "XDV Module", SupCoolobject(i).XDV, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV", "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV.sx", "out", "assignment", "XDV Start X", SupCoolobject(i).XDV.sx, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV,sx", "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV.sy", "out", "assignment", "XDV Start Y", SupCoolobject(i).XDV.sy, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV,sy", "")
@@ -515,8 +536,10 @@ Partial Public Class MainWindow
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV.syunit", "out", "unit_assignment", "XDV Start Y Units", SupCoolobject(i).XDV.syunit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV,syunit", "SupCoolobject(i).XDV.sy")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV.szunit", "out", "unit_assignment", "XDV Start Z Units", SupCoolobject(i).XDV.szunit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV,szunit", "SupCoolobject(i).XDV.sz")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV.stacked", "out", "assignment", "XDV Stacked Flag", SupCoolobject(i).XDV.stacked, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV,stacked", "")
+                ConverterUtils.AtEndOfBlock()
             Else
                 If SupCoolobject(i).make = 1 Then
+                    ConverterUtils.AtStartOfObject()
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO", "out", "object", "XDO Module", SupCoolobject(i).XDO, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO", "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO.sx", "out", "assignment", "XDO Start X", SupCoolobject(i).XDO.sx, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO,sx", "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO.sz", "out", "assignment", "XDO Start Z", SupCoolobject(i).XDO.sz, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO,sz", "")
@@ -525,7 +548,9 @@ Partial Public Class MainWindow
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO.szunit", "out", "unit_assignment", "XDO Start Z Units", SupCoolobject(i).XDO.szunit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO,szunit", "SupCoolobject(i).XDO.sz")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO.syunit", "out", "unit_assignment", "XDO Start Y Units", SupCoolobject(i).XDO.syunit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO,syunit", "SupCoolobject(i).XDO.sy")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO.freq", "out", "assignment", "XDO Frequency", SupCoolobject(i).XDO.freq, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO,freq", "")
+                    ConverterUtils.AtEndOfBlock()
                 Else
+                    ConverterUtils.AtStartOfObject()
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).Diff", "out", "object", "SupCool Diffuser Module", SupCoolobject(i).Diff, "Root,Supplemental Cooling Object Module," & i.ToString() & ",Diff", "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).Diff.sx", "out", "assignment", "SupCool Diffuser Start X", SupCoolobject(i).Diff.sx, "Root,Supplemental Cooling Object Module," & i.ToString() & ",Diff,sx", "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).Diff.sz", "out", "assignment", "SupCool Diffuser Start Z", SupCoolobject(i).Diff.sz, "Root,Supplemental Cooling Object Module," & i.ToString() & ",Diff,sz", "")
@@ -539,6 +564,7 @@ Partial Public Class MainWindow
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).Diff.lenunit", "out", "unit_assignment", "SupCool Diffuser Length Units", SupCoolobject(i).Diff.lenunit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",Diff,lenunit", "SupCoolobject(i).Diff.len")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).Diff.widunit", "out", "unit_assignment", "SupCool Diffuser Width Units", SupCoolobject(i).Diff.widunit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",Diff,widunit", "SupCoolobject(i).Diff.wid")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).Diff.hghunit", "out", "unit_assignment", "SupCool Diffuser Height Units", SupCoolobject(i).Diff.hghunit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",Diff,hghunit", "SupCoolobject(i).Diff.hgh")
+                    ConverterUtils.AtEndOfBlock()
                 End If
             End If
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).color", "out", "assignment", "SupCool Color", SupCoolobject(i).color, "Root,Supplemental Cooling Object Module," & i.ToString() & ",color", "")
@@ -568,6 +594,7 @@ Partial Public Class MainWindow
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).tempDropUnit(j)", "out", "assignment", "SupCool Temperature Drop Units", SupCoolobject(i).tempDropUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Temperature Drop Units," & j.ToString(), "")
                 End If
                 If SupCoolobject(i).coolSpec = 2 Then
+                    ConverterUtils.AtStartOfObject()
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve", "out", "object", "SupCool Performance Curve Module", SupCoolobject(i).pcurve, "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve", "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.flowRate", "out", "assignment", "SupCool Perfomance Curve Flowrate", SupCoolobject(i).pcurve.flowRate, "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,flowRate", "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.flowRateUnit", "out", "unit_assignment", "SupCool Perfomance Curve Flowrate Units", SupCoolobject(i).pcurve.flowRateUnit, "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,flowRateUnit", "SupCoolobject(i).pcurve.flowRate")
@@ -591,6 +618,7 @@ Partial Public Class MainWindow
                         If SupCoolobject(i).pcurve.method = 1 Then ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.stu(dts)", "out", "assignment", "stu(dts)", SupCoolobject(i).pcurve.stu(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,stu," & dts.ToString(), "")
                         If SupCoolobject(i).pcurve.method = 2 Then ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.tdu(dts)", "out", "assignment", "tdu(dts)", SupCoolobject(i).pcurve.tdu(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,tdu," & dts.ToString(), "")
                     Next
+                    ConverterUtils.AtEndOfBlock()
                 End If
                 If SupCoolobject(i).coolSpec = 3 Then
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).supTemp(j)", "out", "assignment", "Supcool Supply Temperature", SupCoolobject(i).supTemp(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",Supcool Supply Temperature," & j.ToString(), "")

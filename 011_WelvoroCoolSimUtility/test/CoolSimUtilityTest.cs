@@ -1,7 +1,9 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.IO.Compression;
 using System.Linq;
+using System.Xml.Linq;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 
 namespace Welvoro.CoolSimUtility.Test
@@ -71,7 +73,7 @@ namespace Welvoro.CoolSimUtility.Test
                 "CoolSim Data File,2.03", 72, 0, 2, 0,
                 // room, crac, rack, block, tile, baffle, cable, grille counts; sup. cooling; grid; scale; origin; simulation
                 1, 1, 1, 0, 0, 0, 0, 0, "False", 0, 0, 1, 0, 0, "", "",
-                "ROOM", "Room_A", 30, 20, 10, 1.5, "True", "False", 0, 0, 0, 0, 0, 0, -1, "False", "True", 0,
+                "ROOM", "Room_A", 30, 20, 10, 1.5, "True", "False", 0, 0, "feet", "feet", "feet", "feet", -1, "False", "True", 0,
                 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 2, "True", 0, 0,
                 "CRAC", "CRAC_A", "False", 0, 0, 0, 0, 0, 2, 3, 6, 3, 6.5, 1, "True", "False", "-y", 0,
                 12000, 0, 0, 100, 0, 10, 2, 55, 0, 72, 0,
@@ -88,8 +90,15 @@ namespace Welvoro.CoolSimUtility.Test
             return dtc;
         }
 
+        /// <summary>
+        /// The named child of a comm in the package's XML.
+        /// </summary>
+        private static XElement child(XElement comm, string name)
+        {
+            return comm.Element("Comms").Elements("Comm").First(c => (string)c.Element("Name") == name);
+        }
+
         [TestMethod]
-        [Ignore("The .dtc is read, but save2file's values land flat in the CoolSimDoc (no AtStartOf*/AtEndOfBlock calls), and the run then blocks; see the 011 report.")]
         public void ImportTurnsLegacyModelIntoPackage()
         {
             string dtc = writeModel();
@@ -98,10 +107,18 @@ namespace Welvoro.CoolSimUtility.Test
             run("-nogui", "-nosplash", "-import", dtc, csp);
 
             Assert.IsTrue(File.Exists(csp), "no package written");
-            string package = File.ReadAllText(csp);
-            StringAssert.Contains(package, "Room_A");
-            StringAssert.Contains(package, "CRAC_A");
-            StringAssert.Contains(package, "RackRow_A");
+            XElement doc;
+            using (ZipArchive zip = ZipFile.OpenRead(csp))
+            using (Stream package = zip.GetEntry("Package.xml").Open())
+                doc = XDocument.Load(package).Descendants("Comm").First(c => (string)c.Element("Type") == "CoolSimDoc");
+            // The room, its CRAC and its rack row stand where CoolSim reads them, their sizes in metres.
+            XElement room = doc.Element("Comms").Elements("Comm").First(c => (string)c.Element("Type") == "Room");
+            Assert.AreEqual("Room_A", (string)room.Element("Name"));
+            Assert.AreEqual(9.144, (double)child(child(room, "Legacy"), "Room Length").Element("Value"), 1e-6);
+            XElement crac = child(child(doc, "Crac Container"), "CRAC_A");
+            Assert.AreEqual(1.8288, (double)child(child(crac, "Legacy"), "CRAC Length").Element("Value"), 1e-6);
+            XElement rack = child(doc, "Rack Container").Element("Comms").Elements("Comm").Single();
+            Assert.AreEqual("RackRow_A", (string)child(child(rack, "Legacy"), "Rack Name").Element("Value"));
         }
 
         [TestMethod]

@@ -644,10 +644,6 @@ namespace Welvoro.Comm.Gui.WinProxy
 					// selection events that would otherwise clear it.
 					var initialSelectedId = tableSpec.SelectedId;
 
-					// Mono's grid keeps the selection of rows it drops and fails on it when it
-					// rebinds; the selection is cleared while the rows are still in the grid.
-					grid.ClearSelection();
-
 					// Reset utilities
 					m_nameIndex.Clear();
 					m_table.Clear();

@@ -48,6 +48,7 @@ namespace Welvoro.CoolSim.Extensions
             // Captured on the constructing thread so worker-thread results can be marshalled back
             // to it; the manager must be built on the UI thread.
             m_dispatcher = Dispatcher.CurrentDispatcher;
+            m_uiContext = SynchronizationContext.Current;
             m_timer = new System.Timers.Timer();
             // Default retry interval; retryIn overwrites it before each start.
             m_timer.Interval = 60000;
@@ -249,11 +250,11 @@ namespace Welvoro.CoolSim.Extensions
             {
                 RSFStatus status = manager.collectRSFData();
                 // The job name passed is always empty here.
-                manager.ThreadDispatcher.BeginInvoke(new CheckJobUploadHandler(manager.HandleJobUpload), new object[] { status, string.Empty });
+                manager.post(new CheckJobUploadHandler(manager.HandleJobUpload), new object[] { status, string.Empty });
             }
             catch (CoolSimRSF.RSFLoginException e)
             {
-                manager.ThreadDispatcher.BeginInvoke(new RSFCommandBase.RSFExceptionHandler(manager.HandleRSFException), new object[] { e });
+                manager.post(new RSFCommandBase.RSFExceptionHandler(manager.HandleRSFException), new object[] { e });
             }
         }
         protected delegate void CheckJobUploadHandler(RSFStatus status, string JobName);
@@ -622,6 +623,20 @@ namespace Welvoro.CoolSim.Extensions
             slotsStatusInternal();
         }
         protected Dispatcher m_dispatcher;
+        private SynchronizationContext m_uiContext;
+
+        /// <summary>
+        /// Hands a worker-thread result to the UI thread. Mono's Dispatcher lacks
+        /// BeginInvoke(Delegate, object[]) and its Windows Forms loop never runs the Dispatcher's
+        /// queue, so the UI thread's synchronization context carries it when there is one.
+        /// </summary>
+        private void post(Delegate handler, object[] args)
+        {
+            if (m_uiContext != null)
+                m_uiContext.Post(delegate { handler.DynamicInvoke(args); }, null);
+            else
+                ThreadDispatcher.BeginInvoke(handler, args);
+        }
         public virtual Dispatcher ThreadDispatcher
         {
             get

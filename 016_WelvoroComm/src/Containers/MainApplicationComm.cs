@@ -777,7 +777,10 @@ namespace Welvoro.Comm.Containers
             }
 
             this.CloseStreams(context);
-            
+
+            // Library connections kept for reuse are closed, so no embedded database engine thread
+            // keeps the process from ending.
+            FirebirdSql.Data.FirebirdClient.FbConnection.ClearAllPools();
         }
 
         /// <summary>

@@ -90,7 +90,12 @@ namespace Welvoro.Comm.Utils
         public void DropDatabase(string connectiocnString)
         {
             if (HasDatabase(connectiocnString))
+            {
+                // Pooled connections (HasDatabase's own included) stay attached; the file must
+                // have none to be dropped.
+                FbConnection.ClearAllPools();
                 FbConnection.DropDatabase(getBuilder(connectiocnString).ToString());
+            }
         }
 
         public void CreateDatabase(string connectionString, bool overwrite)
@@ -101,6 +106,9 @@ namespace Welvoro.Comm.Utils
                 Directory.CreateDirectory(dir);
             if (!overwrite && HasDatabase(connectionString))
                 return;
+            // A file being overwritten must have no pooled connection still attached to it.
+            if (overwrite)
+                FbConnection.ClearAllPools();
             FbConnection.CreateDatabase(builder.ToString(), 4096, true, overwrite);
         }
 

@@ -640,7 +640,7 @@ namespace Welvoro.CoolSim
             tasks.Name = "Tasks";
             LinkRootViewSpec linker = new LinkRootViewSpec();
             tasks.Root.Add("TasksLink", linker);
-            linker.Add(new CoolSimCurrentTasksViewSpec()
+            linker.Add(new PelneRenCurrentTasksViewSpec()
             {
                 Name = "TasksGroup",
                 Label = "Tasks",
