@@ -215,12 +215,16 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl.wunit", "out", "unit_assignment", "wunit", crackObject(i).inl.wunit, "Root,CRAC Object Container," & i.ToString() & ",inl,wunit", "crackObject(i).inl.wid")
             ' inl.num bounds the inlet offset loop. offx, offxu, offz and offzu must each hold
             ' at least num entries.
+            ConverterUtils.InsertContainer("Returns")
             For l = 0 To crackObject(i).inl.num - 1
+                ConverterUtils.AtStartOfArray(l, crackObject(i).inl.num, l.ToString())
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl.offx(l)", "out", "assignment", "offx(l)", crackObject(i).inl.offx(l), "Root,CRAC Object Container," & i.ToString() & ",inl,offx," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl.offxu(l)", "out", "assignment", "offxu(l)", crackObject(i).inl.offxu(l), "Root,CRAC Object Container," & i.ToString() & ",inl,offxu," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl.offz(l)", "out", "assignment", "offz(l)", crackObject(i).inl.offz(l), "Root,CRAC Object Container," & i.ToString() & ",inl,offz," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).inl.offzu(l)", "out", "assignment", "offzu(l)", crackObject(i).inl.offzu(l), "Root,CRAC Object Container," & i.ToString() & ",inl,offzu," & l.ToString(), "")
+                ConverterUtils.AtEndOfBlock()
             Next
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.AtEndOfBlock()
             ConverterUtils.AtStartOfObject()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out", "out", "object", "out", crackObject(i).out, "Root,out", "")
@@ -231,12 +235,16 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.wunit", "out", "unit_assignment", "wunit", crackObject(i).out.wunit, "Root,CRAC Object Container," & i.ToString() & ",out,wunit", "crackObject(i).out.wid")
             ' The outlet list follows the same layout as the inlet list above. out.num bounds
             ' it, and the four offset arrays must each hold at least num entries.
+            ConverterUtils.InsertContainer("Supplies")
             For l = 0 To crackObject(i).out.num - 1
+                ConverterUtils.AtStartOfArray(l, crackObject(i).out.num, l.ToString())
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.offx(l)", "out", "assignment", "offx(l)", crackObject(i).out.offx(l), "Root,CRAC Object Container," & i.ToString() & ",out,offx," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.offxu(l)", "out", "assignment", "offxu(l)", crackObject(i).out.offxu(l), "Root,CRAC Object Container," & i.ToString() & ",out,offxu," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.offz(l)", "out", "assignment", "offz(l)", crackObject(i).out.offz(l), "Root,CRAC Object Container," & i.ToString() & ",out,offz," & l.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).out.offzu(l)", "out", "assignment", "offzu(l)", crackObject(i).out.offzu(l), "Root,CRAC Object Container," & i.ToString() & ",out,offzu," & l.ToString(), "")
+                ConverterUtils.AtEndOfBlock()
             Next
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.AtEndOfBlock()
             ' These four flags record whether the performance curve, cooling capacity,
             ' temperature drop and supply temperature come from the CRAC library.
