@@ -339,7 +339,7 @@ namespace Welvoro.CoolSim.Actions
 
             // Editors live under Dialogs[0]["EditorDialogs"] of the current application; the cast
             // chain throws if that layout is missing.
-            IViewSpec ownerEditorsDialogs = (IViewSpec)((IGuiSpecSystem)((IViewSpec)args.Context.CurrentApplication["Dialogs"])[0])["EditorDialogs"];
+            IViewSpec ownerEditorsDialogs = (IViewSpec)((IViewSpec)((IGuiSpecSystem)args.Context.CurrentApplication["Dialogs"])[0])["EditorDialogs"];
             List<IEditorViewSpec> editorsDialogs = ownerEditorsDialogs.GetCommChildren<IEditorViewSpec>(true);
 
             IEditorViewSpec editor = null;
