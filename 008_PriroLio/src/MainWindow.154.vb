@@ -77,7 +77,7 @@ Partial Public Class MainWindow
                 ' its GUID slot and every later file keeps the same position.
                 Pos += 1
 
-                Dim name As String = Filex.Substring(Filex.LastIndexOf("\") + 1)
+                Dim name As String = IO.Path.GetFileName(Filex)
                 ' Replace is case-sensitive, so a file listed as "X.DEF" keeps its extension in
                 ' the name.
                 name = name.Replace(".def", "")
