@@ -9,6 +9,7 @@ using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.CoolSim.Forms.Models;
 using Welvoro.Comm.Commands;
 using D = Welvoro.Comm.Gui.UtilityControls.DaylightTheme;
+using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
 
 namespace Welvoro.CoolSim.Forms.Views
 {

@@ -10,6 +10,7 @@ using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.CoolSim.Extensions;
 using Welvoro.CoolSim.Forms.Controllers;
+using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
 
 namespace Welvoro.CoolSim.Forms.Views
 {

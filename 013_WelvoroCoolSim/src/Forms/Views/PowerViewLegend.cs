@@ -4,6 +4,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.CoolSim.Forms.Models;
+using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
 
 namespace Welvoro.CoolSim.Forms.Views {
     using Graphics = System.Drawing.Graphics;

@@ -9,6 +9,7 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Gui.UtilityControls;
 using Welvoro.CoolSim.Forms.Models;
+using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
 
 namespace Welvoro.CoolSim.Forms.Views
 {

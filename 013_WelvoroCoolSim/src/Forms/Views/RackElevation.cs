@@ -6,6 +6,7 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Linq;
 using System.Windows.Forms;
+using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
 
 namespace Welvoro.CoolSim.Forms.Views
 {

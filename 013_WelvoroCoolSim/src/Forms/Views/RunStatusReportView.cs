@@ -7,6 +7,7 @@ using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.UtilityControls;
 using static Welvoro.CoolSim.Extensions.RunStatusReportManager;
 using Welvoro.CoolSim.Forms.Controllers;
+using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
 
 namespace Welvoro.CoolSim.Forms.Views
 {

@@ -1,6 +1,7 @@
 namespace Welvoro.CoolSim.Forms.Views
 {
     using System;
+    using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
     using Welvoro.Comm.Gui.UtilityControls;
     using System.Collections.Generic;
     using System.Diagnostics;
