@@ -57,6 +57,21 @@ namespace Welvoro.CoolSim.Scripts
             refreshSlices(guiSetupAid, frontCopy, "Pressure", "NumberOfPressureContour", "tempNumberOfPressureContour", "P", context);
             refreshSlices(guiSetupAid, frontCopy, "Velocity", "NumberOfAirVelocityContour", "tempNumberOfAirVelocityContour", "V", context);
 
+            // The scales and pathlines are edited in temp, which Apply writes back to the copy, so
+            // they start from the copy's own values.
+            EditorAid.Temp(guiSetupAid, "TemperatureAutoScale", context).Value = frontCopy.TemperatureAutoScale.Value;
+            EditorAid.Temp(guiSetupAid, "MinTemperature", context).Value = frontCopy.MinTemperature.Value;
+            EditorAid.Temp(guiSetupAid, "MaxTemperature", context).Value = frontCopy.MaxTemperature.Value;
+            EditorAid.Temp(guiSetupAid, "PressureAutoScale", context).Value = frontCopy.PressureAutoScale.Value;
+            EditorAid.Temp(guiSetupAid, "MinPressure", context).Value = frontCopy.MinPressure.Value;
+            EditorAid.Temp(guiSetupAid, "MaxPressure", context).Value = frontCopy.MaxPressure.Value;
+            EditorAid.Temp(guiSetupAid, "ReferencePressure", context).Value = frontCopy.ReferencePressure.Value;
+            EditorAid.Temp(guiSetupAid, "Pathlines", context).Value = frontCopy.Pathlines.Value;
+            EditorAid.Temp(guiSetupAid, "AirVelocityAutoScale", context).Value = frontCopy.AirVelocityAutoScale.Value;
+            EditorAid.Temp(guiSetupAid, "MinVelocity", context).Value = frontCopy.MinVelocity.Value;
+            EditorAid.Temp(guiSetupAid, "MaxVelocity", context).Value = frontCopy.MaxVelocity.Value;
+            EditorAid.RefreshGroups(guiSetupAid, context, "General", "Contour Plots and Pathlines");
+
             bool advanced = Py.Truth(frontCopy.UseAdvancePostProcessing.Value);
             EditorAid.Enable(guiSetupAid, "MinTemperature", !Py.Truth(frontCopy.TemperatureAutoScale.Value), context);
             EditorAid.Enable(guiSetupAid, "MaxTemperature", !Py.Truth(frontCopy.TemperatureAutoScale.Value), context);

@@ -38,15 +38,14 @@ public partial class BlockEditorApply : CompiledScriptEntry
             for (int i = 0; i < 3; i++)
             {
                 double start = EditorAid.Temp(aid, "Start Point " + axes[i], context).Value;
-                double end = EditorAid.Temp(aid, "End Point " + axes[i], context).Value;
-                // Only the centre moves when the size is kept; a reversed pair of points still
-                // gives a positive size.
-                double size = translationOnly ? (double)block.Size[i].Value : Math.Abs(end - start);
+                // The end point fields hold the dimensions; only the centre moves when the size
+                // is kept.
+                double size = translationOnly ? (double)block.Size[i].Value : (double)EditorAid.Temp(aid, "End Point " + axes[i], context).Value;
                 if (size <= 0)
                     size = block.Size[i].Value;
                 if (!translationOnly)
                     EditorAid.Data(aid, "Size." + axes[i], context).Value = size;
-                EditorAid.Data(aid, "Transform.Translation." + axes[i], context).Value = (translationOnly ? start : Math.Min(start, end)) + 0.5 * size;
+                EditorAid.Data(aid, "Transform.Translation." + axes[i], context).Value = start + 0.5 * size;
             }
 
             bool partial = translationOnly || Py.Truth(EditorAid.Temp(aid, "DoTranslationAndSizeApplyOnly", context).Value);

@@ -42,7 +42,8 @@ namespace Welvoro.CoolSim.Scripts
 				double size = block.Size[i].Value;
 				double start = block.Transform.Translation[i].Value - 0.5 * size;
 				EditorAid.Temp(aid, "Start Point " + axes[i], context).Value = start;
-				EditorAid.Temp(aid, "End Point " + axes[i], context).Value = start + size;
+				// The end point fields are labelled as the block's dimensions and hold its size.
+				EditorAid.Temp(aid, "End Point " + axes[i], context).Value = size;
 			}
 
 			if (cylinder)

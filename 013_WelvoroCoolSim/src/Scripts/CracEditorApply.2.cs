@@ -31,21 +31,7 @@ namespace Welvoro.CoolSim.Scripts
 
 			EditorSnap.Apply(guiAid, crac, context);
 
-			string[] axes = { "X", "Y", "Z" };
-			foreach (string axis in axes)
-			{
-				dynamic start = EditorAid.Temp(guiAid, "Start Point " + axis, context);
-				dynamic end = EditorAid.Temp(guiAid, "End Point " + axis, context);
-				dynamic size = EditorAid.Data(guiAid, "Size." + axis, context);
-				dynamic translation = EditorAid.Data(guiAid, "Transform.Translation." + axis, context);
-				// A reversed pair of points still gives a positive size around the same centre.
-				double length = Math.Abs(end.Value - start.Value);
-				if (length > 0)
-				{
-					size.Value = length;
-					translation.Value = 0.5 * (start.Value + end.Value);
-				}
-			}
+			EditorAid.PlaceFromStartAndSize(guiAid, context);
 
 			// Openings: a changed count rebuilds them with default positions, otherwise each keeps
 			// the offsets and sizes typed in.

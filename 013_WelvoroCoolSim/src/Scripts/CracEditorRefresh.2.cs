@@ -39,7 +39,8 @@ namespace Welvoro.CoolSim.Scripts
 				double size = crac.Size[i].Value;
 				double start = crac.Transform.Translation[i].Value - 0.5 * size;
 				EditorAid.Temp(guiAid, "Start Point " + axes[i], context).Value = start;
-				EditorAid.Temp(guiAid, "End Point " + axes[i], context).Value = start + size;
+				// The end point fields are labelled as the unit's dimensions and hold its size.
+				EditorAid.Temp(guiAid, "End Point " + axes[i], context).Value = size;
 			}
 
 			// Openings are shown as offset and size along the two axes of their face.

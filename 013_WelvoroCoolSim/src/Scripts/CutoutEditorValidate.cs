@@ -61,6 +61,22 @@ internal static class EditorAid
 		if(spec != null) spec.Enabled = enabled;
 	}
 	/// <summary>
+	/// Places the object from its "Start Point" fields and sizes it from its "End Point" fields,
+	/// which hold its dimensions; a dimension of zero keeps the object's own size.
+	/// </summary>
+	public static void PlaceFromStartAndSize(this IGuiSetupAid aid, ICommContext context)
+	{
+		foreach(String axis in new[] { "X", "Y", "Z" })
+		{
+			double size = Temp(aid, "End Point " + axis, context).Value;
+			if(size > 0)
+				Data(aid, "Size." + axis, context).Value = size;
+			else
+				size = Data(aid, "Size." + axis, context).Value;
+			Data(aid, "Transform.Translation." + axis, context).Value = Temp(aid, "Start Point " + axis, context).Value + 0.5 * size;
+		}
+	}
+	/// <summary>
 	/// Shows the current values in each named tab the editor has.
 	/// </summary>
 	public static void RefreshGroups(this IGuiSetupAid aid, ICommContext context, params String[] names)

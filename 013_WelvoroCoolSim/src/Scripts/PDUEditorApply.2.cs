@@ -30,16 +30,7 @@ namespace Welvoro.CoolSim.Scripts
 
       EditorSnap.Apply(guiAid, pdu, context);
 
-      foreach (string axis in new[] { "X", "Y", "Z" })
-      {
-        double size = EditorAid.Temp(guiAid, "End Point " + axis, context).Value;
-        double start = EditorAid.Temp(guiAid, "Start Point " + axis, context).Value;
-        if (size > 0)
-          EditorAid.Data(guiAid, "Size." + axis, context).Value = size;
-        else
-          size = EditorAid.Data(guiAid, "Size." + axis, context).Value;
-        EditorAid.Data(guiAid, "Transform.Translation." + axis, context).Value = start + 0.5 * size;
-      }
+      EditorAid.PlaceFromStartAndSize(guiAid, context);
 
       pdu.FlowRate.Value = EditorAid.Data(guiAid, "Flow Rate", context).Value;
       pdu.DeltaT.Value = EditorAid.Data(guiAid, "DeltaT", context).Value;

@@ -44,18 +44,7 @@ namespace Welvoro.CoolSim.Scripts
 
             EditorSnap.Apply(ga, cooler, context);
 
-            string[] axes = { "X", "Y", "Z" };
-            foreach (string axis in axes)
-            {
-                double start = EditorAid.Temp(ga, "Start Point " + axis, context).Value;
-                double end = EditorAid.Temp(ga, "End Point " + axis, context).Value;
-                double length = Math.Abs(end - start);
-                if (length > 0)
-                {
-                    EditorAid.Data(ga, "Size." + axis, context).Value = length;
-                    EditorAid.Data(ga, "Transform.Translation." + axis, context).Value = 0.5 * (start + end);
-                }
-            }
+            EditorAid.PlaceFromStartAndSize(ga, context);
 
             // A new cooler is a copy of the last one; the repair lays the row out again.
             int count = (int)EditorAid.Temp(ga, "NumberOfSupCools", context).Value;
@@ -94,11 +83,17 @@ namespace Welvoro.CoolSim.Scripts
             if (int.TryParse(Py.Str(EditorAid.Temp(ga, "RatedFrequency", context).Value), out frequency))
                 cooler.Frequency.Value = frequency;
             cooler.NumFans.Value = (int)EditorAid.Temp(ga, "NumberOfFans", context).Value;
-            cooler.ThermostatTemperature.Value = EditorAid.Temp(ga, "ThermostatSetting", context).Value;
             cooler.TempDrop.Value = EditorAid.Temp(ga, "Temperature Drop", context).Value;
             cooler.SupplyTemp.Value = EditorAid.Temp(ga, "Supply Temperature", context).Value;
             cooler.CoolingCapacity.Value = EditorAid.Temp(ga, "Cooling Capacity", context).Value;
-            cooler.FlowRate.Value = EditorAid.Temp(ga, "PerformanceFlow", context).Value;
+            // The Performance page's thermostat and flow fields show "Thermostat Temperature" and
+            // "Flow Rate" again, so they are written back only when they were the ones edited.
+            dynamic changed = context.GetObject("ViewThatChanged");
+            string changedName = changed != null ? changed.Name : "";
+            if (changedName == "ThermostatSetting")
+                cooler.ThermostatTemperature.Value = EditorAid.Temp(ga, "ThermostatSetting", context).Value;
+            if (changedName == "PerformanceFlow")
+                cooler.FlowRate.Value = EditorAid.Temp(ga, "PerformanceFlow", context).Value;
             int method = Array.IndexOf(SupplementalCoolerEditorRefresh.CoolingMethods, Py.Str(EditorAid.Temp(ga, "Cooling Method Choice", context).Value));
             if (method >= 0)
                 cooler.SpecificationMethod.Value = method;

@@ -47,7 +47,8 @@ namespace Welvoro.CoolSim.Scripts
                 double size = cooler.Size[i].Value;
                 double start = cooler.Transform.Translation[i].Value - 0.5 * size;
                 EditorAid.Temp(ga, "Start Point " + axes[i], context).Value = start;
-                EditorAid.Temp(ga, "End Point " + axes[i], context).Value = start + size;
+                // The end point fields are labelled as the cooler's dimensions and hold its size.
+                EditorAid.Temp(ga, "End Point " + axes[i], context).Value = size;
             }
             EditorAid.Temp(ga, "NumberOfSupCools", context).Value = cooler.Coolers.Count;
 
@@ -90,7 +91,6 @@ namespace Welvoro.CoolSim.Scripts
                     EditorAid.Temp(ga, "PerformanceData_" + Py.Str(i), context).Value = item.Data1.Value;
             }
 
-            EditorSnap.Refresh(ga, cooler, context);
             EditorAid.RefreshGroups(ga, context, "General", "Geometry", "Thermal Properties", "Performance", "Advanced");
         }
     }

@@ -1,0 +1,154 @@
+using System.Globalization;
+using System.Linq;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.Comm.Graphics.Interfaces;
+using Welvoro.Comm.Singletons;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.DataComms;
+using Welvoro.CoolSim.Extensions;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// The object editors as the program opens them (CoolSimGraphicsComm.OpenEditor for an object
+    /// of the room, the Commands pane's action for the project settings): each shows the
+    /// object's values through its refresh script and writes a typed value back through its
+    /// validate and apply scripts.
+    /// </summary>
+    [TestClass]
+    public class EditorsTest
+    {
+        EditorViewSpec m_editor;
+
+        [TestCleanup]
+        public void CloseEditor()
+        {
+            m_editor?.CloseOut(Context);
+        }
+
+        static IViewSpec Editors
+        {
+            get { return (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"]; }
+        }
+
+        void Open(CoolSimDoc doc, IGeometryComm obj)
+        {
+            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, obj, Context);
+            m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == obj);
+        }
+
+        /// <summary>Runs the Commands pane's action that opens an editor on a project setting.</summary>
+        void Open<TAction>(object edited) where TAction : class
+        {
+            var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
+            var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<TAction>().Single();
+            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
+            m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == edited);
+        }
+
+        IViewSpec Field(string name)
+        {
+            return m_editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == name && v.ControlProxy is IValue);
+        }
+
+        string Shown(string name)
+        {
+            return ((IValue)Field(name).ControlProxy).StringValue;
+        }
+
+        /// <summary>A length field's value, in metres.</summary>
+        double ShownLength(string name)
+        {
+            string units = ((dynamic)m_editor.GetGuiAid().GetFromTemp(name, Context)).PreferredUnits;
+            return UnitsManager.Instance.ConvertDouble(double.Parse(Shown(name), CultureInfo.InvariantCulture), "Length", units, "m");
+        }
+
+        /// <summary>A value typed into a field, in its own units: the field reports the change.</summary>
+        void Type(string name, string value)
+        {
+            IViewSpec field = Field(name);
+            ((IValue)field.ControlProxy).StringValue = value;
+            ((dynamic)field).FireValueChanged(true);
+        }
+
+        void TypeLength(string name, double metres)
+        {
+            string units = ((dynamic)m_editor.GetGuiAid().GetFromTemp(name, Context)).PreferredUnits;
+            Type(name, UnitsManager.Instance.ConvertDouble(metres, "Length", "m", units).ToString(CultureInfo.InvariantCulture));
+        }
+
+        /// <summary>The block's "Dimension" fields show its size, and a typed size is its new size.</summary>
+        [TestMethod]
+        public void BlockEditorShowsAndSetsTheBlocksDimensions()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var block = Add<RectangularBlock>(doc, Id("Welvoro.CoolSim.Comms.RectangularBlock", "BlockType", "InRoom"), 4, 4);
+            Open(doc, block);
+            double start = block.Transform.Translation.X.Value - 0.5 * block.Size.X.Value;
+            Assert.AreEqual(start, ShownLength("Start Point X"), 1e-4);
+            Assert.AreEqual(block.Size.X.Value, ShownLength("End Point X"), 1e-4);
+
+            TypeLength("End Point X", 1.0);
+            Assert.AreEqual(1.0, block.Size.X.Value, 1e-6);
+            Assert.AreEqual(start + 0.5, block.Transform.Translation.X.Value, 1e-6);
+        }
+
+        /// <summary>The CRAC's "Dimension" and "Height" fields show and set its size.</summary>
+        [TestMethod]
+        public void CracEditorShowsAndSetsTheUnitsDimensions()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var crac = Add<Crac>(doc, CracId, 3, 3);
+            Open(doc, crac);
+            Assert.AreEqual(crac.Size.X.Value, ShownLength("End Point X"), 1e-4);
+
+            TypeLength("End Point Y", 2.0);
+            Assert.AreEqual(2.0, crac.Size.Y.Value, 1e-6);
+        }
+
+        /// <summary>
+        /// The supplemental cooler editor shows the cooler's place and method, and keeps an air
+        /// flow typed on the thermal page.
+        /// </summary>
+        [TestMethod]
+        public void SupplementalCoolerEditorShowsTheCoolerAndWritesItsFlow()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var cooler = Add<SupplementalCooler>(doc, Id("Welvoro.CoolSim.Comms.SupplementalCooler"), 4, 4);
+            Open(doc, cooler);
+            Assert.AreEqual(cooler.Transform.Translation.Z.Value - 0.5 * cooler.Size.Z.Value, ShownLength("Start Point Z"), 1e-4);
+            Assert.AreEqual("Supply Temperature", Shown("Cooling Method Choice"));
+
+            Type("Flow Rate", "2000");
+            Assert.AreEqual(2000, cooler.FlowRate.GetValueInUnits("cfm"), 1e-6);
+        }
+
+        /// <summary>
+        /// The post-processing editor shows the project's own scales and pathlines, and an edit
+        /// writes back without resetting the others.
+        /// </summary>
+        [TestMethod]
+        public void PostProcessingEditorShowsAndKeepsTheProjectsSettings()
+        {
+            Room(12, 3, 9);
+            var post = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
+            post.Pathlines.Value = "High";
+            post.TemperatureAutoScale.Value = false;
+            post.MinTemperature.Value = 290;
+            post.MaxTemperature.Value = 300;
+            Open<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>(post);
+            Assert.AreEqual("High", Shown("Pathlines"));
+            Assert.AreEqual("False", Shown("TemperatureAutoScale"));
+
+            Type("NumberOfTempContour", "2");
+            Assert.AreEqual(2, ((Welvoro.Comm.Atoms.IntegerComm)post["NumberOfTempContour"]).Value);
+            Assert.AreEqual("High", post.Pathlines.Value);
+            Assert.AreEqual(290, post.MinTemperature.Value, 1e-6);
+            Assert.AreEqual(300, post.MaxTemperature.Value, 1e-6);
+        }
+    }
+}
