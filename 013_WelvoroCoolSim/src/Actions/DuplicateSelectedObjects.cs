@@ -11,6 +11,7 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
+using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Actions;
 using Welvoro.CoolSim.Comms;
@@ -93,10 +94,10 @@ namespace Welvoro.CoolSim.Actions
                 foreach (IDocumentComm item in selections[key])
                 {
                     var targetItem = (ICommBase)item;
-                    // Each selected item is duplicated under its own name; the clone is not added
-                    // to the document in this method, and Direction, Spacing and NumberOfCopies
-                    // are not read here.
+                    // Each selected item is duplicated under its own name and added to the room;
+                    // Direction, Spacing and NumberOfCopies are not read here.
                     IDocumentComm clone = (IDocumentComm)targetItem.Duplicate(targetItem.Name);
+                    ((IGeometryDocument)document).AddGeometryObject((IGeometryComm)clone, true, true, args.Context);
                 }
             }
         }

@@ -47,10 +47,12 @@ namespace Welvoro.CoolSim.Actions
             pasteThing.DataPath = ids;
 
             // It is added as a child before Run, so the paste executes inside this command, then
-            // CloseOut finishes it in the same context.
+            // CloseOut finishes it in the same context, unless it still waits for the viewer's
+            // mouse position (CloseOut would take it out of the tree that sends it).
             this.Add(pasteThing);
             pasteThing.Run(sender, args);
-            pasteThing.CloseOut(args.Context);
+            if (!pasteThing.IsWaitingForPastePosition)
+                pasteThing.CloseOut(args.Context);
         }
     }
 }
