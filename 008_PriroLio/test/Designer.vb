@@ -6,6 +6,8 @@
 Module Designer
     Public Messages As New List(Of String)
     Public NextFile As String
+    ''' <summary>When set, the next form of the program that shows is handed to it instead of closed.</summary>
+    Public OnForm As Action(Of Form)
     Private closer As Threading.Thread
 
     Public Function OpenMainWindow() As MainWindow
@@ -73,6 +75,10 @@ Module Designer
             If fields IsNot Nothing Then
                 Messages.Add(CStr(fields.GetValue(f)))
                 Press(f, "OK", "Yes")
+            ElseIf OnForm IsNot Nothing AndAlso f.GetType().Assembly Is GetType(MainWindow).Assembly Then
+                Dim work As Action(Of Form) = OnForm
+                OnForm = Nothing
+                work(f)
             ElseIf f.GetType().Assembly Is GetType(MainWindow).Assembly Then
                 ' A form of the program: its title and list rows are kept, then it is closed.
                 Messages.Add(f.Text)

@@ -152,13 +152,16 @@ namespace PriroLio.GraphicObjects
             Invalidate();
         }
 
+        /// <summary>
+        /// Removes the selected shape. A drag goes on with the shape the program selects in its
+        /// place, as a moved object is redrawn while the button is held.
+        /// </summary>
         public void DeleteSelectedObject()
         {
             if (m_SelectedObject != null)
             {
                 m_DrawingObjects.Remove(m_SelectedObject);
                 m_SelectedObject = null;
-                m_Dragging = false;
             }
             Invalidate();
         }

@@ -69,6 +69,27 @@ namespace PriroLio.GraphicObjects.Test
         }
 
         [TestMethod]
+        public void DragGoesOnWithTheShapeRedrawnInPlaceOfTheDeletedOne()
+        {
+            Surface s = new Surface();
+            Add(s, "ROOM", 0, 0, 500, 500);
+            Add(s, "CRAC", 100, 100, 40, 20);
+            // As the window does on each move: the moved shape is deleted and drawn anew.
+            s.MouseMove += (o, e) =>
+            {
+                GraphicObject old = s.SelectedObject;
+                s.DeleteSelectedObject();
+                s.SelectedObject = Add(s, "CRAC", old.X, old.Y, 40, 20);
+            };
+
+            s.Press(110, 110);
+            s.Drag(120, 110);
+            s.Drag(130, 110);
+
+            Assert.AreEqual(120, s.SelectedObject.X, 1e-6);
+        }
+
+        [TestMethod]
         public void DragMovesPolygonByItsPoints()
         {
             Surface s = new Surface();
