@@ -1,5 +1,5 @@
 ''' <summary>
-''' More jobs of the design window: ducts, moving and aligning, tile layout, the CRAC dialogs.
+''' More jobs of the design window: ducts with diffusers, align, tile layout.
 ''' </summary>
 <TestClass>
 Public Class JobsTest2
@@ -63,6 +63,22 @@ Public Class JobsTest2
         m.alignXBttn.PerformClick()
         crac = CType(Field(m, "crackObject"), Array).GetValue(0)
         Assert.IsTrue(crac.Len > crac.Wid, String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
+    Public Sub TileLayoutOffsetShiftsTheTileGrid()
+        m.editobjTypeInput.SelectedItem = "ROOM"
+        OnForm = Sub(f As Form)
+                     Dim t As TileLayoutForm = f
+                     t.tileoffsetxdist.Text = "1"
+                     Run(t, "tileoffsetxdist_KeyDown", t.tileoffsetxdist, New KeyEventArgs(Keys.Enter))
+                     t.tilelayoutapply.PerformClick()
+                 End Sub
+        m.tilelayoutbutton.PerformClick()
+        Settle()
+        Assert.IsNull(OnForm)
+        Assert.AreEqual("1", m.tileoffsetx.Text)
+        Assert.AreEqual(1.0, CType(Field(m, "objRoom"), RoomVO).Tileoffsetx, String.Join(" | ", Messages))
     End Sub
 
     Private Function Ducts() As Integer
