@@ -160,7 +160,7 @@ namespace Welvoro.CoolSim
             theApplicationPreferences.AddPreferenceStringValue("Authentication", "CSF Key 1", "", false, context);
             theApplicationPreferences.AddPreferenceStringValue("Authentication", "CSF Key 2", "", false, context);
 
-            theApplicationPreferences.AddPreferenceStringValue("RSF", "RSF URL", "https://rsolve.ansys.com/fluent/services/MsgApi?wsdl", false, context);
+            theApplicationPreferences.AddPreferenceStringValue("RSF", "RSF URL", Environment.GetEnvironmentVariable("RSFLib_URL") ?? "https://rsolve.ansys.com/fluent/services/MsgApi?wsdl", false, context);
 
             theApplicationPreferences.AddPreferenceStringValue("RSF", "Queue Prefix", "rsf_normal", false, context);
             theApplicationPreferences.AddPreferenceStringValue("RSF", "RSF Application", "coolsim400", false, context);

@@ -263,7 +263,7 @@ namespace Welvoro.CoolSim
             }
             try
             {
-                var request = (HttpWebRequest)WebRequest.Create(@"https://versioncheck.example/newVersionNotification.php?service=newVersionNotification");
+                var request = (HttpWebRequest)WebRequest.Create((Environment.GetEnvironmentVariable("COOLSIM_PLATFORM_URL") ?? "https://versioncheck.example") + "/newVersionNotification.php?service=newVersionNotification");
                 var response = (HttpWebResponse)request.GetResponse();
                 var vStrings = new StreamReader(response.GetResponseStream()).ReadLine().Split(new[] { '.' });
                 var vList = installProdVesion.Split('.');

@@ -118,7 +118,8 @@ namespace Welvoro.CoolSim
             set { m_parallelRequest = value; }
         }
 
-        public const string c_l14url = "https://sim-portal.example";
+        // The portal's pages follow COOLSIM_PLATFORM_URL when it is set, like the platform calls.
+        public static readonly string c_l14url = Environment.GetEnvironmentVariable("COOLSIM_PLATFORM_URL") ?? "https://sim-portal.example";
 
         public enum RSFStatus
         {
@@ -334,7 +335,7 @@ namespace Welvoro.CoolSim
             rsfSwitches.Add("name", "value");
             // Values are concatenated into the query without URL encoding, so characters such as &
             // or spaces in them change the request.
-            string queueUrl = "https://sim-portal.example/view/upload_CS_4_5_Above.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "RSFSwitch=" + m_rsfSwitch + "&" + "ScriptFileName=" + m_rsfScriptFile;
+            string queueUrl = c_l14url + "/view/upload_CS_4_5_Above.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "RSFSwitch=" + m_rsfSwitch + "&" + "ScriptFileName=" + m_rsfScriptFile;
 
             return m_coolsimRsf.UploadFiles(queueUrl, filePath, fileType, fileContentType, rsfSwitches);
         }
@@ -350,7 +351,7 @@ namespace Welvoro.CoolSim
             // rather than catch.
             try
             {
-                string csUrl = "https://sim-portal.example/view/upload_Post.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "RSFSwitch=" + m_rsfSwitch + "&" + "ScriptFileName=" + m_rsfScriptFile;
+                string csUrl = c_l14url + "/view/upload_Post.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "RSFSwitch=" + m_rsfSwitch + "&" + "ScriptFileName=" + m_rsfScriptFile;
                 return m_coolsimRsf.UploadFiles(csUrl, filePath, fileType, fileContentType, rsfSwitches);
             }
             catch (Exception)
@@ -368,7 +369,7 @@ namespace Welvoro.CoolSim
 
             try
             {
-                string csUrl = "https://sim-portal.example/view/upload_EP.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "RSFSwitch=" + m_rsfSwitch + "&" + "ScriptFileName=" + m_rsfScriptFile;
+                string csUrl = c_l14url + "/view/upload_EP.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "RSFSwitch=" + m_rsfSwitch + "&" + "ScriptFileName=" + m_rsfScriptFile;
                 return m_coolsimRsf.UploadFiles(csUrl, filePath, fileType, fileContentType, rsfSwitches);
             }
             catch (Exception)
@@ -400,7 +401,7 @@ namespace Welvoro.CoolSim
             bool? r = PlatformDesktop.DownloadResults(m_user, m_pass, ProjectId, OuputFilepath, FileToDownload);
             if (r.HasValue)
                 return r.Value;
-            string csUrl = "https://sim-portal.example/view/download.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "FileToDownload=" + FileToDownload;
+            string csUrl = c_l14url + "/view/download.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "FileToDownload=" + FileToDownload;
             return m_coolsimRsf.DownloadZipFile(csUrl, OuputFilepath);
         }
 
@@ -409,12 +410,12 @@ namespace Welvoro.CoolSim
             string r = PlatformDesktop.DownloadLinkFile(m_user, m_pass, ProjectId);
             if (r != null)
                 return r;
-            string csUrl = "https://sim-portal.example/view/download_report_link.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId;
+            string csUrl = c_l14url + "/view/download_report_link.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId;
             return m_coolsimRsf.DownloadLinkFile(csUrl);
         }
 
         public bool DownloadZipFilePost(string OuputFilePath, string ProjectId, string FileToDownload){
-            string csUrl = "https://sim-portal.example/view/download_Post.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "FileToDownload=" + FileToDownload;
+            string csUrl = c_l14url + "/view/download_Post.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "FileToDownload=" + FileToDownload;
             return m_coolsimRsf.DownloadZipFile(csUrl, OuputFilePath);
         }
 
@@ -432,7 +433,7 @@ namespace Welvoro.CoolSim
         {
             // Energy downloads use the same endpoint as the main zip download, with no
             // PlatformDesktop attempt.
-            string csUrl = "https://sim-portal.example/view/download.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "FileToDownload=" + FileToDownload;
+            string csUrl = c_l14url + "/view/download.php?UserName=" + m_user + "&" + "ProjectId=" + ProjectId + "&" + "FileToDownload=" + FileToDownload;
             return m_coolsimRsf.DownloadZipFile(csUrl, OuputFilePath);
         }
 

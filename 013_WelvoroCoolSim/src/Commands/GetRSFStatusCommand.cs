@@ -95,7 +95,7 @@ namespace Welvoro.CoolSim.Commands
          }
 		
         /// <summary>
-        /// Runs on a thread-pool thread; results go back through the dispatcher so package and view
+        /// Runs on a thread-pool thread; results go back to the UI thread (post) so package and view
         /// changes happen on the UI thread.
         /// </summary>
         private static void GetStatusProc(Object obj)
@@ -110,13 +110,13 @@ namespace Welvoro.CoolSim.Commands
 				// platformResults stays empty here, so HandleJobCompletion receives an empty
 				// string as jobName.
 				object[] args = new object[] { results, platformResults };
-				_this.ThreadDispatcher.BeginInvoke(handler, args);
+				_this.post(handler, args);
 			}
 			catch (CoolSimRSF.RSFLoginException e)
 			{
 				RSFExceptionHandler exHandler = new RSFExceptionHandler(_this.HandleRSFException);
 				object[] args = new object[] { e };
-				_this.ThreadDispatcher.BeginInvoke(exHandler, args);
+				_this.post(exHandler, args);
 			}			
             // Reset after queuing the handler, so it may run before or after HandleJobCompletion.
             _this.Status = JobStatus.Idle;

@@ -5,6 +5,8 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.Singletons;
+using System;
+using System.Threading;
 using System.Windows.Threading;
 
 namespace Welvoro.CoolSim.Commands
@@ -38,6 +40,7 @@ namespace Welvoro.CoolSim.Commands
 		#region Fields
 		protected JobStatus m_currentStatus;
 		protected Dispatcher m_dispatcher;
+		private SynchronizationContext m_uiContext;
 		protected ApplicationViewSpec m_appSpec;
 		protected ICommContext m_context;
 		#endregion
@@ -48,6 +51,7 @@ namespace Welvoro.CoolSim.Commands
 			// Captures the dispatcher of the thread that builds the command, so later work can be
 			// marshalled back to that thread.
 			m_dispatcher = Dispatcher.CurrentDispatcher;
+			m_uiContext = SynchronizationContext.Current;
 		}
 
 		#endregion
@@ -66,6 +70,19 @@ namespace Welvoro.CoolSim.Commands
 		#endregion
 
 		#region Public Methods
+		/// <summary>
+		/// Hands a worker-thread result to the UI thread. Mono's Dispatcher lacks
+		/// BeginInvoke(Delegate, object[]) and its Windows Forms loop never runs the Dispatcher's
+		/// queue, so the UI thread's synchronization context carries it when there is one.
+		/// </summary>
+		protected void post(Delegate handler, object[] args)
+		{
+			if (m_uiContext != null)
+				m_uiContext.Post(delegate { handler.DynamicInvoke(args); }, null);
+			else
+				ThreadDispatcher.BeginInvoke(handler, args);
+		}
+
 		/// <summary>
 		/// To be overidden by derived commands to hook into CS3's commstatus form mechanism
 		/// </summary>

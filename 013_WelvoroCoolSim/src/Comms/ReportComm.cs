@@ -138,7 +138,21 @@ namespace Welvoro.CoolSim.Comms
         protected DocumentComm m_doc;
         protected CoolSimPackage m_package;
         protected Dispatcher m_dispatcher;
+        private SynchronizationContext m_uiContext;
         protected JobStatus m_currentStatus;
+
+        /// <summary>
+        /// Hands a worker-thread result to the UI thread. Mono's Dispatcher lacks
+        /// BeginInvoke(Delegate, object[]) and its Windows Forms loop never runs the Dispatcher's
+        /// queue, so the UI thread's synchronization context carries it when there is one.
+        /// </summary>
+        private void post(Delegate handler, object[] args)
+        {
+            if (m_uiContext != null)
+                m_uiContext.Post(delegate { handler.DynamicInvoke(args); }, null);
+            else
+                ThreadDispatcher.BeginInvoke(handler, args);
+        }
         public virtual ReportStage ReportsStage
         {
             get { return m_reportStage; }
@@ -157,9 +171,10 @@ namespace Welvoro.CoolSim.Comms
             m_sentToRSF = false;
             m_reportDir = string.Empty;
             // The dispatcher belongs to whichever thread constructs this object. Construct it on
-            // the UI thread, or every BeginInvoke below targets a thread that never pumps
+            // the UI thread, or every result posted below targets a thread that never pumps
             // messages.
             m_dispatcher = Dispatcher.CurrentDispatcher;
+            m_uiContext = SynchronizationContext.Current;
             m_currentStatus = JobStatus.Idle;
             m_reportMainFileName = "data_center_report.html";
         }
@@ -255,8 +270,8 @@ namespace Welvoro.CoolSim.Comms
             return false;
         }
         /// <summary>
-        /// Runs on a thread-pool thread. Results reach the UI only through BeginInvoke on the
-        /// dispatcher captured in the constructor.
+        /// Runs on a thread-pool thread. Results reach the UI only through post, on the
+        /// thread that constructed this object.
         /// </summary>
         public static void SendToRSFProc(object obj)
         {
@@ -271,13 +286,13 @@ namespace Welvoro.CoolSim.Comms
                 // use invoke so the callback will happen in the main thread
                 SendToRSFCompletionHandler handler = new SendToRSFCompletionHandler(reportComm.HandleSentToRSFCompletion);
                 object[] parameters = new object[] { success, jobName };
-                reportComm.ThreadDispatcher.BeginInvoke(handler, parameters);
+                reportComm.post(handler, parameters);
             }
             catch (CoolSimRSF.RSFLoginException e)
             {
                 RSFExceptionHandler handler = new RSFExceptionHandler(reportComm.HandleRSFException);
                 object[] parameters = new object[] { e };
-                reportComm.ThreadDispatcher.BeginInvoke(handler, parameters);
+                reportComm.post(handler, parameters);
             }
         }
 
@@ -688,13 +703,13 @@ namespace Welvoro.CoolSim.Comms
                 // use invoke so the callback will happen in the main thread
                 DownloadReportCompletionHandler handler = new DownloadReportCompletionHandler(reportComm.HandleDownloadReportCompletion);
                 object[] parameters = new object[] { success, jobName };
-                reportComm.ThreadDispatcher.BeginInvoke(handler, parameters);
+                reportComm.post(handler, parameters);
             }
             catch (CoolSimRSF.RSFLoginException e)
             {
                 RSFExceptionHandler handler = new RSFExceptionHandler(reportComm.HandleRSFException);
                 object[] parameters = new object[] { e };
-                reportComm.ThreadDispatcher.BeginInvoke(handler, parameters);
+                reportComm.post(handler, parameters);
             }
             // This runs on the worker thread after the completion has been queued, so it may
             // happen before the handler runs on the UI thread.
@@ -891,13 +906,13 @@ namespace Welvoro.CoolSim.Comms
                 // use invoke so the callback will happen in the main thread
                 CheckStatusCompletionHandler handler = new CheckStatusCompletionHandler(reportComm.HandleStatusCompletion);
                 object[] parameters = new object[] { status, jobName };
-                reportComm.ThreadDispatcher.BeginInvoke(handler, parameters);
+                reportComm.post(handler, parameters);
             }
             catch (CoolSimRSF.RSFLoginException e)
             {
                 RSFExceptionHandler handler = new RSFExceptionHandler(reportComm.HandleRSFException);
                 object[] parameters = new object[] { e };
-                reportComm.ThreadDispatcher.BeginInvoke(handler, parameters);
+                reportComm.post(handler, parameters);
             }
         }
         
