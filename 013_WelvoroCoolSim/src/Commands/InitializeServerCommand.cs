@@ -67,7 +67,7 @@ namespace Welvoro.CoolSim.Commands
       {
         m_listener.Start();
       }
-      catch (HttpListenerException)
+      catch (Exception e) when (e is HttpListenerException || e is System.Net.Sockets.SocketException)
       {
         return;
       }
