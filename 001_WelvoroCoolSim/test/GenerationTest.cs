@@ -40,12 +40,12 @@ namespace Welvoro.CoolSim.Test
         }
 
         [TestMethod]
-        public void ParaHoldsTheRoomsValuesAndEndLine()
+        public void ParaHoldsTheRoomsValuesInFeetAndEndLine()
         {
             string para;
             Assert.IsTrue(Package.GeneratePara(out para, Context));
             string[] lines = Lines(para);
-            foreach (string line in new[] { "CS_room_wd = 12", "CS_room_ht = 3", "CS_room_br = 9", "CS_crac_count = 1",
+            foreach (string line in new[] { "CS_room_wd = 39.370079", "CS_room_ht = 9.84252", "CS_room_br = 29.527559", "CS_crac_count = 1",
                 "CS_crac_name[0] = \"CRAC_0\"", "CS_crac_cool_cap[0] = 70000", "CS_rackrow_heat_source[0] = 5000",
                 "CS_tilerow_grp_vent_count[0] = " + m_tiles.Tiles.Count })
                 CollectionAssert.Contains(lines, line);

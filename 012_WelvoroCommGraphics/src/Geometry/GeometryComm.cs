@@ -496,11 +496,13 @@ namespace Welvoro.Comm.Graphics.Geometry
             m_graphicsType = GraphicsObjectType.None;
             m_attachedObjectsList = new List<GeometryComm>();
             Add("Size", new TripletComm());
+            Size.Quantity = "Length";
             Size.X.OnAtomValueChanged += SX_OnAtomValueChanged;
             Size.Y.OnAtomValueChanged += SY_OnAtomValueChanged;
             Size.Z.OnAtomValueChanged += SZ_OnAtomValueChanged;
 
             Add("Transform", new TransformComm());
+            Transform.Translation.Quantity = "Length";
             Transform.Axis.X.Value = 0;
             Transform.Axis.Y.Value = 1;
             Transform.Axis.Z.Value = 0;

@@ -206,6 +206,7 @@ namespace Welvoro.Comm.Utils {
                     }
                     break;
                 }
+                case ImportType.XML:
                 case ImportType.XMLDocComm: {
 
                     if (Overwrite) {
