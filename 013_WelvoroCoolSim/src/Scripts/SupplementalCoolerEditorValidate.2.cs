@@ -45,7 +45,7 @@ namespace Welvoro.CoolSim.Scripts
             //Handle change to Number of Performance Data Settings
             else if (Equals(name, "NumberOfPerformanceDataPoints"))
             {
-                dynamic performanceData = EditorAid.Data(guiSetupAid, "Performance Data", context);
+                dynamic performanceData = EditorAid.Data(guiSetupAid, "Performance", context);
                 // Trimming or expanding only when the counts differ; an unchanged count leaves the
                 // existing data points untouched.
                 var existingNum = performanceData.GetNumDataPoints();
