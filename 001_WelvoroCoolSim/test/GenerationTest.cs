@@ -46,7 +46,7 @@ namespace Welvoro.CoolSim.Test
             Assert.IsTrue(Package.GeneratePara(out para, Context));
             string[] lines = Lines(para);
             foreach (string line in new[] { "CS_room_wd = 12", "CS_room_ht = 3", "CS_room_br = 9", "CS_crac_count = 1",
-                "CS_crac_name[0] = \"CRAC_0\"", "CS_crac_cool_cap[0] = 70000", "CS_rackrow_heat_source[0] = 5000",
+                "CS_crac_name[0] = \"CRAC_0\"", "CS_crac_heat_source[0] = -70000", "CS_rackrow_heat_source[0] = 5000",
                 "CS_tilerow_grp_vent_count[0] = " + m_tiles.Tiles.Count })
                 CollectionAssert.Contains(lines, line);
             StringAssert.StartsWith(lines.Last(), "#END OF PARA");

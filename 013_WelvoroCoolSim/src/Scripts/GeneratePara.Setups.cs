@@ -41,19 +41,20 @@ namespace Welvoro.CoolSim.Scripts
         }
 
         /// <summary>
-        /// Writes the extents of a geometry object in feet: its lower corner, its size and the
-        /// grid row and column of its lower corner.
+        /// Writes the extents of a geometry object in feet: its lower corner, its size (under the
+        /// given names of width, height and breadth) and the grid row and column of its lower
+        /// corner.
         /// </summary>
-        private void PrintBox(string prefix, int idx, dynamic obj)
+        private void PrintBox(string prefix, int idx, dynamic obj, string wd = "_wd", string ht = "_ht", string br = "_br")
         {
             double x = obj["Transform"]["Translation"][0].GetValueInUnits("ft") - 0.5 * obj["Size"][0].GetValueInUnits("ft");
             double y = obj["Transform"]["Translation"][1].GetValueInUnits("ft") - 0.5 * obj["Size"][1].GetValueInUnits("ft");
             double z = obj["Transform"]["Translation"][2].GetValueInUnits("ft") - 0.5 * obj["Size"][2].GetValueInUnits("ft");
             PrintItem(prefix + "_row", idx, FindRow(z, m_room));
             PrintItem(prefix + "_col", idx, FindCol(x, m_room));
-            PrintItem(prefix + "_wd", idx, obj["Size"][0].GetValueInUnits("ft"));
-            PrintItem(prefix + "_ht", idx, obj["Size"][1].GetValueInUnits("ft"));
-            PrintItem(prefix + "_br", idx, obj["Size"][2].GetValueInUnits("ft"));
+            PrintItem(prefix + wd, idx, obj["Size"][0].GetValueInUnits("ft"));
+            PrintItem(prefix + ht, idx, obj["Size"][1].GetValueInUnits("ft"));
+            PrintItem(prefix + br, idx, obj["Size"][2].GetValueInUnits("ft"));
             PrintItem(prefix + "_x", idx, x);
             PrintItem(prefix + "_y", idx, y);
             PrintItem(prefix + "_z", idx, z);
@@ -120,10 +121,10 @@ namespace Welvoro.CoolSim.Scripts
             {
                 return;
             }
-            PrintLists(n, "CS_crac_name", "CS_crac_row", "CS_crac_col", "CS_crac_wd", "CS_crac_ht", "CS_crac_br",
+            PrintLists(n, "CS_crac_name", "CS_crac_row", "CS_crac_col", "CS_crac_width", "CS_crac_height", "CS_crac_breadth",
                 "CS_crac_x", "CS_crac_y", "CS_crac_z", "CS_crac_flowtype", "CS_crac_activity_status", "CS_crac_coil_stat",
                 "CS_crac_flow_rate", "CS_crac_mass_flow_rate", "CS_crac_flow_out_temp", "CS_crac_temp_drop",
-                "CS_crac_thermo_stat", "CS_crac_cool_cap", "CS_crac_flow_inlet_count", "CS_crac_flow_outlet_count");
+                "CS_crac_thermo_stat", "CS_crac_heat_spn_method", "CS_crac_heat_source", "CS_crac_flow_inlet_count", "CS_crac_flow_outlet_count");
             foreach (string face in new[] { "inlet", "outlet" })
             {
                 foreach (string item in new[] { "x_dim", "z_dim", "x_loc", "z_loc" })
@@ -135,17 +136,22 @@ namespace Welvoro.CoolSim.Scripts
             foreach (dynamic crac in m_cracContainer)
             {
                 PrintItem("CS_crac_name", idx, ConvertName(crac.Name, "CRAC", idx));
-                PrintBox("CS_crac", idx, crac);
+                PrintBox("CS_crac", idx, crac, "_width", "_height", "_breadth");
                 PrintItem("CS_crac_flowtype", idx, Py.Str(crac.Flow));
                 PrintItem("CS_crac_activity_status", idx, Py.Truth(crac["Fan On"].Value) ? "active" : "inactive");
                 PrintItem("CS_crac_coil_stat", idx, Py.Truth(crac["Coil On"].Value) ? "on" : "off");
                 double flow = crac["Flow Rate"].GetValueInUnits("m3/s");
-                PrintItem("CS_crac_flow_rate", idx, crac["Flow Rate"].GetValueInUnits("cfm"));
+                // In m3/s, as the parametric runs' CS_crac_flow_rate_CFA and the mass flow beside it.
+                PrintItem("CS_crac_flow_rate", idx, flow);
                 PrintItem("CS_crac_mass_flow_rate", idx, flow * m_density);
                 PrintItem("CS_crac_flow_out_temp", idx, crac["Supply Temperature"].GetValueInUnits("K"));
                 PrintItem("CS_crac_temp_drop", idx, crac["Temperature Drop"].Value);
                 PrintItem("CS_crac_thermo_stat", idx, crac["Thermostat Temperature"].GetValueInUnits("K"));
-                PrintItem("CS_crac_cool_cap", idx, crac["Cooling Capacity"].GetValueInUnits("W"));
+                // The cooling method (capacity, temperature drop, performance data or supply
+                // temperature, as CracCoolingMethod counts them) says which value sets the unit's
+                // cooling; its capacity is a heat source that takes heat out of the room.
+                PrintItem("CS_crac_heat_spn_method", idx, CracHeatMethods[(int)crac["Cooling Method"].Value]);
+                PrintItem("CS_crac_heat_source", idx, -crac["Cooling Capacity"].GetValueInUnits("W"));
                 PrintItem("CS_crac_flow_inlet_count", idx, crac["Returns"].Count);
                 PrintItem("CS_crac_flow_outlet_count", idx, crac["Supplies"].Count);
                 // Each return (inlet) and supply (outlet) face of the unit is written by its size
@@ -155,6 +161,8 @@ namespace Welvoro.CoolSim.Scripts
                 idx++;
             }
         }
+
+        private static readonly string[] CracHeatMethods = { "heat_source", "temperature", "crac_perf_curve", "out_temp" };
 
         private void PrintFaces(string prefix, int idx, dynamic crac, dynamic faces)
         {
