@@ -41,6 +41,19 @@ namespace Welvoro.CoolSim.Test
             m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == obj);
         }
 
+        /// <summary>Selects the object and presses its "Edit" button in the Tasks panel.</summary>
+        void OpenFromTasks(IGeometryComm obj)
+        {
+            var graphics = (Welvoro.Comm.Graphics.Setup.GraphicsComm)App["GraphicsEngine"];
+            var selected = new System.Collections.Generic.Dictionary<string, object> { { "SelectedId", obj.GUID } };
+            graphics.HandleCommandEvent(graphics, new Welvoro.Comm.Commands.CommandEventArgs("RequestSelectObject", graphics.GUID, Context, selected, "", Welvoro.Comm.Commands.CommandMode.Targeted));
+            var tasks = (Welvoro.CoolSim.Specs.PelneRenCurrentTasksViewSpec)((CommBase)((CommBase)((CommBase)App.GetChildByName("Tasks")).GetChildByName("RootSpec")).GetChildByName("TasksLink")).GetChildByName("TasksGroup");
+            tasks.RegenerateTaskList(Context);
+            ButtonViewSpec edit = tasks.GetCommChildren<ButtonViewSpec>(false).Single(b => b.Label == "Edit " + obj.Name);
+            tasks.HandleCommandEvent(edit, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", tasks.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
+            m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == obj);
+        }
+
         /// <summary>Runs the Commands pane's action that opens an editor on a project setting.</summary>
         void Open<TAction>(object edited) where TAction : class
         {
@@ -111,15 +124,15 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
-        /// The supplemental cooler editor shows the cooler's place and method, and keeps an air
-        /// flow typed on the thermal page.
+        /// The supplemental cooler editor, opened from the Tasks panel, shows the cooler's place
+        /// and method, and keeps an air flow typed on the thermal page.
         /// </summary>
         [TestMethod]
         public void SupplementalCoolerEditorShowsTheCoolerAndWritesItsFlow()
         {
             CoolSimDoc doc = Room(12, 3, 9);
             var cooler = Add<SupplementalCooler>(doc, Id("Welvoro.CoolSim.Comms.SupplementalCooler"), 4, 4);
-            Open(doc, cooler);
+            OpenFromTasks(cooler);
             Assert.AreEqual(cooler.Transform.Translation.Z.Value - 0.5 * cooler.Size.Z.Value, ShownLength("Start Point Z"), 1e-4);
             Assert.AreEqual("Supply Temperature", Shown("Cooling Method Choice"));
 
