@@ -133,7 +133,7 @@ namespace Welvoro.CoolSim.Test
             CoolSimDoc doc = Room(12, 3, 9);
             var cooler = Add<SupplementalCooler>(doc, Id("Welvoro.CoolSim.Comms.SupplementalCooler"), 4, 4);
             OpenFromTasks(cooler);
-            Assert.AreEqual(cooler.Transform.Translation.Z.Value - 0.5 * cooler.Size.Z.Value, ShownLength("Start Point Z"), 1e-4);
+            Assert.AreEqual(cooler.Transform.Translation.X.Value - 0.5 * cooler.Size.X.Value, ShownLength("Start Point X"), 1e-4);
             Assert.AreEqual("Supply Temperature", Shown("Cooling Method Choice"));
 
             Type("Flow Rate", "2000");
