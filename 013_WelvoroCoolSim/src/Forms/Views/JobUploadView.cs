@@ -453,11 +453,13 @@ namespace Welvoro.CoolSim.Forms.Views
         /// </summary>
         private int px(int logical) { return DpiUnits.Px(this, logical); }
 
-        // Places a control at its preferred size and returns the y below it.
-        private static int placeLine(Control control, int x, int y)
+        // Places a control at its preferred size, or across the given width, and returns the y
+        // below it. Mono measures a radio button or check box narrower than it draws its text,
+        // which then wraps out of sight, so those on a line of their own take the whole width.
+        private static int placeLine(Control control, int x, int y, int width = 0)
         {
             Size preferred = control.GetPreferredSize(Size.Empty);
-            control.SetBounds(x, y, preferred.Width, preferred.Height);
+            control.SetBounds(x, y, width > 0 ? width : preferred.Width, preferred.Height);
             return y + preferred.Height;
         }
 
@@ -514,9 +516,9 @@ namespace Welvoro.CoolSim.Forms.Views
 
             // Panel children are placed relative to the panel, starting at 0,0. The panel's height
             // is the y reached after its last child.
-            int panelY = placeLine(radioButtonSolve, 0, 0);
+            int panelY = placeLine(radioButtonSolve, 0, 0, width);
             panelY = placeWrapped(solveNote, indent, panelY, width - indent) + px(10);
-            panelY = placeLine(radioButtonPost, 0, panelY);
+            panelY = placeLine(radioButtonPost, 0, panelY, width);
             panelY = placeWrapped(postNote, indent, panelY, width - indent);
             jobTypePanel.SetBounds(margin, y, width, panelY);
             y = jobTypePanel.Bottom + gap;
@@ -538,7 +540,7 @@ namespace Welvoro.CoolSim.Forms.Views
             }
 
             y = placeLine(reportCaption, margin, y) + itemGap;
-            y = placeLine(checkBoxHyperlink, margin, y) + margin;
+            y = placeLine(checkBoxHyperlink, margin, y, width) + margin;
 
             // The client height is the content plus the footer's height, so the footer sits below
             // the last section.
