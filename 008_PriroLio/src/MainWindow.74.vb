@@ -595,9 +595,10 @@ Partial Public Class MainWindow
 			Me.editroomupdate()
 			Exit Sub
 		End If
-		f3name = Me.SaveFileDialog1.FileName
+		' Mono's dialog separates the folders with "/"; MONO_IOMAP reads the backslashes below.
+		f3name = Me.SaveFileDialog1.FileName.Replace("/", "\")
 		' The dialog returns a full path, so the last backslash splits the folder from the file
-		' name. Substring throws if the path has no backslash.
+		' name.
 		Dim len1 As String = f3name.Substring(0, f3name.LastIndexOf("\"))
 		tName = f3name
 		' Drops the last four characters, which assumes an extension such as ".gds".

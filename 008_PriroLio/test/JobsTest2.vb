@@ -1,5 +1,5 @@
 ''' <summary>
-''' More jobs of the design window: ducts with diffusers, align, tile layout.
+''' More jobs of the design window: ducts with diffusers, align, tile layout, save as.
 ''' </summary>
 <TestClass>
 Public Class JobsTest2
@@ -79,6 +79,15 @@ Public Class JobsTest2
         Assert.IsNull(OnForm)
         Assert.AreEqual("1", m.tileoffsetx.Text)
         Assert.AreEqual(1.0, CType(Field(m, "objRoom"), RoomVO).Tileoffsetx, String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
+    Public Sub SaveAsWritesTheModelUnderTheNameChosenInTheDialog()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        NextFile = Path.Combine(designs, "chosen.gds")
+        Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
+        Assert.IsTrue(File.Exists(Path.Combine(designs, "chosen.gds")), String.Join(" | ", Messages))
+        Assert.IsTrue(File.Exists(Path.Combine(designs, "chosen.dtc")))
     End Sub
 
     Private Function Ducts() As Integer
