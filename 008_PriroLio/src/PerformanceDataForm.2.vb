@@ -197,8 +197,15 @@ Partial Public Class PerformanceDataForm
                 tempretArr(13) = returntokelvin1(airData14.Text, retU.SelectedIndex)
                 tempretArr(14) = returntokelvin1(airData15.Text, retU.SelectedIndex)
                 tempretArr(15) = returntokelvin1(airData16.Text, retU.SelectedIndex)
-                ' airData17 is read only at the largest count, 17.
+                ' airData17 is read only at the largest count written out, 17.
                 tempretArr(16) = returntokelvin1(airData17.Text, retU.SelectedIndex)
+            Case Else
+                ' The form takes up to 21 readings, as the built-in cooler curves have; the boxes
+                ' past 17 are read by name.
+                ReDim tempretArr(CInt(CDbl(DataNum.Text)) - 1)
+                For i As Integer = 0 To tempretArr.Length - 1
+                    tempretArr(i) = returntokelvin1(Me.Controls.Find("airData" & (i + 1), True)(0).Text, retU.SelectedIndex)
+                Next
         End Select
         ' An ascending sort puts the smallest reading at index 0, and only that element is used
         ' afterwards. The array is local, so reordering it affects nothing else.

@@ -490,6 +490,22 @@ Partial Public Class PerformanceDataForm
                 If SupCoolSpeciModule.supmethod = 2 Then
                     SupCoolSpeciModule.supdropu = tempU.SelectedIndex
                 End If
+            Case Else
+                ' Counts past those written out, up to the form's 21, are read box by box.
+                For i As Integer = 0 To SupCoolSpeciModule.supdatanum - 1
+                    SupCoolSpeciModule.supdata1(i) = Me.Controls.Find("airData" & (i + 1), True)(0).Text
+                    SupCoolSpeciModule.supdata2(i) = Me.Controls.Find("heatData" & (i + 1), True)(0).Text
+                Next
+                SupCoolSpeciModule.supretu = retU.SelectedIndex
+                If SupCoolSpeciModule.supmethod = 0 Then
+                    SupCoolSpeciModule.supheatu = heatU.SelectedIndex
+                End If
+                If SupCoolSpeciModule.supmethod = 1 Then
+                    SupCoolSpeciModule.suptempu = tempU.SelectedIndex
+                End If
+                If SupCoolSpeciModule.supmethod = 2 Then
+                    SupCoolSpeciModule.supdropu = tempU.SelectedIndex
+                End If
         End Select
         ' Declared without a return type, so the result is an Object. It is always True when
         ' reached; bad input ends the call with an exception rather than a False result.

@@ -41,7 +41,8 @@ Partial Public Class PerformanceDataForm
 
     ''' <summary>
     ''' Shows the first DataNum boxes of each column and hides the others, and writes the stored
-    ''' return temperatures into them. The boxes are read when the dialog is applied.
+    ''' return temperatures and second-column values into them, as CRACPerformDataForm's ShowVal
+    ''' does. The boxes are read when the dialog is applied.
     ''' </summary>
     Private Sub DataNum_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataNum.ValueChanged
         Dim n As Integer = CInt(DataNum.Value)
@@ -55,6 +56,9 @@ Partial Public Class PerformanceDataForm
             Next
             For Each c As Control In Me.Controls.Find("heatData" & i, True)
                 c.Visible = (i <= n)
+                If i <= SupCoolSpeciModule.supdatanum AndAlso Not SupCoolSpeciModule.supdata2 Is Nothing AndAlso i <= SupCoolSpeciModule.supdata2.Length Then
+                    c.Text = SupCoolSpeciModule.supdata2(i - 1)
+                End If
             Next
         Next
     End Sub

@@ -1,5 +1,5 @@
 ''' <summary>
-''' More jobs of the design window: ducts with diffusers, align, tile layout, save as.
+''' More jobs of the design window: ducts with diffusers, align, tile layout, save as, performance curves.
 ''' </summary>
 <TestClass>
 Public Class JobsTest2
@@ -88,6 +88,44 @@ Public Class JobsTest2
         Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
         Assert.IsTrue(File.Exists(Path.Combine(designs, "chosen.gds")), String.Join(" | ", Messages))
         Assert.IsTrue(File.Exists(Path.Combine(designs, "chosen.dtc")))
+    End Sub
+
+    <TestMethod>
+    Public Sub CracPerformanceCurveTakesAFifthPoint()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editobjTypeInput.SelectedItem = "CRAC"
+        m.editCrackCCspec.SelectedItem = "Performance Data"
+        OnForm = Sub(f As Form)
+                     Dim p As CRACPerformDataForm = f
+                     p.DataNum.Value = 5
+                     p.airData5.Text = "90"
+                     p.heatData5.Text = "65"
+                     p.aaplyBttn.PerformClick()
+                 End Sub
+        Run(m, "editCrackPerformBttn_Click", m.editCrackPerformBttn, EventArgs.Empty)
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        Assert.AreEqual(5, CInt(crac.pCurve.num), String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
+    Public Sub SupplementalCoolerCurveIsShownAndAppliedAsItStands()
+        m.editRoomSupplementalCooling.Checked = True
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        m.editobjTypeInput.SelectedItem = "Supplemental Cooling"
+        m.editSupCoolSpec.SelectedItem = "Performance Data"
+        Dim sup As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(0)
+        Dim second As Double = sup.pcurve.data2(0)
+        OnForm = Sub(f As Form)
+                     Dim p As PerformanceDataForm = f
+                     Try
+                         p.aaplyBttn.PerformClick()
+                     Catch ex As Exception
+                         Messages.Add(ex.Message)
+                     End Try
+                     Messages.Add(p.heatData1.Text & " " & p.DialogResult.ToString())
+                 End Sub
+        Run(m, "editSupCoolPerfBttn_Click", m.editSupCoolPerfBttn, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, second & " OK", String.Join(" | ", Messages))
     End Sub
 
     Private Function Ducts() As Integer
