@@ -55,6 +55,11 @@ Partial Public Class MainWindow
             ' and the region stays small enough for the graphics library to combine.
             Dim box As RectangleF = reg1.GetBounds(gTest)
             Dim clip = Function(band As RectangleF) IIf(band.IntersectsWith(box), RectangleF.Intersect(band, box), New RectangleF(box.Location, SizeF.Empty))
+            ' An item wholly beyond the room lies outside it, also past the bands' depth.
+            If Not box.IntersectsWith(New RectangleF(roomGraphicobject.X, roomGraphicobject.Y, roomGraphicobject.Width, roomGraphicobject.Height)) Then
+                out_room = True
+                Return True
+            End If
 
             ' Four bands surround the room, each five room widths or heights deep. For a room at
             ' X=100, Y=50, 200 wide and 100 high, this top band runs from x=-900 to 1100 and from

@@ -1,5 +1,5 @@
 ''' <summary>
-''' More jobs of the design window: ducts with diffusers, align, tile layout, save as, performance curves.
+''' More jobs of the design window: ducts with diffusers, align, tile layout, save as, performance curves, objects beyond the walls.
 ''' </summary>
 <TestClass>
 Public Class JobsTest2
@@ -126,6 +126,27 @@ Public Class JobsTest2
                  End Sub
         Run(m, "editSupCoolPerfBttn_Click", m.editSupCoolPerfBttn, EventArgs.Empty)
         CollectionAssert.Contains(Messages, second & " OK", String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
+    Public Sub CheckModelNamesACracFarOutsideTheRoom()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        Dim g As GraphicObjects.GraphicObject = crac.crackGraphicObject
+        g.X += 20 * m.DesignSurface1.Width
+        m.CheckModelBttn.PerformClick()
+        Settle()
+        CollectionAssert.Contains(Messages, "CRAC_0;CRAC;Room walls;ROOM", String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
+    Public Sub UpdateKeepsACracTypedFarBeyondTheWallInTheRoom()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editobjTypeInput.SelectedItem = "CRAC"
+        m.editCrackXInput.Text = "500"
+        m.editupdatebttn.PerformClick()
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        Assert.IsTrue(crac.XPos <= 28, CStr(crac.XPos))
     End Sub
 
     Private Function Ducts() As Integer
