@@ -779,10 +779,12 @@ Partial Public Class MainWindow
                 ' The dialog returns a full path, so the directory is everything before the last
                 ' backslash. E.g. choosing "D:\sims\Model" gives newDir "D:\sims" and airPakName
                 ' "D:\sims\"; the full file name is kept only in f3name.
-                newDir = SaveFileDialog1.FileName.Substring(0, SaveFileDialog1.FileName.LastIndexOf("\"))
+                ' Mono's dialog separates the folders with "/"; MONO_IOMAP reads the backslashes.
+                Dim chosen As String = SaveFileDialog1.FileName.Replace("/", "\")
+                newDir = chosen.Substring(0, chosen.LastIndexOf("\"))
 
                 IO.Directory.CreateDirectory(newDir)
-                f3name = SaveFileDialog1.FileName 'only use for app into airpak menu
+                f3name = chosen 'only use for app into airpak menu
                 airPakName = newDir & "\"
                 ' view_mode is True only while the export calls below run.
                 view_mode = True

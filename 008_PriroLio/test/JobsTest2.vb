@@ -1,5 +1,5 @@
 ''' <summary>
-''' More jobs of the design window: ducts with diffusers, align, tile layout, save as, performance curves, objects beyond the walls.
+''' More jobs of the design window: ducts with diffusers, align, tile layout, save as, export, performance curves, objects beyond the walls.
 ''' </summary>
 <TestClass>
 Public Class JobsTest2
@@ -147,6 +147,17 @@ Public Class JobsTest2
         m.editupdatebttn.PerformClick()
         Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
         Assert.IsTrue(crac.XPos <= 28, CStr(crac.XPos))
+    End Sub
+
+    <TestMethod>
+    Public Sub ExportToAirpakWritesTheModelScriptInTheChosenFolder()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "export.jou"))
+        Dim folder As String = Path.Combine(designs, "airpak")
+        NextFile = Path.Combine(folder, "Model")
+        Run(m, "expApk_Click", m.expApk, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "Export to AirPak is successful.", String.Join(" | ", Messages))
+        Assert.IsTrue(File.ReadAllText(Path.Combine(folder, "py")).Contains("import os"))
     End Sub
 
     Private Function Ducts() As Integer
