@@ -160,6 +160,19 @@ Public Class JobsTest2
         Assert.IsTrue(File.ReadAllText(Path.Combine(folder, "py")).Contains("import os"))
     End Sub
 
+    <TestMethod>
+    Public Sub DragChecksAcceptACracInsideTheRoom()
+        ' A drag (MainWindow.9.vb) tests the moved CRAC with intersect_new and a moved group
+        ' with intersect_select at every step of the mouse.
+        Drop(m, Slot(m, "crackObject", "crack_count"), 300, 300)
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        Dim g As GraphicObjects.GraphicObject = crac.crackGraphicObject
+        Dim path As New Drawing2D.GraphicsPath
+        path.AddRectangle(New Rectangle(CInt(g.X), CInt(g.Y), CInt(g.Width), CInt(g.Height)))
+        Assert.IsFalse(CBool(Run(m, "intersect_new", New Region(path), 0, -1, -1, -1, -1, -1, -1, -1, False)))
+        Assert.IsFalse(CBool(Run(m, "intersect_select", New Region(path))))
+    End Sub
+
     Private Function Ducts() As Integer
         Return m.DesignSurface1.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
     End Function
