@@ -468,7 +468,7 @@ Partial Public Class CracRSDimYZForm
     End Sub
 
     ''' <summary>
-    ''' There is no Handles clause, so this runs only when attached with AddHandler.
+    ''' Shows the sixth return's X offset in the chosen unit, as the other offset boxes do.
     ''' </summary>
     Private Sub inletOffX6unit_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles inletOffX6unit.SelectedIndexChanged
         inletOffX6.Text = CStr(returnUsingUnit(returntofeetindex(inlet_offx(5), inlet_offxu(5)), inletOffX6unit.SelectedIndex))
