@@ -18,8 +18,8 @@ Partial Public Class PerformanceDataForm
         Dim tempretArr() As Double
         ' The count goes through CDbl and then CInt, using the current culture's number format. A
         ' fractional count is rounded to the nearest whole number, with ties going to the even
-        ' one: 16.5 becomes 16 and 17.5 becomes 18. Only counts from 4 to 17 fill the array; any
-        ' other count leaves it unassigned.
+        ' one: 16.5 becomes 16 and 17.5 becomes 18. Counts from 4 to 17 are written out; the
+        ' larger ones the form allows are read in a loop.
         Select Case CInt(CDbl(DataNum.Text))
             ' Every case reads the boxes in order from airData1. A count of n always takes
             ' airData1 through the nth box and ignores the rest, whatever they hold.

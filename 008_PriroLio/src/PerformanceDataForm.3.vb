@@ -74,8 +74,7 @@ Partial Public Class PerformanceDataForm
 
 
         End If
-        ' Only counts 4 to 16 are handled. Any other count leaves supdata1 and supdata2 at their
-        ' defaults and does not save retU or the method-specific unit.
+        ' Counts 4 to 16 are written out; the larger ones the form allows are read in a loop.
         Select Case SupCoolSpeciModule.supdatanum
             Case 4
                 ' Each case maps airDataN to supdata1(N - 1) and heatDataN to supdata2(N - 1) for
