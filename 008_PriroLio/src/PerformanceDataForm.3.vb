@@ -74,8 +74,7 @@ Partial Public Class PerformanceDataForm
 
 
         End If
-        ' Only counts 4 to 16 are handled. Any other count leaves supdata1 and supdata2 at their
-        ' defaults and does not save retU or the method-specific unit.
+        ' Counts 4 to 16 are written out; the larger ones the form allows are read in a loop.
         Select Case SupCoolSpeciModule.supdatanum
             Case 4
                 ' Each case maps airDataN to supdata1(N - 1) and heatDataN to supdata2(N - 1) for
@@ -480,6 +479,22 @@ Partial Public Class PerformanceDataForm
                 SupCoolSpeciModule.supdata2(13) = heatData14.Text
                 SupCoolSpeciModule.supdata2(14) = heatData15.Text
                 SupCoolSpeciModule.supdata2(15) = heatData16.Text
+                SupCoolSpeciModule.supretu = retU.SelectedIndex
+                If SupCoolSpeciModule.supmethod = 0 Then
+                    SupCoolSpeciModule.supheatu = heatU.SelectedIndex
+                End If
+                If SupCoolSpeciModule.supmethod = 1 Then
+                    SupCoolSpeciModule.suptempu = tempU.SelectedIndex
+                End If
+                If SupCoolSpeciModule.supmethod = 2 Then
+                    SupCoolSpeciModule.supdropu = tempU.SelectedIndex
+                End If
+            Case Else
+                ' Counts past those written out, up to the form's 21, are read box by box.
+                For i As Integer = 0 To SupCoolSpeciModule.supdatanum - 1
+                    SupCoolSpeciModule.supdata1(i) = Me.Controls.Find("airData" & (i + 1), True)(0).Text
+                    SupCoolSpeciModule.supdata2(i) = Me.Controls.Find("heatData" & (i + 1), True)(0).Text
+                Next
                 SupCoolSpeciModule.supretu = retU.SelectedIndex
                 If SupCoolSpeciModule.supmethod = 0 Then
                     SupCoolSpeciModule.supheatu = heatU.SelectedIndex
