@@ -6,6 +6,7 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
+using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Comms;
 using static Welvoro.CoolSim.Test.CoolSimStart;
@@ -36,23 +37,18 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>An object of the type id dropped into the view at (x, z); the new object ends selected.</summary>
-        public IGeometryComm Drop(string typeId, double x, double z)
+        IGeometryComm Drop(string typeId, double x, double z)
         {
             var before = InRoom<IGeometryComm>();
             Send("AddNewGraphicsObject", new Dictionary<string, object> { ["NewFrom"] = "", ["ReferenceTypeId"] = typeId, ["PositionX"] = x, ["PositionY"] = 0.0, ["PositionZ"] = z });
             return InRoom<IGeometryComm>().Except(before).Single();
         }
 
-        public void Select(params IGeometryComm[] objects)
+        void Select(params IGeometryComm[] objects)
         {
             Send("RequestClearAllSelection", new Dictionary<string, object>());
             foreach (var o in objects)
                 Send("RequestAddSelectObject", new Dictionary<string, object> { ["SelectedId"] = o.GUID });
-        }
-
-        public List<IGeometryComm> Selected()
-        {
-            return m_doc.GetSelections("Graphics", Context).Values.SelectMany(l => l.Cast<IGeometryComm>()).ToList();
         }
 
         static void Choose(string menuItem)
@@ -60,7 +56,7 @@ namespace Welvoro.CoolSim.Test
             App.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == menuItem).FireChecked(true);
         }
 
-        public List<T> InRoom<T>() where T : class
+        List<T> InRoom<T>() where T : class
         {
             return m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
         }
@@ -162,6 +158,16 @@ namespace Welvoro.CoolSim.Test
             Select(a, b);
             Choose("CloseGapsXMenuItem");
             Assert.AreEqual(a.Size.X.Value, b.Transform.Translation.X.Value - a.Transform.Translation.X.Value, 1e-6, "close gaps");
+        }
+
+        [TestMethod]
+        public void PowerViewColoursTheRacks()
+        {
+            Drop(RackRowId, 4, 4);
+            Choose("PowerViewMenuItem");
+            Assert.IsTrue(RackRowContainer.IsPowerViewOn(Context), "on");
+            Choose("PowerViewMenuItem");
+            Assert.IsFalse(RackRowContainer.IsPowerViewOn(Context), "off");
         }
     }
 }
