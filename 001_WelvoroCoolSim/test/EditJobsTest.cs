@@ -166,8 +166,38 @@ namespace Welvoro.CoolSim.Test
             Drop(RackRowId, 4, 4);
             Choose("PowerViewMenuItem");
             Assert.IsTrue(RackRowContainer.IsPowerViewOn(Context), "on");
+            // the racks take their colours from the power scale shown
+            Assert.IsTrue(RackRowContainer.InDocument(m_doc).ColorsRacks, "colours");
             Choose("PowerViewMenuItem");
             Assert.IsFalse(RackRowContainer.IsPowerViewOn(Context), "off");
+        }
+
+        [TestMethod]
+        public void StandardViewsTurnTheView()
+        {
+            var viewport = Welvoro.CoolSim.Actions.ActionPressViewportButton.FindViewport(App);
+            Choose("FrontViewMenuItem");
+            Assert.AreEqual(Welvoro.Graphics.Interfaces.StandardView.Front, viewport.InitialView, "front");
+            Choose("TopViewMenuItem");
+            Assert.AreEqual(Welvoro.Graphics.Interfaces.StandardView.Top, viewport.InitialView, "top");
+        }
+
+        [TestMethod]
+        public void SplitViewShowsTwoViews()
+        {
+            Choose("SplitViewMenuItem");
+            Assert.IsTrue(Welvoro.CoolSim.Actions.ActionToggleSplitView.IsSplit(App), "split");
+            Choose("SplitViewMenuItem");
+            Assert.IsFalse(Welvoro.CoolSim.Actions.ActionToggleSplitView.IsSplit(App), "one view");
+        }
+
+        [TestMethod]
+        public void SmartMeasureOpensTheMeasuringTool()
+        {
+            Choose("SmartMeasureMenuItem");
+            var tool = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().SingleOrDefault(f => f.Text == "Smart Measure");
+            Assert.IsNotNull(tool);
+            tool.Close();
         }
     }
 }
