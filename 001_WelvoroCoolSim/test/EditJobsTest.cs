@@ -111,7 +111,12 @@ namespace Welvoro.CoolSim.Test
             var crac = Drop(CracId, 3, 3);
             Select(crac);
             Choose("DuplicateMenuItem");
-            Assert.AreEqual(2, InRoom<Crac>().Count);
+            Assert.AreEqual(2, InRoom<Crac>().Count, "crac");
+            // a dropped rack row leaves its racks selected: the row is duplicated
+            Drop(RackRowId, 6, 6);
+            Choose("DuplicateMenuItem");
+            Assert.AreEqual(2, InRoom<RackRow>().Count, "rack row");
+            Assert.AreEqual(2, InRoom<Crac>().Count, "crac after the row");
         }
 
         [TestMethod]

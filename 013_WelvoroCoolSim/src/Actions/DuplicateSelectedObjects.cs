@@ -93,9 +93,15 @@ namespace Welvoro.CoolSim.Actions
             {
                 foreach (IDocumentComm item in selections[key])
                 {
-                    var targetItem = (ICommBase)item;
                     // Each selected item is duplicated under its own name and added to the room;
-                    // Direction, Spacing and NumberOfCopies are not read here.
+                    // Direction, Spacing and NumberOfCopies are not read here. A part that can't
+                    // be selected on its own (a rack, a tile) is duplicated with its row, once.
+                    var targetItem = (IGeometryComm)item;
+                    if (!targetItem.CanBeSelectedIndividually)
+                        targetItem = targetItem.GetGeometryParent(args.Context);
+                    if (selected.Contains(targetItem.GUID))
+                        continue;
+                    selected.Add(targetItem.GUID);
                     IDocumentComm clone = (IDocumentComm)targetItem.Duplicate(targetItem.Name);
                     ((IGeometryDocument)document).AddGeometryObject((IGeometryComm)clone, true, true, args.Context);
                 }
