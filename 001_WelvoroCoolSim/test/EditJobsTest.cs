@@ -125,10 +125,14 @@ namespace Welvoro.CoolSim.Test
             var crac = Drop(CracId, 3, 3);
             Select(crac);
             Choose("CopyMenuItem");
+            int messages = App.GetMessageLibrary().GetCommChildren<ICommBase>(true).Count;
             Choose("PasteMenuItem");
             // the view answers with the room point under the mouse
             App.GetCommChildren<Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec>(true).First().FireSendMouseInViewerEvent(100, 100, 6, 0, 6, true);
-            Assert.AreEqual(2, InRoom<Crac>().Count);
+            var copy = InRoom<Crac>().Single(c => c != crac);
+            Assert.AreEqual(6, copy.Transform.Translation.X.Value, 1e-6);
+            Assert.AreEqual(6, copy.Transform.Translation.Z.Value, 1e-6);
+            Assert.AreEqual(messages, App.GetMessageLibrary().GetCommChildren<ICommBase>(true).Count, "no error message");
         }
 
         [TestMethod]

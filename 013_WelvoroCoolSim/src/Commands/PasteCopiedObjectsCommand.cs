@@ -275,7 +275,9 @@ namespace Welvoro.CoolSim.Commands
                 // been matched against them.
                 foreach (IGeometryComm newObject in newObjectsByParent.Values)
                 {
-                    geo.AddGeometryObject(newObject, true, false, true, args.Context);
+                    // Copies of objects selectable on their own were added above already.
+                    if (newObject.Parent == null)
+                        geo.AddGeometryObject(newObject, true, false, true, args.Context);
 
                     if (newObject is SupplementalCooler)
                     {
