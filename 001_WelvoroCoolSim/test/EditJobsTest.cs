@@ -77,6 +77,11 @@ namespace Welvoro.CoolSim.Test
                 ["Welvoro.CoolSim.Comms.Sensor"] = Id("Welvoro.CoolSim.Comms.Sensor"),
                 ["Welvoro.CoolSim.Comms.RectangularBlock"] = Id("Welvoro.CoolSim.Comms.RectangularBlock", "BlockType", "InRoom"),
                 ["Welvoro.CoolSim.Comms.CylindricalBlock"] = Id("Welvoro.CoolSim.Comms.CylindricalBlock", "BlockType", "InRoom", "CylinderAxis", "Y"),
+                ["Welvoro.CoolSim.Comms.RegularPolygonBlock"] = Id("Welvoro.CoolSim.Comms.RegularPolygonBlock", "BlockType", "InRoom"),
+                ["Welvoro.CoolSim.Comms.InletsOutlets"] = Id("Welvoro.CoolSim.Comms.InletsOutlets", "Location", "InRoom"),
+                ["Welvoro.CoolSim.Comms.NewDuct"] = Id("Welvoro.CoolSim.Comms.NewDuct"),
+                ["Welvoro.CoolSim.Comms.VelocityIO"] = Id("Welvoro.CoolSim.Comms.VelocityIO"),
+                ["Welvoro.CoolSim.Comms.Tile"] = Id("Welvoro.CoolSim.Comms.Tile", "Size.X", ".6096", "Size.Z", ".6096"),
             };
             var failed = new List<string>();
             double x = 1;
