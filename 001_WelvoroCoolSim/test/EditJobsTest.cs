@@ -56,6 +56,29 @@ namespace Welvoro.CoolSim.Test
             App.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == menuItem).FireChecked(true);
         }
 
+        /// <summary>Runs the action, pressing the button of that text in each modal dialog it opens.</summary>
+        static void Answer(string button, System.Action action)
+        {
+            var timer = new System.Windows.Forms.Timer { Interval = 200 };
+            timer.Tick += (o, e) =>
+            {
+                foreach (var form in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Modal).ToList())
+                    Buttons(form).FirstOrDefault(b => b.Text == button)?.PerformClick();
+            };
+            timer.Start();
+            try { action(); }
+            finally { timer.Dispose(); }
+        }
+
+        static IEnumerable<System.Windows.Forms.Button> Buttons(System.Windows.Forms.Control control)
+        {
+            foreach (System.Windows.Forms.Control child in control.Controls)
+            {
+                if (child is System.Windows.Forms.Button b) yield return b;
+                foreach (var x in Buttons(child)) yield return x;
+            }
+        }
+
         List<T> InRoom<T>() where T : class
         {
             return m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
@@ -172,6 +195,23 @@ namespace Welvoro.CoolSim.Test
             Select(a, b);
             Choose("CloseGapsXMenuItem");
             Assert.AreEqual(a.Size.X.Value, b.Transform.Translation.X.Value - a.Transform.Translation.X.Value, 1e-6, "close gaps");
+        }
+
+        /// <summary>A dropped CRAC's tasks in the Tasks panel: Edit opens its editor, Remove takes it out of the room.</summary>
+        [TestMethod]
+        public void TasksPanelEditsAndRemovesTheSelectedObject()
+        {
+            var crac = Drop(CracId, 3, 3);
+            var tasks = App.GetCommChildren<Welvoro.CoolSim.Specs.PelneRenCurrentTasksViewSpec>(true).Single();
+            tasks.RefreshValues(Context, true);
+            var buttons = tasks.GetCommChildren<ButtonViewSpec>(false);
+            buttons.Single(b => b.Label.StartsWith("Edit")).FirePressed(true);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            var editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == crac);
+            editor.CloseOut(Context);
+            // the user answers Yes to "Remove "CRAC_0"?"
+            Answer("Yes", () => tasks.GetCommChildren<ButtonViewSpec>(false).Single(b => b.Label.StartsWith("Remove")).FirePressed(true));
+            Assert.AreEqual(0, InRoom<Crac>().Count);
         }
 
         [TestMethod]

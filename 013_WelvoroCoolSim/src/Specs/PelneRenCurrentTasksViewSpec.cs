@@ -85,7 +85,17 @@ namespace Welvoro.CoolSim.Specs
 			{
 				// The task runs on its object, as OpenEditor points the editor action at it.
 				KeyValuePair<ActionGuiCommand, string> task = m_tasks[button.GUID];
+				// "Edit" opens the editor as a double-click does, with the object's own editor rules.
+				IGeometryDocument doc = args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument as IGeometryDocument;
+				if (task.Key is Welvoro.CoolSim.Actions.ActionOpenEditor && doc != null)
+				{
+					CoolSimGraphicsComm graphics = (CoolSimGraphicsComm)((CommBase)args.Context.CurrentApplication).GetChildByName("GraphicsEngine");
+					graphics.OpenEditor(doc, doc.FindObject<IGeometryComm>(task.Value, args.Context), args.Context);
+					return;
+				}
 				task.Key.DataPath = task.Value;
+				// The other tasks (Remove) act through this panel as their view.
+				task.Key.ViewSpecPath = GUID;
 				task.Key.Run(this, args);
 				return;
 			}
