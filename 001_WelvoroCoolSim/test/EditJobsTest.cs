@@ -6,6 +6,7 @@ using Welvoro.Comm.Commands;
 using Welvoro.Comm.Graphics.Geometry;
 using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Graphics.Setup;
+using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Comms;
 using static Welvoro.CoolSim.Test.CoolSimStart;
@@ -36,23 +37,18 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>An object of the type id dropped into the view at (x, z); the new object ends selected.</summary>
-        public IGeometryComm Drop(string typeId, double x, double z)
+        IGeometryComm Drop(string typeId, double x, double z)
         {
             var before = InRoom<IGeometryComm>();
             Send("AddNewGraphicsObject", new Dictionary<string, object> { ["NewFrom"] = "", ["ReferenceTypeId"] = typeId, ["PositionX"] = x, ["PositionY"] = 0.0, ["PositionZ"] = z });
             return InRoom<IGeometryComm>().Except(before).Single();
         }
 
-        public void Select(params IGeometryComm[] objects)
+        void Select(params IGeometryComm[] objects)
         {
             Send("RequestClearAllSelection", new Dictionary<string, object>());
             foreach (var o in objects)
                 Send("RequestAddSelectObject", new Dictionary<string, object> { ["SelectedId"] = o.GUID });
-        }
-
-        public List<IGeometryComm> Selected()
-        {
-            return m_doc.GetSelections("Graphics", Context).Values.SelectMany(l => l.Cast<IGeometryComm>()).ToList();
         }
 
         static void Choose(string menuItem)
@@ -60,7 +56,30 @@ namespace Welvoro.CoolSim.Test
             App.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == menuItem).FireChecked(true);
         }
 
-        public List<T> InRoom<T>() where T : class
+        /// <summary>Runs the action, pressing the button of that text in each modal dialog it opens.</summary>
+        static void Answer(string button, System.Action action)
+        {
+            var timer = new System.Windows.Forms.Timer { Interval = 200 };
+            timer.Tick += (o, e) =>
+            {
+                foreach (var form in System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().Where(f => f.Modal).ToList())
+                    Buttons(form).FirstOrDefault(b => b.Text == button)?.PerformClick();
+            };
+            timer.Start();
+            try { action(); }
+            finally { timer.Dispose(); }
+        }
+
+        static IEnumerable<System.Windows.Forms.Button> Buttons(System.Windows.Forms.Control control)
+        {
+            foreach (System.Windows.Forms.Control child in control.Controls)
+            {
+                if (child is System.Windows.Forms.Button b) yield return b;
+                foreach (var x in Buttons(child)) yield return x;
+            }
+        }
+
+        List<T> InRoom<T>() where T : class
         {
             return m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
         }
@@ -81,6 +100,11 @@ namespace Welvoro.CoolSim.Test
                 ["Welvoro.CoolSim.Comms.Sensor"] = Id("Welvoro.CoolSim.Comms.Sensor"),
                 ["Welvoro.CoolSim.Comms.RectangularBlock"] = Id("Welvoro.CoolSim.Comms.RectangularBlock", "BlockType", "InRoom"),
                 ["Welvoro.CoolSim.Comms.CylindricalBlock"] = Id("Welvoro.CoolSim.Comms.CylindricalBlock", "BlockType", "InRoom", "CylinderAxis", "Y"),
+                ["Welvoro.CoolSim.Comms.RegularPolygonBlock"] = Id("Welvoro.CoolSim.Comms.RegularPolygonBlock", "BlockType", "InRoom"),
+                ["Welvoro.CoolSim.Comms.InletsOutlets"] = Id("Welvoro.CoolSim.Comms.InletsOutlets", "Location", "InRoom"),
+                ["Welvoro.CoolSim.Comms.NewDuct"] = Id("Welvoro.CoolSim.Comms.NewDuct"),
+                ["Welvoro.CoolSim.Comms.VelocityIO"] = Id("Welvoro.CoolSim.Comms.VelocityIO"),
+                ["Welvoro.CoolSim.Comms.Tile"] = Id("Welvoro.CoolSim.Comms.Tile", "Size.X", ".6096", "Size.Z", ".6096"),
             };
             var failed = new List<string>();
             double x = 1;
@@ -115,7 +139,12 @@ namespace Welvoro.CoolSim.Test
             var crac = Drop(CracId, 3, 3);
             Select(crac);
             Choose("DuplicateMenuItem");
-            Assert.AreEqual(2, InRoom<Crac>().Count);
+            Assert.AreEqual(2, InRoom<Crac>().Count, "crac");
+            // a dropped rack row leaves its racks selected: the row is duplicated
+            Drop(RackRowId, 6, 6);
+            Choose("DuplicateMenuItem");
+            Assert.AreEqual(2, InRoom<RackRow>().Count, "rack row");
+            Assert.AreEqual(2, InRoom<Crac>().Count, "crac after the row");
         }
 
         [TestMethod]
@@ -124,10 +153,14 @@ namespace Welvoro.CoolSim.Test
             var crac = Drop(CracId, 3, 3);
             Select(crac);
             Choose("CopyMenuItem");
+            int messages = App.GetMessageLibrary().GetCommChildren<ICommBase>(true).Count;
             Choose("PasteMenuItem");
             // the view answers with the room point under the mouse
             App.GetCommChildren<Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec>(true).First().FireSendMouseInViewerEvent(100, 100, 6, 0, 6, true);
-            Assert.AreEqual(2, InRoom<Crac>().Count);
+            var copy = InRoom<Crac>().Single(c => c != crac);
+            Assert.AreEqual(6, copy.Transform.Translation.X.Value, 1e-6);
+            Assert.AreEqual(6, copy.Transform.Translation.Z.Value, 1e-6);
+            Assert.AreEqual(messages, App.GetMessageLibrary().GetCommChildren<ICommBase>(true).Count, "no error message");
         }
 
         [TestMethod]
@@ -162,6 +195,63 @@ namespace Welvoro.CoolSim.Test
             Select(a, b);
             Choose("CloseGapsXMenuItem");
             Assert.AreEqual(a.Size.X.Value, b.Transform.Translation.X.Value - a.Transform.Translation.X.Value, 1e-6, "close gaps");
+        }
+
+        /// <summary>A dropped CRAC's tasks in the Tasks panel: Edit opens its editor, Remove takes it out of the room.</summary>
+        [TestMethod]
+        public void TasksPanelEditsAndRemovesTheSelectedObject()
+        {
+            var crac = Drop(CracId, 3, 3);
+            var tasks = App.GetCommChildren<Welvoro.CoolSim.Specs.PelneRenCurrentTasksViewSpec>(true).Single();
+            tasks.RefreshValues(Context, true);
+            var buttons = tasks.GetCommChildren<ButtonViewSpec>(false);
+            buttons.Single(b => b.Label.StartsWith("Edit")).FirePressed(true);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            var editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == crac);
+            editor.CloseOut(Context);
+            // the user answers Yes to "Remove "CRAC_0"?"
+            Answer("Yes", () => tasks.GetCommChildren<ButtonViewSpec>(false).Single(b => b.Label.StartsWith("Remove")).FirePressed(true));
+            Assert.AreEqual(0, InRoom<Crac>().Count);
+        }
+
+        [TestMethod]
+        public void PowerViewColoursTheRacks()
+        {
+            Drop(RackRowId, 4, 4);
+            Choose("PowerViewMenuItem");
+            Assert.IsTrue(RackRowContainer.IsPowerViewOn(Context), "on");
+            // the racks take their colours from the power scale shown
+            Assert.IsTrue(RackRowContainer.InDocument(m_doc).ColorsRacks, "colours");
+            Choose("PowerViewMenuItem");
+            Assert.IsFalse(RackRowContainer.IsPowerViewOn(Context), "off");
+        }
+
+        [TestMethod]
+        public void StandardViewsTurnTheView()
+        {
+            var viewport = Welvoro.CoolSim.Actions.ActionPressViewportButton.FindViewport(App);
+            Choose("FrontViewMenuItem");
+            Assert.AreEqual(Welvoro.Graphics.Interfaces.StandardView.Front, viewport.InitialView, "front");
+            Choose("TopViewMenuItem");
+            Assert.AreEqual(Welvoro.Graphics.Interfaces.StandardView.Top, viewport.InitialView, "top");
+        }
+
+        [TestMethod]
+        public void SplitViewShowsTwoViews()
+        {
+            Choose("SplitViewMenuItem");
+            Assert.IsTrue(Welvoro.CoolSim.Actions.ActionToggleSplitView.IsSplit(App), "split");
+            Choose("SplitViewMenuItem");
+            Assert.IsFalse(Welvoro.CoolSim.Actions.ActionToggleSplitView.IsSplit(App), "one view");
+        }
+
+        [TestMethod]
+        public void SmartMeasureOpensTheMeasuringTool()
+        {
+            Choose("SmartMeasureMenuItem");
+            var tool = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>().SingleOrDefault(f => f.Text == "Smart Measure");
+            Assert.IsNotNull(tool);
+            tool.Close();
         }
     }
 }

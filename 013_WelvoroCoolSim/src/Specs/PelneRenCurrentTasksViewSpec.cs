@@ -94,6 +94,8 @@ namespace Welvoro.CoolSim.Specs
 					return;
 				}
 				task.Key.DataPath = task.Value;
+				// The other tasks (Remove) act through this panel as their view.
+				task.Key.ViewSpecPath = GUID;
 				task.Key.Run(this, args);
 				return;
 			}
