@@ -1181,7 +1181,7 @@ namespace Welvoro.CoolSim.Comms
                 }
                 if (this.Transform.Translation.Y.Value - this.Size.Y.Value * 0.5  < 0)
                 {
-                    this.Transform.Translation.X.Value = 0;
+                    this.Transform.Translation.Y.Value = 0;
                 }
                 if (this.Transform.Translation.Z.Value < 0)
                 {
@@ -1206,7 +1206,7 @@ namespace Welvoro.CoolSim.Comms
                 }
                 if (this.Transform.Translation.Y.Value - this.Size.Y.Value * 0.5 < 0)
                 {
-                    this.Transform.Translation.X.Value = 0;
+                    this.Transform.Translation.Y.Value = 0;
                 }
                 if (this.Transform.Translation.Z.Value - this.Size.Z.Value * 0.5 < 0)
                 {
@@ -1231,7 +1231,7 @@ namespace Welvoro.CoolSim.Comms
                 }
                 if (this.Transform.Translation.Y.Value - this.Size.Y.Value * 0.5  < 0)
                 {
-                    this.Transform.Translation.X.Value = 0;
+                    this.Transform.Translation.Y.Value = 0;
                 }
                 if (this.Transform.Translation.Z.Value - this.Size.Z.Value < 0)
                 {
