@@ -25,7 +25,7 @@ namespace Welvoro.CoolSim.Commands
 	{
 		private string m_libraryName = null;
 
-		private int m_recordStart = 1;
+		private int m_recordStart = 0;
 
 		private int m_maxRecords = 10000;
 
@@ -204,8 +204,16 @@ namespace Welvoro.CoolSim.Commands
 			streamWriter.Close();
 			if (File.Exists(exportLocation))
 			{
-				// Opens the CSV with whichever program Windows has set for the file type.
-				Process.Start(exportLocation);
+				// Opens the CSV with whichever program Windows has set for the file type; elsewhere the
+				// desktop's opener (xdg-open) does.
+				if (Environment.OSVersion.Platform == PlatformID.Unix)
+				{
+					Process.Start("xdg-open", "\"" + exportLocation + "\"");
+				}
+				else
+				{
+					Process.Start(exportLocation);
+				}
 			}
 		}
 

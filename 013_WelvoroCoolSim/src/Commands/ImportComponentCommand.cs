@@ -34,6 +34,8 @@ namespace Welvoro.CoolSim.Commands
             RunResultComm results = new RunResultComm();
             m_importInfo = new ImportComm();
             m_importInfo.ImportInputType = ImportCommInputType.CSO;
+            // The object goes into the current model, whose document places it in the room.
+            m_importInfo.ParentPath = "$(CurrentRootDocument)";
 
             ICommBase app = args.Context.CurrentMainApplication;
 

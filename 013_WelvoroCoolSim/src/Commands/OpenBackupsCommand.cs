@@ -63,7 +63,7 @@ namespace Welvoro.CoolSim.Commands
 
       // Backups live under the application's working directory, in Sessions\Backups.
       string workingDirectory = args.Context.CurrentApplication.GetWorkingDirectory(args.Context);
-      string sessionsBackupDirectory = workingDirectory + @"\Sessions";
+      string sessionsBackupDirectory = System.IO.Path.Combine(workingDirectory, "Sessions");
 
       // Sessions and Backups are created together only when Sessions is missing; if Sessions
       // exists without Backups, Backups is not created.
@@ -78,7 +78,8 @@ namespace Welvoro.CoolSim.Commands
         }
       }
       // Explorer opens the Sessions folder, not Backups, so the user sees every session subfolder.
-      Process.Start("explorer.exe", sessionsBackupDirectory);
+      // Explorer is Windows's own; elsewhere the desktop's opener (xdg-open) shows the folder.
+      Process.Start(Environment.OSVersion.Platform == PlatformID.Unix ? "xdg-open" : "explorer.exe", sessionsBackupDirectory);
       // Tells listeners the folder was shown; the call comes after Process.Start, so it is skipped
       // if starting Explorer throws.
       RaiseEvent(this, args.Context);

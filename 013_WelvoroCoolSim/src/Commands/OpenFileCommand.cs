@@ -47,9 +47,10 @@ namespace Welvoro.CoolSim.Commands
         string dataPath = DataPath;
         string fileName = FileName;
         bool bOverwriteDataPath = false;
-        // A file passed on the command line takes priority over FileName. The argument is then
-        // blanked so later opens do not reuse it, and the unsaved-changes prompt is skipped.
-        if (args.Context.CurrentMainApplication.CommandLineArguments.Count > 0 && args.Context.CurrentMainApplication.CommandLineArguments[0].Length > 0)
+        // A file passed on the command line (not an option the start has handled, such as
+        // -nosplash) takes priority over FileName. The argument is then blanked so later opens do
+        // not reuse it, and the unsaved-changes prompt is skipped.
+        if (args.Context.CurrentMainApplication.CommandLineArguments.Count > 0 && args.Context.CurrentMainApplication.CommandLineArguments[0].Length > 0 && !args.Context.CurrentMainApplication.CommandLineArgHandled[0])
         {
           fileName = args.Context.CurrentMainApplication.CommandLineArguments[0];
           FileName = fileName;

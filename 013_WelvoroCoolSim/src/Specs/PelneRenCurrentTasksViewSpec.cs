@@ -34,7 +34,8 @@ namespace Welvoro.CoolSim.Specs
 
 			List<IGeometryComm> selected = new List<IGeometryComm>();
 			string shownFor = string.Empty;
-			foreach (ISelectionComm item in doc.GetSelection("Graphics", true, context).GetCommChildren<ISelectionComm>(false))
+			// A new project has no selection list until something is first selected.
+			foreach (ISelectionComm item in doc.GetSelection("Graphics", true, context)?.GetCommChildren<ISelectionComm>(false) ?? new List<ISelectionComm>())
 			{
 				IGeometryComm geom = doc.FindObject<IGeometryComm>(item.DataPath, context);
 				if (geom != null)
