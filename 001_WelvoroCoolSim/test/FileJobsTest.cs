@@ -206,6 +206,48 @@ namespace Welvoro.CoolSim.Test
             StringAssert.Contains(File.ReadAllText(Path.Combine(dir, "EP_para.py")), "CS_rack_total_heat_load");
         }
 
+        /// <summary>A project whose downloaded report is one page, data_center_report.html.</summary>
+        static CoolSimPackage ProjectWithReport(string dir)
+        {
+            NewRoom();
+            var package = (CoolSimPackage)Context.CurrentPackage;
+            package.FileLoadedFrom = Path.Combine(dir, "room.csp");
+            string page = Path.Combine(Scratch(), "data_center_report.html");
+            File.WriteAllText(page, "<html>room report</html>");
+            var report = new Welvoro.Comm.AtomLists.FileGroupingComm { Name = "Report" };
+            report.Add(new FileComm { Name = "Page", Value = "data_center_report.html", FullPath = page });
+            package.Add(report);
+            return package;
+        }
+
+        /// <summary>File > Export CoolSim Report packs the downloaded report into the .csr file chosen.</summary>
+        [TestMethod]
+        public void ReportIsExportedAsCsr()
+        {
+            string dir = Scratch(), csr = Path.Combine(dir, "room.csr");
+            ProjectWithReport(dir);
+            AnswerDialog(csr, () => Command("ExportCSRCommand").Run(App, Args()));
+
+            using (ZipArchive zip = ZipFile.OpenRead(csr))
+                Assert.AreEqual("<html>room report</html>", new StreamReader(zip.Entries.Single(e => e.Name == "data_center_report.html").Open()).ReadToEnd());
+        }
+
+        /// <summary>
+        /// Export > Report copies the downloaded report into a folder named after the project in
+        /// the folder chosen, and has the desktop show its page.
+        /// </summary>
+        [TestMethod]
+        public void ReportIsExportedToAFolder()
+        {
+            string dir = Scratch();
+            string name = ProjectWithReport(dir).Name;
+            string opened = WithDesktopOpener(() => AnswerDialog(null, () => Command("ExportReportCommand").Run(App, Args())));
+
+            string page = Path.Combine(dir, name, "data_center_report.html");
+            Assert.AreEqual("<html>room report</html>", File.ReadAllText(page));
+            Assert.AreEqual(page, opened);
+        }
+
         /// <summary>Help > Keyboard Shortcuts (Ctrl+H) opens the list, and a second time closes it.</summary>
         [TestMethod]
         public void KeyboardShortcutsOpenAndClose()

@@ -66,7 +66,7 @@ namespace Welvoro.CoolSim.Commands
 					}
 					// An existing folder is reused, and files already in it with the same names
 					// are overwritten.
-					string text4 = folderBrowserDialog.SelectedPath + "\\" + name;
+					string text4 = System.IO.Path.Combine(folderBrowserDialog.SelectedPath, name);
 					if (!Directory.Exists(text4))
 					{
 						// A failure to create the folder is ignored here; the copy that follows
@@ -81,8 +81,17 @@ namespace Welvoro.CoolSim.Commands
 					}
 					if (recusivelyCopy(fileGroupingComm, text4, args.Context))
 					{
-						// The page is opened only when every copy succeeded.
-						Process.Start(text4 + System.IO.Path.DirectorySeparatorChar + "data_center_report.html");
+						// The page is opened only when every copy succeeded; Windows opens it with the
+						// program set for it, elsewhere the desktop's opener (xdg-open) does.
+						string page = text4 + System.IO.Path.DirectorySeparatorChar + "data_center_report.html";
+						if (System.Environment.OSVersion.Platform == System.PlatformID.Unix)
+						{
+							Process.Start("xdg-open", "\"" + page + "\"");
+						}
+						else
+						{
+							Process.Start(page);
+						}
 					}
 					else
 					{
