@@ -145,11 +145,11 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
-        /// The Export task of an object or group writes it as a .cso package holding its
-        /// Object.xml, which File > Import > Object reads.
+        /// An object exported as a .cso package (the Export task of an object or group) comes back
+        /// into a room through File > Import > Object.
         /// </summary>
         [TestMethod]
-        public void ObjectIsExportedAsCsoPackage()
+        public void ExportedObjectIsImportedAgain()
         {
             CoolSimDoc doc = NewRoom();
             var crac = Add<Crac>(doc, CracId, 2, 1);
@@ -161,6 +161,10 @@ namespace Welvoro.CoolSim.Test
             export.Run(App, Args());
             using (ZipArchive zip = ZipFile.OpenRead(cso))
                 StringAssert.Contains(new StreamReader(zip.GetEntry("Object.xml").Open()).ReadToEnd(), "CRAC-E");
+
+            CoolSimDoc other = NewRoom();
+            AnswerDialog(cso, () => new ImportComponentCommand().Run(App, Args()));
+            Assert.AreEqual("CRAC-E", other.GetActiveChildrenUnderRoot<Crac>(Context).Single().Name);
         }
 
         /// <summary>
