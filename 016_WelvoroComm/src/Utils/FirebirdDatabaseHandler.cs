@@ -44,6 +44,9 @@ namespace Welvoro.Comm.Utils
                 builder.Password = Environment.GetEnvironmentVariable("ISC_PASSWORD") ?? string.Empty;
             if (string.IsNullOrEmpty(builder.Charset) || builder.Charset == "NONE")
                 builder.Charset = "UTF8";
+            // Each connection detaches as it closes: the embedded engine can spin for good when a
+            // pool detaches its last idle attachment from a worker thread at exit.
+            builder.Pooling = false;
             return builder;
         }
 
