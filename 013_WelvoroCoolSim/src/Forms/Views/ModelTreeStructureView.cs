@@ -21,6 +21,7 @@ namespace Welvoro.CoolSim.Forms.Views;
 /// </summary>
 public class ModelTreeStructureView : ViewBase {
 	const int EM_SETCUEBANNER = 0x1501;
+	const int WM_DPICHANGED = 0x02E0;
 	const int OpenCategoryLimit = 25;
 	/// <summary>
 	/// Static so expanded categories, seen categories and the last bounds outlive one panel and
@@ -112,10 +113,12 @@ public class ModelTreeStructureView : ViewBase {
 		layoutChrome();
 	}
 
-	// The padding and heights are recomputed when the DPI changes.
-	protected override void OnDpiChanged(DpiChangedEventArgs e) {
-		base.OnDpiChanged(e);
-		layoutChrome();
+	// The padding and heights are recomputed when the DPI changes (WM_DPICHANGED; Mono's forms
+	// have no OnDpiChanged, whose argument type would keep the panel from loading).
+	protected override void WndProc(ref Message m) {
+		base.WndProc(ref m);
+		if (m.Msg == WM_DPICHANGED)
+			layoutChrome();
 	}
 
 	void layoutChrome() {

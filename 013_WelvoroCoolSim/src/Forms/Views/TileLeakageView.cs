@@ -151,9 +151,6 @@ namespace Welvoro.CoolSim.Forms.Views
 
         private void buttonApply_Click(object sender, EventArgs e)
         {
-            // A form shown with ShowDialog is hidden, not disposed, by Close, so the values read
-            // below still reflect the user's input.
-            Close();
             bool percentOfTotalFlowrateFlag = percentOfTotalFlowrateRadioButton.Checked;
             bool volumetricFlowratePerAreaFlag = volumetricFlowratePerAreaRadioButton.Checked;      
             // Both values are always sent as decimal, whatever the mode. The two flags tell the
@@ -167,6 +164,9 @@ namespace Welvoro.CoolSim.Forms.Views
 			};
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("ApplyData", percentOfTotalFlowrate);
             this.FireViewPropertyChanged(this, eventArgs);
+            // Closed only once the values are sent: closing detaches the controller (at once
+            // under Mono), after which nothing reaches the model.
+            Close();
         }
 
         private void buttonCancel_Click(object sender, EventArgs e)

@@ -1,0 +1,260 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Extensions;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Extensions;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// CoolSim's dialogs (013 src/Forms), each opened from the menu item, toolbar button or
+    /// command that opens it in the program.
+    /// </summary>
+    [TestClass]
+    public class DialogsTest
+    {
+        /// <summary>Chooses the menu item of this name, as a click on it does.</summary>
+        internal static void Menu(string name)
+        {
+            var item = App.GetCommChildren<MenuItemViewSpec>(true).First(m => m.Name == name);
+            ((ToolStripMenuItem)item.ControlProxy.RawControl).PerformClick();
+        }
+
+        internal static List<string> Errors(int from)
+        {
+            return App.GetMessageLibrary().GetCommChildren<IMessageComm>(true).Skip(from)
+                .Select(m => m.Name + ": " + m.Description + "\n" + m.DebugInfo).ToList();
+        }
+
+        /// <summary>The form the action opens (modeless, as the editors open).</summary>
+        internal static Form Opened(Action action)
+        {
+            var before = Application.OpenForms.Cast<Form>().ToList();
+            action();
+            Application.DoEvents();
+            return Application.OpenForms.Cast<Form>().Except(before).Single();
+        }
+
+        /// <summary>A control of the form, by its field name.</summary>
+        internal static T Get<T>(object form, string name)
+        {
+            return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public).GetValue(form);
+        }
+
+        internal static void Click(object form, string button)
+        {
+            Button b = Get<Button>(form, button);
+            // The user first brings up the tab page that holds the button.
+            for (Control c = b.Parent; c != null; c = c.Parent)
+                if (c is TabPage page) ((TabControl)page.Parent).SelectedTab = page;
+            b.PerformClick();
+            Application.DoEvents();
+        }
+
+        internal static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
+
+        [TestMethod]
+        public void RoomEditorRefusesAZeroSizeAndWritesTheNewSizeBack()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Room room = doc.GetRoom();
+            Form editor = Opened(() => Graphics.OpenEditor(doc, room, Context));
+            try
+            {
+                TextBox x = Get<TextBox>(editor, "dimXtextBox");
+                string unit = Get<ComboBox>(editor, "dimensionXUnitComboBox").Text;
+                Assert.AreEqual(room.Size.X.GetValueInUnits(unit), double.Parse(x.Text), 1e-3);
+                x.Text = "0";
+                Click(editor, "applyButton");
+                StringAssert.Contains(Get<Label>(editor, "m_problem").Text, "needs a number above 0.");
+                Assert.AreEqual(12, room.Size.X.Value, 1e-6);
+                x.Text = "20";
+                Click(editor, "applyButton");
+                Assert.AreEqual(20, room.Size.X.GetValueInUnits(unit), 1e-3);
+            }
+            finally { editor.Close(); }
+        }
+
+        /// <summary>The text of the message box the action shows over the dialog, closed again.</summary>
+        internal static string Message(Form dialog, Action action)
+        {
+            string text = null;
+            Modal(action, f => text = string.Join("\n", new[] { f.Text }.Concat(f.Controls.Cast<Control>().SelectMany(All).Select(c => c.Text))), dialog);
+            return text;
+        }
+
+        internal static IEnumerable<Control> All(Control c) => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All));
+
+        /// <summary>Runs the action that opens a modal dialog, hands the dialog to act, then closes it.</summary>
+        internal static void Modal(Action open, Action<Form> act, Form under = null)
+        {
+            Exception failure = null;
+            var timer = new Timer { Interval = 200 };
+            timer.Tick += (o, e) =>
+            {
+                Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x.Modal && x != under);
+                if (f == null) return;
+                timer.Stop();
+                try { act(f); } catch (Exception x) { failure = x; }
+                f.Close();
+            };
+            timer.Start();
+            try { open(); }
+            finally { timer.Stop(); timer.Dispose(); }
+            if (failure != null) System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
+        }
+
+        [TestMethod]
+        public void PreSimulationReportListsTheRoomAndItsCracs()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Add<Crac>(doc, CracId, 3, 3);
+            var rows = new List<string>();
+            Modal(() => Menu("PreSimulationReportMenuItem"), f =>
+                rows.AddRange(Get<ListView>(f, "reportListView").Items.Cast<ListViewItem>().Select(i => i.Text + " = " + i.SubItems[1].Text)));
+            CollectionAssert.Contains(rows, "Room dimensions = 12 m X 3 m X 9 m");
+            CollectionAssert.Contains(rows, "Number of Downflow CRAC units = 1");
+        }
+
+        /// <summary>The editor the program opens on a double-click of the object.</summary>
+        internal static Form Editor(CoolSimDoc doc, ICommBase obj)
+        {
+            return Opened(() => Graphics.OpenEditor(doc, (Welvoro.Comm.Graphics.Interfaces.IGeometryComm)obj, Context));
+        }
+
+        [TestMethod]
+        public void TileLeakageRefusesMoreThan30PercentAndWritesTheLeakageBack()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Room room = doc.GetRoom();
+            Form editor = Editor(doc, room);
+            try
+            {
+                Modal(() => Click(editor, "tileLeakageButton"), f =>
+                {
+                    var percent = Get<NumericUpDown>(f, "percentTotalFlowrateNumericUpDown");
+                    Assert.AreEqual((decimal)room.PercentOfTotalFlowrate.Value, percent.Value);
+                    string refusal = Message(f, () => percent.Value = 40);
+                    StringAssert.Contains(refusal, "Tile leakage can't be more than 30%.");
+                    Assert.AreEqual(0, percent.Value);
+                    Get<RadioButton>(f, "percentOfTotalFlowrateRadioButton").Checked = true;
+                    percent.Value = 12;
+                    Get<Button>(f, "buttonApply").PerformClick();
+
+                });
+                Assert.AreEqual(12, room.PercentOfTotalFlowrate.Value, 1e-9);
+            }
+            finally { editor.Close(); }
+        }
+
+        [TestMethod]
+        public void PumpEditorRefusesAnEmptyNameAndWritesItsPowerBack()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Pump pump = Add<Pump>(doc, "Welvoro.CoolSim.Comms.Pump", 2, 2);
+            Form editor = Editor(doc, pump);
+            try
+            {
+                Assert.AreEqual(pump.Name, Get<TextBox>(editor, "textBoxPumpName").Text);
+                Get<TextBox>(editor, "textBoxPumpName").Text = "";
+                List<string> refusal = CloseDialogs(() => Click(editor, "buttonRename"));
+                StringAssert.Contains(string.Join("\n", refusal), "Some values aren't valid.");
+                Assert.AreEqual("Pump_0", pump.Name);
+                Get<TextBox>(editor, "textBoxElectricPowerPerUnitFlow").Text = "7.5";
+                Click(editor, "buttonApply");
+                Assert.AreEqual(7.5, pump.ElectricPower.Value, 1e-9);
+            }
+            finally { editor.Close(); }
+        }
+
+        [TestMethod]
+        public void SensorEditorMovesTheSensorAndKeepsItInTheRoom()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Sensor sensor = Add<Sensor>(doc, "Welvoro.CoolSim.Comms.Sensor", 2, 2);
+            Form editor = Editor(doc, sensor);
+            try
+            {
+                TextBox x = Get<TextBox>(editor, "StartXtextBox");
+                double offset = sensor.Transform.Translation.X.Value - double.Parse(x.Text);
+                x.Text = "5";
+                Assert.AreEqual(5 + offset, sensor.Transform.Translation.X.Value, 1e-6);
+                // A place past the room's far wall is refused: the box falls back to the wall.
+                x.Text = "500";
+                Assert.AreEqual("12", x.Text);
+                Assert.AreEqual(12 + offset, sensor.Transform.Translation.X.Value, 1e-6);
+            }
+            finally { editor.Close(); }
+        }
+
+        [TestMethod]
+        public void ModelDescriptionShowsAndKeepsTheDocumentsDescription()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            doc.ModelDescription.Value = "Hall A";
+            Modal(() => Menu("ModelDescMenuItem"), f =>
+            {
+                TextBox box = Get<TextBox>(f, "descriptionBox");
+                Assert.AreEqual("Hall A", box.Text);
+                Assert.AreEqual(2048, box.MaxLength);
+                box.Text = "Hall B, raised floor";
+                Get<Button>(f, "okButton").PerformClick();
+            });
+            Assert.AreEqual("Hall B, raised floor", doc.ModelDescription.Value);
+        }
+
+        [TestMethod]
+        public void BaffleRotationTurnsTheBaffle()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Baffle baffle = Add<Baffle>(doc, "Welvoro.CoolSim.Comms.Baffle", 6, 4);
+            var rotate = new Welvoro.CoolSim.Commands.RotateBaffleCommand { DataPath = baffle.GUID };
+            Modal(() => rotate.Run(Graphics, new CommandEventArgs("RotateBaffle", Graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)), f =>
+            {
+                var angle = Get<NumericUpDown>(f, "angleNumericUpDown");
+                Assert.AreEqual(0, angle.Value);
+                angle.Value = 30;
+                Get<Button>(f, "okButton").PerformClick();
+            });
+            Assert.AreEqual(30, baffle.Transform.Angle.Value, 1e-9);
+        }
+
+        [TestMethod]
+        public void AddToLibraryRefusesWithoutAUserLibrary()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac crac = Add<Crac>(doc, CracId, 3, 3);
+            var add = new Welvoro.CoolSim.Commands.AddToLibraryCommand { DataPath = crac.GUID };
+            List<string> texts = CloseDialogs(() => add.Run(Graphics, new CommandEventArgs("AddToLibrary", Graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)));
+            StringAssert.Contains(string.Join("\n", texts), "There's no library to add to.");
+        }
+
+        [TestMethod]
+        public void ModelTreeListsTheCracAndHidesItByItsEye()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac crac = Add<Crac>(doc, CracId, 3, 3);
+            Form tree = Opened(() => Menu("ModelTreeMenuItem"));
+            try
+            {
+                var entry = (Welvoro.CoolSim.Forms.Views.OutlineEntry)Get<System.Collections.IDictionary>(tree, "m_entries")[crac.GUID];
+                Assert.AreEqual(crac.Name, entry.Name);
+                Assert.AreEqual(Welvoro.CoolSim.Forms.Views.OutlineVisibility.Visible, entry.Visibility);
+                tree.GetType().GetMethod("setVisibility", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .Invoke(tree, new object[] { new List<string> { crac.GUID }, Welvoro.CoolSim.Forms.Views.OutlineVisibility.Hidden });
+                entry = (Welvoro.CoolSim.Forms.Views.OutlineEntry)Get<System.Collections.IDictionary>(tree, "m_entries")[crac.GUID];
+                Assert.AreEqual(Welvoro.CoolSim.Forms.Views.OutlineVisibility.Hidden, entry.Visibility);
+            }
+            finally { tree.Close(); }
+        }
+    }
+}
