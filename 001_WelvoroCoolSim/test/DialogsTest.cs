@@ -256,5 +256,103 @@ namespace Welvoro.CoolSim.Test
             }
             finally { tree.Close(); }
         }
+        [TestMethod]
+        public void AhuEditorRefusesAnEmptyNameAndWritesTheFlowBackToTheCrac()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac crac = Add<Crac>(doc, CracId, 3, 3);
+            var open = new Welvoro.CoolSim.Commands.OpenAHUEditorCommand { DataPath = crac.GUID, TargetPaths = crac.GUID };
+            Form editor = Opened(() => open.Run(Graphics, new CommandEventArgs("OpenAHUEditor", Graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)));
+            try
+            {
+                Assert.AreEqual(crac.Name, Get<TextBox>(editor, "textBoxCracName").Text);
+                Get<TextBox>(editor, "textBoxCracName").Text = "";
+                StringAssert.Contains(string.Join("\n", CloseDialogs(() => Click(editor, "buttonRename"))), "Some values aren't valid.");
+                Assert.AreEqual("CRAC_0", crac.Name);
+                string unit = Get<ComboBox>(editor, "comboBoxAirFlowRateUnit").Text;
+                Get<TextBox>(editor, "textBoxAirFlowRate").Text = "3";
+                Click(editor, "buttonApply");
+                Assert.AreEqual(3, crac.FlowRate.GetValueInUnits(unit), 1e-6);
+            }
+            finally { editor.Close(); }
+        }
+
+        [TestMethod]
+        public void ChillerEditorRefusesAnEmptyNameAndWritesItsCapacityBack()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Chiller chiller = Add<Chiller>(doc, "Welvoro.CoolSim.Comms.Chiller", 2, 2);
+            Form editor = Editor(doc, chiller);
+            try
+            {
+                Assert.AreEqual(chiller.Name, Get<TextBox>(editor, "textBoxChillerName").Text);
+                Get<TextBox>(editor, "textBoxChillerName").Text = "";
+                StringAssert.Contains(string.Join("\n", CloseDialogs(() => Click(editor, "buttonRename"))), "Some values aren't valid.");
+                Assert.AreEqual("Chiller_0", chiller.Name);
+                string unit = Get<ComboBox>(editor, "comboBoxRatedCapacityUnit").Text;
+                Get<TextBox>(editor, "textBoxRatedCapacity").Text = "120";
+                Click(editor, "buttonApply");
+                Assert.AreEqual(120, chiller.RatedCapacity.GetValueInUnits(unit), 1e-6);
+            }
+            finally { editor.Close(); }
+        }
+        [TestMethod]
+        public void SensorConnectionsAttachASensorAndTurnOnTheCracsVfd()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac crac = Add<Crac>(doc, CracId, 3, 3);
+            Sensor sensor = Add<Sensor>(doc, "Welvoro.CoolSim.Comms.Sensor", 8, 6);
+            Modal(() => Menu("AttachDetachSensorsMenuItem"), f =>
+            {
+                Button vfd = Get<Button>(f, "vfdButton");
+                // The VFD can't be turned on before a sensor is attached.
+                Assert.IsFalse(vfd.Enabled);
+                object list = Get<object>(f, "sensorList");
+                object row = list.GetType().GetMethod("Row").Invoke(list, new object[] { 0 });
+                f.GetType().GetMethod("sensorList_Toggled", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(f, new[] { row });
+                Assert.IsTrue(crac.AttachedSensorsGUID.Contains(sensor.GUID));
+                Assert.IsTrue(vfd.Enabled);
+                Modal(() => vfd.PerformClick(), v =>
+                {
+                    TextBox flow = Get<TextBox>(v, "flowBox");
+                    flow.Text = "";
+                    Assert.IsFalse(Get<Button>(v, "okButton").Enabled);
+                    flow.Text = "2";
+                    Get<Button>(v, "okButton").PerformClick();
+                }, f);
+                Assert.AreEqual((int)Welvoro.CoolSim.Forms.Models.AirFlowSpecification.VFDDataGenerator, crac.AirFlowSpecificationMethod.Value);
+            });
+        }
+        [TestMethod]
+        public void RackBuilderRefusesANegativeHeatLoadAndWritesTheRacksLoadBack()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            RackRow row = Add<RackRow>(doc, RackRowId, 4, 4);
+            Graphics.OpenEditor(doc, row, Context);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == row);
+            try
+            {
+                ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
+                Modal(() => ((Button)builder.ControlProxy.RawControl).PerformClick(), f =>
+                {
+                    // The builder works on the row editor's copy of the row.
+                    var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
+                    Assert.AreEqual(row.Racks.Count, layout.Racks.Count);
+                    Rack rack = layout.Racks[0].Source;
+                    Get<Welvoro.CoolSim.Forms.Views.RackElevation>(f, "elevation").SelectRack(layout.Racks[0]);
+                    TextBox heat = Get<TextBox>(f, "heatTextBox");
+                    Assert.AreEqual(rack.HeatLoad.Value.ToString(), heat.Text);
+                    heat.Text = "-1";
+                    StringAssert.StartsWith(Message(f, () => Click(f, "setButton")), "Rack Builder");
+                    Assert.AreEqual("The heat load must be a number of 0 or more.", Get<Label>(f, "statusLabel").Text);
+                    heat.Text = "2000";
+                    Click(f, "setButton");
+                    Click(f, "okButton");
+                    Assert.AreEqual(2000, rack.HeatLoad.Value, 1e-6);
+                });
+            }
+            finally { editor.CloseOut(Context); }
+        }
     }
 }
