@@ -354,5 +354,52 @@ namespace Welvoro.CoolSim.Test
             }
             finally { editor.CloseOut(Context); }
         }
+        /// <summary>A click on the object in the 3D view, as the viewport reports it.</summary>
+        static void Pick(Welvoro.Comm.Graphics.Interfaces.IGeometryComm geometry)
+        {
+            var bounds = geometry.GetBounds(Context);
+            geometry.CurrentClickedPosition = new CBTriplet<double, double, double>(bounds.Second.X, bounds.Second.Y, bounds.Second.Z);
+            Graphics.RaiseGeometryClicked(geometry);
+            Application.DoEvents();
+        }
+
+        [TestMethod]
+        public void SmartMeasureRefusesTheSameObjectTwiceAndMeasuresTwoCracs()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac first = Add<Crac>(doc, CracId, 2, 3);
+            Crac second = Add<Crac>(doc, CracId, 8, 3);
+            Form tool = Opened(() => Menu("SmartMeasureMenuItem"));
+            try
+            {
+                Label distance = Get<Label>(tool, "distanceLabel");
+                Assert.AreEqual("The distance shows here once both are picked.", distance.Text);
+                Pick(first);
+                Pick(first);
+                Assert.AreEqual("Already picked for From. Click another object.", Get<Label[]>(tool, "details")[1].Text);
+                Pick(second);
+                StringAssert.Matches(distance.Text, new System.Text.RegularExpressions.Regex(@"^\d"));
+            }
+            finally { tool.Close(); }
+        }
+        [TestMethod]
+        public void BoxSelectionListsTheBoxedCracsAndGroupsThem()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac first = Add<Crac>(doc, CracId, 2, 3);
+            Crac second = Add<Crac>(doc, CracId, 8, 3);
+            var viewport = App.GetCommChildren<Welvoro.CoolSim.Specs.CoolSimGraphicsViewportViewSpec>(true).First();
+            // What the viewport does at the end of a box drawn around both.
+            viewport.FireSelectMultipleGraphicsObject(new List<string> { first.GUID, second.GUID }, true);
+            Modal(() => viewport.FireObjectSelectedByBoxSelection(Context), f =>
+            {
+                var names = Get<List<string>>(f, "m_childNodeNames");
+                CollectionAssert.AreEquivalent(new[] { "CRAC_0", "CRAC_1" }, names);
+                Click(f, "buttonGroupSelected");
+            });
+            var groups = doc.GetCommChildren<Welvoro.CoolSim.Comms.GeometryGroup>(true);
+            var group = groups.Single(g => g.Name == "Group_0");
+            CollectionAssert.AreEquivalent(new[] { first.GUID, second.GUID }, group.GetAllItems().Select(m => ((ICommBase)m).Name).ToList());
+        }
     }
 }
