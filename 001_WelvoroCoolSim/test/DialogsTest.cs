@@ -401,5 +401,33 @@ namespace Welvoro.CoolSim.Test
             var group = groups.Single(g => g.Name == "Group_0");
             CollectionAssert.AreEquivalent(new[] { first.GUID, second.GUID }, group.GetAllItems().Select(m => ((ICommBase)m).Name).ToList());
         }
+        static object Call(object o, string method, params object[] args)
+        {
+            return o.GetType().GetMethod(method, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(o, args);
+        }
+
+        [TestMethod]
+        public void CracDetailsFromThePreSimulationReportRefuseATakenNameAndRename()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac first = Add<Crac>(doc, CracId, 2, 3);
+            Add<Crac>(doc, CracId, 8, 3);
+            Modal(() => Menu("PreSimulationReportMenuItem"), report =>
+            {
+                ListView list = Get<ListView>(report, "reportListView");
+                list.Items.Cast<ListViewItem>().First(i => i.Text.StartsWith("View or Edit CRAC")).Selected = true;
+                Modal(() => Call(report, "reportListView_MouseClick", list, new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)), details =>
+                {
+                    var sheet = Get<Welvoro.CoolSim.Forms.Models.DetailsSheet>(details, "m_sheet");
+                    int row = sheet.Rows.FindIndex(r => r.Guid == first.GUID);
+                    int name = sheet.Columns.FindIndex(c => c.Key == "Name");
+                    Assert.IsFalse((bool)Call(details, "submitEdit", row, name, "CRAC_1"));
+                    StringAssert.Contains(Get<Label>(details, "status").Text, "is already the name of another object.");
+                    Assert.IsTrue((bool)Call(details, "submitEdit", row, name, "CRAH_A"));
+                    Click(details, "applyButton");
+                }, report);
+            });
+            Assert.AreEqual("CRAH_A", first.Name);
+        }
     }
 }
