@@ -177,7 +177,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         [TestMethod]
-        public void SensorEditorMovesTheSensorAndKeepsItInTheRoom()
+        public void SensorEditorMovesTheSensorKeepsItInTheRoomAndRefusesAnEmptyName()
         {
             CoolSimDoc doc = Room(12, 3, 9);
             Sensor sensor = Add<Sensor>(doc, "Welvoro.CoolSim.Comms.Sensor", 2, 2);
@@ -192,6 +192,9 @@ namespace Welvoro.CoolSim.Test
                 x.Text = "500";
                 Assert.AreEqual("12", x.Text);
                 Assert.AreEqual(12 + offset, sensor.Transform.Translation.X.Value, 1e-6);
+                Get<TextBox>(editor, "SensorNameTextBox").Text = "";
+                StringAssert.Contains(string.Join("\n", CloseDialogs(() => Click(editor, "RenameButton"))), "Some values aren't valid.");
+                Assert.AreEqual("Sensor_0", sensor.Name);
             }
             finally { editor.Close(); }
         }
@@ -428,6 +431,54 @@ namespace Welvoro.CoolSim.Test
                 }, report);
             });
             Assert.AreEqual("CRAH_A", first.Name);
+        }
+        [TestMethod]
+        public void PowerViewRefusesAnEmptyModelThenTakesACustomRange()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            StringAssert.Contains(string.Join("\n", CloseDialogs(() => Menu("PowerViewMenuItem"))), "this model has no racks yet.");
+            Add<RackRow>(doc, RackRowId, 4, 4);
+            RackRowContainer racks = RackRowContainer.InDocument(doc);
+            Menu("PowerViewMenuItem");
+            try
+            {
+                Assert.IsTrue(racks.HeatBasedViewRackColorON);
+                var action = App.GetCommChildren<Welvoro.CoolSim.Actions.ActionRackColoring>(true).Single();
+                var band = (Welvoro.CoolSim.Forms.ColorBand)action.GetType().GetField("m_colorBand", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(action);
+                Modal(() => band.View.Legend.PerformEditRange(), f =>
+                {
+                    Get<RadioButton>(f, "customRadio").Checked = true;
+                    Get<TextBox>(f, "fromBox").Text = "5";
+                    Get<TextBox>(f, "toBox").Text = "1";
+                    Assert.IsFalse(Get<Button>(f, "applyButton").Enabled);
+                    Get<TextBox>(f, "toBox").Text = "10";
+                    Click(f, "applyButton");
+                });
+                Assert.IsFalse(racks.IsColorModeAuto);
+                Assert.AreEqual(2, racks.CustomMaxHeatLoad / racks.CustomMinHeatLoad, 1e-9);
+            }
+            finally { Menu("PowerViewMenuItem"); }
+        }
+        [TestMethod]
+        public void VelocityInletRefusesAnEmptyNameAndANegativeFlowAndWritesItsFlowBack()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            VelocityIO io = Add<VelocityIO>(doc, "Welvoro.CoolSim.Comms.VelocityIO", 2, 2);
+            Form editor = Editor(doc, io);
+            try
+            {
+                Assert.AreEqual(io.Name, Get<TextBox>(editor, "VelocityIONametextbox").Text);
+                Click(editor, "renameButton");
+                Get<TextBox>(editor, "VelocityIONametextbox").Text = "";
+                StringAssert.Contains(string.Join("\n", CloseDialogs(() => Click(editor, "AcceptButton"))), "Some values aren't valid.");
+                Assert.AreEqual("VelocityIO_0", io.Name);
+                string unit = Get<ComboBox>(editor, "airFlowRateUnitComboBox").Text;
+                TextBox flow = Get<TextBox>(editor, "airFlowRatetextBox");
+                flow.Text = "-0.5";
+                Assert.AreEqual("0.5", flow.Text);
+                Assert.AreEqual(0.5, io.AirFlowRate.GetValueInUnits(unit), 1e-6);
+            }
+            finally { editor.Close(); }
         }
     }
 }

@@ -188,6 +188,10 @@ namespace Welvoro.CoolSim.Forms.Views
         case "UpdateOnRoomWallPosition":
           updateOnRoomWallPosition((Dictionary<string, object>)args.Data);
           break;
+        // The model refuses an empty name.
+        case "InValid":
+          Welvoro.Comm.Gui.UtilityControls.DaylightMessageBox.Show("Some values aren't valid.\nCheck the entries, then try again.", "CoolSim", MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+          break;
 
       }
     }
