@@ -480,5 +480,18 @@ namespace Welvoro.CoolSim.Test
             }
             finally { editor.Close(); }
         }
+        [TestMethod]
+        public void IntegrateReportRefusesWithoutAProjectOrAReportFile()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var cmd = (CommandBase)Welvoro.Comm.Atoms.PathComm.FindObject("$(CurrentApplication)/Commands/[0]/CommonCommands/IntegrateReportCommand", Context);
+            Modal(() => cmd.Run(Graphics, new CommandEventArgs(cmd.CommandKey, Graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)), f =>
+            {
+                StringAssert.Contains(Message(f, () => Click(f, "btnIntegrateReport")), "Open the project first.");
+                doc.ProjectID.Value = "P1";
+                StringAssert.Contains(Message(f, () => Click(f, "btnIntegrateReport")), "Choose the report's .zip file first.");
+            });
+            Assert.IsNull(((CoolSimPackage)Context.CurrentPackage).GetChildByName("Report"));
+        }
     }
 }
