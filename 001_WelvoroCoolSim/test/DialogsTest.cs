@@ -6,7 +6,6 @@ using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
-using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Comms;
@@ -23,20 +22,14 @@ namespace Welvoro.CoolSim.Test
     public class DialogsTest
     {
         /// <summary>Chooses the menu item of this name, as a click on it does.</summary>
-        internal static void Menu(string name)
+        static void Menu(string name)
         {
             var item = App.GetCommChildren<MenuItemViewSpec>(true).First(m => m.Name == name);
             ((ToolStripMenuItem)item.ControlProxy.RawControl).PerformClick();
         }
 
-        internal static List<string> Errors(int from)
-        {
-            return App.GetMessageLibrary().GetCommChildren<IMessageComm>(true).Skip(from)
-                .Select(m => m.Name + ": " + m.Description + "\n" + m.DebugInfo).ToList();
-        }
-
         /// <summary>The form the action opens (modeless, as the editors open).</summary>
-        internal static Form Opened(Action action)
+        static Form Opened(Action action)
         {
             var before = Application.OpenForms.Cast<Form>().ToList();
             action();
@@ -45,12 +38,12 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>A control of the form, by its field name.</summary>
-        internal static T Get<T>(object form, string name)
+        static T Get<T>(object form, string name)
         {
             return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public).GetValue(form);
         }
 
-        internal static void Click(object form, string button)
+        static void Click(object form, string button)
         {
             Button b = Get<Button>(form, button);
             // The user first brings up the tab page that holds the button.
@@ -60,7 +53,7 @@ namespace Welvoro.CoolSim.Test
             Application.DoEvents();
         }
 
-        internal static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
+        static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
 
         [TestMethod]
         public void RoomEditorRefusesAZeroSizeAndWritesTheNewSizeBack()
@@ -85,17 +78,17 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>The text of the message box the action shows over the dialog, closed again.</summary>
-        internal static string Message(Form dialog, Action action)
+        static string Message(Form dialog, Action action)
         {
             string text = null;
             Modal(action, f => text = string.Join("\n", new[] { f.Text }.Concat(f.Controls.Cast<Control>().SelectMany(All).Select(c => c.Text))), dialog);
             return text;
         }
 
-        internal static IEnumerable<Control> All(Control c) => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All));
+        static IEnumerable<Control> All(Control c) => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All));
 
         /// <summary>Runs the action that opens a modal dialog, hands the dialog to act, then closes it.</summary>
-        internal static void Modal(Action open, Action<Form> act, Form under = null)
+        static void Modal(Action open, Action<Form> act, Form under = null)
         {
             Exception failure = null;
             var timer = new Timer { Interval = 200 };
@@ -126,7 +119,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>The editor the program opens on a double-click of the object.</summary>
-        internal static Form Editor(CoolSimDoc doc, ICommBase obj)
+        static Form Editor(CoolSimDoc doc, ICommBase obj)
         {
             return Opened(() => Graphics.OpenEditor(doc, (Welvoro.Comm.Graphics.Interfaces.IGeometryComm)obj, Context));
         }
