@@ -268,8 +268,6 @@ namespace Welvoro.CoolSim.Forms.Models
             }
 
             size.Name = m_strConstant.Room_dimensions;
-            // The room's size carries no quantity of its own; the report shows it as lengths.
-            size.Quantity = "Length";
             m_propertyComm.Add(m_strConstant.Room_dimensions, size);
             createAndStoreProperty(size, PreSimulationReportProperty.ValueType.SPECIFICATION);
 
