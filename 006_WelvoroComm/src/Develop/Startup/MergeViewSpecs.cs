@@ -39,7 +39,10 @@ namespace Welvoro.Comm.Develop.Startup
                 m_objectView.FormSizeType = StandardFormSizeType.Medium;
 
                 m_objectPanel = new Welvoro.Comm.Gui.ViewSpecs.ObjectItemViewSpec();
-                m_objectView.Add(m_objectPanel);
+                // The panel is a tab page: it goes into a tab control on the form.
+                TabsViewSpec tabs = new TabsViewSpec();
+                tabs.Add(m_objectPanel);
+                m_objectView.Add(tabs);
 
                 // The lifecycle steps run in this order so that specs exist before controls are
                 // built, and controls exist before reset.
