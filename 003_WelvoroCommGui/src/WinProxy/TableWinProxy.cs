@@ -638,6 +638,9 @@ namespace Welvoro.Comm.Gui.WinProxy
 
 				if(!grid.IsDisposed)
 				{
+					// Rows are deselected while selection still works: with it disabled, rows the
+					// reload removes would stay in the grid's selection.
+					grid.ClearSelections();
 					grid.DisableRowSelections(true);
 
 					// The spec's selection is read before the reload, because rebinding raises

@@ -93,6 +93,7 @@ namespace Welvoro.Comm.Gui.Test
             fields.Add(new FloatViewSpec { Name = "Width", Label = "Width", DataPath = "$(CurrentApplication)/Room/Width" });
             fields.Add(new TreeViewSpec { Name = "Tree" });
             fields.Add(new TableViewSpec { Name = "Table" });
+            fields.Add(new MessageTableViewSpec { Name = "Messages" });
             s_preferences = new PreferenceDialogViewSpec { Name = "Preferences" };
             s_form.Add(s_preferences);
 
@@ -174,6 +175,25 @@ namespace Welvoro.Comm.Gui.Test
 
             preferences.SavePreferences(s_context);
             StringAssert.Contains(File.ReadAllText(((PreferencesComm)preferences).PreferencePath), "SI");
+        }
+
+        [TestMethod]
+        public void MessagesTableRefreshesWithARowSelected()
+        {
+            MessageTableViewSpec table = (MessageTableViewSpec)((IContainerComm)s_form).FindObject<ICommBase>("Fields/Messages", s_context);
+            Welvoro.Comm.Extensions.MessageLibrary messages = s_app.GetMessageLibrary();
+            Welvoro.Comm.Extensions.IMessageComm first = messages.AddWarning("Low flow", "The CRAC flow is low.", s_context);
+            table.RefreshValues(s_context, false);
+            DataGridView grid = control<DataGridView>("Fields/Messages");
+            grid.Rows[0].Selected = true;
+            Welvoro.Comm.Extensions.IMessageComm second = messages.AddWarning("High load", "The rack load is high.", s_context);
+            table.RefreshValues(s_context, false);
+            grid.Refresh();
+            List<Welvoro.Comm.Extensions.IMessageComm> shown = messages.GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true);
+            messages.Remove(first);
+            messages.Remove(second);
+            Assert.AreEqual(2, shown.Count, string.Join("\n", shown.Select(m => m.Name + ": " + m.Description + " " + m.DebugInfo)));
+            Assert.AreEqual(2, grid.Rows.Count);
         }
 
         [TestMethod]
