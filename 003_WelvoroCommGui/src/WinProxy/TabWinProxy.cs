@@ -61,6 +61,10 @@ namespace Welvoro.Comm.Gui.WinProxy
                     if (ctrl.TabPages.Contains(m_tab))
                         ctrl.TabPages.Remove(m_tab);
                 }
+                // The base made the page itself visible (as a Control: TabPage hides Visible); of
+                // the pages in the TabControl only the selected one shows, else it covers that one.
+                if (ctrl.TabPages.Contains(m_tab))
+                    ((Control)m_tab).Visible = ctrl.SelectedTab == m_tab;
             }
         }
 

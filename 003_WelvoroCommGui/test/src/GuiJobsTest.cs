@@ -178,6 +178,26 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void TabsShowOnlyTheSelectedPage()
+        {
+            // A spec tree added to the running form, brought up as the system does it (no
+            // activation, which would select each page in turn).
+            TabsViewSpec spec = new TabsViewSpec { Name = "Tabs" };
+            spec.Add(new TabViewSpec { Name = "Design", Label = "Design" });
+            spec.Add(new TabViewSpec { Name = "Reports", Label = "Reports" });
+            ((IViewSpec)((IContainerComm)s_form)["Fields"]).Add(spec);
+            spec.BuildSpec(s_context, true);
+            spec.InitializeSpec(s_context, true);
+            spec.UpdateSpec(s_context, true);
+            spec.Rebuild(s_context, true);
+            spec.InitializeControl(s_context, true);
+            spec.Reset(s_context, true);
+            TabControl tabs = control<TabControl>("Fields/Tabs");
+            Assert.AreEqual(2, tabs.TabPages.Count);
+            CollectionAssert.AreEqual(new[] { tabs.SelectedTab }, tabs.TabPages.Cast<Control>().Where(p => p.Visible).ToArray());
+        }
+
+        [TestMethod]
         public void MessagesTableRefreshesWithARowSelected()
         {
             MessageTableViewSpec table = (MessageTableViewSpec)((IContainerComm)s_form).FindObject<ICommBase>("Fields/Messages", s_context);
