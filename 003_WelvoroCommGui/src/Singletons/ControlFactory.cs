@@ -139,7 +139,8 @@ namespace Welvoro.Comm.Gui.Singletons
 
         /// <summary>
         /// The editing view of an atom: its value kind picks the view (a file or a link before the
-        /// plain text it derives from). Other data gives null, for the plugins' factories.
+        /// plain text it derives from, a list of acceptable values a choice). Other data gives
+        /// null, for the plugins' factories.
         /// </summary>
         public IViewSpec GetView(ICommBase data, IViewSpec parent)
         {
@@ -152,6 +153,7 @@ namespace Welvoro.Comm.Gui.Singletons
             if (data is FileComm) return new FileViewSpec();
             if (data is CommLink) return new CommLinkViewSpec();
             if (data is PathComm) return new PathViewSpec();
+            if (data is StringComm && ((StringComm)data).AcceptableValues.Count > 0) return new ChoiceViewSpec();
             if (data is StringComm) return new StringViewSpec();
             return null;
         }

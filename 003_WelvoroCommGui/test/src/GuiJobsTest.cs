@@ -55,7 +55,11 @@ namespace Welvoro.Comm.Gui.Test
 
             IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)s_app)["Preferences"];
             preferences.AddGroup("General/Units", true, s_context);
-            preferences.AddPreferenceStringValue("General/Units", "Default Unit System", "US", true, s_context);
+            // A setting with acceptable values, as the applications' unit system is.
+            StringComm unitSystem = new StringComm { Name = "Default Unit System" };
+            unitSystem.AcceptableValues = new List<string> { "US", "SI" };
+            unitSystem.Value = "US";
+            preferences.AddPreferenceObject("General/Units", unitSystem, true, s_context);
 
             DocumentComm room = new DocumentComm();
             room.Name = "Room";
@@ -168,8 +172,8 @@ namespace Welvoro.Comm.Gui.Test
             Application.DoEvents();
             Assert.IsTrue(dialog.Visible);
 
-            StringViewSpec unitSystem = s_preferences.GetCommChildren<StringViewSpec>(true).First(v => v.Name == "Default Unit System");
-            ((TextBox)unitSystem.ControlProxy.RawControl).Text = "SI";
+            ChoiceViewSpec unitSystem = s_preferences.GetCommChildren<ChoiceViewSpec>(true).First(v => v.Name == "Default Unit System");
+            ((ComboBox)unitSystem.ControlProxy.RawControl).SelectedIndex = 1;
             dialog.Controls.OfType<DialogFooter>().First().Buttons.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
             Assert.AreEqual("SI", preferences.GetPreferenceAsString("General/Units", "Default Unit System", s_context));
 
