@@ -173,7 +173,9 @@ namespace Welvoro.Comm.Gui.Test
             Assert.IsTrue(dialog.Visible);
 
             ChoiceViewSpec unitSystem = s_preferences.GetCommChildren<ChoiceViewSpec>(true).First(v => v.Name == "Default Unit System");
-            ((ComboBox)unitSystem.ControlProxy.RawControl).SelectedIndex = 1;
+            ComboBox choice = (ComboBox)unitSystem.ControlProxy.RawControl;
+            Assert.IsTrue(choice.Width > 0, "a spec with no size of its own leaves the control its size");
+            choice.SelectedIndex = 1;
             dialog.Controls.OfType<DialogFooter>().First().Buttons.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
             Assert.AreEqual("SI", preferences.GetPreferenceAsString("General/Units", "Default Unit System", s_context));
 

@@ -43,8 +43,8 @@ namespace Welvoro.Comm.Specs
 		protected int m_leftMargin, m_rightMargin, m_topMargin, m_bottomMargin;
 		protected int m_leftPadding, m_rightPadding, m_topPadding, m_bottomPadding;
 		protected int m_leftPosition, m_topPosition;
-		protected int m_width, m_height;
-		protected int m_minimumWidth, m_minimumHeight, m_maximumWidth, m_maximumHeight;
+		protected int m_width = -1, m_height = -1;
+		protected int m_minimumWidth = -1, m_minimumHeight = -1, m_maximumWidth = -1, m_maximumHeight = -1;
 		protected bool m_dragEnabled, m_dropEnabled;
 		protected AlignmentTypes m_alignment;
 		protected AlignmentTypes m_dock;
