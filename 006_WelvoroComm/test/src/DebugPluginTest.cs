@@ -37,6 +37,10 @@ namespace Welvoro.Comm.Develop.Test
             dialogs.InitializeSystem(context);
             PanelViewSpec common = new PanelViewSpec { Name = "CommonDialogs" };
             dialogs.Root.Add(common);
+            // The host's preferences and main window spec, which the dialog's views read.
+            if (!((IContainerComm)app).Contains("Preferences"))
+                ((IContainerComm)app).Add("Preferences", new PreferencesComm { PreferencePath = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xml") });
+            dialogs.Root.Add(new ApplicationViewSpec { Name = "Main" });
 
             // As the -plugin switch does: the plugin assembly's "<name>.LocalCommHandler" is made.
             string plugin = Path.Combine(Path.GetDirectoryName(typeof(LocalCommHandler).Assembly.Location), "Welvoro.Comm.Develop.dll");
@@ -45,6 +49,8 @@ namespace Welvoro.Comm.Develop.Test
             app.InitializeSystems(context);
 
             Assert.IsTrue(((IContainerComm)app).Contains("MainDubugSystem"), "the debug system is added");
+            List<Welvoro.Comm.Extensions.IMessageComm> messages = app.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true);
+            Assert.AreEqual(0, messages.Count, string.Join("\n", messages.Select(m => m.Name + ": " + m.Description + " " + m.DebugInfo)));
             IViewSpec info = (IViewSpec)((IContainerComm)common)["ObjectInfoDialog"];
             Assert.IsNotNull(info, "the object item info dialog is added");
             Form form = (Form)info.ControlProxy.RawControl;

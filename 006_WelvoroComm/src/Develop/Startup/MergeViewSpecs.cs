@@ -44,10 +44,11 @@ namespace Welvoro.Comm.Develop.Startup
                 tabs.Add(m_objectPanel);
                 m_objectView.Add(tabs);
 
-                // The lifecycle steps run in this order so that specs exist before controls are
-                // built, and controls exist before reset.
-                m_objectView.InitializeSpec(context, true);
+                // The lifecycle steps run in this order so that specs are built before they are
+                // initialized, specs exist before controls are built, and controls exist before
+                // reset.
                 m_objectView.BuildSpec(context, true);
+                m_objectView.InitializeSpec(context, true);
                 m_objectView.UpdateSpec(context, true);
                 m_objectView.Rebuild(context, true);
                 m_objectView.InitializeControl(context, true);
