@@ -55,7 +55,11 @@ namespace Welvoro.Comm.Gui.Test
 
             IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)s_app)["Preferences"];
             preferences.AddGroup("General/Units", true, s_context);
-            preferences.AddPreferenceStringValue("General/Units", "Default Unit System", "US", true, s_context);
+            // A setting with acceptable values, as the applications' unit system is.
+            StringComm unitSystem = new StringComm { Name = "Default Unit System" };
+            unitSystem.AcceptableValues = new List<string> { "US", "SI" };
+            unitSystem.Value = "US";
+            preferences.AddPreferenceObject("General/Units", unitSystem, true, s_context);
 
             DocumentComm room = new DocumentComm();
             room.Name = "Room";
@@ -93,6 +97,7 @@ namespace Welvoro.Comm.Gui.Test
             fields.Add(new FloatViewSpec { Name = "Width", Label = "Width", DataPath = "$(CurrentApplication)/Room/Width" });
             fields.Add(new TreeViewSpec { Name = "Tree" });
             fields.Add(new TableViewSpec { Name = "Table" });
+            fields.Add(new MessageTableViewSpec { Name = "Messages" });
             s_preferences = new PreferenceDialogViewSpec { Name = "Preferences" };
             s_form.Add(s_preferences);
 
@@ -167,13 +172,54 @@ namespace Welvoro.Comm.Gui.Test
             Application.DoEvents();
             Assert.IsTrue(dialog.Visible);
 
-            StringViewSpec unitSystem = s_preferences.GetCommChildren<StringViewSpec>(true).First(v => v.Name == "Default Unit System");
-            ((TextBox)unitSystem.ControlProxy.RawControl).Text = "SI";
+            ChoiceViewSpec unitSystem = s_preferences.GetCommChildren<ChoiceViewSpec>(true).First(v => v.Name == "Default Unit System");
+            ComboBox choice = (ComboBox)unitSystem.ControlProxy.RawControl;
+            Assert.IsTrue(choice.Width > 0, "a spec with no size of its own leaves the control its size");
+            choice.SelectedIndex = 1;
             dialog.Controls.OfType<DialogFooter>().First().Buttons.Controls.OfType<Button>().First(b => b.Text == "OK").PerformClick();
             Assert.AreEqual("SI", preferences.GetPreferenceAsString("General/Units", "Default Unit System", s_context));
 
             preferences.SavePreferences(s_context);
             StringAssert.Contains(File.ReadAllText(((PreferencesComm)preferences).PreferencePath), "SI");
+        }
+
+        [TestMethod]
+        public void TabsShowOnlyTheSelectedPage()
+        {
+            // A spec tree added to the running form, brought up as the system does it (no
+            // activation, which would select each page in turn).
+            TabsViewSpec spec = new TabsViewSpec { Name = "Tabs" };
+            spec.Add(new TabViewSpec { Name = "Design", Label = "Design" });
+            spec.Add(new TabViewSpec { Name = "Reports", Label = "Reports" });
+            ((IViewSpec)((IContainerComm)s_form)["Fields"]).Add(spec);
+            spec.BuildSpec(s_context, true);
+            spec.InitializeSpec(s_context, true);
+            spec.UpdateSpec(s_context, true);
+            spec.Rebuild(s_context, true);
+            spec.InitializeControl(s_context, true);
+            spec.Reset(s_context, true);
+            TabControl tabs = control<TabControl>("Fields/Tabs");
+            Assert.AreEqual(2, tabs.TabPages.Count);
+            CollectionAssert.AreEqual(new[] { tabs.SelectedTab }, tabs.TabPages.Cast<Control>().Where(p => p.Visible).ToArray());
+        }
+
+        [TestMethod]
+        public void MessagesTableRefreshesWithARowSelected()
+        {
+            MessageTableViewSpec table = (MessageTableViewSpec)((IContainerComm)s_form).FindObject<ICommBase>("Fields/Messages", s_context);
+            Welvoro.Comm.Extensions.MessageLibrary messages = s_app.GetMessageLibrary();
+            Welvoro.Comm.Extensions.IMessageComm first = messages.AddWarning("Low flow", "The CRAC flow is low.", s_context);
+            table.RefreshValues(s_context, false);
+            DataGridView grid = control<DataGridView>("Fields/Messages");
+            grid.Rows[0].Selected = true;
+            Welvoro.Comm.Extensions.IMessageComm second = messages.AddWarning("High load", "The rack load is high.", s_context);
+            table.RefreshValues(s_context, false);
+            grid.Refresh();
+            List<Welvoro.Comm.Extensions.IMessageComm> shown = messages.GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true);
+            messages.Remove(first);
+            messages.Remove(second);
+            Assert.AreEqual(2, shown.Count, string.Join("\n", shown.Select(m => m.Name + ": " + m.Description + " " + m.DebugInfo)));
+            Assert.AreEqual(2, grid.Rows.Count);
         }
 
         [TestMethod]
