@@ -214,6 +214,17 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(0, InRoom<Crac>().Count);
         }
 
+        /// <summary>The PDU editor's Rotate on a PDU of the plain defaults, whose openings have no size yet.</summary>
+        [TestMethod]
+        public void PduTurnsClockwise()
+        {
+            var pdu = Drop(Id("Welvoro.CoolSim.Comms.PDU"), 4, 4);
+            double x = pdu.Size.X.Value, z = pdu.Size.Z.Value;
+            ((PDU)pdu).RotatePDU(PDU.RotateDirection.Clockwise, Context);
+            Assert.AreEqual(z, pdu.Size.X.Value, 1e-6);
+            Assert.AreEqual(x, pdu.Size.Z.Value, 1e-6);
+        }
+
         [TestMethod]
         public void PowerViewColoursTheRacks()
         {

@@ -1011,6 +1011,9 @@ namespace Welvoro.CoolSim.Comms
         for (int i = 0; i < this.Supplies.Count; i++)
         {
           var s = supPositions[i];
+          // An opening without a size has no position to move (GetSupplyPosition/GetReturnPosition give none).
+          if (s.Count < 4)
+            continue;
           var sup = ((ReturnSupply)Supplies[i]);
           if (
             (
@@ -1068,6 +1071,8 @@ namespace Welvoro.CoolSim.Comms
         for (int i = 0; i < this.Returns.Count; i++)
         {
           var r = retPositions[i];
+          if (r.Count < 4)
+            continue;
           var ret = ((ReturnSupply)Returns[i]);
           if (
             (
@@ -1122,6 +1127,8 @@ namespace Welvoro.CoolSim.Comms
         for (int i = 0; i < this.Supplies.Count; i++)
         {
           var p = supPositions[i];
+          if (p.Count < 4)
+            continue;
           var sup = ((ReturnSupply)Supplies[i]);
           // For non-Frontflow units, normals are forced to vertical. Downflow supplies point down
           // and returns point up, and the reverse for the other flow type.
@@ -1167,6 +1174,8 @@ namespace Welvoro.CoolSim.Comms
         for (int i = 0; i < this.Returns.Count; i++)
         {
           var p = retPositions[i];
+          if (p.Count < 4)
+            continue;
           var ret = ((ReturnSupply)Returns[i]);
           ret.Normal.X.Value = 0;
           ret.Normal.Z.Value = 0;
