@@ -47,7 +47,7 @@ namespace Welvoro.CoolSim.Test
 
         /// <summary>
         /// Runs the action and answers the file or folder dialog it opens as a user does: the
-        /// file name typed into its name box (when given), then its Open, Save or OK button.
+        /// file name typed into its name box (when given), then its Open, Save, OK or Yes button.
         /// </summary>
         static void AnswerDialog(string fileName, Action action)
         {
@@ -59,7 +59,7 @@ namespace Welvoro.CoolSim.Test
                     var all = All(f).ToList();
                     var name = all.OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
                     if (fileName != null && name != null) name.Text = fileName;
-                    var ok = all.OfType<Button>().FirstOrDefault(b => new[] { "Open", "Save", "OK" }.Contains(b.Text.Replace("&", "")));
+                    var ok = all.OfType<Button>().FirstOrDefault(b => new[] { "Open", "Save", "OK", "Yes" }.Contains(b.Text.Replace("&", "")));
                     if (ok != null) ok.PerformClick(); else f.Close();
                 }
             };
@@ -224,14 +224,18 @@ namespace Welvoro.CoolSim.Test
             return package;
         }
 
-        /// <summary>File > Export CoolSim Report packs the downloaded report into the .csr file chosen.</summary>
+        /// <summary>
+        /// File > Export CoolSim Report packs the downloaded report into the .csr file chosen,
+        /// then shows its folder when asked to.
+        /// </summary>
         [TestMethod]
         public void ReportIsExportedAsCsr()
         {
             string dir = Scratch(), csr = Path.Combine(dir, "room.csr");
             ProjectWithReport(dir);
-            AnswerDialog(csr, () => Command("ExportCSRCommand").Run(App, Args()));
+            string shown = WithDesktopOpener(() => AnswerDialog(csr, () => Command("ExportCSRCommand").Run(App, Args())));
 
+            Assert.AreEqual(dir, shown);
             using (ZipArchive zip = ZipFile.OpenRead(csr))
                 Assert.AreEqual("<html>room report</html>", new StreamReader(zip.Entries.Single(e => e.Name == "data_center_report.html").Open()).ReadToEnd());
         }

@@ -183,7 +183,15 @@ namespace Welvoro.CoolSim.Commands
 			{
 				// The /select switch opens File Explorer with the saved file highlighted; the
 				// quotes keep paths with spaces intact.
-				Process.Start("explorer.exe", "/select,\"" + target + "\"");
+				if (Environment.OSVersion.Platform == PlatformID.Unix)
+				{
+					// Elsewhere than Windows the desktop's opener (xdg-open) shows the folder.
+					Process.Start("xdg-open", "\"" + System.IO.Path.GetDirectoryName(target) + "\"");
+				}
+				else
+				{
+					Process.Start("explorer.exe", "/select,\"" + target + "\"");
+				}
 			}
 		}
 	}
