@@ -145,8 +145,8 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
-        /// An object exported as a .cso package (the Export task of an object or group) comes back
-        /// into a room through File > Import > Object.
+        /// An object exported as a .cso package through its Export task (Export dialog, then the
+        /// export command) comes back into a room through File > Import > Object.
         /// </summary>
         [TestMethod]
         public void ExportedObjectIsImportedAgain()
@@ -155,10 +155,8 @@ namespace Welvoro.CoolSim.Test
             var crac = Add<Crac>(doc, CracId, 2, 1);
             crac.Name = "CRAC-E";
             string cso = Path.Combine(Scratch(), "crac.cso");
-            Context.AddObjectItem("CurrentExportObject", crac);
-            var export = (ExportCommand)Command("CmdExportObject");
-            export.ExportFilename = cso;
-            export.Run(App, Args());
+            // The Export task of the model tree's and Tasks panel's object menu
+            AnswerDialog(cso, () => new ExportGroupCommand { DataPath = crac.GUID }.Run(App, Args()));
             using (ZipArchive zip = ZipFile.OpenRead(cso))
                 StringAssert.Contains(new StreamReader(zip.GetEntry("Object.xml").Open()).ReadToEnd(), "CRAC-E");
 
