@@ -954,7 +954,7 @@ namespace Welvoro.Comm.Containers
             if (!isAutosave)
             {
                 LastKnownFileLocation = safeFilename;
-                FileLoadedFrom = System.IO.Path.GetDirectoryName(safeFilename);
+                FileLoadedFrom = safeFilename;
                 LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension(System.IO.Path.GetFileName(safeFilename));
                 UpdateDisplayName(context);
                 IsModified = false;
