@@ -231,7 +231,12 @@ namespace Welvoro.Comm.Commands
 				Directory.SetCurrentDirectory(workingDir);
 			}
 
-			Process.Start(filename, processArgs);
+			// Mono opens no document, link or mail address itself; elsewhere than Windows the
+			// desktop's opener (xdg-open) does.
+			if (Environment.OSVersion.Platform == PlatformID.Unix)
+				Process.Start("xdg-open", "\"" + filename + "\"");
+			else
+				Process.Start(filename, processArgs);
 
 			if (!String.IsNullOrEmpty(workingDir))
 			{
