@@ -38,7 +38,7 @@ namespace Welvoro.CoolSim
 
             // Kept in a field, along with the overview tree, so other parts of the class can reach
             // the tabs after setup.
-            m_browserTabs = new TabsViewSpec() { Name = "Browser Tabs", ShowTabsAtBottom = true };
+            m_browserTabs = new TabsViewSpec() { Name = "Browser Tabs", ShowTabsAtBottom = true, Dock = AlignmentTypes.DockFill };
 
             a_browserContent.Add(m_browserTabs);
 
@@ -52,7 +52,7 @@ namespace Welvoro.CoolSim
 
             // One variable gives both Name and RuleKeys, so the tree's rule key always matches its
             // name.
-            m_overviewTree = new MultiColumnTreeViewSpec() { Name = a_overviewTreeName, RuleKeys = a_overviewTreeName };
+            m_overviewTree = new MultiColumnTreeViewSpec() { Name = a_overviewTreeName, RuleKeys = a_overviewTreeName, Dock = AlignmentTypes.DockFill };
 
             a_overviewTab.Add(m_overviewTree);
 
