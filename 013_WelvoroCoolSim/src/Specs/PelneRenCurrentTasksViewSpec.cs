@@ -25,6 +25,13 @@ namespace Welvoro.CoolSim.Specs
 		private string m_shownFor = string.Empty;
 		private Dictionary<string, KeyValuePair<ActionGuiCommand, string>> m_tasks = new Dictionary<string, KeyValuePair<ActionGuiCommand, string>>();
 
+		protected override void initializeSpec(ICommContext context)
+		{
+			base.initializeSpec(context);
+			// The graphics engine tells the views registered under this name when a selection is done.
+			context.CurrentApplication.GetDataSystem(context).AddDataItem("Graphics.SelectionRequestCompleted", "Tasks", this.GUID, context);
+		}
+
 		public override void RegenerateTaskList(ICommContext context)
 		{
 			IGeometryDocument doc = context.CurrentApplication.Session.CurrentContext.CurrentRootDocument as IGeometryDocument;
@@ -81,6 +88,12 @@ namespace Welvoro.CoolSim.Specs
 
 		public override void HandleCommandEvent(ICommBase sender, CommandEventArgs args)
 		{
+			if (args.CommandName == "SelectionRequestCompleted")
+			{
+				RefreshValues(args.Context, true);
+				PerformLayout(args.Context, true);
+				return;
+			}
 			ButtonViewSpec button = sender as ButtonViewSpec;
 			if (args.CommandName == "Pressed" && button != null && button.BuddyId == this.GUID && m_tasks.ContainsKey(button.GUID))
 			{
