@@ -67,7 +67,7 @@ namespace Welvoro.CoolSim.Scripts
                 row.RemoveRack(context);
 
             int index = (int)(EditorAid.Temp(aid, "LastRackNum", context).Value ?? 0);
-            bool allRacks = Equals(EditorAid.Temp(aid, "Last Rack Number", context).Value, "All") || !Py.Truth(row.IndividualRackSpecification.Value);
+            bool allRacks = Equals(EditorAid.Temp(aid, "Rack Number", context).Value, "All") || !Py.Truth(row.IndividualRackSpecification.Value);
             if (Py.Truth(EditorAid.Temp(aid, "SizeChanged", context).Value))
             {
                 var size = new CBTriple<double>(EditorAid.Temp(aid, "Local Rack Size X", context).Value,

@@ -68,7 +68,7 @@ public partial class RackEditorRefresh: CompiledScriptEntry
 			rackNumber.Enabled = individual;
 		}
 		// Without individual specification every rack carries the row's values.
-		bool showRack = individual && rack != null && !Equals(EditorAid.Temp(aid, "Last Rack Number", context).Value, "All");
+		bool showRack = individual && rack != null && !Equals(EditorAid.Temp(aid, "Rack Number", context).Value, "All");
 		dynamic source = showRack ? rack : row;
 		EditorAid.Temp(aid, "Local Heat Load", context).Value = source.HeatLoad.Value;
 		EditorAid.Temp(aid, "Local Expected Temperature Rise", context).Value = source.TempRiseExpected.Value;

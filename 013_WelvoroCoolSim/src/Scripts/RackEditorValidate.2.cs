@@ -118,6 +118,8 @@ namespace Welvoro.CoolSim.Scripts
                         lSpec.IndividualRackSpecification.Value = true;
                         target.SetData("Individual Rack Specification", (object)true, context);
                         EditorAid.Temp(target, "RefreshAll", context).Value = true;
+                        // The fields show the built racks before the edit is applied.
+                        target.ScriptRequestsRefreshFromCopy = true;
                     }
                 }
                 else if (Equals(name, "Cable Cutouts Individual Rack Specification"))

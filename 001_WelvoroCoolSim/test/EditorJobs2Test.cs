@@ -1,0 +1,72 @@
+using System;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Extensions;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>Jobs of the object editors that run through more than one of their scripts.</summary>
+    [TestClass]
+    public class EditorJobs2Test
+    {
+        static T Get<T>(object form, string name)
+        {
+            return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public).GetValue(form);
+        }
+
+        /// <summary>Runs the action that opens a modal dialog and hands the dialog to act.</summary>
+        static void Modal(Action open, Action<Form> act)
+        {
+            Exception failure = null;
+            var timer = new Timer { Interval = 200 };
+            timer.Tick += (o, e) =>
+            {
+                Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x.Modal);
+                if (f == null) return;
+                timer.Stop();
+                try { act(f); } catch (Exception x) { failure = x; }
+                if (f.Visible) f.Close();
+            };
+            timer.Start();
+            try { open(); }
+            finally { timer.Stop(); timer.Dispose(); }
+            if (failure != null) System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
+        }
+
+        [TestMethod]
+        public void RackBuilderLoadsSurviveTheRowEditorsOk()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            RackRow row = Add<RackRow>(doc, RackRowId, 4, 4);
+            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, row, Context);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == row);
+            try
+            {
+                ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
+                bool opened = false;
+                // A click on the button (its tab page need not be up front).
+                Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, f =>
+                {
+                    opened = true;
+                    var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
+                    Get<Welvoro.CoolSim.Forms.Views.RackElevation>(f, "elevation").SelectRack(layout.Racks[0]);
+                    Get<TextBox>(f, "heatTextBox").Text = "2000";
+                    Get<Button>(f, "setButton").PerformClick();
+                    Get<Button>(f, "okButton").PerformClick();
+                });
+                Assert.IsTrue(opened);
+                editor.FireEditorOK(true);
+                Application.DoEvents();
+                Assert.AreEqual(2000, ((Rack)row.Racks[0]).HeatLoad.Value, 1e-6);
+                Assert.AreNotEqual(2000, ((Rack)row.Racks[1]).HeatLoad.Value, 1e-6);
+            }
+            finally { editor.CloseOut(Context); }
+        }
+    }
+}
