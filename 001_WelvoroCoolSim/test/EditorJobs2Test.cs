@@ -2,9 +2,12 @@ using System;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Containers;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.DataComms;
 using Welvoro.CoolSim.Extensions;
 using static Welvoro.CoolSim.Test.CoolSimStart;
 
@@ -65,6 +68,31 @@ namespace Welvoro.CoolSim.Test
                 Application.DoEvents();
                 Assert.AreEqual(2000, ((Rack)row.Racks[0]).HeatLoad.Value, 1e-6);
                 Assert.AreNotEqual(2000, ((Rack)row.Racks[1]).HeatLoad.Value, 1e-6);
+            }
+            finally { editor.CloseOut(Context); }
+        }
+
+        /// <summary>An edit of the post-processing editor updates its slices in place, with no warning.</summary>
+        [TestMethod]
+        public void PostProcessingEditAddsNoMessages()
+        {
+            Room(12, 3, 9);
+            var post = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
+            var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
+            var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>().Single();
+            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == post);
+            try
+            {
+                IViewSpec field = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == "Pathlines" && v.ControlProxy is IValue);
+                foreach (string value in new[] { "High", "Low" })
+                {
+                    ((IValue)field.ControlProxy).StringValue = value;
+                    ((dynamic)field).FireValueChanged(true);
+                }
+                Assert.AreEqual("Low", post.Pathlines.Value);
+                Assert.IsFalse(App.GetMessageLibrary().GetCommChildren<ICommBase>(true).Any(m => m.Description.Contains("already exists")));
             }
             finally { editor.CloseOut(Context); }
         }

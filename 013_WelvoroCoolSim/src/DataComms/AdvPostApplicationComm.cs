@@ -401,8 +401,6 @@ namespace Welvoro.CoolSim.DataComms
                             temp.Axis.Value = Axis;
                             temp.SliceValue.Value = SliceValue;
                             temp.Visible.Value = Visible;
-                            // The existing entry is updated in place and then passed to Add again.
-                            TemparatureContourData.Add(temp);
 
 
                         }
@@ -425,7 +423,6 @@ namespace Welvoro.CoolSim.DataComms
                         temp.Axis.Value = Axis;
                         temp.SliceValue.Value = SliceValue;
                         temp.Visible.Value = Visible;
-                        PressureContourData.Add(temp);
                     }
                     else
                     {
@@ -443,7 +440,6 @@ namespace Welvoro.CoolSim.DataComms
                         temp.Axis.Value = Axis;
                         temp.SliceValue.Value = SliceValue;
                         temp.Visible.Value = Visible;
-                        AirVelocityContourData.Add(temp);
                     }
                     else
                     {
