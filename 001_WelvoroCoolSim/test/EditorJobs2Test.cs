@@ -96,5 +96,30 @@ namespace Welvoro.CoolSim.Test
             }
             finally { editor.CloseOut(Context); }
         }
+
+        /// <summary>Plot Setup's slice table shows one row for each slice the count asks for.</summary>
+        [TestMethod]
+        public void PlotSetupShowsARowForEachSlice()
+        {
+            Room(12, 3, 9);
+            var post = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
+            var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
+            var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>().Single();
+            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == post);
+            try
+            {
+                IViewSpec count = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == "NumberOfTempContour" && v.ControlProxy is IValue);
+                ((IValue)count.ControlProxy).StringValue = "2";
+                ((dynamic)count).FireValueChanged(true);
+                IViewSpec table = editor.GetCommChildren<IViewSpec>(true).Single(v => v.Name == "AxisTableTemp");
+                Assert.IsNotNull(table.ControlProxy);
+                var rows = table.GetCommChildren<IViewSpec>(true).Where(v => v.Name.StartsWith("Row_")).ToList();
+                Assert.AreEqual(2, rows.Count(r => r.Visible));
+                Assert.AreEqual(10, rows.Count);
+            }
+            finally { editor.CloseOut(Context); }
+        }
     }
 }

@@ -53,9 +53,9 @@ namespace Welvoro.CoolSim.Scripts
             if (!CommFactory.IsOfType(frontCopy.GetType(), "AdvPostProcessingComm"))
                 return;
 
-            refreshSlices(guiSetupAid, frontCopy, "Temprature", "NumberOfTempContour", "tempNumberOfTempContour", "T", context);
-            refreshSlices(guiSetupAid, frontCopy, "Pressure", "NumberOfPressureContour", "tempNumberOfPressureContour", "P", context);
-            refreshSlices(guiSetupAid, frontCopy, "Velocity", "NumberOfAirVelocityContour", "tempNumberOfAirVelocityContour", "V", context);
+            refreshSlices(guiSetupAid, frontCopy, "Temprature", "NumberOfTempContour", "tempNumberOfTempContour", "T", "AxisTableTemp", context);
+            refreshSlices(guiSetupAid, frontCopy, "Pressure", "NumberOfPressureContour", "tempNumberOfPressureContour", "P", "AxisTablePressure", context);
+            refreshSlices(guiSetupAid, frontCopy, "Velocity", "NumberOfAirVelocityContour", "tempNumberOfAirVelocityContour", "V", "AxisTableAirVelocity", context);
 
             // The scales and pathlines are edited in temp, which Apply writes back to the copy, so
             // they start from the copy's own values.
@@ -93,7 +93,7 @@ namespace Welvoro.CoolSim.Scripts
             }
         }
 
-        private static void refreshSlices(IGuiSetupAid guiSetupAid, dynamic frontCopy, string dataType, string countName, string tempCountName, string suffix, ICommContext context)
+        private static void refreshSlices(IGuiSetupAid guiSetupAid, dynamic frontCopy, string dataType, string countName, string tempCountName, string suffix, string tableName, ICommContext context)
         {
             if (!guiSetupAid.HasTemp(tempCountName, context))
                 return;
@@ -107,6 +107,14 @@ namespace Welvoro.CoolSim.Scripts
                 EditorAid.Temp(guiSetupAid, "Axis" + suffix + "_" + i.ToString(), context).Value = data.Axis.Value;
                 EditorAid.Temp(guiSetupAid, "Value" + suffix + "_" + i.ToString(), context).Value = data.SliceValue.Value;
                 EditorAid.Temp(guiSetupAid, "visible" + suffix + "_" + i.ToString(), context).Value = data.Visible.Value;
+            }
+            // The slice table is built on its first refresh and shows one row for each slice (it
+            // shows one row more than its maximum).
+            dynamic table = guiSetupAid.GetContainerViewSpec(tableName, context);
+            if (table != null)
+            {
+                table.MaximumVisibleRows = count - 1;
+                table.DoRefresh(context);
             }
         }
 
