@@ -115,9 +115,9 @@ namespace Welvoro.CoolSim.Test
                 ((dynamic)count).FireValueChanged(true);
                 IViewSpec table = editor.GetCommChildren<IViewSpec>(true).Single(v => v.Name == "AxisTableTemp");
                 Assert.IsNotNull(table.ControlProxy);
-                var rows = table.GetCommChildren<IViewSpec>(true).Where(v => v.Name.StartsWith("Row_")).ToList();
-                Assert.AreEqual(2, rows.Count(r => r.Visible));
-                Assert.AreEqual(10, rows.Count);
+                Assert.AreEqual(10, table.GetCommChildren<IViewSpec>(true).Count(v => v.Name.StartsWith("Row_")));
+                // The header and two slice rows.
+                Assert.AreEqual(3, table.GetCommChildren<GridLayoutViewSpec>(true).Single().NumVisibleRows);
             }
             finally { editor.CloseOut(Context); }
         }

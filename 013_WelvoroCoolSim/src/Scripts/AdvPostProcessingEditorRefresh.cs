@@ -108,12 +108,11 @@ namespace Welvoro.CoolSim.Scripts
                 EditorAid.Temp(guiSetupAid, "Value" + suffix + "_" + i.ToString(), context).Value = data.SliceValue.Value;
                 EditorAid.Temp(guiSetupAid, "visible" + suffix + "_" + i.ToString(), context).Value = data.Visible.Value;
             }
-            // The slice table is built on its first refresh and shows one row for each slice (it
-            // shows one row more than its maximum).
+            // The slice table is built on its first refresh and shows one row for each slice.
             dynamic table = guiSetupAid.GetContainerViewSpec(tableName, context);
             if (table != null)
             {
-                table.MaximumVisibleRows = count - 1;
+                table.MaximumVisibleRows = count;
                 table.DoRefresh(context);
             }
         }
