@@ -145,8 +145,8 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).hghUnit", "out", "unit_assignment", "CRAC Height Units", crackObject(i).hghUnit, "Root,CRAC Object Container," & i.ToString() & ",hghUnit", "crackObject(i).Hgh")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).XPos", "out", "assignment", "CRAC Start X Position", crackObject(i).XPos, "Root,CRAC Object Container," & i.ToString() & ",XPos", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).YPos", "out", "assignment", "CRAC Start Y (Z) Units", crackObject(i).YPos, "Root,CRAC Object Container," & i.ToString() & ",YPos", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).Len", "out", "assignment", "CRAC Length", crackObject(i).Len, "Root,CRAC Object Container," & i.ToString() & ",Len", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).Wid", "out", "assignment", "CRAC Width", crackObject(i).Wid, "Root,CRAC Object Container," & i.ToString() & ",Wid", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).Len", "out", "assignment", "CRAC Length", crackObject(i).Len, "Root,CRAC Object Container," & i.ToString() & ",Len", "convert")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).Wid", "out", "assignment", "CRAC Width", crackObject(i).Wid, "Root,CRAC Object Container," & i.ToString() & ",Wid", "convert")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).Hgh", "out", "assignment", "CRAC Height", crackObject(i).Hgh, "Root,CRAC Object Container," & i.ToString() & ",Hgh", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).CrackStatus", "out", "assignment", "CRAC Fan On or Off Status", crackObject(i).CrackStatus, "Root,CRAC Object Container," & i.ToString() & ",CrackStatus", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).coilstat", "out", "assignment", "CRAC Coil On or Off Status", crackObject(i).coilstat, "Root,CRAC Object Container," & i.ToString() & ",coilstat", "")
@@ -182,6 +182,7 @@ Partial Public Class MainWindow
             ' dts is shared with the supplemental cooler curve loop further down. Each loop
             ' resets it at its start.
             For dts = 0 To crackObject(i).pCurve.num - 1
+                ConverterUtils.AtStartOfArray(dts, crackObject(i).pCurve.num, "Data")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.data1(dts)", "out", "assignment", "PCurve Data1(dts)", crackObject(i).pCurve.data1(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,PCurve Data1," & dts.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.data2(dts)", "out", "assignment", "PCurve Data2(dts)", crackObject(i).pCurve.data2(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,PCurve Data2," & dts.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.data3(dts)", "out", "assignment", "PCurve Data3(dts)", crackObject(i).pCurve.data3(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,PCurve Data3," & dts.ToString(), "")
@@ -194,6 +195,7 @@ Partial Public Class MainWindow
                 If crackObject(i).pCurve.method = 0 Then ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.hru(dts)", "out", "assignment", "hru(dts)", crackObject(i).pCurve.hru(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,hru," & dts.ToString(), "")
                 If crackObject(i).pCurve.method = 1 Then ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.stu(dts)", "out", "assignment", "stu(dts)", crackObject(i).pCurve.stu(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,stu," & dts.ToString(), "")
                 If crackObject(i).pCurve.method = 2 Then ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.tdu(dts)", "out", "assignment", "tdu(dts)", crackObject(i).pCurve.tdu(dts), "Root,CRAC Object Container," & i.ToString() & ",pCurve,tdu," & dts.ToString(), "")
+                ConverterUtils.AtEndOfBlock()
             Next
             ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).loc", "out", "assignment", "CRAC Location", crackObject(i).loc, "Root,CRAC Object Container," & i.ToString() & ",loc", "")
@@ -249,9 +251,9 @@ Partial Public Class MainWindow
             ' These four flags record whether the performance curve, cooling capacity,
             ' temperature drop and supply temperature come from the CRAC library.
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libperform", "out", "assignment", "CRAC Library Performance Curve Flag", crackObject(i).libperform, "Root,CRAC Object Container," & i.ToString() & ",libperform", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libcool", "out", "assignment", "CRAC Library Cooling Capacity Flag", crackObject(i).libcool, "Root,CRAC Object Container," & i.ToString() & ",libcool", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libtempdrop", "out", "assignment", "CRAC Library Temp Drop Flag", crackObject(i).libtempdrop, "Root,CRAC Object Container," & i.ToString() & ",libtempdrop", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).libsuptemp", "out", "assignment", "CRAC Library Supply Temp Flag", crackObject(i).libsuptemp, "Root,CRAC Object Container," & i.ToString() & ",libsuptemp", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.libcool", "out", "assignment", "CRAC Library Cooling Capacity Flag", crackObject(i).libcool, "Root,CRAC Object Container," & i.ToString() & ",libcool", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.libtempdrop", "out", "assignment", "CRAC Library Temp Drop Flag", crackObject(i).libtempdrop, "Root,CRAC Object Container," & i.ToString() & ",libtempdrop", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "crackObject(i).pCurve.libsuptemp", "out", "assignment", "CRAC Library Supply Temp Flag", crackObject(i).libsuptemp, "Root,CRAC Object Container," & i.ToString() & ",libsuptemp", "")
             ConverterUtils.AtEndOfBlock()
         Next
         ConverterUtils.AtEndOfBlock()
@@ -270,10 +272,12 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.num", "out", "assignment", "Number of Rack Cable Cutouts", rackObject(i).cable.num, "Root,Rack Object Module," & i.ToString() & ",cable,num", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.indCable", "out", "assignment", "Rack Individual Cable Cutouts Flag", rackObject(i).cable.indCable, "Root,Rack Object Module," & i.ToString() & ",cable,indCable", "")
             For dtsi = 0 To rackObject(i).cable.num - 1
+                ConverterUtils.AtStartOfArray(dtsi, rackObject(i).cable.num, "DTSI")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.cable(dtsi)", "out", "assignment", "Rack Cable Cutout Flag", rackObject(i).cable.cable(dtsi), "Root,Rack Object Module," & i.ToString() & ",cable,Rack Cable Cutout Flag," & dtsi.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.perflow(dtsi)", "out", "assignment", "Rack Cable Cutout Flowrate(dtsi)", rackObject(i).cable.perflow(dtsi), "Root,Rack Object Module," & i.ToString() & ",cable,Rack Cable Cutout Flowrate," & dtsi.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.lofcab(dtsi)", "out", "assignment", "Rack Cable Cutout Length(dtsi)", rackObject(i).cable.lofcab(dtsi), "Root,Rack Object Module," & i.ToString() & ",cable,Rack Cable Cutout Length," & dtsi.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).cable.wofcab(dtsi)", "out", "assignment", "Rack Cable Cutout Width(dtsi)", rackObject(i).cable.wofcab(dtsi), "Root,Rack Object Module," & i.ToString() & ",cable,Rack Cable Cutout Width," & dtsi.ToString(), "")
+                ConverterUtils.AtEndOfBlock()
             Next
             ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).xunit", "out", "unit_assignment", "Rack Start X Units", rackObject(i).xunit, "Root,Rack Object Module," & i.ToString() & ",xunit", "rackObject(i).xPos")
@@ -309,7 +313,9 @@ Partial Public Class MainWindow
             ' indexed by j must hold at least that many entries. Flow rate is written for
             ' every rack. thermalCond 0 adds heat load and expected rise, 1 adds a set
             ' temperature rise, and any other value adds neither.
+            ConverterUtils.InsertContainer("Rack Data")
             For j = 0 To rackObject(i).num - 1
+                ConverterUtils.AtStartOfArray(j, rackObject(i).num, "Data")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).flowRate(j)", "out", "assignment", "Rack Flow Rate(j)", rackObject(i).flowRate(j), "Root,Rack Object Module," & i.ToString() & ",Rack Flow Rate," & j.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).flowRateUnit(j)", "out", "assignment", "Rack Flow Rate Units(j)", rackObject(i).flowRateUnit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Flow Rate Units," & j.ToString(), "")
                 If rackObject(i).thermalCond = 0 Then
@@ -322,8 +328,11 @@ Partial Public Class MainWindow
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).tempRise(j)", "out", "assignment", "Rack Temp Rise Set(j)", rackObject(i).tempRise(j), "Root,Rack Object Module," & i.ToString() & ",Rack Temp Rise Set," & j.ToString(), "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).tempRiseunit(j)", "out", "assignment", "Rack Temp Rise Set Units(j)", rackObject(i).tempRiseunit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Temp Rise Set Units," & j.ToString(), "")
                 End If
+                ConverterUtils.AtEndOfBlock()
             Next
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).flag", "out", "assignment", "Rack Existence Flag", rackObject(i).flag, "Root,Rack Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).visibility", "out", "assignment", "Rack Visibility Flag", rackObject(i).visibility, "Root,Rack Object Module," & i.ToString() & ",visibility", "")
             ConverterUtils.AtEndOfBlock()
         Next
         ConverterUtils.AtEndOfBlock()

@@ -61,32 +61,15 @@ namespace Welvoro.CoolSimUtility.Test
         }
 
         /// <summary>
-        /// A .dtc in the layout PriroLio reads (readTheDtc): a 30 x 20 x 10 ft room with one CRAC
-        /// and one row of two racks.
+        /// A design saved by PriroLio (room.dtc beside this assembly): a 30 x 20 x 10 ft room with
+        /// a 2 x 4 x 6 ft CRAC and a row of five racks.
         /// </summary>
         private string writeModel()
         {
             // The reader looks for the CRAC libraries in the working folder.
             Directory.CreateDirectory(Path.Combine(m_dir, "work", "CoolSim_Files", "CoolSim_Lib", "CRAC_Lib", "Liebert"));
             string dtc = Path.Combine(m_dir, "room.dtc");
-            writeLines(dtc,
-                "CoolSim Data File,2.03", 72, 0, 2, 0,
-                // room, crac, rack, block, tile, baffle, cable, grille counts; sup. cooling; grid; scale; origin; simulation
-                1, 1, 1, 0, 0, 0, 0, 0, "False", 0, 0, 1, 0, 0, "", "",
-                "ROOM", "Room_A", 30, 20, 10, 1.5, "True", "False", 0, 0, "feet", "feet", "feet", "feet", -1, "False", "True", 0,
-                0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0, 2, "True", 0, 0,
-                "CRAC", "CRAC_A", "False", 0, 0, 0, 0, 0, 2, 3, 6, 3, 6.5, 1, "True", "False", "-y", 0,
-                12000, 0, 0, 100, 0, 10, 2, 55, 0, 72, 0,
-                0, 0, 0, 0, 72, 0, 0, 0, 0, 0,
-                0, "User Defined", "New", "x", -16776961, "True", "True", "True",
-                1, 6, 0, 1, 0, 0, 0, 0, 0,
-                1, 6, 0, 1, 0, 0, 0, 2, 0,
-                "True", "False", "False", "False", "False", "False", "False",
-                "RACK", "RackRow_A", 0, "False", 0, 0, 0, 0, 0, 0, 0, 10, 5, 10, 3.5, 7, -8355712, 0, 2,
-                0, 0, "False", 0, 0, "False", 0, 0, 0, 0, 0, 0, 0, 0, 0,
-                800, 0, 5, 0, 20, 2, 800, 0, 5, 0, 20, 2, "True",
-                "TILE", "BLOCK", "BAFFLE", "CABLE", "GRILL", "SUPCOOL", "DENSITY", 0, 1.225, 1, 0, 0, "POST");
-            File.WriteAllText(Path.ChangeExtension(dtc, "gds"), "");
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "room.dtc"), dtc);
             return dtc;
         }
 
@@ -99,7 +82,6 @@ namespace Welvoro.CoolSimUtility.Test
         }
 
         [TestMethod]
-        [Ignore("CoolSimUtility does not always end after an import started from the test host; see README")]
         public void ImportTurnsLegacyModelIntoPackage()
         {
             string dtc = writeModel();
@@ -112,14 +94,14 @@ namespace Welvoro.CoolSimUtility.Test
             using (ZipArchive zip = ZipFile.OpenRead(csp))
             using (Stream package = zip.GetEntry("Package.xml").Open())
                 doc = XDocument.Load(package).Descendants("Comm").First(c => (string)c.Element("Type") == "CoolSimDoc");
-            // The room, its CRAC and its rack row stand where CoolSim reads them, their sizes in metres.
+            // The room, its CRAC and its rack row as CoolSim's own objects, their sizes in metres.
             XElement room = doc.Element("Comms").Elements("Comm").First(c => (string)c.Element("Type") == "Room");
             Assert.AreEqual("Room_A", (string)room.Element("Name"));
-            Assert.AreEqual(9.144, (double)child(child(room, "Legacy"), "Room Length").Element("Value"), 1e-6);
+            Assert.AreEqual(9.144, (double)child(child(room, "Size"), "X").Element("Value"), 1e-6);
             XElement crac = child(child(doc, "Crac Container"), "CRAC_A");
-            Assert.AreEqual(1.8288, (double)child(child(crac, "Legacy"), "CRAC Length").Element("Value"), 1e-6);
-            XElement rack = child(doc, "Rack Container").Element("Comms").Elements("Comm").Single();
-            Assert.AreEqual("RackRow_A", (string)child(child(rack, "Legacy"), "Rack Name").Element("Value"));
+            Assert.AreEqual(0.6096, (double)child(child(crac, "Size"), "X").Element("Value"), 1e-6);
+            XElement row = child(child(doc, "Rack Container"), "RackRow_A");
+            Assert.AreEqual(5, child(row, "Racks").Element("Comms").Elements("Comm").Count());
         }
 
         [TestMethod]
