@@ -352,13 +352,18 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).inds", "out", "assignment", "Tile Individual Specification Flag", tileobject(i).inds, "Root,Tile Object Module," & i.ToString() & ",inds", "")
             ' tileobject(i).num is the number of tiles in the row. perOpenArea,
             ' perOpenAreaUnit, tileMake and tileModel must each hold at least num entries.
+            ConverterUtils.InsertContainer("Parameters")
             For j = 0 To tileobject(i).num - 1
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).perOpenArea(j)", "out", "assignment", "Tile Percent Open Area(j)", tileobject(i).perOpenArea(j), "Root,Tile Object Module," & i.ToString() & ",Tile Percent Open Area," & j.ToString(), "")
+                ConverterUtils.AtStartOfArray(j, tileobject(i).num, "Data")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).perOpenArea(jj)", "out", "assignment", "Tile Percent Open Area(j)", tileobject(i).perOpenArea(j), "Root,Tile Object Module," & i.ToString() & ",Tile Percent Open Area," & j.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).perOpenAreaUnit(j)", "out", "assignment", "Tile Percent Open Area Units(j)", tileobject(i).perOpenAreaUnit(j), "Root,Tile Object Module," & i.ToString() & ",Tile Percent Open Area Units," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).tileMake(j)", "out", "assignment", "Tile Make", tileobject(i).tileMake(j), "Root,Tile Object Module," & i.ToString() & ",Tile Make," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).tileModel(j)", "out", "assignment", "Tile Model", tileobject(i).tileModel(j), "Root,Tile Object Module," & i.ToString() & ",Tile Model," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).tileMake(jj)", "out", "assignment", "Tile Make", tileobject(i).tileMake(j), "Root,Tile Object Module," & i.ToString() & ",Tile Make," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).tileModel(jj)", "out", "assignment", "Tile Model", tileobject(i).tileModel(j), "Root,Tile Object Module," & i.ToString() & ",Tile Model," & j.ToString(), "")
+                ConverterUtils.AtEndOfBlock()
             Next
+            ConverterUtils.AtEndOfBlock()
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).flag", "out", "assignment", "Tile Existence Flag", tileobject(i).flag, "Root,Tile Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tileobject(i).visibility", "out", "assignment", "Tile Visibility Flag", tileobject(i).visibility, "Root,Tile Object Module," & i.ToString() & ",visibility", "")
             ConverterUtils.AtEndOfBlock()
         Next
         ConverterUtils.AtEndOfBlock()
@@ -461,29 +466,31 @@ Partial Public Class MainWindow
         ' use a stored count. The baffle_count written near the top is a separate value, and
         ' nothing in this method ties the two together.
         For i = 0 To arlBaffleObject.Count - 1
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i)", "out", "assignment", "Baffle Object Module", arlBaffleObject(i), "Root,Baffle Object Module," & i.ToString(), "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).name", "out", "assignment", "Baffle Name", arlBaffleObject(i).name, "Root,Baffle Object Module," & i.ToString() & ",name", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).loc", "out", "assignment", "Baffle Location", arlBaffleObject(i).loc, "Root,Baffle Object Module," & i.ToString() & ",loc", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).plane", "out", "assignment", "Baffle Plane", arlBaffleObject(i).plane, "Root,Baffle Object Module," & i.ToString() & ",plane", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).SxUnit", "out", "unit_assignment", "Baffle Start X Units", arlBaffleObject(i).SxUnit, "Root,Baffle Object Module," & i.ToString() & ",SxUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).ExUnit", "out", "unit_assignment", "Baffle End X Units", arlBaffleObject(i).ExUnit, "Root,Baffle Object Module," & i.ToString() & ",ExUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).SyUnit", "out", "unit_assignment", "Baffle Start Y Units", arlBaffleObject(i).SyUnit, "Root,Baffle Object Module," & i.ToString() & ",SyUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).EyUnit", "out", "unit_assignment", "Baffle End Y Units", arlBaffleObject(i).EyUnit, "Root,Baffle Object Module," & i.ToString() & ",EyUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).SzUnit", "out", "unit_assignment", "Baffle Start Z Units", arlBaffleObject(i).SzUnit, "Root,Baffle Object Module," & i.ToString() & ",SzUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).EzUnit", "out", "unit_assignment", "Baffle End Z Units", arlBaffleObject(i).EzUnit, "Root,Baffle Object Module," & i.ToString() & ",EzUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Sx", "out", "assignment", "Baffle Start X", arlBaffleObject(i).Sx, "Root,Baffle Object Module," & i.ToString() & ",Sx", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Ex", "out", "assignment", "Baffle End X", arlBaffleObject(i).Ex, "Root,Baffle Object Module," & i.ToString() & ",Ex", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Sy", "out", "assignment", "Baffle Start Y", arlBaffleObject(i).Sy, "Root,Baffle Object Module," & i.ToString() & ",Sy", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Ey", "out", "assignment", "Baffle End Y", arlBaffleObject(i).Ey, "Root,Baffle Object Module," & i.ToString() & ",Ey", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Sz", "out", "assignment", "Baffle Start Z", arlBaffleObject(i).Sz, "Root,Baffle Object Module," & i.ToString() & ",Sz", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Ez", "out", "assignment", "Baffle End Z", arlBaffleObject(i).Ez, "Root,Baffle Object Module," & i.ToString() & ",Ez", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).allowFlow", "out", "assignment", "Baffle Allow Flow Flag", arlBaffleObject(i).allowFlow, "Root,Baffle Object Module," & i.ToString() & ",allowFlow", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).percentOpenArea", "out", "assignment", "Baffle Percent Open Area", arlBaffleObject(i).percentOpenArea, "Root,Baffle Object Module," & i.ToString() & ",percentOpenArea", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).POAUnit", "out", "unit_assignment", "Baffle Percent Open Area Units", arlBaffleObject(i).POAUnit, "Root,Baffle Object Module," & i.ToString() & ",POAUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Fill", "out", "assignment", "Baffle Fill", arlBaffleObject(i).Fill, "Root,Baffle Object Module," & i.ToString() & ",Fill", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).color", "out", "assignment", "Baffle Color", arlBaffleObject(i).color, "Root,Baffle Object Module," & i.ToString() & ",color", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).Visible", "out", "assignment", "Baffle Visibility Flag", arlBaffleObject(i).Visible, "Root,Baffle Object Module," & i.ToString() & ",Visible", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject(i).flag", "out", "assignment", "Baffle Existence Flag", arlBaffleObject(i).flag, "Root,Baffle Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.AtStartOfIteration(i, arlBaffleObject.Count)
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject", "out", "assignment", "Baffle Object Module", arlBaffleObject(i), "Root,Baffle Object Module," & i.ToString(), "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.name", "out", "assignment", "Baffle Name", arlBaffleObject(i).name, "Root,Baffle Object Module," & i.ToString() & ",name", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.loc", "out", "assignment", "Baffle Location", arlBaffleObject(i).loc, "Root,Baffle Object Module," & i.ToString() & ",loc", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.plane", "out", "assignment", "Baffle Plane", arlBaffleObject(i).plane, "Root,Baffle Object Module," & i.ToString() & ",plane", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SxUnit", "out", "unit_assignment", "Baffle Start X Units", arlBaffleObject(i).SxUnit, "Root,Baffle Object Module," & i.ToString() & ",SxUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.ExUnit", "out", "unit_assignment", "Baffle End X Units", arlBaffleObject(i).ExUnit, "Root,Baffle Object Module," & i.ToString() & ",ExUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SyUnit", "out", "unit_assignment", "Baffle Start Y Units", arlBaffleObject(i).SyUnit, "Root,Baffle Object Module," & i.ToString() & ",SyUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.EyUnit", "out", "unit_assignment", "Baffle End Y Units", arlBaffleObject(i).EyUnit, "Root,Baffle Object Module," & i.ToString() & ",EyUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SzUnit", "out", "unit_assignment", "Baffle Start Z Units", arlBaffleObject(i).SzUnit, "Root,Baffle Object Module," & i.ToString() & ",SzUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.EzUnit", "out", "unit_assignment", "Baffle End Z Units", arlBaffleObject(i).EzUnit, "Root,Baffle Object Module," & i.ToString() & ",EzUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Sx", "out", "assignment", "Baffle Start X", arlBaffleObject(i).Sx, "Root,Baffle Object Module," & i.ToString() & ",Sx", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Ex", "out", "assignment", "Baffle End X", arlBaffleObject(i).Ex, "Root,Baffle Object Module," & i.ToString() & ",Ex", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Sy", "out", "assignment", "Baffle Start Y", arlBaffleObject(i).Sy, "Root,Baffle Object Module," & i.ToString() & ",Sy", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Ey", "out", "assignment", "Baffle End Y", arlBaffleObject(i).Ey, "Root,Baffle Object Module," & i.ToString() & ",Ey", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Sz", "out", "assignment", "Baffle Start Z", arlBaffleObject(i).Sz, "Root,Baffle Object Module," & i.ToString() & ",Sz", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Ez", "out", "assignment", "Baffle End Z", arlBaffleObject(i).Ez, "Root,Baffle Object Module," & i.ToString() & ",Ez", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.allowFlow", "out", "assignment", "Baffle Allow Flow Flag", arlBaffleObject(i).allowFlow, "Root,Baffle Object Module," & i.ToString() & ",allowFlow", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.percentOpenArea", "out", "assignment", "Baffle Percent Open Area", arlBaffleObject(i).percentOpenArea, "Root,Baffle Object Module," & i.ToString() & ",percentOpenArea", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.POAUnit", "out", "unit_assignment", "Baffle Percent Open Area Units", arlBaffleObject(i).POAUnit, "Root,Baffle Object Module," & i.ToString() & ",POAUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Fill", "out", "assignment", "Baffle Fill", arlBaffleObject(i).Fill, "Root,Baffle Object Module," & i.ToString() & ",Fill", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.color", "out", "assignment", "Baffle Color", arlBaffleObject(i).color, "Root,Baffle Object Module," & i.ToString() & ",color", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Visible", "out", "assignment", "Baffle Visibility Flag", arlBaffleObject(i).Visible, "Root,Baffle Object Module," & i.ToString() & ",Visible", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.flag", "out", "assignment", "Baffle Existence Flag", arlBaffleObject(i).flag, "Root,Baffle Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.AtEndOfBlock()
         Next
         ConverterUtils.AtEndOfBlock()
         ' cable_count bounds this loop, so cableObject must hold at least cable_count entries.
@@ -592,23 +599,23 @@ Partial Public Class MainWindow
             ' coilstatus, flowRate, flowRateUnit, fan and freq are written for every unit, so
             ' each must hold at least num entries.
             For j = 0 To SupCoolobject(i).num - 1
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).status(j)", "out", "assignment", "SupCool Status Flag(j)", SupCoolobject(i).status(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Status Flag," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).fanstatus(j)", "out", "assignment", "SupCool Fan Status Flag", SupCoolobject(i).fanstatus(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Fan Status Flag," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).status(jjj)", "out", "assignment", "SupCool Status Flag(j)", SupCoolobject(i).status(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Status Flag," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).fanstatus(jjj)", "out", "assignment", "SupCool Fan Status Flag", SupCoolobject(i).fanstatus(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Fan Status Flag," & j.ToString(), "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).coilstatus(j)", "out", "assignment", "SupCool Coil Status Flag", SupCoolobject(i).coilstatus(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Coil Status Flag," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).flowRate(j)", "out", "assignment", "SupCool Flowrate", SupCoolobject(i).flowRate(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Flowrate," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).flowRateUnit(j)", "out", "assignment", "SupCool Flowrate Units", SupCoolobject(i).flowRateUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Flowrate Units," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).fan(j)", "out", "assignment", "SupCool Number of Fans", SupCoolobject(i).fan(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Number of Fans," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).freq(j)", "out", "assignment", "SupCool Frequency", SupCoolobject(i).freq(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Frequency," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).flowRate(jjj)", "out", "assignment", "SupCool Flowrate", SupCoolobject(i).flowRate(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Flowrate," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).flowRateUnit(jjj)", "out", "assignment", "SupCool Flowrate Units", SupCoolobject(i).flowRateUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Flowrate Units," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).fan(jjj)", "out", "assignment", "SupCool Number of Fans", SupCoolobject(i).fan(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Number of Fans," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).freq(jjj)", "out", "assignment", "SupCool Frequency", SupCoolobject(i).freq(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Frequency," & j.ToString(), "")
                 ' coolSpec picks the cooling input written for each unit: 0 gives capacity, 1
                 ' gives temperature drop, 2 gives the performance curve, and 3 gives supply
                 ' temperature. Any other value writes none of them.
                 If SupCoolobject(i).coolSpec = 0 Then
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).coolCap(j)", "out", "assignment", "SupCool Cooling Capacity", SupCoolobject(i).coolCap(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Cooling Capacity," & j.ToString(), "")
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).coolCapUnit(j)", "out", "assignment", "SupCool Cooling Capacity Units", SupCoolobject(i).coolCapUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Cooling Capacity Units," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).coolCap(jjj)", "out", "assignment", "SupCool Cooling Capacity", SupCoolobject(i).coolCap(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Cooling Capacity," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).coolCapUnit(jjj)", "out", "assignment", "SupCool Cooling Capacity Units", SupCoolobject(i).coolCapUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Cooling Capacity Units," & j.ToString(), "")
                 End If
                 If SupCoolobject(i).coolSpec = 1 Then
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).tempDrop(j)", "out", "assignment", "SupCool Temperature Drop", SupCoolobject(i).tempDrop(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Temperature Drop," & j.ToString(), "")
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).tempDropUnit(j)", "out", "assignment", "SupCool Temperature Drop Units", SupCoolobject(i).tempDropUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Temperature Drop Units," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).tempDrop(jjj)", "out", "assignment", "SupCool Temperature Drop", SupCoolobject(i).tempDrop(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Temperature Drop," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).tempDropUnit(jjj)", "out", "assignment", "SupCool Temperature Drop Units", SupCoolobject(i).tempDropUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",SupCool Temperature Drop Units," & j.ToString(), "")
                 End If
                 If SupCoolobject(i).coolSpec = 2 Then
                     ConverterUtils.AtStartOfObject()
@@ -623,11 +630,11 @@ Partial Public Class MainWindow
                     ' sharing the variable is harmless. pcurve.num bounds this loop in the
                     ' same way as the CRAC curve.
                     For dts = 0 To SupCoolobject(i).pcurve.num - 1
-                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.data1(dts)", "out", "assignment", "data1(dts)", SupCoolobject(i).pcurve.data1(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data1," & dts.ToString(), "")
-                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.data2(dts)", "out", "assignment", "data2(dts)", SupCoolobject(i).pcurve.data2(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data2," & dts.ToString(), "")
-                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.data3(dts)", "out", "assignment", "data3(dts)", SupCoolobject(i).pcurve.data3(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data3," & dts.ToString(), "")
-                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.data4(dts)", "out", "assignment", "data4(dts)", SupCoolobject(i).pcurve.data4(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data4," & dts.ToString(), "")
-                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.data5(dts)", "out", "assignment", "data5(dts)", SupCoolobject(i).pcurve.data5(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data5," & dts.ToString(), "")
+                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pCurve.data1(dts)", "out", "assignment", "data1(dts)", SupCoolobject(i).pcurve.data1(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data1," & dts.ToString(), "")
+                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pCurve.data2(dts)", "out", "assignment", "data2(dts)", SupCoolobject(i).pcurve.data2(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data2," & dts.ToString(), "")
+                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pCurve.data3(dts)", "out", "assignment", "data3(dts)", SupCoolobject(i).pcurve.data3(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data3," & dts.ToString(), "")
+                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pCurve.data4(dts)", "out", "assignment", "data4(dts)", SupCoolobject(i).pcurve.data4(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data4," & dts.ToString(), "")
+                        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pCurve.data5(dts)", "out", "assignment", "data5(dts)", SupCoolobject(i).pcurve.data5(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,data5," & dts.ToString(), "")
                         ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).pcurve.atu(dts)", "out", "assignment", "atu(dts)", SupCoolobject(i).pcurve.atu(dts), "Root,Supplemental Cooling Object Module," & i.ToString() & ",pcurve,atu," & dts.ToString(), "")
                         ' As with the CRAC curve, only one of hru, stu and tdu is written per
                         ' point, chosen by method values 0, 1 and 2.
@@ -638,8 +645,8 @@ Partial Public Class MainWindow
                     ConverterUtils.AtEndOfBlock()
                 End If
                 If SupCoolobject(i).coolSpec = 3 Then
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).supTemp(j)", "out", "assignment", "Supcool Supply Temperature", SupCoolobject(i).supTemp(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",Supcool Supply Temperature," & j.ToString(), "")
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).supTempUnit(j)", "out", "assignment", "Supcool Supply Temperature Units", SupCoolobject(i).supTempUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",Supcool Supply Temperature Units," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).supTemp(jjj)", "out", "assignment", "Supcool Supply Temperature", SupCoolobject(i).supTemp(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",Supcool Supply Temperature," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).supTempUnit(jjj)", "out", "assignment", "Supcool Supply Temperature Units", SupCoolobject(i).supTempUnit(j), "Root,Supplemental Cooling Object Module," & i.ToString() & ",Supcool Supply Temperature Units," & j.ToString(), "")
                 End If
             Next
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).flag", "out", "assignment", "SupCool Existence Flag", SupCoolobject(i).flag, "Root,Supplemental Cooling Object Module," & i.ToString() & ",flag", "")

@@ -62,7 +62,7 @@ namespace Welvoro.CoolSimUtility.Test
 
         /// <summary>
         /// A design saved by PriroLio (room.dtc beside this assembly): a 30 x 20 x 10 ft room with
-        /// a 2 x 4 x 6 ft CRAC and a row of five racks.
+        /// a 2 x 4 x 6 ft CRAC, a row of five racks and a row of five perforated tiles.
         /// </summary>
         private string writeModel()
         {
@@ -94,7 +94,7 @@ namespace Welvoro.CoolSimUtility.Test
             using (ZipArchive zip = ZipFile.OpenRead(csp))
             using (Stream package = zip.GetEntry("Package.xml").Open())
                 doc = XDocument.Load(package).Descendants("Comm").First(c => (string)c.Element("Type") == "CoolSimDoc");
-            // The room, its CRAC and its rack row as CoolSim's own objects, their sizes in metres.
+            // The room, its CRAC, rack row and tile row as CoolSim's own objects, sizes in metres.
             XElement room = doc.Element("Comms").Elements("Comm").First(c => (string)c.Element("Type") == "Room");
             Assert.AreEqual("Room_A", (string)room.Element("Name"));
             Assert.AreEqual(9.144, (double)child(child(room, "Size"), "X").Element("Value"), 1e-6);
@@ -102,6 +102,8 @@ namespace Welvoro.CoolSimUtility.Test
             Assert.AreEqual(0.6096, (double)child(child(crac, "Size"), "X").Element("Value"), 1e-6);
             XElement row = child(child(doc, "Rack Container"), "RackRow_A");
             Assert.AreEqual(5, child(row, "Racks").Element("Comms").Elements("Comm").Count());
+            XElement tiles = child(child(doc, "Tile Container"), "TileRow_A");
+            Assert.AreEqual(5, child(tiles, "Tiles").Element("Comms").Elements("Comm").Count());
         }
 
         [TestMethod]
