@@ -267,7 +267,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         private List<CBTriplet<string, ColumnSizeType, float>> columnInfo()
         {
             // Example: with w = 10 and four value columns, each gets (100 - 10) / 4 = 22.5
-            // percent. Checkbox columns in the editor layout take an exact width of 0 and do not
+            // percent. Checkbox columns in the editor layout size to their checkbox and do not
             // share the percent.
             float w = m_firstColumnPercentWidth;
             List<CBTriplet<string, ColumnSizeType, float>> colInfo = new List<CBTriplet<string, ColumnSizeType, float>>();
@@ -286,7 +286,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 // Falls back to "Col n" when there is no header or too few header labels.
                 string label = (HasHeader && m_headerLabels.Count > i) ? m_headerLabels[i] : "Col " + i.ToString();
                 if (checkboxCols[i - 1])
-                    colInfo.Add(new CBTriplet<string, ColumnSizeType, float>(label, ColumnSizeType.Absolute, 0));
+                    colInfo.Add(new CBTriplet<string, ColumnSizeType, float>(label, ColumnSizeType.AutoSize, 0));
                 else
                     colInfo.Add(new CBTriplet<string, ColumnSizeType, float>(label, ColumnSizeType.Percent, colPercent));
             }
