@@ -91,18 +91,21 @@ namespace Welvoro.CoolSim.Test
         static void Modal(Action open, Action<Form> act, Form under = null)
         {
             Exception failure = null;
+            bool opened = false;
             var timer = new Timer { Interval = 200 };
             timer.Tick += (o, e) =>
             {
                 Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x.Modal && x != under);
                 if (f == null) return;
                 timer.Stop();
+                opened = true;
                 try { act(f); } catch (Exception x) { failure = x; }
                 f.Close();
             };
             timer.Start();
             try { open(); }
             finally { timer.Stop(); timer.Dispose(); }
+            Assert.IsTrue(opened, "no dialog opened");
             if (failure != null) System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
         }
 
@@ -330,7 +333,7 @@ namespace Welvoro.CoolSim.Test
             try
             {
                 ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
-                Modal(() => ((Button)builder.ControlProxy.RawControl).PerformClick(), f =>
+                Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, f =>
                 {
                     // The builder works on the row editor's copy of the row.
                     var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
