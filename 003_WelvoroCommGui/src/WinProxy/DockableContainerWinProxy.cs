@@ -183,6 +183,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             // form.
             df.Parent.Parent.Width = 450;
             df.Parent.Width = 450;
+            df.Parent.Height = df.Parent.Parent.Height;
 
             df.Update();
 
@@ -191,6 +192,11 @@ namespace Welvoro.Comm.Gui.WinProxy
             doc.ControlProxy.Refresh();
 
             doc.ResumeGuiUpdates(doc.CurrentContext);
+
+            // The first slide-in came before the pane had a size, so it left the window blank
+            // over the main view; now that the pane is sized, it slides in again.
+            docpanel.ActiveAutoHideContent = null;
+            docpanel.ActiveAutoHideContent = df;
           }
           // Set after the first pass so later calls skip the one-time sizing and suspend/resume
           // steps.

@@ -60,7 +60,7 @@ namespace Welvoro.CoolSim.Specs
             switch (button.Name)
             {
                 case "Libraries":
-                    new ActionActivateSpec() { TargetPaths = "$(CurrentApplication)/Dialogs/[0]/CommonDialogs/LibraryBrowser" }.Run(this, args);
+                    ((CoolSimApplication)args.Context.CurrentApplication).LibraryBrowser.Open(args.Context);
                     break;
                 case "PowerView":
                 case "Smart Measure":
