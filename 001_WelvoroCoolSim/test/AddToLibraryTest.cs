@@ -1,0 +1,76 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Containers;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Extensions;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// Add to Library with the libraries the start loads (the shipped CoolSim_Library and the
+    /// user library), as CoolSim starts without -nolibs.
+    /// </summary>
+    [TestClass]
+    public class AddToLibraryTest
+    {
+        static T Get<T>(object form, string name)
+        {
+            return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(form);
+        }
+
+        [TestMethod]
+        public void AddToLibraryWritesTheCracIntoTheUserLibrary()
+        {
+            string dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "addlib-" + Guid.NewGuid().ToString("N"));
+            System.IO.Directory.CreateDirectory(dir);
+            Environment.SetEnvironmentVariable("COOLSIM_USER_LIBRARIES", dir);
+            Environment.SetEnvironmentVariable("COOLSIM_LIBRARIES", AppDomain.CurrentDomain.BaseDirectory);
+            var noLibs = typeof(CoolSimApplication).GetField("m_dontLoadLibraries", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            noLibs.SetValue(App, false);
+            try
+            {
+                App.InitializeLibraries(Context);
+                CoolSimDoc doc = Room(12, 3, 9);
+                Crac crac = Add<Crac>(doc, CracId, 3, 3);
+                var add = new Welvoro.CoolSim.Commands.AddToLibraryCommand { DataPath = crac.GUID };
+                var texts = new List<string>();
+                var timer = new Timer { Interval = 200 };
+                bool clicked = false;
+                timer.Tick += (o, e) =>
+                {
+                    Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x.Modal);
+                    if (f == null) return;
+                    if (!clicked && f is Welvoro.CoolSim.Forms.Views.AddToLibraryView)
+                    {
+                        clicked = true;
+                        Get<ComboBox>(f, "catalogCombo").SelectedIndex = 0;
+                        Get<TextBox>(f, "modelBox").Text = "DX-40";
+                        Get<TextBox>(f, "makerBox").Text = "Acme";
+                        f.BeginInvoke((Action)(() => Get<Button>(f, "addButton").PerformClick()));
+                        return;
+                    }
+                    texts.Add(f.Text + "\n" + string.Join("\n", f.Controls.Cast<Control>().Select(c => c.Text)));
+                    f.Close();
+                };
+                timer.Start();
+                try { add.Run(Graphics, new CommandEventArgs("AddToLibrary", Graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)); }
+                finally { timer.Stop(); timer.Dispose(); }
+                StringAssert.Contains(string.Join("\n", texts), "Added “DX-40”");
+                Assert.AreEqual(1, Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("User_Library", "CRAC", Context).Count);
+            }
+            finally
+            {
+                noLibs.SetValue(App, true);
+                App.Remove("Libraries");
+            }
+        }
+
+        static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
+    }
+}
