@@ -9,6 +9,7 @@ using Welvoro.Comm.Containers;
 using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.Extensions;
 using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
 
 namespace Welvoro.CoolSim.Test
 {
@@ -19,11 +20,6 @@ namespace Welvoro.CoolSim.Test
     [TestClass]
     public class AddToLibraryTest
     {
-        static T Get<T>(object form, string name)
-        {
-            return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(form);
-        }
-
         [TestMethod]
         public void AddToLibraryWritesTheCracIntoTheUserLibrary()
         {

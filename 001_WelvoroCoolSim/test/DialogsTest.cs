@@ -38,7 +38,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>A control of the form, by its field name.</summary>
-        static T Get<T>(object form, string name)
+        internal static T Get<T>(object form, string name)
         {
             return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public).GetValue(form);
         }
@@ -88,7 +88,7 @@ namespace Welvoro.CoolSim.Test
         static IEnumerable<Control> All(Control c) => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All));
 
         /// <summary>Runs the action that opens a modal dialog, hands the dialog to act, then closes it.</summary>
-        static void Modal(Action open, Action<Form> act, Form under = null)
+        internal static void Modal(Action open, Action<Form> act, Form under = null)
         {
             Exception failure = null;
             bool opened = false;

@@ -10,6 +10,7 @@ using Welvoro.CoolSim.Comms;
 using Welvoro.CoolSim.DataComms;
 using Welvoro.CoolSim.Extensions;
 using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
 
 namespace Welvoro.CoolSim.Test
 {
@@ -17,30 +18,6 @@ namespace Welvoro.CoolSim.Test
     [TestClass]
     public class EditorJobs2Test
     {
-        static T Get<T>(object form, string name)
-        {
-            return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public).GetValue(form);
-        }
-
-        /// <summary>Runs the action that opens a modal dialog and hands the dialog to act.</summary>
-        static void Modal(Action open, Action<Form> act)
-        {
-            Exception failure = null;
-            var timer = new Timer { Interval = 200 };
-            timer.Tick += (o, e) =>
-            {
-                Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x.Modal);
-                if (f == null) return;
-                timer.Stop();
-                try { act(f); } catch (Exception x) { failure = x; }
-                if (f.Visible) f.Close();
-            };
-            timer.Start();
-            try { open(); }
-            finally { timer.Stop(); timer.Dispose(); }
-            if (failure != null) System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw();
-        }
-
         [TestMethod]
         public void RackBuilderLoadsSurviveTheRowEditorsOk()
         {
@@ -72,17 +49,25 @@ namespace Welvoro.CoolSim.Test
             finally { editor.CloseOut(Context); }
         }
 
+        /// <summary>The project's post-processing editor, opened from its Commands-pane action.</summary>
+        static EditorViewSpec OpenPostProcessingEditor(out AdvPostProcessingComm post)
+        {
+            var comm = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
+            post = comm;
+            var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
+            var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>().Single();
+            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            return editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == comm);
+        }
+
         /// <summary>An edit of the post-processing editor updates its slices in place, with no warning.</summary>
         [TestMethod]
         public void PostProcessingEditAddsNoMessages()
         {
             Room(12, 3, 9);
-            var post = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
-            var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
-            var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>().Single();
-            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
-            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == post);
+            AdvPostProcessingComm post;
+            EditorViewSpec editor = OpenPostProcessingEditor(out post);
             try
             {
                 IViewSpec field = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == "Pathlines" && v.ControlProxy is IValue);
@@ -102,12 +87,8 @@ namespace Welvoro.CoolSim.Test
         public void PlotSetupShowsARowForEachSlice()
         {
             Room(12, 3, 9);
-            var post = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
-            var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
-            var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>().Single();
-            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
-            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == post);
+            AdvPostProcessingComm post;
+            EditorViewSpec editor = OpenPostProcessingEditor(out post);
             try
             {
                 IViewSpec count = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == "NumberOfTempContour" && v.ControlProxy is IValue);
