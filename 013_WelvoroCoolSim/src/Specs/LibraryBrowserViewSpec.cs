@@ -305,6 +305,8 @@ namespace Welvoro.CoolSim.Specs {
             m_libMenu.Name = "Options";
             m_libMenu.Label = "Options";
             m_libMenu.Visible = context.CurrentApplication.IsRunningInAdminMode(context);
+            // refreshValues shows or hides the menu as admin mode is switched.
+            m_libMenu.PipeVisible = true;
             Add(m_libMenu);
 
             //Export File Menu
