@@ -630,14 +630,18 @@ namespace Welvoro.Comm.Containers
             return System.IO.Path.Combine(docs, GetCompanyName(), GetProductName());
         }
 
+        /// <summary>
+        /// The packages' working files, under the folder the local report server serves
+        /// (Sessions\AVZServer): report pages are addressed by their path below it.
+        /// </summary>
         public virtual string GetSessionDirectory(ICommContext context)
         {
-            return System.IO.Path.Combine(GetWorkingDirectory(context), "Session");
+            return System.IO.Path.Combine(GetWorkingDirectory(context), "Sessions", "AVZServer");
         }
 
         public virtual string GetReportDirectory(ICommContext context)
         {
-            return System.IO.Path.Combine(GetWorkingDirectory(context), "Reports");
+            return System.IO.Path.Combine(GetSessionDirectory(context), "Reports");
         }
 
         public virtual string GetLibraryPath(ICommContext context)
