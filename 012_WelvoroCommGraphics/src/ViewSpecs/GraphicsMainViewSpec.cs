@@ -50,6 +50,8 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         public GraphicsMainViewSpec()
         {
             m_type = ControlTypes.GraphicsMainWin;
+            // Fills its place in the window manager's view panel (else the 3D view is 0 x 0).
+            Dock = AlignmentTypes.DockFill;
 
             m_initialView = StandardView.Top;
 
