@@ -147,6 +147,30 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(2, InRoom<Crac>().Count, "crac after the row");
         }
 
+        /// <summary>Ctrl and the key pressed in the 3D view, as its page hands the keystroke to the view control.</summary>
+        static void CtrlKeyInView(char key)
+        {
+            var proxy = App.GetCommChildren<Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec>(true).First(v => v.ControlProxy != null).ControlProxy;
+            var flags = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+            object view = proxy.GetType().GetField("m_container", flags).GetValue(proxy);
+            foreach (string e in new[] { "down", "up" })
+                view.GetType().GetMethod("OnPageKey", flags).Invoke(view, new object[] { new Dictionary<string, object> { ["e"] = e, ["kc"] = (double)char.ToUpper(key), ["k"] = 2.0, ["key"] = key.ToString() } });
+        }
+
+        /// <summary>A key pressed in the 3D view runs its own shortcut only (Ctrl+T ran every Ctrl+key press shortcut, undo among them).</summary>
+        [TestMethod]
+        public void KeysInThe3DViewRunTheirOwnShortcut()
+        {
+            var crac = Drop(CracId, 3, 3);
+            Select(crac);
+            CtrlKeyInView('t');
+            Assert.AreEqual(1, InRoom<Crac>().Count, "Ctrl+T undid the drop");
+            CtrlKeyInView('c');
+            StringAssert.Contains(System.Windows.Forms.Clipboard.GetText(), crac.GUID, "Ctrl+C");
+            CtrlKeyInView('z');
+            Assert.AreEqual(0, InRoom<Crac>().Count, "Ctrl+Z");
+        }
+
         [TestMethod]
         public void CopyPaste()
         {
