@@ -147,14 +147,40 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(2, InRoom<Crac>().Count, "crac after the row");
         }
 
-        /// <summary>Ctrl and the key pressed in the 3D view, as its page hands the keystroke to the view control.</summary>
+        const System.Reflection.BindingFlags Hidden = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+
+        /// <summary>The 3D view's control, which the messages of the view's page reach.</summary>
+        static System.Windows.Forms.Control View
+        {
+            get
+            {
+                var proxy = App.GetCommChildren<Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec>(true).First(v => v.ControlProxy != null).ControlProxy;
+                return (System.Windows.Forms.Control)proxy.GetType().GetField("m_container", Hidden).GetValue(proxy);
+            }
+        }
+
+        /// <summary>A message of the 3D view's page, handed to the view control's handler of that kind.</summary>
+        static void Page(string handler, Dictionary<string, object> message)
+        {
+            View.GetType().GetMethod(handler, Hidden).Invoke(View, new object[] { message });
+        }
+
         static void CtrlKeyInView(char key)
         {
-            var proxy = App.GetCommChildren<Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec>(true).First(v => v.ControlProxy != null).ControlProxy;
-            var flags = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
-            object view = proxy.GetType().GetField("m_container", flags).GetValue(proxy);
             foreach (string e in new[] { "down", "up" })
-                view.GetType().GetMethod("OnPageKey", flags).Invoke(view, new object[] { new Dictionary<string, object> { ["e"] = e, ["kc"] = (double)char.ToUpper(key), ["k"] = 2.0, ["key"] = key.ToString() } });
+                Page("OnPageKey", new Dictionary<string, object> { ["e"] = e, ["kc"] = (double)char.ToUpper(key), ["k"] = 2.0, ["key"] = key.ToString() });
+        }
+
+        /// <summary>The page's top view camera, which puts the room point (6, 0, 6) under the view's bottom right pixel, and the mouse there.</summary>
+        static void MouseInViewOver6And6()
+        {
+            // column-major world to clip space: x = (X - 6) / 6 + 1, y = -(Z - 6) / 5 - 1, depth = (50 - Y) / 60
+            double[] topView = { 1 / 6.0, 0, 0, 0, 0, 0, -1 / 60.0, 0, 0, -0.2, 0, 0, 0, 0.2, 50 / 60.0, 1 };
+            double[] identity = { 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1 };
+            double width = System.Math.Max(1, View.ClientSize.Width), height = System.Math.Max(1, View.ClientSize.Height);
+            var camera = View.GetType().Assembly.GetType("Welvoro.Graphics.Web.ViewCamera");
+            View.GetType().GetField("cam", Hidden).SetValue(View, System.Activator.CreateInstance(camera, topView, identity, width, height, true));
+            Page("OnPageMouse", new Dictionary<string, object> { ["e"] = "move", ["x"] = width, ["y"] = height });
         }
 
         /// <summary>A key pressed in the 3D view runs its own shortcut only (Ctrl+T ran every Ctrl+key press shortcut, undo among them).</summary>
@@ -171,6 +197,7 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(0, InRoom<Crac>().Count, "Ctrl+Z");
         }
 
+        /// <summary>A paste lands on the room point under the mouse in the 3D view; with the mouse off the view it is dropped.</summary>
         [TestMethod]
         public void CopyPaste()
         {
@@ -178,9 +205,10 @@ namespace Welvoro.CoolSim.Test
             Select(crac);
             Choose("CopyMenuItem");
             int messages = App.GetMessageLibrary().GetCommChildren<ICommBase>(true).Count;
+            Page("OnPageMouse", new Dictionary<string, object> { ["e"] = "leave", ["x"] = 0.0, ["y"] = 0.0 });
             Choose("PasteMenuItem");
-            // the view answers with the room point under the mouse
-            App.GetCommChildren<Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec>(true).First().FireSendMouseInViewerEvent(100, 100, 6, 0, 6, true);
+            MouseInViewOver6And6();
+            CtrlKeyInView('v');
             var copy = InRoom<Crac>().Single(c => c != crac);
             Assert.AreEqual(6, copy.Transform.Translation.X.Value, 1e-6);
             Assert.AreEqual(6, copy.Transform.Translation.Z.Value, 1e-6);

@@ -47,12 +47,10 @@ namespace Welvoro.CoolSim.Actions
             pasteThing.DataPath = ids;
 
             // It is added as a child before Run, so the paste executes inside this command, then
-            // CloseOut finishes it in the same context, unless it still waits for the viewer's
-            // mouse position (CloseOut would take it out of the tree that sends it).
+            // CloseOut finishes it in the same context.
             this.Add(pasteThing);
             pasteThing.Run(sender, args);
-            if (!pasteThing.IsWaitingForPastePosition)
-                pasteThing.CloseOut(args.Context);
+            pasteThing.CloseOut(args.Context);
         }
     }
 }
