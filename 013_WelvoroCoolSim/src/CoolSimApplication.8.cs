@@ -168,7 +168,7 @@ namespace Welvoro.CoolSim {
             // This trigger has no Name. It is also the only trigger here with all modifiers false
             // apart from Delete, so it fires on a bare Esc press anywhere this spec receives keys.
             lineEscTrigger.KeyStrokeActionType = KeyStrokeActions.KeyPressed;
-            lineEscTrigger.KeyCode = "Esc";
+            lineEscTrigger.KeyCode = "Escape";
 
             lineEscTrigger.KeyAlt = false;
             lineEscTrigger.KeyShift = false;
