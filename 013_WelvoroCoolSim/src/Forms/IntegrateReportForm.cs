@@ -327,6 +327,16 @@ namespace Welvoro.CoolSim.Forms
 
                             downloadedFromRSF.Name = "Downloaded From RSF";
                             downloadedFromRSF.Value = true;
+
+                            // The open of a downloaded package finds its report page under this name.
+                            StringComm reportFileName = (StringComm)m_package.Remote.GetChildByName("Report File Name");
+                            if (reportFileName == null)
+                            {
+                                reportFileName = new StringComm();
+                                reportFileName.Name = "Report File Name";
+                                m_package.Remote.Add(reportFileName);
+                            }
+                            reportFileName.Value = MainReportFileName;
                             
                             // Marks the package as changed so the attached report and flag are
                             // offered for saving.

@@ -1,0 +1,88 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.AtomLists;
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Containers;
+using Welvoro.CoolSim.Comms;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>More of CoolSim's dialogs, each run from the command that opens it in the program.</summary>
+    [TestClass]
+    public class DialogJobs3Test
+    {
+        static IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));
+
+        /// <summary>A result.zip as the simulation facility hands it back, its report page naming the project.</summary>
+        static string ResultZip(string project)
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "dialogjobs3-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            using (ZipArchive zip = ZipFile.Open(Path.Combine(dir, "result.zip"), ZipArchiveMode.Create))
+            {
+                using (var w = new StreamWriter(zip.CreateEntry("data_center_report.html").Open()))
+                    w.Write("<html><body><h1>Report of " + project + "</h1></body></html>");
+                using (var w = new StreamWriter(zip.CreateEntry("rack_inlet.csv").Open()))
+                    w.Write("Rack_0,24.5\n");
+            }
+            return Path.Combine(dir, "result.zip");
+        }
+
+        /// <summary>
+        /// File > Export > Integrate Report on a saved project: a report of another project is
+        /// refused with the dialog's own message; the project's own report is attached under
+        /// "Report", saved into the project, and comes back with it from File > Open Recent.
+        /// </summary>
+        [TestMethod]
+        public void IntegrateReportAttachesTheProjectsOwnReportAndSavesIt()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            doc.ProjectID.Value = "P1";
+            var package = (CoolSimPackage)Context.CurrentPackage;
+            package.SetAsActivePackage(Context);
+            // The report page names the project as the report writes it: "Hall A-1" as "Hall_A_1".
+            string own = ResultZip("Hall_A_1"), file = Path.Combine(Path.GetDirectoryName(own), "Hall A-1.csp");
+            // File > Save As, the name typed into the file dialog.
+            var saveAs = App.GetCommChildren<Welvoro.Comm.Gui.ViewSpecs.MenuItemViewSpec>(true).First(m => m.Name == "SaveAsMenuItem");
+            Modal(() => ((ToolStripMenuItem)saveAs.ControlProxy.RawControl).PerformClick(), f =>
+            {
+                All(f).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+                All(f).OfType<Button>().First(b => b.Text.Replace("&", "") == "Save").PerformClick();
+            });
+            var texts = new List<string>();
+            var cmd = (CommandBase)PathComm.FindObject("$(CurrentApplication)/Commands/[0]/CommonCommands/IntegrateReportCommand", Context);
+            Action<string> integrate = zip => Modal(() => cmd.Run(App, new CommandEventArgs(cmd.CommandKey, App.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)), f =>
+            {
+                Get<TextBox>(f, "txtFilePath").Text = zip;
+                texts.AddRange(CloseDialogs(() => Get<Button>(f, "btnIntegrateReport").PerformClick()));
+            });
+            integrate(ResultZip("Hall_B"));
+            StringAssert.Contains(string.Join("\n", texts), "This report belongs to a different project.");
+            Assert.IsNull(package.GetChildByName("Report"));
+            integrate(own);
+            Assert.IsTrue(((BoolComm)package.Remote.GetChildByName("Downloaded From RSF")).Value);
+
+            App.AddToRecentList(Welvoro.CoolSim.Specs.RecentProjectsMenuItemViewSpec.RecentGroup, file, Context);
+            var recent = new Welvoro.CoolSim.Specs.RecentProjectsMenuItemViewSpec();
+            CloseDialogs(() => recent.Choose(recent.GetEntries(App.Session.CurrentContext).First(), App.Session.CurrentContext));
+            for (int i = 0; i < 300 && App.Session.CurrentContext.CurrentPackage.Name != "Hall A-1"; i++)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(100);
+            }
+            var opened = (CoolSimPackage)App.Session.CurrentContext.CurrentPackage;
+            Assert.AreNotSame(package, opened);
+            var report = (FileGroupingComm)opened.GetChildByName("Report");
+            CollectionAssert.AreEquivalent(new[] { "data_center_report.html", "rack_inlet.csv" }, report.GetCommChildren<FileComm>(false).Select(c => c.Name).ToList());
+            Assert.IsTrue(opened.ReportOnLoad);
+        }
+    }
+}
