@@ -84,5 +84,60 @@ namespace Welvoro.CoolSim.Test
             CollectionAssert.AreEquivalent(new[] { "data_center_report.html", "rack_inlet.csv" }, report.GetCommChildren<FileComm>(false).Select(c => c.Name).ToList());
             Assert.IsTrue(opened.ReportOnLoad);
         }
+
+        /// <summary>
+        /// A diffuser added from the Duct Designer opens its editor on a double-click: a centre
+        /// typed in (Enter) moves the diffuser, a non-number is refused (the box turns pink), and
+        /// closing the window while the box still has the focus raises no error.
+        /// </summary>
+        [TestMethod]
+        public void DiffuserEditorMovesTheDiffuserAndClosesByItsWindow()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            NewDuct duct = Add<NewDuct>(doc, Id("Welvoro.CoolSim.Comms.NewDuct"), 6, 6);
+            var graphics = App.GetCommChildren<Welvoro.CoolSim.Extensions.CoolSimGraphicsComm>(true).Single();
+            graphics.OpenEditor(doc, duct, Context);
+            Form designer = Application.OpenForms.Cast<Form>().Single(f => f.Text == "Duct Designer");
+            Get<Button>(designer, "buttonAddDiffuser").PerformClick();
+            Get<Button>(designer, "buttonApply").PerformClick();
+            Diffuser diffuser = doc.GetCommChildren<Diffuser>(true).Single();
+
+            var errors = new List<Exception>();
+            System.Threading.ThreadExceptionEventHandler error = (o, e) => errors.Add(e.Exception);
+            Application.ThreadException += error;
+            try
+            {
+                graphics.OpenEditor(doc, diffuser, Context);
+                Form editor = Application.OpenForms.Cast<Form>().Single(f => f.Text == "Diffuser Editor");
+                // The user clicks into a box, types and presses Enter.
+                ContainerControl slider = null;
+                TextBox box = null;
+                Action<string, string> type = (field, text) =>
+                {
+                    slider = Get<ContainerControl>(editor, field);
+                    box = Get<TextBox>(slider, "textBoxValue");
+                    slider.ActiveControl = box;
+                    box.Text = text;
+                    slider.GetType().GetMethod("textBoxValue_KeyPress", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(slider, new object[] { box, new KeyPressEventArgs('\r') });
+                };
+                type("dimension1DfSlider", "0.3");
+                Assert.AreEqual(0.3, diffuser.Size.Y.Value, 1e-6);
+                // The centre is measured from the duct's lower side.
+                double bottom = duct.Transform.Translation.Y.Value - duct.Size.Y.Value / 2;
+                type("center1DfSlider", "0.2");
+                Assert.AreEqual(bottom + 0.2, diffuser.Transform.Translation.Y.Value, 1e-6);
+                type("center1DfSlider", "abc");
+                Assert.AreEqual(System.Drawing.Color.LightPink, box.BackColor);
+                Assert.AreEqual(bottom + 0.2, diffuser.Transform.Translation.Y.Value, 1e-6);
+                type("center1DfSlider", "0.25");
+                editor.Activate();
+                box.Focus();
+                Application.DoEvents();
+                editor.Close();
+                Application.DoEvents();
+            }
+            finally { Application.ThreadException -= error; }
+            Assert.AreEqual("", string.Join("\n", errors));
+        }
     }
 }

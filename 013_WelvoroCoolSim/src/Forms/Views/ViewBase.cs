@@ -157,9 +157,9 @@ namespace Welvoro.CoolSim.Forms.Views
         /// <param name="args">The arguments to pass to the OnViewPropertyChange</param>
         protected void FireViewPropertyChanged(IView sender, CommandEventArgs args)
         {
-            // Raised with no null check, so firing before a controller subscribes throws
-            // NullReferenceException.
-            this.OnViewPropertyChange(sender, args);
+            // A change raised with no controller attached (a focused box's LostFocus while the
+            // closed window has already detached it) goes nowhere.
+            this.OnViewPropertyChange?.Invoke(sender, args);
         }
 
         /// <summary>
