@@ -69,6 +69,9 @@ namespace Welvoro.CoolSim.Test
             Assert.IsNull(package.GetChildByName("Report"));
             integrate(own);
             Assert.IsTrue(((BoolComm)package.Remote.GetChildByName("Downloaded From RSF")).Value);
+            // The Reports panel is pointed at the attached report page.
+            var browser = App.GetCommChildren<Welvoro.Comm.Gui.ViewSpecs.WebBrowserViewSpec>(true).First(w => w.Name == "Reports Browser");
+            StringAssert.EndsWith(browser.Address, "/data_center_report.html");
 
             App.AddToRecentList(Welvoro.CoolSim.Specs.RecentProjectsMenuItemViewSpec.RecentGroup, file, Context);
             var recent = new Welvoro.CoolSim.Specs.RecentProjectsMenuItemViewSpec();
