@@ -1743,6 +1743,30 @@ namespace Welvoro.CoolSim
                 , UseScriptEntry = true
             };
             libraryBrowserPostRefreshValues.Add(libraryCatalogFilter);
+            // The Browser panel's Overview tab asks for its Rebuild rule under the key
+            // "Overview Tab"; the script fills the tab's tree with the room and its objects.
+            RulesContainer overviewRules = new RulesContainer
+            {
+
+                Name = "Overview"
+                , RuleKeys = "Overview Tab"
+            };
+            mainRules.Add(overviewRules);
+            ActionRunRule overviewRebuild = new ActionRunRule
+            {
+
+                Name = "Rebuild"
+            };
+            overviewRules.Add(overviewRebuild);
+            ScriptComm overviewTree = new ScriptComm
+            {
+
+                Name = "OverviewTree"
+                , ScriptEngineName = "GUI"
+                , ExecuteImmediately = true
+                , UseScriptEntry = true
+            };
+            overviewRebuild.Add(overviewTree);
             // The library reference container runs a script named "LibraryCatalogFilter" on both
             // "Activate" and "PostRefreshValues". The library browser's refresh stage uses the
             // same name. All three entries are separate ScriptComm objects that name one script

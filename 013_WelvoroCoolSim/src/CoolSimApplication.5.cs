@@ -56,6 +56,16 @@ namespace Welvoro.CoolSim
 
             a_overviewTab.Add(m_overviewTree);
 
+            // The graphics engine sends InvalidateGraphicsView after objects are added, removed,
+            // undone or opened; the tab passes it to this trigger, which runs the tab's tree
+            // script again.
+            a_application.GetDataSystem(context).AddDataItem("Graphics.InvalidateGraphicsView", "Overview", a_overviewTab.GUID, context);
+            var rebuildEventTrigger = new ActionHandleEventTrigger() { Name = "Rebuild On Events", EventNames = "InvalidateGraphicsView" };
+            a_overviewTab.Add(rebuildEventTrigger);
+            var rebuildTree = new ActionRunRule() { Name = "Rebuild", TargetPaths = a_overviewTab.GUID };
+            rebuildEventTrigger.Add(rebuildTree);
+            rebuildTree.Add(new Welvoro.Comm.Atoms.ScriptComm() { Name = "OverviewTree", ScriptEngineName = "GUI", ExecuteImmediately = true, UseScriptEntry = true });
+
             var a_searchTab = new TabViewSpec() { Name = "Search", Label = "Search" };
 
             m_browserTabs.Add(a_searchTab);

@@ -265,6 +265,15 @@ namespace Welvoro.Comm.Gui.WinProxy {
 			return m_multtree.GetNewTreeNode();
 		}
 
+		/// <summary>
+		/// A tree item's proxy brings its node, which goes among the tree's top nodes once.
+		/// </summary>
+		public override void Add(IControlProxy child) {
+			base.Add(child);
+			if (m_multtree != null && child.RawControl is ITreeNode && !m_multtree.NodeCollection.Contains(child.RawControl))
+				m_multtree.NodeCollection.Add(child.RawControl);
+		}
+
 
 		#region Treeview Proxy Methods
 

@@ -124,12 +124,17 @@ namespace Welvoro.Comm.Gui.WinProxy
         protected override void initializeControls()
         {
             m_treeNode.Text = ViewSpec.Label;
+            // The tree's selection handlers find the item's spec in the node's Tag.
+            m_treeNode.Tag = ViewSpec;
         }
 
 
         public override void Add(IControlProxy child)
         {
             base.Add(child);
+            // A child item's node goes under this node once.
+            if (child.RawControl is ITreeNode && !m_treeNode.NodeCollection.Contains(child.RawControl))
+                m_treeNode.NodeCollection.Add(child.RawControl);
         }
 
 
