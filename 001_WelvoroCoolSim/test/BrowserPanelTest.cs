@@ -16,8 +16,8 @@ namespace Welvoro.CoolSim.Test
     public class BrowserPanelTest
     {
         /// <summary>
-        /// A CRAC dropped into the room shows under the room in the overview tree, and leaves it
-        /// when Edit > Delete takes it out.
+        /// A CRAC dropped into the room shows under the room in the overview tree, picking its
+        /// row selects it, and it leaves the tree when Edit > Delete takes it out.
         /// </summary>
         [TestMethod]
         public void OverviewTreeFollowsTheRoom()
@@ -33,10 +33,16 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(doc.GetRoom().Name, room.Label);
             var item = room.GetCommChildren<TreeItemViewSpec>(false).Single();
             Assert.AreEqual(crac.GUID, item.DataPath);
-            var nodes = ((System.Windows.Forms.TreeView)tree.ControlProxy.RawControl).Nodes;
-            Assert.AreEqual(crac.Name, nodes[0].Nodes.Cast<System.Windows.Forms.TreeNode>().Single().Text);
+            var control = (System.Windows.Forms.TreeView)tree.ControlProxy.RawControl;
+            var node = control.Nodes[0].Nodes.Cast<System.Windows.Forms.TreeNode>().Single();
+            Assert.AreEqual(crac.Name, node.Text);
 
-            // the new CRAC is the selection
+            // the user picks the CRAC's row, which selects it in the room
+            graphics.HandleCommandEvent(graphics, new CommandEventArgs("RequestClearAllSelection", graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted));
+            // (the Browser panel starts collapsed: its tree has no window yet)
+            _ = control.Handle;
+            control.SelectedNode = node;
+            Assert.IsTrue(doc.GetIsSelected(crac, "Graphics", Context));
             App.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == "DeleteMenuItem").FireChecked(true);
             room = tree.GetCommChildren<TreeItemViewSpec>(false).Single();
             Assert.AreEqual(0, room.GetCommChildren<TreeItemViewSpec>(false).Count);

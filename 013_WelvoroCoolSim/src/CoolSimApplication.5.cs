@@ -65,6 +65,12 @@ namespace Welvoro.CoolSim
             var rebuildTree = new ActionRunRule() { Name = "Rebuild", TargetPaths = a_overviewTab.GUID };
             rebuildEventTrigger.Add(rebuildTree);
             rebuildTree.Add(new Welvoro.Comm.Atoms.ScriptComm() { Name = "OverviewTree", ScriptEngineName = "GUI", ExecuteImmediately = true, UseScriptEntry = true });
+            // A row picked in the tree selects its object, through the same script.
+            var selectEventTrigger = new ActionHandleEventTrigger() { Name = "Select On Events", EventNames = "Selected" };
+            m_overviewTree.Add(selectEventTrigger);
+            var selectObject = new ActionRunRule() { Name = "Selected", TargetPaths = a_overviewTab.GUID };
+            selectEventTrigger.Add(selectObject);
+            selectObject.Add(new Welvoro.Comm.Atoms.ScriptComm() { Name = "OverviewTree", ScriptEngineName = "GUI", ExecuteImmediately = true, UseScriptEntry = true });
 
             var a_searchTab = new TabViewSpec() { Name = "Search", Label = "Search" };
 
