@@ -47,5 +47,23 @@ namespace Welvoro.CoolSim.Test
             room = tree.GetCommChildren<TreeItemViewSpec>(false).Single();
             Assert.AreEqual(0, room.GetCommChildren<TreeItemViewSpec>(false).Count);
         }
+
+        /// <summary>
+        /// The Search tab's Find lists the objects whose name holds the text typed.
+        /// </summary>
+        [TestMethod]
+        public void SearchListsTheObjectsFound()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var crac = Add<Crac>(doc, CracId, 4, 4);
+            var search = App.GetCommChildren<Welvoro.CoolSim.Specs.CoolSimSearchViewSpec>(true).Single();
+            var box = (System.Windows.Forms.Control)((NodeViewSpec)search["Search Input"]).ControlProxy.RawControl;
+            box.Controls.Find("m_searchTxt", true).Single().Text = "crac";
+            // the user presses Find
+            var find = box.Controls.Find("m_searchBtn", true).Single();
+            typeof(System.Windows.Forms.Control).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(find, new object[] { System.EventArgs.Empty });
+            var table = (TableViewSpec)search["Search Table"];
+            Assert.AreEqual(crac.Name, table.GetData(Context).Cast<Welvoro.Comm.Base.IContainerComm>().Single().Name);
+        }
     }
 }

@@ -1767,6 +1767,30 @@ namespace Welvoro.CoolSim
                 , UseScriptEntry = true
             };
             overviewRebuild.Add(overviewTree);
+            // The Browser panel's search view runs its Activate rule under the key "Main Search"
+            // when a search is started; the script lists the objects found.
+            RulesContainer mainSearchRules = new RulesContainer
+            {
+
+                Name = "MainSearch"
+                , RuleKeys = "Main Search"
+            };
+            mainRules.Add(mainSearchRules);
+            ActionRunRule mainSearchActivate = new ActionRunRule
+            {
+
+                Name = "Activate"
+            };
+            mainSearchRules.Add(mainSearchActivate);
+            ScriptComm mainSearch = new ScriptComm
+            {
+
+                Name = "MainSearch"
+                , ScriptEngineName = "GUI"
+                , ExecuteImmediately = true
+                , UseScriptEntry = true
+            };
+            mainSearchActivate.Add(mainSearch);
             // The library reference container runs a script named "LibraryCatalogFilter" on both
             // "Activate" and "PostRefreshValues". The library browser's refresh stage uses the
             // same name. All three entries are separate ScriptComm objects that name one script

@@ -72,7 +72,7 @@ namespace Welvoro.CoolSim
             selectEventTrigger.Add(selectObject);
             selectObject.Add(new Welvoro.Comm.Atoms.ScriptComm() { Name = "OverviewTree", ScriptEngineName = "GUI", ExecuteImmediately = true, UseScriptEntry = true });
 
-            var a_searchTab = new TabViewSpec() { Name = "Search", Label = "Search" };
+            var a_searchTab = new TabViewSpec() { Name = "Search", Label = "Search", PassEventsToActions = true };
 
             m_browserTabs.Add(a_searchTab);
 
@@ -84,6 +84,8 @@ namespace Welvoro.CoolSim
             // The trigger sits on the Search tab and listens for the MainSearch event. Its child
             // action then activates the search view below, so raising that event from elsewhere
             // brings the search forward.
+            // The search view sends MainSearch to the listeners of that name, the tab among them.
+            a_application.GetDataSystem(context).AddDataItem("MainSearch", "Search", a_searchTab.GUID, context);
             var activateEventTrigger = new ActionHandleEventTrigger() { Name = "Activate On Events",EventNames = "MainSearch"};
             a_searchTab.Add(activateEventTrigger);
 
