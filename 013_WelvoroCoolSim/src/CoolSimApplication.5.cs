@@ -56,7 +56,23 @@ namespace Welvoro.CoolSim
 
             a_overviewTab.Add(m_overviewTree);
 
-            var a_searchTab = new TabViewSpec() { Name = "Search", Label = "Search" };
+            // The graphics engine sends InvalidateGraphicsView after objects are added, removed,
+            // undone or opened; the tab passes it to this trigger, which runs the tab's tree
+            // script again.
+            a_application.GetDataSystem(context).AddDataItem("Graphics.InvalidateGraphicsView", "Overview", a_overviewTab.GUID, context);
+            var rebuildEventTrigger = new ActionHandleEventTrigger() { Name = "Rebuild On Events", EventNames = "InvalidateGraphicsView" };
+            a_overviewTab.Add(rebuildEventTrigger);
+            var rebuildTree = new ActionRunRule() { Name = "Rebuild", TargetPaths = a_overviewTab.GUID };
+            rebuildEventTrigger.Add(rebuildTree);
+            rebuildTree.Add(new Welvoro.Comm.Atoms.ScriptComm() { Name = "OverviewTree", ScriptEngineName = "GUI", ExecuteImmediately = true, UseScriptEntry = true });
+            // A row picked in the tree selects its object, through the same script.
+            var selectEventTrigger = new ActionHandleEventTrigger() { Name = "Select On Events", EventNames = "Selected" };
+            m_overviewTree.Add(selectEventTrigger);
+            var selectObject = new ActionRunRule() { Name = "Selected", TargetPaths = a_overviewTab.GUID };
+            selectEventTrigger.Add(selectObject);
+            selectObject.Add(new Welvoro.Comm.Atoms.ScriptComm() { Name = "OverviewTree", ScriptEngineName = "GUI", ExecuteImmediately = true, UseScriptEntry = true });
+
+            var a_searchTab = new TabViewSpec() { Name = "Search", Label = "Search", PassEventsToActions = true };
 
             m_browserTabs.Add(a_searchTab);
 
@@ -68,6 +84,8 @@ namespace Welvoro.CoolSim
             // The trigger sits on the Search tab and listens for the MainSearch event. Its child
             // action then activates the search view below, so raising that event from elsewhere
             // brings the search forward.
+            // The search view sends MainSearch to the listeners of that name, the tab among them.
+            a_application.GetDataSystem(context).AddDataItem("MainSearch", "Search", a_searchTab.GUID, context);
             var activateEventTrigger = new ActionHandleEventTrigger() { Name = "Activate On Events",EventNames = "MainSearch"};
             a_searchTab.Add(activateEventTrigger);
 
