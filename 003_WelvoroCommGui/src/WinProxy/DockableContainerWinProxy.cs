@@ -164,10 +164,16 @@ namespace Welvoro.Comm.Gui.WinProxy
           df.Activate();
           // The form is shown docked left first and then moved to left auto-hide, so it gets a
           // left dock position before it is hidden to the edge.
-          df.Show(docpanel, WeifenLuo.WinFormsUI.Docking.DockState.DockLeft);
+          // A later call finds it there already: docked left again, it came back off the pane's
+          // edge (the pane placed before it had a size).
+          if (!m_hasShown)
+            df.Show(docpanel, WeifenLuo.WinFormsUI.Docking.DockState.DockLeft);
           df.Show(docpanel, WeifenLuo.WinFormsUI.Docking.DockState.DockLeftAutoHide);
           docpanel.FindForm()?.Activate();
 
+          // A later call slides it in afresh, as it may be out or sliding out.
+          if (m_hasShown)
+            docpanel.ActiveAutoHideContent = null;
           docpanel.ActiveAutoHideContent = df;
           df.Activate();
           if (!m_hasShown)
