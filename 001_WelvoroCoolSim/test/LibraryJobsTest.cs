@@ -68,5 +68,34 @@ namespace Welvoro.CoolSim.Test
                 f => f.DialogResult = System.Windows.Forms.DialogResult.Yes);
             Assert.AreEqual(0, doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<Crac>().Count());
         }
+
+        /// <summary>
+        /// In admin mode (Ctrl+Shift+X, A) the browser shows its Options menu, whose Export Current
+        /// Catalog exports the catalog shown.
+        /// </summary>
+        [TestMethod]
+        public void OptionsMenuExportsTheCatalogShown()
+        {
+            LibraryWithACrac("LibraryJobs_Catalogs", Room(12, 3, 10));
+            new Welvoro.CoolSim.Actions.ActionToggleAdminMode().Run(App, new CommandEventArgs("ToggleAdminMode", App, Context, new Dictionary<string, object>()));
+            LibraryBrowserViewSpec browser = App.LibraryBrowser;
+            try
+            {
+                browser.CurrentLibraryName = "LibraryJobs_Catalogs";
+                browser.CurrentTableName = "CRAC";
+                browser.Open(Context);
+                MenuStripViewSpec options = browser.GetCommChildren<MenuStripViewSpec>(true).Single();
+                Assert.IsTrue(options.ControlProxy.Visible, "no Options menu");
+                // the user cancels the file dialog the export opens
+                Modal(() => options.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == "ExportCurrentCatalog").FireChecked(true), f => { });
+                var export = (Welvoro.CoolSim.Commands.ExportCatalogCommand)Welvoro.Comm.Atoms.PathComm.FindObject("$(CurrentApplication)/Commands/[0]/AdvancedCommands/CmdExpCurCat", Context);
+                Assert.AreEqual("LibraryJobs_Catalogs/CRAC", export.LibraryName + "/" + export.CatalogName);
+            }
+            finally
+            {
+                App.SetIsRunningInAdminMode(false, Context);
+                browser.RefreshValues(Context, true);
+            }
+        }
     }
 }
