@@ -79,6 +79,7 @@ namespace Welvoro.Comm.Gui.Extensions
 		protected bool m_forceAutoSizeOff = false;
 		protected bool m_suppressUpdates = false;
 		private static Dictionary<string, bool> m_downs = new Dictionary<string, bool>();
+		private System.Windows.Forms.KeyEventArgs m_keyDown;
 		bool m_isWinFormAttached = false;
 		public bool IsWinFormAttached
 		{
@@ -1711,6 +1712,11 @@ namespace Welvoro.Comm.Gui.Extensions
 			{
 				System.Windows.Forms.KeyPressEventArgs ke = (System.Windows.Forms.KeyPressEventArgs)e;
 				results["KeyChar"] = ke.KeyChar;
+				// A key press carries the key held down and its modifiers, so that it matches only
+				// the key stroke triggers of its own key.
+				if (m_keyDown != null)
+					foreach (var key in parseEventData(m_keyDown))
+						results[key.Key] = key.Value;
 			}
 			else if (e is System.Windows.Forms.KeyEventArgs)
 			{
@@ -1904,6 +1910,7 @@ namespace Welvoro.Comm.Gui.Extensions
 				m_downs[e.KeyCode.ToString()] = true;
 			}
 			e.Handled = true;
+			m_keyDown = e;
 			Dictionary<string, object> results = parseEventData(e);
 			ViewSpec.FireKeyStrokeAction(Interfaces.KeyStrokeActions.KeyDown, results, true);
 		}
