@@ -252,7 +252,6 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         /// </summary>
         int m_mousePosX = -1;
         int m_mousePosY = -1;
-        Dictionary<string, object> m_keyDown;
         bool m_hasPerformedUndo = false;
 
         /// <summary>
@@ -1709,23 +1708,13 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         }
 
         /// <summary>
-        /// The KeyDown key stroke is swallowed; its key and modifiers go with the KeyPressed
-        /// stroke that follows, whose data holds only the character, so that a key press matches
-        /// only the key stroke triggers of its own key. Every other key stroke goes to the base.
+        /// The KeyDown key stroke is swallowed. Every other key stroke goes to the base.
         /// </summary>
         override public void FireKeyStrokeAction(KeyStrokeActions actionType, Dictionary<string, object> data, bool fireEvent)
         {
             switch (actionType)
             {
                 case KeyStrokeActions.KeyDown:
-                    m_keyDown = data;
-                    break;
-
-                case KeyStrokeActions.KeyPressed:
-                    if (m_keyDown != null)
-                        foreach (var key in m_keyDown)
-                            if (!data.ContainsKey(key.Key)) data[key.Key] = key.Value;
-                    base.FireKeyStrokeAction(actionType, data, fireEvent);
                     break;
 
                 default:
