@@ -284,6 +284,8 @@ namespace Welvoro.Comm.Gui.WinProxy
 			m_view.DisableRowSelections(true);
 			// Cells are read-only to the user; only code can edit them.
 			m_view.EditMode = DataGridViewEditMode.EditProgrammatically;
+			// Mono's grid begins an edit on a typed key whatever the EditMode; a read-only grid refuses it.
+			m_view.ReadOnly = true;
 			m_view.AllowUserToAddRows = false;
 			m_view.AllowUserToDeleteRows = false;
 			m_view.SelectionMode = DataGridViewSelectionMode.FullRowSelect;
