@@ -126,6 +126,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             m_tabs.Name = "Messages";
             Add(m_tabs);
             m_tabs.Height = -1;
+            m_tabs.Dock = AlignmentTypes.DockFill;
             m_tabs.TabsStyle = TabDisplayStyles.VS2010;
             m_tabs.IsRightToLeft = true;
             m_tabs.UsePreferenceStyle = false;
@@ -231,6 +232,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
                 StringViewSpec html = new StringViewSpec() { DisplayAsRich = true };
                 html.Name = "DisplayHTML";
+                html.Dock = AlignmentTypes.DockFill;
                 m_labels[newTab.GUID].Add(priorityLabel);
 
                 GridCellViewSpec cell4 = new GridCellViewSpec();

@@ -1,0 +1,37 @@
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Gui.ViewSpecs;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>The "View Message" window that a double-click on a row of the Messages panel opens.</summary>
+    [TestClass]
+    public class ViewMessageTest
+    {
+        /// <summary>The message's tabs fill the window, and its body fills the tab under the Type, Date and Priority fields (the tabs kept a 200x100 default, and the body 1x1).</summary>
+        [TestMethod]
+        public void DoubleClickedMessageFillsTheWindow()
+        {
+            App.GetMessageLibrary().AddWarning("Viewed", "A message to view", Context);
+            var table = ((IContainerComm)App["MessageView"]).GetCommChildByName<MessageTableViewSpec>("MessageTable", true);
+            table.RefreshValues(Context, true);
+            table.SelectedId = App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true).Last().GUID;
+            table.HandleCommandEvent(table, new CommandEventArgs("DoubleClicked", table.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
+            Application.DoEvents();
+            Form view = Application.OpenForms.Cast<Form>().Single(f => f.Text == "View Message");
+            try
+            {
+                Control panel = ((Welvoro.Comm.Gui.Forms.StandardForm)view).MainPanel;
+                TabControl tabs = panel.Controls.OfType<TabControl>().Single();
+                Assert.AreEqual(panel.DisplayRectangle.Size, tabs.Size, "the tabs do not fill the window");
+                Control body = tabs.SelectedTab.Controls[0].Controls.Cast<Control>().Last();
+                Assert.IsTrue(body.Height > tabs.SelectedTab.Height / 2, "the message's body is " + body.Size);
+            }
+            finally { view.Close(); }
+        }
+    }
+}
