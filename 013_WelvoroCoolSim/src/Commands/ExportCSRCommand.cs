@@ -185,8 +185,8 @@ namespace Welvoro.CoolSim.Commands
 				// quotes keep paths with spaces intact.
 				if (Environment.OSVersion.Platform == PlatformID.Unix)
 				{
-					// Elsewhere than Windows the desktop's opener (xdg-open) shows the folder.
-					Process.Start("xdg-open", "\"" + System.IO.Path.GetDirectoryName(target) + "\"");
+					// Elsewhere than Windows the desktop's opener shows the folder.
+					Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(System.IO.Path.GetDirectoryName(target));
 				}
 				else
 				{

@@ -204,16 +204,8 @@ namespace Welvoro.CoolSim.Commands
 			streamWriter.Close();
 			if (File.Exists(exportLocation))
 			{
-				// Opens the CSV with whichever program Windows has set for the file type; elsewhere the
-				// desktop's opener (xdg-open) does.
-				if (Environment.OSVersion.Platform == PlatformID.Unix)
-				{
-					Process.Start("xdg-open", "\"" + exportLocation + "\"");
-				}
-				else
-				{
-					Process.Start(exportLocation);
-				}
+				// Opens the CSV with whichever program is set for the file type.
+				FileUtilities.OpenWithDesktop(exportLocation);
 			}
 		}
 

@@ -81,17 +81,8 @@ namespace Welvoro.CoolSim.Commands
 					}
 					if (recusivelyCopy(fileGroupingComm, text4, args.Context))
 					{
-						// The page is opened only when every copy succeeded; Windows opens it with the
-						// program set for it, elsewhere the desktop's opener (xdg-open) does.
-						string page = text4 + System.IO.Path.DirectorySeparatorChar + "data_center_report.html";
-						if (System.Environment.OSVersion.Platform == System.PlatformID.Unix)
-						{
-							Process.Start("xdg-open", "\"" + page + "\"");
-						}
-						else
-						{
-							Process.Start(page);
-						}
+						// The page is opened only when every copy succeeded.
+						Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(text4 + System.IO.Path.DirectorySeparatorChar + "data_center_report.html");
 					}
 					else
 					{

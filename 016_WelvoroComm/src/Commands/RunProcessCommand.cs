@@ -232,9 +232,9 @@ namespace Welvoro.Comm.Commands
 			}
 
 			// Mono opens no document, link or mail address itself; elsewhere than Windows the
-			// desktop's opener (xdg-open) does.
+			// desktop's opener does.
 			if (Environment.OSVersion.Platform == PlatformID.Unix)
-				Process.Start("xdg-open", "\"" + filename + "\"");
+				FileUtilities.OpenWithDesktop(filename);
 			else
 				Process.Start(filename, processArgs);
 

@@ -1,9 +1,23 @@
+using System;
+using System.Diagnostics;
 using System.IO;
 
 namespace Welvoro.Comm.Utils
 {
     public static class FileUtilities
     {
+        /// <summary>
+        /// Opens a document, folder, link or mail address: Windows with the program set for it;
+        /// elsewhere (Mono opens none itself) the desktop's opener, xdg-open.
+        /// </summary>
+        public static void OpenWithDesktop(string path)
+        {
+            if (Environment.OSVersion.Platform == PlatformID.Unix)
+                Process.Start("xdg-open", "\"" + path + "\"");
+            else
+                Process.Start(path);
+        }
+
         public static bool FileCompare(string file1, string file2)
         {
             // Equal path strings return true without opening either file. Different spellings of
