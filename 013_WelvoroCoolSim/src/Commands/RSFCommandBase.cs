@@ -71,16 +71,11 @@ namespace Welvoro.CoolSim.Commands
 
 		#region Public Methods
 		/// <summary>
-		/// Hands a worker-thread result to the UI thread. Mono's Dispatcher lacks
-		/// BeginInvoke(Delegate, object[]) and its Windows Forms loop never runs the Dispatcher's
-		/// queue, so the UI thread's synchronization context carries it when there is one.
+		/// Hands a worker-thread result to the UI thread (see UiThread).
 		/// </summary>
 		protected void post(Delegate handler, object[] args)
 		{
-			if (m_uiContext != null)
-				m_uiContext.Post(delegate { handler.DynamicInvoke(args); }, null);
-			else
-				ThreadDispatcher.BeginInvoke(handler, args);
+			Extensions.UiThread.Post(m_uiContext, ThreadDispatcher, handler, args);
 		}
 
 		/// <summary>

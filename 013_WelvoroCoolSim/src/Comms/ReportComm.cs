@@ -142,16 +142,11 @@ namespace Welvoro.CoolSim.Comms
         protected JobStatus m_currentStatus;
 
         /// <summary>
-        /// Hands a worker-thread result to the UI thread. Mono's Dispatcher lacks
-        /// BeginInvoke(Delegate, object[]) and its Windows Forms loop never runs the Dispatcher's
-        /// queue, so the UI thread's synchronization context carries it when there is one.
+        /// Hands a worker-thread result to the UI thread (see UiThread).
         /// </summary>
         private void post(Delegate handler, object[] args)
         {
-            if (m_uiContext != null)
-                m_uiContext.Post(delegate { handler.DynamicInvoke(args); }, null);
-            else
-                ThreadDispatcher.BeginInvoke(handler, args);
+            Extensions.UiThread.Post(m_uiContext, ThreadDispatcher, handler, args);
         }
         public virtual ReportStage ReportsStage
         {
