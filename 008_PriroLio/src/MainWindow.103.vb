@@ -29,6 +29,12 @@ Imports Welvoro.Comm.Gui
 Partial Public Class MainWindow
     Inherits System.Windows.Forms.Form
 
+    ' A band cut to the bounds box (an empty band at its corner when they don't meet), so a
+    ' region made of it stays small enough for the graphics library to combine.
+    Private Shared Function clipToBox(band As RectangleF, box As RectangleF) As RectangleF
+        Return If(band.IntersectsWith(box), RectangleF.Intersect(band, box), New RectangleF(box.Location, SizeF.Empty))
+    End Function
+
     ''' <summary>
     ''' Checks the region reg1 of an item being placed or moved. With in_on False it tests only
     ''' whether reg1 reaches outside the room, and stores the answer in out_room. With in_on True it
@@ -54,7 +60,6 @@ Partial Public Class MainWindow
             ' Each band is cut to the bounds of reg1 before the regions meet. The overlap is the same,
             ' and the region stays small enough for the graphics library to combine.
             Dim box As RectangleF = reg1.GetBounds(gTest)
-            Dim clip = Function(band As RectangleF) IIf(band.IntersectsWith(box), RectangleF.Intersect(band, box), New RectangleF(box.Location, SizeF.Empty))
             ' An item wholly beyond the room lies outside it, also past the bands' depth.
             If Not box.IntersectsWith(New RectangleF(roomGraphicobject.X, roomGraphicobject.Y, roomGraphicobject.Width, roomGraphicobject.Height)) Then
                 out_room = True
@@ -70,7 +75,7 @@ Partial Public Class MainWindow
 
             ' rect is not reset between bands, so regout(1) to regout(3) each also contain the
             ' bands added before them.
-            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height), box))
             regout(0) = New Region(rect)
 
             ' Right band: starts at the room's right edge, level with its top.
@@ -78,21 +83,21 @@ Partial Public Class MainWindow
             y_out = roomGraphicobject.Y
             rt_out = New RectangleGraphic(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)
 
-            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height), box))
             regout(1) = New Region(rect)
 
             ' Bottom band: starts at the room's bottom edge and is as wide as the top band.
             x_out = roomGraphicobject.X - 5 * roomGraphicobject.Width
             y_out = roomGraphicobject.Y + roomGraphicobject.Height
 
-            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(x_out, y_out, 10 * roomGraphicobject.Width, 5 * roomGraphicobject.Height), box))
             regout(2) = New Region(rect)
 
             ' Left band: ends at the room's left edge, level with its top.
             x_out = roomGraphicobject.X - 5 * roomGraphicobject.Width
             y_out = roomGraphicobject.Y
 
-            rect.AddRectangle(clip(New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(x_out, y_out, 5 * roomGraphicobject.Width, 5 * roomGraphicobject.Height), box))
             regout(3) = New Region(rect)
 
             ' regout(4) declares slots 0 to 4, and only 0 to 3 are filled, so the loop stops at

@@ -17,30 +17,29 @@ Partial Public Class MainWindow
         ' Each zone is cut to the bounds of reg1 before the regions meet, as in intersect, so the
         ' region stays small enough for the graphics library to combine.
         Dim box As RectangleF = reg1.GetBounds(grfx)
-        Dim clip = Function(band As RectangleF) IIf(band.IntersectsWith(box), RectangleF.Intersect(band, box), New RectangleF(box.Location, SizeF.Empty))
         ' With X=10 and Width=2, this zone starts at x=-90 and is 200 wide.
         Dim x As Double = roomGraphicobject.X - 50 * roomGraphicobject.Width
         Dim y As Double = roomGraphicobject.Y - 50 * roomGraphicobject.Height
         Dim rr As RectangleGraphic = New RectangleGraphic(x, y, 100 * roomGraphicobject.Width, 50 * roomGraphicobject.Height)
-        gp.AddRectangle(clip(New Rectangle(CInt(x), CInt(y), CInt(100 * roomGraphicobject.Width), CInt(50 * roomGraphicobject.Height))))
+        gp.AddRectangle(clipToBox(New Rectangle(CInt(x), CInt(y), CInt(100 * roomGraphicobject.Width), CInt(50 * roomGraphicobject.Height)), box))
         reg(0) = New Region(gp)
 
         x = roomGraphicobject.X + roomGraphicobject.Width
         y = roomGraphicobject.Y
         rr = New RectangleGraphic(x, y, 50 * roomGraphicobject.Width, 5 * roomGraphicobject.Height)
-        gp.AddRectangle(clip(New Rectangle(CInt(x), CInt(y), CInt(50 * roomGraphicobject.Width), CInt(5 * roomGraphicobject.Height))))
+        gp.AddRectangle(clipToBox(New Rectangle(CInt(x), CInt(y), CInt(50 * roomGraphicobject.Width), CInt(5 * roomGraphicobject.Height)), box))
         ' gp is never reset after the first zone, so each region also holds every earlier
         ' rectangle, and reg(3) covers all four.
         reg(1) = New Region(gp)
 
         x = roomGraphicobject.X - 50 * roomGraphicobject.Width
         y = roomGraphicobject.Y + roomGraphicobject.Height
-        gp.AddRectangle(clip(New Rectangle(CInt(x), CInt(y), CInt(100 * roomGraphicobject.Width), CInt(50 * roomGraphicobject.Height))))
+        gp.AddRectangle(clipToBox(New Rectangle(CInt(x), CInt(y), CInt(100 * roomGraphicobject.Width), CInt(50 * roomGraphicobject.Height)), box))
         reg(2) = New Region(gp)
         x = roomGraphicobject.X - 50 * roomGraphicobject.Width
         y = roomGraphicobject.Y
 
-        gp.AddRectangle(clip(New Rectangle(CInt(x), CInt(y), CInt(50 * roomGraphicobject.Width), CInt(5 * roomGraphicobject.Height))))
+        gp.AddRectangle(clipToBox(New Rectangle(CInt(x), CInt(y), CInt(50 * roomGraphicobject.Width), CInt(5 * roomGraphicobject.Height)), box))
         reg(3) = New Region(gp)
         ' reg has five slots (0 to 4); the loop stops at 3 because reg(4) is never assigned.
         For i = 0 To reg.Length - 2

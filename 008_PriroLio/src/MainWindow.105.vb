@@ -32,7 +32,6 @@ Partial Public Class MainWindow
             ' Each strip is cut to the bounds of reg1 before the regions meet, as in intersect, so the
             ' region stays small enough for the graphics library to combine.
             Dim box As RectangleF = reg1.GetBounds(graphs)
-            Dim clip = Function(band As RectangleF) IIf(band.IntersectsWith(box), RectangleF.Intersect(band, box), New RectangleF(box.Location, SizeF.Empty))
             Dim A, B As Double
             Dim room_rc As RectangleGraphic
             ' The top strip ends exactly at the room's top edge. With X=100, Y=100, Width=20,
@@ -41,23 +40,23 @@ Partial Public Class MainWindow
             A = roomGraphicobject.X - 50.0 * roomGraphicobject.Width
             B = roomGraphicobject.Y - 50.0 * roomGraphicobject.Height
             room_rc = New RectangleGraphic(A, B, 100.0 * roomGraphicobject.Width, 50.0 * roomGraphicobject.Height)
-            rect.AddRectangle(clip(New Rectangle(A, B, 100.0 * roomGraphicobject.Width, 50.0 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(A, B, 100.0 * roomGraphicobject.Width, 50.0 * roomGraphicobject.Height), box))
             ' The path is not reset between strips, so each later g_r region also covers every
             ' strip added before it.
             g_r(0) = New Region(rect)
             A = roomGraphicobject.X + roomGraphicobject.Width
             B = roomGraphicobject.Y
             room_rc = New RectangleGraphic(A, B, 50.0 * roomGraphicobject.Width, 5.0 * roomGraphicobject.Height)
-            rect.AddRectangle(clip(New Rectangle(A, B, 50.0 * roomGraphicobject.Width, 5.0 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(A, B, 50.0 * roomGraphicobject.Width, 5.0 * roomGraphicobject.Height), box))
 
             g_r(1) = New Region(rect)
             A = roomGraphicobject.X - 50.0 * roomGraphicobject.Width
             B = roomGraphicobject.Y + roomGraphicobject.Height
-            rect.AddRectangle(clip(New Rectangle(A, B, 100.0 * roomGraphicobject.Width, 50.0 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(A, B, 100.0 * roomGraphicobject.Width, 50.0 * roomGraphicobject.Height), box))
             g_r(2) = New Region(rect)
             A = roomGraphicobject.X - 50.0 * roomGraphicobject.Width
             B = roomGraphicobject.Y
-            rect.AddRectangle(clip(New Rectangle(A, B, 50.0 * roomGraphicobject.Width, 5.0 * roomGraphicobject.Height)))
+            rect.AddRectangle(clipToBox(New Rectangle(A, B, 50.0 * roomGraphicobject.Width, 5.0 * roomGraphicobject.Height), box))
             g_r(3) = New Region(rect)
             ' Stops at Length - 2, so g_r(0) to g_r(3) are tested; g_r(4) from ReDim(4) is never
             ' built.
