@@ -35,7 +35,7 @@ namespace Welvoro.CoolSim.Commands
       CoolSimApplication currentApplication = (CoolSimApplication)args.Context.CurrentApplication;
 
       ApplicationViewSpec currentApp = (ApplicationViewSpec)((ApplicationComm)currentApplication).AppSpec;
-      FileGroupingComm reportGroup = (FileGroupingComm)((CoolSimPackage)((currentApplication).CurrentContext.CurrentPackage)).GetChildByName("Report");
+      FileGroupingComm reportGroup = (FileGroupingComm)((CoolSimPackage)((currentApplication).CurrentContext.CurrentPackage))?.GetChildByName("Report");
       // Suspended so the teardown and load below are not recorded as undo snapshots; every exit
       // must resume them.
       args.Context.CurrentApplication.GetRecycleLibrary().SuspendTakingSnapShots(args.Context);

@@ -113,7 +113,7 @@ namespace Welvoro.Comm.Containers
         {
             // Only a child that is a selection counts; any other child with the same name makes
             // the result null.
-            if (Selections.Contains(name) && (Selections[name] is ISelectionComm))
+            if (Selections != null && Selections.Contains(name) && (Selections[name] is ISelectionComm))
             {
                 if (extendToAlias)
                 {
