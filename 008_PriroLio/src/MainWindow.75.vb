@@ -317,12 +317,12 @@ Partial Public Class MainWindow
             For j = 0 To rackObject(i).num - 1
                 ConverterUtils.AtStartOfArray(j, rackObject(i).num, "Data")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).flowRate(j)", "out", "assignment", "Rack Flow Rate(j)", rackObject(i).flowRate(j), "Root,Rack Object Module," & i.ToString() & ",Rack Flow Rate," & j.ToString(), "")
-                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).flowRateUnit(j)", "out", "assignment", "Rack Flow Rate Units(j)", rackObject(i).flowRateUnit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Flow Rate Units," & j.ToString(), "")
+                ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).flowRateUnit(j)", "out", "unit_assignment", "Rack Flow Rate Units(j)", rackObject(i).flowRateUnit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Flow Rate Units," & j.ToString(), "rackObject(i).flowRate(j)")
                 If rackObject(i).thermalCond = 0 Then
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).heatload(j)", "out", "assignment", "Rack Heat Load(j)", rackObject(i).heatload(j), "Root,Rack Object Module," & i.ToString() & ",Rack Heat Load," & j.ToString(), "")
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).heatloadunit(j)", "out", "assignment", "Rack Heat Load Units(j)", rackObject(i).heatloadunit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Heat Load Units," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).heatloadunit(j)", "out", "unit_assignment", "Rack Heat Load Units(j)", rackObject(i).heatloadunit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Heat Load Units," & j.ToString(), "rackObject(i).heatload(j)")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).expectrise(j)", "out", "assignment", "Rack Temp Rise Expected(j)", rackObject(i).expectrise(j), "Root,Rack Object Module," & i.ToString() & ",Rack Temp Rise Expected," & j.ToString(), "")
-                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).expectriseunit(j)", "out", "assignment", "Rack Temp Rise Expected Units(j)", rackObject(i).expectriseunit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Temp Rise Expected Units," & j.ToString(), "")
+                    ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).expectriseunit(j)", "out", "unit_assignment", "Rack Temp Rise Expected Units(j)", rackObject(i).expectriseunit(j), "Root,Rack Object Module," & i.ToString() & ",Rack Temp Rise Expected Units," & j.ToString(), "rackObject(i).expectrise(j)")
                 End If
                 If rackObject(i).thermalCond = 1 Then
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "rackObject(i).tempRise(j)", "out", "assignment", "Rack Temp Rise Set(j)", rackObject(i).tempRise(j), "Root,Rack Object Module," & i.ToString() & ",Rack Temp Rise Set," & j.ToString(), "")
@@ -386,7 +386,6 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.hUnit", "out", "unit_assignment", "Rect Block Height Units", blockObject(i).cub.hUnit, "Root,Block Object Module," & i.ToString() & ",cub,hUnit", "blockObject(i).cub.height")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.xUnit", "out", "unit_assignment", "Rect Block Start X Units", blockObject(i).cub.xUnit, "Root,Block Object Module," & i.ToString() & ",cub,xUnit", "blockObject(i).cub.Xdist")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.yunit", "out", "unit_assignment", "Rect Block Start Y Units", blockObject(i).cub.yunit, "Root,Block Object Module," & i.ToString() & ",cub,yunit", "blockObject(i).cub.Ydist")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.zUnit", "out", "unit_assignment", "zUnit", blockObject(i).cub.zUnit, DirectCast(CObj(CType(m_coolSimCommDoc, CommBase).GetChildByName("blockObject").GetChildByIndex(i).GetChildByName("cub").GetChildByName("zUnit")), String), "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.zUnit", "out", "unit_assignment", "Rect Block Start Z Units", blockObject(i).cub.zUnit, "Root,Block Object Module," & i.ToString() & ",cub,zUnit", "blockObject(i).cub.Zdist")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.length", "out", "assignment", "Rect Block Length", blockObject(i).cub.length, "Root,Block Object Module," & i.ToString() & ",cub,length", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "blockObject(i).cub.width", "out", "assignment", "Rect Block Width", blockObject(i).cub.width, "Root,Block Object Module," & i.ToString() & ",cub,width", "")
@@ -511,6 +510,7 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).openunit", "out", "unit_assignment", "Cable Cutout Percent Open Area Units", cableObject(i).openunit, "Root,Cable Cutout Object Module," & i.ToString() & ",openunit", "cableObject(i).open")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).clr", "out", "assignment", "Cable Cutout Color", cableObject(i).clr, "Root,Cable Cutout Object Module," & i.ToString() & ",clr", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).flag", "out", "assignment", "Cable Cutout Existence Flag", cableObject(i).flag, "Root,Cable Cutout Object Module," & i.ToString() & ",flag", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "cableObject(i).visibility", "out", "assignment", "Cable Cutout Visibility Flag", cableObject(i).visibility, "Root,Cable Cutout Object Module," & i.ToString() & ",visibility", "")
             ConverterUtils.AtEndOfBlock()
         Next
         ConverterUtils.AtEndOfBlock()
