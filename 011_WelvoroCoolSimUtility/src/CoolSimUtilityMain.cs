@@ -72,6 +72,8 @@ namespace Welvoro.CoolSimUtility
                 if (message.Key == MessageKey.Error)
                     Console.WriteLine(message.Name + ": " + message.Message);
             }
+            // CoolSim's ProcessComm hands text on only with the progress line that follows it.
+            Console.WriteLine("100%");
             app.CloseOut(context);
             // The embedded library engine keeps pooled attachments; under Mono the process can
             // hang at exit while they are open.
