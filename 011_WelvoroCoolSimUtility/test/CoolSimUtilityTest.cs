@@ -64,13 +64,33 @@ namespace Welvoro.CoolSimUtility.Test
         /// A design saved by PriroLio (room.dtc beside this assembly): a 30 x 20 x 10 ft room with
         /// a 2 x 4 x 6 ft CRAC, a row of five racks and a row of five perforated tiles.
         /// </summary>
-        private string writeModel()
+        private string writeModel(string name = "room.dtc")
         {
             // The reader looks for the CRAC libraries in the working folder.
             Directory.CreateDirectory(Path.Combine(m_dir, "work", "CoolSim_Files", "CoolSim_Lib", "CRAC_Lib", "Liebert"));
-            string dtc = Path.Combine(m_dir, "room.dtc");
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "room.dtc"), dtc);
+            string dtc = Path.Combine(m_dir, name);
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name), dtc);
             return dtc;
+        }
+
+        /// <summary>
+        /// The CoolSimDoc of the package the utility writes for the design.
+        /// </summary>
+        private XElement import(string dtc)
+        {
+            string csp = Path.ChangeExtension(dtc, "csp");
+            run("-nogui", "-nosplash", "-import", dtc, csp);
+            Assert.IsTrue(File.Exists(csp), "no package written");
+            using (ZipArchive zip = ZipFile.OpenRead(csp))
+            using (Stream package = zip.GetEntry("Package.xml").Open())
+                return XDocument.Load(package).Descendants("Comm").First(c => (string)c.Element("Type") == "CoolSimDoc");
+        }
+
+        private static double value(XElement comm, params string[] path)
+        {
+            foreach (string name in path)
+                comm = child(comm, name);
+            return (double)comm.Element("Value");
         }
 
         /// <summary>
@@ -84,16 +104,7 @@ namespace Welvoro.CoolSimUtility.Test
         [TestMethod]
         public void ImportTurnsLegacyModelIntoPackage()
         {
-            string dtc = writeModel();
-            string csp = Path.Combine(m_dir, "room.csp");
-
-            run("-nogui", "-nosplash", "-import", dtc, csp);
-
-            Assert.IsTrue(File.Exists(csp), "no package written");
-            XElement doc;
-            using (ZipArchive zip = ZipFile.OpenRead(csp))
-            using (Stream package = zip.GetEntry("Package.xml").Open())
-                doc = XDocument.Load(package).Descendants("Comm").First(c => (string)c.Element("Type") == "CoolSimDoc");
+            XElement doc = import(writeModel());
             // The room, its CRAC, rack row and tile row as CoolSim's own objects, sizes in metres.
             XElement room = doc.Element("Comms").Elements("Comm").First(c => (string)c.Element("Type") == "Room");
             Assert.AreEqual("Room_A", (string)room.Element("Name"));
@@ -104,6 +115,26 @@ namespace Welvoro.CoolSimUtility.Test
             Assert.AreEqual(5, child(row, "Racks").Element("Comms").Elements("Comm").Count());
             XElement tiles = child(child(doc, "Tile Container"), "TileRow_A");
             Assert.AreEqual(5, child(tiles, "Tiles").Element("Comms").Elements("Comm").Count());
+        }
+
+        /// <summary>
+        /// A design PriroLio saved with a row of 12 kW, 1803 cfm racks, a 1 x 1 ft cable cutout at
+        /// (15.75, 4.5) ft and a 2 x 3 x 6 ft block (objects.dtc): each keeps its name and its
+        /// values, converted from the units the design holds them in.
+        /// </summary>
+        [TestMethod]
+        public void ImportConvertsEachObjectsValuesFromItsUnits()
+        {
+            XElement doc = import(writeModel("objects.dtc"));
+            XElement rack = child(child(child(doc, "Rack Container"), "RackRow_0"), "Racks").Element("Comms").Elements("Comm").First();
+            Assert.AreEqual(12000, value(rack, "Heat Load"), 1e-6);
+            Assert.AreEqual(1803 * 0.00047194745, value(rack, "Flow Rate"), 1e-6);
+            XElement cutout = child(child(doc, "Cable Container"), "Cable_0");
+            Assert.AreEqual(0.3048, value(cutout, "Size", "X"), 1e-6);
+            Assert.AreEqual(15.75 * 0.3048 + 0.1524, value(cutout, "Transform", "Translation", "X"), 1e-6);
+            Assert.AreEqual(4.5 * 0.3048 + 0.1524, value(cutout, "Transform", "Translation", "Z"), 1e-6);
+            XElement block = child(child(child(doc, "Block Container"), "Rectangular Blocks"), "Block_0");
+            Assert.AreEqual(6 * 0.3048, value(block, "Size", "Y"), 1e-6);
         }
 
         [TestMethod]
