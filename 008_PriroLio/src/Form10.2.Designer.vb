@@ -213,7 +213,7 @@ Partial Class Form10
         '
         Me.inletOffZ6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.inletOffZ6unit.ItemHeight = 13
-        Me.inletOffZ6unit.Items.AddRange(New Object() {"feet", "inch", "cm", "mm"})
+        Me.inletOffZ6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ6unit.Location = New System.Drawing.Point(216, 360)
         Me.inletOffZ6unit.Name = "inletOffZ6unit"
         Me.inletOffZ6unit.Size = New System.Drawing.Size(56, 21)
@@ -387,7 +387,7 @@ Partial Class Form10
         '
         Me.inletOffX6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.inletOffX6unit.ItemHeight = 13
-        Me.inletOffX6unit.Items.AddRange(New Object() {"feet", "inch", "cm", "mm"})
+        Me.inletOffX6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX6unit.Location = New System.Drawing.Point(216, 328)
         Me.inletOffX6unit.Name = "inletOffX6unit"
         Me.inletOffX6unit.Size = New System.Drawing.Size(56, 21)

@@ -614,6 +614,7 @@ Partial Public Class MainWindow
                             intersect = False
                         End If
                         If obj IsNot Nothing Then
+                            intersect_with = obj
                             Dim BlockHgtunit As String
                             Dim l_ij As Integer
 

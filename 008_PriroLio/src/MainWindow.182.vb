@@ -37,7 +37,7 @@ Partial Public Class MainWindow
             If cableObject(i).flag Then checkOneForIntersection(frm, cableObject(i).cablegraphicobject, cableObject(i).name, "CABLE", -1, -1, -1, -1, -1, i, -1, -1)
         Next
         For i = 0 To gril_count - 1
-            If grilobject(i).flag Then checkOneForIntersection(frm, grilobject(i).grilGraphicobject, grilobject(i).name, "GRILLE", -1, -1, -1, -1, -1, -1, i, -1)
+            If grilobject(i).flag Then checkOneForIntersection(frm, grilobject(i).grilGraphicobject, grilobject(i).name, "GRILL", -1, -1, -1, -1, -1, -1, i, -1)
         Next
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag Then checkOneForIntersection(frm, SupCoolobject(i).SupCoolGraphicobject, SupCoolobject(i).name, "SUPCOOL", -1, -1, -1, -1, -1, -1, -1, i)
@@ -50,30 +50,42 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Adds a row for obj when it reaches outside the room or overlaps another object. The
-    ''' indexes name obj for intersect, as a move of it would.
+    ''' Adds a row for obj when it reaches outside the room or overlaps another object, naming
+    ''' the walls or the other object. The indexes name obj for intersect, as a move of it would,
+    ''' and obj is tested with the region its move is tested with: a baffle, drawn as a line,
+    ''' 3 units across, and a block in its own shape.
     ''' </summary>
     Private Sub checkOneForIntersection(ByVal frm As IntersectChkFailForm, ByVal obj As GraphicObject, ByVal name As String, ByVal kind As String, ByVal j As Integer, ByVal l As Integer, ByVal bf As Integer, ByVal rc As Integer, ByVal tl As Integer, ByVal cbc As Integer, ByVal grl As Integer, ByVal spl As Integer)
         If obj Is Nothing Then
             Exit Sub
         End If
+        Dim w As Single = IIf(bf >= 0 And obj.Width = 0, 3, obj.Width)
+        Dim h As Single = IIf(bf >= 0 And obj.Height = 0, 3, obj.Height)
         Dim path As New Drawing2D.GraphicsPath
-        path.AddRectangle(New RectangleF(obj.X, obj.Y, obj.Width, obj.Height))
-        Dim other As String = Nothing
+        If l >= 0 AndAlso blockObject(l).type = 2 Then
+            path.AddPolygon(obj.pts)
+        ElseIf l >= 0 AndAlso blockObject(l).type = 1 AndAlso blockObject(l).cyl.vert Then
+            path.AddEllipse(New RectangleF(obj.X, obj.Y, w, h))
+        Else
+            path.AddRectangle(New RectangleF(obj.X, obj.Y, w, h))
+        End If
+        Dim item As New ListViewItem
+        item.Text = name
+        item.SubItems.Add(kind)
         If intersect(New Region(path), j, l, bf, rc, tl, cbc, grl, spl, False) Then
-            other = "ROOM"
+            item.SubItems.Add("Room walls")
+            item.SubItems.Add("ROOM")
         ElseIf intersect(New Region(path), j, l, bf, rc, tl, cbc, grl, spl, True) Then
-            other = ""
+            item.SubItems.Add(intersect_with.Name)
+            item.SubItems.Add(UCase(intersect_with.Type))
+        Else
+            Exit Sub
         End If
-        If Not other Is Nothing Then
-            Dim item As New ListViewItem
-            item.Text = name
-            item.SubItems.Add(kind)
-            item.SubItems.Add(IIf(other = "ROOM", "Room walls", ""))
-            item.SubItems.Add(other)
-            frm.intersectList.Items.Add(item)
-        End If
+        frm.intersectList.Items.Add(item)
     End Sub
+
+    ''' <summary>The object of the last clash intersect found with in_on True.</summary>
+    Private intersect_with As GraphicObject
 
     ''' <summary>
     ''' Writes the model script of the current case for the solver: the base case when

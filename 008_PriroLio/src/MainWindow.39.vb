@@ -202,13 +202,8 @@ Partial Public Class MainWindow
     End Sub
     Private Sub quickRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles quickRef.Click
         Try
-            Dim info As New ProcessStartInfo
-            info.FileName = AppDir + "\QuickReference.pdf"
-            info.CreateNoWindow = False
-            ' With ErrorDialog set, Windows shows its own error dialog when the PDF cannot be
-            ' opened. Exceptions end the click silently.
-            info.ErrorDialog = True
-            Dim proc As Process = System.Diagnostics.Process.Start(info)
+            ' The guide ships beside the program and opens in the desktop's PDF viewer.
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(IO.Path.Combine(AppDir, "QuickReference.pdf"))
         Catch
             Exit Sub
         End Try

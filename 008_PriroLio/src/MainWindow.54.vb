@@ -251,7 +251,7 @@ Partial Public Class MainWindow
 
     Private Sub editUndoIcon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editUndoIcon.Click
         Try
-
+            editUndo_Click(sender, e)
         Catch ex As Exception
 
         End Try

@@ -94,7 +94,7 @@ Public Class JobsTest
         m.CheckModelBttn.PerformClick()
         Settle()
         CollectionAssert.Contains(Messages, "Intersection Check Failure")
-        CollectionAssert.Contains(Messages, "CRAC_0;CRAC;;")
+        CollectionAssert.Contains(Messages, "CRAC_0;CRAC;Block_0;BLOCK", String.Join(" | ", Messages))
     End Sub
 
     <TestMethod>
