@@ -594,8 +594,10 @@ Partial Public Class MainWindow
 
             Case "BLOCK"
 
+                ' Only a kept block: a deleted one keeps its slot with an empty name, which an
+                ' empty selection (the deleted name just removed from the list) would match.
                 For ind = 0 To block_count - 1
-                    If blockObject(ind).name = toName Then
+                    If blockObject(ind).flag AndAlso blockObject(ind).name = toName Then
                         DesignSurface1.SelectedObject = Nothing
                         Block_id = ind
 

@@ -73,11 +73,11 @@ Public Class JobsTest3
     <TestMethod>
     Public Sub DeleteAfterAnUndoRemovesTheBlockFromPlanAndFile()
         Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
-        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "blockObject", "block_count"), 600, 300)
+        DeleteBlock("Block_0")
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 500)
         m.editUndo.PerformClick()
-        m.editobjTypeInput.SelectedItem = "BLOCK"
-        m.editsubobjInput.SelectedItem = CType(Field(m, "blockObject"), Array).GetValue(0).name
-        Run(m, "editDeleteBttn_Click", Nothing, EventArgs.Empty)
+        DeleteBlock("Block_1")
         Assert.AreEqual(0, Drawn("BLOCK"))
         m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "undone.jou"))
         Run(m, "saveMenu_Click", Nothing, EventArgs.Empty)
@@ -85,6 +85,12 @@ Public Class JobsTest3
         NextFile = Path.Combine(designs, "undone.gds")
         m.openMenu.PerformClick()
         Assert.AreEqual(0, Drawn("BLOCK"), String.Join(" | ", Messages))
+    End Sub
+
+    Private Sub DeleteBlock(ByVal name As String)
+        m.editobjTypeInput.SelectedItem = "BLOCK"
+        m.editsubobjInput.SelectedItem = name
+        Run(m, "editDeleteBttn_Click", Nothing, EventArgs.Empty)
     End Sub
 
     <TestMethod>
