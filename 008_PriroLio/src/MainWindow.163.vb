@@ -51,8 +51,9 @@ Partial Public Class MainWindow
         sr_dtc.WriteLine(System.Convert.ToString(RoomTempModule.WallRes, Info))
         sr_dtc.WriteLine(RoomTempModule.wallResUnit)
 
-        ' These counts are written before their sections, and the crack, rack, block, tile, cable,
-        ' grille and supplemental-cooler loops below write exactly that many records each.
+        ' These counts are written before their sections, and the crack, rack, block, tile,
+        ' baffle, cable, grille and supplemental-cooler loops below write exactly that many
+        ' records each.
         sr_dtc.WriteLine(room_count)
         sr_dtc.WriteLine(crack_count)
         sr_dtc.WriteLine(rack_count)
@@ -387,7 +388,7 @@ Partial Public Class MainWindow
 
         ' Baffles Information
         sr_dtc.WriteLine("BAFFLE")
-        For i = 0 To arlBaffleObject.Count - 1
+        For i = 0 To baffle_count - 1
             sr_dtc.WriteLine(arlBaffleObject(i).name)
             sr_dtc.WriteLine(arlBaffleObject(i).loc)
             sr_dtc.WriteLine(arlBaffleObject(i).plane)

@@ -80,9 +80,9 @@ Partial Public Class MainWindow
             End If
         Next
         CrkCount = rack_count + crack_count + tile_count
-        ' This loop runs to arlBaffleObject.Count, but the slots were reserved from baffle_count.
-        ' The offsets of the later kinds assume the two counts are equal.
-        For ICount = 0 To arlBaffleObject.Count - 1
+        ' The slots were reserved from baffle_count. arlBaffleObject may hold one more, the baffle
+        ' a press on the palette adds before it is dropped, which is not yet one of them.
+        For ICount = 0 To baffle_count - 1
             If (arlBaffleObject.Item(ICount).flag) Then
                 arlBaffleObject.Item(ICount).baffleGraphicObject.endY = returntofeetindex(arlBaffleObject.Item(ICount).Ey, arlBaffleObject.Item(ICount).EyUnit)
                 value(ICount + CrkCount) = arlBaffleObject.Item(ICount).baffleGraphicObject.endY

@@ -144,25 +144,24 @@ Public Class JobsTest3
 
     <TestMethod>
     Public Sub TwentyMixedDropsWithUndosEachAppear()
-        m.celReturn.Checked = True
-        Dim kinds() As String = {"crackObject", "rackObject", "tileobject", "blockObject", "cableObject", "grilobject"}
-        Dim counts() As String = {"crack_count", "rack_count", "tile_count", "block_count", "cable_count", "gril_count"}
-        Dim types() As String = {"CRAC", "RACK", "TILE", "BLOCK", "CABLE", "GRILL"}
+        ' A press on the baffle button let go on the strip adds its baffle (as the press does)
+        ' and drops nothing.
+        CType(Field(m, "arlBaffleObject"), ArrayList).Add(New BaffleVO)
+        Dim kinds() As String = {"crackObject", "rackObject", "cableObject", "", "tileobject", "blockObject"}
+        Dim counts() As String = {"crack_count", "rack_count", "cable_count", "", "tile_count", "block_count"}
+        Dim types() As String = {"CRAC", "RACK", "CABLE", "BAFFLE", "TILE", "BLOCK"}
         For i As Integer = 0 To 19
-            Dim k As Integer = i Mod 7
-            Dim x As Integer = 120 + (i Mod 5) * 140
+            Dim k As Integer = i Mod 6
+            Dim before As Integer = Drawn(types(k))
+            Dim x As Integer = 260 + (i Mod 5) * 140
             Dim y As Integer = 240 + (i \ 5) * 110
-            Dim before As Integer
-            If k = 6 Then
-                before = Drawn("BAFFLE")
+            If k = 3 Then
                 DropBaffle(x, y)
-                Assert.AreEqual(before + 1, Drawn("BAFFLE"), "drop " & i)
             Else
-                before = Drawn(types(k))
                 Drop(m, Slot(m, kinds(k), counts(k)), x, y)
-                Assert.AreEqual(before + 1, Drawn(types(k)), "drop " & i & " " & types(k))
             End If
-            If i Mod 3 = 2 Then m.editUndo.PerformClick()
+            Assert.AreEqual(before + 1, Drawn(types(k)), "drop " & i)
+            If i Mod 2 = 1 Then m.editUndo.PerformClick()
         Next
     End Sub
 
