@@ -435,6 +435,9 @@ Partial Public Class MainWindow
         End If
 
         sd.Dispose()
+        ' The closed dialog's area is drawn again before the screen is copied, else the copy
+        ' holds the dialog's picture.
+        Application.DoEvents()
 
         iRes = ReturnScreenResolution()
         inx = iRes(0)

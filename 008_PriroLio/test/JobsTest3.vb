@@ -111,9 +111,17 @@ Public Class JobsTest3
         File.Delete(image)
         NextFile = image
         Run(m, "imgSave_Click", m.imgSave, EventArgs.Empty)
+        ' The plan has no pixel of a dialog's face colour; the file dialog has many.
+        Dim face As Integer = SystemColors.Control.ToArgb()
+        Dim faces As Integer = 0
         Using b As New Bitmap(image)
-            Assert.AreEqual(m.DesignSurface1.BackColor.ToArgb(), b.GetPixel(5, 5).ToArgb())
+            For x As Integer = 0 To b.Width - 1 Step 3
+                For y As Integer = 0 To b.Height - 1 Step 3
+                    If b.GetPixel(x, y).ToArgb() = face Then faces += 1
+                Next
+            Next
         End Using
+        Assert.AreEqual(0, faces)
     End Sub
 
     <TestMethod>
