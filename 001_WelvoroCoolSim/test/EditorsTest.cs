@@ -1,5 +1,6 @@
 using System.Globalization;
 using System.Linq;
+using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
@@ -92,6 +93,37 @@ namespace Welvoro.CoolSim.Test
         {
             string units = ((dynamic)m_editor.GetGuiAid().GetFromTemp(name, Context)).PreferredUnits;
             Type(name, UnitsManager.Instance.ConvertDouble(metres, "Length", "m", units).ToString(CultureInfo.InvariantCulture));
+        }
+
+        /// <summary>
+        /// Keys typed one by one into the CRAC's Start (X), each going to the control that has the
+        /// keyboard, with the main window up; OK, then the editor opened again shows the value.
+        /// </summary>
+        [TestMethod]
+        public void CracEditorKeepsTheKeyboardWhileAValueIsTypedAndKeepsItOnOk()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var crac = Add<Crac>(doc, CracId, 3, 3);
+            // The main window is up, as Application.Run shows it.
+            ((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Show();
+            Open(doc, crac);
+            TextBox box = DialogsTest.All((Control)Field("Start Point X").ControlProxy.RawControl).OfType<TextBox>().First();
+            for (Control c = box.Parent; c != null; c = c.Parent)
+                if (c is TabPage page) ((TabControl)page.Parent).SelectedTab = page;
+            box.FindForm().Activate();
+            box.Focus();
+            box.SelectAll();
+            Application.DoEvents();
+            foreach (char key in "1.75")
+            {
+                Control focused = Application.OpenForms.Cast<Form>().SelectMany(DialogsTest.All).FirstOrDefault(c => c.Focused);
+                if (focused is TextBox keyboard) keyboard.SelectedText = key.ToString();
+                Application.DoEvents();
+            }
+            m_editor.FireEditorOK(true);
+            Application.DoEvents();
+            Open(doc, crac);
+            Assert.AreEqual(1.75, double.Parse(Shown("Start Point X"), CultureInfo.InvariantCulture), 1e-9);
         }
 
         /// <summary>The block's "Dimension" fields show its size, and a typed size is its new size.</summary>

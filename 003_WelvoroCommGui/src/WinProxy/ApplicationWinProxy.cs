@@ -194,6 +194,9 @@ namespace Welvoro.Comm.Gui.WinProxy
             m_mainForm.Show();
 
             Layout();
+            // Raised once, when it first comes up: a later layout (an editor's busy pass while
+            // the user types) leaves the keyboard where it is.
+            BringToFront();
 
             UpdateWindowSize();
 
@@ -203,13 +206,6 @@ namespace Welvoro.Comm.Gui.WinProxy
 
             // Taskbar visibility is applied last, after the form has been shown and laid out.
             this.GetExtendedForm().ShowInTaskbar = ((FormViewSpec)ViewSpec).ShowInTaskbar;
-        }
-
-        public override void DoLayout()
-        {
-            base.DoLayout();
-
-            BringToFront();
         }
 
         void MainApp_VisibleChanged(object sender, EventArgs e)
