@@ -22,14 +22,14 @@ namespace Welvoro.CoolSim.Test
     public class DialogsTest
     {
         /// <summary>Chooses the menu item of this name, as a click on it does.</summary>
-        static void Menu(string name)
+        internal static void Menu(string name)
         {
             var item = App.GetCommChildren<MenuItemViewSpec>(true).First(m => m.Name == name);
             ((ToolStripMenuItem)item.ControlProxy.RawControl).PerformClick();
         }
 
         /// <summary>The form the action opens (modeless, as the editors open).</summary>
-        static Form Opened(Action action)
+        internal static Form Opened(Action action)
         {
             var before = Application.OpenForms.Cast<Form>().ToList();
             action();

@@ -126,6 +126,42 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(1.75, double.Parse(Shown("Start Point X"), CultureInfo.InvariantCulture), 1e-9);
         }
 
+        /// <summary>
+        /// The baffle's editor opened from the Model Tree: Start (X) and Dimension (X) typed, OK;
+        /// opened again it shows both and the other coordinates as they were, and the tree goes on.
+        /// </summary>
+        [TestMethod]
+        public void BaffleEditorKeepsATypedStartAndSizeOnOk()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var baffle = Add<Baffle>(doc, "Welvoro.CoolSim.Comms.Baffle", 6, 4);
+            Form tree = DialogsTest.Opened(() => DialogsTest.Menu("ModelTreeMenuItem"));
+            try
+            {
+                var fire = tree.GetType().GetMethod("fire", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                fire.Invoke(tree, new object[] { "OpenEditor", new System.Collections.Generic.Dictionary<string, object> { { "Id", baffle.GUID } } });
+                m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == baffle);
+                double y = ShownLength("Start Point Y"), z = ShownLength("Start Point Z");
+                // The size fields lie within the editor, where the user can reach them.
+                Control size = (Control)Field("End Point X").ControlProxy.RawControl;
+                Assert.IsTrue(size.FindForm().RectangleToClient(size.RectangleToScreen(size.ClientRectangle)).Bottom <= size.FindForm().ClientSize.Height);
+                TypeLength("Start Point X", 2.5);
+                TypeLength("End Point X", 1.5);
+                // The tree's poll (every 300 ms) runs while the editor is open and after its OK.
+                void poll() { for (int i = 0; i < 10; i++) { System.Threading.Thread.Sleep(100); Application.DoEvents(); } }
+                poll();
+                m_editor.FireEditorOK(true);
+                poll();
+                fire.Invoke(tree, new object[] { "OpenEditor", new System.Collections.Generic.Dictionary<string, object> { { "Id", baffle.GUID } } });
+                m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == baffle);
+                Assert.AreEqual(2.5, ShownLength("Start Point X"), 1e-4);
+                Assert.AreEqual(1.5, ShownLength("End Point X"), 1e-4);
+                Assert.AreEqual(y, ShownLength("Start Point Y"), 1e-4);
+                Assert.AreEqual(z, ShownLength("Start Point Z"), 1e-4);
+            }
+            finally { tree.Close(); }
+        }
+
         /// <summary>The block's "Dimension" fields show its size, and a typed size is its new size.</summary>
         [TestMethod]
         public void BlockEditorShowsAndSetsTheBlocksDimensions()

@@ -1969,9 +1969,10 @@ namespace Welvoro.CoolSim.Comms
             // Without a room, there are no bounds to clip against, so repair does nothing.
             if (room == null)
                 return;
-            // The baffle is re-registered as a geometry child of the room when that link has been
-            // lost.
-            if (! room.GetAllGeometryChildren(context).Contains(this))
+            // A baffle of the document is re-registered as a geometry child of the room when that
+            // link has been lost; an editor's copy, which finds the room through its parent id, is
+            // not made a part of the room.
+            if (parent is CoolSimDoc && ! room.GetAllGeometryChildren(context).Contains(this))
             {
                 room.AddChildGeometry(GUID);               
             }

@@ -119,7 +119,7 @@ namespace Welvoro.CoolSim.Scripts
             guiAid.GetViewSpecForPath("Start Point X", g2, true, context);
             guiAid.GetViewSpecForPath("Start Point Z", g2, true, context);
             guiAid.GetViewSpecForPath("Start Point Y", g2, true, context);
-            GroupViewSpec g3 = new GroupViewSpec() { Name = "Geometry Preference", Label = "Geometry Preference", SetAutoSizeAtLayout = true };
+            GroupViewSpec g3 = new GroupViewSpec() { Name = "Geometry Preference", Label = "Geometry Preference" };
             masterviewspec.Add(g3);
             HorizontalLayoutViewSpec endPoint = new HorizontalLayoutViewSpec() { Name = "EndPointHorizLayout", Width = -1, NumCols = 4, SetAutoSizeAtLayout = true };
             g3.Add(endPoint);
