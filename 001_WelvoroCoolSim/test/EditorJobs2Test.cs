@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
@@ -45,6 +46,33 @@ namespace Welvoro.CoolSim.Test
                 Application.DoEvents();
                 Assert.AreEqual(2000, ((Rack)row.Racks[0]).HeatLoad.Value, 1e-6);
                 Assert.AreNotEqual(2000, ((Rack)row.Racks[1]).HeatLoad.Value, 1e-6);
+            }
+            finally { editor.CloseOut(Context); }
+        }
+
+        /// <summary>Slots picked in the Rack Builder, then Add Server: a server stands in them.</summary>
+        [TestMethod]
+        public void RackBuilderAddsAServerToPickedSlots()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            RackRow row = Add<RackRow>(doc, RackRowId, 4, 4);
+            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, row, Context);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == row);
+            try
+            {
+                ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
+                Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, f =>
+                {
+                    var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
+                    // A drag over the first rack's two lowest slots.
+                    Get<Welvoro.CoolSim.Forms.Views.RackElevation>(f, "elevation").SelectRange(new Welvoro.CoolSim.Forms.Views.RackRange { FirstRack = 0, LastRack = 0, Bottom = 1, Top = 2 });
+                    List<string> refusals = CloseDialogs(() => Get<Button>(f, "addServerButton").PerformClick());
+                    Assert.AreEqual(0, refusals.Count, string.Join("\n", refusals));
+                    var server = layout.Racks[0].Servers.Single();
+                    Assert.AreEqual(1, server.Bottom);
+                    Assert.AreEqual(2, server.Height);
+                });
             }
             finally { editor.CloseOut(Context); }
         }

@@ -72,9 +72,11 @@ namespace Welvoro.CoolSim.Forms.Views
             m_loading = true;
             List<RackDevice> servers = selectedServers;
             RackColumn rack = elevation.SelectedRack;
+            // Picked slots show the values of their first rack, which a server added there takes.
+            RackColumn slotsRack = elevation.Range?.Racks(m_layout).FirstOrDefault();
             bool editable = servers.Count > 0 || rack != null;
             nameTextBox.Enabled = servers.Count == 1 || (rack != null && servers.Count == 0);
-            heatTextBox.Enabled = riseTextBox.Enabled = liquidTextBox.Enabled = servers.Count > 0 || (rack != null && !rack.HasServers);
+            heatTextBox.Enabled = riseTextBox.Enabled = liquidTextBox.Enabled = servers.Count > 0 || (rack != null && !rack.HasServers) || slotsRack != null;
             setButton.Enabled = editable;
             if (servers.Count > 0)
             {
@@ -89,6 +91,8 @@ namespace Welvoro.CoolSim.Forms.Views
             }
             else
             {
+                if (slotsRack != null)
+                    show(RackLayout.Heat(slotsRack), slotsRack.TempRise, RackLayout.LiquidPercent(slotsRack), 0);
                 nameTextBox.Text = "";
                 airflowValueLabel.Text = "";
             }
