@@ -130,5 +130,35 @@ namespace Welvoro.CoolSim.Test
             }
             finally { editor.CloseOut(Context); }
         }
+        /// <summary>
+        /// Plot Setup: temperature clouds can be ticked only once "Customize result plots" is; so
+        /// ticked, OK, they are on in the para.py a run uploads.
+        /// </summary>
+        [TestMethod]
+        public void PlotSetupTemperatureCloudsReachPara()
+        {
+            Room(12, 3, 9);
+            AdvPostProcessingComm post;
+            EditorViewSpec editor = OpenPostProcessingEditor(out post);
+            try
+            {
+                IViewSpec Field(string name) => editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == name && v.ControlProxy is IValue);
+                void Tick(string name)
+                {
+                    ((IValue)Field(name).ControlProxy).StringValue = "True";
+                    ((dynamic)Field(name)).FireValueChanged(true);
+                }
+                Assert.IsFalse(((Control)Field("CloudON").ControlProxy.RawControl).Enabled);
+                Tick("UseAdvancePostProcessing");
+                Assert.IsTrue(((Control)Field("CloudON").ControlProxy.RawControl).Enabled);
+                Tick("CloudON");
+                editor.FireEditorOK(true);
+                Application.DoEvents();
+            }
+            finally { editor.CloseOut(Context); }
+            string para;
+            Assert.IsTrue(((CoolSimPackage)Context.CurrentPackage).GeneratePara(out para, Context));
+            StringAssert.Contains(para, "CS_temp_clouds_onoff = 'on'");
+        }
     }
 }

@@ -70,7 +70,6 @@ namespace Welvoro.CoolSim.Scripts
             EditorAid.Temp(guiSetupAid, "AirVelocityAutoScale", context).Value = frontCopy.AirVelocityAutoScale.Value;
             EditorAid.Temp(guiSetupAid, "MinVelocity", context).Value = frontCopy.MinVelocity.Value;
             EditorAid.Temp(guiSetupAid, "MaxVelocity", context).Value = frontCopy.MaxVelocity.Value;
-            EditorAid.RefreshGroups(guiSetupAid, context, "General", "Contour Plots and Pathlines");
 
             bool advanced = Py.Truth(frontCopy.UseAdvancePostProcessing.Value);
             EditorAid.Enable(guiSetupAid, "MinTemperature", !Py.Truth(frontCopy.TemperatureAutoScale.Value), context);
@@ -81,6 +80,8 @@ namespace Welvoro.CoolSim.Scripts
             EditorAid.Enable(guiSetupAid, "MaxVelocity", !Py.Truth(frontCopy.AirVelocityAutoScale.Value), context);
             EditorAid.Enable(guiSetupAid, "CloudON", advanced, context);
             EditorAid.Enable(guiSetupAid, "AnimationON", advanced, context);
+            // Refreshed once enabled, so the fields show whether they can be changed.
+            EditorAid.RefreshGroups(guiSetupAid, context, "General", "Contour Plots and Pathlines");
 
             foreach (string name in new[] { "Temperature Contour", "Pressure Contour", "Air Velocity Contour" })
             {

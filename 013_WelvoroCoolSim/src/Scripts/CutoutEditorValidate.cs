@@ -77,14 +77,17 @@ internal static class EditorAid
 		}
 	}
 	/// <summary>
-	/// Shows the current values in each named tab the editor has.
+	/// Shows the current values in each named tab the editor has, and which of its fields are
+	/// enabled (a refresh alone leaves the controls as they were enabled).
 	/// </summary>
 	public static void RefreshGroups(this IGuiSetupAid aid, ICommContext context, params String[] names)
 	{
 		foreach(String name in names)
 		{
 			dynamic group = aid.GetContainerViewSpec(name, context);
-			if(group != null) group.RefreshValues(context, true);
+			if(group == null) continue;
+			group.MinimalReset(context, true);
+			group.RefreshValues(context, true);
 		}
 	}
 	/// <summary>
