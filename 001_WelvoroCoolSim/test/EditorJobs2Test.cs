@@ -19,29 +19,38 @@ namespace Welvoro.CoolSim.Test
     [TestClass]
     public class EditorJobs2Test
     {
+        /// <summary>The editor of a new rack row, as the program opens it on the row.</summary>
+        static EditorViewSpec RowEditor(out RackRow row)
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            RackRow added = row = Add<RackRow>(doc, RackRowId, 4, 4);
+            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, added, Context);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            return editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == added);
+        }
+
+        /// <summary>A click on the row editor's Rack Builder button (its tab page need not be up front); act works in the builder.</summary>
+        static void RackBuilder(EditorViewSpec editor, Action<Form> act)
+        {
+            ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
+            Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, act);
+        }
+
         [TestMethod]
         public void RackBuilderLoadsSurviveTheRowEditorsOk()
         {
-            CoolSimDoc doc = Room(12, 3, 9);
-            RackRow row = Add<RackRow>(doc, RackRowId, 4, 4);
-            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, row, Context);
-            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == row);
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
             try
             {
-                ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
-                bool opened = false;
-                // A click on the button (its tab page need not be up front).
-                Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, f =>
+                RackBuilder(editor, f =>
                 {
-                    opened = true;
                     var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
                     Get<Welvoro.CoolSim.Forms.Views.RackElevation>(f, "elevation").SelectRack(layout.Racks[0]);
                     Get<TextBox>(f, "heatTextBox").Text = "2000";
                     Get<Button>(f, "setButton").PerformClick();
                     Get<Button>(f, "okButton").PerformClick();
                 });
-                Assert.IsTrue(opened);
                 editor.FireEditorOK(true);
                 Application.DoEvents();
                 Assert.AreEqual(2000, ((Rack)row.Racks[0]).HeatLoad.Value, 1e-6);
@@ -54,15 +63,11 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void RackBuilderAddsAServerToPickedSlots()
         {
-            CoolSimDoc doc = Room(12, 3, 9);
-            RackRow row = Add<RackRow>(doc, RackRowId, 4, 4);
-            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, row, Context);
-            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == row);
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
             try
             {
-                ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
-                Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, f =>
+                RackBuilder(editor, f =>
                 {
                     var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
                     // A drag over the first rack's two lowest slots.
