@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
@@ -18,33 +19,65 @@ namespace Welvoro.CoolSim.Test
     [TestClass]
     public class EditorJobs2Test
     {
+        /// <summary>The editor of a new rack row, as the program opens it on the row.</summary>
+        static EditorViewSpec RowEditor(out RackRow row)
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            RackRow added = row = Add<RackRow>(doc, RackRowId, 4, 4);
+            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, added, Context);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            return editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == added);
+        }
+
+        /// <summary>A click on the row editor's Rack Builder button (its tab page need not be up front); act works in the builder.</summary>
+        static void RackBuilder(EditorViewSpec editor, Action<Form> act)
+        {
+            ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
+            Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, act);
+        }
+
         [TestMethod]
         public void RackBuilderLoadsSurviveTheRowEditorsOk()
         {
-            CoolSimDoc doc = Room(12, 3, 9);
-            RackRow row = Add<RackRow>(doc, RackRowId, 4, 4);
-            App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, row, Context);
-            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            EditorViewSpec editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == row);
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
             try
             {
-                ButtonViewSpec builder = editor.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == "Rack Builder");
-                bool opened = false;
-                // A click on the button (its tab page need not be up front).
-                Modal(() => { builder.FirePressed(true); builder.FireValueChanged(true); }, f =>
+                RackBuilder(editor, f =>
                 {
-                    opened = true;
                     var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
                     Get<Welvoro.CoolSim.Forms.Views.RackElevation>(f, "elevation").SelectRack(layout.Racks[0]);
                     Get<TextBox>(f, "heatTextBox").Text = "2000";
                     Get<Button>(f, "setButton").PerformClick();
                     Get<Button>(f, "okButton").PerformClick();
                 });
-                Assert.IsTrue(opened);
                 editor.FireEditorOK(true);
                 Application.DoEvents();
                 Assert.AreEqual(2000, ((Rack)row.Racks[0]).HeatLoad.Value, 1e-6);
                 Assert.AreNotEqual(2000, ((Rack)row.Racks[1]).HeatLoad.Value, 1e-6);
+            }
+            finally { editor.CloseOut(Context); }
+        }
+
+        /// <summary>Slots picked in the Rack Builder, then Add Server: a server stands in them.</summary>
+        [TestMethod]
+        public void RackBuilderAddsAServerToPickedSlots()
+        {
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
+            try
+            {
+                RackBuilder(editor, f =>
+                {
+                    var layout = Get<Welvoro.CoolSim.Forms.Models.RackLayout>(f, "m_layout");
+                    // A drag over the first rack's two lowest slots.
+                    Get<Welvoro.CoolSim.Forms.Views.RackElevation>(f, "elevation").SelectRange(new Welvoro.CoolSim.Forms.Views.RackRange { FirstRack = 0, LastRack = 0, Bottom = 1, Top = 2 });
+                    List<string> refusals = CloseDialogs(() => Get<Button>(f, "addServerButton").PerformClick());
+                    Assert.AreEqual(0, refusals.Count, string.Join("\n", refusals));
+                    var server = layout.Racks[0].Servers.Single();
+                    Assert.AreEqual(1, server.Bottom);
+                    Assert.AreEqual(2, server.Height);
+                });
             }
             finally { editor.CloseOut(Context); }
         }
@@ -101,6 +134,36 @@ namespace Welvoro.CoolSim.Test
                 Assert.AreEqual(3, table.GetCommChildren<GridLayoutViewSpec>(true).Single().NumVisibleRows);
             }
             finally { editor.CloseOut(Context); }
+        }
+        /// <summary>
+        /// Plot Setup: temperature clouds can be ticked only once "Customize result plots" is; so
+        /// ticked, OK, they are on in the para.py a run uploads.
+        /// </summary>
+        [TestMethod]
+        public void PlotSetupTemperatureCloudsReachPara()
+        {
+            Room(12, 3, 9);
+            AdvPostProcessingComm post;
+            EditorViewSpec editor = OpenPostProcessingEditor(out post);
+            try
+            {
+                IViewSpec Field(string name) => editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == name && v.ControlProxy is IValue);
+                void Tick(string name)
+                {
+                    ((IValue)Field(name).ControlProxy).StringValue = "True";
+                    ((dynamic)Field(name)).FireValueChanged(true);
+                }
+                Assert.IsFalse(((Control)Field("CloudON").ControlProxy.RawControl).Enabled);
+                Tick("UseAdvancePostProcessing");
+                Assert.IsTrue(((Control)Field("CloudON").ControlProxy.RawControl).Enabled);
+                Tick("CloudON");
+                editor.FireEditorOK(true);
+                Application.DoEvents();
+            }
+            finally { editor.CloseOut(Context); }
+            string para;
+            Assert.IsTrue(((CoolSimPackage)Context.CurrentPackage).GeneratePara(out para, Context));
+            StringAssert.Contains(para, "CS_temp_clouds_onoff = 'on'");
         }
     }
 }

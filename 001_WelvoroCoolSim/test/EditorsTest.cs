@@ -1,5 +1,6 @@
 using System.Globalization;
 using System.Linq;
+using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Gui.Interfaces;
@@ -92,6 +93,73 @@ namespace Welvoro.CoolSim.Test
         {
             string units = ((dynamic)m_editor.GetGuiAid().GetFromTemp(name, Context)).PreferredUnits;
             Type(name, UnitsManager.Instance.ConvertDouble(metres, "Length", "m", units).ToString(CultureInfo.InvariantCulture));
+        }
+
+        /// <summary>
+        /// Keys typed one by one into the CRAC's Start (X), each going to the control that has the
+        /// keyboard, with the main window up; OK, then the editor opened again shows the value.
+        /// </summary>
+        [TestMethod]
+        public void CracEditorKeepsTheKeyboardWhileAValueIsTypedAndKeepsItOnOk()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var crac = Add<Crac>(doc, CracId, 3, 3);
+            // The main window is up, as Application.Run shows it.
+            ((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Show();
+            Open(doc, crac);
+            TextBox box = DialogsTest.All((Control)Field("Start Point X").ControlProxy.RawControl).OfType<TextBox>().First();
+            for (Control c = box.Parent; c != null; c = c.Parent)
+                if (c is TabPage page) ((TabControl)page.Parent).SelectedTab = page;
+            box.FindForm().Activate();
+            box.Focus();
+            box.SelectAll();
+            Application.DoEvents();
+            foreach (char key in "1.75")
+            {
+                Control focused = Application.OpenForms.Cast<Form>().SelectMany(DialogsTest.All).FirstOrDefault(c => c.Focused);
+                if (focused is TextBox keyboard) keyboard.SelectedText = key.ToString();
+                Application.DoEvents();
+            }
+            m_editor.FireEditorOK(true);
+            Application.DoEvents();
+            Open(doc, crac);
+            Assert.AreEqual(1.75, double.Parse(Shown("Start Point X"), CultureInfo.InvariantCulture), 1e-9);
+        }
+
+        /// <summary>
+        /// The baffle's editor opened from the Model Tree: Start (X) and Dimension (X) typed, OK;
+        /// opened again it shows both and the other coordinates as they were, and the tree goes on.
+        /// </summary>
+        [TestMethod]
+        public void BaffleEditorKeepsATypedStartAndSizeOnOk()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var baffle = Add<Baffle>(doc, "Welvoro.CoolSim.Comms.Baffle", 6, 4);
+            Form tree = DialogsTest.Opened(() => DialogsTest.Menu("ModelTreeMenuItem"));
+            try
+            {
+                var fire = tree.GetType().GetMethod("fire", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                fire.Invoke(tree, new object[] { "OpenEditor", new System.Collections.Generic.Dictionary<string, object> { { "Id", baffle.GUID } } });
+                m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == baffle);
+                double y = ShownLength("Start Point Y"), z = ShownLength("Start Point Z");
+                // The size fields lie within the editor, where the user can reach them.
+                Control size = (Control)Field("End Point X").ControlProxy.RawControl;
+                Assert.IsTrue(size.FindForm().RectangleToClient(size.RectangleToScreen(size.ClientRectangle)).Bottom <= size.FindForm().ClientSize.Height);
+                TypeLength("Start Point X", 2.5);
+                TypeLength("End Point X", 1.5);
+                // The tree's poll (every 300 ms) runs while the editor is open and after its OK.
+                void poll() { for (int i = 0; i < 10; i++) { System.Threading.Thread.Sleep(100); Application.DoEvents(); } }
+                poll();
+                m_editor.FireEditorOK(true);
+                poll();
+                fire.Invoke(tree, new object[] { "OpenEditor", new System.Collections.Generic.Dictionary<string, object> { { "Id", baffle.GUID } } });
+                m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == baffle);
+                Assert.AreEqual(2.5, ShownLength("Start Point X"), 1e-4);
+                Assert.AreEqual(1.5, ShownLength("End Point X"), 1e-4);
+                Assert.AreEqual(y, ShownLength("Start Point Y"), 1e-4);
+                Assert.AreEqual(z, ShownLength("Start Point Z"), 1e-4);
+            }
+            finally { tree.Close(); }
         }
 
         /// <summary>The block's "Dimension" fields show its size, and a typed size is its new size.</summary>
