@@ -77,6 +77,26 @@ namespace Welvoro.CoolSim.Test
             finally { editor.Close(); }
         }
 
+        /// <summary>
+        /// Edit > Options, General: the session-days setting has a field to type into; 9 typed,
+        /// OK, is the preference.
+        /// </summary>
+        [TestMethod]
+        public void OptionsTakeTheSessionDaysTyped()
+        {
+            Menu("OptionsMenuItem");
+            var prefs = App.GetCommChildren<PreferenceDialogViewSpec>(true).Single();
+            var dialog = (Form)prefs.ControlProxy.RawControl;
+            var tree = Controls(dialog).OfType<TreeView>().Single();
+            tree.SelectedNode = tree.Nodes.Cast<TreeNode>().First(n => n.Text == "General");
+            Application.DoEvents();
+            var days = (NumericUpDown)prefs.GetCommChildren<IntegerViewSpec>(true).First(v => v.Name == "Days To Recycle").ControlProxy.RawControl;
+            Assert.IsTrue(days.Visible && days.Width >= 30, "no field to type into: " + days.Bounds);
+            days.Value = 9;
+            Controls(dialog).OfType<Button>().First(b => b.Text == "OK").PerformClick();
+            Assert.AreEqual(9, ((IPreferencesComm)App["Preferences"]).GetPreferenceAsInt("Advanced/Session", "Days To Recycle", Context));
+        }
+
         /// <summary>The text of the message box the action shows over the dialog, closed again.</summary>
         static string Message(Form dialog, Action action)
         {

@@ -264,5 +264,17 @@ namespace Welvoro.CoolSim.Test
             Application.DoEvents();
             Assert.IsNull(KeyboardShortcutsView.Current);
         }
+
+        /// <summary>A link of the Welcome page, clicked, has the desktop's opener open its address.</summary>
+        [TestMethod]
+        public void WelcomeLinkOpensItsAddress()
+        {
+            var page = new Welvoro.CoolSim.Forms.WelcomePage(Context);
+            var link = All(page.View).OfType<Welvoro.Comm.Gui.UtilityControls.LinkRow>().First();
+            var click = typeof(Control).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance);
+            string opened = WithDesktopOpener(() => CloseDialogs(() => click.Invoke(link, new object[] { EventArgs.Empty })));
+            page.View.Dispose();
+            Assert.AreEqual("https://product-site.example/training-material/coolsim-quickstart/", opened);
+        }
     }
 }

@@ -375,25 +375,25 @@ namespace Welvoro.CoolSim
         protected virtual void openModelFileInTextEditor(string output, ICommContext context)
         {
             // A random file name in the application's temporary directory keeps repeated debug
-            // views from overwriting each other. Process.Start opens the file with the shell's
-            // associated program for .txt.
+            // views from overwriting each other. The desktop's opener opens the file with the
+            // program associated with .txt.
             string file = System.IO.Path.Combine(context.CurrentApplication.GetTemporaryDirectory(context), System.IO.Path.GetRandomFileName()) + "_model.txt";
             File.WriteAllText(file, output);
-            Process.Start(file);
+            FileUtilities.OpenWithDesktop(file);
         }
 
         protected virtual void openParaFileInTextEditor(string output, ICommContext context)
         {
             string file = System.IO.Path.Combine(context.CurrentApplication.GetTemporaryDirectory(context), System.IO.Path.GetRandomFileName()) + "_para.txt";
             File.WriteAllText(file, output);
-            Process.Start(file);
+            FileUtilities.OpenWithDesktop(file);
         }
 
         protected virtual void openEnergyParaFileInTextEditor(string output, ICommContext context)
         {
             string file = System.IO.Path.Combine(context.CurrentApplication.GetTemporaryDirectory(context), System.IO.Path.GetRandomFileName()) + "_energypara.txt";
             File.WriteAllText(file, output);
-            Process.Start(file);
+            FileUtilities.OpenWithDesktop(file);
         }
 
         [LaunchableMethod("Package")]

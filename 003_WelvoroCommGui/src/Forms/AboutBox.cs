@@ -222,8 +222,8 @@ namespace Welvoro.Comm.Gui.Forms
         {
             try
             {
-                // Starting a URL opens it in the default browser through the shell.
-                Process.Start(SiteUrl);
+                // The desktop's opener opens the URL in the default browser.
+                Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(SiteUrl);
             }
             catch (Exception)
             {

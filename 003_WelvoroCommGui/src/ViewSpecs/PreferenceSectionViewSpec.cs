@@ -1,4 +1,5 @@
 using Welvoro.Comm.Base;
+using Welvoro.Comm.Specs;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -20,6 +21,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		public PreferenceSectionViewSpec()
 		{
 			ShowBorder = true;
+			Dock = AlignmentTypes.DockFill;
 		}
 	}
 }

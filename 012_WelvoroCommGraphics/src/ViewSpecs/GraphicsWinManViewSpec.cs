@@ -287,6 +287,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                         SplitterViewSpec split1 = new SplitterViewSpec();
                         split1.Name = Layout.ToString();
                         split1.IsHorizontal = false;
+                        split1.Dock = AlignmentTypes.DockFill;
                         this.m_viewPanel.Add(split1);
 
                         GraphicsMainViewSpec primaryViewport2 = getViewport(StandardView.Perspective, "Primary");

@@ -1328,7 +1328,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
         private void linkLabel1_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
-            System.Diagnostics.Process.Start("https://docs.example/training-material/duct-designer-overview/");
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop("https://docs.example/training-material/duct-designer-overview/");
         }
 
 

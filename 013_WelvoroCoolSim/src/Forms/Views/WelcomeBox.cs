@@ -166,8 +166,8 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             try
             {
-                // Target is handed to the shell, so the default browser or mail program opens it.
-                Process.Start(destination.Target);
+                // Target is handed to the desktop's opener, so the default browser or mail program opens it.
+                Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(destination.Target);
             }
             catch (Exception)
             {

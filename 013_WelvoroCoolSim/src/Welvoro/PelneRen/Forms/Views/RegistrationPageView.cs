@@ -247,7 +247,7 @@ namespace Welvoro.CoolSim.Forms.Views
 		{
 			try
 			{
-				Process.Start(PricingUrl);
+				Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(PricingUrl);
 			}
 			catch (Exception)
 			{
