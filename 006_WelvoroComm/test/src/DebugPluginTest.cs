@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Reflection;
+using System.Runtime.InteropServices;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
@@ -24,6 +25,20 @@ namespace Welvoro.Comm.Develop.Test
     [TestClass]
     public class DebugPluginTest
     {
+        [DllImport("libX11")] static extern IntPtr XOpenDisplay(IntPtr name);
+        [DllImport("libX11")] static extern int XCloseDisplay(IntPtr display);
+        [DllImport("libX11")] static extern int XQueryTree(IntPtr display, IntPtr window, out IntPtr root, out IntPtr parent, out IntPtr children, out int count);
+
+        /// <summary>The place of the form's window among the screen's windows, the bottom one first.</summary>
+        static int Stacking(IntPtr display, Form form)
+        {
+            XQueryTree(display, form.Handle, out IntPtr root, out IntPtr window, out IntPtr children, out int count);
+            XQueryTree(display, root, out root, out _, out children, out count);
+            for (int i = 0; i < count; i++)
+                if (Marshal.ReadIntPtr(children, i * IntPtr.Size) == window) return i;
+            return -1;
+        }
+
         [TestMethod]
         public void PluginSwitchLoadsDebugSystemAndShowsPanel()
         {
@@ -40,7 +55,8 @@ namespace Welvoro.Comm.Develop.Test
             // The host's preferences and main window spec, which the dialog's views read.
             if (!((IContainerComm)app).Contains("Preferences"))
                 ((IContainerComm)app).Add("Preferences", new PreferencesComm { PreferencePath = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xml") });
-            dialogs.Root.Add(new ApplicationViewSpec { Name = "Main" });
+            ApplicationViewSpec main = new ApplicationViewSpec { Name = "Main" };
+            dialogs.Root.Add(main);
 
             // As the -plugin switch does: the plugin assembly's "<name>.LocalCommHandler" is made.
             string plugin = Path.Combine(Path.GetDirectoryName(typeof(LocalCommHandler).Assembly.Location), "Welvoro.Comm.Develop.dll");
@@ -58,6 +74,22 @@ namespace Welvoro.Comm.Develop.Test
             IViewSpec panel = ((IContainerComm)info).GetCommChildren<ObjectItemViewSpec>(true).First();
             Assert.IsInstanceOfType(panel.ControlProxy, typeof(Gui.WinProxy.ObjectItemInfoPanelWinProxy));
             Assert.IsInstanceOfType(((Control)panel.ControlProxy.RawControl).Parent, typeof(TabControl), "the panel's tab page is on a tab control");
+            // The main window shows after the dialog; once the start has made it opaque, the
+            // dialog comes in front of it.
+            main.BuildSpec(context, true);
+            main.InitializeSpec(context, true);
+            main.UpdateSpec(context, true);
+            main.Rebuild(context, true);
+            main.InitializeControl(context, true);
+            main.Activate(context, true);
+            Form mainForm = (Form)main.ControlProxy.RawControl;
+            mainForm.Opacity = 1;
+            // The program waits for input.
+            Application.RaiseIdle(EventArgs.Empty);
+            Application.DoEvents();
+            IntPtr display = XOpenDisplay(IntPtr.Zero);
+            Assert.IsTrue(Stacking(display, form) > Stacking(display, mainForm), "the dialog is behind the main window");
+            XCloseDisplay(display);
             form.Close();
         }
     }

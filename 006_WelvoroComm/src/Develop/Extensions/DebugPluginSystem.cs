@@ -55,7 +55,19 @@ public class DebugPluginSystem : GuiSpecSystem
             this.Play(context);
             // The plugin's panel: the object item info dialog, added to the common dialogs and
             // shown.
-            new Startup.MergeViewSpecs().AddDialogs(context);
+            Startup.MergeViewSpecs dialogs = new Startup.MergeViewSpecs();
+            dialogs.AddDialogs(context);
+            // The main window is shown after it, and made opaque once the startup is over: then
+            // the dialog is brought in front of it.
+            System.EventHandler raise = null;
+            raise = (sender, e) =>
+            {
+                Form main = ((Welvoro.Comm.Gui.Interfaces.IViewSpec)context.CurrentMainApplication?.AppSpec)?.ControlProxy?.RawControl as Form;
+                if (main == null || !main.Visible || main.Opacity < 1) return;
+                Application.Idle -= raise;
+                dialogs.BringToFront();
+            };
+            Application.Idle += raise;
         }
     }
 

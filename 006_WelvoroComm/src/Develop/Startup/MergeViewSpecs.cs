@@ -28,6 +28,14 @@ namespace Welvoro.Comm.Develop.Startup
             commonViewSpecs.Add("ObjectInfoDialog", m_objectView);
         }
 
+        /// <summary>
+        /// Raises the dialog above the main window, which is shown after the dialog.
+        /// </summary>
+        public void BringToFront()
+        {
+            ((IForm)m_objectView.ControlProxy).BringToFront();
+        }
+
         public void BuildInfoDialog(bool asNew, ICommContext context)
         {
             // Only a new dialog gets its panel and full build; otherwise the existing specs are
