@@ -44,6 +44,8 @@ namespace Welvoro.CoolSim.Forms
         {
             if (s_open != null && !s_open.View.IsDisposed)
             {
+                // Activate alone raises no window under Mono.
+                s_open.View.BringToFront();
                 s_open.View.Activate();
                 return;
             }
