@@ -22,6 +22,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             m_type = ControlTypes.LineGroup;
             // Rows are stacked vertically, so horizontal scrolling is turned off.
             HideHorizontalScroll = true;
+            // The group takes its row's width, as its proxy docks its box and panel to fill;
+            // without a dock of its own the spec's None would undo that.
+            Dock = AlignmentTypes.DockFill;
         }
     }    
 }

@@ -1,5 +1,4 @@
 using Welvoro.Comm.Base;
-using Welvoro.Comm.Specs;
 
 namespace Welvoro.Comm.Gui.ViewSpecs
 {
@@ -21,7 +20,6 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		public PreferenceSectionViewSpec()
 		{
 			ShowBorder = true;
-			Dock = AlignmentTypes.DockFill;
 		}
 	}
 }

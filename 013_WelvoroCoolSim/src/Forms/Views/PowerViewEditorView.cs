@@ -518,9 +518,10 @@ namespace Welvoro.CoolSim.Forms.Views
             toBox.TextChanged += changed;
 
             bandsLabel = fieldLabel("bandsLabel", '&' + "Bands");
+            // Left-aligned: Mono draws no text in a right-aligned NumericUpDown.
             bandsSpin = new NumericUpDown { Name = "bandsSpin",
                 Minimum = 2, Maximum = 12,
-                Value = 5, TextAlign = HorizontalAlignment.Right };
+                Value = 5 };
             bandsSpin.ValueChanged += changed;
 
             rangeNote = noteLabel("rangeNote");
