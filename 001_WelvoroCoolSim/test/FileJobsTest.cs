@@ -208,6 +208,27 @@ namespace Welvoro.CoolSim.Test
             StringAssert.Contains(File.ReadAllText(Path.Combine(dir, "EP_para.py")), "CS_rack_total_heat_load");
         }
 
+        /// <summary>
+        /// The "Exported..." message of Export > Model for Airpak, closed with its button, stays
+        /// closed when an editor opens next.
+        /// </summary>
+        [TestMethod]
+        public void ClosedExportMessageStaysClosed()
+        {
+            CoolSimDoc doc = NewRoom();
+            Crac crac = Add<Crac>(doc, CracId, 2, 1);
+            ((CoolSimPackage)Context.CurrentPackage).FileLoadedFrom = Path.Combine(Scratch(), "room.csp");
+            var before = Application.OpenForms.Cast<Form>().ToList();
+            AnswerDialog(null, () => Command("ExportForAirpack").Run(App, Args()));
+            Func<Form> message = () => Application.OpenForms.Cast<Form>().Except(before).FirstOrDefault(f => f.Visible && All(f).Any(c => c.Text.StartsWith("Exported")));
+            All(message()).OfType<Button>().First(b => b.Text == "Close").PerformClick();
+            App.GetCommChildren<Welvoro.CoolSim.Extensions.CoolSimGraphicsComm>(true).Single().OpenEditor(doc, crac, Context);
+            Application.DoEvents();
+            Form shown = message();
+            foreach (Form f in Application.OpenForms.Cast<Form>().Except(before).ToList()) f.Close();
+            Assert.IsNull(shown);
+        }
+
         /// <summary>A project whose downloaded report is one page, data_center_report.html.</summary>
         static CoolSimPackage ProjectWithReport(string dir)
         {

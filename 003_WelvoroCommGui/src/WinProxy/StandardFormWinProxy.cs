@@ -99,6 +99,10 @@ namespace Welvoro.Comm.Gui.WinProxy
             m_lastButtonPressed = button;
             StandardFormViewSpec spec = (StandardFormViewSpec)ViewSpec;
             spec.FireDialogButtonPressed(button, true);
+            // A modeless dialog is hidden by its button and reports its closing here, as the modal
+            // path does after ShowModal, so that its opener closes it out instead of showing it
+            // again on the next refresh.
+            if (!spec.IsModal) spec.FireDialogClosingResults(button, true);
         }
 
         /// <summary>
