@@ -238,7 +238,9 @@ namespace Welvoro.Comm.Gui.WinProxy
             if (spec.ShowBorder)
             {
                 m_groupbox.Dock = DockStyle.Fill;
-                m_layout.Dock = DockStyle.Fill;
+                // Docked to the top rather than filling: Mono sizes an auto-sized group box by its
+                // filling child's current bounds, so the box could grow but never shrink back.
+                m_layout.Dock = DockStyle.Top;
             }
             else
             {
