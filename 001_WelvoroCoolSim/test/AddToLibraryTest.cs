@@ -20,8 +20,8 @@ namespace Welvoro.CoolSim.Test
     [TestClass]
     public class AddToLibraryTest
     {
-        [TestMethod]
-        public void AddToLibraryWritesTheCracIntoTheUserLibrary()
+        /// <summary>Runs the job with the libraries the start loads, then unloads them.</summary>
+        static void WithLibraries(Action job)
         {
             string dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "addlib-" + Guid.NewGuid().ToString("N"));
             System.IO.Directory.CreateDirectory(dir);
@@ -32,6 +32,46 @@ namespace Welvoro.CoolSim.Test
             try
             {
                 App.InitializeLibraries(Context);
+                job();
+            }
+            finally
+            {
+                noLibs.SetValue(App, true);
+                App.Remove("Libraries");
+            }
+        }
+
+        /// <summary>
+        /// The shipped library holds a CRAC, a rack row and a tile row, each placed into a room
+        /// through the drop's command with its values.
+        /// </summary>
+        [TestMethod]
+        public void ShippedLibraryPartsArePlacedIntoARoom()
+        {
+            WithLibraries(() =>
+            {
+                CoolSimDoc doc = Room(12, 3, 9);
+                var shipped = new Dictionary<string, Type> { ["CRAC_Catalog"] = typeof(Crac), ["RACK_Catalog"] = typeof(RackRow), ["TILE_Catalog"] = typeof(TileRow) };
+                foreach (var catalog in shipped)
+                {
+                    var parts = Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("CoolSim_Library", catalog.Key, Context);
+                    var part = parts.Shown().First();
+                    Graphics.HandleCommandEvent(Graphics, new CommandEventArgs("AddNewGraphicsObject", Graphics.GUID, Context,
+                        new Dictionary<string, object> { ["NewFrom"] = "", ["NewGeometryGuid"] = part.Guid, ["PositionX"] = 6.0, ["PositionY"] = 0.0, ["PositionZ"] = 4.0 }, "", CommandMode.Targeted));
+                    var placed = doc.GetActiveChildrenUnderRoot<Welvoro.Comm.Graphics.Geometry.GeometryComm>(Context).Single(g => g.GetType() == catalog.Value);
+                    // a tile row snaps to the floor's tiles
+                    Assert.AreEqual(6.0, placed.Transform.Translation.X.Value, 0.61, catalog.Key);
+                    if (catalog.Value != typeof(TileRow))
+                        Assert.AreEqual(parts.Title(part), placed.GetFieldValue<string>("ModelName"));
+                }
+            });
+        }
+
+        [TestMethod]
+        public void AddToLibraryWritesTheCracIntoTheUserLibrary()
+        {
+            WithLibraries(() =>
+            {
                 CoolSimDoc doc = Room(12, 3, 9);
                 Crac crac = Add<Crac>(doc, CracId, 3, 3);
                 var add = new Welvoro.CoolSim.Commands.AddToLibraryCommand { DataPath = crac.GUID };
@@ -59,12 +99,7 @@ namespace Welvoro.CoolSim.Test
                 finally { timer.Stop(); timer.Dispose(); }
                 StringAssert.Contains(string.Join("\n", texts), "Added “DX-40”");
                 Assert.AreEqual(1, Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("User_Library", "CRAC", Context).Count);
-            }
-            finally
-            {
-                noLibs.SetValue(App, true);
-                App.Remove("Libraries");
-            }
+            });
         }
 
         static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();

@@ -215,7 +215,8 @@ namespace Welvoro.Comm.Utils
                 case FieldTypes.Boolean:
                     return ((bool)value) ? "TRUE" : "FALSE";
                 case FieldTypes.Double:
-                    return Convert.ToDouble(value).ToString("R", CultureInfo.InvariantCulture);
+                    // A property may hand over its atom (a rack row's HeatRejectedByLiquid): its value is stored.
+                    return Convert.ToDouble(value is IAtomComm ? ((IAtomComm)value).RawValue : value).ToString("R", CultureInfo.InvariantCulture);
                 case FieldTypes.Integer:
                     return Convert.ToInt64(value).ToString(CultureInfo.InvariantCulture);
                 default:

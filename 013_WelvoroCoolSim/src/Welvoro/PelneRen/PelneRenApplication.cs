@@ -472,9 +472,7 @@ namespace Welvoro.CoolSim
                                     comm = (
                                         CommFactory.LoadCommFromDisk(path, this.Session.CurrentContext) as
                                         Welvoro.Comm.Containers.ILibraryComm);
-                                    // LibraryPath is set to the library.xml file path, whereas
-                                    // InitializeLibraries sets it to the containing directory.
-                                    comm.LibraryPath = path;
+                                    comm.LibraryPath = System.IO.Path.GetDirectoryName(path);
                                     this.AddLibrary(comm);
                                 }
                                 else
