@@ -61,8 +61,7 @@ namespace Welvoro.CoolSim.Test
                     var placed = doc.GetActiveChildrenUnderRoot<Welvoro.Comm.Graphics.Geometry.GeometryComm>(Context).Single(g => g.GetType() == catalog.Value);
                     // a tile row snaps to the floor's tiles
                     Assert.AreEqual(6.0, placed.Transform.Translation.X.Value, 0.61, catalog.Key);
-                    if (catalog.Value != typeof(TileRow))
-                        Assert.AreEqual(parts.Title(part), placed.GetFieldValue<string>("ModelName"));
+                    Assert.AreEqual(parts.Title(part), placed.GetFieldValue<string>("ModelName"));
                 }
             });
         }
