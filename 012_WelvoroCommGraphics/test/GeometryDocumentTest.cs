@@ -187,7 +187,7 @@ namespace Welvoro.Comm.Graphics.Test
         }
 
         [TestMethod]
-        public void StandardViewsAndFitReachTheViewWhichShowsItsNotice()
+        public void StandardViewsAndFitReachTheViewWhichStarts()
         {
             if (System.Environment.OSVersion.Platform == System.PlatformID.Unix && string.IsNullOrEmpty(System.Environment.GetEnvironmentVariable("DISPLAY")))
                 Assert.Inconclusive("Windows Forms under Mono needs an X display: run under xvfb-run.");
@@ -205,13 +205,12 @@ namespace Welvoro.Comm.Graphics.Test
             StringAssert.Contains(batch, "{\"o\":\"std\",\"v\":\"Front\",\"anim\":false}");
             StringAssert.Contains(batch, "{\"o\":\"fit\",\"anim\":false}");
 
-            // Without the WebView2 runtime the view starts with its notice instead of failing.
+            // The view starts (off Windows on the stand-in for WebView2) with no notice in its place.
             panel.CreateControl();
             Control notice = null;
             foreach (Control c in control.Controls)
                 if (c is Label) notice = c;
-            Assert.IsTrue(notice.Visible);
-            StringAssert.Contains(notice.Text, "3D view");
+            Assert.IsFalse(notice.Visible, notice.Text);
         }
     }
 }

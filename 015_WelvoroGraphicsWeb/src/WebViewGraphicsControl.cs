@@ -1096,10 +1096,10 @@ namespace Welvoro.Graphics.Web
 
 		private void DropTick(object sender, EventArgs e)
 		{
-			// Only counts while the left, right or middle button is held (high bit 0x8000 of
-			// GetAsyncKeyState) and the pointer is inside the control; a released button or a
-			// pointer that has left ends the cover on the next tick.
-			bool over = ((GetAsyncKeyState(0x01) | GetAsyncKeyState(0x02) | GetAsyncKeyState(0x04)) & 0x8000) != 0 &&
+			// Only counts while the left, right or middle button is held and the pointer is inside
+			// the control; a released button or a pointer that has left ends the cover on the next
+			// tick.
+			bool over = (Control.MouseButtons & (MouseButtons.Left | MouseButtons.Right | MouseButtons.Middle)) != 0 &&
 			            ClientRectangle.Contains(PointToClient(Control.MousePosition));
 
 			if (!over)
@@ -1172,15 +1172,20 @@ namespace Welvoro.Graphics.Web
 		{
 			var open = new List<ToolStripDropDown>();
 			// Collected first and closed afterwards, so that closing a strip does not change the
-			// set of windows being enumerated.
-			EnumThreadWindows(GetCurrentThreadId(), (IntPtr h, IntPtr l) =>
+			// set of windows being enumerated. Where user32 is not to be had (Mono), an open menu
+			// takes its keys itself and none is found here.
+			try
 			{
-				if (Control.FromHandle(h) is ToolStripDropDown strip && strip.Visible && strip.AutoClose)
+				EnumThreadWindows(GetCurrentThreadId(), (IntPtr h, IntPtr l) =>
 				{
-					open.Add(strip);
-				}
-				return true;
-			}, IntPtr.Zero);
+					if (Control.FromHandle(h) is ToolStripDropDown strip && strip.Visible && strip.AutoClose)
+					{
+						open.Add(strip);
+					}
+					return true;
+				}, IntPtr.Zero);
+			}
+			catch (Exception e) when (e is DllNotFoundException || e is EntryPointNotFoundException) { }
 
 			foreach (ToolStripDropDown strip in open)
 			{
@@ -1199,9 +1204,6 @@ namespace Welvoro.Graphics.Web
 
 		[DllImport("kernel32.dll")]
 		private static extern uint GetCurrentThreadId();
-
-		[DllImport("user32.dll")]
-		private static extern short GetAsyncKeyState(int vKey);
 
 		#endregion
 

@@ -60,10 +60,6 @@ namespace Welvoro.Comm.Gui.UtilityControls
             m_web.HandleCreated += (_, __) => Display();
             Controls.Add(m_web);
             Controls.Add(m_notice);
-            // The web control paints through user32 and needs the Windows WebView2 runtime, so
-            // under Mono the notice stands in its place from the start.
-            if (Type.GetType("Mono.Runtime") != null)
-                ShowNotice(RuntimeMissing);
         }
 
         private async void Display()

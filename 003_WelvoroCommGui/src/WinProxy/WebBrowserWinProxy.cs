@@ -19,7 +19,6 @@ namespace Welvoro.Comm.Gui.WinProxy {
 		private string m_address;
 		private string m_blankHtml;
 		private bool m_starting;
-		private Label m_notice;
 
 		protected override void constructControls() {
 			base.constructControls();
@@ -28,12 +27,6 @@ namespace Welvoro.Comm.Gui.WinProxy {
 			// exists and Start returns early until then.
 			m_view.HandleCreated += (_,__) => Start();
 			m_control=m_view;
-			// The web control paints through user32 and needs the Windows WebView2 runtime, so
-			// under Mono a notice with the address stands in its place.
-			if(Type.GetType("Mono.Runtime")!=null) {
-				m_notice=new Label { Dock = DockStyle.Fill, Padding = new Padding(16) };
-				m_control=m_notice;
-			}
 		}
 
 		protected override void initializeControls() {
@@ -45,9 +38,6 @@ namespace Welvoro.Comm.Gui.WinProxy {
 			var viewSpec=(Welvoro.Comm.Gui.ViewSpecs.WebBrowserViewSpec)ViewSpec;
 			m_address=viewSpec.Address;
 			m_blankHtml=viewSpec.BlankHtml;
-			if(m_notice!=null) {
-				m_notice.Text="The web browser is not available here."+(string.IsNullOrEmpty(m_address) ? "" : "\r\n\r\n"+m_address);
-			}
 			Start();
 		}
 
