@@ -23,6 +23,20 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void AddToLibraryWritesTheCracIntoTheUserLibrary()
         {
+            WithLibraries(() =>
+            {
+                CoolSimDoc doc = Room(12, 3, 9);
+                Crac crac = Add<Crac>(doc, CracId, 3, 3);
+                var add = new Welvoro.CoolSim.Commands.AddToLibraryCommand { DataPath = crac.GUID };
+                var texts = AddedToLibrary(() => add.Run(Graphics, new CommandEventArgs("AddToLibrary", Graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)));
+                StringAssert.Contains(string.Join("\n", texts), "Added “DX-40”");
+                Assert.AreEqual(1, Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("User_Library", "CRAC", Context).Count);
+            });
+        }
+
+        /// <summary>Runs the body with the libraries loaded and an empty user library.</summary>
+        internal static void WithLibraries(Action body)
+        {
             string dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "addlib-" + Guid.NewGuid().ToString("N"));
             System.IO.Directory.CreateDirectory(dir);
             Environment.SetEnvironmentVariable("COOLSIM_USER_LIBRARIES", dir);
@@ -32,39 +46,43 @@ namespace Welvoro.CoolSim.Test
             try
             {
                 App.InitializeLibraries(Context);
-                CoolSimDoc doc = Room(12, 3, 9);
-                Crac crac = Add<Crac>(doc, CracId, 3, 3);
-                var add = new Welvoro.CoolSim.Commands.AddToLibraryCommand { DataPath = crac.GUID };
-                var texts = new List<string>();
-                var timer = new Timer { Interval = 200 };
-                bool clicked = false;
-                timer.Tick += (o, e) =>
-                {
-                    Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x.Modal);
-                    if (f == null) return;
-                    if (!clicked && f is Welvoro.CoolSim.Forms.Views.AddToLibraryView)
-                    {
-                        clicked = true;
-                        Get<ComboBox>(f, "catalogCombo").SelectedIndex = 0;
-                        Get<TextBox>(f, "modelBox").Text = "DX-40";
-                        Get<TextBox>(f, "makerBox").Text = "Acme";
-                        f.BeginInvoke((Action)(() => Get<Button>(f, "addButton").PerformClick()));
-                        return;
-                    }
-                    texts.Add(f.Text + "\n" + string.Join("\n", f.Controls.Cast<Control>().Select(c => c.Text)));
-                    f.Close();
-                };
-                timer.Start();
-                try { add.Run(Graphics, new CommandEventArgs("AddToLibrary", Graphics.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)); }
-                finally { timer.Stop(); timer.Dispose(); }
-                StringAssert.Contains(string.Join("\n", texts), "Added “DX-40”");
-                Assert.AreEqual(1, Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("User_Library", "CRAC", Context).Count);
+                body();
             }
             finally
             {
                 noLibs.SetValue(App, true);
                 App.Remove("Libraries");
             }
+        }
+
+        /// <summary>Runs what opens the Add to Library window, fills it in as model "DX-40" by "Acme" into the user library and adds; returns the texts of the dialogs after it.</summary>
+        internal static List<string> AddedToLibrary(Action open)
+        {
+            var texts = new List<string>();
+            var timer = new Timer { Interval = 200 };
+            bool clicked = false;
+            timer.Tick += (o, e) =>
+            {
+                Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x.Modal);
+                if (f == null) return;
+                if (!clicked && f is Welvoro.CoolSim.Forms.Views.AddToLibraryView)
+                {
+                    clicked = true;
+                    var libraries = Get<ComboBox>(f, "libraryCombo");
+                    libraries.SelectedIndex = libraries.Items.Cast<object>().ToList().FindIndex(c => (string)c.GetType().GetField("Value").GetValue(c) == "User_Library");
+                    Get<ComboBox>(f, "catalogCombo").SelectedIndex = 0;
+                    Get<TextBox>(f, "modelBox").Text = "DX-40";
+                    Get<TextBox>(f, "makerBox").Text = "Acme";
+                    f.BeginInvoke((Action)(() => Get<Button>(f, "addButton").PerformClick()));
+                    return;
+                }
+                texts.Add(f.Text + "\n" + string.Join("\n", f.Controls.Cast<Control>().Select(c => c.Text)));
+                f.Close();
+            };
+            timer.Start();
+            try { open(); }
+            finally { timer.Stop(); timer.Dispose(); }
+            return texts;
         }
 
         static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();

@@ -85,7 +85,7 @@ namespace Welvoro.CoolSim.Test
             return text;
         }
 
-        static IEnumerable<Control> All(Control c) => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All));
+        internal static IEnumerable<Control> All(Control c) => new[] { c }.Concat(c.Controls.Cast<Control>().SelectMany(All));
 
         /// <summary>Runs the action that opens a modal dialog, hands the dialog to act, then closes it.</summary>
         internal static void Modal(Action open, Action<Form> act, Form under = null)

@@ -174,6 +174,8 @@ namespace Welvoro.CoolSim.Test
         /// <summary>The page's top view camera, which puts the room point (6, 0, 6) under the view's bottom right pixel, and the mouse there.</summary>
         static void MouseInViewOver6And6()
         {
+            // The view's page starts with the view's window and reports its own camera first.
+            System.IntPtr window = View.Handle;
             // column-major world to clip space: x = (X - 6) / 6 + 1, y = -(Z - 6) / 5 - 1, depth = (50 - Y) / 60
             double[] topView = { 1 / 6.0, 0, 0, 0, 0, 0, -1 / 60.0, 0, 0, -0.2, 0, 0, 0, 0.2, 50 / 60.0, 1 };
             double[] identity = { 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1, 0, 0, 0, 0, 1 };

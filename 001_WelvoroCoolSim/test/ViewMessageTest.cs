@@ -12,7 +12,7 @@ namespace Welvoro.CoolSim.Test
     [TestClass]
     public class ViewMessageTest
     {
-        /// <summary>The message's tabs fill the window, and its body fills the tab under the Type, Date and Priority fields (the tabs kept a 200x100 default, and the body 1x1).</summary>
+        /// <summary>The message's tabs fill the window, and its body fills the tab under the Type, Date and Priority fields (the tabs kept a 200x100 default, and the body 1x1) and shows its text.</summary>
         [TestMethod]
         public void DoubleClickedMessageFillsTheWindow()
         {
@@ -30,6 +30,14 @@ namespace Welvoro.CoolSim.Test
                 Assert.AreEqual(panel.DisplayRectangle.Size, tabs.Size, "the tabs do not fill the window");
                 Control body = tabs.SelectedTab.Controls[0].Controls.Cast<Control>().Last();
                 Assert.IsTrue(body.Height > tabs.SelectedTab.Height / 2, "the message's body is " + body.Size);
+                // the body shows the message's text (a notice stood in the web control's place under Mono)
+                var web = DialogsTest.All(body).OfType<Microsoft.Web.WebView2.WinForms.WebView2>().Single();
+                for (int i = 0; i < 100 && View3DTest.DarkPixels(web) <= 20; i++)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(20);
+                }
+                Assert.IsTrue(View3DTest.DarkPixels(web) > 20, "the message's body is blank");
             }
             finally { view.Close(); }
         }
