@@ -208,6 +208,18 @@ namespace Welvoro.CoolSim.Test
             Assert.IsTrue(DarkPixels(lo, hi) > before + 20, "no outline where the CRAC stands");
         }
 
+        /// <summary>A part dragged in over the view: the page says so and the view's cover comes up, and goes once no button is held.</summary>
+        [TestMethod]
+        public void DragEnteringTheViewCoversItUntilTheButtonIsUp()
+        {
+            typeof(Control).GetMethod("OnDragEnter", Hidden).Invoke(Web, new object[] { new DragEventArgs(new DataObject("part"), 0, 0, 0, DragDropEffects.Move, DragDropEffects.None) });
+            Panel cover = View.Controls.OfType<Panel>().Single();
+            Assert.IsTrue(cover.Visible, "no cover");
+            for (int i = 0; i < 20 && cover.Visible; i++)
+                Pump();
+            Assert.IsFalse(cover.Visible, "the cover stays");
+        }
+
         [TestMethod]
         public void LeftClickSelectsAndEmptyFloorClears()
         {
