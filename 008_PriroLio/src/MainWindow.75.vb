@@ -460,7 +460,6 @@ Partial Public Class MainWindow
         Next
         ConverterUtils.AtEndOfBlock()
         ConverterUtils.AtStartOfArrayContainer(m_coolSimCommDoc, "Baffle Container")
-        ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "arlBaffleObject", "out", "object", "arlBaffleObject", arlBaffleObject, DirectCast(CObj(CType(m_coolSimCommDoc, CommBase).GetChildByName("arlBaffleObject")), String), "")
         ' This loop is bounded by the list's own Count, unlike the other object loops, which
         ' use a stored count. The baffle_count written near the top is a separate value, and
         ' nothing in this method ties the two together.
@@ -470,12 +469,12 @@ Partial Public Class MainWindow
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.name", "out", "assignment", "Baffle Name", arlBaffleObject(i).name, "Root,Baffle Object Module," & i.ToString() & ",name", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.loc", "out", "assignment", "Baffle Location", arlBaffleObject(i).loc, "Root,Baffle Object Module," & i.ToString() & ",loc", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.plane", "out", "assignment", "Baffle Plane", arlBaffleObject(i).plane, "Root,Baffle Object Module," & i.ToString() & ",plane", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SxUnit", "out", "unit_assignment", "Baffle Start X Units", arlBaffleObject(i).SxUnit, "Root,Baffle Object Module," & i.ToString() & ",SxUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.ExUnit", "out", "unit_assignment", "Baffle End X Units", arlBaffleObject(i).ExUnit, "Root,Baffle Object Module," & i.ToString() & ",ExUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SyUnit", "out", "unit_assignment", "Baffle Start Y Units", arlBaffleObject(i).SyUnit, "Root,Baffle Object Module," & i.ToString() & ",SyUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.EyUnit", "out", "unit_assignment", "Baffle End Y Units", arlBaffleObject(i).EyUnit, "Root,Baffle Object Module," & i.ToString() & ",EyUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SzUnit", "out", "unit_assignment", "Baffle Start Z Units", arlBaffleObject(i).SzUnit, "Root,Baffle Object Module," & i.ToString() & ",SzUnit", "")
-            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.EzUnit", "out", "unit_assignment", "Baffle End Z Units", arlBaffleObject(i).EzUnit, "Root,Baffle Object Module," & i.ToString() & ",EzUnit", "")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SxUnit", "out", "unit_assignment", "Baffle Start X Units", arlBaffleObject(i).SxUnit, "Root,Baffle Object Module," & i.ToString() & ",SxUnit", "tempBaffleObject.Sx")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.ExUnit", "out", "unit_assignment", "Baffle End X Units", arlBaffleObject(i).ExUnit, "Root,Baffle Object Module," & i.ToString() & ",ExUnit", "tempBaffleObject.Ex")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SyUnit", "out", "unit_assignment", "Baffle Start Y Units", arlBaffleObject(i).SyUnit, "Root,Baffle Object Module," & i.ToString() & ",SyUnit", "tempBaffleObject.Sy")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.EyUnit", "out", "unit_assignment", "Baffle End Y Units", arlBaffleObject(i).EyUnit, "Root,Baffle Object Module," & i.ToString() & ",EyUnit", "tempBaffleObject.Ey")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.SzUnit", "out", "unit_assignment", "Baffle Start Z Units", arlBaffleObject(i).SzUnit, "Root,Baffle Object Module," & i.ToString() & ",SzUnit", "tempBaffleObject.Sz")
+            ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.EzUnit", "out", "unit_assignment", "Baffle End Z Units", arlBaffleObject(i).EzUnit, "Root,Baffle Object Module," & i.ToString() & ",EzUnit", "tempBaffleObject.Ez")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Sx", "out", "assignment", "Baffle Start X", arlBaffleObject(i).Sx, "Root,Baffle Object Module," & i.ToString() & ",Sx", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Ex", "out", "assignment", "Baffle End X", arlBaffleObject(i).Ex, "Root,Baffle Object Module," & i.ToString() & ",Ex", "")
             ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "tempBaffleObject.Sy", "out", "assignment", "Baffle Start Y", arlBaffleObject(i).Sy, "Root,Baffle Object Module," & i.ToString() & ",Sy", "")

@@ -119,8 +119,8 @@ namespace Welvoro.CoolSimUtility.Test
 
         /// <summary>
         /// A design PriroLio saved with a row of 12 kW, 1803 cfm racks, a 1 x 1 ft cable cutout at
-        /// (15.75, 4.5) ft and a 2 x 3 x 6 ft block (objects.dtc): each keeps its name and its
-        /// values, converted from the units the design holds them in.
+        /// (15.75, 4.5) ft, a 2 x 3 x 6 ft block and a 4 x 6 ft baffle (objects.dtc): each keeps its
+        /// name and its values, converted from the units the design holds them in.
         /// </summary>
         [TestMethod]
         public void ImportConvertsEachObjectsValuesFromItsUnits()
@@ -135,6 +135,12 @@ namespace Welvoro.CoolSimUtility.Test
             Assert.AreEqual(4.5 * 0.3048 + 0.1524, value(cutout, "Transform", "Translation", "Z"), 1e-6);
             XElement block = child(child(child(doc, "Block Container"), "Rectangular Blocks"), "Block_0");
             Assert.AreEqual(6 * 0.3048, value(block, "Size", "Y"), 1e-6);
+            // The design's one baffle, 10 to 14 ft along X at Z = 12 ft, and no other.
+            XElement baffle = child(doc, "Baffle Container").Element("Comms").Elements("Comm").Single(c => (string)c.Element("Type") == "Baffle");
+            Assert.AreEqual("Baffle_0", (string)baffle.Element("Name"));
+            Assert.AreEqual(4 * 0.3048, value(baffle, "Size", "X"), 1e-6);
+            Assert.AreEqual(12 * 0.3048, value(baffle, "Transform", "Translation", "X"), 1e-6);
+            Assert.AreEqual(12 * 0.3048, value(baffle, "Transform", "Translation", "Z"), 1e-6);
         }
 
         [TestMethod]
