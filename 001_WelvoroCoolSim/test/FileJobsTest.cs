@@ -47,10 +47,12 @@ namespace Welvoro.CoolSim.Test
 
         /// <summary>
         /// Runs the action and answers the file or folder dialog it opens as a user does: the
-        /// file name typed into its name box (when given), then its Open, Save, OK or Yes button.
+        /// file name typed into its name box (when given), then its Open, Save, OK or Yes button
+        /// (or the buttons given).
         /// </summary>
-        static void AnswerDialog(string fileName, Action action)
+        static void AnswerDialog(string fileName, Action action, params string[] buttons)
         {
+            if (buttons.Length == 0) buttons = new[] { "Open", "Save", "OK", "Yes" };
             var timer = new Timer { Interval = 300 };
             timer.Tick += (o, e) =>
             {
@@ -59,7 +61,7 @@ namespace Welvoro.CoolSim.Test
                     var all = All(f).ToList();
                     var name = all.OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
                     if (fileName != null && name != null) name.Text = fileName;
-                    var ok = all.OfType<Button>().FirstOrDefault(b => new[] { "Open", "Save", "OK", "Yes" }.Contains(b.Text.Replace("&", "")));
+                    var ok = all.OfType<Button>().FirstOrDefault(b => buttons.Contains(b.Text.Replace("&", "")));
                     if (ok != null) ok.PerformClick(); else f.Close();
                 }
             };
@@ -128,6 +130,37 @@ namespace Welvoro.CoolSim.Test
             Assert.AreNotSame(doc, opened);
             Assert.AreEqual("CRAC-R", opened.GetActiveChildrenUnderRoot<Crac>(Context).Single().Name);
             Assert.AreEqual(8, opened.GetRoom().Size.X.Value, 1e-9);
+        }
+
+        /// <summary>
+        /// File > Open from the menu, answered with a saved project and "Don't Save", opens it
+        /// with no error reported: "Don't Save" closes the edited project before the open's long
+        /// operation refreshes every view.
+        /// </summary>
+        [TestMethod]
+        public void OpenFromTheMenuReportsNoError()
+        {
+            string file = Path.Combine(Scratch(), "opened.csp");
+            NewRoom();
+            ((CoolSimPackage)Context.CurrentPackage).Save(file);
+            // The one project the program holds, edited
+            Add<Crac>(NewRoom(), CracId, 2, 1);
+            foreach (var other in App.GetCommChildren<Welvoro.Comm.Containers.IPackageComm>(false).Where(p => p != Context.CurrentPackage).ToList())
+                other.RemoveFromParent();
+            int errors = App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true).Count;
+            AnswerDialog(file, () =>
+            {
+                DialogsTest.Menu("OpenProjectMenuItem");
+                for (int i = 0; i < 300 && App.Session.CurrentContext.CurrentPackage?.Name != "opened"; i++)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(100);
+                }
+            }, "Open", "Don't Save");
+
+            Assert.AreEqual("opened", App.Session.CurrentContext.CurrentPackage?.Name);
+            Assert.AreEqual("", string.Join("\n", App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true)
+                .Skip(errors).Select(m => m.Name + ": " + m.Description + " " + m.DebugInfo)));
         }
 
         /// <summary>

@@ -50,7 +50,8 @@ namespace Welvoro.CoolSim.Specs
 			// document is shown instead; if none is found, DataPath is left as it was.
 			if (rooms.Count == 0)
 			{
-				IPackageComm package = context.CurrentApplication.Session.CurrentContext.CurrentPackage;
+				// Read as the document is: from the passed context when the session has none.
+				IPackageComm package = context.CurrentApplication.Session.CurrentContext.CurrentPackage ?? context.CurrentPackage;
 
 				if (package.Count > 0)
 				{
