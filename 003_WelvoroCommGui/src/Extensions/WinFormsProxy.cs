@@ -1488,10 +1488,10 @@ namespace Welvoro.Comm.Gui.Extensions
 		{
 			if (ViewSpec.IsBusy) return false;
 			System.Windows.Forms.IDataObject data = e.Data;
-			// Only the first format the data object offers natively is examined; a drop that
-			// offers several formats is judged by that one alone. An empty format list makes the
-			// index throw.
-			string format = data.GetFormats(false)[0];
+			// A string is judged as a string wherever its formats list it (Mono's drag lists "Text"
+			// first); other data by the first format it offers natively. An empty format list makes
+			// the index throw.
+			string format = data.GetDataPresent(typeof(string)) ? typeof(string).FullName : data.GetFormats(false)[0];
 			// A plain string payload is accepted only when it starts with the key-list prefix; any
 			// other text is refused. A null string from GetData would throw on StartsWith.
 			if (format == typeof(string).FullName)
@@ -1525,7 +1525,7 @@ namespace Welvoro.Comm.Gui.Extensions
 		{
 			if (ViewSpec.IsBusy) return;
 			System.Windows.Forms.IDataObject data = e.Data;
-			string format = data.GetFormats(false)[0];
+			string format = data.GetDataPresent(typeof(string)) ? typeof(string).FullName : data.GetFormats(false)[0];
 			if (format == typeof(string).FullName)
 			{
 				// The data being dragged is a list of keys
