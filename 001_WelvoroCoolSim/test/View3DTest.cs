@@ -347,6 +347,16 @@ namespace Welvoro.CoolSim.Test
             }
         }
 
+        /// <summary>File > New (not saving the old project) swaps in a new Reports browser, which shows its text too.</summary>
+        [TestMethod]
+        public void ReportsPageShowsItsTextAfterFileNew()
+        {
+            var cmdNew = (Welvoro.Comm.Commands.CommandBase)Welvoro.Comm.Atoms.PathComm.FindObject("$(CurrentApplication)/Commands/[0]/CommonCommands/CmdNew", Context);
+            Modal(() => cmdNew.Run(App, new Welvoro.Comm.Commands.CommandEventArgs("PostActivate", App, App.Session.CurrentContext, new Dictionary<string, object>())),
+                f => All(f).OfType<Button>().First(b => b.Text.Replace("&", "") == "Don't Save").PerformClick());
+            ReportsPageShowsItsText();
+        }
+
         [TestMethod]
         public void ReportsPageShowsItsText()
         {

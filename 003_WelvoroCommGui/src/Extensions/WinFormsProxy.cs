@@ -2624,6 +2624,9 @@ namespace Welvoro.Comm.Gui.Extensions
 					((System.Windows.Forms.Control)control).Dock = style;
 					if(style == DockStyle.None && astyle != AnchorStyles.None)
 						((Control) control).Anchor = astyle;
+					// AnchorFill fills the parent from where it is put, also one put into a parent already laid out.
+					if (((IGuiSpec)ViewSpec).Dock == AlignmentTypes.AnchorFill && ((Control)control).Parent != null)
+						((Control)control).Bounds = ((Control)control).Parent.DisplayRectangle;
 					return true;
 				}
 				else if (control is System.Windows.Forms.ToolStripItem)
