@@ -882,9 +882,11 @@ namespace Welvoro.CoolSim.Forms.Views
             string data = DragPrefix + m_shown[row].Guid;
             DragBegun?.Invoke(Cursor.Position);
             // DoDragDrop blocks until the drop ends. The finally makes sure the host hears
-            // DragFinished even if the drop throws.
+            // DragFinished even if the drop throws. Under Mono the drop reaches the view as an X
+            // message that can come after DoDragDrop returns: asking the pointer's place waits on
+            // the X server, so the drop is in hand and handled before DragFinished.
             try { grid.DoDragDrop(data, DragDropEffects.Move); }
-            finally { DragFinished?.Invoke(); }
+            finally { _ = Cursor.Position; Application.DoEvents(); DragFinished?.Invoke(); }
         }
 
         private void grid_MouseUp(object sender, MouseEventArgs e)
