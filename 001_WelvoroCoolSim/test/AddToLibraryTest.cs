@@ -68,6 +68,8 @@ namespace Welvoro.CoolSim.Test
             Environment.SetEnvironmentVariable("COOLSIM_LIBRARIES", AppDomain.CurrentDomain.BaseDirectory);
             var noLibs = typeof(CoolSimApplication).GetField("m_dontLoadLibraries", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
             noLibs.SetValue(App, false);
+            // as at the start: no library another test made is loaded
+            App.Remove("Libraries");
             try
             {
                 App.InitializeLibraries(Context);
