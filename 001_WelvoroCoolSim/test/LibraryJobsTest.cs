@@ -30,7 +30,7 @@ namespace Welvoro.CoolSim.Test
         /// A library holding one CRAC, put in as Add to Library puts the room's CRAC in (and takes
         /// it out of the room).
         /// </summary>
-        static ILibraryComm LibraryWithACrac(string name, CoolSimDoc doc)
+        internal static ILibraryComm LibraryWithACrac(string name, CoolSimDoc doc)
         {
             string dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "libjobs-" + Guid.NewGuid().ToString("N"));
             System.IO.Directory.CreateDirectory(dir);

@@ -220,25 +220,23 @@ namespace Welvoro.CoolSim.Test
             Assert.IsFalse(cover.Visible, "the cover stays");
         }
 
-        /// <summary>A CRAC of the shipped catalog dragged from the Library browser lands where it is dropped on the floor; Mono's drag offers the string as "Text" first.</summary>
+        /// <summary>A CRAC of a library dragged from the Library browser lands where it is dropped on the floor; Mono's drag offers the string as "Text" first.</summary>
         [TestMethod]
         public void CracDraggedFromTheLibraryLandsWhereDropped()
         {
-            AddToLibraryTest.WithLibraries(() =>
-            {
-                var part = Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("CoolSim_Library", "CRAC_Catalog", Context).Shown().First();
-                string text = Welvoro.CoolSim.Forms.Views.LibraryBrowserView.DragPrefix + part.Guid;
-                var data = new DataObject();
-                foreach (string format in new[] { DataFormats.Text, DataFormats.UnicodeText, typeof(string).FullName })
-                    data.SetData(format, text);
-                Point p = View.PointToScreen(OnScreen(8, 0, 6));
-                foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
-                    typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
-                Pump();
-                Crac crac = InRoom<Crac>().Single();
-                Assert.AreEqual(8, crac.Transform.Translation.X.Value, 0.6);
-                Assert.AreEqual(6, crac.Transform.Translation.Z.Value, 0.6);
-            });
+            LibraryJobsTest.LibraryWithACrac("View3D_Library", m_doc);
+            var part = Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("View3D_Library", "CRAC", Context).Shown().Single();
+            string text = Welvoro.CoolSim.Forms.Views.LibraryBrowserView.DragPrefix + part.Guid;
+            var data = new DataObject();
+            foreach (string format in new[] { DataFormats.Text, DataFormats.UnicodeText, typeof(string).FullName })
+                data.SetData(format, text);
+            Point p = View.PointToScreen(OnScreen(8, 0, 6));
+            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
+                typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            Pump();
+            Crac crac = InRoom<Crac>().Single();
+            Assert.AreEqual(8, crac.Transform.Translation.X.Value, 0.6);
+            Assert.AreEqual(6, crac.Transform.Translation.Z.Value, 0.6);
         }
 
         [TestMethod]
