@@ -1484,14 +1484,21 @@ namespace Welvoro.Comm.Gui.Extensions
 			else e.Effect = System.Windows.Forms.DragDropEffects.None;
 		}
 
+		/// <summary>
+		/// The format a drag is judged by: a string as a string wherever its formats list it
+		/// (Mono's drag lists "Text" first); other data by the first format it offers natively. An
+		/// empty format list makes the index throw.
+		/// </summary>
+		private static string dragFormat(System.Windows.Forms.IDataObject data)
+		{
+			return data.GetDataPresent(typeof(string)) ? typeof(string).FullName : data.GetFormats(false)[0];
+		}
+
 		protected virtual bool isDragDataOk(object sender, System.Windows.Forms.DragEventArgs e)
 		{
 			if (ViewSpec.IsBusy) return false;
 			System.Windows.Forms.IDataObject data = e.Data;
-			// A string is judged as a string wherever its formats list it (Mono's drag lists "Text"
-			// first); other data by the first format it offers natively. An empty format list makes
-			// the index throw.
-			string format = data.GetDataPresent(typeof(string)) ? typeof(string).FullName : data.GetFormats(false)[0];
+			string format = dragFormat(data);
 			// A plain string payload is accepted only when it starts with the key-list prefix; any
 			// other text is refused. A null string from GetData would throw on StartsWith.
 			if (format == typeof(string).FullName)
@@ -1525,7 +1532,7 @@ namespace Welvoro.Comm.Gui.Extensions
 		{
 			if (ViewSpec.IsBusy) return;
 			System.Windows.Forms.IDataObject data = e.Data;
-			string format = data.GetDataPresent(typeof(string)) ? typeof(string).FullName : data.GetFormats(false)[0];
+			string format = dragFormat(data);
 			if (format == typeof(string).FullName)
 			{
 				// The data being dragged is a list of keys
