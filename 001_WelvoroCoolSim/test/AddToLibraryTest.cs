@@ -65,7 +65,16 @@ namespace Welvoro.CoolSim.Test
             string dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "addlib-" + Guid.NewGuid().ToString("N"));
             System.IO.Directory.CreateDirectory(dir);
             Environment.SetEnvironmentVariable("COOLSIM_USER_LIBRARIES", dir);
-            Environment.SetEnvironmentVariable("COOLSIM_LIBRARIES", AppDomain.CurrentDomain.BaseDirectory);
+            // The shipped library as it ships (its source folder, no index yet): the copy beside the
+            // test assembly keeps the index and the writes of earlier runs in the same tree.
+            string shipped = System.IO.Path.GetFullPath(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "CoolSim_Library"));
+            foreach (string file in System.IO.Directory.GetFiles(shipped, "*", System.IO.SearchOption.AllDirectories))
+            {
+                string copy = System.IO.Path.Combine(dir, "CoolSim_Library", file.Substring(shipped.Length + 1));
+                System.IO.Directory.CreateDirectory(System.IO.Path.GetDirectoryName(copy));
+                System.IO.File.Copy(file, copy);
+            }
+            Environment.SetEnvironmentVariable("COOLSIM_LIBRARIES", dir);
             var noLibs = typeof(CoolSimApplication).GetField("m_dontLoadLibraries", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
             noLibs.SetValue(App, false);
             // as at the start: no library another test made is loaded
