@@ -62,8 +62,7 @@ namespace Welvoro.CoolSim.Test
         /// <summary>Runs the body with the libraries loaded and an empty user library.</summary>
         internal static void WithLibraries(Action body)
         {
-            string dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "addlib-" + Guid.NewGuid().ToString("N"));
-            System.IO.Directory.CreateDirectory(dir);
+            string dir = Scratch("addlib");
             Environment.SetEnvironmentVariable("COOLSIM_USER_LIBRARIES", dir);
             // The shipped library as it ships (its source folder, no index yet): the copy beside the
             // test assembly keeps the index and the writes of earlier runs in the same tree.

@@ -39,8 +39,7 @@ namespace Welvoro.CoolSim.Test
             var exported = new ExportCollection();
             exported.BaseCommCollection.AddRange(new AutoCoolComm[] { room, crac, row, tiles });
 
-            string dir = Path.Combine(Path.GetTempPath(), "cfa-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
+            string dir = Scratch("cfa");
             using (var w = new StreamWriter(Path.Combine(dir, "Object.xml")))
                 new XmlSerializer(typeof(ExportCollection)).Serialize(w, exported);
             string cfa = dir + ".cfa";

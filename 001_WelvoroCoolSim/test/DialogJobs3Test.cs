@@ -24,8 +24,7 @@ namespace Welvoro.CoolSim.Test
         /// <summary>A result.zip as the simulation facility hands it back, its report page naming the project.</summary>
         static string ResultZip(string project)
         {
-            string dir = Path.Combine(Path.GetTempPath(), "dialogjobs3-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
+            string dir = Scratch("dialogjobs3");
             using (ZipArchive zip = ZipFile.Open(Path.Combine(dir, "result.zip"), ZipArchiveMode.Create))
             {
                 using (var w = new StreamWriter(zip.CreateEntry("data_center_report.html").Open()))

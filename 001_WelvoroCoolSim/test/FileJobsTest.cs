@@ -20,13 +20,6 @@ namespace Welvoro.CoolSim.Test
     [TestClass]
     public class FileJobsTest
     {
-        static string Scratch()
-        {
-            string dir = Path.Combine(Path.GetTempPath(), "filejobs-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
-            return dir;
-        }
-
         /// <summary>A new project with a room of 8 x 3 x 6 m, made the active one as File > New makes it.</summary>
         static CoolSimDoc NewRoom()
         {
@@ -76,7 +69,7 @@ namespace Welvoro.CoolSim.Test
         /// </summary>
         static string WithDesktopOpener(Action action)
         {
-            string bin = Scratch(), opened = Path.Combine(bin, "opened");
+            string bin = Scratch("filejobs"), opened = Path.Combine(bin, "opened");
             File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh\necho \"$1\" > " + opened + "\n");
             System.Diagnostics.Process.Start("chmod", "+x " + Path.Combine(bin, "xdg-open")).WaitForExit();
             string path = Environment.GetEnvironmentVariable("PATH");
@@ -106,7 +99,7 @@ namespace Welvoro.CoolSim.Test
         {
             CoolSimDoc doc = NewRoom();
             Add<Crac>(doc, CracId, 2, 1).Name = "CRAC-R";
-            string file = Path.Combine(Scratch(), "room.csp");
+            string file = Path.Combine(Scratch("filejobs"), "room.csp");
             ((CoolSimPackage)Context.CurrentPackage).Save(file);
             App.AddToRecentList(RecentProjectsMenuItemViewSpec.RecentGroup, file, Context);
             // From here on as the main window runs them: with the session's context.
@@ -140,7 +133,7 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void OpenFromTheMenuReportsNoError()
         {
-            string file = Path.Combine(Scratch(), "opened.csp");
+            string file = Path.Combine(Scratch("filejobs"), "opened.csp");
             NewRoom();
             ((CoolSimPackage)Context.CurrentPackage).Save(file);
             // The one project the program holds, edited
@@ -187,7 +180,7 @@ namespace Welvoro.CoolSim.Test
             CoolSimDoc doc = NewRoom();
             var crac = Add<Crac>(doc, CracId, 2, 1);
             crac.Name = "CRAC-E";
-            string cso = Path.Combine(Scratch(), "crac.cso");
+            string cso = Path.Combine(Scratch("filejobs"), "crac.cso");
             // The Export task of the model tree's and Tasks panel's object menu
             AnswerDialog(cso, () => new ExportGroupCommand { DataPath = crac.GUID }.Run(App, Args()));
             using (ZipArchive zip = ZipFile.OpenRead(cso))
@@ -205,12 +198,12 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void CatalogIsExportedAsCsv()
         {
-            var library = App.CreateLibrary("FileJobs_Library", Scratch(), true, Context);
+            var library = App.CreateLibrary("FileJobs_Library", Scratch("filejobs"), true, Context);
             var crac = Add<Crac>(NewRoom(), CracId, 2, 1);
             crac.Name = "CRAC-L";
             library.InsertInLibrary("CRAC", crac, Context);
             var export = new ExportCatalogCommand { LibraryName = "FileJobs_Library", CatalogName = "CRAC" };
-            string csv = Path.Combine(Scratch(), "ExportCatalog.csv");
+            string csv = Path.Combine(Scratch("filejobs"), "ExportCatalog.csv");
             string opened = WithDesktopOpener(() => AnswerDialog(csv, () => export.Run(App, Args())));
 
             Assert.AreEqual(csv, opened);
@@ -230,7 +223,7 @@ namespace Welvoro.CoolSim.Test
             CoolSimDoc doc = NewRoom();
             Add<Crac>(doc, CracId, 2, 1);
             Add<RackRow>(doc, RackRowId, 2, 3);
-            string dir = Scratch();
+            string dir = Scratch("filejobs");
             var package = (CoolSimPackage)Context.CurrentPackage;
             package.FileLoadedFrom = Path.Combine(dir, "room.csp");
             AnswerDialog(null, () => Command("ExportForAirpack").Run(App, Args()));
@@ -250,7 +243,7 @@ namespace Welvoro.CoolSim.Test
         {
             CoolSimDoc doc = NewRoom();
             Crac crac = Add<Crac>(doc, CracId, 2, 1);
-            ((CoolSimPackage)Context.CurrentPackage).FileLoadedFrom = Path.Combine(Scratch(), "room.csp");
+            ((CoolSimPackage)Context.CurrentPackage).FileLoadedFrom = Path.Combine(Scratch("filejobs"), "room.csp");
             var before = Application.OpenForms.Cast<Form>().ToList();
             AnswerDialog(null, () => Command("ExportForAirpack").Run(App, Args()));
             Func<Form> message = () => Application.OpenForms.Cast<Form>().Except(before).FirstOrDefault(f => f.Visible && All(f).Any(c => c.Text.StartsWith("Exported")));
@@ -268,7 +261,7 @@ namespace Welvoro.CoolSim.Test
             NewRoom();
             var package = (CoolSimPackage)Context.CurrentPackage;
             package.FileLoadedFrom = Path.Combine(dir, "room.csp");
-            string page = Path.Combine(Scratch(), "data_center_report.html");
+            string page = Path.Combine(Scratch("filejobs"), "data_center_report.html");
             File.WriteAllText(page, "<html>room report</html>");
             var report = new Welvoro.Comm.AtomLists.FileGroupingComm { Name = "Report" };
             report.Add(new FileComm { Name = "Page", Value = "data_center_report.html", FullPath = page });
@@ -283,7 +276,7 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void ReportIsExportedAsCsr()
         {
-            string dir = Scratch(), csr = Path.Combine(dir, "room.csr");
+            string dir = Scratch("filejobs"), csr = Path.Combine(dir, "room.csr");
             ProjectWithReport(dir);
             string shown = WithDesktopOpener(() => AnswerDialog(csr, () => Command("ExportCSRCommand").Run(App, Args())));
 
@@ -299,7 +292,7 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void ReportIsExportedToAFolder()
         {
-            string dir = Scratch();
+            string dir = Scratch("filejobs");
             string name = ProjectWithReport(dir).Name;
             string opened = WithDesktopOpener(() => AnswerDialog(null, () => Command("ExportReportCommand").Run(App, Args())));
 

@@ -39,8 +39,8 @@ namespace Welvoro.CoolSim.Test
             // The legacy reader looks for the CRAC libraries in the working folder.
             Directory.CreateDirectory(Path.Combine(work, "CoolSim_Files", "CoolSim_Lib", "CRAC_Lib", "Liebert"));
             // In a folder of its own: the file dialog opens next on the folder of the file it was given.
-            string name = "legacy-" + Guid.NewGuid().ToString("N");
-            string copy = Path.Combine(Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), name)).FullName, name + Path.GetExtension(file));
+            string dir = Scratch("legacy");
+            string copy = Path.Combine(dir, Path.GetFileName(dir) + Path.GetExtension(file));
             File.Copy(file, copy);
             NewProject();
             foreach (IPackageComm other in App.GetCommChildren<IPackageComm>(false).Where(p => p != Context.CurrentPackage).ToList())

@@ -32,8 +32,7 @@ namespace Welvoro.CoolSim.Test
         /// </summary>
         internal static ILibraryComm LibraryWithACrac(string name, CoolSimDoc doc)
         {
-            string dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "libjobs-" + Guid.NewGuid().ToString("N"));
-            System.IO.Directory.CreateDirectory(dir);
+            string dir = Scratch("libjobs");
             var library = App.CreateLibrary(name, dir, true, Context);
             var crac = Add<Crac>(doc, CracId, 2, 1);
             crac.SetFieldValue<string>("ModelName", "DX-40");

@@ -331,7 +331,7 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void SaveImageWritesAPng()
         {
-            string file = System.IO.Path.Combine(System.IO.Directory.CreateDirectory(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "view-" + Guid.NewGuid().ToString("N"))).FullName, "view.png");
+            string file = System.IO.Path.Combine(Scratch("view"), "view.png");
             var save = (ToolStripMenuItem)App.GetCommChildren<MenuItemViewSpec>(true).First(m => m.Name == "SaveViewImageMenuItem").ControlProxy.RawControl;
             Modal(() => save.PerformClick(), f =>
             {
