@@ -46,7 +46,7 @@ namespace Welvoro.Comm.Gui.UserControls
                 Padding = new Padding(0),
                 Location = Point.Empty
             };
-            m_unitCtrl = new UnitCtrl { Margin = new Padding(3, 0, 0, 0), Visible = false };
+            m_unitCtrl = new UnitCtrl { Margin = new Padding(3, 0, 0, 0), Visible = false, AutoSize = false };
             m_unitCtrl.OnUnitsChanged += unitCtrl_OnUnitsChanged;
             m_unitCtrl.FittedWidthChanged += (o, e) => m_unitCtrl.Width = m_unitCtrl.FittedWidth;
             Controls.Add(m_row);
@@ -137,7 +137,7 @@ namespace Welvoro.Comm.Gui.UserControls
             set { m_formatString = value; updateText(); }
         }
 
-        /// <summary>Format of values too large or too small for FormatString to show.</summary>
+        /// <summary>Format of values too large or too small for FormatString to show without an exponent.</summary>
         public string FormatStringSpecial
         {
             get { return m_formatStringSpecial; }
@@ -208,10 +208,10 @@ namespace Welvoro.Comm.Gui.UserControls
         private string format(double value)
         {
             NumberFormatInfo nfi = Config.Instance.NumberProvider;
-            double magnitude = Math.Abs(value);
-            if (value != 0.0 && (magnitude >= 1e7 || magnitude < 1e-4))
+            string text = value.ToString(m_formatString, nfi);
+            if (text.IndexOfAny(new[] { 'e', 'E' }) >= 0)
                 return value.ToString(m_formatStringSpecial, nfi);
-            return value.ToString(m_formatString, nfi);
+            return text;
         }
 
         private void updateText()

@@ -620,6 +620,7 @@ namespace Welvoro.CoolSim.Scripts
 
             ChoiceViewSpec flowSpec = new ChoiceViewSpec();
             flowSpec.Name = "Cooling Method Choice";
+            flowSpec.Choices = flowSpec.ChoiceLabels = string.Join(",", CracEditorRefresh.CoolingMethods);
             guiAid.UpdateViewSpecForPath("Cooling Method Choice", flowSpec, context);
 
             tGroup.Add(flowSpec);
