@@ -291,7 +291,7 @@ namespace Welvoro.CoolSim.Test
                 string unit = Get<ComboBox>(editor, "comboBoxAirFlowRateUnit").Text;
                 Get<TextBox>(editor, "textBoxAirFlowRate").Text = "3";
                 Click(editor, "buttonApply");
-                Assert.AreEqual(3, crac.FlowRate.GetValueInUnits(unit), 1e-6);
+                Assert.AreEqual(3, crac.AHUFlowRate.GetValueInUnits(unit), 1e-6);
             }
             finally { editor.Close(); }
         }

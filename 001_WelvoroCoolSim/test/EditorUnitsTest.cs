@@ -70,5 +70,35 @@ namespace Welvoro.CoolSim.Test
             }
             finally { editor.CloseOut(Context); }
         }
+    
+        /// <summary>
+        /// The AHU editor (a CRAC's Open AHU Editor): fan efficiency and minimum fan fraction typed,
+        /// Apply; opened again it shows them, and the CRAC's own flow, supply temperature and
+        /// capacity are as they were.
+        /// </summary>
+        [TestMethod]
+        public void AhuEditorKeepsTheFanValuesAndLeavesTheCracsOwn()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Crac crac = Add<Crac>(doc, CracId, 3, 3);
+            double flow = crac.FlowRate.Value, supply = crac.SupplyTemperature.Value, capacity = crac.CoolingCapacity.Value;
+            Form Editor() => Opened(() => new Welvoro.CoolSim.Commands.OpenAHUEditorCommand { DataPath = crac.GUID, TargetPaths = crac.GUID }.Run(App.GetCommChildren<CoolSimGraphicsComm>(true).Single(),
+                new Welvoro.Comm.Commands.CommandEventArgs("OpenAHUEditor", crac.GUID, Context, new Dictionary<string, object>(), "", Welvoro.Comm.Commands.CommandMode.Targeted)));
+            Form editor = Editor();
+            Get<TextBox>(editor, "textBoxSupplyFanEfficiency").Text = "72";
+            Get<TextBox>(editor, "textBoxMinimumFanFraction").Text = "0.45";
+            Get<Button>(editor, "buttonApply").PerformClick();
+            Application.DoEvents();
+            editor = Editor();
+            try
+            {
+                Assert.AreEqual("72", Get<TextBox>(editor, "textBoxSupplyFanEfficiency").Text);
+                Assert.AreEqual("0.45", Get<TextBox>(editor, "textBoxMinimumFanFraction").Text);
+                Assert.AreEqual(flow, crac.FlowRate.Value, 1e-9);
+                Assert.AreEqual(supply, crac.SupplyTemperature.Value, 1e-9);
+                Assert.AreEqual(capacity, crac.CoolingCapacity.Value, 1e-9);
+            }
+            finally { editor.Close(); }
+        }
     }
 }

@@ -862,11 +862,13 @@ namespace Welvoro.CoolSim.Forms.Models
                     double coolingCapacity = this.GetDisplayStringForUnits(coolingCapacityData, "CoolingCapacity", this.getCoolingCapacityUnitString(this.m_ccunit), this.getCoolingCapacityUnitString(CoolingCapacityUnit.W));
                     double supplyFanStaticPressure = this.GetDisplayStringForUnits(supplyFanStaticPressureData, "Pressure", this.getPressureUnitString(this.m_punit), this.getPressureUnitString(PressureUnit.PA));
 
-                    // Only the flow rate, supply temperature and capacity are written to the unit.
-                    // The other values are only converted and sent back to the dialog.
-                    this.m_crac.FlowRate.Value = airFlowRate;
-                    this.m_crac.SupplyTemperature.Value = supplyAirAvgTemp;
-                    this.m_crac.CoolingCapacity.Value = coolingCapacity;
+                    // The flow rate, supply temperature, capacity, fan efficiency and minimum fan
+                    // fraction are written to the unit's AHU values, which populateData reads.
+                    this.m_crac.AHUFlowRate.Value = airFlowRate;
+                    this.m_crac.AHUSupplyTemperature.Value = supplyAirAvgTemp;
+                    this.m_crac.AHUCoolingCapacity.Value = coolingCapacity;
+                    this.m_crac.SupplyFanEfficiency.Value = supplyFanEfficiencyData;
+                    this.m_crac.MinimunFanFraction.Value = minFanFractionData;
 
 
                     // The converted values go back to the dialog through the same dictionary under
