@@ -100,5 +100,21 @@ namespace Welvoro.CoolSim.Test
             }
             finally { editor.Close(); }
         }
+
+        /// <summary>
+        /// The Pre-Simulation Report of a 12 m x 9 m room (its sizes kept in ft) with the 20000 W
+        /// rack row: the heat density is over the floor area in the m2 it is labelled with.
+        /// </summary>
+        [TestMethod]
+        public void PreSimulationReportGivesTheHeatDensityOverTheFloorInItsAreaUnit()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Add<RackRow>(doc, RackRowId, 4, 4);
+            var rows = new List<string>();
+            Modal(() => Menu("PreSimulationReportMenuItem"), f =>
+                rows.AddRange(Get<ListView>(f, "reportListView").Items.Cast<ListViewItem>().Select(i => i.Text + " = " + i.SubItems[1].Text)));
+            CollectionAssert.Contains(rows, "Total IT cooling load = 20000 W");
+            CollectionAssert.Contains(rows, "Estimated heat density = 185.19 W/m2");
+        }
     }
 }

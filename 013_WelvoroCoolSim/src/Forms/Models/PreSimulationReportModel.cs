@@ -1206,11 +1206,12 @@ namespace Welvoro.CoolSim.Forms.Models
             var room = CoolSimDocument.GetRoom();
             var units = CoolSimApplication.GetPreferredUnitsForQuantity(m_strConstant.Power, Context);
             // Heat density is formatted into the preferred power units, and the number is taken
-            // back out of the display string by splitting on the first space. Dividing by floor
-            // area in preferred units keeps both sides in the same unit system. Example: 50 kW
-            // over a 10 x 5 area gives 1.0. A display string whose first token is not a number
+            // back out of the display string by splitting on the first space. It is divided by the
+            // floor area in the preferred area units it is labelled with. Example: 50 kW over a
+            // 10 m x 5 m floor in m2 gives 1.0. A display string whose first token is not a number
             // makes Convert throw, and a zero-size room gives infinity.
-            var value = Math.Round(Convert.ToDouble(CoolSimApplication.GetDisplayStringForUnits(totalLoad, m_strConstant.Power, units, Context).Split(' ')[0]) / (room.Size.X.PreferredValue * room.Size.Z.PreferredValue), 2);
+            var area = Welvoro.Comm.Singletons.UnitsManager.Instance.ConvertDouble(room.Size.X.Value * room.Size.Z.Value, m_strConstant.Area, Welvoro.Comm.Singletons.UnitsManager.Instance.GetQuantityBaseUnits(m_strConstant.Area), CoolSimApplication.GetPreferredUnitsForQuantity(m_strConstant.Area, Context));
+            var value = Math.Round(Convert.ToDouble(CoolSimApplication.GetDisplayStringForUnits(totalLoad, m_strConstant.Power, units, Context).Split(' ')[0]) / area, 2);
             var heatDensity = new StringComm(value + " " + CoolSimApplication.GetPreferredUnitsForQuantity(m_strConstant.Power, Context) + "/" + CoolSimApplication.GetPreferredUnitsForQuantity(m_strConstant.Area, Context))
             {
                 Name = m_strConstant.Estimated_heat_density
