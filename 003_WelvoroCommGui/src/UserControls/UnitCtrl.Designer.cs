@@ -40,7 +40,6 @@ namespace Welvoro.Comm.Gui.UserControls {
             this.m_unitsCombo.BackColor = System.Drawing.SystemColors.Window;
             this.m_unitsCombo.Dock = System.Windows.Forms.DockStyle.Fill;
             this.m_unitsCombo.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
-            this.m_unitsCombo.DropDownWidth = 1;
             this.m_unitsCombo.FormattingEnabled = true;
             this.m_unitsCombo.Location = new System.Drawing.Point(0, 0);
             this.m_unitsCombo.Margin = new System.Windows.Forms.Padding(0);
