@@ -210,7 +210,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffZ6unit
         '
         Me.inletOffZ6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ6unit.ItemHeight = 13
         Me.inletOffZ6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ6unit.Location = New System.Drawing.Point(216, 360)
         Me.inletOffZ6unit.Name = "inletOffZ6unit"
@@ -239,7 +238,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffZ5unit
         '
         Me.inletOffZ5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ5unit.ItemHeight = 13
         Me.inletOffZ5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ5unit.Location = New System.Drawing.Point(216, 296)
         Me.inletOffZ5unit.Name = "inletOffZ5unit"
@@ -268,7 +266,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffZ4unit
         '
         Me.inletOffZ4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ4unit.ItemHeight = 13
         Me.inletOffZ4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ4unit.Location = New System.Drawing.Point(216, 232)
         Me.inletOffZ4unit.Name = "inletOffZ4unit"
@@ -297,7 +294,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffZ3unit
         '
         Me.inletOffZ3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ3unit.ItemHeight = 13
         Me.inletOffZ3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ3unit.Location = New System.Drawing.Point(216, 168)
         Me.inletOffZ3unit.Name = "inletOffZ3unit"
@@ -326,7 +322,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffZ2unit
         '
         Me.inletOffZ2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ2unit.ItemHeight = 13
         Me.inletOffZ2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ2unit.Location = New System.Drawing.Point(216, 104)
         Me.inletOffZ2unit.Name = "inletOffZ2unit"
@@ -355,7 +350,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffZ1unit
         '
         Me.inletOffZ1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ1unit.ItemHeight = 13
         Me.inletOffZ1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ1unit.Location = New System.Drawing.Point(216, 40)
         Me.inletOffZ1unit.Name = "inletOffZ1unit"
@@ -384,7 +378,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffX6unit
         '
         Me.inletOffX6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX6unit.ItemHeight = 13
         Me.inletOffX6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX6unit.Location = New System.Drawing.Point(216, 328)
         Me.inletOffX6unit.Name = "inletOffX6unit"
@@ -416,7 +409,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffX5unit
         '
         Me.inletOffX5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX5unit.ItemHeight = 13
         Me.inletOffX5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX5unit.Location = New System.Drawing.Point(216, 264)
         Me.inletOffX5unit.Name = "inletOffX5unit"
@@ -448,7 +440,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffX4unit
         '
         Me.inletOffX4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX4unit.ItemHeight = 13
         Me.inletOffX4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX4unit.Location = New System.Drawing.Point(216, 200)
         Me.inletOffX4unit.Name = "inletOffX4unit"
@@ -480,7 +471,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffX3unit
         '
         Me.inletOffX3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX3unit.ItemHeight = 13
         Me.inletOffX3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX3unit.Location = New System.Drawing.Point(216, 136)
         Me.inletOffX3unit.Name = "inletOffX3unit"
@@ -512,7 +502,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffX2unit
         '
         Me.inletOffX2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX2unit.ItemHeight = 13
         Me.inletOffX2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX2unit.Location = New System.Drawing.Point(216, 72)
         Me.inletOffX2unit.Name = "inletOffX2unit"
@@ -544,7 +533,6 @@ Partial Public Class CracRSDimXYForm
         'inletOffX1unit
         '
         Me.inletOffX1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX1unit.ItemHeight = 13
         Me.inletOffX1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX1unit.Location = New System.Drawing.Point(216, 8)
         Me.inletOffX1unit.Name = "inletOffX1unit"
@@ -573,7 +561,6 @@ Partial Public Class CracRSDimXYForm
         'inletwidUnit
         '
         Me.inletwidUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletwidUnit.ItemHeight = 13
         Me.inletwidUnit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletwidUnit.Location = New System.Drawing.Point(224, 72)
         Me.inletwidUnit.Name = "inletwidUnit"
@@ -592,7 +579,6 @@ Partial Public Class CracRSDimXYForm
         'inletLenunit
         '
         Me.inletLenunit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletLenunit.ItemHeight = 13
         Me.inletLenunit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletLenunit.Location = New System.Drawing.Point(224, 40)
         Me.inletLenunit.Name = "inletLenunit"
@@ -724,7 +710,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffZ6unit
         '
         Me.outletOffZ6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ6unit.ItemHeight = 13
         Me.outletOffZ6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ6unit.Location = New System.Drawing.Point(216, 360)
         Me.outletOffZ6unit.Name = "outletOffZ6unit"
@@ -753,7 +738,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffZ5unit
         '
         Me.outletOffZ5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ5unit.ItemHeight = 13
         Me.outletOffZ5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ5unit.Location = New System.Drawing.Point(216, 296)
         Me.outletOffZ5unit.Name = "outletOffZ5unit"
@@ -782,7 +766,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffZ4unit
         '
         Me.outletOffZ4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ4unit.ItemHeight = 13
         Me.outletOffZ4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ4unit.Location = New System.Drawing.Point(216, 232)
         Me.outletOffZ4unit.Name = "outletOffZ4unit"
@@ -811,7 +794,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffZ3unit
         '
         Me.outletOffZ3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ3unit.ItemHeight = 13
         Me.outletOffZ3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ3unit.Location = New System.Drawing.Point(216, 168)
         Me.outletOffZ3unit.Name = "outletOffZ3unit"
@@ -840,7 +822,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffZ2unit
         '
         Me.outletOffZ2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ2unit.ItemHeight = 13
         Me.outletOffZ2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ2unit.Location = New System.Drawing.Point(216, 104)
         Me.outletOffZ2unit.Name = "outletOffZ2unit"
@@ -869,7 +850,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffZ1unit
         '
         Me.outletOffZ1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ1unit.ItemHeight = 13
         Me.outletOffZ1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ1unit.Location = New System.Drawing.Point(216, 40)
         Me.outletOffZ1unit.Name = "outletOffZ1unit"
@@ -898,7 +878,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffX6unit
         '
         Me.outletOffX6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX6unit.ItemHeight = 13
         Me.outletOffX6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX6unit.Location = New System.Drawing.Point(216, 328)
         Me.outletOffX6unit.Name = "outletOffX6unit"
@@ -930,7 +909,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffX5unit
         '
         Me.outletOffX5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX5unit.ItemHeight = 13
         Me.outletOffX5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX5unit.Location = New System.Drawing.Point(216, 264)
         Me.outletOffX5unit.Name = "outletOffX5unit"
@@ -962,7 +940,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffX4unit
         '
         Me.outletOffX4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX4unit.ItemHeight = 13
         Me.outletOffX4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX4unit.Location = New System.Drawing.Point(216, 200)
         Me.outletOffX4unit.Name = "outletOffX4unit"
@@ -994,7 +971,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffX3unit
         '
         Me.outletOffX3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX3unit.ItemHeight = 13
         Me.outletOffX3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX3unit.Location = New System.Drawing.Point(216, 136)
         Me.outletOffX3unit.Name = "outletOffX3unit"
@@ -1026,7 +1002,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffX2unit
         '
         Me.outletOffX2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX2unit.ItemHeight = 13
         Me.outletOffX2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX2unit.Location = New System.Drawing.Point(216, 72)
         Me.outletOffX2unit.Name = "outletOffX2unit"
@@ -1058,7 +1033,6 @@ Partial Public Class CracRSDimXYForm
         'outletOffX1unit
         '
         Me.outletOffX1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX1unit.ItemHeight = 13
         Me.outletOffX1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX1unit.Location = New System.Drawing.Point(216, 8)
         Me.outletOffX1unit.Name = "outletOffX1unit"
@@ -1100,7 +1074,6 @@ Partial Public Class CracRSDimXYForm
         'outletLenUnit
         '
         Me.outletLenUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletLenUnit.ItemHeight = 13
         Me.outletLenUnit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletLenUnit.Location = New System.Drawing.Point(224, 40)
         Me.outletLenUnit.Name = "outletLenUnit"
@@ -1119,7 +1092,6 @@ Partial Public Class CracRSDimXYForm
         'outletWidUnit
         '
         Me.outletWidUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletWidUnit.ItemHeight = 13
         Me.outletWidUnit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletWidUnit.Location = New System.Drawing.Point(224, 72)
         Me.outletWidUnit.Name = "outletWidUnit"

@@ -212,7 +212,6 @@ Partial Class Form10
         'inletOffZ6unit
         '
         Me.inletOffZ6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ6unit.ItemHeight = 13
         Me.inletOffZ6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ6unit.Location = New System.Drawing.Point(216, 360)
         Me.inletOffZ6unit.Name = "inletOffZ6unit"
@@ -241,7 +240,6 @@ Partial Class Form10
         'inletOffZ5unit
         '
         Me.inletOffZ5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ5unit.ItemHeight = 13
         Me.inletOffZ5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ5unit.Location = New System.Drawing.Point(216, 296)
         Me.inletOffZ5unit.Name = "inletOffZ5unit"
@@ -270,7 +268,6 @@ Partial Class Form10
         'inletOffZ4unit
         '
         Me.inletOffZ4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ4unit.ItemHeight = 13
         Me.inletOffZ4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ4unit.Location = New System.Drawing.Point(216, 232)
         Me.inletOffZ4unit.Name = "inletOffZ4unit"
@@ -299,7 +296,6 @@ Partial Class Form10
         'inletOffZ3unit
         '
         Me.inletOffZ3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ3unit.ItemHeight = 13
         Me.inletOffZ3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ3unit.Location = New System.Drawing.Point(216, 168)
         Me.inletOffZ3unit.Name = "inletOffZ3unit"
@@ -328,7 +324,6 @@ Partial Class Form10
         'inletOffZ2unit
         '
         Me.inletOffZ2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ2unit.ItemHeight = 13
         Me.inletOffZ2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ2unit.Location = New System.Drawing.Point(216, 104)
         Me.inletOffZ2unit.Name = "inletOffZ2unit"
@@ -357,7 +352,6 @@ Partial Class Form10
         'inletOffZ1unit
         '
         Me.inletOffZ1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffZ1unit.ItemHeight = 13
         Me.inletOffZ1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffZ1unit.Location = New System.Drawing.Point(216, 40)
         Me.inletOffZ1unit.Name = "inletOffZ1unit"
@@ -386,7 +380,6 @@ Partial Class Form10
         'inletOffX6unit
         '
         Me.inletOffX6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX6unit.ItemHeight = 13
         Me.inletOffX6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX6unit.Location = New System.Drawing.Point(216, 328)
         Me.inletOffX6unit.Name = "inletOffX6unit"
@@ -418,7 +411,6 @@ Partial Class Form10
         'inletOffX5unit
         '
         Me.inletOffX5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX5unit.ItemHeight = 13
         Me.inletOffX5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX5unit.Location = New System.Drawing.Point(216, 264)
         Me.inletOffX5unit.Name = "inletOffX5unit"
@@ -450,7 +442,6 @@ Partial Class Form10
         'inletOffX4unit
         '
         Me.inletOffX4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX4unit.ItemHeight = 13
         Me.inletOffX4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX4unit.Location = New System.Drawing.Point(216, 200)
         Me.inletOffX4unit.Name = "inletOffX4unit"
@@ -482,7 +473,6 @@ Partial Class Form10
         'inletOffX3unit
         '
         Me.inletOffX3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX3unit.ItemHeight = 13
         Me.inletOffX3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX3unit.Location = New System.Drawing.Point(216, 136)
         Me.inletOffX3unit.Name = "inletOffX3unit"
@@ -514,7 +504,6 @@ Partial Class Form10
         'inletOffX2unit
         '
         Me.inletOffX2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX2unit.ItemHeight = 13
         Me.inletOffX2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX2unit.Location = New System.Drawing.Point(216, 72)
         Me.inletOffX2unit.Name = "inletOffX2unit"
@@ -546,7 +535,6 @@ Partial Class Form10
         'inletOffX1unit
         '
         Me.inletOffX1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletOffX1unit.ItemHeight = 13
         Me.inletOffX1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletOffX1unit.Location = New System.Drawing.Point(216, 8)
         Me.inletOffX1unit.Name = "inletOffX1unit"
@@ -575,7 +563,6 @@ Partial Class Form10
         'inletwidUnit
         '
         Me.inletwidUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletwidUnit.ItemHeight = 13
         Me.inletwidUnit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletwidUnit.Location = New System.Drawing.Point(224, 72)
         Me.inletwidUnit.Name = "inletwidUnit"
@@ -594,7 +581,6 @@ Partial Class Form10
         'inletLenunit
         '
         Me.inletLenunit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.inletLenunit.ItemHeight = 13
         Me.inletLenunit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.inletLenunit.Location = New System.Drawing.Point(224, 40)
         Me.inletLenunit.Name = "inletLenunit"
@@ -726,7 +712,6 @@ Partial Class Form10
         'outletOffZ6unit
         '
         Me.outletOffZ6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ6unit.ItemHeight = 13
         Me.outletOffZ6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ6unit.Location = New System.Drawing.Point(216, 360)
         Me.outletOffZ6unit.Name = "outletOffZ6unit"
@@ -755,7 +740,6 @@ Partial Class Form10
         'outletOffZ5unit
         '
         Me.outletOffZ5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ5unit.ItemHeight = 13
         Me.outletOffZ5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ5unit.Location = New System.Drawing.Point(216, 296)
         Me.outletOffZ5unit.Name = "outletOffZ5unit"
@@ -784,7 +768,6 @@ Partial Class Form10
         'outletOffZ4unit
         '
         Me.outletOffZ4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ4unit.ItemHeight = 13
         Me.outletOffZ4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ4unit.Location = New System.Drawing.Point(216, 232)
         Me.outletOffZ4unit.Name = "outletOffZ4unit"
@@ -813,7 +796,6 @@ Partial Class Form10
         'outletOffZ3unit
         '
         Me.outletOffZ3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ3unit.ItemHeight = 13
         Me.outletOffZ3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ3unit.Location = New System.Drawing.Point(216, 168)
         Me.outletOffZ3unit.Name = "outletOffZ3unit"
@@ -842,7 +824,6 @@ Partial Class Form10
         'outletOffZ2unit
         '
         Me.outletOffZ2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ2unit.ItemHeight = 13
         Me.outletOffZ2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ2unit.Location = New System.Drawing.Point(216, 104)
         Me.outletOffZ2unit.Name = "outletOffZ2unit"
@@ -871,7 +852,6 @@ Partial Class Form10
         'outletOffZ1unit
         '
         Me.outletOffZ1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffZ1unit.ItemHeight = 13
         Me.outletOffZ1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffZ1unit.Location = New System.Drawing.Point(216, 40)
         Me.outletOffZ1unit.Name = "outletOffZ1unit"
@@ -900,7 +880,6 @@ Partial Class Form10
         'outletOffX6unit
         '
         Me.outletOffX6unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX6unit.ItemHeight = 13
         Me.outletOffX6unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX6unit.Location = New System.Drawing.Point(216, 328)
         Me.outletOffX6unit.Name = "outletOffX6unit"
@@ -932,7 +911,6 @@ Partial Class Form10
         'outletOffX5unit
         '
         Me.outletOffX5unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX5unit.ItemHeight = 13
         Me.outletOffX5unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX5unit.Location = New System.Drawing.Point(216, 264)
         Me.outletOffX5unit.Name = "outletOffX5unit"
@@ -964,7 +942,6 @@ Partial Class Form10
         'outletOffX4unit
         '
         Me.outletOffX4unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX4unit.ItemHeight = 13
         Me.outletOffX4unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX4unit.Location = New System.Drawing.Point(216, 200)
         Me.outletOffX4unit.Name = "outletOffX4unit"
@@ -996,7 +973,6 @@ Partial Class Form10
         'outletOffX3unit
         '
         Me.outletOffX3unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX3unit.ItemHeight = 13
         Me.outletOffX3unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX3unit.Location = New System.Drawing.Point(216, 136)
         Me.outletOffX3unit.Name = "outletOffX3unit"
@@ -1028,7 +1004,6 @@ Partial Class Form10
         'outletOffX2unit
         '
         Me.outletOffX2unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX2unit.ItemHeight = 13
         Me.outletOffX2unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX2unit.Location = New System.Drawing.Point(216, 72)
         Me.outletOffX2unit.Name = "outletOffX2unit"
@@ -1060,7 +1035,6 @@ Partial Class Form10
         'outletOffX1unit
         '
         Me.outletOffX1unit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletOffX1unit.ItemHeight = 13
         Me.outletOffX1unit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletOffX1unit.Location = New System.Drawing.Point(216, 8)
         Me.outletOffX1unit.Name = "outletOffX1unit"
@@ -1102,7 +1076,6 @@ Partial Class Form10
         'outletLenUnit
         '
         Me.outletLenUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletLenUnit.ItemHeight = 13
         Me.outletLenUnit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletLenUnit.Location = New System.Drawing.Point(224, 40)
         Me.outletLenUnit.Name = "outletLenUnit"
@@ -1121,7 +1094,6 @@ Partial Class Form10
         'outletWidUnit
         '
         Me.outletWidUnit.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.outletWidUnit.ItemHeight = 13
         Me.outletWidUnit.Items.AddRange(New Object() {"feet", "inch", "m", "cm", "mm"})
         Me.outletWidUnit.Location = New System.Drawing.Point(224, 72)
         Me.outletWidUnit.Name = "outletWidUnit"
