@@ -289,7 +289,8 @@ Partial Public Class MainWindow
                     ' Rectangle, so fractional drawing coordinates are rounded to whole units.
                     crac_rect.AddRectangle(New Rectangle(crac_graphic.X, crac_graphic.Y, bafXlen, bafZlen))
                     st_coll(indx + i) = New Region(crac_rect)
-                    graphic_coll(indx + i) = crac_graphic
+                    ' A stand-in of the region carries the tag: the baffle's own line keeps its type BGRID.
+                    graphic_coll(indx + i) = New RectangleGraphic(crac_graphic.X, crac_graphic.Y, bafXlen, bafZlen)
                     graphic_coll(indx + i).Type = "BAFFLE"
                     graphic_coll(indx + i).Name = arlBaffleObject(i).name
 

@@ -224,7 +224,8 @@ Partial Public Class MainWindow
                     End If
                     rect.AddRectangle(New Rectangle(c_gra.X, c_gra.Y, e1, e2))
                     ref_reg(k1 + i) = New Region(rect)
-                    g_objct(k1 + i) = c_gra
+                    ' A stand-in of the region carries the tag: the baffle's own line keeps its type BGRID.
+                    g_objct(k1 + i) = New RectangleGraphic(c_gra.X, c_gra.Y, e1, e2)
                     g_objct(k1 + i).Type = "BAFFLE"
                     g_objct(k1 + i).Name = arlBaffleObject.Item(i).name
                 Else
