@@ -1,6 +1,7 @@
 Imports System.ComponentModel
 Imports System.Windows.Forms
 
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class ContactInfoForm
     Inherits Form
 
