@@ -111,8 +111,8 @@ Partial Public Class MainWindow
                 tName = f3name
                 'remove the extension at the end
                 tName = tName.Remove(tName.Length - 4, 4)
-                Dim tpos As Integer = tName.LastIndexOf("\")
-                'remove all char toward the left until "\" -the last position
+                Dim tpos As Integer = tName.LastIndexOfAny("\/".ToCharArray())
+                'remove all char toward the left until the last "\" or "/"
                 tName = tName.Remove(0, tpos + 1)
                 Me.Text = getAppName() & " " & getVersionString() & " " & getCompany() & "     " & tName
                 Dim tfileName1 As String
@@ -235,8 +235,8 @@ Partial Public Class MainWindow
                 tName = f3name
                 'remove the extension at the end
                 tName = tName.Remove(tName.Length - 4, 4)
-                Dim tpos As Integer = tName.LastIndexOf("\")
-                'remove all char toward the left until "\" -the last position
+                Dim tpos As Integer = tName.LastIndexOfAny("\/".ToCharArray())
+                'remove all char toward the left until the last "\" or "/"
                 tName = tName.Remove(0, tpos + 1)
                 Me.Text = getAppName() & " " & getVersionString() & " " & getCompany() & "     " & tName
                 Try

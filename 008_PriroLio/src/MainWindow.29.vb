@@ -429,7 +429,7 @@ Partial Public Class MainWindow
                 ' turned into underscores. For example, "C:\m\Room A.dat" gives "Room_A".
                 Dim fname1 As String = fname
                 fname1 = fname1.Remove(fname1.Length - 4, 4)
-                Dim fname2 As Integer = fname1.LastIndexOf("\")
+                Dim fname2 As Integer = fname1.LastIndexOfAny("\/".ToCharArray())
                 fname1 = fname1.Remove(0, fname2 + 1)
                 Dim str1 As String = fname1
                 Dim s2 As String
