@@ -111,14 +111,8 @@ Partial Public Class DuctForm
 
     Private Sub btnGuideMe_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGuideMe.Click
         Try
-            Dim GuideOb As Process
-            Dim GuideOb1 As New ProcessStartInfo()
-            ' Opens the guide through the file's shell association. ErrorDialog shows the Windows
-            ' error dialog if it cannot be opened, and other exceptions are ignored.
-            GuideOb1.FileName = AppDir & "\DuctSystem.pdf"
-            GuideOb1.CreateNoWindow = False
-            GuideOb1.ErrorDialog = True
-            GuideOb = Process.Start(GuideOb1)
+            ' Opens the guide in the desktop's PDF viewer; exceptions are ignored.
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(IO.Path.Combine(AppDir, "DuctSystem.pdf"))
         Catch ex As Exception
 
         End Try

@@ -210,11 +210,7 @@ Partial Public Class MainWindow
     End Sub
     Private Sub usersGuide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles usersGuide.Click
         Try
-            Dim info As New ProcessStartInfo
-            info.FileName = AppDir + "\User'sGuide.pdf"
-            info.CreateNoWindow = False
-            info.ErrorDialog = True
-            Dim proc As Process = System.Diagnostics.Process.Start(info)
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(IO.Path.Combine(AppDir, "User'sGuide.pdf"))
         Catch
             Exit Sub
         End Try

@@ -626,18 +626,8 @@ Public Class ParametricSimForm
     Private Sub btnGuide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGuide.Click
         Try
 
-            ' The help PDF is expected directly under AppDir.
-            Dim FILE_NAME As String = AppDir + "\CRACFailureAnalysis_Help.pdf"
-
-            Dim startInfo As New ProcessStartInfo()
-
-            startInfo.FileName = FILE_NAME
-            startInfo.CreateNoWindow = False  'False to create new pdf  window 
-            ' If the file cannot be opened, the system shows its own error box, and any exception
-            ' is then swallowed.
-            startInfo.ErrorDialog = True
-
-            Dim p As Process = Process.Start(startInfo)
+            ' The help PDF is expected directly under AppDir; any exception is swallowed.
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(IO.Path.Combine(AppDir, "CRACFailureAnalysis_Help.pdf"))
 
         Catch ex As Exception
 

@@ -391,27 +391,16 @@ Partial Public Class RackBuilderForm
 
     Private Sub btnHelp_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnHelp.Click
         Try
-            Dim Processes As New ProcessStartInfo
-            ' The document path is relative to AppDir.
-            Processes.FileName = AppDir & "\Derating.pdf"
-            Processes.CreateNoWindow = False
-            ' If the file cannot be opened, Windows shows its own error dialog. Any exception is
-            ' swallowed, so the form stays usable.
-            Processes.ErrorDialog = True
-            Dim p As Process
-            p = Process.Start(Processes)
+            ' The document path is relative to AppDir. Any exception is swallowed, so the form
+            ' stays usable.
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(IO.Path.Combine(AppDir, "Derating.pdf"))
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub btnGuideMe_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGuideMe.Click
         Try
-            Dim Processes As New ProcessStartInfo
-            Processes.FileName = AppDir & "\RBT.pdf"
-            Processes.CreateNoWindow = False
-            Processes.ErrorDialog = True
-            Dim p As Process
-            p = Process.Start(Processes)
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(IO.Path.Combine(AppDir, "RBT.pdf"))
         Catch ex As Exception
         End Try
     End Sub
