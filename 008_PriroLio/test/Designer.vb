@@ -53,6 +53,40 @@ Module Designer
         Run(m, "designsurface1_DragDrop", m.DesignSurface1, New DragEventArgs(New DataObject(item), 0, p.X, p.Y, DragDropEffects.Copy, DragDropEffects.Copy))
     End Sub
 
+    ''' <summary>Adds a baffle to the design and drops it on the surface, as a press on the baffle button does.</summary>
+    Public Sub DropBaffle(ByVal m As MainWindow, ByVal x As Integer, ByVal y As Integer)
+        Dim baffle As New BaffleVO
+        CType(Field(m, "arlBaffleObject"), ArrayList).Add(baffle)
+        Drop(m, baffle, x, y)
+    End Sub
+
+    ''' <summary>
+    ''' Does a job with the program's folder beside this assembly (where the guides ship, as beside
+    ''' PriroLio.exe) and a stand-in for the desktop's opener, xdg-open, first on the PATH; returns
+    ''' the paths it was given once it has been given count.
+    ''' </summary>
+    Public Function Opened(ByVal count As Integer, ByVal job As Action) As String()
+        Dim bin As String = Path.Combine(Path.GetTempPath(), "PriroLioOpener")
+        Dim list As String = Path.Combine(bin, "opened")
+        Directory.CreateDirectory(bin)
+        File.Delete(list)
+        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> " & list & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
+        Dim pathVar As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", bin & ":" & pathVar)
+        AppDirModule.AppDir = Path.GetDirectoryName(GetType(Designer).Assembly.Location)
+        Try
+            job()
+        Finally
+            Environment.SetEnvironmentVariable("PATH", pathVar)
+        End Try
+        For i As Integer = 1 To 50
+            If File.Exists(list) AndAlso File.ReadAllLines(list).Length >= count Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Return If(File.Exists(list), File.ReadAllLines(list), New String() {})
+    End Function
+
     Public Function Slot(ByVal m As MainWindow, ByVal arrayName As String, ByVal countName As String) As Object
         Return CType(Field(m, arrayName), Array).GetValue(CInt(Field(m, countName)))
     End Function
@@ -119,3 +153,35 @@ Module Designer
         Return l
     End Function
 End Module
+
+''' <summary>
+''' The design window a test class's jobs are done in, opened before each test and closed after
+''' it, and a folder of the class's own for the designs they write.
+''' </summary>
+Public MustInherit Class DesignWindowTest
+
+    Protected m As MainWindow
+    Protected ReadOnly designs As String = Path.Combine(Path.GetTempPath(), "PriroLio" & Me.GetType().Name)
+
+    <TestInitialize>
+    Public Sub Open()
+        Messages.Clear()
+        m = OpenMainWindow()
+        Directory.CreateDirectory(designs)
+    End Sub
+
+    <TestCleanup>
+    Public Sub Close()
+        OnForm = Nothing
+        m.Dispose()
+    End Sub
+
+    ''' <summary>A design Run accepts: a CRAC, a rack, a tile and, for the ceiling return, a grill.</summary>
+    Protected Sub DropARunnableDesign()
+        m.celReturn.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        Drop(m, Slot(m, "tileobject", "tile_count"), 300, 420)
+        Drop(m, Slot(m, "grilobject", "gril_count"), 800, 500)
+    End Sub
+End Class

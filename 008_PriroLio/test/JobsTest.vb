@@ -3,21 +3,7 @@
 ''' </summary>
 <TestClass>
 Public Class JobsTest
-
-    Private m As MainWindow
-    Private ReadOnly designs As String = Path.Combine(Path.GetTempPath(), "PriroLioTest")
-
-    <TestInitialize>
-    Public Sub Open()
-        Messages.Clear()
-        m = OpenMainWindow()
-        Directory.CreateDirectory(designs)
-    End Sub
-
-    <TestCleanup>
-    Public Sub Close()
-        m.Dispose()
-    End Sub
+    Inherits DesignWindowTest
 
     Private Function Count(ByVal name As String) As Integer
         Return CInt(Field(m, name))

@@ -5,22 +5,7 @@
 ''' </summary>
 <TestClass>
 Public Class JobsTest2
-
-    Private m As MainWindow
-    Private ReadOnly designs As String = Path.Combine(Path.GetTempPath(), "PriroLioTest2")
-
-    <TestInitialize>
-    Public Sub Open()
-        Messages.Clear()
-        m = OpenMainWindow()
-        Directory.CreateDirectory(designs)
-    End Sub
-
-    <TestCleanup>
-    Public Sub Close()
-        OnForm = Nothing
-        m.Dispose()
-    End Sub
+    Inherits DesignWindowTest
 
     <TestMethod>
     Public Sub DuctWithADiffuserJoinsTwoTopFlowCracsAndIsSaved()
@@ -179,21 +164,11 @@ Public Class JobsTest2
         Return m.DesignSurface1.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = type)
     End Function
 
-    Private Sub DropBaffle(ByVal x As Integer, ByVal y As Integer)
-        Dim baffle As New BaffleVO
-        CType(Field(m, "arlBaffleObject"), ArrayList).Add(baffle)
-        Drop(m, baffle, x, y)
-    End Sub
-
     <TestMethod>
     Public Sub CheckModelPassesBafflesInTheRoomAndRunGoesOnToTheSolver()
-        m.celReturn.Checked = True
-        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
-        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
-        Drop(m, Slot(m, "tileobject", "tile_count"), 300, 420)
-        Drop(m, Slot(m, "grilobject", "gril_count"), 800, 500)
-        DropBaffle(500, 200)
-        DropBaffle(700, 250)
+        DropARunnableDesign()
+        DropBaffle(m, 500, 200)
+        DropBaffle(m, 700, 250)
         Assert.AreEqual(2, CType(Field(m, "arlBaffleObject"), ArrayList).Count)
         m.CheckModelBttn.PerformClick()
         Settle()
@@ -275,26 +250,7 @@ Public Class JobsTest2
 
     <TestMethod>
     Public Sub QuickReferenceOpensTheShippedGuide()
-        Dim bin As String = Path.Combine(designs, "bin")
-        Dim opened As String = Path.Combine(bin, "opened")
-        Directory.CreateDirectory(bin)
-        File.Delete(opened)
-        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > " & opened & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
-        Dim pathVar As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & pathVar)
-        ' The program's folder: the guide ships beside PriroLio.exe as beside this assembly.
-        AppDirModule.AppDir = Path.GetDirectoryName(GetType(JobsTest2).Assembly.Location)
-        Try
-            m.quickRef.PerformClick()
-        Finally
-            Environment.SetEnvironmentVariable("PATH", pathVar)
-        End Try
-        For i As Integer = 1 To 50
-            If File.Exists(opened) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Dim guide As String = File.ReadAllText(opened).Trim()
+        Dim guide As String = Opened(1, AddressOf m.quickRef.PerformClick)(0)
         Assert.IsTrue(File.ReadAllBytes(guide).Length > 0, guide)
         Assert.AreEqual("QuickReference.pdf", Path.GetFileName(guide))
     End Sub
@@ -313,7 +269,7 @@ Public Class JobsTest2
             Dim x As Integer = 260 + (i Mod 5) * 140
             Dim y As Integer = 240 + (i \ 5) * 110
             If k = 3 Then
-                DropBaffle(x, y)
+                DropBaffle(m, x, y)
             Else
                 Drop(m, Slot(m, kinds(k), counts(k)), x, y)
             End If

@@ -1,0 +1,112 @@
+''' <summary>
+''' Jobs of the design window as a new user meets them: a design with baffles opened again after Run, Contact Us,
+''' the guides, an opened design's name and the Return/Supply units lists.
+''' </summary>
+<TestClass>
+Public Class JobsTest3
+    Inherits DesignWindowTest
+
+    Private Sub SaveNewAndOpen(ByVal name As String)
+        m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, name & ".jou"))
+        Run(m, "saveMenu_Click", Nothing, EventArgs.Empty)
+        m.newMenu.PerformClick()
+        NextFile = Path.Combine(designs, name & ".gds")
+        m.openMenu.PerformClick()
+    End Sub
+
+    <TestMethod>
+    Public Sub ADesignWithTwoBafflesOpensAgainAfterRun()
+        DropARunnableDesign()
+        DropBaffle(m, 500, 200)
+        DropBaffle(m, 700, 250)
+        Run(m, "runModel_Click", m.runModel, EventArgs.Empty)
+        Settle()
+        SaveNewAndOpen("baffles")
+        CollectionAssert.DoesNotContain(Messages, "File failed to load.", String.Join(" | ", Messages))
+        Dim baffles As ArrayList = Field(m, "arlBaffleObject")
+        Assert.AreEqual(2, baffles.Cast(Of Object).Count(Function(b) b.baffleGraphicObject IsNot Nothing))
+    End Sub
+
+    <TestMethod>
+    Public Sub ContactUsShowsItsDetailsAndCloses()
+        OnForm = Sub(f As Form)
+                     For Each c As Control In f.Controls
+                         Messages.Add(c.Text)
+                     Next
+                     For Each b As Button In f.Controls.OfType(Of Button)()
+                         b.PerformClick()
+                     Next
+                     Messages.Add(f.Text & " " & f.DialogResult.ToString())
+                 End Sub
+        m.Contact.PerformClick()
+        CollectionAssert.Contains(Messages, "support@helpdesk.example", String.Join(" | ", Messages))
+        CollectionAssert.Contains(Messages, "Contact Information OK")
+    End Sub
+
+    <TestMethod>
+    Public Sub EachGuideOpensThroughTheDesktopsOpener()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        Dim guides() As String = Opened(5, Sub()
+                                               m.usersGuide.PerformClick()
+                                               OnForm = Sub(f As Form)
+                                                            CType(f, RackBuilderForm).btnGuideMe.PerformClick()
+                                                            Run(f, "btnHelp_Click", f, EventArgs.Empty)
+                                                            f.Close()
+                                                        End Sub
+                                               Run(m, "btnRackBuilder_Click", m.btnRackBuilder, EventArgs.Empty)
+                                               OnForm = Sub(f As Form)
+                                                            CType(f, ParametricSimForm).btnGuide.PerformClick()
+                                                            f.Close()
+                                                        End Sub
+                                               m.MenuItem35.PerformClick()
+                                               OnForm = Sub(f As Form)
+                                                            CType(f, DuctForm).btnGuideMe.PerformClick()
+                                                            f.Close()
+                                                        End Sub
+                                               Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+                                               Settle()
+                                           End Sub)
+        CollectionAssert.AreEquivalent({"User'sGuide.pdf", "RBT.pdf", "Derating.pdf", "CRACFailureAnalysis_Help.pdf", "DuctSystem.pdf"}, guides.Select(Function(g) Path.GetFileName(g)).ToArray(), String.Join(" | ", guides))
+        Assert.IsTrue(guides.All(Function(g) File.ReadAllText(g).StartsWith("%PDF")))
+    End Sub
+
+    <TestMethod>
+    Public Sub AnOpenedDesignsNameIsInTheTitleAndTheSimulationName()
+        DropARunnableDesign()
+        SaveNewAndOpen("named")
+        StringAssert.EndsWith(m.Text, " named")
+        OnForm = Sub(f As Form)
+                     OnForm = Sub(f11 As Form)
+                                  Messages.Add("simulation " & CType(f11, Form11).SimName.Text)
+                                  f11.Close()
+                              End Sub
+                     CType(f, SimAnalysisForm).okBttn.PerformClick()
+                 End Sub
+        Run(m, "runModel_Click", m.runModel, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "simulation named", String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
+    Public Sub ReturnSupplyUnitsListsShowTheirUnitsWhenOpened()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Dim dark As Integer = -1
+        OnForm = Sub(f As Form)
+                     Dim units As ComboBox = CType(f, Form10).inletLenunit
+                     units.DroppedDown = True
+                     ' The third row of the open list ("m"), inside its edges, as the screen shows it.
+                     Dim row As New Rectangle(units.PointToScreen(New Point(2, units.Height + 2 * units.ItemHeight + 3)), New Size(units.DropDownWidth - 4, units.ItemHeight - 4))
+                     Using b As New Bitmap(row.Width, row.Height)
+                         Using g As Graphics = Graphics.FromImage(b)
+                             g.CopyFromScreen(row.Location, Point.Empty, row.Size)
+                         End Using
+                         dark = Enumerable.Range(0, b.Width * b.Height).Count(Function(i) b.GetPixel(i Mod b.Width, i \ b.Width).GetBrightness() < 0.5)
+                     End Using
+                     units.DroppedDown = False
+                     f.Close()
+                 End Sub
+        m.inOutSpecBttn.PerformClick()
+        Assert.IsTrue(dark > 0, CStr(dark))
+    End Sub
+
+End Class
