@@ -14,7 +14,7 @@ namespace Welvoro.CoolSim.Comms
         #region Geometry
         /// <summary>
         /// Maps every legacy field of the unit onto this object; archival items skip activity,
-        /// naming, position and status fields and keep their current values.
+        /// naming, position and status fields other than the fan's and keep their current values.
         /// </summary>
         [LaunchableMethod("Geometry")]
         public override void RefreshFromLegacy(ICommContext context)
@@ -67,11 +67,11 @@ namespace Welvoro.CoolSim.Comms
             Color.B.Value = 0.75;
             Color.A.Value = 1.0;
 
+            // The legacy field stores "fan off", so it is negated; a library unit's .def holds it
+            // too. The ceiling extension flag is likewise negated from the legacy value.
+            FanOn.Value = !((BoolComm)Legacy["CRAC Fan Off Status"]).Value;
             if (!IsArchivalItem)
             {
-                // The legacy field stores "fan off", so it is negated; the ceiling extension flag
-                // is likewise negated from the legacy value.
-                FanOn.Value = !((BoolComm)Legacy["CRAC Fan Off Status"]).Value;
                 CoilOn.Value = ((BoolComm)Legacy["CRAC Coil On Status"]).Value;
                 CeilingExtension.Value = !((BoolComm)Legacy["CRAC Ceiling Extensions Flag"]).Value;
             }
@@ -105,11 +105,11 @@ namespace Welvoro.CoolSim.Comms
             }
 
             // A maker name with the "TopFlow_" prefix has those 8 characters stripped and is
-            // forced to downflow, overriding the legacy flow type.
+            // forced to upflow, overriding the legacy flow type.
             if (!string.IsNullOrEmpty(MakerName) && MakerName.StartsWith("TopFlow_"))
             {
                 MakerName = MakerName.Substring(8);
-                flow = (int)FlowType.Downflow;
+                flow = (int)FlowType.Upflow;
             }
 
             // Flow is assigned inside the switch, so an unrecognised integer is still stored and

@@ -1,0 +1,45 @@
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Commands;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Extensions;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// The shipped library's CRACs (written by CoolSimUtility -importcraclib) dropped into a room,
+    /// and the -plugin option of the start.
+    /// </summary>
+    [TestClass]
+    public class LibraryCracTest
+    {
+        [TestMethod]
+        public void DroppedLiebertCracsSupplyTheirAirAndUpflowIsUpflow()
+        {
+            AddToLibraryTest.WithLibraries(() =>
+            {
+                CoolSimDoc doc = Room(12, 3, 9);
+                var parts = Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("CoolSim_Library", "CRAC_Catalog", Context);
+                var graphics = App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
+                double x = 3.0;
+                foreach (string model in new[] { "Liebert-Downflow", "Liebert-Upflow" })
+                {
+                    graphics.HandleCommandEvent(graphics, new CommandEventArgs("AddNewGraphicsObject", graphics.GUID, Context,
+                        new Dictionary<string, object> { ["NewFrom"] = "", ["NewGeometryGuid"] = parts.Shown().Single(p => parts.Title(p) == model).Guid, ["PositionX"] = x, ["PositionY"] = 0.0, ["PositionZ"] = 4.0 }, "", CommandMode.Targeted));
+                    x += 5.0;
+                }
+                var rows = new List<string>();
+                Modal(() => Menu("PreSimulationReportMenuItem"), f =>
+                    rows.AddRange(Get<ListView>(f, "reportListView").Items.Cast<ListViewItem>().Select(i => i.Text + " = " + i.SubItems[1].Text)));
+                CollectionAssert.Contains(rows, "Number of Upflow CRAC units = 1");
+                // 3200 cfm each, as the .def files give
+                CollectionAssert.Contains(rows, "Total air supplied from Downflow CRACs = 1.51023 m3/s", string.Join("\n", rows));
+                CollectionAssert.Contains(rows, "Total air supplied from Upflow CRACs = 1.51023 m3/s");
+            });
+        }
+    }
+}
