@@ -12,7 +12,7 @@ namespace Welvoro.CoolSim.Test
 {
     /// <summary>
     /// The shipped library's CRACs (written by CoolSimUtility -importcraclib) dropped into a room,
-    /// and the -plugin option of the start.
+    /// and the start's -plugin option, which is no project to open.
     /// </summary>
     [TestClass]
     public class LibraryCracTest
@@ -40,6 +40,31 @@ namespace Welvoro.CoolSim.Test
                 CollectionAssert.Contains(rows, "Total air supplied from Downflow CRACs = 1.51023 m3/s", string.Join("\n", rows));
                 CollectionAssert.Contains(rows, "Total air supplied from Upflow CRACs = 1.51023 m3/s");
             });
+        }
+
+        /// <summary>
+        /// Started with "-plugin Welvoro.Comm.Develop" (the arguments as CoolSim's application takes
+        /// them in), File > Open and File > Open Recent open the project chosen.
+        /// </summary>
+        [TestMethod]
+        public void WithThePluginOptionOpenAndOpenRecentOpenTheProjectChosen()
+        {
+            var started = new CoolSimApplication { CommandLineArguments = new List<string> { "-plugin", "Welvoro.Comm.Develop" } };
+            started.InitializeApplication(started.Session.CurrentContext);
+            List<string> args = App.CommandLineArguments;
+            List<bool> handled = App.CommandLineArgHandled;
+            App.CommandLineArguments = started.CommandLineArguments;
+            App.CommandLineArgHandled = started.CommandLineArgHandled;
+            try
+            {
+                new FileJobsTest().OpenFromTheMenuReportsNoError();
+                new FileJobsTest().OpenRecentReopensTheSavedProject();
+            }
+            finally
+            {
+                App.CommandLineArguments = args;
+                App.CommandLineArgHandled = handled;
+            }
         }
     }
 }

@@ -563,8 +563,9 @@ namespace Welvoro.Comm.Containers
                         else if (m_commandLineArgs[i] == "-plugin" && i < m_commandLineArgs.Count - 1)
                         {
                             String exceptionData = String.Empty;
-                            // The file name is consumed by the pre-increment, and it is the file
-                            // name position that is marked handled.
+                            // "-plugin" and the file name the pre-increment consumes are both
+                            // marked handled, so neither is taken for a file to open.
+                            this.setArgHandled(i, true, Session.CurrentContext);
                             String filename = m_commandLineArgs[++i];
                             this.setArgHandled(i, true, Session.CurrentContext);
                             String loadedFilename = "";
