@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
@@ -23,13 +24,14 @@ namespace Welvoro.CoolSim.Test
             AddToLibraryTest.WithLibraries(() =>
             {
                 CoolSimDoc doc = Room(12, 3, 9);
-                var parts = Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("CoolSim_Library", "CRAC_Catalog", Context);
                 var graphics = App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
+                // the parts as the library's config.ini files them
+                string[] filed = System.IO.File.ReadAllLines(System.IO.Path.Combine(Environment.GetEnvironmentVariable("COOLSIM_LIBRARIES"), "CoolSim_Library", "config.ini"));
                 double x = 3.0;
                 foreach (string model in new[] { "Liebert-Downflow", "Liebert-Upflow" })
                 {
                     graphics.HandleCommandEvent(graphics, new CommandEventArgs("AddNewGraphicsObject", graphics.GUID, Context,
-                        new Dictionary<string, object> { ["NewFrom"] = "", ["NewGeometryGuid"] = parts.Shown().Single(p => parts.Title(p) == model).Guid, ["PositionX"] = x, ["PositionY"] = 0.0, ["PositionZ"] = 4.0 }, "", CommandMode.Targeted));
+                        new Dictionary<string, object> { ["NewFrom"] = "", ["NewGeometryGuid"] = filed.Single(l => l.Contains("= " + model + " - ")).Split('=')[0], ["PositionX"] = x, ["PositionY"] = 0.0, ["PositionZ"] = 4.0 }, "", CommandMode.Targeted));
                     x += 5.0;
                 }
                 var rows = new List<string>();
