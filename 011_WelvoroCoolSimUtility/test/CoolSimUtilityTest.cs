@@ -14,7 +14,7 @@ namespace Welvoro.CoolSimUtility.Test
     /// PriroLio's main window.
     /// </summary>
     [TestClass]
-    public class CoolSimUtilityTest
+    public partial class CoolSimUtilityTest
     {
         private string m_dir;
 
