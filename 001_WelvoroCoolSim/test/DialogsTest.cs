@@ -43,7 +43,7 @@ namespace Welvoro.CoolSim.Test
             return (T)form.GetType().GetField(name, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Public).GetValue(form);
         }
 
-        static void Click(object form, string button)
+        internal static void Click(object form, string button)
         {
             Button b = Get<Button>(form, button);
             // The user first brings up the tab page that holds the button.
@@ -84,6 +84,12 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void OptionsTakeTheSessionDaysTyped()
         {
+            SessionDays((dialog, tree, days) => days.Value = 9);
+        }
+
+        /// <summary>Edit > Options, General: type gives the session-days field 9 (the dialog and its page tree at hand), then OK.</summary>
+        internal static void SessionDays(Action<Form, TreeView, NumericUpDown> type)
+        {
             Menu("OptionsMenuItem");
             var prefs = App.GetCommChildren<PreferenceDialogViewSpec>(true).Single();
             var dialog = (Form)prefs.ControlProxy.RawControl;
@@ -92,7 +98,7 @@ namespace Welvoro.CoolSim.Test
             Application.DoEvents();
             var days = (NumericUpDown)prefs.GetCommChildren<IntegerViewSpec>(true).First(v => v.Name == "Days To Recycle").ControlProxy.RawControl;
             Assert.IsTrue(days.Visible && days.Width >= 30, "no field to type into: " + days.Bounds);
-            days.Value = 9;
+            type(dialog, tree, days);
             Controls(dialog).OfType<Button>().First(b => b.Text == "OK").PerformClick();
             Assert.AreEqual(9, ((IPreferencesComm)App["Preferences"]).GetPreferenceAsInt("Advanced/Session", "Days To Recycle", Context));
         }

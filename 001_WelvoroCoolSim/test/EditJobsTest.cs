@@ -44,14 +44,14 @@ namespace Welvoro.CoolSim.Test
             return InRoom<IGeometryComm>().Except(before).Single();
         }
 
-        void Select(params IGeometryComm[] objects)
+        internal static void Select(params IGeometryComm[] objects)
         {
             Send("RequestClearAllSelection", new Dictionary<string, object>());
             foreach (var o in objects)
                 Send("RequestAddSelectObject", new Dictionary<string, object> { ["SelectedId"] = o.GUID });
         }
 
-        static void Choose(string menuItem)
+        internal static void Choose(string menuItem)
         {
             App.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == menuItem).FireChecked(true);
         }

@@ -214,13 +214,17 @@ namespace Welvoro.Comm.Gui.UserControls
             return value.ToString(m_formatString, nfi);
         }
 
-        private void updateText()
+        private void updateText(bool keepTyped = true)
         {
             m_showing = true;
             try
             {
                 for (int i = 0; i < m_boxes.Count; i++)
                 {
+                    // The box being typed in keeps its text: the editor's refresh after each key
+                    // would put the caret in front of it. Leaving the box shows the value's format.
+                    if (keepTyped && m_boxes[i].Focused)
+                        continue;
                     m_boxes[i].Text = i < m_values.Count ? format(m_values[i]) : string.Empty;
                     m_boxes[i].BackColor = SystemColors.Window;
                 }
@@ -293,7 +297,7 @@ namespace Welvoro.Comm.Gui.UserControls
             }
             else if (e.KeyCode == Keys.Escape)
             {
-                updateText();
+                updateText(false);
                 e.SuppressKeyPress = true;
             }
         }

@@ -62,10 +62,11 @@ namespace Welvoro.Comm.Gui.UtilityControls {
       // AutoReset is false, so the timer fires once per burst of keys or spins.
       this.m_delayTimer.Interval = 1200;
       this.m_delayTimer.Elapsed += delayTimer_Elapsed;
-      this.KeyUp += ExtendedNumericUpDown_KeyUp;
+      // KeyDown, as Mono's box raises no KeyUp for the keys typed into it.
+      this.KeyDown += ExtendedNumericUpDown_KeyDown;
     }
 
-    private void ExtendedNumericUpDown_KeyUp(object sender, KeyEventArgs e) {
+    private void ExtendedNumericUpDown_KeyDown(object sender, KeyEventArgs e) {
       this.enableTimer();
     }
 
@@ -114,6 +115,8 @@ namespace Welvoro.Comm.Gui.UtilityControls {
         this.m_timerElapsed = false;
         this.m_keysPressed = false;
         this.ResetBackColor();
+        // The typed text becomes Value first (Mono's Value does not read it by itself).
+        this.ValidateEditText();
         this.OnIntValueChanged?.Invoke(this);
         this.m_processingDelayOver = false;
       }

@@ -42,7 +42,8 @@ namespace Welvoro.CoolSim.Forms.Views
                         show(velocityTextBox, data, "VelocityData");
                         show(temperatureTextBox, data, "AirTempData");
                         show(pressureTextBox, data, "PressureData");
-                        show(directionTextBox, data, "FlowDirection");
+                        // The model hands back the direction as stored, negated.
+                        show(directionTextBox, data, "FlowDirection", -1);
                         show(northTextBox, data, "NorthOffsetDirection");
                         velocityUnitComboBox.Text = data["VelocityUnit"] as string;
                         temperatureUnitComboBox.Text = data["AirTempUnit"] as string;
@@ -67,11 +68,11 @@ namespace Welvoro.CoolSim.Forms.Views
             }
         }
 
-        private void show(TextBox box, Dictionary<string, object> data, string key)
+        private void show(TextBox box, Dictionary<string, object> data, string key, double sign = 1)
         {
             if (data != null && data.ContainsKey(key) && data[key] is double)
             {
-                m_shown[box] = (double)data[key];
+                m_shown[box] = sign * (double)data[key];
                 box.Text = m_shown[box].ToString(CultureInfo.CurrentCulture);
             }
         }

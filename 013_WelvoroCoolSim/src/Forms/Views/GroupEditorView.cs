@@ -462,7 +462,7 @@ namespace Welvoro.CoolSim.Forms.Views
             this.startZNumericUpDown.Name = "startZNumericUpDown";
             this.startZNumericUpDown.Size = new System.Drawing.Size(66, 20);
             this.startZNumericUpDown.TabIndex = 7;
-            this.startZNumericUpDown.TextAlign = System.Windows.Forms.HorizontalAlignment.Right;
+            // Left-aligned: Mono draws no text in a right-aligned NumericUpDown.
             // 
             // groupBox1
             // 
@@ -497,7 +497,6 @@ namespace Welvoro.CoolSim.Forms.Views
             this.startYNumericUpDown.Name = "startYNumericUpDown";
             this.startYNumericUpDown.Size = new System.Drawing.Size(66, 20);
             this.startYNumericUpDown.TabIndex = 6;
-            this.startYNumericUpDown.TextAlign = System.Windows.Forms.HorizontalAlignment.Right;
             this.startYNumericUpDown.ValueChanged += new System.EventHandler(this.startYNumericUpDown_ValueChanged);
             // 
             // label2
@@ -518,7 +517,6 @@ namespace Welvoro.CoolSim.Forms.Views
             this.startXNumericUpDown.Name = "startXNumericUpDown";
             this.startXNumericUpDown.Size = new System.Drawing.Size(66, 20);
             this.startXNumericUpDown.TabIndex = 5;
-            this.startXNumericUpDown.TextAlign = System.Windows.Forms.HorizontalAlignment.Right;
             // 
             // label3
             // 
@@ -607,6 +605,9 @@ namespace Welvoro.CoolSim.Forms.Views
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+            // The title comes before the size: without a control box, Mono sizes a form with no
+            // title as having no title bar, and the bar a later title adds took the buttons' room.
+            this.Text = "Group Editor";
             this.ClientSize = new System.Drawing.Size(230, 320);
             this.ControlBox = false;
             this.Controls.Add(this.label4);
@@ -667,7 +668,6 @@ namespace Welvoro.CoolSim.Forms.Views
             this.MinimizeBox = false;
             this.Name = "GroupEditorView";
             this.ShowInTaskbar = false;
-            this.Text = "Group Editor";
             ((System.ComponentModel.ISupportInitialize)(this.startZNumericUpDown)).EndInit();
             this.groupBox1.ResumeLayout(false);
             this.groupBox1.PerformLayout();

@@ -304,6 +304,7 @@ namespace Welvoro.CoolSim.Forms.Views
             // 
             // volumetricFlowrateAreaNumericUpDown
             // 
+            volumetricFlowrateAreaNumericUpDown.DecimalPlaces = 2;
             volumetricFlowrateAreaNumericUpDown.Location = new Point(189, 44);
             volumetricFlowrateAreaNumericUpDown.Maximum = new decimal(new int[] { 1000, 0, 0, 0 });
             volumetricFlowrateAreaNumericUpDown.Name = "volumetricFlowrateAreaNumericUpDown";
@@ -353,7 +354,8 @@ namespace Welvoro.CoolSim.Forms.Views
             // 
             // volumetricFlowratePerAreaRadioButton
             // 
-            volumetricFlowratePerAreaRadioButton.AutoSize = true;
+            // Its own size: Mono's autosize spread it over the box beside it.
+            volumetricFlowratePerAreaRadioButton.AutoSize = false;
             volumetricFlowratePerAreaRadioButton.Location = new Point(7, 43);
             volumetricFlowratePerAreaRadioButton.Name = "volumetricFlowratePerAreaRadioButton";
             volumetricFlowratePerAreaRadioButton.Size = new Size(160, 17);

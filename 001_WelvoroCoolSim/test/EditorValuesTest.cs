@@ -1,0 +1,148 @@
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Commands;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.Comm.Singletons;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Extensions;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>Values typed into the editors and dialogs are shown whole and kept.</summary>
+    [TestClass]
+    public class EditorValuesTest
+    {
+        static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
+
+        /// <summary>Edit > Group on two CRACs, then the group opened: its start reads whole, and the fields and buttons lie on the dialog.</summary>
+        [TestMethod]
+        public void GroupEditorShowsItsStartAndItsButtons()
+        {
+            CoolSimDoc doc = Room(12, 3, 10);
+            var a = Add<Crac>(doc, CracId, 3, 3);
+            var b = Add<Crac>(doc, CracId, 6, 3);
+            EditJobsTest.Select(a, b);
+            EditJobsTest.Choose("GroupMenuItem");
+            Modal(() => new Commands.EditGroupCommand().Run(null, new CommandEventArgs("EditGroup", "", Context, new Dictionary<string, object>())), f =>
+            {
+                var x = Get<NumericUpDown>(f, "startXNumericUpDown");
+                Assert.AreEqual((double)x.Value, double.Parse(x.Text, CultureInfo.CurrentCulture), 1e-3);
+                // Mono draws no text in a right-aligned NumericUpDown.
+                Assert.AreEqual(HorizontalAlignment.Left, x.TextAlign);
+                foreach (Control c in new Control[] { x, Get<Button>(f, "applyButton"), Get<Button>(f, "closeButton") })
+                    Assert.IsTrue(f.ClientRectangle.Contains(f.RectangleToClient(c.RectangleToScreen(c.ClientRectangle))), c.Name + " off the dialog");
+            });
+        }
+
+        /// <summary>Room > Air & Leakage > Tile Leakage: 1.75 per area applied is shown whole beside its radio button when opened again.</summary>
+        [TestMethod]
+        public void TileLeakageShowsAndKeepsAVolumetricFlowrate()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Form editor = Opened(() => Graphics.OpenEditor(doc, doc.GetRoom(), Context));
+            try
+            {
+                Modal(() => Click(editor, "tileLeakageButton"), f =>
+                {
+                    Get<RadioButton>(f, "volumetricFlowratePerAreaRadioButton").Checked = true;
+                    Get<NumericUpDown>(f, "volumetricFlowrateAreaNumericUpDown").Value = 1.75m;
+                    Get<Button>(f, "buttonApply").PerformClick();
+                });
+                Modal(() => Click(editor, "tileLeakageButton"), f =>
+                {
+                    var box = Get<NumericUpDown>(f, "volumetricFlowrateAreaNumericUpDown");
+                    Assert.AreEqual((1.75).ToString("0.00", CultureInfo.CurrentCulture), box.Text);
+                    Assert.IsTrue(Get<RadioButton>(f, "volumetricFlowratePerAreaRadioButton").Right <= box.Left, "the radio button lies over the box");
+                });
+            }
+            finally { editor.Close(); }
+        }
+
+        /// <summary>External Flow Settings: a flow direction of 22.5 typed, OK, reads 22.5 when opened again.</summary>
+        [TestMethod]
+        public void ExternalFlowSettingsKeepTheDirectionTyped()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            doc.GetRoom().SetAirFlowDirection.Value = true;
+            Form editor = Opened(() => Graphics.OpenEditor(doc, doc.GetRoom(), Context));
+            try
+            {
+                Modal(() => Click(editor, "externalFlowButton"), f =>
+                {
+                    Get<TextBox>(f, "directionTextBox").Text = "22.5";
+                    f.ValidateChildren();
+                });
+                string shown = null;
+                Modal(() => Click(editor, "externalFlowButton"), f => shown = Get<TextBox>(f, "directionTextBox").Text);
+                Assert.AreEqual(22.5, double.Parse(shown), 1e-9);
+            }
+            finally { editor.Close(); }
+        }
+
+        /// <summary>
+        /// Options, General: 9 typed into "Delete session folders after (days)" (Mono's box raises
+        /// KeyDown and KeyPress for it, no KeyUp), then the Units page, then OK: 9 is the preference.
+        /// </summary>
+        [TestMethod]
+        public void OptionsKeepTheSessionDaysTypedOverAPageChange()
+        {
+            SessionDays((dialog, tree, days) =>
+            {
+                TextBox typed = days.Controls.OfType<TextBox>().Single();
+                dialog.Activate();
+                days.Focus();
+                typed.SelectAll();
+                var key = typeof(Control).GetMethod("WndProc", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                foreach (int msg in new[] { 0x100, 0x102, 0x101 })  // WM_KEYDOWN, WM_CHAR, WM_KEYUP
+                    key.Invoke(typed, new object[] { Message.Create(typed.Handle, msg, (IntPtr)(msg == 0x102 ? '9' : (int)Keys.D9), IntPtr.Zero) });
+                Assert.AreEqual("9", typed.Text);
+                tree.Focus();
+                tree.SelectedNode = tree.Nodes.Cast<TreeNode>().First(n => n.Text == "Units");
+                Application.DoEvents();
+            });
+        }
+
+        /// <summary>
+        /// The CRAC editor: the width typed, then at once the depth, key by key as the keyboard
+        /// sends them (each key refreshes the editor): the depth box shows what was typed, and OK
+        /// keeps both.
+        /// </summary>
+        [TestMethod]
+        public void CracEditorKeepsTwoFieldsTypedOneAfterAnother()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var crac = Add<Crac>(doc, CracId, 3, 3);
+            ((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Show();
+            Graphics.OpenEditor(doc, crac, Context);
+            IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            var editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == crac);
+            TextBox Box(string name) => All((Control)editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == name && v.ControlProxy is IValue).ControlProxy.RawControl).OfType<TextBox>().First();
+            TextBox width = Box("End Point X"), depth = Box("End Point Z");
+            for (Control c = width.Parent; c != null; c = c.Parent)
+                if (c is TabPage page) ((TabControl)page.Parent).SelectedTab = page;
+            width.FindForm().Activate();
+            foreach (var (box, text) in new[] { (width, "1.2"), (depth, ".95") })
+            {
+                box.Focus();
+                box.SelectAll();
+                foreach (char k in text)
+                {
+                    box.SelectedText = k.ToString();
+                    Application.DoEvents();
+                }
+            }
+            Assert.AreEqual(".95", depth.Text);
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            Assert.AreEqual(1.2, crac.Size.X.Value, 1e-6);
+            Assert.AreEqual(0.95, crac.Size.Z.Value, 1e-6);
+        }
+    }
+}
