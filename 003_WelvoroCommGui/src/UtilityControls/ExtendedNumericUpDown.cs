@@ -115,8 +115,6 @@ namespace Welvoro.Comm.Gui.UtilityControls {
         this.m_timerElapsed = false;
         this.m_keysPressed = false;
         this.ResetBackColor();
-        // The typed text becomes Value first (Mono's Value does not read it by itself).
-        this.ValidateEditText();
         this.OnIntValueChanged?.Invoke(this);
         this.m_processingDelayOver = false;
       }
