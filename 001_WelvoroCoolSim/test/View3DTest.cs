@@ -56,7 +56,7 @@ namespace Welvoro.CoolSim.Test
             m_main.Hide();
         }
 
-        static void Pump()
+        internal static void Pump()
         {
             for (int i = 0; i < 5; i++)
             {
@@ -68,7 +68,7 @@ namespace Welvoro.CoolSim.Test
         /// <summary>The 3D view shown, its control, and the web control in that.</summary>
         static GraphicsViewportViewSpec Viewport => App.GetCommChildren<GraphicsViewportViewSpec>(true).First(v => ControlOf(v)?.Visible == true);
         static Control ControlOf(GraphicsViewportViewSpec v) => (Control)v.ControlProxy?.GetType().GetField("m_container", Hidden).GetValue(v.ControlProxy);
-        static Control View => ControlOf(Viewport);
+        internal static Control View => ControlOf(Viewport);
         static Control Web => View.Controls.OfType<Microsoft.Web.WebView2.WinForms.WebView2>().Single();
 
         /// <summary>A mouse event of the web control (Down, Up, Move) at the point.</summary>
@@ -82,7 +82,7 @@ namespace Welvoro.CoolSim.Test
             typeof(Control).GetMethod("OnMouseLeave", Hidden).Invoke(web, new object[] { EventArgs.Empty });
         }
 
-        static void Click(MouseButtons b, Point p)
+        internal static void Click(MouseButtons b, Point p)
         {
             Mouse("Move", MouseButtons.None, p);
             Mouse("Down", b, p);
@@ -90,7 +90,7 @@ namespace Welvoro.CoolSim.Test
             Pump();
         }
 
-        static void Key(Keys keys)
+        internal static void Key(Keys keys)
         {
             foreach (string e in new[] { "OnKeyDown", "OnKeyUp" })
                 typeof(Control).GetMethod(e, Hidden).Invoke(Web, new object[] { new KeyEventArgs(keys) });
@@ -109,7 +109,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>The middle of the object's box, on the screen.</summary>
-        Point Middle(IGeometryComm o)
+        internal Point Middle(IGeometryComm o)
         {
             Assert.IsTrue(m_doc.GraphicsEngine.GetObjectBoundingBox(o.GUID, out Vec3<double> lo, out Vec3<double> hi), "not in the view");
             return OnScreen((lo.X + hi.X) / 2, (lo.Y + hi.Y) / 2, (lo.Z + hi.Z) / 2);
@@ -120,14 +120,14 @@ namespace Welvoro.CoolSim.Test
             return m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
         }
 
-        static void Choose(string menuItem)
+        internal static void Choose(string menuItem)
         {
             App.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == menuItem).FireChecked(true);
             Pump();
         }
 
         /// <summary>A matrix (View or Proj) of the camera the page reported.</summary>
-        static double[] Camera(string matrix)
+        internal static double[] Camera(string matrix)
         {
             object cam = View.GetType().GetField("cam", Hidden).GetValue(View);
             return (double[])cam.GetType().GetField(matrix).GetValue(cam);

@@ -1708,22 +1708,6 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         }
 
         /// <summary>
-        /// The KeyDown key stroke is swallowed. Every other key stroke goes to the base.
-        /// </summary>
-        override public void FireKeyStrokeAction(KeyStrokeActions actionType, Dictionary<string, object> data, bool fireEvent)
-        {
-            switch (actionType)
-            {
-                case KeyStrokeActions.KeyDown:
-                    break;
-
-                default:
-                    base.FireKeyStrokeAction(actionType, data, fireEvent);
-                    break;
-            }
-        }
-
-        /// <summary>
         /// The base handler runs first. Move and drag-in-progress then record the position, and
         /// Leave resets it to -1,-1 so RequestMouseInViewerEvent does nothing.
         /// </summary>

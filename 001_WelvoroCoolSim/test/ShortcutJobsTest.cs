@@ -1,0 +1,89 @@
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Graphics.ViewSpecs;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.CoolSim.Comms;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
+using static Welvoro.CoolSim.Test.View3DTest;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// The keyboard shortcuts the menus and the shortcut list name, typed with the 3D view of the
+    /// shown main window clicked (its page played by the WebView2 stand-in).
+    /// </summary>
+    [TestClass]
+    public class ShortcutJobsTest
+    {
+        readonly View3DTest m_view = new View3DTest();
+
+        CoolSimDoc Doc => (CoolSimDoc)Context.CurrentDocument;
+
+        [TestInitialize]
+        public void ShowRoom()
+        {
+            m_view.ShowRoom();
+            Click(MouseButtons.Left, new System.Drawing.Point(View3DTest.View.Width / 2, View3DTest.View.Height / 2));
+        }
+
+        [TestCleanup]
+        public void HideMain() => m_view.HideMain();
+
+        [TestMethod]
+        public void DeleteAndCtrlDActOnTheSelectedCrac()
+        {
+            Crac crac = Add<Crac>(Doc, CracId, 3, 3);
+            Pump();
+            Click(MouseButtons.Left, m_view.Middle(crac));
+            Key(Keys.Control | Keys.D);
+            Assert.AreEqual(2, Doc.GetCommChildren<Crac>(true).Count, "Ctrl+D");
+            Key(Keys.Delete);
+            Assert.AreEqual(1, Doc.GetCommChildren<Crac>(true).Count, "Delete");
+        }
+
+        /// <summary>Ctrl+O opens the Open dialog, Ctrl+N asks to save the changed design, Ctrl+T shows the Model Tree.</summary>
+        [TestMethod]
+        public void CtrlOCtrlNAndCtrlTOpenTheirWindows()
+        {
+            Modal(() => Key(Keys.Control | Keys.O), f => Assert.AreEqual("Open Project", f.Text));
+            Add<Crac>(Doc, CracId, 3, 3);
+            Modal(() => Key(Keys.Control | Keys.N), f =>
+            {
+                StringAssert.Contains(string.Join("\n", All(f).Select(c => c.Text)), "Save changes");
+                All(f).OfType<Button>().First(b => b.Text == "Cancel").PerformClick();
+            });
+            Form tree = Opened(() => Key(Keys.Control | Keys.T));
+            try { Assert.AreEqual("Model Tree", tree.Text); }
+            finally { tree.Close(); }
+        }
+
+        [TestMethod]
+        public void CtrlSSavesTheChangedDesign()
+        {
+            var package = (CoolSimPackage)Context.CurrentPackage;
+            string file = System.IO.Path.Combine(Scratch("shortcuts"), "room.csp");
+            package.Save(file);
+            Add<Crac>(Doc, CracId, 3, 3);
+            Assert.IsTrue(package.IsModified);
+            Key(Keys.Control | Keys.S);
+            Assert.IsFalse(package.IsModified, "not saved");
+        }
+
+        /// <summary>Ctrl+Shift+S then Ctrl+Shift+B, as the beta trigger's keys are set, turns beta mode on.</summary>
+        [TestMethod]
+        public void CtrlShiftSThenBTurnsBetaModeOn()
+        {
+            bool beta = App.IsRunningInBetaMode(Context);
+            App.SetIsRunningInBetaMode(false, Context);
+            try
+            {
+                Key(Keys.Control | Keys.Shift | Keys.S);
+                Key(Keys.Control | Keys.Shift | Keys.B);
+                Assert.IsTrue(App.IsRunningInBetaMode(Context));
+            }
+            finally { App.SetIsRunningInBetaMode(beta, Context); }
+        }
+    }
+}
