@@ -12,7 +12,7 @@ namespace Welvoro.CoolSim.Test
 {
     /// <summary>
     /// The keyboard shortcuts the menus and the shortcut list name, typed with the 3D view of the
-    /// shown main window clicked (its page played by the WebView2 stand-in).
+    /// shown main window clicked (its page played by the WebView2 stand-in), and its tool bar.
     /// </summary>
     [TestClass]
     public class ShortcutJobsTest
@@ -84,6 +84,34 @@ namespace Welvoro.CoolSim.Test
                 Assert.IsTrue(App.IsRunningInBetaMode(Context));
             }
             finally { App.SetIsRunningInBetaMode(beta, Context); }
+        }
+
+        /// <summary>
+        /// The view list on the 3D view's tool bar, its entry clicked where its label shows, switches
+        /// the view to Top, as View > Standard Views does, and back to 3D View.
+        /// </summary>
+        [TestMethod]
+        public void ViewListSwitchesToTopAndBack()
+        {
+            var list = (ToolStripDropDownButton)App.GetCommChildren<ButtonViewSpec>(true)
+                .Single(b => b.Name == "View" && ((ToolStripItem)b.ControlProxy.RawControl).Visible).ControlProxy.RawControl;
+            double[] perspective = Camera("View");
+            Choose("TopViewMenuItem");
+            double[] top = Camera("View");
+            Choose("PerspectiveViewMenuItem");
+            foreach (var (label, camera) in new[] { ("Top", top), ("3D View", perspective) })
+            {
+                list.ShowDropDown();
+                list.PerformClick();
+                Pump();
+                var item = list.DropDownItems.Cast<ToolStripItem>().Single(i => i.Text == label);
+                var at = new MouseEventArgs(MouseButtons.Left, 1, list.DropDown.Width / 2, item.Bounds.Top + item.Height / 2, 0);
+                foreach (string e in new[] { "OnMouseMove", "OnMouseDown", "OnMouseUp" })
+                    typeof(Control).GetMethod(e, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(list.DropDown, new object[] { at });
+                Pump();
+                Assert.AreEqual(label, list.Text);
+                CollectionAssert.AreEqual(camera, Camera("View"), label);
+            }
         }
     }
 }

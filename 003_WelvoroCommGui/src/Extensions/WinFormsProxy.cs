@@ -2385,7 +2385,8 @@ namespace Welvoro.Comm.Gui.Extensions
 					if (control is System.Windows.Forms.ToolStripItem)
 					{
 						System.Windows.Forms.ToolStripItem toSet = (System.Windows.Forms.ToolStripItem)control;
-						if (!DaylightToolbarRenderer.KeepsSize(toSet))
+						// An item on a drop-down takes the width its menu lays out for every row.
+						if (!DaylightToolbarRenderer.KeepsSize(toSet) && !toSet.IsOnDropDown)
 						{
 							// A toolbar item's width is its preferred width for the requested
 							// width, so the item may end up wider or narrower than asked.
