@@ -193,6 +193,8 @@ namespace Welvoro.CoolSim.Test
             Select(crac);
             CtrlKeyInView('t');
             Assert.AreEqual(1, InRoom<Crac>().Count, "Ctrl+T undid the drop");
+            // Ctrl+T shows the Model Tree, which goes again.
+            foreach (var tree in System.Windows.Forms.Application.OpenForms.OfType<Welvoro.CoolSim.Forms.Views.ModelTreeStructureView>().ToList()) tree.Close();
             CtrlKeyInView('c');
             StringAssert.Contains(System.Windows.Forms.Clipboard.GetText(), crac.GUID, "Ctrl+C");
             CtrlKeyInView('z');
