@@ -1,7 +1,6 @@
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
-using Welvoro.Comm.Graphics.ViewSpecs;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Comms;
 using static Welvoro.CoolSim.Test.CoolSimStart;
