@@ -68,7 +68,7 @@ namespace Welvoro.CoolSim.Test
         /// <summary>The 3D view shown, its control, and the web control in that.</summary>
         static GraphicsViewportViewSpec Viewport => App.GetCommChildren<GraphicsViewportViewSpec>(true).First(v => ControlOf(v)?.Visible == true);
         static Control ControlOf(GraphicsViewportViewSpec v) => (Control)v.ControlProxy?.GetType().GetField("m_container", Hidden).GetValue(v.ControlProxy);
-        static Control View => ControlOf(Viewport);
+        internal static Control View => ControlOf(Viewport);
         static Control Web => View.Controls.OfType<Microsoft.Web.WebView2.WinForms.WebView2>().Single();
 
         /// <summary>A mouse event of the web control (Down, Up, Move) at the point.</summary>
@@ -98,7 +98,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>Where the view shows a room point, by the camera the page reported.</summary>
-        static Point OnScreen(double x, double y, double z)
+        internal static Point OnScreen(double x, double y, double z)
         {
             object cam = View.GetType().GetField("cam", Hidden).GetValue(View);
             Assert.IsNotNull(cam, "the page reported no camera");

@@ -1747,12 +1747,22 @@ namespace Welvoro.Comm.Gui.Extensions
 			// that type exactly.
 			System.Drawing.Point p = new Point((int)results["X"], (int)results["Y"]);
 			ViewSpec.FireDragStarted(p, true);
-			// DoDragDrop blocks until the drag finishes, so FireDragEnded runs only after the drop
-			// or cancel has been handled.
+			// DoDragDrop blocks until the drag finishes. Under Mono the drop reaches its target as an
+			// X message that can come after DoDragDrop returns: asking the pointer's place waits on
+			// the X server, so the drop is in hand and handled before FireDragEnded.
 			if (GetStylableObject() is Control)
 				((Control)m_control).DoDragDrop(ViewSpec, DragDropEffects.Move);
 			else if (GetStylableObject() is ToolStripItem)
-				((ToolStripItem)GetStylableObject()).DoDragDrop(ViewSpec, DragDropEffects.Move);
+			{
+				// Mono's ToolStripItem.DoDragDrop does nothing, so the item's tool strip drags it,
+				// its overflow menu closed first (left open, Mono lays the strip's items out anew
+				// wrongly when the drop refreshes the window).
+				ToolStrip strip = ((ToolStripItem)GetStylableObject()).Owner;
+				strip.OverflowButton.HideDropDown();
+				strip.DoDragDrop(ViewSpec, DragDropEffects.Move);
+			}
+			_ = System.Windows.Forms.Cursor.Position;
+			Application.DoEvents();
 			ViewSpec.FireDragEnded(true);
 		}
 		protected virtual void control_MouseDown(object sender, System.Windows.Forms.MouseEventArgs e)

@@ -1,0 +1,113 @@
+using System.Collections.Generic;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Graphics.Geometry;
+using Welvoro.Comm.Graphics.Interfaces;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.CoolSim.Actions;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Extensions;
+using Welvoro.CoolSim.Specs;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// The Design window's tool bar: its drag buttons dropped on the floor of the 3D view, as the
+    /// view takes a drop (under Mono the tool strip drags the button's spec), in the shown main
+    /// window View3DTest sets up.
+    /// </summary>
+    [TestClass]
+    public class DesignToolbarTest
+    {
+        readonly View3DTest m_view = new View3DTest();
+        CoolSimDoc m_doc;
+
+        [TestInitialize]
+        public void ShowRoom()
+        {
+            m_view.ShowRoom();
+            m_doc = (CoolSimDoc)Context.CurrentRootDocument;
+        }
+
+        [TestCleanup]
+        public void HideMain()
+        {
+            m_view.HideMain();
+        }
+
+        static CoolSimGraphicsWinManViewSpec Design => ActionPressToolbarButton.FindDesignWinMan(App);
+
+        static List<ButtonViewSpec> DragButtons => Design.GetCommChildren<ButtonViewSpec>(true).Where(b => b.DragEnabled && b.BuddyId == Design.GUID).ToList();
+
+        /// <summary>The button dragged from the tool bar and dropped on the floor at (x, z); what it added.</summary>
+        List<IGeometryComm> Drop(ButtonViewSpec button, double x, double z)
+        {
+            var before = InRoom();
+            button.FireDragStarted(Point.Empty, true);
+            Point p = View3DTest.View.PointToScreen(View3DTest.OnScreen(x, 0, z));
+            var data = new DataObject(button);
+            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
+                typeof(Control).GetMethod(e, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(View3DTest.View.Parent,
+                    new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            button.FireDragEnded(true);
+            return InRoom().Except(before).ToList();
+        }
+
+        static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
+
+        /// <summary>
+        /// Whether the Edit task of the object just placed (and so selected; a row is selected as
+        /// its racks or tiles) opens an editor (a dialog, or an editor of the Dialogs system);
+        /// closed again.
+        /// </summary>
+        static bool EditorOpens(IGeometryComm placed)
+        {
+            var tasks = App.GetCommChildren<PelneRenCurrentTasksViewSpec>(true).Single();
+            tasks.RefreshValues(Context, true);
+            ButtonViewSpec edit = tasks.GetCommChildren<ButtonViewSpec>(false).FirstOrDefault(b => b.Label.StartsWith("Edit "));
+            var forms = Application.OpenForms.Cast<Form>().ToList();
+            var editors = App.GetCommChildren<EditorViewSpec>(true);
+            bool modal = edit != null && CloseDialogs(() => edit.FirePressed(true)).Count > 0;
+            Application.DoEvents();
+            var opened = Application.OpenForms.Cast<Form>().Except(forms).ToList();
+            var editor = App.GetCommChildren<EditorViewSpec>(true).Except(editors).ToList();
+            editor.ForEach(e => e.CloseOut(Context));
+            opened.ForEach(f => f.Close());
+            return modal || opened.Count > 0 || editor.Count > 0;
+        }
+
+        List<IGeometryComm> InRoom() => m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).Cast<IGeometryComm>().ToList();
+
+        /// <summary>
+        /// Each kind's button, dropped twice, adds two objects of its kind where dropped, each
+        /// named in the document's containers (the Model Tree) with an editor to open on it.
+        /// </summary>
+        [TestMethod]
+        public void EachButtonDroppedTwicePlacesTwoOfItsKindWithTheirEditor()
+        {
+            var failed = new List<string>();
+            double x = 1;
+            foreach (ButtonViewSpec button in DragButtons)
+            {
+                string kind = Welvoro.Comm.Context.DefaultsStateApplier.GetFullTypeFromId(button.ReferenceTypeId);
+                foreach (double z in new[] { 3.0, 7.0 })
+                {
+                    var added = Drop(button, x, z);
+                    if (added.Count != 1 || added[0].GetType().FullName != kind || added[0].Parent == null)
+                        failed.Add(button.Name + ": " + string.Join(", ", added.Select(o => o.GetType().Name + " " + o.Name)));
+                    else if (!EditorOpens(added[0]))
+                        failed.Add(button.Name + ": no editor on " + added[0].Name);
+                }
+                x += 0.6;
+            }
+            Assert.AreEqual("", string.Join("\n", failed));
+            Assert.AreEqual(15, DragButtons.Count, string.Join(", ", DragButtons.Select(b => b.Name)));
+        }
+    }
+}
