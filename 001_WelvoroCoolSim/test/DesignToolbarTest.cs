@@ -109,5 +109,53 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual("", string.Join("\n", failed));
             Assert.AreEqual(15, DragButtons.Count, string.Join(", ", DragButtons.Select(b => b.Name)));
         }
+
+        /// <summary>
+        /// The Grille button can't be pressed or dragged in a room without a ceiling return, and
+        /// can once the room editor gives the room one.
+        /// </summary>
+        [TestMethod]
+        public void GrilleIsGreyedUntilTheRoomEditorSetsACeilingReturn()
+        {
+            Assert.IsFalse(ActionPressToolbarButton.CanPress(App, "Grille"), "the grille is not greyed");
+            Form editor = DialogsTest.Opened(() => Graphics.OpenEditor(m_doc, m_doc.GetRoom(), Context));
+            try
+            {
+                DialogsTest.Get<RadioButton>(editor, "raisedFloorCeilingPlenum").Checked = true;
+                DialogsTest.Get<TextBox>(editor, "ceilingPlenumHeightTextBox").Text = "2";
+                DialogsTest.Get<Button>(editor, "applyButton").PerformClick();
+            }
+            finally { editor.Close(); }
+            Assert.IsTrue(m_doc.GetRoom().CeilingReturn);
+            Assert.IsTrue(ActionPressToolbarButton.CanPress(App, "Grille"), "the grille stays greyed");
+        }
+
+        /// <summary>
+        /// One of each kind placed from the tool bar, saved and opened again with File > Open:
+        /// the opened project holds them all.
+        /// </summary>
+        [TestMethod]
+        public void PlacedObjectsAreSavedAndOpenedAgain()
+        {
+            double x = 1;
+            var names = DragButtons.SelectMany(b => Drop(b, x += 0.6, 5)).Select(o => o.GetType().Name + " " + o.Name).OrderBy(n => n).ToList();
+            Assert.AreEqual(15, names.Count, "one of each kind placed");
+            string file = Path.Combine(Scratch("designtoolbar"), "placed.csp");
+            ((CoolSimPackage)Context.CurrentPackage).Save(file);
+            foreach (var other in App.GetCommChildren<Welvoro.Comm.Containers.IPackageComm>(false).Where(p => p != Context.CurrentPackage).ToList())
+                other.RemoveFromParent();
+            FileJobsTest.AnswerDialog(file, () =>
+            {
+                DialogsTest.Menu("OpenProjectMenuItem");
+                for (int i = 0; i < 300 && App.Session.CurrentContext.CurrentPackage?.Name != "placed"; i++)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(100);
+                }
+            }, "Open", "Don't Save");
+            var opened = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            Assert.AreNotSame(m_doc, opened);
+            CollectionAssert.AreEqual(names, opened.GetActiveChildrenUnderRoot<GeometryComm>(Context).Select(o => o.GetType().Name + " " + o.Name).OrderBy(n => n).ToList());
+        }
     }
 }

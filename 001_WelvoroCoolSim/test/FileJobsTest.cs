@@ -43,7 +43,7 @@ namespace Welvoro.CoolSim.Test
         /// file name typed into its name box (when given), then its Open, Save, OK or Yes button
         /// (or the buttons given).
         /// </summary>
-        static void AnswerDialog(string fileName, Action action, params string[] buttons)
+        internal static void AnswerDialog(string fileName, Action action, params string[] buttons)
         {
             if (buttons.Length == 0) buttons = new[] { "Open", "Save", "OK", "Yes" };
             var timer = new Timer { Interval = 300 };
