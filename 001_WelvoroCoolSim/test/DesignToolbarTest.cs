@@ -62,31 +62,32 @@ namespace Welvoro.CoolSim.Test
         static CoolSimGraphicsComm Graphics => App.GetCommChildren<CoolSimGraphicsComm>(true).Single();
 
         /// <summary>
-        /// Whether the Edit task of the object just placed (and so selected; a row is selected as
-        /// its racks or tiles) opens an editor (a dialog, or an editor of the Dialogs system);
-        /// closed again.
+        /// What the Edit task of the object just placed (and so selected; a row is selected as its
+        /// racks or tiles) opens, closed again: the rules an editor of the Dialogs system is built
+        /// by, else the dialog's title; null when nothing opens.
         /// </summary>
-        static bool EditorOpens(IGeometryComm placed)
+        static string Edit()
         {
             var tasks = App.GetCommChildren<PelneRenCurrentTasksViewSpec>(true).Single();
             tasks.RefreshValues(Context, true);
             ButtonViewSpec edit = tasks.GetCommChildren<ButtonViewSpec>(false).FirstOrDefault(b => b.Label.StartsWith("Edit "));
             var forms = Application.OpenForms.Cast<Form>().ToList();
             var editors = App.GetCommChildren<EditorViewSpec>(true);
-            bool modal = edit != null && CloseDialogs(() => edit.FirePressed(true)).Count > 0;
+            string modal = edit == null ? null : CloseDialogs(() => edit.FirePressed(true)).FirstOrDefault();
             Application.DoEvents();
             var opened = Application.OpenForms.Cast<Form>().Except(forms).ToList();
             var editor = App.GetCommChildren<EditorViewSpec>(true).Except(editors).ToList();
             editor.ForEach(e => e.CloseOut(Context));
             opened.ForEach(f => f.Close());
-            return modal || opened.Count > 0 || editor.Count > 0;
+            return editor.Select(e => e.RuleBuildSpecPath ?? e.Name).Concat(opened.Select(f => f.Text)).FirstOrDefault() ?? modal;
         }
 
         List<IGeometryComm> InRoom() => m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).Cast<IGeometryComm>().ToList();
 
         /// <summary>
-        /// Each kind's button, dropped twice, adds two objects of its kind where dropped, each
-        /// named in the document's containers (the Model Tree) with an editor to open on it.
+        /// Each kind's button, dropped twice, adds two objects of its kind, each in the document's
+        /// containers (the Model Tree), its Edit task opening its editor; blocks, after the
+        /// cooler's, the block editor.
         /// </summary>
         [TestMethod]
         public void EachButtonDroppedTwicePlacesTwoOfItsKindWithTheirEditor()
@@ -101,8 +102,10 @@ namespace Welvoro.CoolSim.Test
                     var added = Drop(button, x, z);
                     if (added.Count != 1 || added[0].GetType().FullName != kind || added[0].Parent == null)
                         failed.Add(button.Name + ": " + string.Join(", ", added.Select(o => o.GetType().Name + " " + o.Name)));
-                    else if (!EditorOpens(added[0]))
+                    else if (!(Edit() is string editor))
                         failed.Add(button.Name + ": no editor on " + added[0].Name);
+                    else if (button.Name.EndsWith("Block") != editor.EndsWith("/Editors/Block"))
+                        failed.Add(button.Name + ": " + editor);
                 }
                 x += 0.6;
             }

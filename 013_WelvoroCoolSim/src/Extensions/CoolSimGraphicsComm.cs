@@ -928,14 +928,19 @@ namespace Welvoro.CoolSim.Extensions
             else if (geom is SupplementalCooler)
             {
                 openType = "SupplementalCooler";
+            }
+            // Blocks and coolers share the IBlock action, so each open sets the rules of its own
+            // editor; left as the cooler's, they built the cooler's editor for the next block.
+            if (geom is IBlock && !(geom is PDU))
+            {
                 openEditorAction.RuleApplyPath = @"$(CurrentApplication)/Rules/Main/Editors/" + openType + " ApplyValues";
                 openEditorAction.RuleRefreshPath = @"$(CurrentApplication)/Rules/Main/Editors/" + openType + " RefreshValues";
                 openEditorAction.RuleBuildSpecPath = @"$(CurrentApplication)/Rules/Main/Editors/" + openType;
                 openEditorAction.RuleValidatePath = @"$(CurrentApplication)/Rules/Main/Editors/" + openType + " ValidateValues";
             }
 
-            // The action is shared and kept inside the application tree. It is cleared after each
-            // run so paths set here do not carry over to the next object.
+            // The action is shared and kept inside the application tree. ClearAll empties what the
+            // run added to it; its paths stay until the next open sets them.
             openEditorAction.Run(this, new CommandEventArgs(openEditorAction.CommandKey, doc, context, new Dictionary<string, object>()));
             openEditorAction.ClearAll();
         }
