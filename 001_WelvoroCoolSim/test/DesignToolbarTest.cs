@@ -114,8 +114,9 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
-        /// The Grille button can't be pressed or dragged in a room without a ceiling return, and
-        /// can once the room editor gives the room one.
+        /// The Grille button can't be pressed or dragged in a room without a ceiling return, can
+        /// once the room editor gives the room one (the CRAC button then places the CRAC of a
+        /// raised floor and ceiling return), and can't again in the next new room.
         /// </summary>
         [TestMethod]
         public void GrilleIsGreyedUntilTheRoomEditorSetsACeilingReturn()
@@ -131,6 +132,11 @@ namespace Welvoro.CoolSim.Test
             finally { editor.Close(); }
             Assert.IsTrue(m_doc.GetRoom().CeilingReturn);
             Assert.IsTrue(ActionPressToolbarButton.CanPress(App, "Grille"), "the grille stays greyed");
+            var crac = (Crac)Drop(ActionPressToolbarButton.FindButton(App, "Crac"), 4, 4).Single();
+            Assert.AreEqual("True", crac.GetPropertyOrAtomValue("ExpectCeilingReturn", true).ToString());
+            // File > New's room, without one, greys it again.
+            FileJobsTest.AnswerDialog(null, () => DialogsTest.Menu("NewMenuItem"), "Don't Save");
+            Assert.IsFalse(ActionPressToolbarButton.CanPress(App, "Grille"), "the grille is not greyed in the new room");
         }
 
         /// <summary>

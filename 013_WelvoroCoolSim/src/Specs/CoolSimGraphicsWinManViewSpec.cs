@@ -103,9 +103,7 @@ namespace Welvoro.CoolSim.Specs
         public override void HandleCommandEvent(ICommBase sender, CommandEventArgs args)
         {
             base.HandleCommandEvent(sender, args);
-            IRootDocumentComm activeDoc = args.Context.CurrentRootDocument;
-            if (activeDoc is IGeometryDocument && ((IGeometryDocument)activeDoc).GetGeometricRoot(args.Context) is Comms.Room)
-                updateFromRoomChange((Comms.Room)((IGeometryDocument)activeDoc).GetGeometricRoot(args.Context), args.Context);
+            followRoom(args.Context);
             ButtonViewSpec button = sender as ButtonViewSpec;
             if (args.CommandName != "Pressed" || button == null || button.BuddyId != this.GUID)
                 return;
@@ -129,6 +127,20 @@ namespace Welvoro.CoolSim.Specs
             }
         }
 
+        // A new or opened design refreshes every view.
+        protected override void refreshValues(ICommContext context)
+        {
+            base.refreshValues(context);
+            followRoom(context);
+        }
+
+        void followRoom(ICommContext context)
+        {
+            IRootDocumentComm activeDoc = context.CurrentRootDocument;
+            if (activeDoc is IGeometryDocument && ((IGeometryDocument)activeDoc).GetGeometricRoot(context) is Comms.Room)
+                updateFromRoomChange((Comms.Room)((IGeometryDocument)activeDoc).GetGeometricRoot(context), context);
+        }
+
         /// <summary>
         /// The CRAC button takes the defaults of the room's raised floor and ceiling return, and
         /// the grille button is enabled only with a ceiling return, as the room editor sets it.
@@ -144,6 +156,7 @@ namespace Welvoro.CoolSim.Specs
             if (m_grilleBtn.Enabled != room.CeilingReturn)
             {
                 m_grilleBtn.Enabled = room.CeilingReturn;
+                m_grilleBtn.Reset(context, true);
                 m_grilleBtn.RefreshValues(context, true);
             }
         }
