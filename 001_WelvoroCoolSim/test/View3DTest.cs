@@ -98,7 +98,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>Where the view shows a room point, by the camera the page reported.</summary>
-        static Point OnScreen(double x, double y, double z)
+        internal static Point OnScreen(double x, double y, double z)
         {
             object cam = View.GetType().GetField("cam", Hidden).GetValue(View);
             Assert.IsNotNull(cam, "the page reported no camera");
