@@ -56,7 +56,7 @@ namespace Welvoro.CoolSim.Test
             m_main.Hide();
         }
 
-        static void Pump()
+        internal static void Pump()
         {
             for (int i = 0; i < 5; i++)
             {

@@ -1981,9 +1981,8 @@ namespace Welvoro.CoolSim
                 , UseScriptEntry = true
             };
             ductFinishedRun.Add(ductActionTree);
-            // The Sensor action tree is the last container added under "ActionTrees". Like the
-            // other non-Room trees, it is matched only by the "FinishedRun" restriction and the
-            // Sensor type.
+            // Like the other non-Room trees, the Sensor action tree is matched only by the
+            // "FinishedRun" restriction and the Sensor type.
             RulesContainer sensorActionTreeRules = new RulesContainer
             {
 
@@ -2007,6 +2006,15 @@ namespace Welvoro.CoolSim
                 , UseScriptEntry = true
             };
             sensorFinishedRun.Add(sensorActionTree);
+            // The chiller's and the pump's action trees share one script.
+            foreach (string plant in new[] { "Chiller", "Pump" })
+            {
+                RulesContainer plantActionTreeRules = new RulesContainer { Name = plant + " Action Tree", ActionRestriction = "FinishedRun" };
+                actionTreesRules.Add(plantActionTreeRules);
+                ActionRunRule plantFinishedRun = new ActionRunRule { Name = "FinishedRun", ForObjectType = "Welvoro.CoolSim.Comms." + plant };
+                plantActionTreeRules.Add(plantFinishedRun);
+                plantFinishedRun.Add(new ScriptComm { Name = "PlantActionTree", ScriptEngineName = "GUI", ExecuteImmediately = true, UseScriptEntry = true });
+            }
             // The tree is attached to the application only after every container, rule and script
             // has been added, so the application never holds a half-built rule system. The same
             // instance is returned so the caller can keep a reference without looking it up.

@@ -427,6 +427,25 @@ namespace Welvoro.CoolSim.Scripts
     }
 
 
+    [CompiledScript("PlantActionTree")]
+    public class PlantActionTree : CompiledScriptEntry
+    {
+        /// <summary>
+        /// The chiller's and the pump's menus, whose entry opens the object's editor by the name
+        /// EditObjectCommand knows it by.
+        /// </summary>
+        public override bool CanRun(ICommContext context) => ActionTreeAid.CanRun(context, "Chiller", "Pump");
+
+        public override void DoWork(ICommContext context)
+        {
+            var obj = context.GetObject("ForObjectId");
+            var tasks = ActionTreeAid.Tasks(context, obj, named: true);
+            var guid = ((GuidComm)obj).GUID;
+            tasks.Add(new EditObjectCommand { Name = obj is Chiller ? "Open Chiller Editor" : "open Pump Editor", ForObjectType = obj.FullType, DataPath = guid, TargetPaths = guid });
+        }
+    }
+
+
     [CompiledScript("RackActionTree")]
     public class RackActionTree : CompiledScriptEntry
     {

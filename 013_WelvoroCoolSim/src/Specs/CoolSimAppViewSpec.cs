@@ -275,7 +275,6 @@ namespace Welvoro.CoolSim.Specs
             report1.LinkPath = "$(CurrentApplication)/Reports/[0]/ReportsLink";
             tabsRightUpper.Add(report1);
 
-            // In beta mode a Canvas linker is created, but it is never added to the tabs.
             if (context.CurrentApplication.IsRunningInBetaMode(context))
             {
                 LinkerViewSpec report3 = new LinkerViewSpec();
@@ -283,6 +282,7 @@ namespace Welvoro.CoolSim.Specs
                     report3.Name = "CanvasLink";
                     report3.LinkPath = "$(CurrentApplication)/Canvas/[0]/CanvasLink";
                 };
+                tabsRightUpper.Add(report3);
             }
 
             LinkerViewSpec linker2 = new LinkerViewSpec();

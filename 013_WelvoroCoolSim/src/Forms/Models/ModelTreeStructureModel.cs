@@ -28,6 +28,7 @@ namespace Welvoro.CoolSim.Forms.Models
         {
             { "Baffle", "Baffle" },
             { "Chiller", "Chiller" },
+            { "CoolingTower", "CoolingTower" },
             { "Crac", "Crac" },
             { "Cutout", "Cutout" },
             { "CylindricalBlock", "CylindricalBlock" },
@@ -38,6 +39,7 @@ namespace Welvoro.CoolSim.Forms.Models
             { "IrregularPolygonBlock", "RegularPolygonBlock" },
             { "NewDuct", "NewDuct" },
             { "PDU", "PDU" },
+            { "Pump", "Pump" },
             { "RackRow", "RackRow" },
             { "RectangularBlock", "RectangularBlock" },
             { "RegularPolygonBlock", "RegularPolygonBlock" },
@@ -51,6 +53,7 @@ namespace Welvoro.CoolSim.Forms.Models
         {
             { "Baffle", "Baffles" },
             { "Chiller", "Chillers" },
+            { "CoolingTower", "Cooling Towers" },
             { "Crac", "CRACs" },
             { "Cutout", "Cable Cutouts" },
             { "CylindricalBlock", "Cylindrical Blocks" },
@@ -59,6 +62,7 @@ namespace Welvoro.CoolSim.Forms.Models
             { "InletsOutlets", "Inlets/Outlets" },
             { "NewDuct", "Ducts" },
             { "PDU", "HDUs" },
+            { "Pump", "Pumps" },
             { "RackRow", "Rack Rows" },
             { "RectangularBlock", "Rectangular Blocks" },
             { "RegularPolygonBlock", "Polygon Blocks" },

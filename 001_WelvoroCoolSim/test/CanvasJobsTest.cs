@@ -1,0 +1,167 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Graphics.Geometry;
+using Welvoro.Comm.Graphics.Setup;
+using Welvoro.Comm.Graphics.ViewSpecs;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Specs;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
+using static Welvoro.CoolSim.Test.View3DTest;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// The Canvas tab of beta mode: its tool bar places the chiller plant in the room and joins it,
+    /// and opens Location Information; the chiller's and the pump's editors open on them. Beta mode
+    /// is read where the main window is built, at the start: the tests turn it on, take the tabs'
+    /// new linker from the main window's spec built as the start builds it into the shown window,
+    /// and put both back at the end.
+    /// </summary>
+    [TestClass]
+    public class CanvasJobsTest
+    {
+        const BindingFlags Hidden = BindingFlags.Instance | BindingFlags.NonPublic;
+        static TabsViewSpec s_tabs;
+        static LinkerViewSpec s_link;
+        CoolSimDoc m_doc;
+        Form m_main;
+
+        static void Beta(bool on) => ((IPreferencesComm)App["Preferences"]).AddPreferenceBooleanValue("Advanced/Beta", "Beta Mode", on, true, Context);
+
+        /// <summary>The tabs beside the Design tab, as the start builds the main window.</summary>
+        static TabsViewSpec StartedTabs()
+        {
+            var spec = new CoolSimAppViewSpec();
+            spec.BuildSpec(Context, false);
+            return spec.GetCommChildren<TabsViewSpec>(true).Single(t => t.Name == "RightTabs");
+        }
+
+        [ClassInitialize]
+        public static void StartInBetaMode(TestContext _)
+        {
+            Beta(true);
+            s_link = StartedTabs().GetCommChildren<LinkerViewSpec>(false).SingleOrDefault(l => l.Name == "CanvasLink");
+            Beta(false);
+            if (s_link == null) return;
+            s_tabs = App.GetCommChildren<TabsViewSpec>(true).Single(t => t.Name == "RightTabs");
+            s_tabs.Add(s_link);
+            s_link.BuildSpec(Context, true);
+            s_link.InitializeSpec(Context, true);
+            s_tabs.UpdateSpec(Context, true);
+            s_tabs.Rebuild(Context, true);
+            s_tabs.InitializeControl(Context, true);
+            s_tabs.Reset(Context, true);
+            s_tabs.RefreshValues(Context, true);
+            s_tabs.PerformLayout(Context, true);
+        }
+
+        [ClassCleanup(ClassCleanupBehavior.EndOfClass)]
+        public static void BackToTheStart()
+        {
+            if (s_link == null) return;
+            TabPage page = CanvasPage;
+            s_link.PrepareForCloseOut(Context);
+            s_link.CloseOut(Context);
+            s_tabs.Remove(s_link);
+            page.Parent?.Controls.Remove(page);
+        }
+
+        static TabPage CanvasPage => ((Control)Canvas.ControlProxy.RawControl).Parent as TabPage ?? All((Control)Canvas.ControlProxy.RawControl).OfType<TabPage>().First();
+
+        [TestInitialize]
+        public void ShowTheCanvas()
+        {
+            Beta(true);
+            m_main = (Form)((Welvoro.Comm.Gui.Interfaces.IViewSpec)App.AppSpec).ControlProxy.RawControl;
+            m_main.Show();
+            m_main.Bounds = Screen.PrimaryScreen.Bounds;
+            m_doc = Room(12, 3, 10);
+            ((GraphicsComm)App["GraphicsEngine"]).FireSimpleEvent("GraphicsDocumentReady", m_doc.GUID);
+            Control page = (Control)Canvas.ControlProxy.RawControl;
+            while (!(page is TabPage)) page = page.Parent;
+            ((TabControl)page.Parent).SelectedTab = (TabPage)page;
+            Pump();
+        }
+
+        [TestCleanup]
+        public void HideTheCanvas()
+        {
+            TabControl tabs = (TabControl)CanvasPageOf().Parent;
+            tabs.SelectedIndex = 0;
+            m_main.Hide();
+            Beta(false);
+        }
+
+        static TabPage CanvasPageOf()
+        {
+            Control page = (Control)Canvas.ControlProxy.RawControl;
+            while (!(page is TabPage)) page = page.Parent;
+            return (TabPage)page;
+        }
+
+        static CSCanvasGraphicsWinManViewSpec Canvas => App.GetCommChildren<CSCanvasGraphicsWinManViewSpec>(true).First(c => c.IsPrimaryLayout);
+
+        static ButtonViewSpec Button(string name) => Canvas.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == name && b.BuddyId == Canvas.GUID);
+
+        /// <summary>The canvas's graphics view shown (its panel holds the web control).</summary>
+        static Control View => Canvas.GetCommChildren<GraphicsViewportViewSpec>(true)
+            .Select(v => (Control)v.ControlProxy?.GetType().GetField("m_container", Hidden).GetValue(v.ControlProxy))
+            .First(c => c?.Visible == true);
+
+        /// <summary>The tool bar's button dragged onto the canvas and dropped at the point of the view.</summary>
+        static void Drop(string button, Point at)
+        {
+            var data = new DataObject(Button(button));
+            Point p = View.PointToScreen(at);
+            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
+                typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            Pump();
+        }
+
+        List<T> InRoom<T>() where T : class => m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
+
+        /// <summary>A chiller, a cooling tower and two pumps dropped apart on the canvas.</summary>
+        void PlacePlant()
+        {
+            Drop("Chiller", new Point(View.Width / 4, View.Height / 2));
+            Drop("CoolingTower", new Point(View.Width / 2, View.Height / 4));
+            Drop("Pump", new Point(View.Width * 3 / 4, View.Height / 2));
+            Drop("Pump", new Point(View.Width / 2, View.Height * 3 / 4));
+        }
+
+        [TestMethod]
+        public void CanvasTabShowsInBetaMode()
+        {
+            Assert.IsNotNull(s_link, "no Canvas linker in beta mode");
+            Assert.AreEqual("Canvas", CanvasPageOf().Text);
+            CollectionAssert.IsSubsetOf(new[] { "Chiller", "CoolingTower", "Pump", "LineConnection", "LocationInformation" },
+                Canvas.GetCommChildren<ButtonViewSpec>(true).Where(b => b.BuddyId == Canvas.GUID).Select(b => b.Name).ToList());
+        }
+
+        [TestMethod]
+        public void PlantDraggedOntoTheCanvasIsListedInTheModelTree()
+        {
+            PlacePlant();
+            Assert.AreEqual(1, InRoom<Chiller>().Count);
+            Assert.AreEqual(1, InRoom<CoolingTower>().Count);
+            Assert.AreEqual(2, InRoom<Welvoro.CoolSim.Comms.Pump>().Count);
+            Form tree = Opened(() => Menu("ModelTreeMenuItem"));
+            try
+            {
+                Pump();
+                var listed = Get<System.Collections.IDictionary>(tree, "m_entries");
+                foreach (GeometryComm placed in InRoom<GeometryComm>())
+                    Assert.IsTrue(listed.Contains(placed.GUID), placed.Name + " not listed");
+            }
+            finally { tree.Close(); }
+        }
+    }
+}
