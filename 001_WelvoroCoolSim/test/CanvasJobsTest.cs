@@ -33,6 +33,7 @@ namespace Welvoro.CoolSim.Test
         static LinkerViewSpec s_link;
         CoolSimDoc m_doc;
         Form m_main;
+        List<Form> m_forms;
 
         static void Beta(bool on) => ((IPreferencesComm)App["Preferences"]).AddPreferenceBooleanValue("Advanced/Beta", "Beta Mode", on, true, Context);
 
@@ -80,6 +81,7 @@ namespace Welvoro.CoolSim.Test
         public void ShowTheCanvas()
         {
             Beta(true);
+            m_forms = Application.OpenForms.Cast<Form>().ToList();
             m_main = (Form)((Welvoro.Comm.Gui.Interfaces.IViewSpec)App.AppSpec).ControlProxy.RawControl;
             m_main.Show();
             m_main.Bounds = Screen.PrimaryScreen.Bounds;
@@ -96,6 +98,9 @@ namespace Welvoro.CoolSim.Test
         {
             TabControl tabs = (TabControl)CanvasPageOf().Parent;
             tabs.SelectedIndex = 0;
+            // what the test left open, such as the message view the menus' "Script Not Run" errors bring up
+            foreach (Form f in Application.OpenForms.Cast<Form>().Except(m_forms).ToList())
+                f.Close();
             m_main.Hide();
             Beta(false);
         }
@@ -128,13 +133,25 @@ namespace Welvoro.CoolSim.Test
 
         List<T> InRoom<T>() where T : class => m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
 
+        static Point ChillerAt => new Point(View.Width / 4, View.Height / 2);
+        static Point PumpAt => new Point(View.Width * 3 / 4, View.Height / 2);
+
         /// <summary>A chiller, a cooling tower and two pumps dropped apart on the canvas.</summary>
         void PlacePlant()
         {
-            Drop("Chiller", new Point(View.Width / 4, View.Height / 2));
+            Drop("Chiller", ChillerAt);
             Drop("CoolingTower", new Point(View.Width / 2, View.Height / 4));
-            Drop("Pump", new Point(View.Width * 3 / 4, View.Height / 2));
+            Drop("Pump", PumpAt);
             Drop("Pump", new Point(View.Width / 2, View.Height * 3 / 4));
+        }
+
+        /// <summary>A click of the mouse's button on the canvas's web control at the point.</summary>
+        static void Click(MouseButtons button, Point at, int clicks = 1)
+        {
+            Control web = View.Controls.OfType<Microsoft.Web.WebView2.WinForms.WebView2>().Single();
+            foreach (string e in new[] { "Move", "Down", "Up" })
+                typeof(Control).GetMethod("OnMouse" + e, Hidden).Invoke(web, new object[] { new MouseEventArgs(e == "Move" ? MouseButtons.None : button, e == "Move" ? 0 : clicks, at.X, at.Y, 0) });
+            Pump();
         }
 
         [TestMethod]
@@ -162,6 +179,83 @@ namespace Welvoro.CoolSim.Test
                     Assert.IsTrue(listed.Contains(placed.GUID), placed.Name + " not listed");
             }
             finally { tree.Close(); }
+        }
+    
+        [TestMethod]
+        public void PipeConnectJoinsAPumpToTheChiller()
+        {
+            PlacePlant();
+            Chiller chiller = InRoom<Chiller>().Single();
+            Button("LineConnection").FirePressed(true);
+            try
+            {
+                Click(MouseButtons.Left, PumpAt);
+                Click(MouseButtons.Left, ChillerAt);
+            }
+            finally { GraphicsViewportViewSpec.IsLineModeOn = false; }
+            GeometryComm pump = InRoom<Welvoro.CoolSim.Comms.Pump>().Single(p => p.AttachedObjectsListForEP?.Contains(chiller) == true);
+            CollectionAssert.Contains(chiller.AttachedObjectsListForEP, pump);
+        }
+    
+        /// <summary>The entry of the object's menu, the menu opened by a right click at the point.</summary>
+        static ToolStripMenuItem MenuEntry(Point at, string text)
+        {
+            Click(MouseButtons.Right, at);
+            return (ToolStripMenuItem)App.GetCommChildren<MenuItemViewSpec>(true)
+                .Single(m => m.ControlProxy?.RawControl is ToolStripMenuItem i && i.Owner is ContextMenuStrip menu && menu.Visible && i.Text == text).ControlProxy.RawControl;
+        }
+
+        static void DoubleClick(Point at)
+        {
+            Click(MouseButtons.Left, at);
+            Click(MouseButtons.Left, at, 2);
+        }
+
+        /// <summary>The one form of the kind shown once the action has run.</summary>
+        static T Shown<T>(Action open) where T : Form
+        {
+            open();
+            Pump();
+            return Application.OpenForms.OfType<T>().Single();
+        }
+
+        /// <summary>The text box's text typed in, then the form's Apply pressed.</summary>
+        static void TypeAndApply(Form editor, string box, string text)
+        {
+            Get<TextBox>(editor, box).Text = text;
+            Get<Button>(editor, "buttonApply").PerformClick();
+            Pump();
+        }
+
+        [TestMethod]
+        public void ChillerEditorOpensOnTheChillerKeepsAValueAndOpensItsTables()
+        {
+            PlacePlant();
+            Chiller chiller = InRoom<Chiller>().Single();
+            var editor = Shown<Welvoro.CoolSim.Forms.Views.ChillerEditorView>(() => MenuEntry(ChillerAt, "Open Chiller Editor").PerformClick());
+            Assert.AreEqual(chiller.Name, Get<TextBox>(editor, "textBoxChillerName").Text);
+            TypeAndApply(editor, "textBoxRatedCapacity", "12345");
+            editor = Shown<Welvoro.CoolSim.Forms.Views.ChillerEditorView>(() => DoubleClick(ChillerAt));
+            try
+            {
+                Assert.AreEqual("12345", Get<TextBox>(editor, "textBoxRatedCapacity").Text);
+                var titles = new List<string>();
+                foreach (string button in new[] { "buttonChillerCapacityTempAdjust", "buttonChillerEfficiencyTempAdjust", "buttonChillerEfficiencyPartLoadAdjust" })
+                    Modal(() => Get<Button>(editor, button).PerformClick(), f => titles.Add(f.Text), editor);
+                Assert.AreEqual(3, titles.Distinct().Count(), string.Join(", ", titles));
+            }
+            finally { editor.Close(); }
+        }
+
+        [TestMethod]
+        public void PumpEditorOpensOnAPumpAndKeepsAValue()
+        {
+            PlacePlant();
+            var editor = Shown<Welvoro.CoolSim.Forms.Views.PumpEditorView>(() => MenuEntry(PumpAt, "open Pump Editor").PerformClick());
+            TypeAndApply(editor, "textBoxElectricPowerPerUnitFlow", "0.25");
+            editor = Shown<Welvoro.CoolSim.Forms.Views.PumpEditorView>(() => DoubleClick(PumpAt));
+            try { Assert.AreEqual("0.25", Get<TextBox>(editor, "textBoxElectricPowerPerUnitFlow").Text); }
+            finally { editor.Close(); }
         }
     }
 }

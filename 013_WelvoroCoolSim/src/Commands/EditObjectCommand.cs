@@ -131,6 +131,7 @@ namespace Welvoro.CoolSim.Commands
                     else if (this.Name == "Open Chiller Editor")
                     {
                         closeAllChildEditors(geomComm, args.Context);
+                        args.Context.AddDataItem("SelectedChiller", geomComm);
                         ChillerEditor editor = new ChillerEditor(args.Context);
                         editor.Tag = geomComm;
                         editor.Load();
@@ -140,6 +141,7 @@ namespace Welvoro.CoolSim.Commands
                     else if (this.Name == "open Pump Editor")
                     {
                         closeAllChildEditors(geomComm, args.Context);
+                        args.Context.AddDataItem("SelectedPump", geomComm);
                         PumpEditor editor = new PumpEditor(args.Context);
                         editor.Tag = geomComm;
                         editor.Load();
