@@ -257,5 +257,27 @@ namespace Welvoro.CoolSim.Test
             try { Assert.AreEqual("0.25", Get<TextBox>(editor, "textBoxElectricPowerPerUnitFlow").Text); }
             finally { editor.Close(); }
         }
+    
+        /// <summary>
+        /// File > Export > Energy Parameters (the File menu's beta entries, as the start builds them)
+        /// writes EP_para.py into the folder chosen, which the dialog opens on: the project's.
+        /// </summary>
+        [TestMethod]
+        public void ExportEnergyParametersWritesThePlantsFile()
+        {
+            PlacePlant();
+            string dir = Scratch("energy");
+            ((CoolSimPackage)Context.CurrentPackage).FileLoadedFrom = System.IO.Path.Combine(dir, "plant.csp");
+            var menus = new CoolSimMenuStripViewSpec();
+            typeof(CoolSimMenuStripViewSpec).GetMethod("buildFileMenu", Hidden).Invoke(menus, new object[] { App.IsRunningInBetaMode(Context) });
+            var export = menus.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == "ExportEnergyParaItem");
+            var command = export.GetCommChildren<Welvoro.CoolSim.Commands.ExportEnergyParaCommand>(true).Single();
+            Modal(() => command.Run(export, new Welvoro.Comm.Commands.CommandEventArgs("Checked", export, Context, new Dictionary<string, object>())),
+                f => f.AcceptButton.PerformClick());
+            string written = System.IO.File.ReadAllText(System.IO.Path.Combine(dir, "EP_para.py"));
+            StringAssert.Contains(written, "CS_ep_chiller_efficiency = ");
+            StringAssert.Contains(written, "CS_ep_pump_count = ");
+            StringAssert.Contains(written, "#END OF PARA");
+        }
     }
 }
