@@ -159,6 +159,7 @@ namespace Welvoro.CoolSim.Test
         {
             Assert.IsNotNull(s_link, "no Canvas linker in beta mode");
             Assert.AreEqual("Canvas", CanvasPageOf().Text);
+            Assert.IsTrue(View.Width > CanvasPageOf().Width / 2 && View.Height > CanvasPageOf().Height / 2, "the view doesn't fill the tab: " + View.Size);
             CollectionAssert.IsSubsetOf(new[] { "Chiller", "CoolingTower", "Pump", "LineConnection", "LocationInformation" },
                 Canvas.GetCommChildren<ButtonViewSpec>(true).Where(b => b.BuddyId == Canvas.GUID).Select(b => b.Name).ToList());
         }

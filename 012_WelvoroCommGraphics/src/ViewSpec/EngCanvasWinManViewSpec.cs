@@ -295,6 +295,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			{
 				case Welvoro.Comm.Graphics.Interfaces.GraphicsWindowLayouts.OneWindow:
 					 m_viewPanel.Add(view);
+					view.Dock = AlignmentTypes.DockFill;
 					view.InitialView = StandardView.Top;
 					view.IsOrtho = true;
 					break;
