@@ -198,6 +198,28 @@ namespace Welvoro.CoolSim.Test
             CollectionAssert.Contains(chiller.AttachedObjectsListForEP, pump);
         }
     
+        /// <summary>
+        /// Location opens Location Information; the country, state and location picked from its
+        /// lists (the state's and location's filled as their boxes are clicked) are kept on Apply.
+        /// </summary>
+        [TestMethod]
+        public void LocationOpensLocationInformationAndKeepsTheLocationPicked()
+        {
+            Modal(() => Button("LocationInformation").FirePressed(true), f =>
+            {
+                foreach (string box in new[] { "comboBoxCountry", "comboBoxState", "comboBoxLocation" })
+                {
+                    ComboBox combo = Get<ComboBox>(f, box);
+                    typeof(Control).GetMethod("OnClick", Hidden).Invoke(combo, new object[] { EventArgs.Empty });
+                    combo.SelectedIndex = combo.Items.Count - 1;
+                }
+                Get<Button>(f, "buttonApply").PerformClick();
+            });
+            Assert.AreEqual("United States", LocationInformationComm.Country);
+            Assert.AreEqual("Example State", LocationInformationComm.State);
+            Assert.AreEqual("Example Location", LocationInformationComm.Location);
+        }
+
         /// <summary>The entry of the object's menu, the menu opened by a right click at the point.</summary>
         static ToolStripMenuItem MenuEntry(Point at, string text)
         {

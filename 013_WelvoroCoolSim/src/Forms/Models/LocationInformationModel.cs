@@ -172,7 +172,7 @@ namespace Welvoro.CoolSim.Forms.Models
         private void updateState()
         {
             // The weather data folder is found beside the program path registered for "CoolSim
-            // 5.1.exe".
+            // 5.1.exe", or beside the running program where none is registered (off Windows).
             RegistryKey myKey = Registry.LocalMachine.OpenSubKey(
                 string.Format(@"{0}\{1}", "SOFTWARE\\Microsoft\\Windows\\CurrentVersion\\App Paths", "CoolSim 5.1.exe"));
             object dir = null;
@@ -181,12 +181,12 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 dir = myKey.GetValue(string.Empty);
             }
-            myKey.Close();
+            myKey?.Close();
 
-            string path = dir.ToString();
-            // Everything before the last backslash is kept, dropping the file name, and
+            string path = (dir ?? System.Reflection.Assembly.GetExecutingAssembly().Location).ToString();
+            // Everything before the last (back)slash is kept, dropping the file name, and
             // "WeatherData" is added to that folder.
-            string[] arr = path.Split(@"\".ToCharArray());
+            string[] arr = path.Split(@"\/".ToCharArray());
             path = null;
             for (int i = 0; i < arr.Count() - 1; i++)
             {

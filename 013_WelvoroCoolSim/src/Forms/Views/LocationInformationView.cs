@@ -206,17 +206,11 @@ namespace Welvoro.CoolSim.Forms.Views
                 exe = myKey.GetValue(string.Empty);
                 myKey.Close();
             }
-            // Without a registered install path there is nothing to read, so the location list
-            // stays as it was.
-            if (exe == null)
-            {
-                return;
-            }
-
-            string finalPath = exe.ToString();
+            // Without a registered install path (off Windows) the running program's is taken.
+            string finalPath = (exe ?? System.Reflection.Assembly.GetExecutingAssembly().Location).ToString();
             // Drops the last path segment (the exe name) and keeps the folder, e.g.
             // "C:\Apps\Sim\x.exe" becomes "C:\Apps\Sim\WeatherData".
-            string[] trimPath = finalPath.Split('\\');
+            string[] trimPath = finalPath.Split('\\', '/');
             finalPath = null;
             for (Int32 i = 0; i < trimPath.Count() - 1; i++)
             {
