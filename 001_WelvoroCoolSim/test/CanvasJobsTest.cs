@@ -69,14 +69,12 @@ namespace Welvoro.CoolSim.Test
         public static void BackToTheStart()
         {
             if (s_link == null) return;
-            TabPage page = CanvasPage;
+            TabPage page = CanvasPageOf();
             s_link.PrepareForCloseOut(Context);
             s_link.CloseOut(Context);
             s_tabs.Remove(s_link);
             page.Parent?.Controls.Remove(page);
         }
-
-        static TabPage CanvasPage => ((Control)Canvas.ControlProxy.RawControl).Parent as TabPage ?? All((Control)Canvas.ControlProxy.RawControl).OfType<TabPage>().First();
 
         [TestInitialize]
         public void ShowTheCanvas()
@@ -89,9 +87,8 @@ namespace Welvoro.CoolSim.Test
             m_main.Bounds = Screen.PrimaryScreen.Bounds;
             m_doc = Room(12, 3, 10);
             ((GraphicsComm)App["GraphicsEngine"]).FireSimpleEvent("GraphicsDocumentReady", m_doc.GUID);
-            Control page = (Control)Canvas.ControlProxy.RawControl;
-            while (!(page is TabPage)) page = page.Parent;
-            ((TabControl)page.Parent).SelectedTab = (TabPage)page;
+            TabPage page = CanvasPageOf();
+            ((TabControl)page.Parent).SelectedTab = page;
             Pump();
         }
 
@@ -112,6 +109,7 @@ namespace Welvoro.CoolSim.Test
             Beta(false);
         }
 
+        /// <summary>The Canvas tab's page of the main window.</summary>
         static TabPage CanvasPageOf()
         {
             Control page = (Control)Canvas.ControlProxy.RawControl;
