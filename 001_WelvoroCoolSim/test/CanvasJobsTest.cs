@@ -1,0 +1,311 @@
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Containers;
+using Welvoro.Comm.Graphics.Geometry;
+using Welvoro.Comm.Graphics.Setup;
+using Welvoro.Comm.Graphics.ViewSpecs;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.Specs;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
+using static Welvoro.CoolSim.Test.View3DTest;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// The Canvas tab of beta mode: its tool bar places the chiller plant in the room and joins it,
+    /// and opens Location Information; the chiller's and the pump's editors open on them. Beta mode
+    /// is read where the main window is built, at the start: the tests turn it on, take the tabs'
+    /// new linker from the main window's spec built as the start builds it into the shown window,
+    /// and put both back at the end.
+    /// </summary>
+    [TestClass]
+    public class CanvasJobsTest
+    {
+        const BindingFlags Hidden = BindingFlags.Instance | BindingFlags.NonPublic;
+        static TabsViewSpec s_tabs;
+        static LinkerViewSpec s_link;
+        CoolSimDoc m_doc;
+        Form m_main;
+        List<Form> m_forms;
+        List<Welvoro.Comm.Base.ICommBase> m_messages;
+
+        static void Beta(bool on) => ((IPreferencesComm)App["Preferences"]).AddPreferenceBooleanValue("Advanced/Beta", "Beta Mode", on, true, Context);
+
+        /// <summary>The tabs beside the Design tab, as the start builds the main window.</summary>
+        static TabsViewSpec StartedTabs()
+        {
+            var spec = new CoolSimAppViewSpec();
+            spec.BuildSpec(Context, false);
+            return spec.GetCommChildren<TabsViewSpec>(true).Single(t => t.Name == "RightTabs");
+        }
+
+        [ClassInitialize]
+        public static void StartInBetaMode(TestContext _)
+        {
+            Beta(true);
+            s_link = StartedTabs().GetCommChildren<LinkerViewSpec>(false).SingleOrDefault(l => l.Name == "CanvasLink");
+            Beta(false);
+            if (s_link == null) return;
+            s_tabs = App.GetCommChildren<TabsViewSpec>(true).Single(t => t.Name == "RightTabs");
+            s_tabs.Add(s_link);
+            s_link.BuildSpec(Context, true);
+            s_link.InitializeSpec(Context, true);
+            s_tabs.UpdateSpec(Context, true);
+            s_tabs.Rebuild(Context, true);
+            s_tabs.InitializeControl(Context, true);
+            s_tabs.Reset(Context, true);
+            s_tabs.RefreshValues(Context, true);
+            s_tabs.PerformLayout(Context, true);
+        }
+
+        [ClassCleanup(ClassCleanupBehavior.EndOfClass)]
+        public static void BackToTheStart()
+        {
+            if (s_link == null) return;
+            TabPage page = CanvasPageOf();
+            s_link.PrepareForCloseOut(Context);
+            s_link.CloseOut(Context);
+            s_tabs.Remove(s_link);
+            page.Parent?.Controls.Remove(page);
+        }
+
+        [TestInitialize]
+        public void ShowTheCanvas()
+        {
+            Beta(true);
+            m_forms = Application.OpenForms.Cast<Form>().ToList();
+            m_messages = App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Base.ICommBase>(true);
+            m_main = (Form)((Welvoro.Comm.Gui.Interfaces.IViewSpec)App.AppSpec).ControlProxy.RawControl;
+            m_main.Show();
+            m_main.Bounds = Screen.PrimaryScreen.Bounds;
+            m_doc = Room(12, 3, 10);
+            ((GraphicsComm)App["GraphicsEngine"]).FireSimpleEvent("GraphicsDocumentReady", m_doc.GUID);
+            TabPage page = CanvasPageOf();
+            ((TabControl)page.Parent).SelectedTab = page;
+            Pump();
+        }
+
+        [TestCleanup]
+        public void HideTheCanvas()
+        {
+            TabControl tabs = (TabControl)CanvasPageOf().Parent;
+            tabs.SelectedIndex = 0;
+            // what the test left open and its messages, such as the menus' "Script Not Run" errors
+            // and the message view they bring up
+            foreach (var view in App.GetCommChildren<MessageItemViewSpec>(true).Where(v => v.ControlProxy != null))
+                view.FireDialogButtonPressed("Done", true);
+            foreach (Form f in Application.OpenForms.Cast<Form>().Except(m_forms).ToList())
+                f.Close();
+            foreach (var message in App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Base.ICommBase>(true).Except(m_messages))
+                message.Parent?.Remove(message);
+            m_main.Hide();
+            Beta(false);
+        }
+
+        /// <summary>The Canvas tab's page of the main window.</summary>
+        static TabPage CanvasPageOf()
+        {
+            Control page = (Control)Canvas.ControlProxy.RawControl;
+            while (!(page is TabPage)) page = page.Parent;
+            return (TabPage)page;
+        }
+
+        static CSCanvasGraphicsWinManViewSpec Canvas => App.GetCommChildren<CSCanvasGraphicsWinManViewSpec>(true).First(c => c.IsPrimaryLayout);
+
+        static ButtonViewSpec Button(string name) => Canvas.GetCommChildren<ButtonViewSpec>(true).Single(b => b.Name == name && b.BuddyId == Canvas.GUID);
+
+        /// <summary>The canvas's graphics view shown (its panel holds the web control).</summary>
+        static Control View => Canvas.GetCommChildren<GraphicsViewportViewSpec>(true)
+            .Select(v => (Control)v.ControlProxy?.GetType().GetField("m_container", Hidden).GetValue(v.ControlProxy))
+            .First(c => c?.Visible == true);
+
+        /// <summary>The tool bar's button dragged onto the canvas and dropped at the point of the view.</summary>
+        static void Drop(string button, Point at)
+        {
+            var data = new DataObject(Button(button));
+            Point p = View.PointToScreen(at);
+            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
+                typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            Pump();
+        }
+
+        List<T> InRoom<T>() where T : class => m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
+
+        static Point ChillerAt => new Point(View.Width / 4, View.Height / 2);
+        static Point PumpAt => new Point(View.Width * 3 / 4, View.Height / 2);
+
+        /// <summary>A chiller, a cooling tower and two pumps dropped apart on the canvas.</summary>
+        void PlacePlant()
+        {
+            Drop("Chiller", ChillerAt);
+            Drop("CoolingTower", new Point(View.Width / 2, View.Height / 4));
+            Drop("Pump", PumpAt);
+            Drop("Pump", new Point(View.Width / 2, View.Height * 3 / 4));
+        }
+
+        /// <summary>A click of the mouse's button on the canvas's web control at the point.</summary>
+        static void Click(MouseButtons button, Point at, int clicks = 1)
+        {
+            Control web = View.Controls.OfType<Microsoft.Web.WebView2.WinForms.WebView2>().Single();
+            foreach (string e in new[] { "Move", "Down", "Up" })
+                typeof(Control).GetMethod("OnMouse" + e, Hidden).Invoke(web, new object[] { new MouseEventArgs(e == "Move" ? MouseButtons.None : button, e == "Move" ? 0 : clicks, at.X, at.Y, 0) });
+            Pump();
+        }
+
+        [TestMethod]
+        public void CanvasTabShowsInBetaMode()
+        {
+            Assert.IsNotNull(s_link, "no Canvas linker in beta mode");
+            Assert.AreEqual("Canvas", CanvasPageOf().Text);
+            Assert.IsTrue(View.Width > CanvasPageOf().Width / 2 && View.Height > CanvasPageOf().Height / 2, "the view doesn't fill the tab: " + View.Size);
+            CollectionAssert.IsSubsetOf(new[] { "Chiller", "CoolingTower", "Pump", "LineConnection", "LocationInformation" },
+                Canvas.GetCommChildren<ButtonViewSpec>(true).Where(b => b.BuddyId == Canvas.GUID).Select(b => b.Name).ToList());
+        }
+
+        [TestMethod]
+        public void PlantDraggedOntoTheCanvasIsListedInTheModelTree()
+        {
+            PlacePlant();
+            Assert.AreEqual(1, InRoom<Chiller>().Count);
+            Assert.AreEqual(1, InRoom<CoolingTower>().Count);
+            Assert.AreEqual(2, InRoom<Welvoro.CoolSim.Comms.Pump>().Count);
+            Form tree = Opened(() => Menu("ModelTreeMenuItem"));
+            try
+            {
+                Pump();
+                var listed = Get<System.Collections.IDictionary>(tree, "m_entries");
+                foreach (GeometryComm placed in InRoom<GeometryComm>())
+                    Assert.IsTrue(listed.Contains(placed.GUID), placed.Name + " not listed");
+            }
+            finally { tree.Close(); }
+        }
+    
+        [TestMethod]
+        public void PipeConnectJoinsAPumpToTheChiller()
+        {
+            PlacePlant();
+            Chiller chiller = InRoom<Chiller>().Single();
+            Button("LineConnection").FirePressed(true);
+            try
+            {
+                Click(MouseButtons.Left, PumpAt);
+                Click(MouseButtons.Left, ChillerAt);
+            }
+            finally { GraphicsViewportViewSpec.IsLineModeOn = false; }
+            GeometryComm pump = InRoom<Welvoro.CoolSim.Comms.Pump>().Single(p => p.AttachedObjectsListForEP?.Contains(chiller) == true);
+            CollectionAssert.Contains(chiller.AttachedObjectsListForEP, pump);
+        }
+    
+        /// <summary>
+        /// Location opens Location Information; the country, state and location picked from its
+        /// lists (the state's and location's filled as their boxes are clicked) are kept on Apply.
+        /// </summary>
+        [TestMethod]
+        public void LocationOpensLocationInformationAndKeepsTheLocationPicked()
+        {
+            Modal(() => Button("LocationInformation").FirePressed(true), f =>
+            {
+                foreach (string box in new[] { "comboBoxCountry", "comboBoxState", "comboBoxLocation" })
+                {
+                    ComboBox combo = Get<ComboBox>(f, box);
+                    typeof(Control).GetMethod("OnClick", Hidden).Invoke(combo, new object[] { EventArgs.Empty });
+                    combo.SelectedIndex = combo.Items.Count - 1;
+                }
+                Get<Button>(f, "buttonApply").PerformClick();
+            });
+            Assert.AreEqual("United States", LocationInformationComm.Country);
+            Assert.AreEqual("Example State", LocationInformationComm.State);
+            Assert.AreEqual("Example Location", LocationInformationComm.Location);
+        }
+
+        /// <summary>The entry of the object's menu, the menu opened by a right click at the point.</summary>
+        static ToolStripMenuItem MenuEntry(Point at, string text)
+        {
+            Click(MouseButtons.Right, at);
+            return (ToolStripMenuItem)App.GetCommChildren<MenuItemViewSpec>(true)
+                .Single(m => m.ControlProxy?.RawControl is ToolStripMenuItem i && i.Owner is ContextMenuStrip menu && menu.Visible && i.Text == text).ControlProxy.RawControl;
+        }
+
+        static void DoubleClick(Point at)
+        {
+            Click(MouseButtons.Left, at);
+            Click(MouseButtons.Left, at, 2);
+        }
+
+        /// <summary>The one form of the kind shown once the action has run.</summary>
+        static T Shown<T>(Action open) where T : Form
+        {
+            open();
+            Pump();
+            return Application.OpenForms.OfType<T>().Single();
+        }
+
+        /// <summary>The text box's text typed in, then the form's Apply pressed.</summary>
+        static void TypeAndApply(Form editor, string box, string text)
+        {
+            Get<TextBox>(editor, box).Text = text;
+            Get<Button>(editor, "buttonApply").PerformClick();
+            Pump();
+        }
+
+        [TestMethod]
+        public void ChillerEditorOpensOnTheChillerKeepsAValueAndOpensItsTables()
+        {
+            PlacePlant();
+            Chiller chiller = InRoom<Chiller>().Single();
+            var editor = Shown<Welvoro.CoolSim.Forms.Views.ChillerEditorView>(() => MenuEntry(ChillerAt, "Open Chiller Editor").PerformClick());
+            Assert.AreEqual(chiller.Name, Get<TextBox>(editor, "textBoxChillerName").Text);
+            TypeAndApply(editor, "textBoxRatedCapacity", "12345");
+            editor = Shown<Welvoro.CoolSim.Forms.Views.ChillerEditorView>(() => DoubleClick(ChillerAt));
+            try
+            {
+                Assert.AreEqual("12345", Get<TextBox>(editor, "textBoxRatedCapacity").Text);
+                var titles = new List<string>();
+                foreach (string button in new[] { "buttonChillerCapacityTempAdjust", "buttonChillerEfficiencyTempAdjust", "buttonChillerEfficiencyPartLoadAdjust" })
+                    Modal(() => Get<Button>(editor, button).PerformClick(), f => titles.Add(f.Text), editor);
+                Assert.AreEqual(3, titles.Distinct().Count(), string.Join(", ", titles));
+            }
+            finally { editor.Close(); }
+        }
+
+        [TestMethod]
+        public void PumpEditorOpensOnAPumpAndKeepsAValue()
+        {
+            PlacePlant();
+            var editor = Shown<Welvoro.CoolSim.Forms.Views.PumpEditorView>(() => MenuEntry(PumpAt, "open Pump Editor").PerformClick());
+            TypeAndApply(editor, "textBoxElectricPowerPerUnitFlow", "0.25");
+            editor = Shown<Welvoro.CoolSim.Forms.Views.PumpEditorView>(() => DoubleClick(PumpAt));
+            try { Assert.AreEqual("0.25", Get<TextBox>(editor, "textBoxElectricPowerPerUnitFlow").Text); }
+            finally { editor.Close(); }
+        }
+    
+        /// <summary>
+        /// File > Export > Energy Parameters (the File menu's beta entries, as the start builds them)
+        /// writes EP_para.py into the folder chosen, which the dialog opens on: the project's.
+        /// </summary>
+        [TestMethod]
+        public void ExportEnergyParametersWritesThePlantsFile()
+        {
+            PlacePlant();
+            string dir = Scratch("energy");
+            ((CoolSimPackage)Context.CurrentPackage).FileLoadedFrom = System.IO.Path.Combine(dir, "plant.csp");
+            var menus = new CoolSimMenuStripViewSpec();
+            typeof(CoolSimMenuStripViewSpec).GetMethod("buildFileMenu", Hidden).Invoke(menus, new object[] { App.IsRunningInBetaMode(Context) });
+            var export = menus.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == "ExportEnergyParaItem");
+            var command = export.GetCommChildren<Welvoro.CoolSim.Commands.ExportEnergyParaCommand>(true).Single();
+            Modal(() => command.Run(export, new Welvoro.Comm.Commands.CommandEventArgs("Checked", export, Context, new Dictionary<string, object>())),
+                f => f.AcceptButton.PerformClick());
+            string written = System.IO.File.ReadAllText(System.IO.Path.Combine(dir, "EP_para.py"));
+            StringAssert.Contains(written, "CS_ep_chiller_efficiency = ");
+            StringAssert.Contains(written, "CS_ep_pump_count = ");
+            StringAssert.Contains(written, "#END OF PARA");
+        }
+    }
+}
