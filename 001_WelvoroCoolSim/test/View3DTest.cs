@@ -28,7 +28,7 @@ namespace Welvoro.CoolSim.Test
     public class View3DTest
     {
         const BindingFlags Hidden = BindingFlags.Instance | BindingFlags.NonPublic;
-        CoolSimDoc m_doc;
+        internal CoolSimDoc m_doc;
         Form m_main;
         Control m_web;
 
@@ -56,7 +56,7 @@ namespace Welvoro.CoolSim.Test
             m_main.Hide();
         }
 
-        static void Pump()
+        internal static void Pump()
         {
             for (int i = 0; i < 5; i++)
             {
@@ -68,11 +68,11 @@ namespace Welvoro.CoolSim.Test
         /// <summary>The 3D view shown, its control, and the web control in that.</summary>
         static GraphicsViewportViewSpec Viewport => App.GetCommChildren<GraphicsViewportViewSpec>(true).First(v => ControlOf(v)?.Visible == true);
         static Control ControlOf(GraphicsViewportViewSpec v) => (Control)v.ControlProxy?.GetType().GetField("m_container", Hidden).GetValue(v.ControlProxy);
-        static Control View => ControlOf(Viewport);
+        internal static Control View => ControlOf(Viewport);
         static Control Web => View.Controls.OfType<Microsoft.Web.WebView2.WinForms.WebView2>().Single();
 
         /// <summary>A mouse event of the web control (Down, Up, Move) at the point.</summary>
-        static void Mouse(string e, MouseButtons b, Point p)
+        internal static void Mouse(string e, MouseButtons b, Point p)
         {
             typeof(Control).GetMethod("OnMouse" + e, Hidden).Invoke(Web, new object[] { new MouseEventArgs(b, e == "Move" ? 0 : 1, p.X, p.Y, 0) });
         }
@@ -82,7 +82,7 @@ namespace Welvoro.CoolSim.Test
             typeof(Control).GetMethod("OnMouseLeave", Hidden).Invoke(web, new object[] { EventArgs.Empty });
         }
 
-        static void Click(MouseButtons b, Point p)
+        internal static void Click(MouseButtons b, Point p)
         {
             Mouse("Move", MouseButtons.None, p);
             Mouse("Down", b, p);
@@ -98,7 +98,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>Where the view shows a room point, by the camera the page reported.</summary>
-        static Point OnScreen(double x, double y, double z)
+        internal static Point OnScreen(double x, double y, double z)
         {
             object cam = View.GetType().GetField("cam", Hidden).GetValue(View);
             Assert.IsNotNull(cam, "the page reported no camera");
@@ -109,7 +109,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>The middle of the object's box, on the screen.</summary>
-        Point Middle(IGeometryComm o)
+        internal Point Middle(IGeometryComm o)
         {
             Assert.IsTrue(m_doc.GraphicsEngine.GetObjectBoundingBox(o.GUID, out Vec3<double> lo, out Vec3<double> hi), "not in the view");
             return OnScreen((lo.X + hi.X) / 2, (lo.Y + hi.Y) / 2, (lo.Z + hi.Z) / 2);
@@ -120,7 +120,7 @@ namespace Welvoro.CoolSim.Test
             return m_doc.GetActiveChildrenUnderRoot<GeometryComm>(Context).OfType<T>().ToList();
         }
 
-        static void Choose(string menuItem)
+        internal static void Choose(string menuItem)
         {
             App.GetCommChildren<MenuItemViewSpec>(true).Single(m => m.Name == menuItem).FireChecked(true);
             Pump();
@@ -154,7 +154,7 @@ namespace Welvoro.CoolSim.Test
             return n;
         }
 
-        static List<string> Tasks()
+        internal static List<string> Tasks()
         {
             var tasks = App.GetCommChildren<Welvoro.CoolSim.Specs.PelneRenCurrentTasksViewSpec>(true).Single();
             tasks.RefreshValues(Context, true);

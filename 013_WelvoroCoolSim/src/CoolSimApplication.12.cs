@@ -36,7 +36,7 @@ namespace Welvoro.CoolSim
 			{
 				Left = new ExpressionValue()
 				{
-					ValueType = ValueRenderType.Scripted,
+					ValueType = ValueRenderType.VariableReplacementOnly,
 					Value = "$(CommandKey)"
 				},
 				Right = new ExpressionValue()
@@ -55,7 +55,7 @@ namespace Welvoro.CoolSim
 			{
 				Left = new ExpressionValue()
 				{
-					ValueType = ValueRenderType.Scripted,
+					ValueType = ValueRenderType.VariableReplacementOnly,
 					Value = "$(CommandKey)"
 				},
 				Right = new ExpressionValue()
@@ -76,7 +76,7 @@ namespace Welvoro.CoolSim
 			{
 				Left = new ExpressionValue()
 				{
-					ValueType = ValueRenderType.Scripted,
+					ValueType = ValueRenderType.VariableReplacementOnly,
 					Value = "$(CommandKey)"
 				},
 				Right = new ExpressionValue()
