@@ -225,18 +225,22 @@ namespace Welvoro.CoolSim.Test
         public void CracDraggedFromTheLibraryLandsWhereDropped()
         {
             LibraryJobsTest.LibraryWithACrac("View3D_Library", m_doc);
-            var part = Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("View3D_Library", "CRAC", Context).Shown().Single();
-            string text = Welvoro.CoolSim.Forms.Views.LibraryBrowserView.DragPrefix + part.Guid;
-            var data = new DataObject();
-            foreach (string format in new[] { DataFormats.Text, DataFormats.UnicodeText, typeof(string).FullName })
-                data.SetData(format, text);
-            Point p = View.PointToScreen(OnScreen(8, 0, 6));
-            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
-                typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
-            Pump();
+            Drop(Welvoro.CoolSim.Specs.LibraryCatalogReader.Read("View3D_Library", "CRAC", Context).Shown().Single().Guid, OnScreen(8, 0, 6));
             Crac crac = InRoom<Crac>().Single();
             Assert.AreEqual(8, crac.Transform.Translation.X.Value, 0.6);
             Assert.AreEqual(6, crac.Transform.Translation.Z.Value, 0.6);
+        }
+
+        /// <summary>The library part dragged from the Library browser and dropped at the point of the view.</summary>
+        internal static void Drop(string partGuid, Point at)
+        {
+            var data = new DataObject();
+            foreach (string format in new[] { DataFormats.Text, DataFormats.UnicodeText, typeof(string).FullName })
+                data.SetData(format, Welvoro.CoolSim.Forms.Views.LibraryBrowserView.DragPrefix + partGuid);
+            Point p = View.PointToScreen(at);
+            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
+                typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            Pump();
         }
 
         [TestMethod]
