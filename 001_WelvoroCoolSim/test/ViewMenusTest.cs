@@ -74,5 +74,26 @@ namespace Welvoro.CoolSim.Test
             Click(MouseButtons.Left, m_view.Middle(rack));
             CollectionAssert.Contains(Tasks(), "Edit " + rack.Name, string.Join(", ", Tasks()));
         }
+
+        /// <summary>Both CRACs clicked in the view with Smart Measure open: the gap is drawn in its panel.</summary>
+        [TestMethod]
+        public void SmartMeasureShowsTheGapBetweenTwoCracsClickedInTheView()
+        {
+            Crac first = Add<Crac>(m_view.m_doc, CracId, 3, 3);
+            Crac second = Add<Crac>(m_view.m_doc, CracId, 8, 3);
+            Pump();
+            Form tool = DialogsTest.Opened(() => DialogsTest.Menu("SmartMeasureMenuItem"));
+            try
+            {
+                Click(MouseButtons.Left, m_view.Middle(first));
+                Click(MouseButtons.Left, m_view.Middle(second));
+                Label distance = DialogsTest.Get<Label>(tool, "distanceLabel");
+                StringAssert.Matches(distance.Text, new System.Text.RegularExpressions.Regex(@"^\d"));
+                var shot = new System.Drawing.Bitmap(distance.Width, distance.Height);
+                distance.DrawToBitmap(shot, new System.Drawing.Rectangle(0, 0, shot.Width, shot.Height));
+                Assert.IsTrue(Enumerable.Range(0, shot.Width * shot.Height).Count(i => shot.GetPixel(i % shot.Width, i / shot.Width).R < 0x80) > 20, distance.Text + " is not drawn");
+            }
+            finally { tool.Close(); }
+        }
     }
 }

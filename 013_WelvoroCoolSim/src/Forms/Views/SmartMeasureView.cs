@@ -238,6 +238,9 @@ namespace Welvoro.CoolSim.Forms.Views {
       // their text lines up with the labels above. 340 + 2 * 10 = 360 logical.
       int sectionWidth = contentW + 2 * p;
       int captionW = px(CaptionWidth);
+      // A label is laid out for a font's height plus its own margin: Mono draws no text in a
+      // label no taller than its font.
+      int tall(Label label, Font font) => font.Height + label.PreferredHeight - label.Font.Height;
 
       for (int slot = 0; slot < 2; slot++) {
         Panel row = rows[slot];
@@ -246,10 +249,10 @@ namespace Welvoro.CoolSim.Forms.Views {
         // it uses the full width, because the link sits only on the name's line.
         int detailW = sectionWidth - 2 * p - captionW - change - px(8);
 
-        captions[slot].SetBounds(p, p, captionW, DaylightTheme.Strong.Height);
-        names[slot].SetBounds(p + captionW, p, detailW, DaylightTheme.Strong.Height);
-        changes[slot].SetBounds(sectionWidth - p - change, p, change, DaylightTheme.Body.Height);
-        details[slot].SetBounds(p + captionW, names[slot].Bottom + px(2), sectionWidth - 2 * p - captionW, DaylightTheme.Body.Height);
+        captions[slot].SetBounds(p, p, captionW, tall(captions[slot], DaylightTheme.Strong));
+        names[slot].SetBounds(p + captionW, p, detailW, tall(names[slot], DaylightTheme.Strong));
+        changes[slot].SetBounds(sectionWidth - p - change, p, change, tall(changes[slot], DaylightTheme.Body));
+        details[slot].SetBounds(p + captionW, names[slot].Bottom + px(2), sectionWidth - 2 * p - captionW, tall(details[slot], DaylightTheme.Body));
         // Row height follows its contents: Pad, name, 2, detail, Pad.
         row.SetBounds(e - p, y, sectionWidth, details[slot].Bottom + p);
 
@@ -265,9 +268,9 @@ namespace Welvoro.CoolSim.Forms.Views {
 
       int pad = px(12);
 
-      distanceLabel.SetBounds(pad, pad, sectionWidth - 2 * pad, m_bigFont.Height);
-      axesLabel.SetBounds(pad, distanceLabel.Bottom + px(2), sectionWidth - 2 * pad, DaylightTheme.Data.Height);
-      statusLabel.SetBounds(pad, axesLabel.Bottom + px(6), sectionWidth - 2 * pad, DaylightTheme.Body.Height);
+      distanceLabel.SetBounds(pad, pad, sectionWidth - 2 * pad, tall(distanceLabel, m_bigFont));
+      axesLabel.SetBounds(pad, distanceLabel.Bottom + px(2), sectionWidth - 2 * pad, tall(axesLabel, DaylightTheme.Data));
+      statusLabel.SetBounds(pad, axesLabel.Bottom + px(6), sectionWidth - 2 * pad, tall(statusLabel, DaylightTheme.Body));
       resultPanel.SetBounds(e - p, y, sectionWidth, statusLabel.Bottom + pad);
 
       y = resultPanel.Bottom + e;
