@@ -95,5 +95,27 @@ namespace Welvoro.CoolSim.Test
             }
             finally { tool.Close(); }
         }
+
+        /// <summary>Two CRACs grouped with Edit > Group; a double click on the group's row in the Model Tree opens the group editor.</summary>
+        [TestMethod]
+        public void GroupOpensInItsEditorFromTheModelTree()
+        {
+            Crac first = Add<Crac>(m_view.m_doc, CracId, 3, 3);
+            Crac second = Add<Crac>(m_view.m_doc, CracId, 8, 3);
+            App.GetCommChildren<Welvoro.CoolSim.Specs.CoolSimGraphicsViewportViewSpec>(true).First().FireSelectMultipleGraphicsObject(new System.Collections.Generic.List<string> { first.GUID, second.GUID }, true);
+            DialogsTest.Menu("GroupMenuItem");
+            var group = m_view.m_doc.GetCommChildren<GeometryGroup>(true).Single(g => g.Name == "Group_0");
+            Form tree = DialogsTest.Opened(() => DialogsTest.Menu("ModelTreeMenuItem"));
+            try
+            {
+                var list = DialogsTest.Get<Welvoro.CoolSim.Forms.Views.OutlineList>(tree, "m_list");
+                int row = list.Rows.ToList().FindIndex(r => r.Entry?.Id == group.GUID);
+                var at = list.RowBounds(row);
+                DialogsTest.Modal(() => typeof(Control).GetMethod("OnMouseDoubleClick", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .Invoke(list, new object[] { new MouseEventArgs(MouseButtons.Left, 2, at.X + at.Width / 2, at.Y + at.Height / 2, 0) }),
+                    editor => Assert.IsInstanceOfType(editor, typeof(Welvoro.CoolSim.Forms.Views.GroupEditorView)));
+            }
+            finally { tree.Close(); }
+        }
     }
 }

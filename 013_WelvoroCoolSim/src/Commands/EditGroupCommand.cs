@@ -35,9 +35,11 @@ namespace Welvoro.CoolSim.Commands
             // first.
             var groupContainer = (GeometryGroupContainer)rootDoc.GetCommChildrenByType("GeometryGroupContainer", false)[0];
             GeometryGroup selectedGroup = null;
-            // On "OpenEditor" the group is looked up by name in args.Data; otherwise it is the
-            // first group holding any selected geometry.
-            if (args.CommandName == "OpenEditor")
+            // On "OpenEditor" the group is looked up by its id (the Model Tree) or by name in
+            // args.Data; otherwise it is the first group holding any selected geometry.
+            if (args.CommandName == "OpenEditor" && ((Dictionary<string, object>)args.Data).ContainsKey("Id"))
+                selectedGroup = rootDoc.FindObject<GeometryGroup>((string)((Dictionary<string, object>)args.Data)["Id"], args.Context);
+            else if (args.CommandName == "OpenEditor")
             {
                 List<GeometryGroup> groups = rootDoc.GetChildrenUnderRoot<GeometryGroup>(args.Context);
                 string selectedName = ((Dictionary<string, object>)args.Data)["SelectedObjectName"].ToString();
