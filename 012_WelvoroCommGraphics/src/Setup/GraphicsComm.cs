@@ -761,7 +761,7 @@ namespace Welvoro.Comm.Graphics.Setup
                         geoComm = (IGeometryComm)geoCommfromGuid.DuplicateAsInherited(geoCommfromGuid.Type, null, null, true, null, args.Context);
                         geoComm.IsArchivalItem = false;
                         // The copy's children (a row's racks) still name the library part as their
-                        // parent; they are joined to the copy, as opening a saved design joins them.
+                        // parent, and the view drew none of them; they are joined to the copy.
                         geoComm.RefreshGeometriesFromContainers(new List<IGeometryContainer>(), geoComm, args.Context);
                         var bndComm = geoCommfromGuid.Transform;
                         var transComm = geoComm.Transform;
