@@ -110,7 +110,7 @@ namespace Welvoro.CoolSim.Test
                 x += 0.6;
             }
             Assert.AreEqual("", string.Join("\n", failed));
-            Assert.AreEqual(15, DragButtons.Count, string.Join(", ", DragButtons.Select(b => b.Name)));
+            Assert.AreEqual(16, DragButtons.Count, string.Join(", ", DragButtons.Select(b => b.Name)));
         }
 
         /// <summary>
@@ -148,7 +148,7 @@ namespace Welvoro.CoolSim.Test
         {
             double x = 1;
             var names = DragButtons.SelectMany(b => Drop(b, x += 0.6, 5)).Select(o => o.GetType().Name + " " + o.Name).OrderBy(n => n).ToList();
-            Assert.AreEqual(15, names.Count, "one of each kind placed");
+            Assert.AreEqual(16, names.Count, "one of each kind placed");
             string file = Path.Combine(Scratch("designtoolbar"), "placed.csp");
             ((CoolSimPackage)Context.CurrentPackage).Save(file);
             foreach (var other in App.GetCommChildren<Welvoro.Comm.Containers.IPackageComm>(false).Where(p => p != Context.CurrentPackage).ToList())

@@ -68,6 +68,7 @@ namespace Welvoro.CoolSim.Specs
             addDragButton("RectangularBlock", "Block", "Add Rectangular Block", "Rectangular_Block_Button_48x48.png", "RectangularBlock", "BlockType", "General");
             addDragButton("CylindricalBlock", "Cylinder", "Add Cylindrical Block", "Cylindrical_Block_Button_48x48.png", "CylindricalBlock", "BlockType", "General", "CylinderAxis", "Y");
             addDragButton("RegularPolygonBlock", "Regular\nPolygon", "Add Regular Polygon Block", "Polygon_Button_48x48.png", "RegularPolygonBlock", "BlockType", "General");
+            addDragButton("IrregularPolygonBlock", "Irregular\nPolygon", "Add Irregular Polygon Block", "Polygon_Button_48x48.png", "IrregularPolygonBlock", "BlockType", "General");
         }
 
         /// <summary>

@@ -51,6 +51,16 @@ namespace Welvoro.Comm.Containers
             return default(T);
         }
 
+        public override void SetPropertyOrAtomValue(string name, object value)
+        {
+            int index;
+            // An index equal to Count appends a new list first, as AtomList does for its atoms: a
+            // polygon's defaults set "Vertices.0.0", "Vertices.0.1", "Vertices.1.0" on no vertices.
+            if (CanUpdateProperty(name) && !Contains(name) && name.IndexOf('.') > 0 && int.TryParse(name.Split('.')[0], out index) && index == Count)
+                CreateAndAppend();
+            base.SetPropertyOrAtomValue(name, value);
+        }
+
         public System.Collections.IEnumerator GetEnumerator()
         {
             return m_dataList.GetEnumerator();
