@@ -38,18 +38,7 @@ namespace Welvoro.CoolSim.Specs
             // The non-primary copy in the second window shows the views only.
             if (!IsPrimaryLayout)
                 return;
-            addButton("Libraries", "Library", "Open the library browser", "tb_Library_48x48.png", false);
-            addButton("PowerView", "Power\nView", "Colour the racks by their power", "tb_PowerView_48x48.png", true);
-            addButton("Smart Measure", "Smart\nMeasure", "Measure distances in the room", "tb_SmartMeasure_48x48.png", false);
-            addButton("PreSimulationReport", "Pre-Sim\nReport", "Show the pre-simulation report", "tb_PreSimulationReport_48x48.png", false);
-            addButton("Run Job", "Run\nSimulation", "Run the simulation", "tb_RunJob_48x48.png", false);
-            addButton("View Report", "Status\nReport", "Show the status of the simulation", "tb_ViewReport_48x48.png", false);
-            addButton("OpenCopyPastePanel", "Copy\nPaste", "Copy the selected objects and paste them", "", false);
-
-            SeparatorViewSpec sep = new SeparatorViewSpec();
-            sep.Name = "DesignSeperator1";
-            m_toolbar.Add(sep);
-
+            // As on the canvas's tool bar: the drag buttons, a separator, then the commands.
             // The CRAC's reference type is the room's raised floor and ceiling return
             // (updateFromRoomChange); the room editor enables the grille only with a ceiling return.
             m_cracBtn = addDragButton("Crac", "CRAC", "Add CRAC", "CRAC_Button_48x48.png", "Crac", "ExpectRaisedFloor", "False", "ExpectCeilingReturn", "False");
@@ -69,6 +58,18 @@ namespace Welvoro.CoolSim.Specs
             addDragButton("CylindricalBlock", "Cylinder", "Add Cylindrical Block", "Cylindrical_Block_Button_48x48.png", "CylindricalBlock", "BlockType", "General", "CylinderAxis", "Y");
             addDragButton("RegularPolygonBlock", "Regular\nPolygon", "Add Regular Polygon Block", "Polygon_Button_48x48.png", "RegularPolygonBlock", "BlockType", "General");
             addDragButton("IrregularPolygonBlock", "Irregular\nPolygon", "Add Irregular Polygon Block", "Polygon_Button_48x48.png", "IrregularPolygonBlock", "BlockType", "General");
+
+            SeparatorViewSpec sep = new SeparatorViewSpec();
+            sep.Name = "DesignSeperator1";
+            m_toolbar.Add(sep);
+
+            addButton("Libraries", "Library", "Open the library browser", "tb_Library_48x48.png", false);
+            addButton("PowerView", "Power\nView", "Colour the racks by their power", "tb_PowerView_48x48.png", true);
+            addButton("Smart Measure", "Smart\nMeasure", "Measure distances in the room", "tb_SmartMeasure_48x48.png", false);
+            addButton("PreSimulationReport", "Pre-Sim\nReport", "Show the pre-simulation report", "tb_PreSimulationReport_48x48.png", false);
+            addButton("Run Job", "Run\nSimulation", "Run the simulation", "tb_RunJob_48x48.png", false);
+            addButton("View Report", "Status\nReport", "Show the status of the simulation", "tb_ViewReport_48x48.png", false);
+            addButton("OpenCopyPastePanel", "Copy\nPaste", "Copy the selected objects and paste them", "", false);
         }
 
         /// <summary>
