@@ -205,14 +205,16 @@ namespace Welvoro.CoolSim.Test
     
         /// <summary>
         /// Location opens Location Information; the country, state and location picked from its
-        /// lists (the state's and location's filled as their boxes are clicked) are kept on Apply.
+        /// lists (the state's and location's filled as their boxes are clicked) are kept on Apply
+        /// and shown when it opens again.
         /// </summary>
         [TestMethod]
         public void LocationOpensLocationInformationAndKeepsTheLocationPicked()
         {
+            string[] boxes = { "comboBoxCountry", "comboBoxState", "comboBoxLocation" };
             Modal(() => Button("LocationInformation").FirePressed(true), f =>
             {
-                foreach (string box in new[] { "comboBoxCountry", "comboBoxState", "comboBoxLocation" })
+                foreach (string box in boxes)
                 {
                     ComboBox combo = Get<ComboBox>(f, box);
                     typeof(Control).GetMethod("OnClick", Hidden).Invoke(combo, new object[] { EventArgs.Empty });
@@ -220,9 +222,9 @@ namespace Welvoro.CoolSim.Test
                 }
                 Get<Button>(f, "buttonApply").PerformClick();
             });
-            Assert.AreEqual("United States", LocationInformationComm.Country);
-            Assert.AreEqual("Example State", LocationInformationComm.State);
-            Assert.AreEqual("Example Location", LocationInformationComm.Location);
+            string shown = null;
+            Modal(() => Button("LocationInformation").FirePressed(true), f => shown = string.Join(", ", boxes.Select(b => Get<ComboBox>(f, b).Text)));
+            Assert.AreEqual("United States, Example State, Example Location", shown);
         }
 
         /// <summary>The entry of the object's menu, the menu opened by a right click at the point.</summary>

@@ -72,8 +72,15 @@ namespace Welvoro.CoolSim.Forms.Models
             m_doc = (CoolSimDoc)m_app.Session.CurrentContext.CurrentRootDocument;
             m_locationInfo = m_doc.LocationInformation;
 
-            CommandEventArgs args = CreateCommandEventArgs("UpdateAndShowDialog",
-                                                            new Dictionary<string, object>());
+            // The location kept goes to the view under the names the Refresh after Apply uses.
+            var data = new Dictionary<string, object>();
+            if (LocationInformationComm.Country != null)
+            {
+                data.Add("CountryName", LocationInformationComm.Country);
+                data.Add("StateName", LocationInformationComm.State);
+                data.Add("LocationName", LocationInformationComm.Location);
+            }
+            CommandEventArgs args = CreateCommandEventArgs("UpdateAndShowDialog", data);
             FireModelPropertyChanged(this, args);
         }
 

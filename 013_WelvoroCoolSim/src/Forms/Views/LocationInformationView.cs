@@ -70,6 +70,16 @@ namespace Welvoro.CoolSim.Forms.Views
 
         private void ShowDialogData(Dictionary<string, object> data)
         {
+            // The location kept is picked in the boxes, each list filled first as a click on its
+            // box fills it.
+            if (data.ContainsKey("CountryName"))
+            {
+                comboBoxCountry.Text = data["CountryName"] as string;
+                comboBoxState_Click(comboBoxState, EventArgs.Empty);
+                comboBoxState.Text = data["StateName"] as string;
+                comboBoxLocation_Click(comboBoxLocation, EventArgs.Empty);
+                comboBoxLocation.Text = data["LocationName"] as string;
+            }
             ShowDialog();
         }
 
