@@ -34,7 +34,6 @@ namespace Welvoro.CoolSim.Test
         CoolSimDoc m_doc;
         Form m_main;
         List<Form> m_forms;
-        List<Welvoro.Comm.Base.ICommBase> m_messages;
 
         static void Beta(bool on) => ((IPreferencesComm)App["Preferences"]).AddPreferenceBooleanValue("Advanced/Beta", "Beta Mode", on, true, Context);
 
@@ -81,7 +80,6 @@ namespace Welvoro.CoolSim.Test
         {
             Beta(true);
             m_forms = Application.OpenForms.Cast<Form>().ToList();
-            m_messages = App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Base.ICommBase>(true);
             m_main = (Form)((Welvoro.Comm.Gui.Interfaces.IViewSpec)App.AppSpec).ControlProxy.RawControl;
             m_main.Show();
             m_main.Bounds = Screen.PrimaryScreen.Bounds;
@@ -97,14 +95,9 @@ namespace Welvoro.CoolSim.Test
         {
             TabControl tabs = (TabControl)CanvasPageOf().Parent;
             tabs.SelectedIndex = 0;
-            // what the test left open and its messages, such as the menus' "Script Not Run" errors
-            // and the message view they bring up
-            foreach (var view in App.GetCommChildren<MessageItemViewSpec>(true).Where(v => v.ControlProxy != null))
-                view.FireDialogButtonPressed("Done", true);
+            // what the test left open
             foreach (Form f in Application.OpenForms.Cast<Form>().Except(m_forms).ToList())
                 f.Close();
-            foreach (var message in App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Base.ICommBase>(true).Except(m_messages))
-                message.Parent?.Remove(message);
             m_main.Hide();
             Beta(false);
         }
