@@ -34,7 +34,6 @@ namespace Welvoro.CoolSim.Test
         CoolSimDoc m_doc;
         Form m_main;
         List<Form> m_forms;
-        List<Welvoro.Comm.Base.ICommBase> m_messages;
 
         static void Beta(bool on) => ((IPreferencesComm)App["Preferences"]).AddPreferenceBooleanValue("Advanced/Beta", "Beta Mode", on, true, Context);
 
@@ -81,7 +80,6 @@ namespace Welvoro.CoolSim.Test
         {
             Beta(true);
             m_forms = Application.OpenForms.Cast<Form>().ToList();
-            m_messages = App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Base.ICommBase>(true);
             m_main = (Form)((Welvoro.Comm.Gui.Interfaces.IViewSpec)App.AppSpec).ControlProxy.RawControl;
             m_main.Show();
             m_main.Bounds = Screen.PrimaryScreen.Bounds;
@@ -97,14 +95,9 @@ namespace Welvoro.CoolSim.Test
         {
             TabControl tabs = (TabControl)CanvasPageOf().Parent;
             tabs.SelectedIndex = 0;
-            // what the test left open and its messages, such as the menus' "Script Not Run" errors
-            // and the message view they bring up
-            foreach (var view in App.GetCommChildren<MessageItemViewSpec>(true).Where(v => v.ControlProxy != null))
-                view.FireDialogButtonPressed("Done", true);
+            // what the test left open
             foreach (Form f in Application.OpenForms.Cast<Form>().Except(m_forms).ToList())
                 f.Close();
-            foreach (var message in App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Base.ICommBase>(true).Except(m_messages))
-                message.Parent?.Remove(message);
             m_main.Hide();
             Beta(false);
         }
@@ -205,14 +198,16 @@ namespace Welvoro.CoolSim.Test
     
         /// <summary>
         /// Location opens Location Information; the country, state and location picked from its
-        /// lists (the state's and location's filled as their boxes are clicked) are kept on Apply.
+        /// lists (the state's and location's filled as their boxes are clicked) are kept on Apply
+        /// and shown when it opens again.
         /// </summary>
         [TestMethod]
         public void LocationOpensLocationInformationAndKeepsTheLocationPicked()
         {
+            string[] boxes = { "comboBoxCountry", "comboBoxState", "comboBoxLocation" };
             Modal(() => Button("LocationInformation").FirePressed(true), f =>
             {
-                foreach (string box in new[] { "comboBoxCountry", "comboBoxState", "comboBoxLocation" })
+                foreach (string box in boxes)
                 {
                     ComboBox combo = Get<ComboBox>(f, box);
                     typeof(Control).GetMethod("OnClick", Hidden).Invoke(combo, new object[] { EventArgs.Empty });
@@ -220,9 +215,9 @@ namespace Welvoro.CoolSim.Test
                 }
                 Get<Button>(f, "buttonApply").PerformClick();
             });
-            Assert.AreEqual("United States", LocationInformationComm.Country);
-            Assert.AreEqual("Example State", LocationInformationComm.State);
-            Assert.AreEqual("Example Location", LocationInformationComm.Location);
+            string shown = null;
+            Modal(() => Button("LocationInformation").FirePressed(true), f => shown = string.Join(", ", boxes.Select(b => Get<ComboBox>(f, b).Text)));
+            Assert.AreEqual("United States, Example State, Example Location", shown);
         }
 
         /// <summary>The entry of the object's menu, the menu opened by a right click at the point.</summary>
