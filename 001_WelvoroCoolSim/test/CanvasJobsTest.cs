@@ -122,10 +122,7 @@ namespace Welvoro.CoolSim.Test
         /// <summary>The tool bar's button dragged onto the canvas and dropped at the point of the view.</summary>
         static void Drop(string button, Point at)
         {
-            var data = new DataObject(Button(button));
-            Point p = View.PointToScreen(at);
-            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
-                typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            DragOnto(View, new DataObject(Button(button)), at);
             Pump();
         }
 

@@ -2,7 +2,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.Comm.Graphics.Geometry;
@@ -50,11 +49,7 @@ namespace Welvoro.CoolSim.Test
         {
             var before = InRoom();
             button.FireDragStarted(Point.Empty, true);
-            Point p = View3DTest.View.PointToScreen(View3DTest.OnScreen(x, 0, z));
-            var data = new DataObject(button);
-            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
-                typeof(Control).GetMethod(e, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(View3DTest.View.Parent,
-                    new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            View3DTest.DragOnto(View3DTest.View, new DataObject(button), View3DTest.OnScreen(x, 0, z));
             button.FireDragEnded(true);
             return InRoom().Except(before).ToList();
         }

@@ -237,10 +237,16 @@ namespace Welvoro.CoolSim.Test
             var data = new DataObject();
             foreach (string format in new[] { DataFormats.Text, DataFormats.UnicodeText, typeof(string).FullName })
                 data.SetData(format, Welvoro.CoolSim.Forms.Views.LibraryBrowserView.DragPrefix + partGuid);
-            Point p = View.PointToScreen(at);
-            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
-                typeof(Control).GetMethod(e, Hidden).Invoke(View.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
+            DragOnto(View, data, at);
             Pump();
+        }
+
+        /// <summary>The data dragged over the view and dropped at the point of it, as the view's panel takes a drop.</summary>
+        internal static void DragOnto(Control view, DataObject data, Point at)
+        {
+            Point p = view.PointToScreen(at);
+            foreach (string e in new[] { "OnDragOver", "OnDragDrop" })
+                typeof(Control).GetMethod(e, Hidden).Invoke(view.Parent, new object[] { new DragEventArgs(data, 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.Move) });
         }
 
         [TestMethod]
