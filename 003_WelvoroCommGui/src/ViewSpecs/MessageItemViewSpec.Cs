@@ -310,6 +310,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     m_tabIdTabMap[tab].Name = searchTerm2;
                     m_tabs.RefreshValues(context, true);
                     m_tabs.PerformLayout(context, true);
+                    // The message just given comes to the front, over those shown before.
+                    m_tabIdTabMap[tab].Activate(context, false);
                 }
             }
             UpdateCurrentTitle(context);

@@ -224,17 +224,18 @@ namespace Welvoro.CoolSim.Forms.Views
             DialogPlacement.Place(this, true);
         }
 
-        protected override void OnKeyUp(KeyEventArgs e)
+        protected override void OnKeyDown(KeyEventArgs e)
         {
-            // This is checked on key up, so the same Ctrl+H press that opened the list in the
-            // owner window does not close it again right away.
+            // This is checked on key down: the key up of the Ctrl+H press that opened the list in
+            // the owner window comes to the list where it takes the keyboard (as under Mono), and
+            // must not close it again right away.
             if (e.Control && e.KeyCode == Keys.H)
             {
                 Close();
                 return;
             }
 
-            base.OnKeyUp(e);
+            base.OnKeyDown(e);
         }
 
         protected override void OnPaint(System.Windows.Forms.PaintEventArgs e)

@@ -7,6 +7,7 @@ using Welvoro.CoolSim.Forms.Controllers;
 using Welvoro.Comm;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Context;
+using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.UtilityControls;
 using DpiUnits = Welvoro.Comm.Gui.DpiUnits;
 
@@ -42,6 +43,7 @@ public class ModelTreeStructureView : ViewBase {
 	Dictionary<string, OutlineEntry> m_entries = new Dictionary<string, OutlineEntry>();
 	bool m_hasDocument;
 	bool m_shown;
+	Keys m_keyDown;
 
 	public ModelTreeStructureView(ICommContext context) : base(context) {
 		Text = "Model Tree";
@@ -74,6 +76,10 @@ public class ModelTreeStructureView : ViewBase {
 		m_list.EyeClicked += listEyeClicked;
 		m_list.EntryActivated += (_, e) => fire("OpenEditor", new Dictionary<string, object> { { "Id", e.Row.Entry.Id } });
 		m_list.ContextRequested += listContextRequested;
+		// The list's keys go on to the application's key triggers as the 3D view's do (a key press
+		// with the key held down), so the File, Edit and View keys work while the tree has the keyboard.
+		m_list.KeyDown += (_, e) => appKey(KeyStrokeActions.KeyDown, m_keyDown = e.KeyData);
+		m_list.KeyPress += (_, _) => appKey(KeyStrokeActions.KeyPressed, m_keyDown);
 
 		// A 1px Hairline rule marks the footer edge.
 		m_footer.Dock = DockStyle.Bottom;
@@ -147,6 +153,12 @@ public class ModelTreeStructureView : ViewBase {
 			return true;
 		}
 		return base.ProcessCmdKey(ref msg, keyData);
+	}
+
+	void appKey(KeyStrokeActions type, Keys keys) {
+		var e = new KeyEventArgs(keys);
+		((IViewSpec)Context.CurrentMainApplication.AppSpec).FireKeyStrokeAction(type, new Dictionary<string, object> {
+			{ "KeyCode", e.KeyCode }, { "KeyControl", e.Control }, { "KeyAlt", e.Alt }, { "KeyShift", e.Shift } }, true);
 	}
 
 	void filterKeyDown(object sender, KeyEventArgs e) {
