@@ -87,6 +87,7 @@ namespace Welvoro.CoolSim.Test
             IMessageComm logged = App.GetMessageLibrary().GetCommChildren<IMessageComm>(true).Last();
             Form view = Application.OpenForms.Cast<Form>().Single(f => f.Text == "View Message");
             Assert.AreEqual(logged.Name, All(view).OfType<TabControl>().Single().SelectedTab.Text);
+            StringAssert.Contains(logged.Message, file);
         }
     }
 }

@@ -663,8 +663,8 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                // Exceptions are logged, not thrown, so callers always receive true.
-                context.CurrentApplication.GetMessageLibrary().AddException(ex, context);
+                // Exceptions are logged, with the file, not thrown, so callers always receive true.
+                context.CurrentApplication.GetMessageLibrary().AddException(ex, safeFilename, context);
             }
             finally
             {
