@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Test
 
         static CoolSimGraphicsWinManViewSpec Design => ActionPressToolbarButton.FindDesignWinMan(App);
 
-        static List<ButtonViewSpec> DragButtons => Design.GetCommChildren<ButtonViewSpec>(true).Where(b => b.DragEnabled && b.BuddyId == Design.GUID).ToList();
+        internal static List<ButtonViewSpec> DragButtons => Design.GetCommChildren<ButtonViewSpec>(true).Where(b => b.DragEnabled && b.BuddyId == Design.GUID).ToList();
 
         /// <summary>The button dragged from the tool bar and dropped on the floor at (x, z); what it added.</summary>
         List<IGeometryComm> Drop(ButtonViewSpec button, double x, double z)

@@ -19,27 +19,27 @@ namespace Welvoro.CoolSim.Test
     public class EditorUnitsTest
     {
         /// <summary>The editor the program opens on the object (CoolSimGraphicsComm.OpenEditor).</summary>
-        static EditorViewSpec Open(CoolSimDoc doc, Welvoro.Comm.Graphics.Interfaces.IGeometryComm obj)
+        internal static EditorViewSpec Open(CoolSimDoc doc, Welvoro.Comm.Graphics.Interfaces.IGeometryComm obj)
         {
             App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, obj, Context);
             IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
             return editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == obj);
         }
 
-        static IViewSpec Field(EditorViewSpec editor, string name)
+        internal static IViewSpec Field(EditorViewSpec editor, string name)
         {
             return editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == name && v.ControlProxy is IValue);
         }
 
         /// <summary>A value typed into a field, in the units it shows: the field reports the change.</summary>
-        static void Type(EditorViewSpec editor, string name, string value)
+        internal static void Type(EditorViewSpec editor, string name, string value)
         {
             ((IValue)Field(editor, name).ControlProxy).StringValue = value;
             ((dynamic)Field(editor, name)).FireValueChanged(true);
         }
 
         /// <summary>The text a number field shows and the unit beside it, as far as it is on screen.</summary>
-        static string Seen(EditorViewSpec editor, string name)
+        internal static string Seen(EditorViewSpec editor, string name)
         {
             var control = (FloatCtrl)Field(editor, name).ControlProxy.RawControl;
             UnitCtrl unit = All(control).OfType<UnitCtrl>().Single();

@@ -66,7 +66,8 @@ namespace Welvoro.CoolSim.Scripts
 				}
 			}
 
-			// "CRAC Off" stops fan and coil, "Fan Only" runs the fan alone, "CRAC On" runs both.
+			// "CRAC Off" stops fan and coil, "Fan Only" runs the fan alone, "CRAC On" runs the coil,
+			// as the unit keeps a running state (Crac PostContruct, RefreshFromLegacy).
 			if (Py.Truth(EditorAid.Temp(guiAid, "Local Coil Off", context).Value))
 			{
 				EditorAid.Data(guiAid, "Fan On", context).Value = false;
@@ -79,7 +80,7 @@ namespace Welvoro.CoolSim.Scripts
 			}
 			else if (Py.Truth(EditorAid.Temp(guiAid, "Local Coil On", context).Value))
 			{
-				EditorAid.Data(guiAid, "Fan On", context).Value = true;
+				EditorAid.Data(guiAid, "Fan On", context).Value = false;
 				EditorAid.Data(guiAid, "Coil On", context).Value = true;
 			}
 

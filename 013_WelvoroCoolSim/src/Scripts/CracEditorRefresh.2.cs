@@ -61,12 +61,13 @@ namespace Welvoro.CoolSim.Scripts
 			EditorAid.Temp(guiAid, "Supply Direction Short", context).Value = EditorAid.Direction(supplyNormal.First, supplyNormal.Second, supplyNormal.Third);
 			EditorAid.Temp(guiAid, "Return Direction Short", context).Value = EditorAid.Direction(returnNormal.First, returnNormal.Second, returnNormal.Third);
 
-			// Exactly one of the three status buttons is set: off, fan only, or fan and coil on.
+			// Exactly one of the three status buttons is set: a running unit keeps its coil on (and
+			// its fan flag off), fan only keeps the fan flag alone, off has neither.
 			bool fanOn = Py.Truth(crac["Fan On"].Value);
 			bool coilOn = Py.Truth(crac["Coil On"].Value);
-			EditorAid.Temp(guiAid, "Local Coil On", context).Value = fanOn && coilOn;
+			EditorAid.Temp(guiAid, "Local Coil On", context).Value = coilOn;
 			EditorAid.Temp(guiAid, "Local Fan On", context).Value = fanOn && !coilOn;
-			EditorAid.Temp(guiAid, "Local Coil Off", context).Value = !fanOn;
+			EditorAid.Temp(guiAid, "Local Coil Off", context).Value = !fanOn && !coilOn;
 			EditorAid.Temp(guiAid, "Cooling Capacity Copy", context).Value = crac["Cooling Capacity"].Value;
 			EditorAid.Temp(guiAid, "Plenum Extension Height", context).Value = crac.CeilingExtensionHeight.Value;
 

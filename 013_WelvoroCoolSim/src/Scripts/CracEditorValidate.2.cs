@@ -46,6 +46,8 @@ namespace Welvoro.CoolSim.Scripts
                 if (copy.Value < 0)
                     copy.Value = 0.0;
                 EditorAid.Data(guiAid, "Cooling Capacity", context).Value = copy.Value;
+                // The Thermal tab's field shows it too, or the old value it shows is applied over it.
+                guiAid.GetCachedViewSpec("Cooling Capacity", context).RefreshValues(context, true);
             }
             else if (name == "NumberOfSupplies" || name == "NumberOfReturns" || name == "NumberOfPerformanceDataPoints"
                 || name == "Air Flow Specification" || name == "Cooling Method Choice")

@@ -107,7 +107,7 @@ namespace Welvoro.CoolSim.Scripts
                 EndShape();
                 EndObject();
 
-                bool on = Py.Truth(crac["Fan On"].Value);
+                bool on = Py.Truth(crac["Fan On"].Value) || Py.Truth(crac["Coil On"].Value);
                 int supplies = crac.Supplies.Count;
                 int k = 1;
                 foreach (dynamic supply in crac.Supplies)

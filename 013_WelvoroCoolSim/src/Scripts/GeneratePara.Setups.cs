@@ -138,7 +138,7 @@ namespace Welvoro.CoolSim.Scripts
                 PrintItem("CS_crac_name", idx, ConvertName(crac.Name, "CRAC", idx));
                 PrintBox("CS_crac", idx, crac, "_width", "_height", "_breadth");
                 PrintItem("CS_crac_flowtype", idx, Py.Str(crac.Flow));
-                PrintItem("CS_crac_activity_status", idx, Py.Truth(crac["Fan On"].Value) ? "active" : "inactive");
+                PrintItem("CS_crac_activity_status", idx, Py.Truth(crac["Fan On"].Value) || Py.Truth(crac["Coil On"].Value) ? "active" : "inactive");
                 PrintItem("CS_crac_coil_stat", idx, Py.Truth(crac["Coil On"].Value) ? "on" : "off");
                 double flow = crac["Flow Rate"].GetValueInUnits("m3/s");
                 // In m3/s, as the parametric runs' CS_crac_flow_rate_CFA and the mass flow beside it.

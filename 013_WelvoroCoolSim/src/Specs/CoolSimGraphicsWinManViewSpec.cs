@@ -54,10 +54,10 @@ namespace Welvoro.CoolSim.Specs
             addDragButton("Sensor", "Sensor", "Add Sensor", "VFD_sensor_icon.png", "Sensor");
             addDragButton("InletsOutlets", "Inlet/\nOutlet", "Add Inlet/Outlet", "", "InletsOutlets", "Location", "InRoom");
             addDragButton("VelocityIO", "Velocity\nInlet", "Add Velocity Inlet", "velocity_in_01_42_70.png", "VelocityIO");
-            addDragButton("RectangularBlock", "Block", "Add Rectangular Block", "Rectangular_Block_Button_48x48.png", "RectangularBlock", "BlockType", "General");
-            addDragButton("CylindricalBlock", "Cylinder", "Add Cylindrical Block", "Cylindrical_Block_Button_48x48.png", "CylindricalBlock", "BlockType", "General", "CylinderAxis", "Y");
-            addDragButton("RegularPolygonBlock", "Regular\nPolygon", "Add Regular Polygon Block", "Polygon_Button_48x48.png", "RegularPolygonBlock", "BlockType", "General");
-            addDragButton("IrregularPolygonBlock", "Irregular\nPolygon", "Add Irregular Polygon Block", "Polygon_Button_48x48.png", "IrregularPolygonBlock", "BlockType", "General");
+            addDragButton("RectangularBlock", "Block", "Add Rectangular Block", "Rectangular_Block_Button_48x48.png", "RectangularBlock", "BlockType", "InRoom");
+            addDragButton("CylindricalBlock", "Cylinder", "Add Cylindrical Block", "Cylindrical_Block_Button_48x48.png", "CylindricalBlock", "BlockType", "InRoom", "CylinderAxis", "Y");
+            addDragButton("RegularPolygonBlock", "Regular\nPolygon", "Add Regular Polygon Block", "Polygon_Button_48x48.png", "RegularPolygonBlock", "BlockType", "InRoom");
+            addDragButton("IrregularPolygonBlock", "Irregular\nPolygon", "Add Irregular Polygon Block", "Polygon_Button_48x48.png", "IrregularPolygonBlock", "BlockType", "InRoom");
 
             SeparatorViewSpec sep = new SeparatorViewSpec();
             sep.Name = "DesignSeperator1";
