@@ -1719,15 +1719,21 @@ namespace Welvoro.Comm.Graphics.Geometry
         #endregion
         #region Overidden virtuals
         /// <summary>
-        /// Only adds a child that is not already listed, then updates just that child in the
-        /// engine. The check is a substring search on the comma-joined list.
+        /// Only adds a child that is not already listed, then updates just that child (with its
+        /// own children, a row's racks) in the engine. The check is a substring search on the
+        /// comma-joined list.
         /// </summary>
         public override void VirtualAddChild(string childRef, ICommContext context)
         {
             if (ChildGeometries.IndexOf(childRef) < 0)
             {
                 AddChildGeometry(childRef);
-                GuidComm.GetGuid<IGeometryComm>(childRef, context).UpdateEngine(context, false);
+                IGeometryComm child = GuidComm.GetGuid<IGeometryComm>(childRef, context);
+                // A child rebuilt from its state (an undone delete) may come with new GUIDs, its
+                // children (a row's racks) naming the copy it was taken from as their parent; they
+                // are joined to it, as opening a saved design joins them.
+                child.RefreshGeometriesFromContainers(new List<IGeometryContainer>(), child, context);
+                child.UpdateEngine(context, true);
             }
             return;
         }

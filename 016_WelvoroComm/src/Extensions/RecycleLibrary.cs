@@ -234,7 +234,10 @@ namespace Welvoro.Comm.Extensions
 
                 foreach (RLSnapShot sp in undoNexts)
                 {
-                    doSnapShot(sp, context);
+                    // A removal is inverted by the add of what it brought back, known only now.
+                    ICommBase restored = doSnapShot(sp, context);
+                    if (restored != null)
+                        inverses.Add(new RLSnapShot(sp.SnapType == SnapShotType.Remove ? SnapShotType.Add : SnapShotType.AddVirtual, sp.SnapPathReferenceObject, ((ICommBase)PathComm.FindObject(sp.SnapPathReferenceObject, context)).GetRelativePath(restored, context), sp.SnapVirtualParent, sp.SnapDoForBoth, sp.SnapData, sp.PropertyInfo) { UndoOperation = sp.UndoOperation });
                 }
             }
             catch
@@ -268,8 +271,9 @@ namespace Welvoro.Comm.Extensions
         }
 
         /// <summary>
-        /// Builds a StateChange snapshot holding the target's current state; returns false only for
-        /// snapshot types that cannot be inverted this way.
+        /// Builds a StateChange snapshot holding the target's current state, or for an add the
+        /// removal of the target with that state; returns false only for snapshot types that
+        /// cannot be inverted this way.
         /// </summary>
         private bool captureInverse(RLSnapShot next, List<RLSnapShot> inverses, ICommContext context)
         {
@@ -287,9 +291,15 @@ namespace Welvoro.Comm.Extensions
                 return true;
             }
 
-            // Add, Remove and the virtual variants have no state inverse, which makes the whole
-            // step non-redoable.
-            if (next.SnapType != SnapShotType.StateChange &&
+            // A removal's inverse, the add of what it brings back, is taken once that is back
+            // (applyOperation). A virtual link alone (not done for both) has no inverse, which
+            // makes the whole step non-redoable.
+            bool add = next.SnapType == SnapShotType.Add || next.SnapType == SnapShotType.AddVirtual && next.SnapDoForBoth;
+            if (next.SnapType == SnapShotType.Remove || next.SnapType == SnapShotType.RemoveVirtual && next.SnapDoForBoth)
+            {
+                return true;
+            }
+            if (!add && next.SnapType != SnapShotType.StateChange &&
                 next.SnapType != SnapShotType.PropertyValueList)
             {
                 return false;
@@ -297,11 +307,11 @@ namespace Welvoro.Comm.Extensions
 
             RLSnapShot inverse;
             inverse = new RLSnapShot(
-                SnapShotType.StateChange,
+                !add ? SnapShotType.StateChange : next.SnapType == SnapShotType.Add ? SnapShotType.Remove : SnapShotType.RemoveVirtual,
                 next.SnapPathReferenceObject,
-                next.SnapPathToTarget,
+                add ? comm.GetRelativePath(root.Parent, context) : next.SnapPathToTarget,
                 next.SnapVirtualParent,
-                false,
+                add && next.SnapDoForBoth,
                 root.State,
                 next.PropertyInfo,
                 null);
@@ -402,27 +412,28 @@ namespace Welvoro.Comm.Extensions
             RawUndoSnapShot(context);
         }
 
-        protected virtual void doSnapShot(RLSnapShot next, ICommContext context)
+        protected virtual ICommBase doSnapShot(RLSnapShot next, ICommContext context)
         {
             // Snapshots are also skipped while suspended, so an undo applied during suspension
             // pops entries without changing the documents.
             if (m_suspendSnapShots)
             {
-                return;
+                return null;
             }
             ICommBase comm;
             IDocumentComm root;
             comm = PathComm.FindObject(next.SnapPathReferenceObject, context) as ICommBase;
             if (!(comm is IDocumentComm))
-                return;
+                return null;
 
             root = comm.FindObject<IDocumentComm>(next.SnapPathToTarget, context);
             if (root == null)
-                return;
+                return null;
 
             IDocumentComm virtualParentComm = string.IsNullOrEmpty(next.SnapVirtualParent) ? null : comm.FindObject<IDocumentComm>(next.SnapVirtualParent, context);
 
             string guid = string.Empty;
+            ICommBase restored = null;
             // Each case applies the reverse of the recorded action: an Add is undone by removing,
             // and a Remove by re-adding from the stored state.
             switch (next.SnapType)
@@ -434,7 +445,7 @@ namespace Welvoro.Comm.Extensions
                     root.RemoveFromParent();
                     break;
                 case SnapShotType.Remove:
-                    root.AddChildFromState(next.SnapData, context);
+                    restored = root.AddChildFromState(next.SnapData, context);
                     break;
                 case SnapShotType.AddVirtual:
                     root.VirtualRemoveFromParent(next.SnapData, context);
@@ -444,7 +455,8 @@ namespace Welvoro.Comm.Extensions
                 case SnapShotType.RemoveVirtual:
                     // When SnapDoForBoth is set, the child is recreated first and its new GUID is
                     // linked; otherwise SnapData already holds the GUID to link.
-                    guid = next.SnapDoForBoth ? (root.AddChildFromState(next.SnapData, context) as IGuidComm).GUID : next.SnapData;                     
+                    restored = next.SnapDoForBoth ? root.AddChildFromState(next.SnapData, context) : null;
+                    guid = next.SnapDoForBoth ? (restored as IGuidComm).GUID : next.SnapData;
                     virtualParentComm.VirtualAddChild(guid, context);
                     break;
                 case SnapShotType.PropertyValueList:
@@ -464,6 +476,7 @@ namespace Welvoro.Comm.Extensions
 
             // Always called after a target was found, including for unrecognised snapshot types.
             root.PostUndo(next, context);
+            return restored;
         }
 
         public virtual void TakeSnapShotAddToRedu(IDocumentComm refDoc, IDocumentComm added, IDocumentComm virtualParent, bool addToBoth, Dictionary<string, Object> propertyInfo, ICommContext context)
