@@ -460,7 +460,7 @@ namespace Welvoro.CoolSim.Specs
 
 
                     // check if new packge or doesn't have a file path, then do a save as
-                    if (((Dictionary<string, object>)args.Data).ContainsKey("Status") && (SaveStatus)((Dictionary<string, object>)args.Data)["Status"] == SaveStatus.SaveStart)
+                    if (((Dictionary<string, object>)args.Data).ContainsKey("Status") && (SaveStatus)((Dictionary<string, object>)args.Data)["Status"] == SaveStatus.PromptForFilename)
                     {
                         IPackageComm pkg = args.Context.CurrentPackage;
                         if (pkg is CoolSimPackage)

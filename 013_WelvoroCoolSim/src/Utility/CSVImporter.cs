@@ -87,6 +87,7 @@ namespace Welvoro.CoolSim.Utility
             outcome.Racks = touchedRacks.Count;
             outcome.Rows = touchedRows.Count;
             outcome.Zero = zeroRacks.Count;
+            if (touchedRows.Count > 0) doc.DocumentHasChanged(context);
 
             Show(outcome.Message(file), outcome.AllSet(file));
         }

@@ -192,12 +192,6 @@ namespace Welvoro.Comm.Commands
 							}
 						}
 
-						// The flags are cleared even when only a prompt was raised and nothing was
-						// written.
-						Package.IsModified = false;
-						Package.IsModelModified = false;
-						Package.IsPostModified = false;
-
 						Package.UpdateDisplayName(args.Context);
 					}
 					else if (!String.IsNullOrEmpty(fileName))
