@@ -64,6 +64,8 @@ namespace Welvoro.CoolSim.Test
             var package = (CoolSimPackage)Context.CurrentPackage;
             string file = System.IO.Path.Combine(Scratch("shortcuts"), "room.csp");
             package.Save(file);
+            // as File > Open leaves a design: its file the one the user chose
+            package.LastKnownUserSetFileLocation = file;
             Add<Crac>(Doc, CracId, 3, 3);
             Assert.IsTrue(package.IsModified);
             Key(Keys.Control | Keys.S);
