@@ -148,7 +148,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>The editor the program opens on a double-click of the object.</summary>
-        static Form Editor(CoolSimDoc doc, ICommBase obj)
+        internal static Form Editor(CoolSimDoc doc, ICommBase obj)
         {
             return Opened(() => Graphics.OpenEditor(doc, (Welvoro.Comm.Graphics.Interfaces.IGeometryComm)obj, Context));
         }

@@ -143,16 +143,18 @@ namespace Welvoro.Comm.Gui.Forms
         }
 
         // Height a page's Dock=Top stack wants at the given width, from each
-        // top-docked child's preferred height plus its vertical margin. This is
-        // a dry run: nothing on the page is mutated.
+        // top-docked or filling child's preferred height plus its vertical margin.
+        // This is a dry run: nothing on the page is mutated.
         private static int stackHeight(TabPage page, int width)
         {
             int height = 0;
             foreach (Control child in page.Controls)
             {
-                // Only top-docked children stack vertically. Other docking and anchoring styles
+                // Top-docked children stack vertically, and the page's own layout fills it
+                // (EditorLayout.Normalize). contentBottom measures the selected page alone, so
+                // a taller page behind it is measured here. Other docking and anchoring styles
                 // are picked up by contentBottom.
-                if (child.Dock == DockStyle.Top)
+                if (child.Dock == DockStyle.Top || child.Dock == DockStyle.Fill)
                     height += child.GetPreferredSize(new Size(width - child.Margin.Horizontal, 0))
                                    .Height + child.Margin.Vertical;
             }

@@ -18,7 +18,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             InitializeComponent();
 
-            CoolSimDoc doc = (CoolSimDoc)context.CurrentDocument;
+            CoolSimDoc doc = (CoolSimDoc)context.CurrentRootDocument;
             m_room = doc.GetRoom();
             StartXtrackBar.Maximum = (int)(m_room.Size.X.Value * 100);
             // Slider positions are hundredths of the display value, so each step is 0.01. For

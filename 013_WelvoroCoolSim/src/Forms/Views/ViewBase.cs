@@ -85,6 +85,18 @@ namespace Welvoro.CoolSim.Forms.Views
         protected virtual bool OpensBeside { get { return false; } }
 
         /// <summary>
+        /// The designer sets the client size before ControlBox = false and Text; Mono keeps the
+        /// client size from before the caption came and scales the window on those borders, which
+        /// left the views' bottom rows (their OK, Apply, Close) outside it. The client size is set
+        /// again on the borders the view now has before it is scaled.
+        /// </summary>
+        protected override void ScaleControl(System.Drawing.SizeF factor, BoundsSpecified specified)
+        {
+            ClientSize = ClientSize;
+            base.ScaleControl(factor, specified);
+        }
+
+        /// <summary>
         /// Applies the daylight theme and places the form on screen: a form with a
         /// manual start position is kept on screen, any other is placed by the
         /// dialog placement.
