@@ -97,7 +97,9 @@ namespace Welvoro.Comm.Gui.WinProxy
 
       if (gvs.ShowBorder)
       {
-        m_layout.Dock = DockStyle.Fill;
+        // Auto-sized, the panel docks to the top rather than filling: Mono sizes an auto-sized group
+        // box by its filling child's current bounds, so the box would grow on every layout.
+        m_layout.Dock = ViewSpec.SetAutoSizeAtLayout ? DockStyle.Top : DockStyle.Fill;
         m_group.Dock = DockStyle.Fill;
         m_group.Text = ViewSpec.Label;
         m_group.FlatStyle = FlatStyle.Flat;
