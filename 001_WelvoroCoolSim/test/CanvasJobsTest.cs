@@ -149,6 +149,22 @@ namespace Welvoro.CoolSim.Test
             Pump();
         }
 
+        /// <summary>
+        /// File > New, a cutout's length unit changed, OK, its editor opened again: the Canvas
+        /// tab's views refresh with the editor gone, and no exception is reported.
+        /// </summary>
+        [TestMethod]
+        public void NoExceptionAfterAUnitChangeInANewProject()
+        {
+            FileJobsTest.AnswerDialog(null, () => Menu("NewMenuItem"), "Don't Save");
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var cutout = Add<Cutout>(doc, Id("Welvoro.CoolSim.Comms.Cutout"), 3, 3);
+            int before = App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true).Count;
+            EditorUnitJobsTest.PickAndReopen(doc, cutout, "Size X", "in").CloseOut(Context);
+            var added = App.GetMessageLibrary().GetCommChildren<Welvoro.Comm.Extensions.IMessageComm>(true).Skip(before).Where(m => m.Name == "Exception");
+            Assert.AreEqual("", string.Join("\n", added.Select(m => m.Description + "\n" + m.DebugInfo)));
+        }
+
         [TestMethod]
         public void CanvasTabShowsInBetaMode()
         {

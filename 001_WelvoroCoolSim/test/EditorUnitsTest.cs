@@ -19,14 +19,14 @@ namespace Welvoro.CoolSim.Test
     public class EditorUnitsTest
     {
         /// <summary>The editor the program opens on the object (CoolSimGraphicsComm.OpenEditor).</summary>
-        static EditorViewSpec Open(CoolSimDoc doc, Welvoro.Comm.Graphics.Interfaces.IGeometryComm obj)
+        internal static EditorViewSpec Open(CoolSimDoc doc, Welvoro.Comm.Graphics.Interfaces.IGeometryComm obj)
         {
             App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, obj, Context);
             IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
             return editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == obj);
         }
 
-        static IViewSpec Field(EditorViewSpec editor, string name)
+        internal static IViewSpec Field(EditorViewSpec editor, string name)
         {
             return editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == name && v.ControlProxy is IValue);
         }

@@ -1350,6 +1350,8 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
                         if (geomDoc != null)
                         {
+                            // The viewport is bound to the current document, as when it is ready.
+                            DataPath = geomDoc.GUID;
                             // A different document engine is swapped in. The same engine is
                             // reinitialized in place. With no document the engine is dropped.
                             if (Engine != ((IEngineHolder)(IGeometryDocument)geomDoc).GraphicsEngine)

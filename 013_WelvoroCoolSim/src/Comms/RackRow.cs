@@ -522,6 +522,9 @@ namespace Welvoro.CoolSim.Comms
             rack.Size.X.Value = size.First;
             rack.Size.Y.Value = size.Second;
             rack.Size.Z.Value = size.Third;
+            rack.Size.X.PreferredUnits = preferredUnits.First;
+            rack.Size.Y.PreferredUnits = preferredUnits.Second;
+            rack.Size.Z.PreferredUnits = preferredUnits.Third;
 
             double sizeX = rack.Size.X.Value;
             double sizeY = rack.Size.Y.Value;
@@ -581,6 +584,9 @@ namespace Welvoro.CoolSim.Comms
                 rack.Size.X.Value = size.First;
                 rack.Size.Y.Value = size.Second;
                 rack.Size.Z.Value = size.Third;
+                rack.Size.X.PreferredUnits = preferredUnits.First;
+                rack.Size.Y.PreferredUnits = preferredUnits.Second;
+                rack.Size.Z.PreferredUnits = preferredUnits.Third;
 
                 //update servers of rack
                 if (rack.Servers.Count > 0)
@@ -705,6 +711,9 @@ namespace Welvoro.CoolSim.Comms
                 rack.Transform.Translation.X.Value = rackX;
                 rack.Transform.Translation.Y.Value = rackY;
                 rack.Transform.Translation.Z.Value = rackZ;
+                rack.Transform.Translation.X.PreferredUnits = preferredUnits.First;
+                rack.Transform.Translation.Y.PreferredUnits = preferredUnits.Second;
+                rack.Transform.Translation.Z.PreferredUnits = preferredUnits.Third;
             }
         }
 

@@ -190,6 +190,13 @@ namespace Welvoro.CoolSim.Scripts
             {
                 guiAid.AddToTemp(new DoubleComm() { Name = s, Quantity = "Length", PreferredUnits = currentLengthUnits }, context);
             }
+            // The start and end points show in the units kept on the position and size they stand
+            // for (the apply keeps them there).
+            foreach (var axis in new[] { "X", "Y", "Z" })
+            {
+                EditorAid.Temp(guiAid, "Start Point " + axis, context).PreferredUnits = EditorAid.Data(guiAid, "Transform.Translation." + axis, context).PreferredUnits;
+                EditorAid.Temp(guiAid, "End Point " + axis, context).PreferredUnits = EditorAid.Data(guiAid, "Size." + axis, context).PreferredUnits;
+            }
 
             var bList = new string[] { "Return Position", "Supply Position" };
 

@@ -58,15 +58,16 @@ namespace Welvoro.CoolSim.Scripts
             // Create the length quantities dependant on user preferences
             string lengthPreferredUnits = EditorAid.Data(parent, "Size.X", context).PreferredUnits;
 
-            // These four fields share one length unit, taken from Size.X, so start and size always
-            // show in the same units.
-            foreach (var item in new[] {"Start Point X", "Start Point Z", "Size X", "Size Z"})
+            // Each field shows in the unit kept on the value it stands for (the apply keeps it there).
+            var lengthPaths = new System.Collections.Generic.Dictionary<string, string> {
+                {"Start Point X", "Transform.Translation.X"}, {"Start Point Z", "Transform.Translation.Z"}, {"Size X", "Size.X"}, {"Size Z", "Size.Z"}};
+            foreach (var item in lengthPaths)
             {
                 parent.AddToTemp(new DoubleComm
                 {
-                    Name = item,
+                    Name = item.Key,
                     Quantity = "Length",
-                    PreferredUnits = lengthPreferredUnits
+                    PreferredUnits = EditorAid.Data(parent, item.Value, context).PreferredUnits
                 },context);
             }
 

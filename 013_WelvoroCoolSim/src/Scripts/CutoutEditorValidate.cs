@@ -62,13 +62,16 @@ internal static class EditorAid
 	}
 	/// <summary>
 	/// Places the object from its "Start Point" fields and sizes it from its "End Point" fields,
-	/// which hold its dimensions; a dimension of zero keeps the object's own size.
+	/// which hold its dimensions, keeping the units they show in; a dimension of zero keeps the
+	/// object's own size.
 	/// </summary>
 	public static void PlaceFromStartAndSize(this IGuiSetupAid aid, ICommContext context)
 	{
 		foreach(String axis in new[] { "X", "Y", "Z" })
 		{
 			double size = Temp(aid, "End Point " + axis, context).Value;
+			Data(aid, "Size." + axis, context).PreferredUnits = Temp(aid, "End Point " + axis, context).PreferredUnits;
+			Data(aid, "Transform.Translation." + axis, context).PreferredUnits = Temp(aid, "Start Point " + axis, context).PreferredUnits;
 			if(size > 0)
 				Data(aid, "Size." + axis, context).Value = size;
 			else

@@ -145,6 +145,15 @@ namespace Welvoro.CoolSim.Scripts
             setterUIAid.AddToTemp(new DoubleComm() { Name = "Local Temperature Rise", Quantity = "RelativeTemperature", PreferredUnits = temperatureUnits }, context);
             setterUIAid.AddToTemp(new DoubleComm() { Name = "Local Heat Load", Quantity = "Power", PreferredUnits = powerUnits }, context);
             setterUIAid.AddToTemp(new DoubleComm() { Name = "Local Flow Rate", Quantity = "VolumeFlowRate", PreferredUnits = volumeFlowRateUnits }, context);
+            // The start, rack size and heat load fields show in the units kept on the first rack
+            // and on the row (the apply keeps them there).
+            string[] axes = { "X", "Y", "Z" };
+            for (int i = 0; i < 3 && aCopyOfTarget.Racks.Count > 0; i++)
+            {
+                EditorAid.Temp(setterUIAid, "Start Point " + axes[i], context).PreferredUnits = aCopyOfTarget.Racks[0].Transform.Translation[i].PreferredUnits;
+                EditorAid.Temp(setterUIAid, "Local Rack Size " + axes[i], context).PreferredUnits = aCopyOfTarget.Racks[0].Size[i].PreferredUnits;
+            }
+            EditorAid.Temp(setterUIAid, "Local Heat Load", context).PreferredUnits = aCopyOfTarget.HeatLoad.PreferredUnits;
             // A row holds 1 to 200 racks and starts at one. The cable-cutout table further down
             // shows only five rows whatever this value is.
             setterUIAid.AddToTemp(new IntegerComm() { Name = "NumberOfRacks", RangeMax = 200, RangeMin = 1, Value = 1 }, context);

@@ -105,6 +105,7 @@ namespace Welvoro.CoolSim.Scripts
             if (allRacks)
             {
                 row.HeatLoad.Value = heat;
+                row.HeatLoad.PreferredUnits = EditorAid.Temp(aid, "Local Heat Load", context).PreferredUnits;
                 row.TempRiseExpected.Value = rise;
                 row.HeatRejectedByLiquid.Value = liquid;
                 row.TempRise.Value = EditorAid.Temp(aid, "Local Temperature Rise", context).Value;

@@ -84,6 +84,9 @@ namespace Welvoro.CoolSim.Forms.Models
 					case "UpdateUnit":
 						this.updateUnit( (Dictionary<string,object> )args.Data );
 						break;
+					case "UpdateVolumetricFlowratePerArea":
+						this.m_volumetricFlowratePerArea = Convert.ToDouble( args.Data[ "VolumetricFlowratePerArea" ] );
+						break;
 				}
 			}
 			catch( Exception ex )
@@ -176,7 +179,9 @@ namespace Welvoro.CoolSim.Forms.Models
 					if( sameAsIndoor )
 					{
 						this.m_room.UseVolumetricFlowratePerArea.Value = true;
-						this.m_room.VolumetricFlowratePerArea.Value = Convert.ToDouble( data[ "VolumetricFlowratePerArea" ] );
+						// The value shown in the unit chosen, kept in m3/s.
+						this.m_room.VolumetricFlowratePerArea.Value = Welvoro.Comm.Singletons.UnitsManager.Instance.ConvertDouble( Convert.ToDouble( data[ "VolumetricFlowratePerArea" ] ),
+							"VolumeFlowRate", this.getFlowRateUnitString( this.m_funit ), this.getFlowRateUnitString( FlowRateUnit.M3_S ) );
 						this.m_room.PercentOfTotalFlowrate.Value = 0;
 					}
 				}

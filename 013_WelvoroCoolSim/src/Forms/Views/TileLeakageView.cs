@@ -119,8 +119,8 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             if (data.ContainsKey("VolumetricFlowratePerArea"))
             {
-                //Not used now
-                object o = (object)data["VolumetricFlowratePerArea"];
+                // The value converted into the unit chosen.
+                volumetricFlowrateAreaNumericUpDown.Value = Convert.ToDecimal(data["VolumetricFlowratePerArea"]);
             }
         }
 
@@ -193,7 +193,10 @@ namespace Welvoro.CoolSim.Forms.Views
 
         private void volumetricFlowrateAreaNumericUpDown_ValueChanged(object sender, EventArgs e)
         {
-            CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateVolumetricFlowratePerArea", new Dictionary<string, object>());
+            CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateVolumetricFlowratePerArea", new Dictionary<string, object>()
+			{
+                {"VolumetricFlowratePerArea",(object)volumetricFlowrateAreaNumericUpDown.Value}
+			});
             this.FireViewPropertyChanged(this, eventArgs);
         }
 
