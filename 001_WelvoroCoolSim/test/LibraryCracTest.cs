@@ -54,7 +54,8 @@ namespace Welvoro.CoolSim.Test
             var started = new CoolSimApplication { CommandLineArguments = new List<string> { "-plugin", "Welvoro.Comm.Develop" } };
             started.InitializeApplication(started.Session.CurrentContext);
             List<string> args = App.CommandLineArguments;
-            List<bool> handled = App.CommandLineArgHandled;
+            // A copy: setting the arguments clears the list in place.
+            List<bool> handled = new List<bool>(App.CommandLineArgHandled);
             App.CommandLineArguments = started.CommandLineArguments;
             App.CommandLineArgHandled = started.CommandLineArgHandled;
             try
