@@ -82,16 +82,15 @@ namespace Welvoro.CoolSim.Test
             finally { editor.CloseOut(Context); }
         }
 
-        /// <summary>The project's post-processing editor, opened from its Commands-pane action.</summary>
-        static EditorViewSpec OpenPostProcessingEditor(out AdvPostProcessingComm post)
+        /// <summary>The project's post-processing editor, opened (modal) from its Commands-pane action; act works in it, then it is closed.</summary>
+        static void PostProcessingEditor(Action<EditorViewSpec> act)
         {
             var comm = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
-            post = comm;
             var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
             var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>().Single();
-            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
             IViewSpec editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            return editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == comm);
+            Modal(() => action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>())),
+                f => act(editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == comm)));
         }
 
         /// <summary>An edit of the post-processing editor updates its slices in place, with no warning.</summary>
@@ -99,9 +98,8 @@ namespace Welvoro.CoolSim.Test
         public void PostProcessingEditAddsNoMessages()
         {
             Room(12, 3, 9);
-            AdvPostProcessingComm post;
-            EditorViewSpec editor = OpenPostProcessingEditor(out post);
-            try
+            var post = (AdvPostProcessingComm)((ContainerComm)Context.CurrentPackage)["Post Processing"];
+            PostProcessingEditor(editor =>
             {
                 IViewSpec field = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == "Pathlines" && v.ControlProxy is IValue);
                 foreach (string value in new[] { "High", "Low" })
@@ -111,8 +109,7 @@ namespace Welvoro.CoolSim.Test
                 }
                 Assert.AreEqual("Low", post.Pathlines.Value);
                 Assert.IsFalse(App.GetMessageLibrary().GetCommChildren<ICommBase>(true).Any(m => m.Description.Contains("already exists")));
-            }
-            finally { editor.CloseOut(Context); }
+            });
         }
 
         /// <summary>Plot Setup's slice table shows one row for each slice the count asks for.</summary>
@@ -120,9 +117,7 @@ namespace Welvoro.CoolSim.Test
         public void PlotSetupShowsARowForEachSlice()
         {
             Room(12, 3, 9);
-            AdvPostProcessingComm post;
-            EditorViewSpec editor = OpenPostProcessingEditor(out post);
-            try
+            PostProcessingEditor(editor =>
             {
                 IViewSpec count = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == "NumberOfTempContour" && v.ControlProxy is IValue);
                 ((IValue)count.ControlProxy).StringValue = "2";
@@ -132,8 +127,7 @@ namespace Welvoro.CoolSim.Test
                 Assert.AreEqual(10, table.GetCommChildren<IViewSpec>(true).Count(v => v.Name.StartsWith("Row_")));
                 // The header and two slice rows.
                 Assert.AreEqual(3, table.GetCommChildren<GridLayoutViewSpec>(true).Single().NumVisibleRows);
-            }
-            finally { editor.CloseOut(Context); }
+            });
         }
         /// <summary>
         /// Plot Setup: temperature clouds can be ticked only once "Customize result plots" is; so
@@ -143,9 +137,7 @@ namespace Welvoro.CoolSim.Test
         public void PlotSetupTemperatureCloudsReachPara()
         {
             Room(12, 3, 9);
-            AdvPostProcessingComm post;
-            EditorViewSpec editor = OpenPostProcessingEditor(out post);
-            try
+            PostProcessingEditor(editor =>
             {
                 IViewSpec Field(string name) => editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == name && v.ControlProxy is IValue);
                 void Tick(string name)
@@ -159,8 +151,7 @@ namespace Welvoro.CoolSim.Test
                 Tick("CloudON");
                 editor.FireEditorOK(true);
                 Application.DoEvents();
-            }
-            finally { editor.CloseOut(Context); }
+            });
             string para;
             Assert.IsTrue(((CoolSimPackage)Context.CurrentPackage).GeneratePara(out para, Context));
             StringAssert.Contains(para, "CS_temp_clouds_onoff = 'on'");

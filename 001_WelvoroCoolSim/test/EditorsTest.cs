@@ -1,3 +1,4 @@
+using System;
 using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
@@ -55,13 +56,17 @@ namespace Welvoro.CoolSim.Test
             m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == obj);
         }
 
-        /// <summary>Runs the Commands pane's action that opens an editor on a project setting.</summary>
-        void Open<TAction>(object edited) where TAction : class
+        /// <summary>Runs the Commands pane's action that opens a (modal) editor on a project setting; act works in it, then it is closed.</summary>
+        void Open<TAction>(object edited, Action act) where TAction : class
         {
             var pane = (ContainerComm)((ContainerComm)((IGuiSpecSystem)App["Commands"]).Root)["CommonCommands"];
             var action = (Welvoro.Comm.Commands.CommandBase)(object)pane.GetCommChildren<ICommBase>(true).OfType<TAction>().Single();
-            action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>()));
-            m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == edited);
+            DialogsTest.Modal(() => action.Run(null, new Welvoro.Comm.Commands.CommandEventArgs("Pressed", action.GUID, Context, new System.Collections.Generic.Dictionary<string, object>())), f =>
+            {
+                m_editor = Editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == edited);
+                act();
+            });
+            m_editor = null;
         }
 
         IViewSpec Field(string name)
@@ -221,11 +226,12 @@ namespace Welvoro.CoolSim.Test
             post.TemperatureAutoScale.Value = false;
             post.MinTemperature.Value = 290;
             post.MaxTemperature.Value = 300;
-            Open<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>(post);
-            Assert.AreEqual("High", Shown("Pathlines"));
-            Assert.AreEqual("False", Shown("TemperatureAutoScale"));
-
-            Type("NumberOfTempContour", "2");
+            Open<Welvoro.CoolSim.Actions.ActionOpenAdvPostProcessingEditor>(post, () =>
+            {
+                Assert.AreEqual("High", Shown("Pathlines"));
+                Assert.AreEqual("False", Shown("TemperatureAutoScale"));
+                Type("NumberOfTempContour", "2");
+            });
             Assert.AreEqual(2, ((Welvoro.Comm.Atoms.IntegerComm)post["NumberOfTempContour"]).Value);
             Assert.AreEqual("High", post.Pathlines.Value);
             Assert.AreEqual(290, post.MinTemperature.Value, 1e-6);

@@ -73,6 +73,12 @@ namespace Welvoro.CoolSim.Test
             File.WriteAllText(csv, "RackName,HeatLoadKW\n" + row.Name + ",4.5\n");
             FileJobsTest.AnswerDialog(csv, () => Menu("ImportCSVMenuItem"));
             Assert.AreEqual(4500, row.Racks.OfType<Rack>().First().HeatLoad.Value, 1e-6);
+            ShownAsChanged();
+        }
+
+        /// <summary>The design shows as changed: "*" in the title, File > Save on, and File > New asks to save it (answered Cancel).</summary>
+        internal static void ShownAsChanged()
+        {
             Pump();
             StringAssert.Contains(((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Text, "* ");
             Assert.IsTrue(((ToolStripMenuItem)App.GetCommChildren<MenuItemViewSpec>(true).First(m => m.Name == "SaveMenuItem").ControlProxy.RawControl).Enabled, "File > Save is off");

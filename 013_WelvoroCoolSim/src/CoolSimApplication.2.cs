@@ -373,7 +373,7 @@ namespace Welvoro.CoolSim
         public override bool IsOkToClosePackage(IPackageComm package, bool notify, ICommContext context)
         {
             bool retVal = base.IsOkToClosePackage(package, notify, context);
-            if (package.IsModified)
+            if (package.IsModified || package.IsPostModified)
             {
                 bool cancel = false;
                 if (notify)

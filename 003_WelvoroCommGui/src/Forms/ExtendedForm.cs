@@ -72,6 +72,15 @@ namespace Welvoro.Comm.Gui.Forms
             m_defaultSize = new Size(700, 500);
 		}
 
+		protected override void OnVisibleChanged(EventArgs e)
+		{
+			// Mono's ShowDialog disables every open form, this one too once a layout pass before
+			// it has shown it (StandardForm.ShowModal, the modal editor dialog); a modal dialog is
+			// enabled again as it shows.
+			if (Visible && Modal && !Enabled) Enabled = true;
+			base.OnVisibleChanged(e);
+		}
+
 		//  Per form application of theme.  Child components (TabControl etc.)
 		//  inherit the form's font, so resizing here handles everything.
 		protected override void OnLoad(EventArgs e)

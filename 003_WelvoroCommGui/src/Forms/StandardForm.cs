@@ -315,14 +315,6 @@ namespace Welvoro.Comm.Gui.Forms
       else base.OnPaddingChanged(e);
     }
 
-    protected override void OnVisibleChanged(EventArgs e)
-    {
-      // Mono's ShowDialog disables every open form, this one too once ShowModal's layout pass
-      // has shown it; a modal dialog is enabled again as it shows.
-      if (Visible && Modal && !Enabled) Enabled = true;
-      base.OnVisibleChanged(e);
-    }
-
     protected override void OnLoad(EventArgs e)
     {
       base.OnLoad(e);

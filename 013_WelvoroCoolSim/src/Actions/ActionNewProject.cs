@@ -62,7 +62,7 @@ namespace Welvoro.CoolSim.Actions
                 {
                     // If the package has unsaved changes and the user declines removing it, the
                     // action ends the long operation and leaves the current project untouched.
-                    if (args.Context.CurrentPackage.IsModified && !args.Context.CurrentPackage.IsOkToRemove(true, args.Context))
+                    if ((args.Context.CurrentPackage.IsModified || args.Context.CurrentPackage.IsPostModified) && !args.Context.CurrentPackage.IsOkToRemove(true, args.Context))
 			        {	
 				        this.fireEndLongOperationEvent(args.Context);
 				        return;

@@ -75,11 +75,12 @@ namespace Welvoro.CoolSim.Actions
 		}
 		public virtual void FinishUp(CracFailureAnalysisComm cfaInfo, Welvoro.Comm.Context.ICommContext context)
 		{
-			// Run containers are rebuilt only when the editor closes with OK. The m_cfaInfo field
-			// is used, not the parameter.
+			// Run containers are rebuilt, and the design marked changed, only when the editor closes
+			// with OK. The m_cfaInfo field is used, not the parameter.
 			if (this.ResultData == "OK")
 			{
                 m_cfaInfo.UpdateRunContainers(context);
+                context.CurrentPackage.IsModified = true;
             }
 		}
 	}

@@ -505,10 +505,10 @@ namespace Welvoro.CoolSim.Actions
             
             editor.ResumeGuiUpdates(args.Context);
             
-            // When this command is modal, the editor's own modal flag is cleared before
-            // activation.
+            // When this command is modal, the editor is activated modal too, so that the results
+            // below are read once it has closed.
             if (this.ActivateModal)
-                editor.ActivateModal = false;
+                editor.ActivateModal = true;
 
             m_lastEditor = editor;
             this.fireEndLongOperationEvent(args.Context);

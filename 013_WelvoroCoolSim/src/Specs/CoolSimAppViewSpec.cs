@@ -161,7 +161,7 @@ namespace Welvoro.CoolSim.Specs
             {
 
 
-                bool isModified = context.CurrentPackage.IsModified;
+                bool isModified = context.CurrentPackage.IsModified || context.CurrentPackage.IsPostModified;
                 // A modified package puts "* " before the second placeholder of the title format;
                 // the base class fills in the placeholders.
                 this.Title = isModified ? "{0} - * {1}" : "{0} - {1}";

@@ -63,7 +63,7 @@ namespace Welvoro.CoolSim.Specs
                 {
                     if (package.CanModify)
                     {
-                        m_saveMenu.Enabled = package.IsModified;
+                        m_saveMenu.Enabled = package.IsModified || package.IsPostModified;
                         // The reset is needed for the new Enabled value to reach the displayed
                         // item.
                         m_saveMenu.MinimalReset(args.Context, true);
@@ -88,7 +88,7 @@ namespace Welvoro.CoolSim.Specs
                 {
                     if (package.CanModify)
                     {
-                        m_saveMenu.Enabled = package.IsModified;
+                        m_saveMenu.Enabled = package.IsModified || package.IsPostModified;
                         m_saveMenu.MinimalReset(args.Context, true);
                     }
                     else

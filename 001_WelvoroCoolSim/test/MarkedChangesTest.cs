@@ -1,0 +1,87 @@
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.Atoms;
+using Welvoro.Comm.Base;
+using Welvoro.Comm.Gui.Interfaces;
+using Welvoro.Comm.Gui.ViewSpecs;
+using Welvoro.CoolSim.Comms;
+using Welvoro.CoolSim.DataComms;
+using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
+
+namespace Welvoro.CoolSim.Test
+{
+    /// <summary>
+    /// The project's own settings, set in their editors from the Simulation menu and OK'd, mark
+    /// the design changed and are written by File > Save.
+    /// </summary>
+    [TestClass]
+    public class MarkedChangesTest
+    {
+        readonly SaveJobsTest m_save = new SaveJobsTest();
+
+        static CoolSimPackage Package => (CoolSimPackage)App.Session.CurrentContext.CurrentPackage;
+
+        /// <summary>The main window shown, then File > New (a design left open is not kept), as the user starts.</summary>
+        [TestInitialize]
+        public void ShowRoom()
+        {
+            m_save.ShowRoom();
+            FileJobsTest.AnswerDialog(null, () => Menu("NewMenuItem"), "Don't Save");
+            // The one design the program holds, as after its start (other tests leave theirs).
+            foreach (var other in App.GetCommChildren<Welvoro.Comm.Containers.IPackageComm>(false).Where(p => p != Package).ToList())
+                other.RemoveFromParent();
+        }
+
+        /// <summary>File > New again (the design is saved), and the main window hidden.</summary>
+        [TestCleanup]
+        public void HideMain()
+        {
+            Menu("NewMenuItem");
+            m_save.HideMain();
+        }
+
+        /// <summary>
+        /// The saved design's part, in the editor the menu item opens: the field set to the value,
+        /// OK; the design shows as changed and File > Save writes it; the part is returned.
+        /// </summary>
+        static ContainerComm SetAndSave(string menuItem, string part, string field, string value)
+        {
+            string dir = Scratch("marked"), file = Path.Combine(dir, "changed.csp");
+            Package.Save(Path.Combine(dir, "room.csp"));
+            var before = System.DateTime.UtcNow;
+            var edited = Package[part];
+            var editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            Modal(() => Menu(menuItem), f =>
+            {
+                var editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == edited);
+                IViewSpec box = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == field && v.ControlProxy is IValue);
+                ((IValue)box.ControlProxy).StringValue = value;
+                ((dynamic)box).FireValueChanged(true);
+                All(f).OfType<Button>().First(b => b.Text == "OK").PerformClick();
+            });
+            SaveJobsTest.ShownAsChanged();
+            FileJobsTest.AnswerDialog(file, () => Menu("SaveMenuItem"));
+            Assert.IsTrue(File.GetLastWriteTimeUtc(Package.LastKnownFileLocation) > before, "not written");
+            Assert.IsFalse(Package.IsModified || Package.IsPostModified, "not saved");
+            return (ContainerComm)Package[part];
+        }
+
+        [TestMethod]
+        public void CracParameterVariationIsMarkedAndKept()
+        {
+            Add<Crac>((CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument, CracId, 3, 3);
+            var variation = SetAndSave("CracFailureAnalysisMenuItem", "CRAC Parameter Variation", "Variations", "2");
+            Assert.AreEqual(3, ((IntegerComm)variation["NumberOfTrials"]).Value);
+        }
+
+        [TestMethod]
+        public void PlotSetupIsMarkedAndKept()
+        {
+            var post = (AdvPostProcessingComm)SetAndSave("AdvPostMenuItem", "Post Processing", "Pathlines", "High");
+            Assert.AreEqual("High", post.Pathlines.Value);
+        }
+    }
+}
