@@ -50,6 +50,26 @@ namespace Welvoro.CoolSim.Test
             Assert.IsTrue(crac.FanOn.Value && !crac.CoilOn.Value);
         }
 
+        /// <summary>
+        /// The Thermostat Position shows the unit's Return set (issue 40, item 4); Supply chosen, OK:
+        /// the unit holds Supply, and opened again the editor shows it set.
+        /// </summary>
+        [TestMethod]
+        public void ThermostatPositionIsShownAndKept()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var crac = Add<Crac>(doc, CracId, 3, 3);
+            EditorViewSpec editor = Open(doc, crac);
+            Assert.IsTrue(((RadioButton)Field(editor, "Return Position").ControlProxy.RawControl).Checked, "Return is not set");
+            ((RadioButton)Field(editor, "Supply Position").ControlProxy.RawControl).PerformClick();
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            Assert.IsTrue(crac.Supply.Value && !crac.Return.Value);
+            editor = Open(doc, crac);
+            try { Assert.IsTrue(((RadioButton)Field(editor, "Supply Position").ControlProxy.RawControl).Checked, "Supply is not set"); }
+            finally { editor.CloseOut(Context); }
+        }
+
         /// <summary>The General tab's Cooling Capacity: 85500 W typed, OK; opened again it shows 85500 W.</summary>
         [TestMethod]
         public void CoolingCapacityTypedOnTheGeneralTabIsKept()

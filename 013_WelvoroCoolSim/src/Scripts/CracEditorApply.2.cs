@@ -84,6 +84,9 @@ namespace Welvoro.CoolSim.Scripts
 				EditorAid.Data(guiAid, "Coil On", context).Value = true;
 			}
 
+			EditorAid.Data(guiAid, "Return", context).Value = EditorAid.Temp(guiAid, "Return Position", context).Value;
+			EditorAid.Data(guiAid, "Supply", context).Value = EditorAid.Temp(guiAid, "Supply Position", context).Value;
+
 			int airFlowMethod = Array.IndexOf(CracEditorRefresh.AirFlowMethods, Py.Str(EditorAid.Temp(guiAid, "Air Flow Specification", context).Value));
 			if (airFlowMethod >= 0)
 				crac.AirFlowSpecificationMethod.Value = airFlowMethod;

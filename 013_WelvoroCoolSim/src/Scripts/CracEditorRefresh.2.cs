@@ -68,6 +68,8 @@ namespace Welvoro.CoolSim.Scripts
 			EditorAid.Temp(guiAid, "Local Coil On", context).Value = coilOn;
 			EditorAid.Temp(guiAid, "Local Fan On", context).Value = fanOn && !coilOn;
 			EditorAid.Temp(guiAid, "Local Coil Off", context).Value = !fanOn && !coilOn;
+			EditorAid.Temp(guiAid, "Return Position", context).Value = crac.Return.Value;
+			EditorAid.Temp(guiAid, "Supply Position", context).Value = crac.Supply.Value;
 			EditorAid.Temp(guiAid, "Cooling Capacity Copy", context).Value = crac["Cooling Capacity"].Value;
 			EditorAid.Temp(guiAid, "Plenum Extension Height", context).Value = crac.CeilingExtensionHeight.Value;
 
