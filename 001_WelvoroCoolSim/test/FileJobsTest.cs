@@ -40,8 +40,8 @@ namespace Welvoro.CoolSim.Test
 
         /// <summary>
         /// Runs the action and answers the file or folder dialog it opens as a user does: the
-        /// file name typed into its name box (when given), then its Open, Save, OK or Yes button
-        /// (or the buttons given).
+        /// file name typed into its name box (when given), then the first of its Open, Save, OK or
+        /// Yes buttons (or of the buttons given, in their order).
         /// </summary>
         internal static void AnswerDialog(string fileName, Action action, params string[] buttons)
         {
@@ -54,7 +54,7 @@ namespace Welvoro.CoolSim.Test
                     var all = All(f).ToList();
                     var name = all.OfType<ComboBox>().FirstOrDefault(c => c.DropDownStyle == ComboBoxStyle.DropDown);
                     if (fileName != null && name != null) name.Text = fileName;
-                    var ok = all.OfType<Button>().FirstOrDefault(b => buttons.Contains(b.Text.Replace("&", "")));
+                    var ok = buttons.Select(t => all.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == t)).FirstOrDefault(b => b != null);
                     if (ok != null) ok.PerformClick(); else f.Close();
                 }
             };

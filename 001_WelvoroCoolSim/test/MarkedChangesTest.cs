@@ -35,12 +35,33 @@ namespace Welvoro.CoolSim.Test
                 other.RemoveFromParent();
         }
 
-        /// <summary>File > New again (the design is saved), and the main window hidden.</summary>
+        /// <summary>File > New again (a design left changed is not kept), and the main window hidden.</summary>
         [TestCleanup]
         public void HideMain()
         {
-            Menu("NewMenuItem");
+            FileJobsTest.AnswerDialog(null, () => Menu("NewMenuItem"), "Don't Save");
             m_save.HideMain();
+        }
+
+        /// <summary>
+        /// The design's part, in the editor the menu item opens: the field (when given) set to the
+        /// value, then the button pressed.
+        /// </summary>
+        static void Edit(string menuItem, string part, string button, string field = null, string value = null)
+        {
+            var edited = Package[part];
+            var editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
+            Modal(() => Menu(menuItem), f =>
+            {
+                if (field != null)
+                {
+                    var editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == edited);
+                    IViewSpec box = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == field && v.ControlProxy is IValue);
+                    ((IValue)box.ControlProxy).StringValue = value;
+                    ((dynamic)box).FireValueChanged(true);
+                }
+                All(f).OfType<Button>().First(b => b.Text == button).PerformClick();
+            });
         }
 
         /// <summary>
@@ -52,16 +73,7 @@ namespace Welvoro.CoolSim.Test
             string dir = Scratch("marked"), file = Path.Combine(dir, "changed.csp");
             Package.Save(Path.Combine(dir, "room.csp"));
             var before = System.DateTime.UtcNow;
-            var edited = Package[part];
-            var editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            Modal(() => Menu(menuItem), f =>
-            {
-                var editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == edited);
-                IViewSpec box = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == field && v.ControlProxy is IValue);
-                ((IValue)box.ControlProxy).StringValue = value;
-                ((dynamic)box).FireValueChanged(true);
-                All(f).OfType<Button>().First(b => b.Text == "OK").PerformClick();
-            });
+            Edit(menuItem, part, "OK", field, value);
             SaveJobsTest.ShownAsChanged();
             FileJobsTest.AnswerDialog(file, () => Menu("SaveMenuItem"));
             Assert.IsTrue(File.GetLastWriteTimeUtc(Package.LastKnownFileLocation) > before, "not written");
@@ -82,6 +94,34 @@ namespace Welvoro.CoolSim.Test
         {
             var post = (AdvPostProcessingComm)SetAndSave("AdvPostMenuItem", "Post Processing", "Pathlines", "High");
             Assert.AreEqual("High", post.Pathlines.Value);
+        }
+
+        /// <summary>
+        /// A Plot Setup change alone makes File > Open, File > Exit and the main window's close box
+        /// ask to save it (answered Cancel: the design stays).
+        /// </summary>
+        [TestMethod]
+        public void PlotSetupChangeIsAskedForOnOpenExitAndClose()
+        {
+            string other = Path.Combine(Scratch("marked"), "other.csp");
+            Package.Save(other);
+            Package.Save(Path.Combine(Scratch("marked"), "room.csp"));
+            var room = Package;
+            Edit("AdvPostMenuItem", "Post Processing", "OK", "Pathlines", "Low");
+            FileJobsTest.AnswerDialog(other, () => Menu("OpenProjectMenuItem"), "Open", "Cancel");
+            Assert.AreSame(room, Package, "File > Open replaced the design");
+            SaveJobsTest.AsksToSave(() => Menu("ExitMenuItem"));
+            SaveJobsTest.AsksToSave(() => ((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Close());
+        }
+
+        /// <summary>Plot Setup opened again and cancelled keeps the mark of the earlier OK.</summary>
+        [TestMethod]
+        public void PlotSetupCancelledKeepsTheEarlierMark()
+        {
+            Package.Save(Path.Combine(Scratch("marked"), "room.csp"));
+            Edit("AdvPostMenuItem", "Post Processing", "OK", "Pathlines", "Low");
+            Edit("AdvPostMenuItem", "Post Processing", "Cancel");
+            SaveJobsTest.ShownAsChanged();
         }
     }
 }

@@ -82,11 +82,14 @@ namespace Welvoro.CoolSim.Test
             Pump();
             StringAssert.Contains(((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Text, "* ");
             Assert.IsTrue(((ToolStripMenuItem)App.GetCommChildren<MenuItemViewSpec>(true).First(m => m.Name == "SaveMenuItem").ControlProxy.RawControl).Enabled, "File > Save is off");
-            Modal(() => Menu("NewMenuItem"), f =>
-            {
-                StringAssert.Contains(string.Join("\n", All(f).Select(c => c.Text)), "Save changes");
-                All(f).OfType<Button>().First(b => b.Text == "Cancel").PerformClick();
-            });
+            AsksToSave(() => Menu("NewMenuItem"));
         }
+
+        /// <summary>The action asks to save the changed design (answered Cancel).</summary>
+        internal static void AsksToSave(System.Action action) => Modal(action, f =>
+        {
+            StringAssert.Contains(string.Join("\n", All(f).Select(c => c.Text)), "Save changes");
+            All(f).OfType<Button>().First(b => b.Text == "Cancel").PerformClick();
+        });
     }
 }

@@ -160,7 +160,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
             // If the package needs saving, try and save for the user...
             if (ViewSpec.CurrentContext.CurrentPackage != null)
-                if (ViewSpec.CurrentContext.CurrentPackage.IsModified == true)
+                if (ViewSpec.CurrentContext.CurrentPackage.IsModified || ViewSpec.CurrentContext.CurrentPackage.IsPostModified)
                     if (ViewSpec.CurrentContext.CurrentPackage.IsOkToRemove(true, ViewSpec.CurrentContext) == false)
                 {
                     // Setting Cancel keeps the window open, and the app is told the close request

@@ -95,8 +95,8 @@ namespace Welvoro.CoolSim.Actions
 		public virtual void FinishUp(AdvPostProcessingComm advPostProInfo, Welvoro.Comm.Context.ICommContext context)
 		{
             
-			// Only OK marks post-processing as modified. The model-modified flag is restored from
-			// the parked value in both branches.
+			// Only OK marks post-processing as modified; any other close keeps the mark of an earlier
+			// OK. The model-modified flag is restored from the parked value in both branches.
 			if (this.ResultData == "OK")
 			{
                 CoolSimPackage coolsimPackage = (CoolSimPackage)context.CurrentPackage;
@@ -124,8 +124,6 @@ namespace Welvoro.CoolSim.Actions
                 {
                     coolsimPackage.IsModified = false;
                 }
-
-                coolsimPackage.IsPostModified = false;
             }
         }
 	}

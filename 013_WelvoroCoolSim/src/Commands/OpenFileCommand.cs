@@ -160,7 +160,7 @@ namespace Welvoro.CoolSim.Commands
               }
             }
 
-            if (activePackage != null && activePackage.IsModified)
+            if (activePackage != null && (activePackage.IsModified || activePackage.IsPostModified))
             {
               // If the user cancels, the same Complete/Ready sequence runs and the current package
               // is kept untouched.

@@ -22,7 +22,7 @@ namespace Welvoro.Comm.Commands
             {
                 // An unmodified package closes at once; a modified one only if IsOkToRemove allows
                 // it.
-                if (!args.Context.CurrentPackage.IsModified || args.Context.CurrentPackage.IsOkToRemove(true, args.Context))
+                if (!(args.Context.CurrentPackage.IsModified || args.Context.CurrentPackage.IsPostModified) || args.Context.CurrentPackage.IsOkToRemove(true, args.Context))
                 {
                     args.Context.CurrentApplication.CloseOut(args.Context);
                 }
