@@ -114,13 +114,13 @@ namespace Welvoro.CoolSim.Test
             SaveJobsTest.AsksToSave(() => ((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Close());
         }
 
-        /// <summary>Plot Setup opened again and cancelled keeps the mark of the earlier OK.</summary>
+        /// <summary>Plot Setup opened again and closed with no change keeps the mark of the earlier OK.</summary>
         [TestMethod]
         public void PlotSetupCancelledKeepsTheEarlierMark()
         {
             Package.Save(Path.Combine(Scratch("marked"), "room.csp"));
             Edit("AdvPostMenuItem", "Post Processing", "OK", "Pathlines", "Low");
-            Edit("AdvPostMenuItem", "Post Processing", "Cancel");
+            Edit("AdvPostMenuItem", "Post Processing", "Close");
             SaveJobsTest.ShownAsChanged();
         }
     }
