@@ -30,6 +30,8 @@ namespace Welvoro.CoolSim.Test
             var b = Add<Crac>(doc, CracId, 6, 3);
             EditJobsTest.Select(a, b);
             EditJobsTest.Choose("GroupMenuItem");
+            // Group leaves nothing selected; a member picked again names the group to edit
+            EditJobsTest.Select(a);
             Modal(() => new Commands.EditGroupCommand().Run(null, new CommandEventArgs("EditGroup", "", Context, new Dictionary<string, object>())), f =>
             {
                 var x = Get<NumericUpDown>(f, "startXNumericUpDown");

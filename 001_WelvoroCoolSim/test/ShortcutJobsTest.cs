@@ -42,6 +42,40 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(1, Doc.GetCommChildren<Crac>(true).Count, "Delete");
         }
 
+        /// <summary>A CRAC and a rack row clicked and ctrl-clicked in the view, then grouped with Ctrl+G.</summary>
+        Crac GroupCracAndRackRow()
+        {
+            Crac crac = Add<Crac>(Doc, CracId, 3, 3);
+            var row = Add<RackRow>(Doc, RackRowId, 8, 6);
+            Pump();
+            Click(MouseButtons.Left, m_view.Middle(crac));
+            HoldCtrl(true);
+            try { Click(MouseButtons.Left, m_view.Middle(row.Racks.GetCommChildren<Rack>(false)[0])); }
+            finally { HoldCtrl(false); }
+            Key(Keys.Control | Keys.G);
+            Assert.AreEqual(1, Doc.GetCommChildren<GeometryGroup>(true).Count(g => g.Name == "Group_0"), "Ctrl+G");
+            return crac;
+        }
+
+        [TestMethod]
+        public void CtrlZAfterCtrlGLeavesTheMembersWhereTheyWere()
+        {
+            Crac crac = GroupCracAndRackRow();
+            Key(Keys.Control | Keys.Z);
+            Assert.AreEqual(3, crac.Transform.Translation.X.Value, 1e-6);
+            Assert.AreEqual(3, crac.Transform.Translation.Z.Value, 1e-6);
+        }
+
+        /// <summary>Nothing is drawn selected after Ctrl+G, so Edit > Delete deletes nothing.</summary>
+        [TestMethod]
+        public void EditDeleteAfterCtrlGDeletesNothing()
+        {
+            GroupCracAndRackRow();
+            Choose("DeleteMenuItem");
+            Assert.AreEqual(1, Doc.GetCommChildren<Crac>(true).Count, "CRAC");
+            Assert.AreEqual(1, Doc.GetCommChildren<RackRow>(true).Count, "rack row");
+        }
+
         /// <summary>Ctrl+O opens the Open dialog, Ctrl+N asks to save the changed design, Ctrl+T shows the Model Tree.</summary>
         [TestMethod]
         public void CtrlOCtrlNAndCtrlTOpenTheirWindows()

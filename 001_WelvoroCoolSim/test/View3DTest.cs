@@ -134,7 +134,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>Holds Ctrl down in the keyboard state Mono's X11 driver keeps, which Control.ModifierKeys reads.</summary>
-        static void HoldCtrl(bool down)
+        internal static void HoldCtrl(bool down)
         {
             object keyboard = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11")
                 .GetField("Keyboard", BindingFlags.Static | BindingFlags.NonPublic | BindingFlags.Public).GetValue(null);

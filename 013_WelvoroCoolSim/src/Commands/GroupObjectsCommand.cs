@@ -47,7 +47,7 @@ namespace Welvoro.CoolSim.Commands
             // Throw a suspend-graphics event.
             engine.FireSimpleEvent("StartSuspendAllGraphicsViews", "");
 
-            // Clear selection state.
+            // Clear the view's selection; the document's is cleared once the group is made.
             e.DeselectAll();
 
             // The root document is cast to a geometry document so the named selection and object
@@ -179,6 +179,8 @@ namespace Welvoro.CoolSim.Commands
                     engine.updateGroupStructure(group, args.Context, true);
                 }
             }
+
+            selectionContainer.ClearAll();
 
             // Throw a unsuspend-graphics event.
             engine.FireSimpleEvent("EndSuspendAllGraphicsViews", "");      

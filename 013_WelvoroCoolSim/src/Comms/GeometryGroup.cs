@@ -123,6 +123,7 @@ namespace Welvoro.CoolSim.Comms
                     Transform.Translation.X.Value = centerAndSize.First.X;
                     Transform.Translation.Y.Value = centerAndSize.First.Y;
                     Transform.Translation.Z.Value = centerAndSize.First.Z;
+                    PostChanges(context);
                     Size.X.Value = centerAndSize.Second.X;
                     Size.Y.Value = centerAndSize.Second.Y;
                     Size.Z.Value = centerAndSize.Second.Z;
