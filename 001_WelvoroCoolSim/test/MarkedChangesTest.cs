@@ -14,8 +14,8 @@ using static Welvoro.CoolSim.Test.DialogsTest;
 namespace Welvoro.CoolSim.Test
 {
     /// <summary>
-    /// The project's own settings, set in their editors from the Simulation menu and OK'd, mark
-    /// the design changed and are written by File > Save.
+    /// The project's own settings, set in their editors from the Simulation menu and OK'd, and an
+    /// object's value OK'd in its editor, mark the design changed and are written by File > Save.
     /// </summary>
     [TestClass]
     public class MarkedChangesTest
@@ -49,24 +49,46 @@ namespace Welvoro.CoolSim.Test
         /// </summary>
         static ContainerComm SetAndSave(string menuItem, string part, string field, string value)
         {
-            string dir = Scratch("marked"), file = Path.Combine(dir, "changed.csp");
-            Package.Save(Path.Combine(dir, "room.csp"));
-            var before = System.DateTime.UtcNow;
             var edited = Package[part];
             var editors = (IViewSpec)((IViewSpec)((IGuiSpecSystem)App["Dialogs"])[0])["EditorDialogs"];
-            Modal(() => Menu(menuItem), f =>
+            EditAndSave(() => Modal(() => Menu(menuItem), f =>
             {
                 var editor = editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == edited);
                 IViewSpec box = editor.GetCommChildren<IViewSpec>(true).First(v => v.Name == field && v.ControlProxy is IValue);
                 ((IValue)box.ControlProxy).StringValue = value;
                 ((dynamic)box).FireValueChanged(true);
                 All(f).OfType<Button>().First(b => b.Text == "OK").PerformClick();
-            });
+            }));
+            return (ContainerComm)Package[part];
+        }
+
+        /// <summary>The design saved, then edited: it shows as changed and File > Save writes it.</summary>
+        static void EditAndSave(System.Action edit)
+        {
+            string dir = Scratch("marked"), file = Path.Combine(dir, "changed.csp");
+            Package.Save(Path.Combine(dir, "room.csp"));
+            var before = System.DateTime.UtcNow;
+            edit();
             SaveJobsTest.ShownAsChanged();
             FileJobsTest.AnswerDialog(file, () => Menu("SaveMenuItem"));
             Assert.IsTrue(File.GetLastWriteTimeUtc(Package.LastKnownFileLocation) > before, "not written");
             Assert.IsFalse(Package.IsModified || Package.IsPostModified, "not saved");
-            return (ContainerComm)Package[part];
+        }
+
+        /// <summary>A PDU's Heat Load typed in the editor its double-click opens, OK: marked and saved.</summary>
+        [TestMethod]
+        public void ObjectEditorChangeIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var pdu = Add<PDU>(doc, Id("Welvoro.CoolSim.Comms.PDU", "BlockType", "InRoom"), 4, 4);
+            EditAndSave(() =>
+            {
+                EditorViewSpec editor = EditorUnitsTest.Open(doc, pdu);
+                ((IUnitsView)EditorUnitsTest.Field(editor, "Heat Load").ControlProxy).Units = "W";
+                EditorUnitsTest.Type(editor, "Heat Load", "1500");
+                editor.FireEditorOK(true);
+            });
+            Assert.AreEqual(1500, pdu.HeatLoad.GetValueInUnits("W"), 1e-6);
         }
 
         [TestMethod]

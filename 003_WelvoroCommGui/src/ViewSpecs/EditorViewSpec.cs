@@ -607,9 +607,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// <summary>
         /// This is the full commit. The order of steps is: take the undo snapshot, apply reserved
         /// names, fill the working copy, run the BeforeCommit rules, store defaults if requested,
-        /// write the copy back to the source, refresh the document, then handle script requests and
-        /// announce "ApplyData". Exceptions are reported to the message library and are not
-        /// rethrown.
+        /// write the copy back to the source, refresh the document and mark it changed, then handle
+        /// script requests and announce "ApplyData". Exceptions are reported to the message library
+        /// and are not rethrown.
         /// </summary>
         public override void ApplyValues(ICommContext context, bool recurse)
         {
@@ -696,6 +696,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 if (context.CurrentRootDocument != null)
                 {
                     context.CurrentRootDocument.RefreshPending(context);
+                    context.CurrentRootDocument.DocumentHasChanged(context);
                 }
 
                 if (m_aid != null)
