@@ -141,5 +141,26 @@ namespace Welvoro.CoolSim.Test
             finally { Application.ThreadException -= error; }
             Assert.AreEqual("", string.Join("\n", errors));
         }
+
+        /// <summary>
+        /// Duct Designer: Length 4 typed, then Apply clicked (the box loses the focus to the
+        /// button, no Enter): the duct keeps 4.
+        /// </summary>
+        [TestMethod]
+        public void DuctDesignerKeepsALengthTypedAndApplied()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            NewDuct duct = Add<NewDuct>(doc, Id("Welvoro.CoolSim.Comms.NewDuct"), 6, 6);
+            Form designer = Editor(doc, duct);
+            TextBox box = Get<TextBox>(Get<ContainerControl>(designer, "lengthMDSlider"), "textBoxValue");
+            Button apply = Get<Button>(designer, "buttonApply");
+            designer.Activate();
+            box.Focus();
+            box.Text = "4";
+            apply.Focus();
+            apply.PerformClick();
+            Application.DoEvents();
+            Assert.AreEqual(4, new[] { duct.Size.X.Value, duct.Size.Y.Value, duct.Size.Z.Value }.Max(), 1e-6);
+        }
     }
 }

@@ -285,9 +285,12 @@ namespace Welvoro.CoolSim.Forms.UserControls
                 }
             }
 
-            // This runs on every loss of focus. It changes the value only while textBoxValue is
-            // still the ActiveControl.
-            updateTextBoxValueDependentControls();
+            // This runs on every loss of focus and commits the box's value: under Mono the focus
+            // has already moved on (textBoxValue is no longer the ActiveControl) when it comes.
+            if (setValueByValue())
+            {
+                fireValueChangedEvent();
+            }
         }
 
         #endregion
