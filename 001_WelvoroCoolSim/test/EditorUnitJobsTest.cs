@@ -1,3 +1,4 @@
+using System;
 using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
@@ -100,13 +101,11 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
-        /// Room > Air &amp; Leakage > Tile Leakage: 0.25 per area shown in cfm converts the number;
-        /// applied in cfm, the room keeps 0.25 m3/s.
+        /// Room > Air &amp; Leakage > Tile Leakage, Volumetric: the value typed in m3/s, then the
+        /// unit list switched to cfm: act has the dialog, its box and its unit list.
         /// </summary>
-        [TestMethod]
-        public void TileLeakageConvertsTheFlowrateToTheUnitChosen()
+        static void TileLeakageInCfm(CoolSimDoc doc, decimal typed, Action<Form, NumericUpDown, ComboBox> act)
         {
-            CoolSimDoc doc = Room(12, 3, 9);
             Form editor = Opened(() => App.GetCommChildren<CoolSimGraphicsComm>(true).Single().OpenEditor(doc, doc.GetRoom(), Context));
             try
             {
@@ -114,14 +113,40 @@ namespace Welvoro.CoolSim.Test
                 {
                     Get<RadioButton>(f, "volumetricFlowratePerAreaRadioButton").Checked = true;
                     var box = Get<NumericUpDown>(f, "volumetricFlowrateAreaNumericUpDown");
-                    box.Value = 0.25m;
-                    Get<ComboBox>(f, "unitComboBox").SelectedItem = "cfm";
-                    Assert.AreEqual(0.25 / 0.0004719474432, (double)box.Value, 0.01);
-                    Get<Button>(f, "buttonApply").PerformClick();
+                    var units = Get<ComboBox>(f, "unitComboBox");
+                    box.Value = typed;
+                    units.SelectedItem = "cfm";
+                    Assert.AreEqual((double)typed / 0.0004719474432, (double)box.Value, 0.01);
+                    act(f, box, units);
                 });
-                Assert.AreEqual(0.25, doc.GetRoom().VolumetricFlowratePerArea.Value, 1e-4);
             }
             finally { editor.Close(); }
+        }
+
+        /// <summary>
+        /// Room > Air &amp; Leakage > Tile Leakage: 0.25 per area shown in cfm converts the number;
+        /// applied in cfm, the room keeps 0.25 m3/s.
+        /// </summary>
+        [TestMethod]
+        public void TileLeakageConvertsTheFlowrateToTheUnitChosen()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            TileLeakageInCfm(doc, 0.25m, (f, box, units) => Get<Button>(f, "buttonApply").PerformClick());
+            Assert.AreEqual(0.25, doc.GetRoom().VolumetricFlowratePerArea.Value, 1e-4);
+        }
+
+        /// <summary>
+        /// Tile Leakage: 0.5 m3/s per area (above 1000 cfm) switched to cfm and back to m3/s:
+        /// the box shows each, with no exception.
+        /// </summary>
+        [TestMethod]
+        public void TileLeakageSwitchesALargeFlowrateToCfmAndBack()
+        {
+            TileLeakageInCfm(Room(12, 3, 9), 0.5m, (f, box, units) =>
+            {
+                units.SelectedItem = "m3/s";
+                Assert.AreEqual(0.5, (double)box.Value, 1e-4);
+            });
         }
     }
 }

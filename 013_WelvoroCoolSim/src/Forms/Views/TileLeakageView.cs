@@ -93,7 +93,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     if (data["VolumetricFlowratePerArea"] is double) volumericFlowratePerArea = (double) data["VolumetricFlowratePerArea"];
                     // NumericUpDown.Value throws ArgumentOutOfRangeException outside
                     // Minimum..Maximum. For the percent box that is 0..100 by default, and for the
-                    // volumetric box it is 0..1000, so a negative input ends up as "Invalid Input
+                    // volumetric box it is 0..1000 m3/s, so a negative input ends up as "Invalid Input
                     // Data". Setting Value also raises ValueChanged, so the controller gets update
                     // commands while loading. A loaded percent between 30 and 100 is reset to 0
                     // with a warning.
@@ -119,7 +119,8 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             if (data.ContainsKey("VolumetricFlowratePerArea"))
             {
-                // The value converted into the unit chosen.
+                // The value converted into the unit chosen, within the box's 1000 m3/s in that unit.
+                volumetricFlowrateAreaNumericUpDown.Maximum = Convert.ToDecimal(Welvoro.Comm.Singletons.UnitsManager.Instance.ConvertDouble(1000, "VolumeFlowRate", "m3/s", unitComboBox.Text));
                 volumetricFlowrateAreaNumericUpDown.Value = Convert.ToDecimal(data["VolumetricFlowratePerArea"]);
             }
         }
