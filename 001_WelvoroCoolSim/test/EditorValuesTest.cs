@@ -144,5 +144,27 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(1.2, crac.Size.X.Value, 1e-6);
             Assert.AreEqual(0.95, crac.Size.Z.Value, 1e-6);
         }
+
+        /// <summary>
+        /// A cylinder's, a regular and an irregular polygon's Dimension (Z), as the Design tool bar
+        /// places them, typed, OK: opened again, each shows the new size at the same start.
+        /// </summary>
+        [TestMethod]
+        public void BlocksKeepTheSizeTypedAtTheirStart()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            foreach (ButtonViewSpec button in DesignToolbarTest.DragButtons.Where(b => b.Name.EndsWith("Block") && b.Name != "RectangularBlock"))
+            {
+                var block = Add<Welvoro.Comm.Graphics.Interfaces.IGeometryComm>(doc, button.ReferenceTypeId, 4, 4);
+                EditorViewSpec editor = EditorUnitsTest.Open(doc, block);
+                string start = EditorUnitsTest.Seen(editor, "Start Point Z");
+                EditorUnitsTest.Type(editor, "End Point Z", "0.7");
+                editor.FireEditorOK(true);
+                Application.DoEvents();
+                editor = EditorUnitsTest.Open(doc, block);
+                try { Assert.AreEqual(start + ", 0.7 m", EditorUnitsTest.Seen(editor, "Start Point Z") + ", " + EditorUnitsTest.Seen(editor, "End Point Z"), button.Name); }
+                finally { editor.CloseOut(Context); }
+            }
+        }
     }
 }

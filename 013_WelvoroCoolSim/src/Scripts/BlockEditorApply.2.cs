@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Context;
+using Welvoro.Comm.Graphics.Interfaces;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Utils;
 using Welvoro.CoolSim.Comms;
@@ -20,8 +21,9 @@ public partial class BlockEditorApply : CompiledScriptEntry
         /// Writes the editor's values back to the block. With "DoTranslationApplyOnly" only the
         /// centre moves to the start point, with "DoTranslationAndSizeApplyOnly" the size follows
         /// the end points too; otherwise a cylinder also takes its diameter, a regular polygon its
-        /// side count and an irregular one its vertex table. A requested repair runs last, and the
-        /// editor is refreshed from the edited copy.
+        /// side count and an irregular one its vertex table, each scaled to a dimension typed
+        /// across its axis, before the size and centre are written. A requested repair runs last,
+        /// and the editor is refreshed from the edited copy.
         /// </summary>
         public override void DoWork(ICommContext context)
         {
@@ -35,33 +37,40 @@ public partial class BlockEditorApply : CompiledScriptEntry
 
             bool translationOnly = Py.Truth(EditorAid.Temp(aid, "DoTranslationApplyOnly", context).Value);
             string[] axes = { "X", "Y", "Z" };
+            double[] sizes = new double[3], ratios = new double[3];
             for (int i = 0; i < 3; i++)
             {
-                double start = EditorAid.Temp(aid, "Start Point " + axes[i], context).Value;
                 // The end point fields hold the dimensions; only the centre moves when the size
                 // is kept.
-                double size = translationOnly ? (double)block.Size[i].Value : (double)EditorAid.Temp(aid, "End Point " + axes[i], context).Value;
-                if (size <= 0)
-                    size = block.Size[i].Value;
-                if (!translationOnly)
-                    EditorAid.Data(aid, "Size." + axes[i], context).Value = size;
-                EditorAid.Data(aid, "Transform.Translation." + axes[i], context).Value = start + 0.5 * size;
+                sizes[i] = translationOnly ? (double)block.Size[i].Value : (double)EditorAid.Temp(aid, "End Point " + axes[i], context).Value;
+                if (sizes[i] <= 0)
+                    sizes[i] = block.Size[i].Value;
+                ratios[i] = sizes[i] / block.Size[i].Value;
             }
 
             bool partial = translationOnly || Py.Truth(EditorAid.Temp(aid, "DoTranslationAndSizeApplyOnly", context).Value);
             if (!partial)
             {
+                // The shape's own values follow a dimension typed across its axis (a and b), and
+                // the other dimension across follows the shape.
+                int axis = (int)(block is CylindricalBlock ? block.CylinderAxis : block is CoolSimPolygonBlock ? block.ExtrusionAxis : AxisDirection.Y) % 3;
+                int a = axis == 0 ? 1 : 0, b = axis == 2 ? 1 : 2;
+                double ratio = ratios[a] != 1 ? ratios[a] : ratios[b];
                 if (block is CylindricalBlock)
                 {
-                    double diameter = EditorAid.Temp(aid, "DynamicFloat1", context).Value;
+                    double diameter = ratio != 1 ? ratio * block.Size[a].Value : EditorAid.Temp(aid, "DynamicFloat1", context).Value;
                     if (diameter > 0)
-                        block.CylinderRadius.Value = 0.5 * diameter;
+                        block.CylinderRadius.Value = 0.5 * (sizes[a] = sizes[b] = diameter);
+                    block.CylinderHeight.Value = sizes[axis];
                 }
                 else if (block is RegularPolygonBlock)
                 {
                     int sides = (int)EditorAid.Temp(aid, "NumberOfVerts", context).Value;
                     if (sides >= 3)
                         block["NumberOfVertices"].Value = sides;
+                    block["Edge Length"].Value *= ratio;
+                    sizes[a] = ratio * block.Size[a].Value;
+                    sizes[b] = ratio * block.Size[b].Value;
                 }
                 else if (block is IrregularPolygonBlock)
                 {
@@ -75,10 +84,20 @@ public partial class BlockEditorApply : CompiledScriptEntry
                             vertices.Add(vertex.Duplicate(vertex.Name));
                         if (absolute)
                             block.UpdateVerticesFromAbsolute(context);
-                        else
-                            block.UpdateAbsoluteVertices(context);
                     }
+                    foreach (dynamic vertex in block.Vertices)
+                    {
+                        vertex.X.Value *= ratios[a];
+                        vertex.Y.Value *= ratios[b];
+                    }
+                    block.UpdateAbsoluteVertices(context);
                 }
+            }
+            for (int i = 0; i < 3; i++)
+            {
+                if (!translationOnly)
+                    EditorAid.Data(aid, "Size." + axes[i], context).Value = sizes[i];
+                EditorAid.Data(aid, "Transform.Translation." + axes[i], context).Value = EditorAid.Temp(aid, "Start Point " + axes[i], context).Value + 0.5 * sizes[i];
             }
             EditorAid.Temp(aid, "DoTranslationApplyOnly", context).Value = false;
             EditorAid.Temp(aid, "DoTranslationAndSizeApplyOnly", context).Value = false;

@@ -41,7 +41,7 @@ namespace Welvoro.Comm.AtomLists
 
         public override PairComm CreateAndAppend()
         {
-            PairComm pair = new PairComm();
+            PairComm pair = new PairComm() { Name = "Vertex " + (Count + 1) };
             Add(pair);
             return pair;
         }
