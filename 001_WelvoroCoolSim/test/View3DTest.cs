@@ -260,6 +260,29 @@ namespace Welvoro.CoolSim.Test
             CollectionAssert.Contains(Tasks(), "Edit " + crac.Name, string.Join(", ", Tasks()));
         }
 
+        /// <summary>A selected rack row pressed and dragged with the left button moves on the floor by the floor's step under the mouse, its racks with it.</summary>
+        [TestMethod]
+        public void SelectedRackRowDraggedMovesOnTheFloorWithItsRacks()
+        {
+            RackRow row = Add<RackRow>(m_doc, RackRowId, 3, 3);
+            Pump();
+            var racks = row.Racks.OfType<Rack>().ToDictionary(r => r, r => new[] { r.Transform.Translation.X.Value + 5, r.Transform.Translation.Z.Value + 3 });
+            Point from = Middle(racks.Keys.First()), a = OnScreen(3, 0, 3), b = OnScreen(8, 0, 6);
+            Click(MouseButtons.Left, from);
+            Mouse("Down", MouseButtons.Left, from);
+            for (int i = 1; i <= 4; i++)
+                Mouse("Move", MouseButtons.Left, new Point(from.X + (b.X - a.X) * i / 4, from.Y + (b.Y - a.Y) * i / 4));
+            Mouse("Up", MouseButtons.Left, from + new Size(b.X - a.X, b.Y - a.Y));
+            Pump();
+            Assert.AreEqual(8, row.Transform.Translation.X.Value, 0.1);
+            Assert.AreEqual(6, row.Transform.Translation.Z.Value, 0.1);
+            foreach (var rack in racks)
+            {
+                Assert.AreEqual(rack.Value[0], rack.Key.Transform.Translation.X.Value, 0.1, rack.Key.Name);
+                Assert.AreEqual(rack.Value[1], rack.Key.Transform.Translation.Z.Value, 0.1, rack.Key.Name);
+            }
+        }
+
         [TestMethod]
         public void RightClickMenuAddsTheCracToTheUserLibrary()
         {

@@ -4,8 +4,9 @@
 // plays its part: "ready" after the navigation, "frame" for each "ping", the scene's bounds kept
 // from the ops geo/add/mat/vis/del/clr, an orthographic "cam" along the standard view framing them
 // on std, fit, resize and the first objects; the control's mouse and keys go out as "mouse" and
-// "key", a drag entering as "dragin"; each object's bounds are drawn as an outline. Any other page
-// shows its address and its text without tags.
+// "key", a drag entering as "dragin", a left-button drag from a selected object's outline as "drag"
+// (the step on the floor, in the scene's units); each object's bounds are drawn as an outline. Any
+// other page shows its address and its text without tags.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -127,7 +128,8 @@ namespace Microsoft.Web.WebView2.Core
         private string address;
         private string text = "";
         private string view = "Perspective";
-        private double[] viewProj;
+        private double[] viewProj, camView, camProj;
+        private Point? held;
 
         public CoreWebView2Settings Settings { get; } = new CoreWebView2Settings();
         public string Source { get; private set; } = "about:blank";
@@ -191,6 +193,7 @@ namespace Microsoft.Web.WebView2.Core
             geos.Clear();
             selected.Clear();
             viewProj = null;
+            held = null;
         }
 
         private async void Fetch(string uri)
@@ -311,12 +314,45 @@ namespace Microsoft.Web.WebView2.Core
         {
             if (!scene)
                 return;
+            // As the page: a left press without Ctrl on a selected object's outline holds it,
+            // so that the moves after it drag the selection; the selection is the one before the
+            // press.
+            if (kind == "down")
+                held = e.Button == MouseButtons.Left && (Control.ModifierKeys & Keys.Control) == 0 && OnSelected(e.Location) ? e.Location : (Point?)null;
             string json = "{\"t\":\"mouse\",\"e\":\"" + kind + "\"";
             if (e != null)
                 json += ",\"x\":" + e.X + ",\"y\":" + e.Y + ",\"btn\":" + Array.IndexOf(DomButtons, e.Button) + ",\"c\":" + e.Clicks + ",\"n\":0" +
                         ",\"b\":" + DomButtons.Select((b, i) => (e.Button & b) != 0 ? 1 << new[] { 0, 2, 1, 3, 4 }[i] : 0).Sum() +
                         ",\"d\":" + e.Delta * 100 / 120;
             Post(json + "}");
+            if (kind == "move" && held != null && (e.Button & MouseButtons.Left) != 0)
+                Drag(e.Location);
+            else if (kind == "up")
+                held = null;
+        }
+
+        /// <summary>Whether the point is within the screen box of a selected object's outline.</summary>
+        private bool OnSelected(Point at)
+        {
+            return viewProj != null && selected.Where(nodes.ContainsKey).Select(h => nodes[h].Shown ? Bounds(nodes[h]) : null).Where(b => b != null)
+                .Select(b => Corners(b).Select(p => Screen(viewProj, p)).ToArray())
+                .Any(c => at.X >= c.Min(p => p.X) && at.X <= c.Max(p => p.X) && at.Y >= c.Min(p => p.Y) && at.Y <= c.Max(p => p.Y));
+        }
+
+        /// <summary>
+        /// The step from the held point to this one, along the screen's right and up in the scene,
+        /// taken along the view onto the floor, goes out as "drag"; a view level with the floor
+        /// gives its step with the height left out.
+        /// </summary>
+        private void Drag(Point to)
+        {
+            double[] v = camView;
+            double ax = (to.X - held.Value.X) * 2 / (camProj[0] * Size.Width), ay = (held.Value.Y - to.Y) * 2 / (camProj[5] * Size.Height);
+            double[] d = { v[0] * ax + v[1] * ay, v[4] * ax + v[5] * ay, v[8] * ax + v[9] * ay };
+            double k = Math.Abs(v[6]) > 1e-9 ? d[1] / v[6] : 0;
+            held = to;
+            Post("{\"t\":\"drag\",\"dx\":" + (d[0] - v[2] * k).ToString("R", CultureInfo.InvariantCulture) +
+                 ",\"dz\":" + (d[2] - v[10] * k).ToString("R", CultureInfo.InvariantCulture) + "}");
         }
 
         /// <summary>The buttons in the DOM's order of button numbers.</summary>
@@ -386,6 +422,8 @@ namespace Microsoft.Web.WebView2.Core
             double near = r * 0.5, far = r * 4;
             double[] p2 = { 1 / hw, 0, 0, 0, 0, 1 / hh, 0, 0, 0, 0, -2 / (far - near), 0, 0, 0, -(far + near) / (far - near), 1 };
             viewProj = Mul(p2, v);
+            camView = v;
+            camProj = p2;
             Post("{\"t\":\"cam\",\"v\":" + Numbers(v) + ",\"p\":" + Numbers(p2) + ",\"w\":" + Size.Width + ",\"h\":" + Size.Height + ",\"o\":true}");
         }
 
