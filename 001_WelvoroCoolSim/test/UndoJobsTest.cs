@@ -57,5 +57,21 @@ namespace Welvoro.CoolSim.Test
             Choose("RedoMenu");
             Assert.AreEqual(0, m_view.m_doc.GetCommChildren<RackRow>(true).Count, "Edit > Redo");
         }
+
+        /// <summary>
+        /// The row restored again after Ctrl+Y, deleted and restored once more: the next Ctrl+Z
+        /// undoes the row's add (no steps left for the racks of a row no longer in the design).
+        /// </summary>
+        [TestMethod]
+        public void EachCtrlZUndoesOneStepAfterARestoredRowIsDeletedAgain()
+        {
+            Key(Keys.Control | Keys.Y);
+            Key(Keys.Control | Keys.Z);
+            Click(MouseButtons.Left, m_view.Middle(Rack()));
+            Key(Keys.Delete);
+            Key(Keys.Control | Keys.Z);
+            Key(Keys.Control | Keys.Z);
+            Assert.AreEqual(0, m_view.m_doc.GetCommChildren<RackRow>(true).Count, "the second Ctrl+Z left the row");
+        }
     }
 }

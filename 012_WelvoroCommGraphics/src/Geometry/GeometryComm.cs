@@ -1730,8 +1730,10 @@ namespace Welvoro.Comm.Graphics.Geometry
                 AddChildGeometry(childRef);
                 IGeometryComm child = GuidComm.GetGuid<IGeometryComm>(childRef, context);
                 // A child rebuilt from its state (an undone delete) may come with new GUIDs, its
-                // children (a row's racks) naming the copy it was taken from as their parent; they
-                // are joined to it, as opening a saved design joins them.
+                // children (a row's racks) naming the copy it was taken from as their parent, and
+                // its list naming the copy's children; its own are joined to it in their place, as
+                // opening a saved design joins them.
+                child.ChildGeometries = null;
                 child.RefreshGeometriesFromContainers(new List<IGeometryContainer>(), child, context);
                 child.UpdateEngine(context, true);
             }
