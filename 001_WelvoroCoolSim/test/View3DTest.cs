@@ -181,6 +181,20 @@ namespace Welvoro.CoolSim.Test
             Assert.IsTrue(Drawn(12, 3, 0), "the room's far top corner");
         }
 
+        /// <summary>
+        /// File > New after the view lost the focus to the Design tool bar (as a drag from it
+        /// takes it): the new room is drawn.
+        /// </summary>
+        [TestMethod]
+        public void NewAfterTheToolBarTookTheFocusDrawsTheRoom()
+        {
+            m_main.ActiveControl = m_web;
+            m_main.ActiveControl = ((ToolStripItem)DesignToolbarTest.DragButtons[0].ControlProxy.RawControl).Owner;
+            FileJobsTest.AnswerDialog(null, () => Menu("NewMenuItem"), "Don't Save");
+            var room = ((CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument).GetRoom();
+            Assert.IsTrue(Drawn(0, 0, room.Size.Z.Value), "the new room's near floor corner");
+        }
+
         /// <summary>How many pixels of the view's picture are drawn dark within the screen box of the room box.</summary>
         static int DarkPixels(double[] lo, double[] hi)
         {

@@ -414,6 +414,11 @@ namespace Welvoro.Comm.Graphics.WinProxy
                 gv.EnableColLabels(false);
                 gv.EnableRowLabels(false);
                 gv.SetEngine(null);
+                // Under Mono a view left for a control that does not validate (a tool bar) waits
+                // in the form's validation chain, and its removal from a split container then
+                // throws in ContainerControl.RemoveFromValidationChain; the panel selected first
+                // validates it and empties the chain.
+                m_panel.Select();
                 m_panel.Controls.Remove(gv.BaseControl);
                 m_panel.PerformLayout();
                 // Resetting this flag lets a later engine assignment run InitializeEngine again.
