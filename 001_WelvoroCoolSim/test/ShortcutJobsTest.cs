@@ -66,6 +66,19 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(3, crac.Transform.Translation.Z.Value, 1e-6);
         }
 
+        /// <summary>The group clicked and deleted, then four Ctrl+Z bring it and its members back and undo the Ctrl+G.</summary>
+        [TestMethod]
+        public void CtrlZOfCtrlGAfterTheGroupIsDeletedAndBroughtBackLeavesTheMembers()
+        {
+            Click(MouseButtons.Left, m_view.Middle(GroupCracAndRackRow()));
+            Key(Keys.Delete);
+            for (int i = 0; i < 4; i++)
+                Key(Keys.Control | Keys.Z);
+            Crac crac = Doc.GetCommChildren<Crac>(true).Single();
+            Assert.AreEqual(3, crac.Transform.Translation.X.Value, 1e-6);
+            Assert.AreEqual(3, crac.Transform.Translation.Z.Value, 1e-6);
+        }
+
         /// <summary>Nothing is drawn selected after Ctrl+G, so Edit > Delete deletes nothing.</summary>
         [TestMethod]
         public void EditDeleteAfterCtrlGDeletesNothing()

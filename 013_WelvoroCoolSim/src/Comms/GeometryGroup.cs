@@ -92,7 +92,8 @@ namespace Welvoro.CoolSim.Comms
         public static List<Welvoro.Comm.Graphics.Interfaces.IGeometryGroup> velocitygroupGeoms = new List<IGeometryGroup>();
         /// <summary>
         /// The group's centre and size are set only when at least two members resolve. Otherwise
-        /// the stored centre for each member is a fresh, unset triplet.
+        /// the stored centre for each member is a fresh, unset triplet. Either way the centre it
+        /// keeps (also one restored from its state before its members are back) is its old position.
         /// </summary>
         public void UpdateGeometryProperties(ICommContext context)
         {
@@ -123,7 +124,6 @@ namespace Welvoro.CoolSim.Comms
                     Transform.Translation.X.Value = centerAndSize.First.X;
                     Transform.Translation.Y.Value = centerAndSize.First.Y;
                     Transform.Translation.Z.Value = centerAndSize.First.Z;
-                    PostChanges(context);
                     Size.X.Value = centerAndSize.Second.X;
                     Size.Y.Value = centerAndSize.Second.Y;
                     Size.Z.Value = centerAndSize.Second.Z;
@@ -135,6 +135,7 @@ namespace Welvoro.CoolSim.Comms
                     doubletripletList.Z.Value = centerAndSize.First.Z;
                     doubletripletList.Y.Value = centerAndSize.First.Y;
                 }
+                PostChanges(context);
                 foreach (GeometryComm item in list)
                 {
                     if (ObjectWithCenter.ContainsKey(item.Name) == false)
