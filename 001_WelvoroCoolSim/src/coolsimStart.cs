@@ -14,9 +14,13 @@ namespace Welvoro.CoolSim
             app.PrepareToBuildSystems(context);
             app.BuildSystems(context);
             app.InitializeSystems(context);
-            // The start document was initialized before the systems were built, so the graphics
-            // system and the 3D view learn of it here.
+            // The start document was initialized before the systems were built, so its room is
+            // drawn here, as ActionNewProject draws a new one, before the graphics system and the
+            // 3D view learn of it; the systems' start left it marked changed, and a new project
+            // starts unmodified.
+            document.RefreshGeometry();
             ((GraphicsComm)app["GraphicsEngine"]).FireSimpleEvent("GraphicsDocumentReady", document.GUID);
+            package.IsModified = false;
             app.ShutdownStartup(context);
         }
     }

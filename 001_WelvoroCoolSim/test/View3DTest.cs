@@ -65,6 +65,17 @@ namespace Welvoro.CoolSim.Test
             }
         }
 
+        /// <summary>
+        /// The design the start makes has its empty room drawn and is not marked changed (so the
+        /// title has no "*" and File > New asks nothing).
+        /// </summary>
+        [TestMethod]
+        public void TheStartsDesignHasItsRoomDrawnUnchanged()
+        {
+            Assert.IsFalse(((CoolSimPackage)First.Parent).IsModified, "marked changed");
+            Assert.IsTrue(First.GraphicsEngine.GetObjectBoundingBox(First.GetRoom().GUID, out _, out _), "the room is not drawn");
+        }
+
         /// <summary>The 3D view shown, its control, and the web control in that.</summary>
         static GraphicsViewportViewSpec Viewport => App.GetCommChildren<GraphicsViewportViewSpec>(true).First(v => ControlOf(v)?.Visible == true);
         static Control ControlOf(GraphicsViewportViewSpec v) => (Control)v.ControlProxy?.GetType().GetField("m_container", Hidden).GetValue(v.ControlProxy);
