@@ -168,5 +168,20 @@ namespace Welvoro.CoolSim.Test
                 finally { editor.CloseOut(Context); }
             }
         }
+
+        /// <summary>An In Room cylinder as the Design tool bar places it, only its Dimension (X) typed, OK: opened again, it is as high as the room, and its height is its size.</summary>
+        [TestMethod]
+        public void InRoomCylinderSpansTheRoomHeight()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var cylinder = Add<CylindricalBlock>(doc, DesignToolbarTest.DragButtons.Single(b => b.Name.StartsWith("Cylind")).ReferenceTypeId, 4, 4);
+            EditorViewSpec editor = EditorUnitsTest.Open(doc, cylinder);
+            EditorUnitsTest.Type(editor, "End Point X", "0.4");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            editor = EditorUnitsTest.Open(doc, cylinder);
+            try { Assert.AreEqual("InRoom 3 m, 3", cylinder.BlockType + " " + EditorUnitsTest.Seen(editor, "End Point Y") + ", " + cylinder.CylinderHeight.Value); }
+            finally { editor.CloseOut(Context); }
+        }
     }
 }

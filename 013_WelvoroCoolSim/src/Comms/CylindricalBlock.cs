@@ -276,6 +276,11 @@ namespace Welvoro.CoolSim.Comms
                     break;
                 case BlockTypes.InRoom:
                     boundsFromDoc = parRoom.GetRoomBounds(context);
+                    // An upright cylinder, as high as the room above, stands on the floor.
+                    if (CylinderAxis == AxisDirection.Y)
+                    {
+                        Transform.Translation.Y.Value = boundsFromDoc.First.Y + CylinderHeight.Value * 0.5;
+                    }
                     break;
                 default:
                     boundsFromDoc = parRoom.GetBounds(context);
