@@ -12,14 +12,9 @@ Public Class ContactInfoForm
         ShellDoc("mailto:info@helpdesk.example")
     End Sub
 
-    'Opens a document through the command interpreter's START command.
+    'Opens a document or address through the desktop's opener.
     Public Sub ShellDoc(ByVal sDocName As String)
-        Dim CmdString As String = CStr(Environ("COMSPEC"))
-        ' The empty quoted title is needed because START takes its first quoted argument as the
-        ' window title. Removing quotes keeps the name from ending its quoted argument early.
-        Dim Cmd As String = CmdString & " /C START """" """ & Replace(sDocName, """", "") & """"
-        Dim nRC As Double = Shell(Cmd, AppWinStyle.MinimizedFocus, False)
-        'Since we don't actually need a response, we'll just ignore the return code
+        Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(sDocName)
     End Sub
 
     Private Sub Label2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Label2.MouseMove

@@ -58,8 +58,10 @@ Partial Public Class MainWindow
 #End Region
 
     Private Sub importMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles importMenu.Click
-        ' The new document joins the package before the dialog opens. m_NoUpdates is cleared only
-        ' at the end of this method, after a load that reached the success message.
+        ' The new document joins the package before the dialog opens; a cancelled dialog puts the
+        ' earlier one back. m_NoUpdates is cleared only at the end of this method, after a load that
+        ' reached the success message.
+        Dim earlierDoc As CoolSimDoc = m_coolSimCommDoc
         m_coolSimCommDoc = New CoolSimDoc 
         Dim app As CoolSimApplication = TryCast(Welvoro.Comm.Singletons.ApplicationManager.Instance.CurrentApplication, CoolSimApplication)
         If app Is Nothing Then
@@ -201,6 +203,7 @@ Partial Public Class MainWindow
                     ModeModule.dis_mode2 = 0
                 End If
             Else
+                m_coolSimCommDoc = earlierDoc
                 Return
             End If
         End With

@@ -267,10 +267,7 @@ Partial Public Class MainWindow
 
     Private Sub MenuItem36_Click(sender As Object, e As EventArgs) Handles MenuItem36.Click
         Try
-            Dim Ie As New ProcessStartInfo
-            Ie.FileName = "iexplore"
-            Ie.Arguments = "http://www.vendor.example/Home/tabid/36/ctl/Login/Default.aspx?returnurl=%2fDefault.aspx%3fTabId%3d36"
-            Dim process As Process = Process.Start(Ie)
+            Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop("http://www.vendor.example/Home/tabid/36/ctl/Login/Default.aspx?returnurl=%2fDefault.aspx%3fTabId%3d36")
         Catch ex As Exception
 
         End Try

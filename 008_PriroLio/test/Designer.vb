@@ -5,14 +5,24 @@
 ''' </summary>
 Module Designer
     Public Messages As New List(Of String)
+    ''' <summary>The file the next file dialog takes; String.Empty cancels it.</summary>
     Public NextFile As String
     ''' <summary>When set, the next form of the program that shows is handed to it instead of closed.</summary>
     Public OnForm As Action(Of Form)
     Private closer As Threading.Thread
 
+    ''' <summary>
+    ''' Does nothing: run once in the test domain, this assembly is the domain's entry assembly, which the
+    ''' CoolSim application File > Import starts reads, as it reads PriroLio.exe (the test host's domain
+    ''' has none under Mono).
+    ''' </summary>
+    Public Sub Main()
+    End Sub
+
     Public Function OpenMainWindow() As MainWindow
         Environment.SetEnvironmentVariable("COOLSIM_LEGECY_WORKING_DIR", Path.GetDirectoryName(GetType(Designer).Assembly.Location))
         If closer Is Nothing Then
+            If Assembly.GetEntryAssembly() Is Nothing Then AppDomain.CurrentDomain.ExecuteAssembly(GetType(Designer).Assembly.Location)
             Dim pump As New Control
             pump.CreateControl()
             closer = New Threading.Thread(AddressOf AnswerDialogs)
@@ -128,8 +138,8 @@ Module Designer
                 For Each c As Control In AllControls(f)
                     If c.GetType() Is GetType(ComboBox) AndAlso Not c.Text.Contains("(*.") Then c.Text = NextFile
                 Next
+                Press(f, If(NextFile = "", "Cancel", "Open"), "Save")
                 NextFile = Nothing
-                Press(f, "Open", "Save")
             End If
         Next
     End Sub

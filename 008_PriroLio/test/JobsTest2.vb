@@ -1,5 +1,5 @@
 ''' <summary>
-''' More jobs of the design window: ducts with diffusers, align, tile layout, save as, export, performance curves, objects beyond the walls;
+''' More jobs of the design window: ducts with diffusers, align, tile layout, save as (also after a cancelled import), export, performance curves, objects beyond the walls;
 ''' model check with baffles, the toolbar Undo, Delete after an Undo, the sixth return's units, Save Image As, Quick Reference and
 ''' many drops with undos between them.
 ''' </summary>
@@ -75,6 +75,22 @@ Public Class JobsTest2
         Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
         Assert.IsTrue(File.Exists(Path.Combine(designs, "chosen.gds")), String.Join(" | ", Messages))
         Assert.IsTrue(File.Exists(Path.Combine(designs, "chosen.dtc")))
+    End Sub
+
+    <TestMethod>
+    Public Sub SaveAsAfterACancelledImportWritesTheModelThatOpenReadsBack()
+        File.Delete(Path.Combine(designs, "room5.gds"))
+        File.Delete(Path.Combine(designs, "room5.dtc"))
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        NextFile = ""
+        m.importMenu.PerformClick()
+        NextFile = Path.Combine(designs, "room5.gds")
+        Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
+        Assert.IsTrue(File.Exists(Path.Combine(designs, "room5.dtc")), String.Join(" | ", Messages))
+        m.newMenu.PerformClick()
+        NextFile = Path.Combine(designs, "room5.gds")
+        m.openMenu.PerformClick()
+        Assert.AreEqual(1, CInt(Field(m, "crack_count")))
     End Sub
 
     <TestMethod>

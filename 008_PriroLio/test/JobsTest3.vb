@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Jobs of the design window as a new user meets them: a design with baffles opened again after Run, Contact Us,
-''' the guides, an opened design's name and the Return/Supply units lists.
+''' its address and the User Portal opened, the guides, an opened design's name and the Return/Supply units lists.
 ''' </summary>
 <TestClass>
 Public Class JobsTest3
@@ -69,6 +69,20 @@ Public Class JobsTest3
                                            End Sub)
         CollectionAssert.AreEquivalent({"User'sGuide.pdf", "RBT.pdf", "Derating.pdf", "CRACFailureAnalysis_Help.pdf", "DuctSystem.pdf"}, guides.Select(Function(g) Path.GetFileName(g)).ToArray(), String.Join(" | ", guides))
         Assert.IsTrue(guides.All(Function(g) File.ReadAllText(g).StartsWith("%PDF")))
+    End Sub
+
+    <TestMethod>
+    Public Sub ContactUsAddressAndUserPortalOpenThroughTheDesktopsOpener()
+        Dim addresses() As String = Opened(2, Sub()
+                                               OnForm = Sub(f As Form)
+                                                            Run(f, "Label2_Click", f, EventArgs.Empty)
+                                                            f.Close()
+                                                        End Sub
+                                               m.Contact.PerformClick()
+                                               m.MenuItem36.PerformClick()
+                                           End Sub)
+        Assert.IsTrue(addresses.Any(Function(a) a.StartsWith("mailto:")), String.Join(" | ", addresses))
+        Assert.IsTrue(addresses.Any(Function(a) a.StartsWith("http://www.vendor.example/")), String.Join(" | ", addresses))
     End Sub
 
     <TestMethod>
