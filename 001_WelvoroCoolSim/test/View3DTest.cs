@@ -326,6 +326,18 @@ namespace Welvoro.CoolSim.Test
             var copy = InRoom<Crac>().Single(c => c != crac);
             Assert.AreEqual(8, copy.Transform.Translation.X.Value, 0.1);
             Assert.AreEqual(6, copy.Transform.Translation.Z.Value, 0.1);
+            Assert.AreEqual(crac.Size.X.Value, copy.Size.X.Value, 1e-6);
+        }
+
+        [TestMethod]
+        public void PasteAfterSplitViewAndBackFromTheMenuAddsAFullSizeCopyUnderTheMouse()
+        {
+            // the mouse last moved over the view that the menu's split view replaces
+            Mouse("Move", MouseButtons.None, OnScreen(1, 0, 9));
+            Choose("SplitViewMenuItem");
+            Choose("SplitViewMenuItem");
+            Pump();
+            CopyAndPasteWithTheMouseOverTheFloorAddsACopyThere();
         }
 
         [TestMethod]

@@ -1378,9 +1378,10 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                         base.HandleCommandEvent(sender, args);
                     }
                 }
-                else if (!Suspended && args.CommandName == "RequestMouseInViewerEvent")
+                else if (ControlProxy != null && !Suspended && args.CommandName == "RequestMouseInViewerEvent")
                 {
-                    // Only while the mouse is over the viewer. The try block swallows the index
+                    // Only while the mouse is over the viewer, and not after its view was closed
+                    // out (no control is left to hit). The try block swallows the index
                     // error that an empty hit list would cause, so no event is sent then.
                     if (m_mousePosX != -1 && m_mousePosY != -1)
                     {

@@ -499,6 +499,10 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                             // Full rebuild sequence; the state applier is refreshed around
                             // BuildSpec so it tracks the newly created children.
                             this.updateStateApplier(false, args.Context);
+                            // The views shown so far are closed out, as updateSpec does, before
+                            // BuildSpec drops them with their panel.
+                            this.m_viewPanel.PrepareForCloseOut(args.Context);
+                            this.m_viewPanel.CloseOut(args.Context);
                             this.BuildSpec(args.Context, true);
                             this.updateStateApplier(false, args.Context);
                             this.InitializeSpec(args.Context, true);
