@@ -103,6 +103,19 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(1500, pdu.HeatLoad.GetValueInUnits("W"), 1e-6);
         }
 
+        /// <summary>A PDU moved in its editor, the design saved, then Ctrl+Z (the PDU back): marked and saved.</summary>
+        [TestMethod]
+        public void UndoOfAMoveIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var pdu = Add<PDU>(doc, Id("Welvoro.CoolSim.Comms.PDU", "BlockType", "InRoom"), 4, 4);
+            EditorViewSpec editor = EditorUnitsTest.Open(doc, pdu);
+            EditorUnitsTest.Type(editor, "Start Point X", "6");
+            editor.FireEditorOK(true);
+            EditAndSave(() => View3DTest.Key(Keys.Control | Keys.Z));
+            Assert.AreEqual(4, pdu.Transform.Translation.X.Value, 1e-6);
+        }
+
         [TestMethod]
         public void CracParameterVariationIsMarkedAndKept()
         {

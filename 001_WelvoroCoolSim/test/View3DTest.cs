@@ -77,6 +77,16 @@ namespace Welvoro.CoolSim.Test
             typeof(Control).GetMethod("OnMouse" + e, Hidden).Invoke(Web, new object[] { new MouseEventArgs(b, e == "Move" ? 0 : 1, p.X, p.Y, 0) });
         }
 
+        /// <summary>The left button pressed at the point, moved by the step from a to b in that many moves, released.</summary>
+        static void Drag(Point from, Point a, Point b, int moves)
+        {
+            Mouse("Down", MouseButtons.Left, from);
+            for (int i = 1; i <= moves; i++)
+                Mouse("Move", MouseButtons.Left, new Point(from.X + (b.X - a.X) * i / moves, from.Y + (b.Y - a.Y) * i / moves));
+            Mouse("Up", MouseButtons.Left, from + new Size(b.X - a.X, b.Y - a.Y));
+            Pump();
+        }
+
         static void Leave(Control web)
         {
             typeof(Control).GetMethod("OnMouseLeave", Hidden).Invoke(web, new object[] { EventArgs.Empty });
@@ -283,11 +293,7 @@ namespace Welvoro.CoolSim.Test
             var racks = row.Racks.OfType<Rack>().ToDictionary(r => r, r => new[] { r.Transform.Translation.X.Value + 5, r.Transform.Translation.Z.Value + 3 });
             Point from = Middle(racks.Keys.First()), a = OnScreen(3, 0, 3), b = OnScreen(8, 0, 6);
             Click(MouseButtons.Left, from);
-            Mouse("Down", MouseButtons.Left, from);
-            for (int i = 1; i <= 4; i++)
-                Mouse("Move", MouseButtons.Left, new Point(from.X + (b.X - a.X) * i / 4, from.Y + (b.Y - a.Y) * i / 4));
-            Mouse("Up", MouseButtons.Left, from + new Size(b.X - a.X, b.Y - a.Y));
-            Pump();
+            Drag(from, a, b, 4);
             Assert.AreEqual(8, row.Transform.Translation.X.Value, 0.1);
             Assert.AreEqual(6, row.Transform.Translation.Z.Value, 0.1);
             foreach (var rack in racks)
@@ -295,6 +301,21 @@ namespace Welvoro.CoolSim.Test
                 Assert.AreEqual(rack.Value[0], rack.Key.Transform.Translation.X.Value, 0.1, rack.Key.Name);
                 Assert.AreEqual(rack.Value[1], rack.Key.Transform.Translation.Z.Value, 0.1, rack.Key.Name);
             }
+        }
+
+        /// <summary>A selected PDU dragged in 10 moves: one Ctrl+Z puts it back where it was, one Ctrl+Y where it was dropped.</summary>
+        [TestMethod]
+        public void DragIsUndoneAndRedoneInOneStep()
+        {
+            PDU pdu = Add<PDU>(m_doc, Id("Welvoro.CoolSim.Comms.PDU", "BlockType", "InRoom"), 3, 3);
+            Pump();
+            Point from = Middle(pdu), a = OnScreen(3, 0, 3), b = OnScreen(8, 0, 6);
+            Click(MouseButtons.Left, from);
+            Drag(from, a, b, 10);
+            Key(Keys.Control | Keys.Z);
+            Assert.AreEqual(3, pdu.Transform.Translation.X.Value, 0.1, "Ctrl+Z");
+            Key(Keys.Control | Keys.Y);
+            Assert.AreEqual(8, pdu.Transform.Translation.X.Value, 0.1, "Ctrl+Y");
         }
 
         [TestMethod]

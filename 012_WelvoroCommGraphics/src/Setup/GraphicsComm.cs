@@ -60,6 +60,8 @@ namespace Welvoro.Comm.Graphics.Setup
         private string m_waitingForIdName;
         private static double s_lastZTransform = -1d;
         public event Action<IGeometryComm> GeometryClicked;
+        /// <summary>Set by a viewport from a press to its release: the moves of one drag share it, one Undo step.</summary>
+        public UndoReduOperation DragOperation;
 
         public void RaiseGeometryClicked(IGeometryComm geometry)
         {
@@ -1127,7 +1129,7 @@ namespace Welvoro.Comm.Graphics.Setup
                 int count = 0;
                 // One undo operation collects a snapshot of every child, so the whole group move
                 // is undone as a single step.
-                var undoGroup = new UndoReduOperation();
+                var undoGroup = DragOperation ?? new UndoReduOperation();
                 updateGroupStructure(group, CurrentContext, false);
                 CBTuple<DoubleTriple> boundsGroup = default;
                 foreach (IGeometryGroup child in groupChilds)
@@ -1189,6 +1191,7 @@ namespace Welvoro.Comm.Graphics.Setup
                     makeTheArgs["Transform Z"] = trans.Z;
                 }
             }
+            makeTheArgs["UndoOperation"] = DragOperation;
             foreach (var singeId in singeObject)
             {
                 double rot = 0;

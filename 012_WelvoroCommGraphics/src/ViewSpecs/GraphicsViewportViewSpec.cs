@@ -765,6 +765,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     {
                         m_isObjectSelected = true;
                         s_lastPressed = new WeakReference<GraphicsViewportViewSpec>(this);
+                        ((GraphicsComm)args.Context.CurrentApplication["GraphicsEngine"]).DragOperation = new UndoReduOperation();
                     }
 
                     {
@@ -791,6 +792,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                             // the move. A click with no movement sends nothing here.
                             if ((bool)args.Data["WasMoving"])
                                 FireSendMouseReleaseEvent(true);
+                            ((GraphicsComm)args.Context.CurrentApplication["GraphicsEngine"]).DragOperation = null;
                         }
                     }
 

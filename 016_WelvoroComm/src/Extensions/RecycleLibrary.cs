@@ -474,6 +474,8 @@ namespace Welvoro.Comm.Extensions
                     break;
             }
 
+            // A state brought back (a move undone) reaches no child added or removed: marked here.
+            (comm as IRootDocumentComm)?.DocumentHasChanged(context);
             // Always called after a target was found, including for unrecognised snapshot types.
             root.PostUndo(next, context);
             return restored;
