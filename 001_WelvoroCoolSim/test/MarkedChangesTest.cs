@@ -1,9 +1,11 @@
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
+using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.Interfaces;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.CoolSim.Comms;
@@ -33,6 +35,8 @@ namespace Welvoro.CoolSim.Test
             // The one design the program holds, as after its start (other tests leave theirs).
             foreach (var other in App.GetCommChildren<Welvoro.Comm.Containers.IPackageComm>(false).Where(p => p != Package).ToList())
                 other.RemoveFromParent();
+            // The tests' context on that design, as the session's is.
+            ((Welvoro.Comm.Extensions.SessionComm)App.Session).UpdateContext(Context);
         }
 
         /// <summary>File > New again (a design left changed is not kept), and the main window hidden.</summary>
@@ -101,6 +105,64 @@ namespace Welvoro.CoolSim.Test
                 editor.FireEditorOK(true);
             });
             Assert.AreEqual(1500, pdu.HeatLoad.GetValueInUnits("W"), 1e-6);
+        }
+
+        /// <summary>
+        /// A sensor's editor opened (not marked), its Start X typed: marked and saved; then its
+        /// rename is marked.
+        /// </summary>
+        [TestMethod]
+        public void SensorEditorChangeIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var sensor = Add<Sensor>(doc, "Welvoro.CoolSim.Comms.Sensor", 2, 2);
+            Form editor = null;
+            try
+            {
+                EditAndSave(() =>
+                {
+                    editor = Editor(doc, sensor);
+                    Assert.IsFalse(Package.IsModified, "marked as the editor opened");
+                    Get<TextBox>(editor, "StartXtextBox").Text = "3";
+                });
+                Assert.AreEqual(3 + sensor.Size.X.Value / 2, sensor.Transform.Translation.X.Value, 1e-6);
+                Get<TextBox>(editor, "SensorNameTextBox").Text = "SensA";
+                Click(editor, "RenameButton");
+                SaveJobsTest.ShownAsChanged();
+            }
+            finally { editor?.Close(); }
+        }
+
+        /// <summary>The Room editor's return air through a ceiling plenum, OK: marked and saved.</summary>
+        [TestMethod]
+        public void RoomEditorChangeIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            EditAndSave(() =>
+            {
+                Form editor = Editor(doc, doc.GetRoom());
+                Get<RadioButton>(editor, "raisedFloorCeilingPlenum").Checked = true;
+                Click(editor, "buttonClose");
+            });
+            Assert.IsTrue(doc.GetRoom().CeilingReturn);
+        }
+
+        /// <summary>Two CRACs grouped, the group's Start X set in the Group Editor, Apply: marked and saved.</summary>
+        [TestMethod]
+        public void GroupEditorChangeIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var a = Add<Crac>(doc, CracId, 3, 3);
+            EditJobsTest.Select(a, Add<Crac>(doc, CracId, 6, 3));
+            EditJobsTest.Choose("GroupMenuItem");
+            EditJobsTest.Select(a);
+            double x = a.Transform.Translation.X.Value;
+            EditAndSave(() => Modal(() => new Commands.EditGroupCommand().Run(null, new CommandEventArgs("EditGroup", "", Context, new Dictionary<string, object>())), f =>
+            {
+                Get<NumericUpDown>(f, "startXNumericUpDown").Value += 1;
+                Get<Button>(f, "applyButton").PerformClick();
+            }));
+            Assert.AreEqual(x + 1, a.Transform.Translation.X.Value, 1e-3);
         }
 
         [TestMethod]

@@ -440,6 +440,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 // start-corner readout depends on.
                 m_group.UpdateGeometryProperties(Context);
                 m_group.Repair(Context);
+                rootContainer.DocumentHasChanged(Context);
             }
         }
 

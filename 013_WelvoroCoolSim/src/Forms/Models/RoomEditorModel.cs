@@ -576,6 +576,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     this.m_room.UpdateEngine(this.Context, false);
                 }
+                this.Context.CurrentRootDocument.DocumentHasChanged(this.Context);
 
 
                 // Walks the graphics view-spec tree down to the toolbar's "Grille" button. If any

@@ -293,7 +293,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 offsetPt.X.Value = GetDisplayStringForUnits(offsetPt.X.Value, PHYSICALQUANTITIES.Length, data["SensorStartXUnit"].ToString(), getLengthUnitString(LengthUnit.M));
                 offsetPt.Y.Value = GetDisplayStringForUnits(offsetPt.Y.Value, PHYSICALQUANTITIES.Length, data["SensorStartYUnit"].ToString(), getLengthUnitString(LengthUnit.M));
                 offsetPt.Z.Value = GetDisplayStringForUnits(offsetPt.Z.Value, PHYSICALQUANTITIES.Length, data["SensorStartZUnit"].ToString(), getLengthUnitString(LengthUnit.M));
+                string was = m_sensor.Transform.Translation.ShortString;
                 m_sensor.UpdateSensorPosition(offsetPt, Context);
+                // The boxes filled as the editor opens send back the place it has: only a move marks.
+                if (m_sensor.Transform.Translation.ShortString != was) Context.CurrentRootDocument.DocumentHasChanged(Context);
             }
         }
 
@@ -312,6 +315,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     // The name is passed through paraAllignedName before it is stored. Only the
                     // exact empty string is rejected.
                     m_sensor.Name = ModelBase.paraAllignedName(sensorName);
+                    Context.CurrentRootDocument.DocumentHasChanged(Context);
                 }
             }
             var args = this.CreateCommandEventArgs("Refresh", new Dictionary<String, Object>());
