@@ -799,6 +799,7 @@ namespace Welvoro.CoolSim.Forms.Models
             // text is never assigned.
             string alignedName = ModelBase.paraAllignedName(roomName);
             ((CommBase)this.m_room).Name = alignedName;
+            this.Context.CurrentRootDocument.DocumentHasChanged(this.Context);
         }
 
         /// <summary>
