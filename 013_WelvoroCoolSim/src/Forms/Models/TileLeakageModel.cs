@@ -184,6 +184,8 @@ namespace Welvoro.CoolSim.Forms.Models
 							"VolumeFlowRate", this.getFlowRateUnitString( this.m_funit ), this.getFlowRateUnitString( FlowRateUnit.M3_S ) );
 						this.m_room.PercentOfTotalFlowrate.Value = 0;
 					}
+					// Written to the room at once (Apply), whatever the Room editor is closed with.
+					this.Context.CurrentRootDocument.DocumentHasChanged( this.Context );
 				}
 				catch
 				{
