@@ -211,6 +211,14 @@ namespace Welvoro.CoolSim.Test
             SaveJobsTest.AsksToSave(() => ((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Close());
         }
 
+        /// <summary>Plot Setup's Pathlines set, then Close (its editor synchronized, as by default): kept, marked and saved.</summary>
+        [TestMethod]
+        public void PlotSetupClosedIsMarkedAndKept()
+        {
+            EditAndSave(() => Edit("AdvPostMenuItem", "Post Processing", "Close", "Pathlines", "Low"));
+            Assert.AreEqual("Low", ((AdvPostProcessingComm)Package["Post Processing"]).Pathlines.Value);
+        }
+
         /// <summary>Plot Setup opened again and closed with no change keeps the mark of the earlier OK.</summary>
         [TestMethod]
         public void PlotSetupCancelledKeepsTheEarlierMark()

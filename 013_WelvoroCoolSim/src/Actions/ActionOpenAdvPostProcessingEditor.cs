@@ -95,8 +95,9 @@ namespace Welvoro.CoolSim.Actions
 		public virtual void FinishUp(AdvPostProcessingComm advPostProInfo, Welvoro.Comm.Context.ICommContext context)
 		{
             
-			// Only OK marks post-processing as modified; any other close keeps the mark of an earlier
-			// OK. The model-modified flag is restored from the parked value in both branches.
+			// OK marks post-processing as modified; any other close keeps the mark of an earlier OK
+			// and marks what a synchronized editor already wrote (it set the parked IsModified).
+			// The model-modified flag is restored from the parked value in both branches.
 			if (this.ResultData == "OK")
 			{
                 CoolSimPackage coolsimPackage = (CoolSimPackage)context.CurrentPackage;
@@ -115,6 +116,7 @@ namespace Welvoro.CoolSim.Actions
             else
             {
                 CoolSimPackage coolsimPackage = (CoolSimPackage)context.CurrentPackage;
+                coolsimPackage.IsPostModified |= coolsimPackage.IsModified;
                 if (coolsimPackage.IsModelModified)
                 {
                     coolsimPackage.IsModified = true;
