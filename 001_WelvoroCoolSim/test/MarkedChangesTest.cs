@@ -107,6 +107,25 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(1500, pdu.HeatLoad.GetValueInUnits("W"), 1e-6);
         }
 
+        /// <summary>A duct's Length typed in the Duct Designer its double-click opens (Tab), Apply: marked and saved.</summary>
+        [TestMethod]
+        public void DuctDesignerChangeIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var duct = Add<NewDuct>(doc, Id("Welvoro.CoolSim.Comms.NewDuct"), 6, 6);
+            EditAndSave(() =>
+            {
+                Form designer = Editor(doc, duct);
+                TextBox box = Get<TextBox>(Get<ContainerControl>(designer, "lengthMDSlider"), "textBoxValue");
+                designer.Activate();
+                box.Focus();
+                box.Text = "4";
+                designer.SelectNextControl(box, true, true, true, true);
+                Click(designer, "buttonApply");
+            });
+            Assert.AreEqual(4, duct.Size.X.Value, 1e-6);
+        }
+
         /// <summary>A PDU moved in its editor, the design saved, then Ctrl+Z (the PDU back): marked and saved.</summary>
         [TestMethod]
         public void UndoOfAMoveIsMarkedAndKept()

@@ -750,8 +750,8 @@ namespace Welvoro.CoolSim.Extensions
         }
 
         /// <summary>
-        /// Both closing actions only clear the highlight and redraw. Edits have already been
-        /// applied as they were made.
+        /// Both closing actions clear the highlight and redraw. Edits have already been applied
+        /// as they were made; Apply marks the design changed.
         /// </summary>
         public void ApplyModifications(Dictionary<string, object> data)
         {
@@ -763,6 +763,7 @@ namespace Welvoro.CoolSim.Extensions
                 (geometry as Diffuser).HighlightInGraphics = false;
 
             geometry.RefreshObject(m_context);
+            m_context.CurrentRootDocument.DocumentHasChanged(m_context);
         }
        
         public void RestoreSystem(Dictionary<string, object> data)
