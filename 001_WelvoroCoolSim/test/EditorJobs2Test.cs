@@ -59,6 +59,35 @@ namespace Welvoro.CoolSim.Test
             finally { editor.CloseOut(Context); }
         }
 
+        /// <summary>
+        /// Individual Rack Specification ticked, rack 2 picked under Rack Number (All and each rack
+        /// offered), 3000 W typed: rack 1 picked shows its own load, rack 2 again its 3000 W, and OK
+        /// sets rack 2 alone.
+        /// </summary>
+        [TestMethod]
+        public void RackNumberPicksTheRackWhoseHeatLoadIsShownAndSet()
+        {
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
+            double load = ((Rack)row.Racks[0]).HeatLoad.Value;
+            // The tick box shown below the Rack Builder button (its hidden twin is above).
+            ((CheckBox)editor.GetCommChildren<IViewSpec>(true).Last(v => v.Name == "Individual Rack Specification").ControlProxy.RawControl).Checked = true;
+            Assert.AreEqual("All,1,2,3,4,5", ((ChoiceViewSpec)EditorUnitsTest.Field(editor, "Rack Number")).Choices);
+            EditorUnitsTest.Type(editor, "Rack Number", "2");
+            ((IUnitsView)EditorUnitsTest.Field(editor, "Local Heat Load").ControlProxy).Units = "W";
+            EditorUnitsTest.Type(editor, "Local Heat Load", "3000");
+            var seen = new List<string>();
+            foreach (string rack in new[] { "1", "2" })
+            {
+                EditorUnitsTest.Type(editor, "Rack Number", rack);
+                seen.Add(EditorUnitsTest.Seen(editor, "Local Heat Load"));
+            }
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            CollectionAssert.AreEqual(new[] { load + "", "3000" }, seen, string.Join(", ", seen));
+            CollectionAssert.AreEqual(new[] { load, 3000, load }, row.Racks.Cast<Rack>().Take(3).Select(r => r.HeatLoad.Value).ToArray());
+        }
+
         /// <summary>Slots picked in the Rack Builder, then Add Server: a server stands in them.</summary>
         [TestMethod]
         public void RackBuilderAddsAServerToPickedSlots()

@@ -257,6 +257,7 @@ namespace Welvoro.CoolSim.Scripts
             // Only "All" is offered at build time. Per-rack choices have to be supplied elsewhere.
             ChoiceViewSpec thermalSpecRackNumberChoiceView = new ChoiceViewSpec() { Name = "Rack Number", Choices = "All", ChoiceLabels = "All", Height = 30 };
             setterUIAid.UpdateViewSpecForPath("Rack Number", thermalSpecRackNumberChoiceView, context);
+            thermalGroup.Add(thermalSpecRackNumberChoiceView);
             setterUIAid.GetViewSpecForPath("Local Heat Load", thermalGroup, true, context);
             setterUIAid.GetViewSpecForPath("heat rejected by liquid", thermalGroup, true, context);
             // The temperature rise is kept in the layout but hidden with zero height, so it takes

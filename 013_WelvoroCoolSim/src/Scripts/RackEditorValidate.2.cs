@@ -148,9 +148,9 @@ namespace Welvoro.CoolSim.Scripts
                 else if (Equals(name, "Rack Number"))
                 {                      
                     EditorAid.Temp(target, "RackNumChanged", context).Value = true;
-                    // The value is read from "OriginalDataValueOfViewThatChanged", not from the
-                    // control, and may be either a display label or a raw value.
-                    dynamic v = context.GetDataItem("OriginalDataValueOfViewThatChanged");
+                    // The value picked is read from the control, and may be either a display label
+                    // or a raw value.
+                    dynamic v = context.GetDataItem("ValueOfViewThatChanged");
                     if(v is string)
                     {
                         // The "All" choice is stored as index 0, the same value that the first
