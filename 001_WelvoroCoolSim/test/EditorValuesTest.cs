@@ -169,6 +169,25 @@ namespace Welvoro.CoolSim.Test
             }
         }
 
+        /// <summary>
+        /// A regular polygon as the Design tool bar places it: Number of Sides 6 typed, then its
+        /// Dimension (Z) 0.7: the box shows 6, and OK builds six sides at the dimensions shown.
+        /// </summary>
+        [TestMethod]
+        public void RegularPolygonKeepsTheSidesTypedAtTheDimensionsShown()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var block = Add<RegularPolygonBlock>(doc, DesignToolbarTest.DragButtons.Single(b => b.Name.StartsWith("Regular")).ReferenceTypeId, 4, 4);
+            EditorViewSpec editor = EditorUnitsTest.Open(doc, block);
+            EditorUnitsTest.Type(editor, "NumberOfVerts", "6");
+            string sides = ((Control)EditorUnitsTest.Field(editor, "NumberOfVerts").ControlProxy.RawControl).Text;
+            EditorUnitsTest.Type(editor, "End Point Z", "0.7");
+            string shown = EditorUnitsTest.Seen(editor, "End Point X") + " x " + EditorUnitsTest.Seen(editor, "End Point Z");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            Assert.AreEqual("6, 6: " + shown, sides + ", " + block.Vertices.Count + ": " + block.Size.X.Value.ToString("0.####") + " m x " + block.Size.Z.Value.ToString("0.####") + " m");
+        }
+
         /// <summary>An In Room cylinder as the Design tool bar places it, only its Dimension (X) typed, OK: opened again, it is as high as the room, and its height is its size.</summary>
         [TestMethod]
         public void InRoomCylinderSpansTheRoomHeight()

@@ -159,6 +159,13 @@ namespace Welvoro.CoolSim.Comms
 			base.updateVertices(context);
 		}
 
+		public override void UpdateVertices(ICommContext context)
+		{
+			base.UpdateVertices(context);
+			// The size follows the rebuilt vertices, as in updateEngine.
+			updateSize(context);
+		}
+
 		protected override void updateAbsoluteVertices(ICommContext context)
 		{
 			PairComm OffsetVertex = getAbsoluteOffset(context);

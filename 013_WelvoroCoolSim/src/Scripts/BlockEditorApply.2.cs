@@ -68,6 +68,7 @@ public partial class BlockEditorApply : CompiledScriptEntry
                     int sides = (int)EditorAid.Temp(aid, "NumberOfVerts", context).Value;
                     if (sides >= 3)
                         block["NumberOfVertices"].Value = sides;
+                    block.UpdateVertices(context);
                     block["Edge Length"].Value *= ratio;
                     sizes[a] = ratio * block.Size[a].Value;
                     sizes[b] = ratio * block.Size[b].Value;
