@@ -58,9 +58,8 @@ Partial Public Class MainWindow
 #End Region
 
     Private Sub importMenu_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles importMenu.Click
-        ' The new document joins the package before the dialog opens; a cancelled dialog puts the
-        ' earlier one back. m_NoUpdates is cleared only at the end of this method, after a load that
-        ' reached the success message.
+        ' The new document joins the package before the dialog opens; a cancelled dialog or a load
+        ' that fails puts the earlier one back and clears m_NoUpdates, as a load that succeeds does.
         Dim earlierDoc As CoolSimDoc = m_coolSimCommDoc
         m_coolSimCommDoc = New CoolSimDoc 
         Dim app As CoolSimApplication = TryCast(Welvoro.Comm.Singletons.ApplicationManager.Instance.CurrentApplication, CoolSimApplication)
@@ -132,6 +131,8 @@ Partial Public Class MainWindow
                 ' current design on the surface untouched.
                 If Not IO.File.Exists(tfileName3) Then
                     MsgBox("The .gds file has been read but there is difficulty in finding the .dtc file." & vbCrLf & "Please make sure that both .gds and .dtc file for this job are placed in the same directory.", MsgBoxStyle.Critical)
+                    m_coolSimCommDoc = earlierDoc
+                    m_NoUpdates = False
                     Return
                 End If
 
@@ -144,11 +145,15 @@ Partial Public Class MainWindow
 
                 If tRetVal = False Then
                     MsgBox("File failed to load.", MsgBoxStyle.Critical)
+                    m_coolSimCommDoc = earlierDoc
+                    m_NoUpdates = False
                     Return
                 End If 
 
                 If Not m_coolSimCommDoc.CreateFromLegacy(True, context) Then
                     MsgBox("Failed to create graphics.", MsgBoxStyle.Critical)
+                    m_coolSimCommDoc = earlierDoc
+                    m_NoUpdates = False
                     Return
                 End If 
 
@@ -204,6 +209,7 @@ Partial Public Class MainWindow
                 End If
             Else
                 m_coolSimCommDoc = earlierDoc
+                m_NoUpdates = False
                 Return
             End If
         End With

@@ -1,0 +1,37 @@
+''' <summary>The design window after a File > Import that was cancelled or failed.</summary>
+<TestClass>
+Public Class ImportTest
+    Inherits DesignWindowTest
+
+    <TestMethod>
+    Public Sub RoomEditAfterACancelledImportIsDrawnAndSaved()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        NextFile = ""
+        m.importMenu.PerformClick()
+        m.editobjTypeInput.SelectedItem = "ROOM"
+        m.editroomlen.Text = "24"
+        m.updateBttn.PerformClick()
+        Assert.AreEqual(24 * CDbl(Field(m, "convertGraphLength")), m.roomGraphicobject.Width, 1, String.Join(" | ", Messages))
+        NextFile = Path.Combine(designs, "room24.gds")
+        Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
+        Dim dtc() As String = File.ReadAllLines(Path.Combine(designs, "room24.dtc"))
+        Assert.AreEqual("24", dtc(Array.IndexOf(dtc, "Room_0") + 1))
+    End Sub
+
+    <TestMethod>
+    Public Sub SaveAsAfterAnImportWithNoDtcWritesTheModelThatOpenReadsBack()
+        Dim lone As String = Path.Combine(designs, "lone.gds")
+        NextFile = lone
+        Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
+        File.Delete(Path.ChangeExtension(lone, "dtc"))
+        File.Delete(Path.Combine(designs, "after.dtc"))
+        NextFile = lone
+        m.importMenu.PerformClick()
+        NextFile = Path.Combine(designs, "after.gds")
+        Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
+        Assert.IsTrue(File.Exists(Path.Combine(designs, "after.dtc")), String.Join(" | ", Messages))
+        NextFile = Path.Combine(designs, "after.gds")
+        m.openMenu.PerformClick()
+        Assert.AreEqual("File Loaded Successfully", Messages.Last())
+    End Sub
+End Class
