@@ -104,6 +104,14 @@ Partial Public Class MainWindow
             'open the file
             '
             If .ShowDialog() = DialogResult.OK Then
+                ' This is checked before DeleteAllObjects, so a missing .dtc file leaves the
+                ' current design on the surface untouched.
+                If Not IO.File.Exists(.FileName.Remove(.FileName.Length - 3, 3) & "dtc") Then
+                    MsgBox("The .gds file has been read but there is difficulty in finding the .dtc file." & vbCrLf & "Please make sure that both .gds and .dtc file for this job are placed in the same directory.", MsgBoxStyle.Critical)
+                    m_coolSimCommDoc = earlierDoc
+                    m_NoUpdates = False
+                    Return
+                End If
                 before_load_a_file(sender, e)
                 Dim t1fileName As String = OpenFilename.FileName
                 run1 = False
@@ -127,14 +135,6 @@ Partial Public Class MainWindow
 
                 fname = tfileName1 & "jou"
                 tfileName3 = tfileName1 & "dtc"
-                ' This is checked before DeleteAllObjects, so a missing .dtc file leaves the
-                ' current design on the surface untouched.
-                If Not IO.File.Exists(tfileName3) Then
-                    MsgBox("The .gds file has been read but there is difficulty in finding the .dtc file." & vbCrLf & "Please make sure that both .gds and .dtc file for this job are placed in the same directory.", MsgBoxStyle.Critical)
-                    m_coolSimCommDoc = earlierDoc
-                    m_NoUpdates = False
-                    Return
-                End If
 
                 DesignSurface1.DeleteAllObjects()
                 DesignSurface1.LoadFromFile(t1fileName)

@@ -20,6 +20,8 @@ Public Class ImportTest
 
     <TestMethod>
     Public Sub SaveAsAfterAnImportWithNoDtcWritesTheModelThatOpenReadsBack()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
         Dim lone As String = Path.Combine(designs, "lone.gds")
         NextFile = lone
         Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
@@ -33,5 +35,7 @@ Public Class ImportTest
         NextFile = Path.Combine(designs, "after.gds")
         m.openMenu.PerformClick()
         Assert.AreEqual("File Loaded Successfully", Messages.Last())
+        Assert.AreEqual(1, CInt(Field(m, "crack_count")))
+        Assert.AreEqual(1, CInt(Field(m, "rack_count")))
     End Sub
 End Class
