@@ -220,5 +220,75 @@ namespace Welvoro.CoolSim.Test
             Edit("AdvPostMenuItem", "Post Processing", "Close");
             SaveJobsTest.ShownAsChanged();
         }
+
+        /// <summary>The design shows as unchanged: no "*" in the title.</summary>
+        static void NotMarked(string after)
+        {
+            View3DTest.Pump();
+            StringAssert.DoesNotMatch(((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Text, new System.Text.RegularExpressions.Regex(@"\* "), after);
+        }
+
+        /// <summary>A sensor off the display's rounding, saved; its editor opened and closed: not marked, not moved.</summary>
+        [TestMethod]
+        public void SensorEditorClosedWithNoChangeIsNotMarked()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var sensor = Add<Sensor>(doc, "Welvoro.CoolSim.Comms.Sensor", 2.6693231, 2.5453147);
+            Package.Save(Path.Combine(Scratch("marked"), "room.csp"));
+            string place = sensor.Transform.Translation.ShortString;
+            Click(Editor(doc, sensor), "CloseButton");
+            NotMarked("sensor editor closed");
+            Assert.AreEqual(place, sensor.Transform.Translation.ShortString);
+        }
+
+        /// <summary>A tile row saved; in its editor the pointer put in Start (Z), then Close: not marked.</summary>
+        [TestMethod]
+        public void TileRowEditorClosedWithNoChangeIsNotMarked()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var row = Add<TileRow>(doc, TileRowId, 3, 3);
+            Package.Save(Path.Combine(Scratch("marked"), "room.csp"));
+            EditorViewSpec editor = EditorUnitsTest.Open(doc, row);
+            Form form = ((Control)editor.ControlProxy.RawControl).FindForm();
+            All((Control)EditorUnitsTest.Field(editor, "Start Point Z").ControlProxy.RawControl).OfType<TextBox>().First().Focus();
+            Button close = All(form).OfType<Button>().First(b => b.Text == "Close");
+            close.Focus();
+            close.PerformClick();
+            NotMarked("tile row editor closed");
+        }
+
+        /// <summary>A CRAC saved, its editor left open, File > New: the new design is unchanged.</summary>
+        [TestMethod]
+        public void NewWithAnEditorOpenIsNotMarked()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var crac = Add<Crac>(doc, CracId, 3, 3);
+            Package.Save(Path.Combine(Scratch("marked"), "room.csp"));
+            EditorUnitsTest.Open(doc, crac);
+            Menu("NewMenuItem");
+            NotMarked("File > New");
+        }
+
+        /// <summary>A Model Tree left open across File > Open; a PDU's editor opened from it and closed: not marked.</summary>
+        [TestMethod]
+        public void EditorFromAModelTreeKeptAcrossOpenIsNotMarked()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            Add<PDU>(doc, Id("Welvoro.CoolSim.Comms.PDU", "BlockType", "InRoom"), 4, 4);
+            string file = Path.Combine(Scratch("marked"), "room.csp");
+            FileJobsTest.AnswerDialog(file, () => Menu("SaveAsMenuItem"));
+            Form tree = Opened(() => Menu("ModelTreeMenuItem"));
+            try
+            {
+                FileJobsTest.AnswerDialog(file, () => Menu("OpenProjectMenuItem"));
+                // The tree's poll (every 300 ms) has seen the opened design when the user double-clicks.
+                for (int i = 0; i < 10; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(60); }
+                var pdu = ((CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument).GetActiveChildrenUnderRoot<PDU>(Context).Single();
+                Opened(() => tree.GetType().GetMethod("fire", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                    .Invoke(tree, new object[] { "OpenEditor", new Dictionary<string, object> { { "Id", pdu.GUID } } })).Close();
+                NotMarked("PDU editor from the Model Tree");
+            }
+            finally { tree.Close(); }
+        }
     }
 }

@@ -263,7 +263,8 @@ namespace Welvoro.Comm.Gui.UserControls
             box.BackColor = SystemColors.Window;
             while (m_values.Count <= index)
                 m_values.Add(0.0);
-            if (m_values[index] != value)
+            // A box still showing its value as formatted (rounded) is no change of it.
+            if (m_values[index] != value && box.Text != format(m_values[index]))
             {
                 m_values[index] = value;
                 OnValueChanged?.Invoke();

@@ -109,10 +109,11 @@ namespace Welvoro.CoolSim.Forms.Models
             // The outline covers one document at a time: the one activated last.
             if (root != null && !ReferenceEquals(root, Context.CurrentRootDocument))
             {
-                // Both context fields are moved together so later lookups through Context target
-                // the same document as the outline.
+                // The context's document and package are moved together so later lookups through
+                // Context target the same document as the outline.
                 Context.CurrentRootDocument = root;
                 Context.CurrentDocument = (IDocumentComm)root;
+                Context.CurrentPackage = Context.CurrentApplication.Session.CurrentContext.CurrentPackage;
             }
             return Context.CurrentRootDocument as IGeometryDocument;
         }

@@ -293,10 +293,13 @@ namespace Welvoro.CoolSim.Forms.Models
                 offsetPt.X.Value = GetDisplayStringForUnits(offsetPt.X.Value, PHYSICALQUANTITIES.Length, data["SensorStartXUnit"].ToString(), getLengthUnitString(LengthUnit.M));
                 offsetPt.Y.Value = GetDisplayStringForUnits(offsetPt.Y.Value, PHYSICALQUANTITIES.Length, data["SensorStartYUnit"].ToString(), getLengthUnitString(LengthUnit.M));
                 offsetPt.Z.Value = GetDisplayStringForUnits(offsetPt.Z.Value, PHYSICALQUANTITIES.Length, data["SensorStartZUnit"].ToString(), getLengthUnitString(LengthUnit.M));
-                string was = m_sensor.Transform.Translation.ShortString;
+                // The boxes filled as the editor opens and on OK send back the place it has, rounded
+                // as they show it: only a move moves the sensor and marks.
+                if (offsetPt.X.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.X.Value - m_sensor.Size.X.Value * 0.5, PHYSICALQUANTITIES.Length, unit, unit)
+                    && offsetPt.Y.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.Y.Value - m_sensor.Size.Y.Value * 0.5, PHYSICALQUANTITIES.Length, unit, unit)
+                    && offsetPt.Z.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.Z.Value - m_sensor.Size.Z.Value * 0.5, PHYSICALQUANTITIES.Length, unit, unit)) return;
                 m_sensor.UpdateSensorPosition(offsetPt, Context);
-                // The boxes filled as the editor opens send back the place it has: only a move marks.
-                if (m_sensor.Transform.Translation.ShortString != was) Context.CurrentRootDocument.DocumentHasChanged(Context);
+                Context.CurrentRootDocument.DocumentHasChanged(Context);
             }
         }
 
