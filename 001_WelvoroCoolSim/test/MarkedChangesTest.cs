@@ -284,6 +284,21 @@ namespace Welvoro.CoolSim.Test
             NotMarked("tile row editor closed");
         }
 
+        /// <summary>A duct saved; in the Duct Designer the pointer put in Length, then Apply: not marked.</summary>
+        [TestMethod]
+        public void DuctDesignerAppliedWithNoChangeIsNotMarked()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var duct = Add<NewDuct>(doc, Id("Welvoro.CoolSim.Comms.NewDuct"), 6, 6);
+            Package.Save(Path.Combine(Scratch("marked"), "room.csp"));
+            Form designer = Editor(doc, duct);
+            designer.Activate();
+            Get<TextBox>(Get<ContainerControl>(designer, "lengthMDSlider"), "textBoxValue").Focus();
+            Get<Button>(designer, "buttonApply").Focus();
+            Click(designer, "buttonApply");
+            NotMarked("Duct Designer applied");
+        }
+
         /// <summary>A CRAC saved, its editor left open, File > New: the new design is unchanged.</summary>
         [TestMethod]
         public void NewWithAnEditorOpenIsNotMarked()

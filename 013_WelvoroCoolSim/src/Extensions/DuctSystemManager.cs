@@ -169,6 +169,7 @@ namespace Welvoro.CoolSim.Extensions
                 }
 
                 g.RefreshObject(m_context);
+                m_context.CurrentRootDocument.DocumentHasChanged(m_context);
 
             }
             catch (System.Exception e)
@@ -217,6 +218,7 @@ namespace Welvoro.CoolSim.Extensions
                 }
 
                 g.RefreshObject(m_context);
+                m_context.CurrentRootDocument.DocumentHasChanged(m_context);
             
             }
             catch (System.Exception e)
@@ -241,6 +243,7 @@ namespace Welvoro.CoolSim.Extensions
                 {
                     case "MainDuct":
                         updateMainDuctAxis(g as NewDuct, axis);
+                        m_context.CurrentRootDocument.DocumentHasChanged(m_context);
                         break;
                     default:
                         throw new Exception("Invalid geometry.");
@@ -413,6 +416,7 @@ namespace Welvoro.CoolSim.Extensions
             gatherCurrentData(duct);
 
             m_coolSimDocument.GraphicsEngine.DeselectAll();
+            m_context.CurrentRootDocument.DocumentHasChanged(m_context);
 
         }
 
@@ -463,6 +467,7 @@ namespace Welvoro.CoolSim.Extensions
             gatherCurrentData(diffuser);
 
             m_coolSimDocument.GraphicsEngine.DeselectAll();
+            m_context.CurrentRootDocument.DocumentHasChanged(m_context);
         }
 
         /// <summary>
@@ -550,6 +555,7 @@ namespace Welvoro.CoolSim.Extensions
                 {
                     parentGeometryComm.RefreshObject(m_context);
                     gatherCurrentData(parentDuct);
+                    m_context.CurrentRootDocument.DocumentHasChanged(m_context);
                 }
 
             }
@@ -578,6 +584,7 @@ namespace Welvoro.CoolSim.Extensions
                         m_selectedObject.Repair(new Dictionary<string, object> { { "UseLock", true } }, m_context);
                         m_selectedObject.RefreshObject(m_context);
                         gatherCurrentData(geometry);
+                        m_context.CurrentRootDocument.DocumentHasChanged(m_context);
                         break;
                     default:
                         throw new Exception("Invalid geometry.");
@@ -625,6 +632,7 @@ namespace Welvoro.CoolSim.Extensions
 
                 g.RefreshObject(m_context);
                 m_viewData.SelectedObjectName = g.Name;
+                m_context.CurrentRootDocument.DocumentHasChanged(m_context);
             }
             catch (System.Exception e)
             {
@@ -642,6 +650,7 @@ namespace Welvoro.CoolSim.Extensions
                 (geometry as NewDuct).LockState = state;
                 (geometry as NewDuct).RefreshObject(m_context);
                 gatherCurrentData(geometry);
+                m_context.CurrentRootDocument.DocumentHasChanged(m_context);
             }
             else {
                 throw new Exception("Invalid geometry.");
@@ -683,6 +692,7 @@ namespace Welvoro.CoolSim.Extensions
                     ductGeometry.RefreshObject(m_context);
                     gatherCurrentData(geometry);
                 }
+                m_context.CurrentRootDocument.DocumentHasChanged(m_context);
             }
             else
             {
@@ -718,6 +728,7 @@ namespace Welvoro.CoolSim.Extensions
                 ducl.ExtendToNextObject(true, false, false, m_context);
                 ducl.RefreshObject(m_context);
                 gatherCurrentData(geometry);
+                m_context.CurrentRootDocument.DocumentHasChanged(m_context);
             }
         }
         public void UpdateDiffuserPercentageOpening(Dictionary<string, object> data) {
@@ -740,6 +751,7 @@ namespace Welvoro.CoolSim.Extensions
 
                 Diffuser diffuser = geometry as Diffuser;
                 diffuser.PercentOpenArea.Value = (double)openPercentage;
+                m_context.CurrentRootDocument.DocumentHasChanged(m_context);
 
                 gatherCurrentData(diffuser);
             }
@@ -750,8 +762,8 @@ namespace Welvoro.CoolSim.Extensions
         }
 
         /// <summary>
-        /// Both closing actions clear the highlight and redraw. Edits have already been applied
-        /// as they were made; Apply marks the design changed.
+        /// Both closing actions only clear the highlight and redraw. Edits have already been
+        /// applied as they were made.
         /// </summary>
         public void ApplyModifications(Dictionary<string, object> data)
         {
@@ -763,7 +775,6 @@ namespace Welvoro.CoolSim.Extensions
                 (geometry as Diffuser).HighlightInGraphics = false;
 
             geometry.RefreshObject(m_context);
-            m_context.CurrentRootDocument.DocumentHasChanged(m_context);
         }
        
         public void RestoreSystem(Dictionary<string, object> data)

@@ -270,6 +270,9 @@ namespace Welvoro.CoolSim.Forms.UserControls
 
         protected void textBoxValue_LostFocus(object sender, EventArgs e)
         {
+            // A box still showing its value is no change of it.
+            if (textBoxValue.Text == m_value.ToString())
+                return;
             //Precision is enforced only on textBoxValue
             if (textBoxValue.Text.Contains("."))
             {
