@@ -283,6 +283,24 @@ namespace Welvoro.CoolSim.Test
             finally { editor.Close(); }
         }
 
+        /// <summary>
+        /// Chiller Off applied: the editor opened again shows the chiller off, and its Apply with no
+        /// change keeps it off.
+        /// </summary>
+        [TestMethod]
+        public void ChillerEditorOpenedAgainShowsTheChillerOffAndKeepsIt()
+        {
+            Drop("Chiller", ChillerAt);
+            Chiller chiller = InRoom<Chiller>().Single();
+            var editor = Shown<Welvoro.CoolSim.Forms.Views.ChillerEditorView>(() => MenuEntry(ChillerAt, "Open Chiller Editor").PerformClick());
+            Get<RadioButton>(editor, "radioButtonChillerOff").PerformClick();
+            Get<Button>(editor, "buttonApply").PerformClick();
+            editor = Shown<Welvoro.CoolSim.Forms.Views.ChillerEditorView>(() => MenuEntry(ChillerAt, "Open Chiller Editor").PerformClick());
+            Assert.IsTrue(Get<RadioButton>(editor, "radioButtonChillerOff").Checked, "the editor opened again shows the chiller on");
+            Get<Button>(editor, "buttonApply").PerformClick();
+            Assert.IsFalse(chiller.ChillerOn.Value);
+        }
+
         [TestMethod]
         public void PumpEditorOpensOnAPumpAndKeepsAValue()
         {

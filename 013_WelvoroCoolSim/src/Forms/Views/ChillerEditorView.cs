@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
+using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Context;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Gui.UtilityControls;
@@ -115,7 +116,7 @@ namespace Welvoro.CoolSim.Forms.Views
 		}
 
         /// <summary>
-        /// The dialog is filled and shown only when all ten keys are present with the exact runtime
+        /// The dialog is filled and shown only when all eleven keys are present with the exact runtime
         /// type; a boxed int where a double is expected fails the "is double" test, and then
         /// nothing is updated or shown.
         /// </summary>
@@ -131,7 +132,8 @@ namespace Welvoro.CoolSim.Forms.Views
                 data.ContainsKey("CondensorType") && data["CondensorType"] is string &&
                 data.ContainsKey("ChillerWaterResetType") && data["ChillerWaterResetType"] is string &&
                 data.ContainsKey("TemperatureUnits") && data["TemperatureUnits"] is string &&
-                data.ContainsKey("CoolingCapacityUnits") && data["CoolingCapacityUnits"] is string)
+                data.ContainsKey("CoolingCapacityUnits") && data["CoolingCapacityUnits"] is string &&
+                data.ContainsKey("ChillerOnModeData") && data["ChillerOnModeData"] is BoolComm)
             {
                 string chillerName = (string)data["ChillerName"];
                 double waterTemperatureData = (double)data["WaterTemperatureData"];
@@ -149,6 +151,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 textBoxCondensorWaterSupplyTemp.Text = condensorWaterSupplyTempData.ToString();
                 textBoxChillerWaterDeltaT.Text = chillerWaterDeltaTData.ToString();
                 textBoxRatedCapacity.Text = ratedCapacityData.ToString();
+                radioButtonChillerOn.Checked = ((BoolComm)data["ChillerOnModeData"]).Value;
                 // Setting SelectedIndex here fires the SelectedIndexChanged handlers, so loading
                 // the dialog sends Update* commands back to the model with the values it just
                 // supplied.
