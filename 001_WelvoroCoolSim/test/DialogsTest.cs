@@ -90,17 +90,26 @@ namespace Welvoro.CoolSim.Test
         /// <summary>Edit > Options, General: type gives the session-days field 9 (the dialog and its page tree at hand), then OK.</summary>
         internal static void SessionDays(Action<Form, TreeView, NumericUpDown> type)
         {
+            Options("General", (prefs, dialog, tree) =>
+            {
+                var days = (NumericUpDown)prefs.GetCommChildren<IntegerViewSpec>(true).First(v => v.Name == "Days To Recycle").ControlProxy.RawControl;
+                Assert.IsTrue(days.Visible && days.Width >= 30, "no field to type into: " + days.Bounds);
+                type(dialog, tree, days);
+            });
+            Assert.AreEqual(9, ((IPreferencesComm)App["Preferences"]).GetPreferenceAsInt("Advanced/Session", "Days To Recycle", Context));
+        }
+
+        /// <summary>Edit > Options, the page picked in its tree; act works in the dialog (its view spec, form and tree at hand), then OK.</summary>
+        internal static void Options(string page, Action<PreferenceDialogViewSpec, Form, TreeView> act)
+        {
             Menu("OptionsMenuItem");
             var prefs = App.GetCommChildren<PreferenceDialogViewSpec>(true).Single();
             var dialog = (Form)prefs.ControlProxy.RawControl;
             var tree = Controls(dialog).OfType<TreeView>().Single();
-            tree.SelectedNode = tree.Nodes.Cast<TreeNode>().First(n => n.Text == "General");
+            tree.SelectedNode = tree.Nodes.Cast<TreeNode>().First(n => n.Text == page);
             Application.DoEvents();
-            var days = (NumericUpDown)prefs.GetCommChildren<IntegerViewSpec>(true).First(v => v.Name == "Days To Recycle").ControlProxy.RawControl;
-            Assert.IsTrue(days.Visible && days.Width >= 30, "no field to type into: " + days.Bounds);
-            type(dialog, tree, days);
+            act(prefs, dialog, tree);
             Controls(dialog).OfType<Button>().First(b => b.Text == "OK").PerformClick();
-            Assert.AreEqual(9, ((IPreferencesComm)App["Preferences"]).GetPreferenceAsInt("Advanced/Session", "Days To Recycle", Context));
         }
 
         /// <summary>The text of the message box the action shows over the dialog, closed again.</summary>

@@ -255,7 +255,11 @@ namespace Welvoro.CoolSim.Test
             StringAssert.DoesNotMatch(((Form)((IViewSpec)App.AppSpec).ControlProxy.RawControl).Text, new System.Text.RegularExpressions.Regex(@"\* "), after);
         }
 
-        /// <summary>A sensor off the display's rounding, saved; its editor opened and closed: not marked, not moved.</summary>
+        /// <summary>
+        /// A sensor off the display's rounding, saved; its editor opened and closed: not marked, not
+        /// moved; again in US units (Edit > Options, Units), where its start Z in feet, back in
+        /// metres, is off its start Z rounded in metres.
+        /// </summary>
         [TestMethod]
         public void SensorEditorClosedWithNoChangeIsNotMarked()
         {
@@ -266,7 +270,19 @@ namespace Welvoro.CoolSim.Test
             Click(Editor(doc, sensor), "CloseButton");
             NotMarked("sensor editor closed");
             Assert.AreEqual(place, sensor.Transform.Translation.ShortString);
+            UnitSystem("US");
+            try { Click(Editor(doc, sensor), "CloseButton"); }
+            finally { UnitSystem("SI"); }
+            NotMarked("sensor editor closed in US units");
+            Assert.AreEqual(place, sensor.Transform.Translation.ShortString);
         }
+
+        /// <summary>Edit > Options, Units: the unit system picked, OK.</summary>
+        static void UnitSystem(string system) => Options("Units", (prefs, dialog, tree) =>
+        {
+            var units = (ComboBox)prefs.GetCommChildren<ChoiceViewSpec>(true).First(v => v.Name == "Default Unit System").ControlProxy.RawControl;
+            units.SelectedIndex = units.FindStringExact(system);
+        });
 
         /// <summary>A tile row saved; in its editor the pointer put in Start (Z), then Close: not marked.</summary>
         [TestMethod]

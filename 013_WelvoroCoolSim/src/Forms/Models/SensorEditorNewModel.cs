@@ -290,14 +290,14 @@ namespace Welvoro.CoolSim.Forms.Models
                 String unit = UnitsManager.Instance.GetQuantityBaseUnits(PHYSICALQUANTITIES.Length);
                 String prefUnit = getLengthUnitString(m_lengthUnit);
                 TripletComm offsetPt = (data["Position"] as TripletComm);
+                // The boxes filled as the editor opens and on OK send back the place it has, rounded
+                // as they show it in their units: only a move moves the sensor and marks.
+                if (offsetPt.X.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.X.Value - m_sensor.Size.X.Value * 0.5, PHYSICALQUANTITIES.Length, unit, data["SensorStartXUnit"].ToString())
+                    && offsetPt.Y.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.Y.Value - m_sensor.Size.Y.Value * 0.5, PHYSICALQUANTITIES.Length, unit, data["SensorStartYUnit"].ToString())
+                    && offsetPt.Z.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.Z.Value - m_sensor.Size.Z.Value * 0.5, PHYSICALQUANTITIES.Length, unit, data["SensorStartZUnit"].ToString())) return;
                 offsetPt.X.Value = GetDisplayStringForUnits(offsetPt.X.Value, PHYSICALQUANTITIES.Length, data["SensorStartXUnit"].ToString(), getLengthUnitString(LengthUnit.M));
                 offsetPt.Y.Value = GetDisplayStringForUnits(offsetPt.Y.Value, PHYSICALQUANTITIES.Length, data["SensorStartYUnit"].ToString(), getLengthUnitString(LengthUnit.M));
                 offsetPt.Z.Value = GetDisplayStringForUnits(offsetPt.Z.Value, PHYSICALQUANTITIES.Length, data["SensorStartZUnit"].ToString(), getLengthUnitString(LengthUnit.M));
-                // The boxes filled as the editor opens and on OK send back the place it has, rounded
-                // as they show it: only a move moves the sensor and marks.
-                if (offsetPt.X.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.X.Value - m_sensor.Size.X.Value * 0.5, PHYSICALQUANTITIES.Length, unit, unit)
-                    && offsetPt.Y.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.Y.Value - m_sensor.Size.Y.Value * 0.5, PHYSICALQUANTITIES.Length, unit, unit)
-                    && offsetPt.Z.Value == GetDisplayStringForUnits(m_sensor.Transform.Translation.Z.Value - m_sensor.Size.Z.Value * 0.5, PHYSICALQUANTITIES.Length, unit, unit)) return;
                 m_sensor.UpdateSensorPosition(offsetPt, Context);
                 Context.CurrentRootDocument.DocumentHasChanged(Context);
             }
