@@ -197,6 +197,38 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(x + 1, a.Transform.Translation.X.Value, 1e-3);
         }
 
+        /// <summary>The beta Canvas's chiller, in the editor its double-click opens: Entering Water Temperature 9, Apply: marked and saved.</summary>
+        [TestMethod]
+        public void ChillerEditorChangeIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var chiller = Add<Chiller>(doc, Id("Welvoro.CoolSim.Comms.Chiller", "ExpectRaisedFloor", "False", "ExpectCeilingReturn", "False"), 3, 3);
+            string unit = null;
+            EditAndSave(() =>
+            {
+                Form editor = Editor(doc, chiller);
+                unit = Get<ComboBox>(editor, "comboBoxWaterTemperatureUnit").Text;
+                Get<TextBox>(editor, "textBoxEnteringWaterTemperature").Text = "9";
+                Click(editor, "buttonApply");
+            });
+            Assert.AreEqual(9, chiller.WaterTemperature.GetValueInUnits(unit), 1e-6);
+        }
+
+        /// <summary>The beta Canvas's pump, in the editor its double-click opens: Electric Power Per Unit of Flow 70, Apply: marked and saved.</summary>
+        [TestMethod]
+        public void PumpEditorChangeIsMarkedAndKept()
+        {
+            var doc = (CoolSimDoc)App.Session.CurrentContext.CurrentRootDocument;
+            var pump = Add<Welvoro.CoolSim.Comms.Pump>(doc, Id("Welvoro.CoolSim.Comms.Pump", "ExpectRaisedFloor", "False", "ExpectCeilingReturn", "False"), 6, 6);
+            EditAndSave(() =>
+            {
+                Form editor = Editor(doc, pump);
+                Get<TextBox>(editor, "textBoxElectricPowerPerUnitFlow").Text = "70";
+                Click(editor, "buttonApply");
+            });
+            Assert.AreEqual(70, pump.ElectricPower.Value, 1e-6);
+        }
+
         [TestMethod]
         public void CracParameterVariationIsMarkedAndKept()
         {

@@ -651,6 +651,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     this.m_chiller.ChillersType = this.m_chillerType;
                     this.m_chiller.CondensorsType = this.m_condensorType;
                     this.m_chiller.ChillersWaterResetType = this.m_chillerWaterResetType;
+                    this.Context.CurrentRootDocument.DocumentHasChanged(this.Context);
 
                     data.Add("ReloadedWaterTemperatureData", waterTempData);
                     data.Add("ReloadedCondensorWaterSupplyTempData", condensorWaterSupplyTempData);

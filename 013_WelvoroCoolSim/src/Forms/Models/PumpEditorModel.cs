@@ -191,6 +191,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     double value = (double)data["ElectricPowerPerUnitFlowData"];
                     m_pump.ElectricPower.Value = value;
+                    Context.CurrentRootDocument.DocumentHasChanged(Context);
                     // The reload event args are created but never fired, so the view does not get
                     // notified here.
                     data.Add("ReloadedElectricPowerPerUnitFlowData", value);
