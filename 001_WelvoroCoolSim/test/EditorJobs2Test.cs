@@ -88,6 +88,53 @@ namespace Welvoro.CoolSim.Test
             CollectionAssert.AreEqual(new[] { load, 3000, load }, row.Racks.Cast<Rack>().Take(3).Select(r => r.HeatLoad.Value).ToArray());
         }
 
+        /// <summary>The entries the Rack Number drop-down shows.</summary>
+        static string Listed(EditorViewSpec editor)
+        {
+            return string.Join(",", ((ComboBox)EditorUnitsTest.Field(editor, "Rack Number").ControlProxy.RawControl).Items.Cast<object>());
+        }
+
+        /// <summary>
+        /// Individual Rack Specification ticked, OK, rack 2 at 3000 W: the row's editor opened again
+        /// lists All and each rack at once, and rack 2 picked in the list shows 3000 W and sets
+        /// rack 2 alone.
+        /// </summary>
+        [TestMethod]
+        public void RowEditorOpenedAgainListsEachRackAndPicksRack2()
+        {
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
+            ((CheckBox)editor.GetCommChildren<IViewSpec>(true).Last(v => v.Name == "Individual Rack Specification").ControlProxy.RawControl).Checked = true;
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            double load = ((Rack)row.Racks[0]).HeatLoad.Value;
+            ((Rack)row.Racks[1]).HeatLoad.Value = 3000;
+            editor = EditorUnitsTest.Open((CoolSimDoc)Context.CurrentRootDocument, row);
+            Assert.AreEqual("All,1,2,3,4,5", Listed(editor));
+            ((IUnitsView)EditorUnitsTest.Field(editor, "Local Heat Load").ControlProxy).Units = "W";
+            ((ComboBox)EditorUnitsTest.Field(editor, "Rack Number").ControlProxy.RawControl).SelectedIndex = 2;
+            Assert.AreEqual("3000", EditorUnitsTest.Seen(editor, "Local Heat Load"));
+            EditorUnitsTest.Type(editor, "Local Heat Load", "4000");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            CollectionAssert.AreEqual(new[] { load, 4000, load }, row.Racks.Cast<Rack>().Take(3).Select(r => r.HeatLoad.Value).ToArray());
+        }
+
+        /// <summary>Number of Racks 5 -> 7 in a row editor with Individual Rack Specification: Rack Number lists All, 1..7.</summary>
+        [TestMethod]
+        public void RackNumberListFollowsNumberOfRacks()
+        {
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
+            try
+            {
+                ((CheckBox)editor.GetCommChildren<IViewSpec>(true).Last(v => v.Name == "Individual Rack Specification").ControlProxy.RawControl).Checked = true;
+                EditorUnitsTest.Type(editor, "NumberOfRacks", "7");
+                Assert.AreEqual("All,1,2,3,4,5,6,7", Listed(editor));
+            }
+            finally { editor.CloseOut(Context); }
+        }
+
         /// <summary>Slots picked in the Rack Builder, then Add Server: a server stands in them.</summary>
         [TestMethod]
         public void RackBuilderAddsAServerToPickedSlots()

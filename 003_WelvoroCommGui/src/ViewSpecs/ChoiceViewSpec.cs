@@ -99,17 +99,17 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
         /// <summary>
         /// Each list is pushed to the control only when it is non-empty, so empty spec values never
-        /// clear the control's own lists.
+        /// clear the control's own lists, and before the base refresh fills the drop-down from them.
         /// </summary>
         protected override void refreshValues( ICommContext context )
         {
-            base.refreshValues( context );
             if(m_control != null && !string.IsNullOrEmpty( Choices ) )
                 ( (IChoiceView)m_control ).Choices = this.Choices;
             if(m_control != null && !string.IsNullOrEmpty( AvailableChoices ) )
                 ( (IChoiceView)m_control ).AvailableChoices = this.AvailableChoices;
             if(m_control != null && !string.IsNullOrEmpty( ChoiceLabels ) )
                 ( (IChoiceView)m_control ).ChoiceLabels = this.ChoiceLabels;
+            base.refreshValues( context );
         }
         #endregion
     }
