@@ -29,6 +29,12 @@ namespace Welvoro.CoolSim.Test
             return editors.GetCommChildren<EditorViewSpec>(true).Single(e => e.GetGuiAid().GetOriginalObject(Context) == added);
         }
 
+        /// <summary>Individual Rack Specification ticked in the row editor.</summary>
+        static void IndividualRackSpecification(EditorViewSpec editor)
+        {
+            ((CheckBox)editor.GetCommChildren<IViewSpec>(true).Last(v => v.Name == "Individual Rack Specification").ControlProxy.RawControl).Checked = true;
+        }
+
         /// <summary>A click on the row editor's Rack Builder button (its tab page need not be up front); act works in the builder.</summary>
         static void RackBuilder(EditorViewSpec editor, Action<Form> act)
         {
@@ -71,7 +77,7 @@ namespace Welvoro.CoolSim.Test
             EditorViewSpec editor = RowEditor(out row);
             double load = ((Rack)row.Racks[0]).HeatLoad.Value;
             // The tick box shown below the Rack Builder button (its hidden twin is above).
-            ((CheckBox)editor.GetCommChildren<IViewSpec>(true).Last(v => v.Name == "Individual Rack Specification").ControlProxy.RawControl).Checked = true;
+            IndividualRackSpecification(editor);
             Assert.AreEqual("All,1,2,3,4,5", ((ChoiceViewSpec)EditorUnitsTest.Field(editor, "Rack Number")).Choices);
             EditorUnitsTest.Type(editor, "Rack Number", "2");
             ((IUnitsView)EditorUnitsTest.Field(editor, "Local Heat Load").ControlProxy).Units = "W";
@@ -104,7 +110,7 @@ namespace Welvoro.CoolSim.Test
         {
             RackRow row;
             EditorViewSpec editor = RowEditor(out row);
-            ((CheckBox)editor.GetCommChildren<IViewSpec>(true).Last(v => v.Name == "Individual Rack Specification").ControlProxy.RawControl).Checked = true;
+            IndividualRackSpecification(editor);
             editor.FireEditorOK(true);
             Application.DoEvents();
             double load = ((Rack)row.Racks[0]).HeatLoad.Value;
@@ -128,7 +134,7 @@ namespace Welvoro.CoolSim.Test
             EditorViewSpec editor = RowEditor(out row);
             try
             {
-                ((CheckBox)editor.GetCommChildren<IViewSpec>(true).Last(v => v.Name == "Individual Rack Specification").ControlProxy.RawControl).Checked = true;
+                IndividualRackSpecification(editor);
                 EditorUnitsTest.Type(editor, "NumberOfRacks", "7");
                 Assert.AreEqual("All,1,2,3,4,5,6,7", Listed(editor));
             }
