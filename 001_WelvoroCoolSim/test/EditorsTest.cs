@@ -214,6 +214,42 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
+        /// The supplemental cooler's Make set to Liebert-XDO and its Model to XDO20, OK: opened
+        /// again, its editor shows that make and model.
+        /// </summary>
+        [TestMethod]
+        public void SupplementalCoolerEditorShowsTheModelItWasGivenWhenOpenedAgain()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var cooler = Add<SupplementalCooler>(doc, Id("Welvoro.CoolSim.Comms.SupplementalCooler"), 4, 4);
+            Open(doc, cooler);
+            Type("MakerName", "Liebert-XDO");
+            Type("ModelName", "XDO20");
+            m_editor.FireEditorOK(true);
+            Open(doc, cooler);
+            Assert.AreEqual("Liebert-XDO", Shown("MakerName"));
+            Assert.AreEqual("XDO20", Shown("ModelName"));
+        }
+
+        /// <summary>
+        /// The supplemental cooler's Rated Frequency shows its frequency (60 Hz at first); 50 Hz
+        /// picked there, OK, is the cooler's frequency and is shown when the editor opens again.
+        /// </summary>
+        [TestMethod]
+        public void SupplementalCoolerEditorShowsAndKeepsTheRatedFrequency()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var cooler = Add<SupplementalCooler>(doc, Id("Welvoro.CoolSim.Comms.SupplementalCooler"), 4, 4);
+            Open(doc, cooler);
+            Assert.AreEqual("60 Hz", Shown("RatedFrequency"));
+            Type("RatedFrequency", "50 Hz");
+            m_editor.FireEditorOK(true);
+            Assert.AreEqual(0, cooler.Frequency.Value);
+            Open(doc, cooler);
+            Assert.AreEqual("50 Hz", Shown("RatedFrequency"));
+        }
+
+        /// <summary>
         /// The post-processing editor shows the project's own scales and pathlines, and an edit
         /// writes back without resetting the others.
         /// </summary>

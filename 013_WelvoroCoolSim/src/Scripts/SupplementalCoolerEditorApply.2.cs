@@ -79,8 +79,8 @@ namespace Welvoro.CoolSim.Scripts
 
             cooler.Make.Value = Py.Str(EditorAid.Temp(ga, "MakerName", context).Value);
             cooler.Model.Value = Py.Str(EditorAid.Temp(ga, "ModelName", context).Value);
-            int frequency;
-            if (int.TryParse(Py.Str(EditorAid.Temp(ga, "RatedFrequency", context).Value), out frequency))
+            int frequency = Array.IndexOf(new[] { "50 Hz", "60 Hz" }, Py.Str(EditorAid.Temp(ga, "RatedFrequency", context).Value));
+            if (frequency >= 0)
                 cooler.Frequency.Value = frequency;
             cooler.NumFans.Value = (int)EditorAid.Temp(ga, "NumberOfFans", context).Value;
             cooler.TempDrop.Value = EditorAid.Temp(ga, "Temperature Drop", context).Value;

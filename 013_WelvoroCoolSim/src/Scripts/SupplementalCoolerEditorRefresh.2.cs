@@ -60,8 +60,12 @@ namespace Welvoro.CoolSim.Scripts
             EditorAid.Temp(ga, "Local Coil Off", context).Value = !fanOn;
 
             EditorAid.Temp(ga, "MakerName", context).Value = cooler.Make.Value;
+            // The Model list is the one of the cooler's make, as a change of Make sets it.
+            dynamic modelSpec = ga.GetCachedViewSpec("ModelName", context);
+            modelSpec.Choices = modelSpec.ChoiceLabels = Equals(cooler.Make.Value, "Liebert-XDO") ? "XDO16,XDO20" : "XDV8,XDV10";
             EditorAid.Temp(ga, "ModelName", context).Value = cooler.Model.Value;
-            EditorAid.Temp(ga, "RatedFrequency", context).Value = Py.Str(cooler.Frequency.Value);
+            // Frequency is the index of the Rated Frequency choice: 0 is 50 Hz, any other 60 Hz.
+            EditorAid.Temp(ga, "RatedFrequency", context).Value = cooler.Frequency.Value == 0 ? "50 Hz" : "60 Hz";
             EditorAid.Temp(ga, "NumberOfFans", context).Value = cooler.NumFans.Value;
             EditorAid.Temp(ga, "ThermostatSetting", context).Value = cooler.ThermostatTemperature.Value;
             EditorAid.Temp(ga, "Temperature Drop", context).Value = cooler.TempDrop.Value;
