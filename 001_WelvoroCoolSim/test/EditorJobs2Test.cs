@@ -164,6 +164,29 @@ namespace Welvoro.CoolSim.Test
             finally { editor.CloseOut(Context); }
         }
 
+        /// <summary>
+        /// A row of 7 racks (Number of Racks 5 -> 7, OK), saved; opened again, Rack Builder...,
+        /// Cancel, the editor closed: the design is not marked and the row has not moved.
+        /// </summary>
+        [TestMethod]
+        public void RackBuilderCancelledChangesNothing()
+        {
+            RackRow row;
+            EditorViewSpec editor = RowEditor(out row);
+            EditorUnitsTest.Type(editor, "NumberOfRacks", "7");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            var package = (CoolSimPackage)Context.CurrentPackage;
+            package.Save(System.IO.Path.Combine(Scratch("rackbuilder"), "row.csp"));
+            double[] saved = { row.Size.Y.Value, row.Transform.Translation.Y.Value, ((Rack)row.Racks[0]).Transform.Translation.Y.Value };
+            editor = EditorUnitsTest.Open((CoolSimDoc)Context.CurrentRootDocument, row);
+            RackBuilder(editor, f => Get<Button>(f, "cancelButton").PerformClick());
+            editor.FireEditorCancel(true);
+            Application.DoEvents();
+            Assert.IsFalse(package.IsModified, "marked");
+            CollectionAssert.AreEqual(saved, new[] { row.Size.Y.Value, row.Transform.Translation.Y.Value, ((Rack)row.Racks[0]).Transform.Translation.Y.Value });
+        }
+
         /// <summary>The project's post-processing editor, opened (modal) from its Commands-pane action; act works in it, then it is closed.</summary>
         static void PostProcessingEditor(Action<EditorViewSpec> act)
         {

@@ -106,8 +106,9 @@ namespace Welvoro.CoolSim.Scripts
                     context.AddDataItem("Component", lSpec);
                     Forms.RackBuilder pan = new Forms.RackBuilder(context);
                     pan.Load();
-                    // Flags are set only when the builder reports Applied, so closing it without
-                    // applying changes nothing.
+                    // Flags are set only when the builder reports Applied; closed without applying,
+                    // the event stops here, so the editor neither writes the row nor marks it.
+                    target.DiscontinueEventProcessing = !pan.Applied;
                     if (pan.Applied)
                     {
                         EditorAid.Temp(target, "Rack Editor used", context).Value = true;
