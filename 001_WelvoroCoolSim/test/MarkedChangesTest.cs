@@ -197,7 +197,10 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(x + 1, a.Transform.Translation.X.Value, 1e-3);
         }
 
-        /// <summary>The beta Canvas's chiller, in the editor its double-click opens: Entering Water Temperature 9, Apply: marked and saved.</summary>
+        /// <summary>
+        /// The beta Canvas's chiller, in the editor its double-click opens: Entering Water
+        /// Temperature 9, Apply: marked and saved; then renamed: marked and saved.
+        /// </summary>
         [TestMethod]
         public void ChillerEditorChangeIsMarkedAndKept()
         {
@@ -212,9 +215,13 @@ namespace Welvoro.CoolSim.Test
                 Click(editor, "buttonApply");
             });
             Assert.AreEqual(9, chiller.WaterTemperature.GetValueInUnits(unit), 1e-6);
+            RenameAndSave(doc, chiller, "textBoxChillerName", "ChillerA");
         }
 
-        /// <summary>The beta Canvas's pump, in the editor its double-click opens: Electric Power Per Unit of Flow 70, Apply: marked and saved.</summary>
+        /// <summary>
+        /// The beta Canvas's pump, in the editor its double-click opens: Electric Power Per Unit of
+        /// Flow 70, Apply: marked and saved; then renamed: marked and saved.
+        /// </summary>
         [TestMethod]
         public void PumpEditorChangeIsMarkedAndKept()
         {
@@ -227,6 +234,20 @@ namespace Welvoro.CoolSim.Test
                 Click(editor, "buttonApply");
             });
             Assert.AreEqual(70, pump.ElectricPower.Value, 1e-6);
+            RenameAndSave(doc, pump, "textBoxPumpName", "PumpA");
+        }
+
+        /// <summary>The part, in the editor its double-click opens: the name typed in its box, Rename, then Cancel: marked and saved.</summary>
+        static void RenameAndSave(CoolSimDoc doc, ICommBase part, string box, string name)
+        {
+            EditAndSave(() =>
+            {
+                Form editor = Editor(doc, part);
+                Get<TextBox>(editor, box).Text = name;
+                Click(editor, "buttonRename");
+                Click(editor, "buttonCancel");
+            });
+            Assert.AreEqual(name, part.Name);
         }
 
         [TestMethod]

@@ -219,6 +219,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     // The name is stored through paraAllignedName rather than exactly as entered.
                     m_chiller.Name = paraAllignedName(name);
+                    this.Context.CurrentRootDocument.DocumentHasChanged(this.Context);
                 }
             }
 

@@ -117,6 +117,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     // The edited name goes through paraAllignedName before it is stored, so the
                     // stored name may differ from the typed text.
                     m_pump.Name = paraAllignedName(localName);
+                    Context.CurrentRootDocument.DocumentHasChanged(Context);
                 }
             }
             var args = CreateCommandEventArgs("Refresh", new Dictionary<string, object>());
