@@ -202,5 +202,26 @@ namespace Welvoro.CoolSim.Test
             try { Assert.AreEqual("InRoom 3 m, 3", cylinder.BlockType + " " + EditorUnitsTest.Seen(editor, "End Point Y") + ", " + cylinder.CylinderHeight.Value); }
             finally { editor.CloseOut(Context); }
         }
+
+        /// <summary>
+        /// A tile row with Individual Tile Specification, tile 3 at 40 % open area, unmarked: in its
+        /// editor tile 3 picked under Tile Number shows 40 and marks nothing; 50 typed, OK, sets tile 3 alone.
+        /// </summary>
+        [TestMethod]
+        public void TileNumberShowsThePickedTileAndTheValueTypedSetsItAlone()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var row = Add<TileRow>(doc, TileRowId, 4, 4);
+            row.IndividualTileSpecification.Value = true;
+            ((Tile)row.Tiles[2]).PercentOpenArea.Value = 40;
+            Context.CurrentPackage.IsModified = false;
+            EditorViewSpec editor = EditorUnitsTest.Open(doc, row);
+            ((ComboBox)EditorUnitsTest.Field(editor, "Tile Number").ControlProxy.RawControl).SelectedIndex = 3;
+            string shown = EditorUnitsTest.Seen(editor, "Local Percent Open Area") + (Context.CurrentPackage.IsModified ? " marked" : "");
+            EditorUnitsTest.Type(editor, "Local Percent Open Area", "50");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            Assert.AreEqual("40: 25,25,50,25,25", shown + ": " + string.Join(",", row.Tiles.Cast<Tile>().Select(t => t.PercentOpenArea.Value)));
+        }
     }
 }

@@ -71,6 +71,14 @@ namespace Welvoro.CoolSim.Scripts
 				// Reversing direction sets no repair flag, unlike rotate and swap.
 				front.ReverseRowDirection(context);
 			}
+			else if (Equals(viewName, "Tile Number"))
+			{
+				// A pick only shows the picked tile: the fields still hold the last pick's values, so
+				// nothing is applied (or marked) and the fields are refreshed from the copy.
+				EditorAid.Temp(setupAid, "Tile Number", context).Value = Py.Str(context.GetDataItem("ValueOfViewThatChanged"));
+				setupAid.ScriptRequestsRefreshFromCopy = true;
+				setupAid.DiscontinueEventProcessing = true;
+			}
 			// Set for every view that reaches here, including unmatched names.
 			EditorAid.Temp(setupAid, "RefreshAll", context).Value = true;
 		}
