@@ -233,6 +233,27 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual("United States, Example State, Example Location", shown);
         }
 
+        /// <summary>
+        /// The canvas clicked, then the pointer over the Location button (its tool strip takes the
+        /// focus): the Canvas tab closed out as File > Exit closes the main window runs through.
+        /// </summary>
+        [TestMethod]
+        public void CloseOutRunsThroughAfterTheToolBarTookTheFocus()
+        {
+            Click(MouseButtons.Left, ChillerAt);
+            var location = (ToolStripItem)Button("LocationInformation").ControlProxy.RawControl;
+            typeof(ToolStripItem).GetMethod("OnMouseEnter", Hidden).Invoke(location, new object[] { EventArgs.Empty });
+            Assert.AreSame(location.Owner, ((ContainerControl)m_main.ActiveControl).ActiveControl, "the tool strip took no focus");
+            try { BackToTheStart(); }
+            finally
+            {
+                // a canvas system as the start makes it, in place of the one closed out
+                ((Welvoro.Comm.Base.ICommBase)App["Canvas"]).RemoveFromParent();
+                App.CreateCanvasSystem(Context).InitializeSystem(Context);
+                StartInBetaMode(null);
+            }
+        }
+
         /// <summary>The entry of the object's menu, the menu opened by a right click at the point.</summary>
         static ToolStripMenuItem MenuEntry(Point at, string text)
         {

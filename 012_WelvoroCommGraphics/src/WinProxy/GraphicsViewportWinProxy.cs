@@ -509,6 +509,15 @@ namespace Welvoro.Comm.Graphics.WinProxy
         /// Activates this view object based on the menu and tab panel entries in the view specification.
         /// </summary>
         public override bool ActivateElement() { return true; }
+        /// <summary>
+        /// The panel is selected before the controls leave the window, as in UnhookEngine, so a
+        /// view waiting in Mono's pending validation chain is validated before its removal.
+        /// </summary>
+        public override void DestroyElement()
+        {
+            m_panel.Select();
+            base.DestroyElement();
+        }
         private void control_SceneUpdated() { }
         public override void Refresh()
         {
