@@ -90,7 +90,8 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Writes the model script of the current case for the solver: the base case when
     ''' ParaSimCount is 0, else that parametric case, whose number is appended to the name. The
-    ''' file is airPakName & "py", beside the other working files of the model.
+    ''' file is airPakName & "py", beside the other working files of the model, or in the folder
+    ''' an export (view_mode) has set airPakName to.
     ''' </summary>
     Private Sub airpakMod_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles airpakMod.Click
         If fname = "" Then
@@ -99,7 +100,7 @@ Partial Public Class MainWindow
                 Exit Sub
             End If
         End If
-        If airPakName = "" Then
+        If view_mode = False Then
             airPakName = fname.Remove((fname.Length - 4), 4) & "_"
         End If
         Dim caseNumber As String = ""

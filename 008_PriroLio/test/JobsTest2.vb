@@ -164,6 +164,23 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub WriteModelAfterAnExportWritesTheNewDesignsScriptBesideIt()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "export.jou"))
+        Dim exported As String = Path.Combine(designs, "airpak", "py")
+        NextFile = Path.Combine(designs, "airpak", "Model")
+        Run(m, "expApk_Click", m.expApk, EventArgs.Empty)
+        Dim script As String = File.ReadAllText(exported)
+        m.newMenu.PerformClick()
+        File.Delete(Path.Combine(designs, "ff_py"))
+        NextFile = Path.Combine(designs, "ff.gds")
+        Run(m, "saveAsMenu_Click", Nothing, EventArgs.Empty)
+        m.airpakMod.PerformClick()
+        Assert.IsTrue(File.Exists(Path.Combine(designs, "ff_py")), String.Join(" | ", Messages))
+        Assert.IsTrue(File.ReadAllText(exported) = script, "the export's script was written over")
+    End Sub
+
+    <TestMethod>
     Public Sub DragChecksAcceptACracInsideTheRoom()
         ' A drag (MainWindow.9.vb) tests the moved CRAC with intersect_new and a moved group
         ' with intersect_select at every step of the mouse.
