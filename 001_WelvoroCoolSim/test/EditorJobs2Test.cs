@@ -101,9 +101,9 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
-        /// Individual Rack Specification ticked, OK, rack 2 at 3000 W: the row's editor opened again
-        /// lists All and each rack at once, and rack 2 picked in the list shows 3000 W and sets
-        /// rack 2 alone.
+        /// Individual Rack Specification ticked, OK, rack 2 at 3000 W, the design unmarked: the row's
+        /// editor opened again lists All and each rack at once, and rack 2 picked in the list shows
+        /// 3000 W, marks nothing and sets rack 2 alone.
         /// </summary>
         [TestMethod]
         public void RowEditorOpenedAgainListsEachRackAndPicksRack2()
@@ -115,11 +115,12 @@ namespace Welvoro.CoolSim.Test
             Application.DoEvents();
             double load = ((Rack)row.Racks[0]).HeatLoad.Value;
             ((Rack)row.Racks[1]).HeatLoad.Value = 3000;
+            row.HeatLoad.PreferredUnits = "W";
+            Context.CurrentPackage.IsModified = false;
             editor = EditorUnitsTest.Open((CoolSimDoc)Context.CurrentRootDocument, row);
             Assert.AreEqual("All,1,2,3,4,5", Listed(editor));
-            ((IUnitsView)EditorUnitsTest.Field(editor, "Local Heat Load").ControlProxy).Units = "W";
             ((ComboBox)EditorUnitsTest.Field(editor, "Rack Number").ControlProxy.RawControl).SelectedIndex = 2;
-            Assert.AreEqual("3000", EditorUnitsTest.Seen(editor, "Local Heat Load"));
+            Assert.AreEqual("3000", EditorUnitsTest.Seen(editor, "Local Heat Load") + (Context.CurrentPackage.IsModified ? " marked" : ""));
             EditorUnitsTest.Type(editor, "Local Heat Load", "4000");
             editor.FireEditorOK(true);
             Application.DoEvents();

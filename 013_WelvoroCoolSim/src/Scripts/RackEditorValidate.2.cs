@@ -148,7 +148,9 @@ namespace Welvoro.CoolSim.Scripts
                 }
                 else if (Equals(name, "Rack Number"))
                 {                      
-                    EditorAid.Temp(target, "RackNumChanged", context).Value = true;
+                    // A pick only shows the picked rack: the fields still hold the last pick's values, so
+                    // nothing is applied (or marked) and the fields are refreshed from the copy.
+                    EditorAid.Temp(target, "Rack Number", context).Value = Py.Str(context.GetDataItem("ValueOfViewThatChanged"));
                     // The value picked is read from the control, and may be either a display label
                     // or a raw value.
                     dynamic v = context.GetDataItem("ValueOfViewThatChanged");
@@ -178,6 +180,8 @@ namespace Welvoro.CoolSim.Scripts
                     }
                     
                     EditorAid.Temp(target, "RefreshAll", context).Value = true;
+                    target.ScriptRequestsRefreshFromCopy = true;
+                    target.DiscontinueEventProcessing = true;
                 }
                 else if (Equals(name, "Local Heat Load"))
                 {
