@@ -17,6 +17,11 @@ Partial Public Class CRACPerformDataForm
             DataNum.Value = CracSpeciModule.num
         End If
         CrackSpec.SelectedIndex = CracSpeciModule.method
+        ' A Frontflow CRAC's CrackSpec handler returns at once, so the capacity unit is shown here,
+        ' with heatU's handler off: the curve already is in that unit and is kept as it stands.
+        RemoveHandler heatU.SelectedIndexChanged, AddressOf heatU_SelectedIndexChanged
+        heatU.SelectedIndex = CracSpeciModule.heatu
+        AddHandler heatU.SelectedIndexChanged, AddressOf heatU_SelectedIndexChanged
         DataNum_ValueChanged(DataNum, e)
     End Sub
 

@@ -123,4 +123,23 @@ Public Class JobsTest3
         Assert.IsTrue(dark > 0, CStr(dark))
     End Sub
 
+    <TestMethod>
+    Public Sub AFrontflowCracsPerformanceDataShowsItsUnitAndAnUntouchedApplyKeepsTheCurve()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.CracFLowType.SelectedItem = "Frontflow"
+        Dim before As Object = CType(Field(m, "crackObject"), Array).GetValue(0).pCurve
+        Dim unit As Integer = before.heatu
+        Dim curve() As Double = CType(before.data2, Double()).Clone()
+        OnForm = Sub(f As Form)
+                     Dim p As CRACPerformDataForm = f
+                     Messages.Add("unit " & p.heatU.Text)
+                     p.aaplyBttn.PerformClick()
+                 End Sub
+        Run(m, "editCrackPerformBttn_Click", m.editCrackPerformBttn, EventArgs.Empty)
+        Dim after As Object = CType(Field(m, "crackObject"), Array).GetValue(0).pCurve
+        CollectionAssert.Contains(Messages, "unit kW", String.Join(" | ", Messages))
+        Assert.AreEqual(unit, CInt(after.heatu))
+        CollectionAssert.AreEqual(curve, CType(after.data2, Double()))
+    End Sub
+
 End Class
