@@ -232,6 +232,28 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
+        /// The supplemental cooler's editor with Keep synchronized unticked: Make changed, Reset
+        /// shows the cooler's own make again where the editor was, and OK keeps that make.
+        /// </summary>
+        [TestMethod]
+        public void EditorResetShowsTheStoredValuesWhereTheEditorWas()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var cooler = Add<SupplementalCooler>(doc, Id("Welvoro.CoolSim.Comms.SupplementalCooler"), 4, 4);
+            Open(doc, cooler);
+            string make = Shown("MakerName");
+            ((IEditorProxy)m_editor.ControlProxy).IsSynchronize = false;
+            m_editor.FireEditorSynchronize(true);
+            Type("MakerName", "Liebert-XDO");
+            Form dialog = (Form)m_editor.ControlProxy.RawControl;
+            var where = dialog.Location;
+            m_editor.FireEditorReset(true);
+            Assert.AreEqual(make + " at " + where, Shown("MakerName") + " at " + dialog.Location);
+            m_editor.FireEditorOK(true);
+            Assert.AreEqual(make, cooler.Make.Value);
+        }
+
+        /// <summary>
         /// The supplemental cooler's Rated Frequency shows its frequency (60 Hz at first); 50 Hz
         /// picked there, OK, is the cooler's frequency and is shown when the editor opens again.
         /// </summary>

@@ -972,10 +972,10 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     }
                     else if (args.CommandName == "EditorReset")
                     {
-                        // Reset replaces the copy's values; the groups are then refreshed from the
-                        // copy and laid out again.
+                        // Reset puts back the object's stored values: as when the editor opens, the
+                        // copy is reloaded from the object, the groups refreshed and laid out again.
                         Reset(args.Context, true);
-                        RefreshValuesFromCopy(args.Context, true);
+                        RefreshValues(args.Context, true);
                         PerformLayout(args.Context, true);
                     }
                     else if (args.CommandName == "EditorDefault")

@@ -57,6 +57,10 @@ namespace Welvoro.Comm.Gui.WinProxy
         public override bool HasTextFont => true;
         public override bool HasTextColor => true;
 
+        // A dialog is placed when first shown (EditorDialog.FitToContent), so a reset leaves it
+        // where it is; only an embedded panel takes the spec's position.
+        public override bool HasLocation => m_isEmbedded;
+
         // IDefaultOptionControlProxy
         public bool IsDefault
         {
