@@ -1,6 +1,7 @@
 using System.Linq;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.CoolSim.Comms;
+using Welvoro.Comm.Gui.ViewSpecs;
 using static Welvoro.CoolSim.Test.CoolSimStart;
 
 namespace Welvoro.CoolSim.Test
@@ -36,6 +37,25 @@ namespace Welvoro.CoolSim.Test
             CollectionAssert.AreEquivalent(new object[] { row, crac, tiles },
                 doc.GetActiveChildrenUnderRoot<Welvoro.Comm.Graphics.Geometry.GeometryComm>(Context)
                     .Where(g => g is RackRow || g is Crac || g is TileRow).ToList());
+        }
+
+        /// <summary>
+        /// A rack row dropped from the tool bar: its racks stand on the floor inside a row as high
+        /// as they are; its editor's Start (X) typed, OK: the racks' height and place are kept.
+        /// </summary>
+        [TestMethod]
+        public void DroppedRackRowStandsOnTheFloorAndAnApplyKeepsIt()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var row = Add<RackRow>(doc, RackRowId, 4, 4);
+            var rack = row.Racks.OfType<Rack>().First();
+            string seen() => $"row {row.Size.Y.Value:0.####} at {row.Transform.Translation.Y.Value:0.####}, rack bottom {rack.Transform.Translation.Y.Value - rack.Size.Y.Value / 2:0.####}";
+            Assert.AreEqual("row 2.1336 at 1.0668, rack bottom 0", seen());
+            EditorViewSpec editor = EditorUnitsTest.Open(doc, row);
+            EditorUnitsTest.Type(editor, "Start Point X", "2.55");
+            editor.FireEditorOK(true);
+            System.Windows.Forms.Application.DoEvents();
+            Assert.AreEqual("row 2.1336 at 1.0668, rack bottom 0", seen());
         }
     }
 }

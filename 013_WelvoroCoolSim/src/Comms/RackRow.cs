@@ -1746,10 +1746,11 @@ namespace Welvoro.CoolSim.Comms
                     if (!passOnUpdateBounds)
                         UpdateBounds(this.CurrentContext);
                     var roomBounds = room.GetRoomBounds(context);
-                    // The row is snapped first and then clipped vertically to the room. Child
-                    // positions are re-centred afterwards.
+                    // The row is snapped first and then moved back into the room with its size
+                    // kept (a row reaching below the floor is lifted onto it). Child positions
+                    // are re-centred afterwards.
                     PerformSnap(context);
-                    clipObject(roomBounds, Welvoro.Comm.Graphics.Geometry.ClipType.ClipAnySide, context);
+                    clipObject(roomBounds, Welvoro.Comm.Graphics.Geometry.ClipType.KeepSize, context);
                     RefreshChildLocations(context);
                     if (VerticalExhaustDuct.Value)
                     {
