@@ -15,5 +15,6 @@ namespace Welvoro.Comm.Graphics.Geometry
         ClipMinusX,
         ClipMinusY,
         ClipMinusZ,
+        MinYMaxYOnly, // As KeepSize, against the other object's lower and upper Y alone.
     }
 }

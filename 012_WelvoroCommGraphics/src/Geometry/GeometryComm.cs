@@ -1138,12 +1138,18 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// <summary>
         /// Fits this box inside maxBounds. ClipAnySide shrinks the box to the intersection.
         /// KeepSize slides the box back inside on each axis and shrinks it only when it is larger
-        /// than maxBounds.
+        /// than maxBounds; MinYMaxYOnly does so on the Y axis alone.
         /// </summary>
         protected virtual void clipObject(CBTuple<DoubleTriple> maxBounds, ClipType clip, ICommContext context)
         {
             // bounds.First is the lower bound, bounds.Second is the higher bound.
             CBTuple<DoubleTriple> bounds = GetBounds(context);
+            if (clip == ClipType.MinYMaxYOnly)
+            {
+                // Only the vertical sides count: the box keeps its own X and Z.
+                maxBounds = new CBTuple<DoubleTriple>(new DoubleTriple(bounds.First.X, maxBounds.First.Y, bounds.First.Z), new DoubleTriple(bounds.Second.X, maxBounds.Second.Y, bounds.Second.Z));
+                clip = ClipType.KeepSize;
+            }
 
             CBTuple<DoubleTriple> intersect = NumericUtilities.GetInnerIntersectionBoundingBox(bounds, maxBounds);
 

@@ -1746,11 +1746,11 @@ namespace Welvoro.CoolSim.Comms
                     if (!passOnUpdateBounds)
                         UpdateBounds(this.CurrentContext);
                     var roomBounds = room.GetRoomBounds(context);
-                    // The row is snapped first and then moved back into the room with its size
-                    // kept (a row reaching below the floor is lifted onto it). Child positions
+                    // The row is snapped first and then moved back vertically into the room with its
+                    // size kept (a row reaching below the floor is lifted onto it). Child positions
                     // are re-centred afterwards.
                     PerformSnap(context);
-                    clipObject(roomBounds, Welvoro.Comm.Graphics.Geometry.ClipType.KeepSize, context);
+                    clipObject(roomBounds, Welvoro.Comm.Graphics.Geometry.ClipType.MinYMaxYOnly, context);
                     RefreshChildLocations(context);
                     if (VerticalExhaustDuct.Value)
                     {
