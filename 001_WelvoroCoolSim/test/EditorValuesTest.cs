@@ -203,6 +203,17 @@ namespace Welvoro.CoolSim.Test
             finally { editor.CloseOut(Context); }
         }
 
+        /// <summary>A tile row with Individual Tile Specification, tile 3 at 40 % open area, unmarked; its editor opened.</summary>
+        static EditorViewSpec TileRowEditor(out TileRow row)
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            row = Add<TileRow>(doc, TileRowId, 4, 4);
+            row.IndividualTileSpecification.Value = true;
+            ((Tile)row.Tiles[2]).PercentOpenArea.Value = 40;
+            Context.CurrentPackage.IsModified = false;
+            return EditorUnitsTest.Open(doc, row);
+        }
+
         /// <summary>
         /// A tile row with Individual Tile Specification, tile 3 at 40 % open area, unmarked: in its
         /// editor tile 3 picked under Tile Number shows 40 and marks nothing; 50 typed, OK, sets tile 3 alone.
@@ -210,18 +221,52 @@ namespace Welvoro.CoolSim.Test
         [TestMethod]
         public void TileNumberShowsThePickedTileAndTheValueTypedSetsItAlone()
         {
-            CoolSimDoc doc = Room(12, 3, 9);
-            var row = Add<TileRow>(doc, TileRowId, 4, 4);
-            row.IndividualTileSpecification.Value = true;
-            ((Tile)row.Tiles[2]).PercentOpenArea.Value = 40;
-            Context.CurrentPackage.IsModified = false;
-            EditorViewSpec editor = EditorUnitsTest.Open(doc, row);
+            TileRow row;
+            EditorViewSpec editor = TileRowEditor(out row);
             ((ComboBox)EditorUnitsTest.Field(editor, "Tile Number").ControlProxy.RawControl).SelectedIndex = 3;
             string shown = EditorUnitsTest.Seen(editor, "Local Percent Open Area") + (Context.CurrentPackage.IsModified ? " marked" : "");
             EditorUnitsTest.Type(editor, "Local Percent Open Area", "50");
             editor.FireEditorOK(true);
             Application.DoEvents();
             Assert.AreEqual("40: 25,25,50,25,25", shown + ": " + string.Join(",", row.Tiles.Cast<Tile>().Select(t => t.PercentOpenArea.Value)));
+        }
+
+        /// <summary>
+        /// A tile row with Individual Tile Specification, tile 3 at 40 % open area: in its editor
+        /// (Tile Number All) Start (X) moved and a make typed, OK: every tile takes the make, tile 3 keeps 40.
+        /// </summary>
+        [TestMethod]
+        public void TileRowApplyWithAllKeepsEachTilesValuesButTheOneTyped()
+        {
+            TileRow row;
+            EditorViewSpec editor = TileRowEditor(out row);
+            EditorUnitsTest.Type(editor, "Start Point X", "3.7");
+            EditorUnitsTest.Type(editor, "Local Make", "M");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            Assert.AreEqual("M25,M25,M40,M25,M25", string.Join(",", row.Tiles.Cast<Tile>().Select(t => t.Make.Value + t.PercentOpenArea.Value)));
+        }
+
+        /// <summary>
+        /// A rack row with Individual Rack Specification, rack 1 at 2500 W and rack 2 at 3000 W: in its
+        /// editor All picked under Rack Number, Start (X) moved and 10 % heat rejected by liquid typed,
+        /// OK: every rack takes the 10 %, each keeps its heat load.
+        /// </summary>
+        [TestMethod]
+        public void RackRowApplyWithAllKeepsEachRacksHeatLoadButTheValueTyped()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var row = Add<RackRow>(doc, RackRowId, 4, 4);
+            row.IndividualRackSpecification.Value = true;
+            ((Rack)row.Racks[0]).HeatLoad.Value = 2500;
+            ((Rack)row.Racks[1]).HeatLoad.Value = 3000;
+            EditorViewSpec editor = EditorUnitsTest.Open(doc, row);
+            EditorUnitsTest.Type(editor, "Rack Number", "All");
+            EditorUnitsTest.Type(editor, "Start Point X", "2.55");
+            EditorUnitsTest.Type(editor, "heat rejected by liquid", "10");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            Assert.AreEqual("2500/10,3000/10,4000/10,4000/10,4000/10", string.Join(",", row.Racks.Cast<Rack>().Select(r => r.HeatLoad.Value + "/" + r.HeatRejectedByLiquid.Value)));
         }
     }
 }

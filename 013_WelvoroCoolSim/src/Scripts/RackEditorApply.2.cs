@@ -117,16 +117,21 @@ namespace Welvoro.CoolSim.Scripts
             {
                 racks = new List<dynamic> { racks[index] };
             }
+            // With individual racks and All picked the fields show the row's values: a value goes to
+            // every rack only when its field is the view that changed; each rack keeps the others.
+            Func<string, bool> typed = path => !allRacks || !Py.Truth(row.IndividualRackSpecification.Value) || context.GetObject("ViewThatChanged") == aid.GetCachedViewSpec(path, context);
+            bool thermal = typed("Local Heat Load") || typed("Local Expected Temperature Rise") || typed("heat rejected by liquid");
             foreach (dynamic rack in racks)
             {
-                rack.HeatLoad.Value = heat;
-                rack.TempRiseExpected.Value = rise;
-                rack.HeatRejectedByLiquid.Value = liquid;
-                if (hasFlowType)
+                if (typed("Local Heat Load")) rack.HeatLoad.Value = heat;
+                if (typed("Local Expected Temperature Rise")) rack.TempRiseExpected.Value = rise;
+                if (typed("heat rejected by liquid")) rack.HeatRejectedByLiquid.Value = liquid;
+                if (hasFlowType && typed("FlowDirectionChoice"))
                     rack.FlowTypeInteger.Value = (int)parsedFlow;
-                rack.FlowRate.Value = PerRackAirflow(rack, heat, rise, context);
+                if (thermal)
+                    rack.FlowRate.Value = PerRackAirflow(rack, rack.HeatLoad.Value, rack.TempRiseExpected.Value, context);
             }
-            if (allRacks && racks.Count > 0)
+            if (allRacks && thermal && racks.Count > 0)
                 row.FlowRatePerRack.Value = racks[racks.Count - 1].FlowRate.Value;
             EditorAid.Temp(aid, "Estimate Button Pressed", context).Value = false;
             EditorAid.Temp(aid, "RackNumChanged", context).Value = false;

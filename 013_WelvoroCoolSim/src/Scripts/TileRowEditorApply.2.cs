@@ -47,19 +47,22 @@ namespace Welvoro.CoolSim.Scripts
 			bool individual = Py.Truth(row.IndividualTileSpecification.Value);
 			int index = PickedTile(aid, tiles.Count, context);
 			List<dynamic> edited = individual && index >= 0 ? new List<dynamic> { tiles[index] } : tiles;
+			// With individual tiles and All picked the fields show the first tile's values: a value goes
+			// to every tile only when its field is the view that changed; each tile keeps the others.
+			System.Func<string, bool> typed = path => !individual || index >= 0 || context.GetObject("ViewThatChanged") == aid.GetCachedViewSpec(path, context);
 			foreach (dynamic tile in edited)
 			{
-				tile.Make.Value = Py.Str(EditorAid.Temp(aid, "Local Make", context).Value);
-				tile.Model.Value = Py.Str(EditorAid.Temp(aid, "Local Model", context).Value);
-				tile.AdaptiveTile.Value = Py.Truth(EditorAid.Temp(aid, "Local Adaptive Tile", context).Value);
-				tile.Rackrow.Value = Py.Str(EditorAid.Temp(aid, "Local RackRow", context).Value);
-				tile.RackNo.Value = Py.Str(EditorAid.Temp(aid, "Local Rack", context).Value);
-				tile.SensorHeight.Value = Py.Str(EditorAid.Temp(aid, "Local Sensor Height", context).Value);
-				tile.PercentOpenArea.Value = EditorAid.Temp(aid, "Local Percent Open Area", context).Value;
+				if (typed("Local Make")) tile.Make.Value = Py.Str(EditorAid.Temp(aid, "Local Make", context).Value);
+				if (typed("Local Model")) tile.Model.Value = Py.Str(EditorAid.Temp(aid, "Local Model", context).Value);
+				if (typed("Local Adaptive Tile")) tile.AdaptiveTile.Value = Py.Truth(EditorAid.Temp(aid, "Local Adaptive Tile", context).Value);
+				if (typed("Local RackRow")) tile.Rackrow.Value = Py.Str(EditorAid.Temp(aid, "Local RackRow", context).Value);
+				if (typed("Local Rack")) tile.RackNo.Value = Py.Str(EditorAid.Temp(aid, "Local Rack", context).Value);
+				if (typed("Local Sensor Height")) tile.SensorHeight.Value = Py.Str(EditorAid.Temp(aid, "Local Sensor Height", context).Value);
+				if (typed("Local Percent Open Area")) tile.PercentOpenArea.Value = EditorAid.Temp(aid, "Local Percent Open Area", context).Value;
 				double sizeX = EditorAid.Temp(aid, "Local Size X", context).Value;
 				double sizeZ = EditorAid.Temp(aid, "Local Size Z", context).Value;
-				if (sizeX > 0) tile.Size.X.Value = sizeX;
-				if (sizeZ > 0) tile.Size.Z.Value = sizeZ;
+				if (sizeX > 0 && typed("Local Size X")) tile.Size.X.Value = sizeX;
+				if (sizeZ > 0 && typed("Local Size Z")) tile.Size.Z.Value = sizeZ;
 			}
 			if (!individual)
 				row.PercentOpenAreaPerTile.Value = EditorAid.Temp(aid, "Local Percent Open Area", context).Value;
