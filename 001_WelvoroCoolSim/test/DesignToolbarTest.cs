@@ -108,6 +108,41 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(16, DragButtons.Count, string.Join(", ", DragButtons.Select(b => b.Name)));
         }
 
+        /// <summary>The room editor's Layout: return air through a ceiling plenum of this height, applied.</summary>
+        void CeilingReturn(string height)
+        {
+            Form editor = DialogsTest.Opened(() => Graphics.OpenEditor(m_doc, m_doc.GetRoom(), Context));
+            try
+            {
+                DialogsTest.Get<RadioButton>(editor, "raisedFloorCeilingPlenum").Checked = true;
+                DialogsTest.Get<TextBox>(editor, "ceilingPlenumHeightTextBox").Text = height;
+                DialogsTest.Get<Button>(editor, "applyButton").PerformClick();
+            }
+            finally { editor.Close(); }
+        }
+
+        /// <summary>
+        /// A grille dropped on the floor goes flat to the ceiling (the room's height, no thickness)
+        /// in the Grill Container, and stays there after its editor's OK.
+        /// </summary>
+        [TestMethod]
+        public void GrilleDroppedOnTheFloorSitsFlatAtTheCeiling()
+        {
+            CeilingReturn("0.4572");
+            var grill = (Grill)Drop(ActionPressToolbarButton.FindButton(App, "Grille"), 4, 4).Single();
+            string Placed() => grill.Parent.Name + " " + grill.Transform.Translation.Y.Value.ToString("0.####") + " " + grill.Size.Y.Value.ToString("0.####");
+            string ceiling = "Grill Container " + m_doc.GetRoom().Size.Y.Value.ToString("0.####") + " 0";
+            Assert.AreEqual(ceiling, Placed());
+            EditorViewSpec editor = EditorUnitsTest.Open(m_doc, grill);
+            EditorUnitsTest.Type(editor, "Percent Open Area", "60");
+            editor.FireEditorOK(true);
+            Application.DoEvents();
+            Assert.AreEqual(60, grill.PercentOpenArea.Value);
+            Assert.AreEqual(ceiling, Placed());
+            // File > New's room, without a ceiling return, greys the Grille button again.
+            FileJobsTest.AnswerDialog(null, () => DialogsTest.Menu("NewMenuItem"), "Don't Save");
+        }
+
         /// <summary>
         /// The Grille button can't be pressed or dragged in a room without a ceiling return, can
         /// once the room editor gives the room one (the CRAC button then places the CRAC of a
@@ -117,14 +152,7 @@ namespace Welvoro.CoolSim.Test
         public void GrilleIsGreyedUntilTheRoomEditorSetsACeilingReturn()
         {
             Assert.IsFalse(ActionPressToolbarButton.CanPress(App, "Grille"), "the grille is not greyed");
-            Form editor = DialogsTest.Opened(() => Graphics.OpenEditor(m_doc, m_doc.GetRoom(), Context));
-            try
-            {
-                DialogsTest.Get<RadioButton>(editor, "raisedFloorCeilingPlenum").Checked = true;
-                DialogsTest.Get<TextBox>(editor, "ceilingPlenumHeightTextBox").Text = "2";
-                DialogsTest.Get<Button>(editor, "applyButton").PerformClick();
-            }
-            finally { editor.Close(); }
+            CeilingReturn("2");
             Assert.IsTrue(m_doc.GetRoom().CeilingReturn);
             Assert.IsTrue(ActionPressToolbarButton.CanPress(App, "Grille"), "the grille stays greyed");
             var crac = (Crac)Drop(ActionPressToolbarButton.FindButton(App, "Crac"), 4, 4).Single();

@@ -645,7 +645,7 @@ namespace Welvoro.CoolSim
                 geometryPlaneContainer.Add(geom);
             }
 
-            else if (geom is GeometryOrgPlaneComm)
+            else if (geom is GeometryOrgPlaneComm && !(geom is Grill))
             {
                 List<GeometryOrgPlaneContainer> geometryOrgPlaneContainers = GetCommChildren<GeometryOrgPlaneContainer>(false);
                 GeometryOrgPlaneContainer geometryOrgPlaneContainer = null;
