@@ -1740,6 +1740,9 @@ Partial Public Class MainWindow
             plenumstr = ""
         End If
 
+        ' The focus leaves a field of the last session's object before the room is drawn and
+        ' selected: its Leave then finds nothing selected and commits nothing to a cleared slot.
+        editobjTypeInput.Focus()
         CreateobjRoom(objRoom.RoomLength, objRoom.RoomWidth, objRoom.Roomcolor, objRoom.RoomName, plenumstr)
 
 

@@ -122,6 +122,17 @@ Public Class JobsTest
         Assert.IsTrue(RackKept())
     End Sub
 
+    <TestMethod>
+    Public Sub NewSessionWithTheFocusInACracsAirFlowRateOpensTheNewRoom()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Edit("CRAC")
+        m.editCrackTabControl.SelectedTab = m.editCrackFlow
+        Assert.IsTrue(m.editCrackairflowInput.Focus())
+        m.newMenu.PerformClick()
+        Assert.AreEqual(0, Count("crack_count"))
+        Assert.AreEqual("ROOM", m.editobjTypeInput.SelectedItem)
+    End Sub
+
     Private Function RackKept() As Boolean
         Dim row As Object = CType(Field(m, "rackObject"), Array).GetValue(0)
         Return CBool(row.GetType().GetField("flag").GetValue(row))
