@@ -102,10 +102,7 @@ namespace Welvoro.CoolSim.Scripts
             List<dynamic> racks = new List<dynamic>();
             foreach (dynamic rack in row.Racks)
                 racks.Add(rack);
-            // Picking a rack under "Rack Number" only shows it: the fields still hold the last pick's values.
-            if (Py.Truth(EditorAid.Temp(aid, "RackNumChanged", context).Value))
-                racks.Clear();
-            else if (allRacks)
+            if (allRacks)
             {
                 row.HeatLoad.Value = heat;
                 row.HeatLoad.PreferredUnits = EditorAid.Temp(aid, "Local Heat Load", context).PreferredUnits;
@@ -134,7 +131,6 @@ namespace Welvoro.CoolSim.Scripts
             if (allRacks && thermal && racks.Count > 0)
                 row.FlowRatePerRack.Value = racks[racks.Count - 1].FlowRate.Value;
             EditorAid.Temp(aid, "Estimate Button Pressed", context).Value = false;
-            EditorAid.Temp(aid, "RackNumChanged", context).Value = false;
 
             if (Py.Truth(EditorAid.Temp(aid, "DoRepair", context).Value))
             {
