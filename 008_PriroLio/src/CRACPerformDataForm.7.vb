@@ -5,7 +5,8 @@ Partial Public Class CRACPerformDataForm
 
     ''' <summary>
     ''' Fills the dialog from CracSpeciModule, which the caller loads from the unit before
-    ''' ShowDialog. Selecting CrackSpec fills the second column and data2 for the method.
+    ''' ShowDialog. Selecting CrackSpec fills the second column and data2 for the method, and
+    ''' ShowVal then writes data1 and data2 into the shown boxes.
     ''' </summary>
     Private Sub CRACPerformDataForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         AirflowInput.Text = CracSpeciModule.flowRate
@@ -23,11 +24,12 @@ Partial Public Class CRACPerformDataForm
         heatU.SelectedIndex = CracSpeciModule.heatu
         AddHandler heatU.SelectedIndexChanged, AddressOf heatU_SelectedIndexChanged
         DataNum_ValueChanged(DataNum, e)
+        ShowVal()
     End Sub
 
     ''' <summary>
-    ''' Shows the first DataNum boxes of each column and hides the others. The boxes are read
-    ''' when the dialog is applied.
+    ''' Shows the first DataNum boxes of each column and hides the others, keeping what they
+    ''' hold. The boxes are read when the dialog is applied.
     ''' </summary>
     Private Sub DataNum_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DataNum.ValueChanged
         Dim n As Integer = CInt(DataNum.Value)
@@ -40,7 +42,6 @@ Partial Public Class CRACPerformDataForm
                 c.Visible = (i <= n)
             Next
         Next
-        ShowVal()
     End Sub
 
     ''' <summary>

@@ -142,4 +142,22 @@ Public Class JobsTest3
         CollectionAssert.AreEqual(curve, CType(after.data2, Double()))
     End Sub
 
+    <TestMethod>
+    Public Sub ACracsPerformanceDataKeepsARowTypedBeforeTheNumberOfPointsIsRaised()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editCrackCCspec.SelectedItem = "Performance Data"
+        OnForm = Sub(f As Form)
+                     Dim p As CRACPerformDataForm = f
+                     p.airData1.Text = "81"
+                     p.heatData1.Text = "61"
+                     p.DataNum.UpButton()
+                     p.airData5.Text = "90"
+                     p.heatData5.Text = "65"
+                     p.aaplyBttn.PerformClick()
+                 End Sub
+        Run(m, "editCrackPerformBttn_Click", m.editCrackPerformBttn, EventArgs.Empty)
+        Dim curve As Object = CType(Field(m, "crackObject"), Array).GetValue(0).pCurve
+        Assert.AreEqual("81 61 90 65", String.Join(" ", curve.data1(0), curve.data2(0), curve.data1(4), curve.data2(4)), String.Join(" | ", Messages))
+    End Sub
+
 End Class
