@@ -144,6 +144,29 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
+        /// A grille placed at the ceiling stays flat at it when the room editor's OK raises the
+        /// room, and when it lowers it by more than the ceiling plenum's depth.
+        /// </summary>
+        [TestMethod]
+        public void PlacedGrilleFollowsTheCeilingWhenTheRoomHeightChanges()
+        {
+            CeilingReturn("0.4572");
+            var grill = (Grill)Drop(ActionPressToolbarButton.FindButton(App, "Grille"), 4, 4).Single();
+            foreach (string height in new[] { "3.6576", "2.4384" })
+            {
+                Form editor = DialogsTest.Opened(() => Graphics.OpenEditor(m_doc, m_doc.GetRoom(), Context));
+                try
+                {
+                    DialogsTest.Get<TextBox>(editor, "roomHeightTextBox").Text = height;
+                    DialogsTest.Click(editor, "buttonClose");
+                }
+                finally { editor.Close(); }
+                Assert.AreEqual(height + " 0", grill.Transform.Translation.Y.Value.ToString("0.####") + " " + grill.Size.Y.Value.ToString("0.####"));
+            }
+            FileJobsTest.AnswerDialog(null, () => DialogsTest.Menu("NewMenuItem"), "Don't Save");
+        }
+
+        /// <summary>
         /// The Grille button can't be pressed or dragged in a room without a ceiling return, can
         /// once the room editor gives the room one (the CRAC button then places the CRAC of a
         /// raised floor and ceiling return), and can't again in the next new room.

@@ -16,5 +16,6 @@ namespace Welvoro.Comm.Graphics.Geometry
         ClipMinusY,
         ClipMinusZ,
         MinYMaxYOnly, // As KeepSize, against the other object's lower and upper Y alone.
+        Full, // Each side held inside the other object's box: where they meet, the intersection; where they don't, laid on its nearest face.
     }
 }

@@ -1136,7 +1136,9 @@ namespace Welvoro.Comm.Graphics.Geometry
             }
         }
         /// <summary>
-        /// Fits this box inside maxBounds. ClipAnySide shrinks the box to the intersection.
+        /// Fits this box inside maxBounds. ClipAnySide shrinks the box to the intersection; Full
+        /// does so too, and lays the box flat on maxBounds' nearest face on an axis where the two
+        /// don't meet.
         /// KeepSize slides the box back inside on each axis and shrinks it only when it is larger
         /// than maxBounds; MinYMaxYOnly does so on the Y axis alone.
         /// </summary>
@@ -1152,6 +1154,17 @@ namespace Welvoro.Comm.Graphics.Geometry
             }
 
             CBTuple<DoubleTriple> intersect = NumericUtilities.GetInnerIntersectionBoundingBox(bounds, maxBounds);
+            if (clip == ClipType.Full)
+            {
+                // On an axis where the boxes don't meet, both sides go to maxBounds' nearest face.
+                intersect.First.X = Math.Min(intersect.First.X, maxBounds.Second.X);
+                intersect.First.Y = Math.Min(intersect.First.Y, maxBounds.Second.Y);
+                intersect.First.Z = Math.Min(intersect.First.Z, maxBounds.Second.Z);
+                intersect.Second.X = Math.Max(intersect.Second.X, maxBounds.First.X);
+                intersect.Second.Y = Math.Max(intersect.Second.Y, maxBounds.First.Y);
+                intersect.Second.Z = Math.Max(intersect.Second.Z, maxBounds.First.Z);
+                clip = ClipType.ClipAnySide;
+            }
 
             double allX = Transform.Translation.X.Value;
             double allY = Transform.Translation.Y.Value;

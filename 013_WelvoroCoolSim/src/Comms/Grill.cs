@@ -324,7 +324,7 @@ namespace Welvoro.CoolSim.Comms
                 CBTuple<DoubleTriple> roomBounds = roomGeo.GetRoomBounds(context);
 
 
-                clipObject(roomBounds, ClipType.ClipAnySide, context);
+                clipObject(roomBounds, ClipType.Full, context);
 
                 if (GrilleLocation == GrilleLocationType.Ceiling)
                 {
@@ -406,7 +406,7 @@ namespace Welvoro.CoolSim.Comms
 
                 // Snapping comes before clipping, so the final position stays inside finalBounds.
                 PerformSnap(context);
-                clipObject(finalBounds, ClipType.ClipAnySide, context);
+                clipObject(finalBounds, ClipType.Full, context);
 
                 if (GrilleLocation != GrilleLocationType.Custom)
                 {
@@ -513,7 +513,7 @@ namespace Welvoro.CoolSim.Comms
                     Transform.Translation.X.Value = bounds.First.X + 0.5 * Size.X.Value;
                     Transform.Translation.Y.Value = bounds.First.Y + 0.5 * Size.Y.Value;
                     Transform.Translation.Z.Value = bounds.First.Z + 0.5 * Size.Z.Value;
-                    clipObject(finalBounds, ClipType.ClipAnySide, context);
+                    clipObject(finalBounds, ClipType.Full, context);
                 }
 
 
