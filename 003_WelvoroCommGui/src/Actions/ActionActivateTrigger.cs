@@ -19,8 +19,8 @@ namespace Welvoro.Comm.Gui.Actions
 
         public override bool IsMatch(CommandEventArgs args)
         {
-            // First() throws when the command resolves no targets.
-            return args.ResolveTargets().First() == Parent && args.CommandName == CommandKey;
+            // A command that resolves no targets gives null here and does not match.
+            return args.CommandName == CommandKey && args.ResolveTargets().FirstOrDefault() == Parent;
         }
 
         protected override void run(ICommBase sender, CommandEventArgs args)
