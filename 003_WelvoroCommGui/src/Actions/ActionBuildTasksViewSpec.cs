@@ -45,10 +45,13 @@ namespace Welvoro.Comm.Gui.Actions
                 // getTaskExecutionContainer returns null here, so Run throws unless a subclass
                 // overrides it.
                 var taskExecutionContainer = this.getTaskExecutionContainer(args.Context);
-                // Needs args.Data and a data object found at DataPath; either being null throws
-                // here.
-                args.Data["ForObjectType"] = parent.FullType;
-                taskExecutionContainer.Run(this, args);
+                // Needs args.Data; a null args.Data throws here. Without a data object found at
+                // DataPath, no task execution container is run.
+                if (parent != null)
+                {
+                    args.Data["ForObjectType"] = parent.FullType;
+                    taskExecutionContainer.Run(this, args);
+                }
             }
         }
 
