@@ -22,9 +22,12 @@ namespace Welvoro.Comm.Gui.Actions
         {
             var context = args.Context;
             context.CurrentNode = this;
-            foreach (var key in args.Data.Keys)
+            if (args.Data != null)
             {
-                context.AddDataItem(key, args.Data[key]);
+                foreach (var key in args.Data.Keys)
+                {
+                    context.AddDataItem(key, args.Data[key]);
+                }
             }
 
             var target = GetTarget(args);
