@@ -91,9 +91,11 @@ namespace Welvoro.Comm.Gui.Actions {
                     controlView                 = foundMonitor = new ObjectMonitorPanelViewSpec();
                     parent.Add( foundMonitor );
                 } else {
-                    // On this branch foundMonitor stays null, so the name assignment below throws.
+                    // On this branch the new monitor is placed inside a dockable document.
                     DockableDocumentViewSpec docViewSpec = new DockableDocumentViewSpec();
                     controlView                          = docViewSpec;
+                    foundMonitor                         = new ObjectMonitorPanelViewSpec();
+                    docViewSpec.Add( foundMonitor );
                     parent.Add( docViewSpec );
                 }
 
