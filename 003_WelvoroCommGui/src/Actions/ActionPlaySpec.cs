@@ -29,11 +29,11 @@ namespace Welvoro.Comm.Gui.Actions {
 		}
 
 		/// <summary>
-		/// First throws when the command resolves to no targets.
+		/// Returns false when the command resolves to no targets.
 		/// </summary>
 		public override bool IsMatch( CommandEventArgs args ) {
             return args.CommandName == "RunSpec" &&
-                   args.ResolveTargets().First() == GetTarget( args );
+                   args.ResolveTargets().Take( 1 ).Any( t => t == GetTarget( args ) );
         }
 
         public override void Run( ICommBase caller, CommandEventArgs args ) {
