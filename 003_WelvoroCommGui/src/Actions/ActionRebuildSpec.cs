@@ -21,8 +21,8 @@ namespace Welvoro.Comm.Gui.Actions {
         }
 
         public override bool IsMatch( CommandEventArgs args) {
-			// Matching ignores the command name, and an empty target list throws.
-			return args.ResolveTargets().First() == this.Parent;
+			// Matching ignores the command name, and an empty target list does not match.
+			return args.ResolveTargets().FirstOrDefault() == this.Parent;
         }
 
         protected override void run( ICommBase sender, CommandEventArgs args ) {
