@@ -30,10 +30,10 @@ namespace Welvoro.Comm.Gui.Actions
 
         protected override void run(ICommBase sender, CommandEventArgs args)
         {
-            // Arguments are rebuilt on each run. m_funcName keeps its last value when Data has no
+            // Arguments are rebuilt on each run. m_funcName is cleared when Data has no
             // FunctionName.
             m_argsCopy.Clear();
-            if (args.Data.ContainsKey("FunctionName")) m_funcName = (string) args.Data["FunctionName"];
+            m_funcName = args.Data.ContainsKey("FunctionName") ? (string) args.Data["FunctionName"] : null;
             // ArgNames holds comma-separated data keys. For example, "a,b" adds Data["a"] and then
             // Data["b"], in that order.
             if (args.Data.ContainsKey("ArgNames"))
