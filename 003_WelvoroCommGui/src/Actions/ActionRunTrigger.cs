@@ -11,11 +11,11 @@ namespace Welvoro.Comm.Gui.Actions {
         }
 
         /// <summary>
-        /// Matches only when the first resolved target is this action's parent; First throws if no
-        /// targets resolve.
+        /// Matches only when the first resolved target is this action's parent; the target is null
+        /// if no targets resolve.
         /// </summary>
         public override bool IsMatch(CommandEventArgs args) {
-            var comm = args.ResolveTargets().First();
+            var comm = args.ResolveTargets().FirstOrDefault();
             var isMatch1 = comm == this.Parent;
             var isMatch2 = args.CommandName == CommandKey;
             var isMatch = isMatch1 && isMatch2;
