@@ -18,10 +18,9 @@ namespace Welvoro.Comm.Gui.Expressions
         {
             var left = Left.Execute(context);
             var right = Right.Execute(context);
-            if ((left is ExpressionValue) && (right is ExpressionValue))
+            if ((left is ExpressionValueList) && (right is ExpressionValue))
             {
-                // The check above only tests for ExpressionValue, so this cast throws when left is
-                // not an ExpressionValueList.
+                // The check above ensures left is an ExpressionValueList, so this cast is safe.
                 var csv = ((ExpressionValueList)left).Value;
                 // Entries are not trimmed, so "a, b" holds " b" and not "b".
                 return csv.Split(',').Contains(((ExpressionValue)right).Value);
