@@ -1493,6 +1493,7 @@ namespace Welvoro.Comm.Gui.Extensions
         {
             m_methods.Push(new PairC(DateTime.Now, ControlProxyMethods.Refresh));
             ApplyProperties();
+            m_hasUpdated = true;
 
             // Advances to 5 only after Reset reached 4. A Refresh before Reset still applies
             // values but leaves the age alone.
@@ -1945,6 +1946,11 @@ namespace Welvoro.Comm.Gui.Extensions
 
             foreach (IControlProxy child in Children)
             {
+                if (child == null)
+                {
+                    continue;
+                }
+
                 Rectangle childArea = child.GetChildrenArea();
                 area = Rectangle.Union(area, childArea);
             }
