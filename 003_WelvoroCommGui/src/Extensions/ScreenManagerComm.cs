@@ -138,8 +138,13 @@ namespace Welvoro.Comm.Gui.Extensions
         /// </summary>
         public virtual CBTuple<int> GetLocalCoordinates(CBTuple<int> global, ICommContext context)
         {
-            // Null when the point is off every screen, in which case the next line throws.
+            // Null when the point is off every screen; the point is then on no screen and is
+            // returned as it is.
             IScreenComm screen = GetScreenFromPoint(global, context);
+            if (screen == null)
+            {
+                return global;
+            }
 
             // Reverse of GetGlobalCoordinates: global (2020, 50) on a screen at (1920, 0) gives
             // local (100, 50).
@@ -151,9 +156,9 @@ namespace Welvoro.Comm.Gui.Extensions
         /// </summary>
         public virtual IScreenComm GetPrimary(ICommContext context)
         {
-            // m_primaryIndex is only set by RefreshScreens, and this reads the children without
-            // triggering a refresh, so it relies on a refresh having already happened.
-            return GetCommChildren<IScreenComm>(false)[m_primaryIndex];
+            // m_primaryIndex is only set by RefreshScreens; GetScreens triggers a refresh when
+            // no screens have been loaded yet.
+            return GetScreens(context)[m_primaryIndex];
         }
 
         /// <summary>
