@@ -33,7 +33,7 @@ namespace Welvoro.Comm.Gui.Forms
 
 
         private bool m_isStoppedUpdating;
-		private Size m_defaultSize;
+		private Size m_defaultSize = new Size(700, 500);
 		protected override Size DefaultSize
 		{
 			get 
@@ -130,9 +130,10 @@ namespace Welvoro.Comm.Gui.Forms
         public virtual void InitForm(bool isVis)
 		{
 			m_isStoppedUpdating=false;
-            // Opacity is captured before it may be zeroed below. LayoutCompleted(true) restores
-            // whatever the value was at this point.
-            origOpacity = this.Opacity;
+            // Opacity is captured, unless it is already 0, before it may be zeroed below.
+            // LayoutCompleted(true) restores the captured value.
+            if (this.Opacity > 0)
+                origOpacity = this.Opacity;
             if (!isVis)
             {
                 this.Opacity = 0;
