@@ -72,13 +72,12 @@ namespace Welvoro.Comm.Gui.Forms
         }
 
         /// <summary>
-        /// Moves back one page and requeries only the current table, without the query text. The
-        /// sort field is kept, but the direction is passed as ascending rather than taken from
-        /// m_isAscending.
+        /// Moves back one page and requeries the current table. The query text, the sort field and
+        /// direction are kept.
         /// </summary>
         private void m_browserPagination_OnPreviousButtonClick(object sender, EventArgs e)
         {
-            m_currentPage--;
+            m_currentPage = Math.Max(m_currentPage - 1, 0);
 
             // "ListableFields" is appended because updatePagination reads that column from every
             // row to decide which columns to show. If it were absent, the row lookup would throw.
@@ -88,7 +87,20 @@ namespace Welvoro.Comm.Gui.Forms
 
             // The offset is page times page size. For example, page 2 with 20 rows per page starts
             // at row 40.
-            DataTable data = m_current.GetPagedCommList(m_currentPage * m_maxRows, m_maxRows, m_sortField, true, m_currentTable.Name, fields, m_app.CurrentContext);
+            DataTable data = null;
+            if (!String.IsNullOrEmpty(m_browserQueryTxt.Text))
+            {
+                SQLExpressionComm expr = new SQLExpressionComm()
+                {
+                    TableName = m_currentTable.Name,
+                    ExpressionText = m_browserQueryTxt.Text
+                };
+                data = m_current.GetPagedCommListWhere(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, expr, fields, m_app.CurrentContext);
+            }
+            else
+            {
+                data = m_current.GetPagedCommList(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, m_currentTable.Name, fields, m_app.CurrentContext);
+            }
             int count = m_current.GetCommCount(m_currentTable.Name, m_app.CurrentContext);
             int pages = count / m_maxRows;
             int overflow = count % m_maxRows;
@@ -99,7 +111,7 @@ namespace Welvoro.Comm.Gui.Forms
 
         /// <summary>
         /// Moves forward one page. It fetches with the same field list as the previous-page handler
-        /// and always sorts ascending.
+        /// and uses the current sort direction and query text.
         /// </summary>
         private void m_browserPagination_OnNextButtonClick(object sender, EventArgs e)
         {
@@ -109,7 +121,20 @@ namespace Welvoro.Comm.Gui.Forms
             if (!fields.Contains("ListableFields"))
                 fields.Add("ListableFields");
 
-            DataTable data = m_current.GetPagedCommList(m_currentPage * m_maxRows, m_maxRows, m_sortField, true, m_currentTable.Name, fields, m_app.CurrentContext);
+            DataTable data = null;
+            if (!String.IsNullOrEmpty(m_browserQueryTxt.Text))
+            {
+                SQLExpressionComm expr = new SQLExpressionComm()
+                {
+                    TableName = m_currentTable.Name,
+                    ExpressionText = m_browserQueryTxt.Text
+                };
+                data = m_current.GetPagedCommListWhere(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, expr, fields, m_app.CurrentContext);
+            }
+            else
+            {
+                data = m_current.GetPagedCommList(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, m_currentTable.Name, fields, m_app.CurrentContext);
+            }
             int count = m_current.GetCommCount(m_currentTable.Name, m_app.CurrentContext);
             // This is the page count, rounded up. For example, 45 records at 20 per page gives 2
             // full pages plus 1 partial page, so 3 pages.
@@ -275,6 +300,8 @@ namespace Welvoro.Comm.Gui.Forms
         private void m_removeBtn_Click(object sender, EventArgs e)
         {
             ((LibraryContainerComm)m_app["Libraries"]).Remove(m_current);
+            if (m_app.GetLibraries().Count > 0)
+                RefreshLibraries(m_app);
         }
 
         private void m_doneBtn_Click(object sender, EventArgs e)
@@ -294,7 +321,7 @@ namespace Welvoro.Comm.Gui.Forms
         /// </summary>
         public void RefreshBrowser()
         {
-            if ((m_app != null) && (m_current != null))
+            if ((m_app != null) && (m_current != null) && m_current.GetCommChildren<ILibraryTableComm>(false).Contains(m_currentTable))
             {
                 m_currentPage = 0;
                 // The spinner is read only when "All" is unchecked. Its value is taken as the page
