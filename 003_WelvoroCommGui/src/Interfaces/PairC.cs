@@ -11,6 +11,7 @@ namespace Welvoro.Comm.Gui.Interfaces
     [DefaultProperty("First")]
     [Category("PairC")]
     [Description("PairC class")]
+    [Serializable]
     public class PairC : ICBPair, ISerializable
     {
         #region Private Data
