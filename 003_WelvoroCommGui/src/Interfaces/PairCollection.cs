@@ -32,7 +32,7 @@ namespace Welvoro.Comm.Gui.Interfaces
         {
             // Throws ArgumentOutOfRangeException when the collection is empty.
             PairC last = this[Count - 1];
-            Remove(last);
+            List.RemoveAt(Count - 1);
             return last;
         }
     }
