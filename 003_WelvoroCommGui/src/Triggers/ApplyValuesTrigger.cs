@@ -24,9 +24,9 @@ namespace Welvoro.Comm.Gui.Triggers
         #region Overrides
         public override bool IsMatch(CommandEventArgs args)
         {
-            // First() throws when ResolveTargets yields nothing, so a command with no resolved
-            // target fails here instead of returning false.
-            return (args.ResolveTargets().First() == Parent && args.CommandName == CommandKey);
+            // FirstOrDefault() yields null when ResolveTargets yields nothing, so a command with no
+            // resolved target does not match.
+            return (args.CommandName == CommandKey && args.ResolveTargets().FirstOrDefault() == Parent);
         }
         /// <summary>
         /// Overrides the base run step, so the children are run in place of the base apply
