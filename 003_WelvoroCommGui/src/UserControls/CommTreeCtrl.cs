@@ -348,13 +348,14 @@ namespace Welvoro.Comm.Gui.UserControls
             commTree.BeginUpdate();
             updateImages();
 
-            // Both branches rebuild the whole tree from scratch. m_nodeToComm is not cleared, so
-            // entries for discarded nodes stay in it, while m_commToNode entries are overwritten
-            // as comms are rebuilt.
+            // Both branches rebuild the whole tree from scratch. m_nodeToComm is cleared, so
+            // entries for discarded nodes do not stay in it, while m_commToNode entries are
+            // overwritten as comms are rebuilt.
             if (clearAll)
                 commTree.Nodes.Clear();
             else
                 commTree.Nodes.Clear();
+            m_nodeToComm.Clear();
 
             IContainerComm comm;
             // With no explicit root, the tree starts at the application comm, so AppComm must be
@@ -1247,6 +1248,7 @@ namespace Welvoro.Comm.Gui.UserControls
             // showSideTreesToolStripMenuItem
             // 
             this.showSideTreesToolStripMenuItem.Checked = true;
+            this.showSideTreesToolStripMenuItem.CheckOnClick = true;
             this.showSideTreesToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
             this.showSideTreesToolStripMenuItem.Name = "showSideTreesToolStripMenuItem";
             this.showSideTreesToolStripMenuItem.Size = new System.Drawing.Size(264, 22);
