@@ -311,8 +311,8 @@ namespace Welvoro.Comm.Gui.UserControls
             {
                 // The tree is rebuilt only when the control belongs to a hierarchy not yet shown,
                 // so moving within one window keeps the existing nodes. m_controlMap is never
-                // cleared, so stale entries stay in it.
-                if (!m_controlMap.ContainsKey(m_currentSelectedControl) || m_controlTree.Nodes.Count == 0)
+                // cleared, so an entry whose node has left the tree also counts as not shown.
+                if (!m_controlMap.ContainsKey(m_currentSelectedControl) || m_controlMap[m_currentSelectedControl].TreeView != m_controlTree || m_controlTree.Nodes.Count == 0)
                 {
                     m_controlTree.Nodes.Clear();
                     // The tree is built from the outermost parent, so the selected control appears
@@ -471,7 +471,8 @@ namespace Welvoro.Comm.Gui.UserControls
                 {
                     TreeNode n = getControlTreeNode(c);
                     nodes.Add(n);
-                    populateControlTree(c, n.Nodes);
+                    if (c is Control)
+                        populateControlTree(c, n.Nodes);
                 }
             }
         }
