@@ -77,7 +77,7 @@ namespace Welvoro.Comm.Gui.UserControls
 			}
 
 			// if only value changed, do not remove the old variable
-			if (Name.GetType() != typeof(DBNull))
+			if (Name != null && Name.GetType() != typeof(DBNull))
 			{
 				// An empty or DBNull value removes the variable. The grid is refreshed so the
 				// deleted row disappears; a non-empty value only overwrites and needs no refresh.
@@ -481,9 +481,9 @@ namespace Welvoro.Comm.Gui.UserControls
 			{
 				commTreeCtrl1.RefreshTree();
 				
-				if(m_searchMap.ContainsKey(rows[0].Cells[1].Value.ToString()))
+				if(m_searchMap.ContainsKey(rows[0].Cells[0].Value.ToString()))
 				{
-					commTreeCtrl1.SetSelectedComm(m_searchMap[rows[0].Cells[1].Value.ToString()]);
+					commTreeCtrl1.SetSelectedComm(m_searchMap[rows[0].Cells[0].Value.ToString()]);
 					commTreeCtrl1.ColorSelectedNode(System.Drawing.Color.LightGray);
 				}
 
@@ -826,7 +826,7 @@ namespace Welvoro.Comm.Gui.UserControls
 			m_unitsRootNode.Nodes.Add(catNode);
 			TreeNode newCat = new TreeNode("Add Category");
 			// Mark this item as selectable
-			newCat.Tag = m_curUnitsDoc.DocumentElement.SelectSingleNode("Systems");
+			newCat.Tag = m_curUnitsDoc.DocumentElement.SelectSingleNode("Categories");
 			catNode.Nodes.Add(newCat);
 			TreeNode catText = new TreeNode("#Text");
 			newCat.Nodes.Add(catText);
