@@ -158,6 +158,14 @@ namespace Welvoro.Comm.Gui.UserControls
 			{
 				Control txtField = m_unitsControls[fieldName];
 				XmlNode curNode = (XmlNode)txtField.Tag;
+				if (curNode == null)
+				{
+					if ((xmlNode is XmlElement) && (string.IsNullOrEmpty(txtField.Text) == false))
+					{
+						((XmlElement)xmlNode).SetAttribute(fieldName, txtField.Text);
+					}
+					continue;
+				}
 				curNode.InnerText = txtField.Text;
 			}
 		}
@@ -294,9 +302,10 @@ namespace Welvoro.Comm.Gui.UserControls
 			if (m_curSelectedUnitsNode.Parent != null)
 			{
 				XmlNode curXml = (XmlNode)m_curSelectedUnitsNode.Tag;
-				// Selection moves to the parent before the removed node's content is cleared.
+				// Selection moves to the parent before the node is removed from the document.
 				m_curSelectedUnitsNode = m_curSelectedUnitsNode.Parent;
-				curXml.RemoveAll();
+				curXml.ParentNode.RemoveChild(curXml);
+				RefreshUnitsTab();
 			}
 		}
 
@@ -429,8 +438,8 @@ namespace Welvoro.Comm.Gui.UserControls
 		private void checkAddFileButton()
 		{
 			bool enabled = true;
-			enabled |= !string.IsNullOrEmpty(m_filesAddNew.Text);
-			enabled |= (m_filesParentObjCtrl.SelectedItem != null);
+			enabled &= !string.IsNullOrEmpty(m_filesAddNew.Text);
+			enabled &= (m_filesParentObjCtrl.SelectedItem != null);
 			m_filesAddFileBtn.Enabled = enabled;
 		}
 
@@ -515,6 +524,7 @@ namespace Welvoro.Comm.Gui.UserControls
 				IFileGroupingComm fGoup = m_fileGroupings[m_fileGroupsCmb.SelectedIndex - 1];
 				buildFilesTree(m_filesTree.Nodes, fGoup);
 				m_filesParentObjCtrl.SelectedItem = fGoup;
+				checkAddFileButton();
 			}
 		}
 
@@ -621,6 +631,7 @@ namespace Welvoro.Comm.Gui.UserControls
 
 		private void m_filesParentObjCtrl_OnSelected(object sender, ICommBase comm)
 		{
+			checkAddFileButton();
 		}
 
 		private void m_filesSaveGroupBtn_Click(object sender, EventArgs e)
