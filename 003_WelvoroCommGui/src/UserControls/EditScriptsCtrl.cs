@@ -35,8 +35,7 @@ namespace Welvoro.Comm.Gui.UserControls
                     m_editScriptsCmb.Items.Add(pair.First);
                 }
                 // Keeps the previous selection when it still fits; otherwise selects the last
-                // entry, which leaves m_curIndex at -1 and then faults below when the list is
-                // empty.
+                // entry, which leaves m_curIndex at -1 when the list is empty.
                 if (oldCurIndex >= 0 && oldCurIndex < m_editScriptsCmb.Items.Count)
                     m_editScriptsCmb.SelectedIndex = oldCurIndex;
                 else
@@ -51,9 +50,9 @@ namespace Welvoro.Comm.Gui.UserControls
                 else
                     m_editingScript.BackColor = Color.White;
 
-                // Assumes m_curIndex is valid here; with a kept selection it was never changed by
-                // the detached handler.
-                m_editingScript.Text = m_texts[m_curIndex].Second;
+                // m_curIndex is -1 here only for an empty list; with a kept selection it was never
+                // changed by the detached handler.
+                m_editingScript.Text = m_curIndex >= 0 ? m_texts[m_curIndex].Second : string.Empty;
                 m_editScriptsCmb.SelectedIndexChanged += new EventHandler(m_editScriptsCmb_SelectedIndexChanged);
 
             }
