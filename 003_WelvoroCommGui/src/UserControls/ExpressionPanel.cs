@@ -58,6 +58,15 @@ namespace Welvoro.Comm.Gui.UserControls
         /// </summary>
         public void Rebuild(IExpressionBase rootNode)
         {
+            for (int i = Controls.Count - 1; i >= 0; i--)
+            {
+                Control c = Controls[i];
+                Font cf = c.Font;
+                c.Dispose();
+                if (cf != Font)
+                    cf.Dispose();
+            }
+            m_curLink = null;
             Controls.Clear();
             m_linkMap.Clear();
             m_linkMapRev.Clear();
