@@ -29,6 +29,7 @@ public class ExpressionViewer : System.Windows.Forms.UserControl
 				// The panel is rebuilt from the copy, so links clicked in it refer to nodes in
 				// m_expression.
 				expressionPanel1.Rebuild(m_expression);
+				this.CurrentExpression = m_expression;
 			}
 		}
 	}
@@ -75,8 +76,11 @@ public class ExpressionViewer : System.Windows.Forms.UserControl
 			}
 
 			// InsertExpression casts the current node to IContainerComm and adds the new node to
-			// it. The operator submenu is therefore disabled while a value node is current.
+			// it. The insert menus are therefore disabled while a value node is current.
 			this.insertOpToolStripMenuItem.Enabled = !isValue;
+			this.insertValueNodeToolStripMenuItem.Enabled = !isValue;
+			this.insertSpecdValueNodeToolStripMenuItem.Enabled = !isValue;
+			this.insertSpecTestToolStripMenuItem.Enabled = !isValue;
 
 		}
 	}
