@@ -110,7 +110,7 @@ namespace Welvoro.Comm.Gui.UserControls
         {
             if (m_itemsLst.Height > 0)
             {
-                return ItemHeight/m_itemsLst.Height;
+                return m_itemsLst.Height/ItemHeight;
             }
             return 0;
         }
@@ -234,7 +234,12 @@ namespace Welvoro.Comm.Gui.UserControls
             // The search starts at 1 to skip the row-number column. ColumnKey is compared with
             // header text, so it must be a caption.
             int columnIndex = 1;
-            while (m_itemsLst.Columns[columnIndex].Text != ColumnKey) columnIndex++;
+            while (columnIndex < m_itemsLst.Columns.Count &&
+                m_itemsLst.Columns[columnIndex].Text != ColumnKey) columnIndex++;
+            if (columnIndex >= m_itemsLst.Columns.Count)
+            {
+                return ids;
+            }
 
             foreach (ListViewItem item in m_itemsLst.SelectedItems)
             {
