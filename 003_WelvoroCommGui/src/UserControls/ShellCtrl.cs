@@ -65,7 +65,7 @@ namespace Welvoro.Comm.Gui.UserControls
             m_psshell.WriteStartString();
             string st = m_psshell.Output.Data ;
             m_processedTo = st.Length;
-            this.m_shellEdit.Text += st;
+            this.AppendTextToShell(st);
 
             this.m_shellEdit.DeselectAll();
             this.m_shellEdit.SelectionStart = st.Length;
@@ -80,10 +80,12 @@ namespace Welvoro.Comm.Gui.UserControls
         public void UninstallPSShell ()
         {
             if (this.m_psshell != null)
+            {
+                this.m_psshell.Output.Close();
                 this.m_psshell = null;
+            }
 
             m_isPSShellActive = false;
-            this.m_shellStream.Close();
         }
 
         /// <summary>
