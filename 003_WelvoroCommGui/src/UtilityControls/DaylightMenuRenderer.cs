@@ -206,8 +206,8 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 				};
 				break;
 			}
-			// Assumes e.Item is set here, although the line above allows for null.
-			drawLines(e.Graphics, array, e.Item.Enabled ? s_textSecondary : s_textMuted);
+			// An arrow without an item is drawn in the enabled colour.
+			drawLines(e.Graphics, array, (e.Item == null || e.Item.Enabled) ? s_textSecondary : s_textMuted);
 		}
 
 		/// <summary>
