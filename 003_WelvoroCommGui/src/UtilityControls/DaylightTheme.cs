@@ -254,8 +254,10 @@ namespace Welvoro.Comm.Gui.UtilityControls
                 if (form.MainMenuStrip != null)
                     DaylightMenuRenderer.ApplyToDesignedMenu(form.MainMenuStrip);
 
-                // Runs after styling, because it scans every nested Button on the form.
-                setCancelButton(form);
+                // Runs after styling, because it scans every nested Button on the form. A hidden
+                // form reports every button invisible, so the scan waits until it is shown.
+                if (form.Visible) setCancelButton(form);
+                else form.Shown += (s, e) => setCancelButton(form);
             }
             finally {
                 form.ResumeLayout(true);
