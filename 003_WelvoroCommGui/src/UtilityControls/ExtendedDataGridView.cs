@@ -152,10 +152,11 @@ namespace Welvoro.Comm.Gui.UtilityControls
     {
       if ( !m_isDeactivated )
       {
-        // The cast throws unless DataSource is a DataTable.
-        if ( this.RowCount > ((DataTable)this.DataSource).Rows.Count )
+        // Only a DataTable source is checked for pending rows.
+        DataTable table = this.DataSource as DataTable;
+        if ( table != null && this.RowCount > table.Rows.Count )
         {
-          ((DataTable)this.DataSource).AcceptChanges();
+          table.AcceptChanges();
         }
       }
       base.OnPaint(e);
