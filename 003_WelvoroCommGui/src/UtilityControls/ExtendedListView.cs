@@ -143,8 +143,8 @@ namespace Welvoro.Comm.Gui.UtilityControls
 
         fieldDisplay.Add(display);
 
-        // The third value is !display, so it is true for the hidden columns.
-        cgdData.Add(new CBTriplet<string, string, bool>(col.ColumnName, col.Caption, !display));
+        // The third value is display, so it is false for the hidden columns.
+        cgdData.Add(new CBTriplet<string, string, bool>(col.ColumnName, col.Caption, display));
       }
 
       SetColumnInfo(cgdData);
