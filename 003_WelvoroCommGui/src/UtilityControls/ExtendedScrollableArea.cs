@@ -220,8 +220,10 @@ namespace Welvoro.Comm.Gui.UtilityControls {
         hScroller.Maximum = DataPane.Width - ViewPort.Width + 120;
         hScroller.Minimum = 0;
       } else {
-        // Disabling keeps the old Maximum, Value and pane position.
+        // Disabling keeps the old Maximum but resets Value and the pane position.
         hScroller.Enabled = false;
+        hScroller.Value = 0;
+        DataPane.Left = 1;
       }
 
       if (DataPane.Height > ViewPort.Height) {
@@ -230,6 +232,8 @@ namespace Welvoro.Comm.Gui.UtilityControls {
         vScroller.Minimum = 0;
       } else {
         vScroller.Enabled = false;
+        vScroller.Value = 0;
+        DataPane.Top = 1;
       }
     }
     
@@ -259,14 +263,14 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 
     // adjust the TOP coord of the data pane
     private void vScroller_Scroll(object sender, System.Windows.Forms.ScrollEventArgs e) {
-      int delta = vScroller.Value;
+      int delta = e.NewValue;
       // Value v puts the pane's top at 1 − v, so Value 0 leaves a one-pixel inset.
       DataPane.Top = (-1 * delta) + 1;
     }
 
     // adjust the LEFT coord of the data pane
     private void hScroller_Scroll(object sender, System.Windows.Forms.ScrollEventArgs e) {
-      int delta = hScroller.Value;
+      int delta = e.NewValue;
       DataPane.Left = (-1 * delta) + 1;
     }
   }
