@@ -71,13 +71,13 @@ namespace Welvoro.Comm.Gui.UtilityControls {
       this.Left = 0;
       this.Padding = new Padding(0);
       Minimum = c_intMinimum;
-      Maximum = c_intMaximum;
+      Maximum = c_intMaximum + LargeChange - 1;
 
       this.Scroll += ExtendedSlider_Scroll;
     }
 
     private void ExtendedSlider_Scroll(object sender, ScrollEventArgs e) {
-      m_intCurrent = this.Value;
+      m_intCurrent = e.NewValue;
       // Same call as in UpdateSliderPosition with the ranges swapped, turning the bar position
       // back into a real value.
       m_fltCurrent = NumericUtilities.Interpolate(m_intCurrent, c_intMinimum, c_intMaximum, MinimumValue, MaximumValue);
