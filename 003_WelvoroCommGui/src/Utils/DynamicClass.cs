@@ -198,6 +198,10 @@ namespace Welvoro.Comm.Gui.Utils
             attributes.Add(new DisplayNameAttribute(displayName));
             attributes.Add(new DescriptionAttribute(description));
             attributes.Add(new IdAttribute(idAttr1, idAttr2));
+            if (extras.ContainsKey("ReadOnly") && extras["ReadOnly"] is bool && (bool)extras["ReadOnly"])
+            {
+                attributes.Add(new ReadOnlyAttribute(true));
+            }
             // A bound becomes an int or double range attribute only when its boxed type matches
             // exactly; a bound of any other type is dropped.
             if (extras.ContainsKey("Minimum") && extras["Minimum"] is int)
@@ -216,8 +220,7 @@ namespace Welvoro.Comm.Gui.Utils
             {
                 attributes.Add(new MaximumDoubleValueAttribute((double)extras["Maximum"]));
             }
-            // QuantityAttribute needs DefaultUnits, but the double overloads add Units, so values
-            // coming from them get no quantity attribute.
+            // QuantityAttribute needs both Quantity and DefaultUnits.
             if (extras.ContainsKey("Quantity") && extras.ContainsKey("DefaultUnits"))
             {
                 attributes.Add(new QuantityAttribute((string)extras["Quantity"], (string)extras["DefaultUnits"]));
@@ -226,9 +229,9 @@ namespace Welvoro.Comm.Gui.Utils
             {
                 attributes.AddRange((IEnumerable<Attribute>)extras["Attributes"]);
             }
-            // value.GetType() throws for a null value; the property's type is the value's runtime
+            // A null value gets type object; otherwise the property's type is the value's runtime
             // type, not the declared type.
-            m_dctd.CreateProperty(name, value.GetType(), value, -1, attributes.ToArray()).AddValueChanged(this, OnDynamicPropertyChanged);
+            m_dctd.CreateProperty(name, value != null ? value.GetType() : typeof(object), value, -1, attributes.ToArray()).AddValueChanged(this, OnDynamicPropertyChanged);
 		}
 
 		private void OnDynamicPropertyChanged(object sender, EventArgs e)
@@ -266,7 +269,7 @@ namespace Welvoro.Comm.Gui.Utils
 			extras.Add("Minimum", minimum);
 			extras.Add("Maximum", maximum);
 			extras.Add("Quantity", quantity);
-            extras.Add("Units", units);
+            extras.Add("DefaultUnits", units);
 			AddDynamicPropertyValue(name, value, extras, context);
         }
 
