@@ -134,6 +134,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     f.ShowDialog();
                     return;
                 }
+                base.HandleCommandEvent( sender, args );
             }
             else if ( args.CommandName == "Pressed" && ( sender is ButtonViewSpec ) )
             {
@@ -148,6 +149,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     
                 }
 
+                base.HandleCommandEvent( sender, args );
             }
             else
                 base.HandleCommandEvent( sender, args );
