@@ -197,9 +197,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			{
 				// locals, extras
 				Dictionary<string, object> locals = GetVariables(new Dictionary<string, object>(), context);
-				// Runs Label as the expression, with HeadingExpression only deciding whether to
-				// evaluate.
-				return context.CurrentApplication.RunGenericExpression<string>(this.Label, locals, context);
+				// Runs HeadingExpression as the expression.
+				return context.CurrentApplication.RunGenericExpression<string>(this.HeadingExpression, locals, context);
 			}
 			else
 			{
