@@ -175,8 +175,12 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			info["Time"] = DateTime.Now.ToUniversalTime();
 			info["LongTime"] = DateTime.Now.ToBinary().ToString();
 
-			// Throws NullReferenceException when no handler is subscribed to EventHook.
-			this.EventHook(sender, args);
+			// Nothing is raised when no handler is subscribed to EventHook.
+			Welvoro.Comm.Gui.ViewSpecs.EventInfo hook = this.EventHook;
+			if (hook != null)
+			{
+				hook(sender, args);
+			}
 		}
 
 		#endregion
