@@ -115,8 +115,12 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			{
 				if (data is IRuleAction)
 				{
-					// A rule without a script child throws here, because getScript returns null.
-					values.Add(new CBPair<string, string>(data.Name, getScript((IRuleAction)data).Value));
+					// A rule without a script child is skipped, because getScript returns null.
+					ITemplateComm script = getScript((IRuleAction)data);
+					if (script != null)
+					{
+						values.Add(new CBPair<string, string>(data.Name, script.Value));
+					}
 				}
 			}
 
