@@ -662,15 +662,16 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
                         var tests = new Dictionary<string, string>();
                         var values = new Dictionary<string, string>();
+                        var working = GetWorkingData() ?? src;
 
                         foreach (var name in ((IDefaultId)src).DefaultPropertyTests.SplitByComma())
                         {
-                            tests[name] = (string)src.GetPropertyOrAtomValue(name, true);
+                            tests[name] = (string)working.GetPropertyOrAtomValue(name, true);
                         }
 
                         foreach (var name in ((IDefaultId)src).DefaultPropertyNames.SplitByComma())
                         {
-                            values[name] = (string)src.GetPropertyOrAtomValue(name, true);
+                            values[name] = (string)working.GetPropertyOrAtomValue(name, true);
                         }
 
                         defaultsStateApplier.AddDefaultToPreferences(src.FullType, tests, values, "General", context);
@@ -848,7 +849,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         /// </summary>
         protected void doScriptRequests(ICommContext context)
         {
-            m_scriptDepth = 0;
+            var outermost = m_scriptDepth == 0;
+            try
+            {
             while (m_scriptDepth++ < 3 && (m_aid.ScriptRequestsRefresh || m_aid.ScriptRequestsApply || m_aid.ScriptRequestsApplyToCopy || m_aid.ScriptRequestsRefreshFromCopy))
             {
                 if (m_aid.ScriptRequestsRefresh)
@@ -880,7 +883,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     break;
                 }
             }
-            m_scriptDepth = 0;
+            }
+            finally
+            {
+                if (outermost)
+                {
+                    m_scriptDepth = 0;
+                }
+            }
         }
 
         /// <summary>
@@ -1198,6 +1208,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         protected override void runRules(string action, ICommContext context)
         {
             SuspendGuiUpdates(context);         
+            try
+            {
             context.AddObjectItem("Target", this);
             context.AddObjectItem("EditorView", this);
 
@@ -1266,8 +1278,11 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     }
                 }
             }
-
-            ResumeGuiUpdates(context);
+            }
+            finally
+            {
+                ResumeGuiUpdates(context);
+            }
         }
 
         public virtual void StartBusy(ICommContext context)
@@ -1313,7 +1328,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             var doc = context.CurrentDocument;
             var rootDoc = this.CurrentContext.CurrentRootDocument;
-            if (rootDoc.Type == "CoolSimDoc")
+            if (rootDoc != null && rootDoc.Type == "CoolSimDoc")
             {
                 rootDoc.RemoveSurfacePlanes("Graphics", context);
             }
@@ -1336,7 +1351,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             var doc = context.CurrentDocument;
             var rootDoc = this.CurrentContext.CurrentRootDocument;
-            if(rootDoc.Type == "CoolSimDoc")
+            if(rootDoc != null && rootDoc.Type == "CoolSimDoc")
             {
                 rootDoc.RemoveSelections("Graphics", context);
             }
