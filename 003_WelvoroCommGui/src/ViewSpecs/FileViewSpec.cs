@@ -272,7 +272,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 				if (data[0] is FileComm)
 				{
-					FileInfo.State = data[0].State;
+					fileInfo = (FileComm)data[0];
 				}
 				else if (p is StringComm)
 				{
