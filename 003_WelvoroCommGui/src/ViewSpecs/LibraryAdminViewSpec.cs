@@ -115,6 +115,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             VerticalLayoutViewSpec rootSpec = new VerticalLayoutViewSpec();
             rootSpec.Name = "VerticalOverviewLayout";
             rootSpec.Height = -1;
+            buildOverview(rootSpec);
             // The root layout is added before the base call, so it is already a child when
             // base.buildSpec runs.
             Add(rootSpec);
