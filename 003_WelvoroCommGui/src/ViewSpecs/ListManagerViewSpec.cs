@@ -530,7 +530,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
       protected void redoInputs(ICommContext context)
       {
-         int n = string.IsNullOrEmpty(SelectedId) ? -1 : m_selMap[SelectedId];
+         int n = (string.IsNullOrEmpty(SelectedId) || !m_selMap.ContainsKey(SelectedId)) ? -1 : m_selMap[SelectedId];
          refreshInputs(m_lineGroup, n, context);
       }
 
@@ -574,6 +574,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             if (resourceList.Count > 0 && resourceList[0] is T)
             {
                List<List<object>> dict = new List<List<object>>();
+               m_selMap.Clear();
                foreach (U resourceSet in (T)resourceList[0])
                {
                   List<object> row = new List<object>();
