@@ -83,6 +83,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             set
             {
                 Add(value);
+                m_openCommand = value;
                 this["OpenCommand"] = m_openCommand;
             }
         }
