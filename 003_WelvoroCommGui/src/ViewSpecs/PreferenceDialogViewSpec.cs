@@ -249,7 +249,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 					// refreshed, but the real preferences are untouched until apply.
 					PreferenceGroupViewSpec pref = (PreferenceGroupViewSpec)sender.GetNextCommParentByType("PreferenceGroupViewSpec");
 					((IViewSpec)sender).ApplyValues(args.Context, true);
-					pref.RefreshValues(args.Context, false);
+					if (pref != null)
+						pref.RefreshValues(args.Context, false);
 					return;
 				}
 			}
