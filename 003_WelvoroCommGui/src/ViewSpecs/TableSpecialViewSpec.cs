@@ -318,6 +318,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // Lets buildTable and the suppressed passes run for this call; rebuild and initialize
             // are switched off again at the end so later resets do not rebuild the grid.
             m_waitToBuild = false;
+            m_skipRefresh = false;
             m_skipInitialize = false;
             m_skipRebuild = false;
             m_skipReset = false;
