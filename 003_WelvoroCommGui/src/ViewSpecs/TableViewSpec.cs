@@ -165,10 +165,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
                         if (col.DataType == FieldTypes.Date)
                         {
-                            // A missing date is shown as the current time instead of being left
-                            // blank.
+                            // A missing date is left blank.
                             if (rawvalue == null)
-                                row.Add(DateTime.Now);
+                                row.Add(DBNull.Value);
                             else
                                 row.Add(rawvalue.ToString().ConvertStringToObject(typeof(DateTime)));
                         }
