@@ -118,7 +118,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 if (bspec.StaysOnToolbar) ((ToolStripItem)m_control).Overflow = ToolStripItemOverflow.Never;
 
                 // This button can contain other buttons, so we essentially have a menu item...
-                if (ViewSpec.GetCommChildren<IViewSpec>(false).Count > 0)
+                if (m_control is ToolStripDropDownItem)
                 {
                     // Inner button has a drop down or split button will pop a menu or will show the menu directly...
                     if (bspec.IsSplitButton)
@@ -174,7 +174,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 // The difference between a toolstrip embedded button and a PushButton control...
                 if(ViewSpec.Parent is ToolBarViewSpec || ViewSpec.Parent is ProgressBarViewSpec || ViewSpec.Parent is StatusStripViewSpec)
                     // This button can contain other buttons, so we essentially have a menu item...
-                    if (ViewSpec.GetCommChildren<IViewSpec>(false).Count > 0)
+                    if (m_control is ToolStripDropDownItem)
                     {
                         // Inner buttons...
                         if (((ButtonViewSpec)ViewSpec).IsSplitButton) ((ToolStripSplitButton)m_control).Click += new EventHandler(btn_Click);
@@ -219,7 +219,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 // The difference between a toolstrip embedded button and a PushButton control...
                 if (ViewSpec.Parent is ToolBarViewSpec || ViewSpec.Parent is ProgressBarViewSpec || ViewSpec.Parent is StatusStripViewSpec)
                     // This button can contain other buttons, so we essentially have a menu item...
-                    if (ViewSpec.GetCommChildren<IViewSpec>(false).Count > 0)
+                    if (m_control is ToolStripDropDownItem)
                     {
                         // Inner buttons...
                         if (((ButtonViewSpec)ViewSpec).IsSplitButton) ((ToolStripSplitButton)m_control).Click -= new EventHandler(btn_Click);
