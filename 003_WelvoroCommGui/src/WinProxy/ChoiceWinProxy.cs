@@ -223,6 +223,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             {
                 selectedChoice = ((ChoiceItemData)combo.SelectedItem).ChoiceValue;
             }
+            curSelected = -1;
 
 
             //clear the combo, reset the labels and
