@@ -76,7 +76,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 				if (parentProxy.RawControl is Control)
 				{
 					control = (Control)parentProxy.RawControl;
-					// AddMenuToControl is copied from the spec's Manual value in Reset, so
+					// AddMenuToControl is the inverse of the spec's Manual value, set in Reset, so
 					// attaching follows the spec once Reset has run.
 					if (AddMenuToControl)
 					{
@@ -133,7 +133,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 		public override void Reset()
 		{
 			base.Reset();
-			m_addToControl = ((IContextMenuViewSpec)ViewSpec).Manual;
+			m_addToControl = !((IContextMenuViewSpec)ViewSpec).Manual;
 		}
 		#endregion
 	}
