@@ -417,7 +417,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
 		/// <summary>
 		/// AutoSize is set on every control so they size to their contents, then the group box is
-		/// switched to fill the panel while layout resumes, and set back to AutoSize afterwards.
+		/// switched to fill the panel while layout resumes, and set back to undocked and AutoSize afterwards.
 		/// </summary>
 		public override void DoLayout()
 		{
@@ -446,6 +446,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 			ControlUtilities.MonitoredResumeLayout(this.groupBox1);
 			ControlUtilities.MonitoredResumeLayout(this.m_contextGrid);
 
+			this.groupBox1.Dock = DockStyle.None;
 			this.groupBox1.AutoSize = true;
 		}
 	
