@@ -105,7 +105,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         public override void Refresh()
         {
-            base.Reset();
+            base.Refresh();
 
             DebugView l_gcDebug = (DebugView)m_control;
             if (l_gcDebug == null)
