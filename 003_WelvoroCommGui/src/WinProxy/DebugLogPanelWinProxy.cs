@@ -122,10 +122,11 @@ namespace Welvoro.Comm.Gui.WinProxy
 
             System.Collections.Generic.List<ICommBase> data = ViewSpec.GetData(ViewSpec.CurrentContext);
 
-            // Casts m_control to CommPropertyCtrl, which only works if the base class created one.
-            if (data.Count > 0)
+            // Sets the selected object only if the base class created a CommPropertyCtrl.
+            CommPropertyCtrl l_propCtrl = m_control as CommPropertyCtrl;
+            if (data.Count > 0 && l_propCtrl != null)
             {
-               ((CommPropertyCtrl)m_control).PropertyView.SelectedObject = (ICommBase)data[0];
+               l_propCtrl.PropertyView.SelectedObject = (ICommBase)data[0];
             }
         }
 
