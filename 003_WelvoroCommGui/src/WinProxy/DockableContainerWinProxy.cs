@@ -228,8 +228,8 @@ namespace Welvoro.Comm.Gui.WinProxy
     /// </summary>
     public bool StopUpdates()
     {
-      // The cast throws if the control is not a Form.
-      System.Windows.Forms.Form f = (System.Windows.Forms.Form)m_control;
+      // The cast gives null if the control is not a Form.
+      System.Windows.Forms.Form f = m_control as System.Windows.Forms.Form;
       if (f is DockableForm)
       {
         return ((DockableForm)f).StopUpdates();
@@ -242,7 +242,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
     public void BeginUpdates()
     {
-      System.Windows.Forms.Form f = (System.Windows.Forms.Form)m_control;
+      System.Windows.Forms.Form f = m_control as System.Windows.Forms.Form;
       if (f is DockableForm)
       {
         ((DockableForm)f).BeginUpdates();
