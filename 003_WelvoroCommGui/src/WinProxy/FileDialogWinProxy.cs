@@ -51,12 +51,12 @@ namespace Welvoro.Comm.Gui.WinProxy
                 FileDialogViewSpec vs = (FileDialogViewSpec)ViewSpec;
                 // Any other dialog type leaves m_control unset here, so ActivateElement then
                 // returns false without showing a dialog.
-                if (vs.DialogType == FileDialogType.OpenFile)
+                if (vs.DialogType == FileDialogType.OpenFile || vs.DialogType == FileDialogType.ImportFile)
                 {
                     m_ofd = new OpenFileDialog();
                     m_control = m_ofd;
                 }
-                else if (vs.DialogType == FileDialogType.SaveFile)
+                else if (vs.DialogType == FileDialogType.SaveFile || vs.DialogType == FileDialogType.ExportFile)
                 {
                     m_sfd = new SaveFileDialog();
                     m_control = m_sfd;
@@ -76,12 +76,12 @@ namespace Welvoro.Comm.Gui.WinProxy
             {
                 FileDialogViewSpec vs = (FileDialogViewSpec)ViewSpec;
 
-                if (vs.DialogType == FileDialogType.OpenFile)
+                if (vs.DialogType == FileDialogType.OpenFile || vs.DialogType == FileDialogType.ImportFile)
                 {
                     m_ofd.Title = dialogTitle(vs);
                     m_ofd.Filter = vs.Filter;
                 }
-                else if (vs.DialogType == FileDialogType.SaveFile)
+                else if (vs.DialogType == FileDialogType.SaveFile || vs.DialogType == FileDialogType.ExportFile)
                 {
                     m_sfd.Title = dialogTitle(vs);
                     m_sfd.Filter = vs.Filter;
@@ -106,9 +106,8 @@ namespace Welvoro.Comm.Gui.WinProxy
                     OpenFileDialog ofd = (OpenFileDialog)m_control;
                     if (ofd.ShowDialog() == DialogResult.OK && vs != null)
                     {
-                        // ImportFile is also accepted here, but constructControls never creates an
-                        // open dialog for that type, so the check only matters if m_control was
-                        // set elsewhere.
+                        // ImportFile also uses an open dialog, so its chosen name is written back
+                        // here as well.
                         if (vs.DialogType == FileDialogType.OpenFile || vs.DialogType == FileDialogType.ImportFile)
                         {
                             vs.FileName = ofd.FileName;
