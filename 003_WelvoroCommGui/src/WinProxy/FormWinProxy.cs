@@ -198,7 +198,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
                 frm.LocationChanged += this.form_LocationChanged;
                 frm.SizeChanged += this.form_SizeChanged;
-                frm.MaximumSizeChanged += this.form_MaximumSizeChanged;
+                frm.Resize += this.form_MaximumSizeChanged;
 
                 frm.FormClosed += this.form_FormClosed;
 
@@ -218,7 +218,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
                 frm.LocationChanged -= this.form_LocationChanged;
                 frm.SizeChanged -= this.form_SizeChanged;
-                frm.MaximumSizeChanged -= this.form_MaximumSizeChanged;
+                frm.Resize -= this.form_MaximumSizeChanged;
 
                 frm.FormClosed -= this.form_FormClosed;
 
@@ -636,14 +636,13 @@ namespace Welvoro.Comm.Gui.WinProxy
             if (screen != null)
             {
                 if(left > 0) {
-                    // The span used is Width minus X, not Width alone, so on a screen whose
-                    // working area does not start at 0 the result differs from the inverse in
+                    // The span used is Width alone, so the result is the inverse of
                     // updateViewSpecPercents. For example, X=1920, Width=1920 and left=10 gives a
-                    // span of 0 and ret.X=1920.
-                    ret.X = screen.ScreenWorkingArea.X.Value + (int)((screen.ScreenWorkingArea.Width.Value - screen.ScreenWorkingArea.X.Value) * (left * 0.01f));
+                    // span of 1920 and ret.X=2112.
+                    ret.X = screen.ScreenWorkingArea.X.Value + (int)((screen.ScreenWorkingArea.Width.Value) * (left * 0.01f));
                 }
                 if(top > 0) {
-                    ret.Y = screen.ScreenWorkingArea.Y.Value + (int)((screen.ScreenWorkingArea.Height.Value - screen.ScreenWorkingArea.Y.Value) * (top * 0.01f));
+                    ret.Y = screen.ScreenWorkingArea.Y.Value + (int)((screen.ScreenWorkingArea.Height.Value) * (top * 0.01f));
                 }
                 if (right > 0)
                 {
@@ -651,11 +650,11 @@ namespace Welvoro.Comm.Gui.WinProxy
                     // The width is whatever remains after the left offset and the right percent
                     // are taken off. It can come out zero or negative when the percents add to 100
                     // or more.
-                    ret.Width = (screen.ScreenWorkingArea.Width.Value - leftOffset - (int)((screen.ScreenWorkingArea.Width.Value - screen.ScreenWorkingArea.X.Value) * (right * 0.01f)));
+                    ret.Width = (screen.ScreenWorkingArea.Width.Value - leftOffset - (int)((screen.ScreenWorkingArea.Width.Value) * (right * 0.01f)));
                 }
                 if(bottom > 0) {
                     int topOffset = ret.Y - screen.ScreenWorkingArea.Y.Value;
-                    ret.Height = (screen.ScreenWorkingArea.Height.Value - topOffset - (int)((screen.ScreenWorkingArea.Height.Value - screen.ScreenWorkingArea.Y.Value) * (bottom * 0.01f)));
+                    ret.Height = (screen.ScreenWorkingArea.Height.Value - topOffset - (int)((screen.ScreenWorkingArea.Height.Value) * (bottom * 0.01f)));
                 }
             }
             return ret;
@@ -750,15 +749,14 @@ namespace Welvoro.Comm.Gui.WinProxy
                 {
                     if (sizeOk)
                     {
-                        // The centering is relative to the working area's size only, not its
-                        // origin, so on a secondary screen the point is computed as if that screen
-                        // began at 0,0.
-                        rect.Location = new Point((scrrx - rect.Width) / 2, (scrry - rect.Height) / 2);
+                        // The centering is relative to the working area's size and origin, so
+                        // the window is centred on its own screen.
+                        rect.Location = new Point(screen.WorkingArea.X + (scrrx - rect.Width) / 2, screen.WorkingArea.Y + (scrry - rect.Height) / 2);
                         frm.Location = rect.Location;
                     }
                     else
                     {
-                        frm.Location = new Point(offsetedLeft, offsetedTop);
+                        frm.Location = new Point(screen.WorkingArea.X + offsetedLeft, screen.WorkingArea.Y + offsetedTop);
                     }
                 }
                 else
