@@ -444,9 +444,9 @@ namespace Welvoro.Comm.Gui.WinProxy
             ExtendedTableLayoutPanel extendedTableLayoutPanel = this.Table;
 
             int numExtra = (((GridLayoutViewSpec)this.ViewSpec).AutoKeepLastRowToFill ? 1 : 0);
-            // The row index skips the fill row. With 3 rows and AutoKeepLastRowToFill, the child
-            // goes to row 4 and the count becomes 5.
-            int gridRow = extendedTableLayoutPanel.RowCountEx + numExtra;
+            // The child goes to the row at the current count. With 3 rows, the child goes to
+            // row 3 and the count becomes 4.
+            int gridRow = extendedTableLayoutPanel.RowCountEx;
             if (!((GridLayoutViewSpec)this.ViewSpec).RowsAreFixed)
             {
                 extendedTableLayoutPanel.RowCountEx = gridRow + 1;
