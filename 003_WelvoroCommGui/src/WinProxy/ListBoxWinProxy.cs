@@ -172,8 +172,9 @@ namespace Welvoro.Comm.Gui.WinProxy
         {
             get
             {
-                // Throws when Value is null, which happens before the first set.
-                return Value.ToString();
+                // Value is null before the first set; an empty string is returned then.
+                IAtomListList value = Value;
+                return value == null ? string.Empty : value.ToString();
             }
             set
             {
