@@ -218,11 +218,11 @@ namespace Welvoro.Comm.Gui.WinProxy {
 		}
 
 		/// <summary>
-		/// A release is reported as RightRelease whatever button was used, and only once a node has
+		/// A right-button release is reported as RightRelease, and only once a node has
 		/// been selected through AfterSelect.
 		/// </summary>
 		private void m_multtree_NodeMouseUp(object sender, TreeNodeMouseEventArgs e) {
-			if(!string.IsNullOrEmpty(SelectedId) && this.m_node != null)
+			if(e.Button == MouseButtons.Right && !string.IsNullOrEmpty(SelectedId) && this.m_node != null)
 			{
 				Dictionary<string, object> mouseData = this.parseEventData(e);
 				this.m_node.FireMouseAction(MouseActions.RightRelease, mouseData, true);
