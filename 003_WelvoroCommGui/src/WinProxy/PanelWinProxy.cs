@@ -181,7 +181,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 {
                     if (((PanelViewSpec)ViewSpec).ForceUndock)
                     {
-                        ((Panel)m_container).Dock = DockStyle.Fill;
+                        ((Panel)m_container).Dock = DockStyle.None;
                     }
                 }
             }
