@@ -41,10 +41,10 @@ namespace Welvoro.Comm.Gui.WinProxy
         {
             get 
             {
-                // Once the browser exists, Value is the browser's selected path. The text box only
+                // Once an item has been confirmed, Value is that item's path. The text box only
                 // ever shows an item label.
-                if (m_curBrowser != null)
-                    return m_curBrowser.GetSelectedPath();
+                if (m_curBrowser != null && m_curSelected != null)
+                    return m_curSelected.ItemPath;
 
                 return ((TextBoxAndButton)m_control).TextBoxCtrl.Text; 
             }
