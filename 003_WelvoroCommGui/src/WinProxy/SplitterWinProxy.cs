@@ -215,6 +215,7 @@ namespace Welvoro.Comm.Gui.WinProxy {
         }
 
         private void m_split_MouseUp(object sender, MouseEventArgs e) {
+            this.m_mouseUpAt = DateTime.Now;
         }
 
         private void m_split_MouseDown(object sender, MouseEventArgs e) {
@@ -331,9 +332,9 @@ namespace Welvoro.Comm.Gui.WinProxy {
         }
 
         private void split_SplitterMoved(object sender, SplitterEventArgs e) {
-            // Only moves more than a second after the last mouse-down on the splitter, after
-            // initialization and first layout, are reported.
-            if (DateTime.Now - m_mouseUpAt >= new TimeSpan(0, 0, 1) && this.ViewSpec.IsInitialized == true && this.hasDoneLayout) {
+            // Only moves within a second after the last mouse-down or mouse-up on the splitter,
+            // after initialization and first layout, are reported.
+            if (DateTime.Now - m_mouseUpAt < new TimeSpan(0, 0, 1) && this.ViewSpec.IsInitialized == true && this.hasDoneLayout) {
                 SplitContainer ctrl = (SplitContainer)m_control;
                 SplitterViewSpec prop = (SplitterViewSpec)this.ViewSpec;
                 int x;
