@@ -286,9 +286,10 @@ namespace Welvoro.Comm.Gui.WinProxy
                     sz.Height = spec.Height;
 
                     // With a manual size, button labels are placed again after the preset blocks,
-                    // and two labels go to Button2 then Button1. These texts overwrite the ones
-                    // set by the button-type branch above.
-                    List<string> buttons = StringUtilities.SplitByComma(((StandardFormViewSpec)ViewSpec).ButtonLabels);
+                    // and two labels go to Button2 then Button1. Button types whose branch above
+                    // already placed the labels are skipped here.
+                    bool labelsPlaced = spec.FormButtonType == StandardFormButtonType.CancelButton2Button3 || spec.FormButtonType == StandardFormButtonType.Button1Button2Button3 || spec.FormButtonType == StandardFormButtonType.Button1Button2;
+                    List<string> buttons = labelsPlaced ? new List<string>() : StringUtilities.SplitByComma(((StandardFormViewSpec)ViewSpec).ButtonLabels);
                     if (buttons.Count == 2) {
                         winForm.Button2.Text = buttons[0];
                         winForm.Button1.Text = buttons[1];
