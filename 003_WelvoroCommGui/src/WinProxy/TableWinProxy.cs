@@ -804,14 +804,11 @@ namespace Welvoro.Comm.Gui.WinProxy
 
 					if(!string.IsNullOrEmpty(initialSelectedId))
 					{
-						// Offset is 1 if row and column headers are shown.
-						int offsetVal = tableSpec.ShowLineNumbers ? 1 : 0;
-
 						if(m_nameIndex.ContainsKey(initialSelectedId))
 						{
-							// The index stores raw row positions, so this subtracts the offset
-							// before selecting; SelectRowId below receives the unadjusted value.
-							grid.Rows[m_nameIndex[initialSelectedId] - offsetVal].
+							// The index stores raw row positions, so the row is selected by that
+							// value directly; SelectRowId below receives the same value.
+							grid.Rows[m_nameIndex[initialSelectedId]].
 								Selected = true;
 
 							grid.SelectRowId(m_nameIndex[initialSelectedId]);
