@@ -109,7 +109,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 int imageIndex = 0;
                 foreach (var item in ((IContainerComm)ViewSpec).GetCommChildren<ITreeNodeViewSpec>(true))
                 {
-                    if (!string.IsNullOrEmpty(((IGuidComm)item).SmallIconResource) && !m_imageNames.Contains(((IGuidComm)item).SmallIconResource))
+                    if (m_doctree != null && !string.IsNullOrEmpty(((IGuidComm)item).SmallIconResource) && !m_imageNames.Contains(((IGuidComm)item).SmallIconResource))
                     {
                         m_imageNames.Add(((IGuidComm)item).SmallIconResource);
                         m_doctree.AddImage(((IGuidComm)item).SmallIconResource, imageIndex++, ViewSpec.CurrentContext.CurrentApplication.GetResourceAsImage(((IGuidComm)item).SmallIconResource));
