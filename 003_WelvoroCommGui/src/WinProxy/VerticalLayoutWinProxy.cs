@@ -145,6 +145,10 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
                 else if(viewSpec.Height<0 && child.ViewSpec.Height==0) {
                     table.RowStyles[currNumRows]= new RowStyle(SizeType.Absolute,0);
                 }
+                // updateRowStyles reapplies the child's own row height after a relayout.
+                if(viewSpec.Height<0 && child.ViewSpec.Height>=0) {
+                    m_rowStyleMap[child] = currNumRows;
+                }
                 // This second branch overwrites the style chosen above: a positive layout height
                 // forces AutoSize and a zero layout height forces a 100 percent row, so the
                 // child-height rule above only holds when the layout height is negative.
@@ -230,7 +234,8 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
                 label.Padding = new Padding(2,4,2,2);
                 labelTable.Dock=DockStyle.Fill;
                 // The row height is clamped into the minimum and maximum range. Example: Height 0,
-                // MinimumHeight 40, no maximum gives an absolute row of 40.
+                // MinimumHeight 40, no maximum gives an absolute row of 40. A height that stays
+                // negative gives an AutoSize row, capped by the maximum size set below.
                 if(child.ViewSpec.MaximumHeight>=0 || child.ViewSpec.MinimumHeight>=0 || child.ViewSpec.Height>0) {
                     var height = child.ViewSpec.Height;
                     if(child.ViewSpec.MaximumHeight>0) {
@@ -239,7 +244,7 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
                     if(child.ViewSpec.MinimumHeight>0) {
                         height = System.Math.Max(height,child.ViewSpec.MinimumHeight);
                     }
-                    labelTable.RowStyles.Add(new RowStyle(SizeType.Absolute,height));
+                    labelTable.RowStyles.Add(height<0 ? new RowStyle(SizeType.AutoSize) : new RowStyle(SizeType.Absolute,height));
                     if(child.ViewSpec.MinimumHeight>0) {
                         labelTable.MinimumSize=new System.Drawing.Size(labelTable.MinimumSize.Width,child.ViewSpec.MinimumHeight);
                     }
