@@ -58,9 +58,9 @@ namespace Welvoro.Comm.Develop
             Type cType = Type.GetType(type);
             if (cType != null)
             {
-                // The first reflected constructor is invoked with no arguments, so a converted
-                // type whose first constructor takes parameters throws here.
-                res = (ICommBase)cType.GetConstructors()[0].Invoke(new object[0]);
+                // The public parameterless constructor is invoked; a converted type without one
+                // yields null here.
+                res = (ICommBase)cType.GetConstructor(Type.EmptyTypes)?.Invoke(new object[0]);
             }
             return res;
         }
