@@ -363,7 +363,10 @@ namespace Welvoro.CoolSimRSFLib
                     }
 
                     fileStream.Close();
-                    rs.Write(boundarybytes, 0, boundarybytes.Length);
+                    if (i < FilePath.Count() - 1)
+                    {
+                        rs.Write(boundarybytes, 0, boundarybytes.Length);
+                    }
                 }
                 else
                 {
@@ -373,6 +376,8 @@ namespace Welvoro.CoolSimRSFLib
                 }
             }
 
+            byte[] trailer = System.Text.Encoding.ASCII.GetBytes("\r\n--" + boundary + "--\r\n");
+            rs.Write(trailer, 0, trailer.Length);
             rs.Close();
 
             try
