@@ -62,6 +62,7 @@ namespace Welvoro.Graphics.OSG
       {
         Module1.asf(mEngine);
         Module1.delete((void*) mEngine, 136UL);
+        this.mEngine = (GraphicsEngineOSG*) 0;
       }
       GC.KeepAlive((object) this);
     }
