@@ -25,8 +25,9 @@ namespace Welvoro.CoolSimUtility
 			if (args.Context.CurrentApplication is CoolSimApplication)
 			{
 				CoolSimUtilityApp ap = (CoolSimUtilityApp) args.Context.CurrentApplication;
-				// Unlike the import, the package is cleared with no null check.
-				ap.Session.CurrentContext.CurrentPackage.ClearAll();
+				// As in the import, the package is cleared only when one is loaded.
+				if (ap.Session.CurrentContext.CurrentPackage != null)
+					ap.Session.CurrentContext.CurrentPackage.ClearAll();
 				PushReporter(args.Context);
 				ap.FireLegacyCRACImport(FileName);
 				PopReporter(args.Context);
