@@ -37,8 +37,8 @@ namespace Welvoro.Comm.Graphics.Commands
         public CloseGapsOnSelectedObjectsCommand()
         {
             CommandKey = "CloseGapsOnSelectedObjects";
-            // The listed name CloseGapsAlongAxis differs from the property name AlongAxis.
-            m_dataArgPropertyNames = "ForObjectType,CloseGapsAlongAxis,SelectionGroup,DataPath";
+            // The listed names match the property names.
+            m_dataArgPropertyNames = "ForObjectType,AlongAxis,SelectionGroup,DataPath";
         }
 
         protected override void run(ICommBase sender, CommandEventArgs args)
