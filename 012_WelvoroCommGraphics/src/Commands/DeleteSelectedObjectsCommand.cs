@@ -140,14 +140,15 @@ namespace Welvoro.Comm.Graphics.Commands
                     if (!geo.CanBeSelectedIndividually)
                     {
                         IGeometryComm parent = geo.GetGeometryParent(args.Context);
-                        // Only parents are checked for duplicates; an individually selectable item
-                        // can be added twice if it was also selected directly.
+                        // Parents, like individually selectable items below, are checked for
+                        // duplicates before being added.
                         if (!objects.Contains(parent))
                             objects.Add(parent);
                     }
                     else
                     {
-						objects.Add(geo);
+						if (!objects.Contains(geo))
+							objects.Add(geo);
 					}
                 }
             }
