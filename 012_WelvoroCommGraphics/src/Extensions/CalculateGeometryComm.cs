@@ -63,12 +63,13 @@ namespace Welvoro.Comm.Graphics.Extensions
         }
 
         /// <summary>
-        /// Runs after doWork and relies on m_app having been created there; if doWork returned
-        /// early on cancellation, m_app is still null at this point.
+        /// Runs after doWork and closes m_app only when it exists, since doWork creates it only
+        /// when the task was not already cancelled.
         /// </summary>
         protected override void finalizeOnThread(IContainerComm data, AsyncOperation asyncOp)
         {
-            m_app.CloseOut(m_app.Session.CurrentContext);
+            if (m_app != null)
+                m_app.CloseOut(m_app.Session.CurrentContext);
             m_data = null;
             m_app = null;
             m_userState = null;
