@@ -28,12 +28,13 @@ namespace Welvoro.Comm.Graphics.Extensions
         }
 
         /// <summary>
-        /// Uses m_app unconditionally, although doWork creates it only when the task was not
+        /// Closes m_app only when it exists, since doWork creates it only when the task was not
         /// already cancelled.
         /// </summary>
         protected override void finalizeOnThread(IContainerComm data, AsyncOperation asyncOp)
         {
-            m_app.CloseOut(m_app.Session.CurrentContext);
+            if (m_app != null)
+                m_app.CloseOut(m_app.Session.CurrentContext);
             m_data = null;
             m_app = null;
             m_userState = null;
