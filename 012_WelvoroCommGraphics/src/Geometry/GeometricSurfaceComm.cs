@@ -401,22 +401,22 @@ namespace Welvoro.Comm.Graphics.Geometry
                 case AxisDirection.NegativeX:
                 case AxisDirection.X:
                     {
-                        // The scale multiplies Size here, while updateSize multiplies
-                        // ExtrusionLength by the scale. A round trip only gives back the original
-                        // length when the scale is 1.
-                        ExtrusionLength.Value = Transform.Scale.X.Value * Size.X.Value;
+                        // The scale divides Size here, since updateSize multiplies
+                        // ExtrusionLength by the scale. A round trip gives back the original
+                        // length.
+                        ExtrusionLength.Value = Size.X.Value / Transform.Scale.X.Value;
                         break;
                     }
                 case AxisDirection.NegativeY:
                 case AxisDirection.Y:
                     {
-                        ExtrusionLength.Value = Transform.Scale.Y.Value * Size.Y.Value;
+                        ExtrusionLength.Value = Size.Y.Value / Transform.Scale.Y.Value;
                         break;
                     }
                 case AxisDirection.NegativeZ:
                 case AxisDirection.Z:
                     {
-                        ExtrusionLength.Value = Transform.Scale.Z.Value * Size.Z.Value;
+                        ExtrusionLength.Value = Size.Z.Value / Transform.Scale.Z.Value;
                         break;
                     }
             }
