@@ -63,7 +63,9 @@ namespace Welvoro.Comm.Graphics.Geometry {
       // The parent may be null when no geometry or geometry document lies above this container and
       // the context has no geometry root document.
       IGeometryComm parentGeom = this.GetParentGeometry(context);
-      this.SetParentGeometries(parentGeom, context);
+      if (parentGeom != null) {
+        this.SetParentGeometries(parentGeom, context);
+      }
     }
 
 /// <summary>Initializes the container if it has not already done so
