@@ -75,11 +75,12 @@ namespace Welvoro.Comm.Graphics.Geometry {
       CBTuple<DoubleTriple> inters =
         NumericUtilities.GetInnerIntersectionBoundingBox(thisBounds, corners);
       // Shrinks to the intersection of the two boxes and recentres on it. Radius and height are
-      // not updated on this path.
+      // taken from the new size.
       if (clip == ClipType.ClipAnySide) {
         this.Size.X.Value = inters.Second.X - inters.First.X;
         this.Size.Y.Value = inters.Second.Y - inters.First.Y;
         this.Size.Z.Value = inters.Second.Z - inters.First.Z;
+        updateExtrusionFromSize(context);
         this.Transform.Translation.X.Value = inters.First.X + this.Size.X.Value * 0.5;
         this.Transform.Translation.Y.Value = inters.First.Y + this.Size.Y.Value * 0.5;
         this.Transform.Translation.Z.Value = inters.First.Z + this.Size.Z.Value * 0.5;
@@ -162,24 +163,23 @@ namespace Welvoro.Comm.Graphics.Geometry {
       switch (this.CylinderAxis) {
       case AxisDirection.X:
       case AxisDirection.NegativeX:
-        // Height uses the unscaled size along the axis, while the radius multiplies by scale. This
-        // is the opposite of updateSize, which multiplies size by scale. Example: Y axis with
-        // scale Z 2 and size Z 3 gives radius 3.
-        this.CylinderHeight.Value = this.Size.X.Value;
+        // Height and radius divide the size by scale. This is the inverse of updateSize, which
+        // multiplies by scale. Example: Y axis with scale Z 2 and size Z 3 gives radius 0.75.
+        this.CylinderHeight.Value = this.Size.X.Value / this.Transform.Scale.X.Value;
         this.CylinderRadius.Value =
-          this.Transform.Scale.Y.Value * this.Size.Y.Value * 0.5;
+          this.Size.Y.Value / this.Transform.Scale.Y.Value * 0.5;
         break;
       case AxisDirection.Y:
       case AxisDirection.NegativeY:
-        this.CylinderHeight.Value = this.Size.Y.Value;
+        this.CylinderHeight.Value = this.Size.Y.Value / this.Transform.Scale.Y.Value;
         this.CylinderRadius.Value =
-          this.Transform.Scale.Z.Value * this.Size.Z.Value * 0.5;
+          this.Size.Z.Value / this.Transform.Scale.Z.Value * 0.5;
         break;
       case AxisDirection.Z:
       case AxisDirection.NegativeZ:
-        this.CylinderHeight.Value = this.Size.Z.Value;
+        this.CylinderHeight.Value = this.Size.Z.Value / this.Transform.Scale.Z.Value;
         this.CylinderRadius.Value =
-          this.Transform.Scale.X.Value * this.Size.X.Value * 0.5;
+          this.Size.X.Value / this.Transform.Scale.X.Value * 0.5;
         break;
       }
     }
