@@ -435,21 +435,21 @@ namespace Welvoro.Comm.Graphics.Geometry
         /// </summary>
         protected virtual void updateExtrusionFromSize(ICommContext context)
         {
-            // Only the Size component on the extrusion axis is used, multiplied by the scale on
-            // that axis. For example, with axis Y, scale 2 and Size.Y 3, the length becomes 6.
+            // Only the Size component on the extrusion axis is used, divided by the scale on
+            // that axis. For example, with axis Y, scale 2 and Size.Y 6, the length becomes 3.
             switch (this.ExtrusionAxis)
             {
                 case AxisDirection.X:
                 case AxisDirection.NegativeX:
-                    this.ExtrusionLength.Value = this.Transform.Scale.X.Value * this.Size.X.Value;
+                    this.ExtrusionLength.Value = this.Size.X.Value / this.Transform.Scale.X.Value;
                     break;
                 case AxisDirection.Y:
                 case AxisDirection.NegativeY:
-                    this.ExtrusionLength.Value = this.Transform.Scale.Y.Value * this.Size.Y.Value;
+                    this.ExtrusionLength.Value = this.Size.Y.Value / this.Transform.Scale.Y.Value;
                     break;
                 case AxisDirection.Z:
                 case AxisDirection.NegativeZ:
-                    this.ExtrusionLength.Value = this.Transform.Scale.Z.Value * this.Size.Z.Value;
+                    this.ExtrusionLength.Value = this.Size.Z.Value / this.Transform.Scale.Z.Value;
                     break;
             }
         }
@@ -537,7 +537,7 @@ namespace Welvoro.Comm.Graphics.Geometry
 
             	// if the geometry has no lines, it is not intersecting by def.
             	if (lines2.Count == 0)
-            	    return false;
+            	    continue;
 
                 // The other geometry's segments are appended to the same list, so each test covers
                 // this shape and all geometries checked so far. The value returned is the result
