@@ -258,33 +258,33 @@ namespace Welvoro.Comm.Graphics.Setup
 
             FireObjectTransform(ids);
 
-            while (m_transformsWaiting.Count > 0)
+            while (true)
             {
                 string nextId = string.Empty;
-                lock (m_lock3)
+                lock (m_lock2)
                 {
                     if (m_transformsWaiting.Count > 0)
                     {
                         nextId = m_transformsWaiting.Dequeue();
+                    }
+                    else
+                    {
+                        // Releasing the slot turns SceneChanged forwarding back on; it stays off while any ids
+                        // are being handled.
+                        m_handlingTransformIds = string.Empty;
+                        break;
                     }
                 }
 
                 // Empty queue entries are skipped and leave the slot holding the previous ids.
                 if (!string.IsNullOrEmpty(nextId))
                 {
-                    lock (m_lock3)
+                    lock (m_lock2)
                     {
                         m_handlingTransformIds = nextId;
                     }
                     FireObjectTransform(nextId);
                 }
-            }
-
-            // Releasing the slot turns SceneChanged forwarding back on; it stays off while any ids
-            // are being handled.
-            lock (m_lock3)
-            {
-                m_handlingTransformIds = string.Empty;
             }
         }
 
@@ -343,11 +343,11 @@ namespace Welvoro.Comm.Graphics.Setup
                 // The long-operation flag stops hooking on load and document-ready, viewer
                 // attachment, new objects and selection requests until EndGeometryRefresh clears
                 // it.
-                m_insideLongOperation = true;
-                removeHooks();
                 IGeometryDocument legacyGeomDoc = (IGeometryDocument)GuidComm.GetComm((string)args.Data["GraphicsDocument"], args.Context);
                 if (legacyGeomDoc != m_currentDoc)
                 {
+                    m_insideLongOperation = true;
+                    removeHooks();
                     m_currentDoc = legacyGeomDoc;
                     // The document is taken out of its parent before conversion, and the parent is
                     // kept in m_lastParent.
@@ -593,7 +593,7 @@ namespace Welvoro.Comm.Graphics.Setup
             {
                 // Selects the document's selection in the engine, groups it there and aligns the
                 // left faces.
-                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? SelectionName : (string)args.Data["SelectedGroup"]);
+                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? SelectionName : (string)args.Data["SelectionGroup"]);
                 FireSimpleEvent("StartSuspendAllGraphicsViews", "");
                 m_engine.DeselectAll();
                 ISelectionComm selection = ((IGeometryDocument)(args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument)).GetSelection(selectionGroup, true, args.Context);
@@ -616,7 +616,7 @@ namespace Welvoro.Comm.Graphics.Setup
             else if (args.CommandName == "RequestDisplaySelectionGroup")
             {
                 IGeometryDocument doc = (IGeometryDocument)(args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
-                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? SelectionName : (string)args.Data["SelectedGroup"]);
+                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? SelectionName : (string)args.Data["SelectionGroup"]);
                 FireSimpleEvent("StartSuspendAllGraphicsViews", "");
                 // Only the engine selection is changed to show the group; the document selection
                 // stays as it is.
@@ -638,7 +638,7 @@ namespace Welvoro.Comm.Graphics.Setup
             {
                 IGeometryDocument doc = (IGeometryDocument)(args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
                 // The default group here is the literal "Graphics", not SelectionName.
-                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? "Graphics" : (string)args.Data["SelectedGroup"]);
+                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? "Graphics" : (string)args.Data["SelectionGroup"]);
                 FireSimpleEvent("StartSuspendAllGraphicsViews", "");
                 m_ignoreObjectTransform = true;
                 m_engine.DeselectAll();
@@ -721,7 +721,7 @@ namespace Welvoro.Comm.Graphics.Setup
             else if (args.CommandName == "RequestClearAllSelection")
             {
                 IGeometryDocument doc = (IGeometryDocument)(args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
-                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? "Graphics" : (string)args.Data["SelectedGroup"]);
+                string selectionGroup = ((!args.Data.ContainsKey("SelectionGroup")) ? "Graphics" : (string)args.Data["SelectionGroup"]);
                 FireSimpleEvent("StartSuspendAllGraphicsViews", "");
                 m_engine.DeselectAll();
                 doc.GetSelection(selectionGroup, true, args.Context)?.ClearAll();
@@ -1152,7 +1152,7 @@ namespace Welvoro.Comm.Graphics.Setup
                             }
                             else
                             {
-                                NumericUtilities.GetUnionBoundingBox(boundsGroup, geomChild.GetBounds(CurrentContext));
+                                boundsGroup = NumericUtilities.GetUnionBoundingBox(boundsGroup, geomChild.GetBounds(CurrentContext));
                             }
                             count++;
                         }
@@ -1392,6 +1392,7 @@ namespace Welvoro.Comm.Graphics.Setup
             // brings in every member of that group, each group is expanded once, and ungrouped
             // items are selected as they are.
             var docSelections = currentDoc.GetSelections(SelectionName, context);
+            ((IGraphicsEngine)m_engine).DeselectAll();
             foreach (string key in docSelections.Keys)
             {
                 HashSet<IGeometryGroup> hashGHSt = new HashSet<IGeometryGroup>();
@@ -1434,7 +1435,6 @@ namespace Welvoro.Comm.Graphics.Setup
                         hashSDoc.Add(dComm);
                     }
                 }
-                ((IGraphicsEngine)m_engine).DeselectAll();
                 foreach (IGeometryGroup hasGr in hashGHSt)
                 {
                     var testHs = hasGr.GetAllItems();
