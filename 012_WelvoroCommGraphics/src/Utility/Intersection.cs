@@ -113,15 +113,16 @@ namespace Welvoro.Comm.Graphics.Utility
         {
             // sweep line data structures
 
-            // Sorted by segment start x
-            SortedDictionary<double, LineSeg> eventQueue = new SortedDictionary<double, LineSeg>();
+            // Sorted by event x
+            List<KeyValuePair<double, LineSeg>> eventQueue = new List<KeyValuePair<double, LineSeg>>();
             foreach (LineSeg s in linesegs)
             {
-                // Keyed on left x alone, so two segments starting at the same x make Add throw an
-                // ArgumentException; a polygon whose edges share a left corner x is not accepted
-                // here.
-                eventQueue.Add(s.LeftPoint.First, s);
+                // One event at each end of every segment; equal x values are allowed, and at the
+                // same x start events come before end events.
+                eventQueue.Add(new KeyValuePair<double, LineSeg>(s.LeftPoint.First, s));
+                eventQueue.Add(new KeyValuePair<double, LineSeg>(s.RightPoint.First, s));
             }
+            eventQueue = eventQueue.OrderBy(e => e.Key).ThenBy(e => e.Key == e.Value.LeftPoint.First ? 0 : 1).ToList();
 
 
             // sorted by segment y...since it represents the sweep line
@@ -132,9 +133,9 @@ namespace Welvoro.Comm.Graphics.Utility
             {
                 double x = eventQueue.First().Key;
                 LineSeg s = eventQueue.First().Value;
-                // Each segment has exactly one entry, keyed by its left x, so this branch always
-                // runs and the else branch never does with the queue built above.
-                if (x == s.LeftPoint.First) // start of some segment(s)
+                // A segment not yet in the sweep line is at its start event; otherwise this is its
+                // end event.
+                if (!sweepLine.Contains(s)) // start of some segment(s)
                 {
                     sweepLine.Add(s);
 
@@ -143,9 +144,8 @@ namespace Welvoro.Comm.Graphics.Utility
                     // x sweepline changes..
                     foreach (LineSeg s2 in sweepLine)
                     {
-                        // GetY throws when x lies outside a segment's x range, so any segment
-                        // still in the sweep line whose right end is left of x makes this call
-                        // throw.
+                        // GetY throws when x lies outside a segment's x range; end events take
+                        // each segment out of the sweep line before x passes its right end.
                         s2.GetY(x);
                     }
                     // sort for binary search
@@ -204,15 +204,13 @@ namespace Welvoro.Comm.Graphics.Utility
 
                             if (IntersectSegs(prev, next))
                                 return true;
-
-                            // Removal happens only when the segment has neighbours on both sides;
-                            // a top or bottom entry stays in the sweep line.
-                            sweepLine.RemoveAt(i);
                         }
                     }
+
+                    sweepLine.Remove(s);
                 }
-                // Removes by key only, so this drops one queue entry per loop pass.
-                eventQueue.Remove(x);
+                // Drops the event just handled.
+                eventQueue.RemoveAt(0);
             }
             return false;
         }
