@@ -121,8 +121,8 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			//populate only once
 			if (!viewportAlreadyExisted)
 			{
-				// Only Top is put in the orientation map. Any other InitialView makes the lookup
-				// below throw KeyNotFoundException.
+				// Only Top is put in the orientation map. Any other InitialView leaves the
+				// selection unset.
 				Add(m_toolbar);
 
 				//The 'View' stuff
@@ -147,7 +147,9 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 				m_orientationMap[StandardView.Top] = topItem.GUID;
 				// The selection button holds the GUID of the menu item, not the view enum, so the
 				// map converts between the two.
-				svButton.SelectedId = m_orientationMap[InitialView];
+				string selectedId;
+				if (m_orientationMap.TryGetValue(InitialView, out selectedId))
+					svButton.SelectedId = selectedId;
 			}
 		}
 
@@ -156,10 +158,12 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 		{
 			// The toolbar is null until the first buildSpec, and the View button exists only after
 			// it has been populated.
-			if (m_toolbar != null && m_toolbar.Contains("View"))
+			string selectedId;
+			if (m_toolbar != null && m_toolbar.Contains("View")
+				&& m_orientationMap.TryGetValue(InitialView, out selectedId))
 			{
 				((ButtonViewSpec)m_toolbar["View"]).SelectedId
-					= m_orientationMap[InitialView];
+					= selectedId;
 			}
 			base.refreshValues(context);
 		}
