@@ -61,10 +61,9 @@ namespace Welvoro.Comm.Graphics.ViewSpec
         protected override void initializeControls()
         {
             IControlProxy pv = null;
-            // pv stays null when the parent is not an IViewSpec, and reading RawControl then
-            // throws.
+            // pv stays null when the parent is not an IViewSpec, and parentControl is then null.
             if (ViewSpec.Parent is IViewSpec) pv = ((IViewSpec)ViewSpec.Parent).ControlProxy;
-            System.Windows.Forms.Control parentControl = (System.Windows.Forms.Control)pv.RawControl;
+            System.Windows.Forms.Control parentControl = pv == null ? null : (System.Windows.Forms.Control)pv.RawControl;
         }
 
         /// <summary>
