@@ -138,29 +138,6 @@ namespace Welvoro.Comm.Graphics.ViewSpec
                     ((GeometryComm)SecondGeom).AttachedObjectsList = new Aml.StringListComm();
                 }
 
-                // The Contains check keeps a GUID from being added twice, so redrawing an existing
-                // link does not duplicate entries.
-                StringComm tempSecondObjGuid = new StringComm(SecondGeom.GUID);
-                if (!((GeometryComm)FirstGeom).AttachedObjectsList.Contains(tempSecondObjGuid)) 
-                {
-                    StringComm secondObjName = new StringComm(SecondGeom.GUID);
-                    ((GeometryComm)FirstGeom).AttachedObjectsList.Add(secondObjName);
-
-                    // The EP list holds the resolved objects, while AttachedObjectsList holds only
-                    // their GUID strings. The two lists grow together inside this block.
-                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(secondObjName.DisplayValue, context);
-                    ((GeometryComm)FirstGeom).AttachedObjectsListForEP.Add(AttachedObject);
-                }
-
-                StringComm tempFirstObjGuid = new StringComm(FirstGeom.GUID);
-                if (!((GeometryComm)SecondGeom).AttachedObjectsList.Contains(tempFirstObjGuid)) 
-                {
-                    StringComm firstObjName = new StringComm(FirstGeom.GUID);
-                    ((GeometryComm)SecondGeom).AttachedObjectsList.Add(firstObjName);
-
-                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(firstObjName.DisplayValue, context);
-                    ((GeometryComm)SecondGeom).AttachedObjectsListForEP.Add(AttachedObject);
-                }
             }
 
             // A pump already linked to a cooling tower cannot also link to an AHU. This branch
@@ -186,11 +163,11 @@ namespace Welvoro.Comm.Graphics.ViewSpec
             }
 
             // Same rule with the AHU passed first. The names scanned are those attached to
-            // FirstGeom.
+            // SecondGeom.
             if (FirstGeom.Type == "Crac" && SecondGeom.Type == "Pump")
             {
                 List<string> AttachedObjsList = new List<string>();
-                foreach (StringComm item in ((GeometryComm)FirstGeom).AttachedObjectsList)
+                foreach (StringComm item in ((GeometryComm)SecondGeom).AttachedObjectsList)
                 {
                     GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(item.DisplayValue, context);
                     AttachedObjsList.Add(AttachedObject.Name);
@@ -224,11 +201,11 @@ namespace Welvoro.Comm.Graphics.ViewSpec
             }
 
             // Same rule with the cooling tower passed first. The names scanned are those attached
-            // to FirstGeom.
+            // to SecondGeom.
             if (FirstGeom.Type == "CoolingTower" && SecondGeom.Type == "Pump")
             {
                 List<string> AttachedObjsList = new List<string>();
-                foreach (StringComm item in ((GeometryComm)FirstGeom).AttachedObjectsList)
+                foreach (StringComm item in ((GeometryComm)SecondGeom).AttachedObjectsList)
                 {
                     GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(item.DisplayValue, context);
                     AttachedObjsList.Add(AttachedObject.Name);
@@ -242,12 +219,39 @@ namespace Welvoro.Comm.Graphics.ViewSpec
                 }
             }
 
-            // Rack rows are rejected in either position. This test runs after the attached lists
-            // above have already been updated.
+            // Rack rows are rejected in either position. This test runs before the attached lists
+            // are updated.
             if (FirstGeom.Type == "RackRow" || SecondGeom.Type == "RackRow")
             {
                 DaylightMessageBox.Show("A rack row can't be connected to other objects.", "Energy Prediction", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning);
                 return;
+            }
+
+            if (addToList)
+            {
+                // The Contains check keeps a GUID from being added twice, so redrawing an existing
+                // link does not duplicate entries.
+                StringComm tempSecondObjGuid = new StringComm(SecondGeom.GUID);
+                if (!((GeometryComm)FirstGeom).AttachedObjectsList.Contains(tempSecondObjGuid)) 
+                {
+                    StringComm secondObjName = new StringComm(SecondGeom.GUID);
+                    ((GeometryComm)FirstGeom).AttachedObjectsList.Add(secondObjName);
+
+                    // The EP list holds the resolved objects, while AttachedObjectsList holds only
+                    // their GUID strings. The two lists grow together inside this block.
+                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(secondObjName.DisplayValue, context);
+                    ((GeometryComm)FirstGeom).AttachedObjectsListForEP.Add(AttachedObject);
+                }
+
+                StringComm tempFirstObjGuid = new StringComm(FirstGeom.GUID);
+                if (!((GeometryComm)SecondGeom).AttachedObjectsList.Contains(tempFirstObjGuid)) 
+                {
+                    StringComm firstObjName = new StringComm(FirstGeom.GUID);
+                    ((GeometryComm)SecondGeom).AttachedObjectsList.Add(firstObjName);
+
+                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(firstObjName.DisplayValue, context);
+                    ((GeometryComm)SecondGeom).AttachedObjectsListForEP.Add(AttachedObject);
+                }
             }
 
             valuesDictionary = new Dictionary<string, object>();
