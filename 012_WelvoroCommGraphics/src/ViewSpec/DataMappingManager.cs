@@ -62,6 +62,11 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 						MappedObjectList.Add(geom.GUID);
 					}
 				}
+				else if (geom.Name.Contains("Chiller") || geom.Name.Contains("AHU") ||
+					geom.Name.Contains("CRAC") || geom.Name.Contains("CoolingTower"))
+				{
+					DataMapFirstObject = geom.GUID;
+				}
 			}
 			// No main object yet, so there is nothing to key the mapping by.
 			if (DataMapFirstObject == null)
@@ -70,7 +75,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			}
 			if (!(DataMapFirstObject == geom.GUID) && DataMapFirstObject != geom.GUID)
 			{
-				// A pump can be added twice in one call: once to the stored list and again below.
+				// A pump is added once per call: to the stored list, or else to the current list.
 				// If the stored list is empty, the pump goes into whatever MappedObjectList
 				// currently holds.
 				if (geom.Name.Contains("Pump"))
@@ -85,8 +90,10 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 						}
 						MappedObjectList.Add(geom.GUID);
 					}
-
-					MappedObjectList.Add(geom.GUID);
+					else
+					{
+						MappedObjectList.Add(geom.GUID);
+					}
 				}
 				else if (geom.Name.Contains("Chiller") || geom.Name.Contains("AHU") || geom.Name.Contains("CRAC") || geom.Name.Contains("CoolingTower"))
 				{
