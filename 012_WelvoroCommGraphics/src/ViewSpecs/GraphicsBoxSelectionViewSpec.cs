@@ -184,14 +184,15 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                 {
                     if (key == "GeometryGroup")
                     {
-                        // FullType becomes the BoolComm name and the data path leaf, so two items
-                        // sharing a FullType share one path.
-                        BooleanViewSpec check = getCheckBox(gcomm.FullType, "Group_"+ i++, group, context);
+                        // FullType plus the entry number becomes the BoolComm name and the data
+                        // path leaf, so each item has its own path.
+                        int n = i++;
+                        BooleanViewSpec check = getCheckBox(gcomm.FullType + "_" + n, "Group_"+ n, group, context);
                         groupMemberView.Add(check);  // add the geometry comm
                     }
                     else
                     {
-                        BooleanViewSpec check = getCheckBox(gcomm.FullType, gcomm.Name, group, context );
+                        BooleanViewSpec check = getCheckBox(gcomm.FullType + "_" + i++, gcomm.Name, group, context );
                         groupMemberView.Add(check);  // add the geometry comm
                     }
                 }
@@ -243,9 +244,12 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         /// </summary>
         public override void CloseOut(ICommContext context)
         {
-            foreach (ICommBase comm in m_Comms)
-                m_package.Remove(comm);
-            m_Comms.Clear();
+            if (m_Comms != null)
+            {
+                foreach (ICommBase comm in m_Comms)
+                    m_package.Remove(comm);
+                m_Comms.Clear();
+            }
 
             base.CloseOut(context);
         }
