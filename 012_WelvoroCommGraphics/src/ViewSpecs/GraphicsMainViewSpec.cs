@@ -290,9 +290,12 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             {
                 ((ButtonViewSpec)m_toolbar["View"]).SelectedId = m_orientationMap[InitialView];
             }
-            // The text toggle mirrors the viewport's current flag on every refresh, which
-            // overrides any unsynced button state.
-            m_toggleTextButton.Checked = m_view.ShowObjectTexts;
+            // Once built, the text toggle mirrors the viewport's current flag on every refresh,
+            // which overrides any unsynced button state.
+            if (m_toggleTextButton != null && m_view != null)
+            {
+                m_toggleTextButton.Checked = m_view.ShowObjectTexts;
+            }
             base.refreshValues(context);
         }
 
