@@ -511,12 +511,13 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     Suspended = false;
 
                 List<KeyValuePair<string, Vec3<double>>> KeyValueList = GetIntersections(x, y);
-                // An empty hit list returns before suspension is restored.
-                if (KeyValueList.Count == 0)
-                    return;
 
                 if (wasSuspended)
                     Suspended = true;
+
+                // An empty or missing hit list returns after suspension is restored.
+                if (KeyValueList == null || KeyValueList.Count == 0)
+                    return;
 
                 int lastItem = KeyValueList.Count - 1;
                 //Change to N-space
@@ -974,9 +975,10 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                             if (!listGeomGuids.Contains(((IGuidComm)child).GUID))
                                                             {
                                                                 removeParentItem = false;
-                                                                // Only the duct itself is marked here. The sibling
+                                                                // Outside perspective, only the duct itself is marked here. The sibling
                                                                 // loop stops at the first sibling outside the box.
-                                                                removeFromListItemsInDontMoveList.Add(((IGuidComm)geom).GUID) ;
+                                                                if (m_initialView != StandardView.Perspective)
+                                                                    removeFromListItemsInDontMoveList.Add(((IGuidComm)geom).GUID) ;
                                                                 break;
                                                             }
                                                         }
@@ -1388,6 +1390,8 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     if (m_mousePosX != -1 && m_mousePosY != -1)
                     {
                         var KeyValueList = GetIntersections(m_mousePosX, m_mousePosY);
+                        if (KeyValueList == null)
+                            return;
 
                         int lastItem = KeyValueList.Count - 1;
                         //Change to N-space
