@@ -260,7 +260,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
             // Skip the rebuild when the view already matches Layout, found by name: the split is
             // named after the layout, and the single view is named "Primary".
-            if (m_viewPanel.Count != counter && (Layout != GraphicsWindowLayouts.OneWindow || m_viewPanel[counter].Name == "Primary") && Layout.ToString() == m_viewPanel[counter].Name ) return;
+            if (m_viewPanel.Count != counter && (Layout == GraphicsWindowLayouts.OneWindow ? m_viewPanel[counter].Name == "Primary" : Layout.ToString() == m_viewPanel[counter].Name)) return;
 
             // The loop runs over a copy of the children because closing them out can change the
             // panel's list.
