@@ -48,7 +48,7 @@ namespace Welvoro.CoolSim.Actions
 			// missing Design window makes this a no-op rather than a null dereference.
 			if (CanPress(args.Context.CurrentApplication, m_buttonName))
 			{
-				FindButton(args.Context.CurrentApplication, m_buttonName).FirePressed(true);
+				Press(FindButton(args.Context.CurrentApplication, m_buttonName));
 			}
 		}
 
