@@ -51,8 +51,7 @@ namespace Welvoro.CoolSim.Actions
         #region Constructor
         public CheckLatestVersion() : base()
         {
-            // The key is "CheckLatestVersion", but IsMatch tests for "OpenLocalFile", so the two
-            // names differ.
+            // The key is "CheckLatestVersion", and IsMatch tests for the same name.
             m_commandKey = "CheckLatestVersion";
         }
         #endregion
@@ -64,7 +63,7 @@ namespace Welvoro.CoolSim.Actions
         public override bool IsMatch(CommandEventArgs args)
         {
             // Match the command name
-            if (args.CommandName == "OpenLocalFile") return true;
+            if (args.CommandName == "CheckLatestVersion") return true;
             // No Match
             return false;
         }
