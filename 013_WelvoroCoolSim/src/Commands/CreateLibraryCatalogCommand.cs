@@ -34,9 +34,9 @@ namespace Welvoro.CoolSim.Commands
         #region Constructor
         public CreateLibraryCatalogCommand()
         {
-            // The key is "DeleteLibraryCatalog", identical to DeleteLibraryCatalogCommand's, so
-            // dispatch on this key cannot tell the two commands apart.
-            this.m_commandKey = "DeleteLibraryCatalog";
+            // The key is "CreateLibraryCatalog", distinct from DeleteLibraryCatalogCommand's, so
+            // dispatch on this key reaches this command.
+            this.m_commandKey = "CreateLibraryCatalog";
             this.m_dataArgPropertyNames = "LibraryName,CatalogName";
         }
         //*********************************************************************

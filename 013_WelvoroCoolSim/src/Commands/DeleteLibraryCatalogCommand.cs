@@ -32,7 +32,6 @@ namespace Welvoro.CoolSim.Commands
         #region Constructor
         public DeleteLibraryCatalogCommand()
         {
-            // The same key as CreateLibraryCatalogCommand's.
             this.m_commandKey = "DeleteLibraryCatalog";
             this.m_dataArgPropertyNames = "LibraryName,CatalogName";
         }
