@@ -106,8 +106,8 @@ namespace Welvoro.CoolSim.Commands
             {
                 string dir = System.IO.Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName);
                 airpakRoot = System.IO.Path.Combine(dir, "Fluent.Inc", "Viewer");
-                // The variable is set for this process so that the child process inherits it; it
-                // is reset once the launch is done.
+                // The variable is set for this process and also set in the launching command line;
+                // it is reset once the launch is done.
                 Environment.SetEnvironmentVariable("AIRPAK_ROOT", airpakRoot);
             }
             else
@@ -123,11 +123,11 @@ namespace Welvoro.CoolSim.Commands
             else
             {
                 ProcessStartInfo startInfo = new ProcessStartInfo();
-                startInfo.FileName = airpakPath;
+                startInfo.FileName = "cmd.exe";
                 startInfo.WorkingDirectory = path;
                 // "Export" is relative to the working directory, so it names the exportDir created
                 // in run.
-                startInfo.Arguments = "-viewer Export";
+                startInfo.Arguments = "/s /c \"cd /d \"" + path + "\" && set \"AIRPAK_ROOT=" + airpakRoot + "\" && \"" + airpakPath + "\" -viewer Export\"";
                 startInfo.WindowStyle = ProcessWindowStyle.Hidden;
                 // With "runas" the viewer starts elevated, which can bring up an elevation prompt.
                 startInfo.Verb = "runas";
