@@ -115,6 +115,7 @@ namespace Welvoro.CoolSim.Commands
             if (!(args.Context.CurrentApplication is CoolSimApplication))
                     return;
             var myApp = (CoolSimApplication)args.Context.CurrentApplication;
+            PushReporter(args.Context);
             // Close out the current package before creating a new one
             if (args.Context.CurrentPackage != null)
             {
