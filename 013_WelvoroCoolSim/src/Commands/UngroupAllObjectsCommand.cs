@@ -31,8 +31,11 @@ namespace Welvoro.CoolSim.Commands
                 selectionGroup = (!args.Data.ContainsKey("SelectionGroup")) ? graphicsComm.SelectionName : ((string)args.Data["SelectionGroup"]);
             }
             // Graphics views are suspended while objects change and are resumed on every return
-            // path below; an exception thrown in between leaves them suspended.
+            // path below, including when an exception is thrown in between.
             graphicsComm.FireSimpleEvent("StartSuspendAllGraphicsViews", "");
+            bool viewsResumed = false;
+            try
+            {
             graphicsEngine.UnGroupSelected();
             graphicsEngine.DeselectAll();
             IGeometryDocument geometryRoot = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
@@ -46,6 +49,7 @@ namespace Welvoro.CoolSim.Commands
                     GeometryGroupContainer groupContainer = (GeometryGroupContainer) doc.GetCommChildrenByType("GeometryGroupContainer", false)[0];
                     if (groupContainer.Count <= 0)
                     {
+                        viewsResumed = true;
                         graphicsComm.FireSimpleEvent("EndSuspendAllGraphicsViews", "");
                         this.RaiseEvent(sender, args.Context);
                         return;
@@ -99,6 +103,15 @@ namespace Welvoro.CoolSim.Commands
                     }
                 }
                 graphicsEngine.DeselectAll();
+            }
+            }
+            catch
+            {
+                if (!viewsResumed)
+                {
+                    graphicsComm.FireSimpleEvent("EndSuspendAllGraphicsViews", "");
+                }
+                throw;
             }
             graphicsComm.FireSimpleEvent("EndSuspendAllGraphicsViews", "");
             this.RaiseEvent(sender, args.Context);
