@@ -85,11 +85,12 @@ namespace Welvoro.CoolSim.Commands
                         }
                     }
 
-                    // Declared once outside the loop and never cleared, so with several groups the
-                    // subgroups collected earlier are added to the root again.
+                    // Declared once outside the loop and cleared at the start of each pass, so only
+                    // the subgroups of the current group are added to the root.
                     List<GeometryGroup> groupList = new List<GeometryGroup>(); 
                     foreach (var group in uniqueGroups)
                     {
+                        groupList.Clear();
                         graphicsComm.updateGroupStructure(group, args.Context, false);
                         foreach (GeometryGroup item in group.GroupItems.Cast<GeometryGroup>())
                         {
@@ -108,10 +109,9 @@ namespace Welvoro.CoolSim.Commands
                         }
                         IGeometryComm groupObj = group;
                         List<string> deviceNames = new List<string>();
-                        // This inner loop runs over every selected group, but groupObj is always
-                        // the current outer group. With two selected groups, that group is
-                        // snapshotted and detached twice for each pass of the outer loop.
-                        foreach (var geometryItem in uniqueGroups)
+                        // This inner loop runs over the current outer group only, so groupObj is
+                        // snapshotted and detached once for each pass of the outer loop.
+                        foreach (var geometryItem in new[] { group })
                         {
                             var items = geometryItem.GetAllItems();
                             foreach (GeometryGroup itemGroup in items)
