@@ -1620,7 +1620,7 @@ namespace Welvoro.CoolSim.Comms
                     }
                     else if (RotationEdge == BaffleEdge.Y_End_Edge)
                     {
-                        return rotCornerPoints2[0];
+                        return rotCornerPoints2[3];
                     }
                     else if (RotationEdge == BaffleEdge.Z_Start_Edge)
                     {
