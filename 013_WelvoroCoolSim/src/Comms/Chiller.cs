@@ -158,9 +158,9 @@ namespace Welvoro.CoolSim.Comms
             
             DoubleComm wDeltaT = new DoubleComm();
             wDeltaT.Quantity = "Temperature";
-            // The Quantity is Temperature, so this 12 F difference is stored through the same
-            // temperature conversion as the absolute temperatures above.
-            wDeltaT.ValueFromString("12 F");
+            // This 12 F value is a difference, so it is scaled by 5/9 to kelvin and not passed
+            // through the absolute temperature conversion used above.
+            wDeltaT.Value = 12.0 * 5.0 / 9.0;
             this.Add("Chiller Water DeltaT", wDeltaT);
 
             DoubleComm cap = new DoubleComm();
