@@ -503,7 +503,7 @@ namespace Welvoro.CoolSim.Comms
                 {
                     ((AtomComm<double>)item.Transform.Translation.X).Value = (ynegFlow ? cx * 0.5 - sx * 0.5 + x : cx * 0.5 - sx * 0.5 + x);
                     ((AtomComm<double>)item.Transform.Translation.Y).Value = (ynegFlow ? cy * 0.5 : -cy * 0.5);
-                    ((AtomComm<double>)item.Transform.Translation.Z).Value = (cz * 0.5 - sz * 0.5 + z);
+                    ((AtomComm<double>)item.Transform.Translation.Z).Value = (-cz * 0.5 + sz * 0.5 + z);
                 }
                 else
                 {
