@@ -184,14 +184,14 @@ namespace Welvoro.CoolSim.Comms {
                 if (this.Flow ==  FlowType.Upflow) {
                     ((AtomComm<double>)rs1.Transform.Translation.X).Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
                     ((AtomComm<double>)rs1.Transform.Translation.Y).Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
-                    ((AtomComm<double>)rs1.Transform.Translation.Z).Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 - z : sizeZ * 0.5 + z;
+                    ((AtomComm<double>)rs1.Transform.Translation.Z).Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 } else if (this.Flow == FlowType.Frontflow) {
                     ((AtomComm<double>)rs1.Transform.Translation.X).Value = IsNormalZNeg ? (0.0 - sizeX) * 0.5 + sx * 0.5 + x : (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
                     ((AtomComm<double>)rs1.Transform.Translation.Y).Value = IsNormalZNeg ? (0.0 - sizeY) * 0.5 + sz * 0.5 + z : (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
                     ((AtomComm<double>)rs1.Transform.Translation.Z).Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 } else {
-                    ((AtomComm<double>)rs1.Transform.Translation.X).Value = (0.0 - sizeX) * 0.5 + sx * 0.5 - x;
-                    ((AtomComm<double>)rs1.Transform.Translation.Y).Value = (0.0 - sizeY) * 0.5 + sz * 0.5 - z;
+                    ((AtomComm<double>)rs1.Transform.Translation.X).Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
+                    ((AtomComm<double>)rs1.Transform.Translation.Y).Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
                     ((AtomComm<double>)rs1.Transform.Translation.Z).Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 }
             } else {
