@@ -96,14 +96,8 @@ namespace Welvoro.CoolSim.Comms
 			var maxBound = new CBPair<double, double>(boundPoints[0].First, boundPoints[0].Second);
 			foreach (var pt in boundPoints)
 			{
-				if (pt.First < minBound.First || pt.Second < minBound.Second)
-				{
-					minBound = pt;
-				}
-				else if (pt.First > maxBound.First || pt.Second > maxBound.Second)
-				{
-					maxBound = pt;
-				}
+				minBound = new CBPair<double, double>(System.Math.Min(minBound.First, pt.First), System.Math.Min(minBound.Second, pt.Second));
+				maxBound = new CBPair<double, double>(System.Math.Max(maxBound.First, pt.First), System.Math.Max(maxBound.Second, pt.Second));
 			}
 
 			//rotate Front Flow Direction
@@ -259,18 +253,9 @@ namespace Welvoro.CoolSim.Comms
                     }
                     else if (angle == 90.0)
                     {
-                        // At 90 degrees, a return that is longer than it is wide is mirrored as
-                        // supplies are. Otherwise only its coordinates and sizes are swapped.
-                        if (pos[3] > pos[2])
-                        {
-                            x = availReturnSize.Second - (pos[1] + pos[3]);
-                            y = pos[0];
-                        }
-                        else
-                        {
-                            x = pos[1];
-                            y = pos[0];
-                        }
+                        // At 90 degrees, a return is mirrored as supplies are.
+                        x = availReturnSize.Second - (pos[1] + pos[3]);
+                        y = pos[0];
                         width = pos[3];
                         length = pos[2];
                     }
@@ -345,10 +330,10 @@ namespace Welvoro.CoolSim.Comms
 		{
 			if (Flow == FlowType.Upflow)
 			{
-				FrontFlowDirection.X.Value = 0.0;
-				// For updraft, this sets the front direction, not the supply direction.
-				FrontFlowDirection.Y.Value = -1.0;
-				FrontFlowDirection.Z.Value = 0.0;
+				FlowDirection.X.Value = 0.0;
+				// For updraft, the supply direction points down.
+				FlowDirection.Y.Value = -1.0;
+				FlowDirection.Z.Value = 0.0;
 			}
             else if(Flow == FlowType.Frontflow)
             { 
@@ -376,9 +361,9 @@ namespace Welvoro.CoolSim.Comms
 		{
 			if (Flow == FlowType.Upflow)
 			{
-				FlowDirection.X.Value = 0.0;
-				FlowDirection.Y.Value = -1.0;
-				FlowDirection.Z.Value = 0.0;
+				FrontFlowDirection.X.Value = 0.0;
+				FrontFlowDirection.Y.Value = -1.0;
+				FrontFlowDirection.Z.Value = 0.0;
 			}
 			else if(Flow == FlowType.Frontflow)
 			{ 
