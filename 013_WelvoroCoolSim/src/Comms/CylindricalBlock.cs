@@ -257,15 +257,15 @@ namespace Welvoro.CoolSim.Comms
                                     Transform.Scale.X.Value = 1;
                                 }
                                 CylinderHeight.Value = Size.X.Value = (boundsFromDoc.Second.X - boundsFromDoc.First.X)/Transform.Scale.X.Value;
-                                Transform.Translation.X.Value = boundsFromDoc.First.X + CylinderHeight.Value*0.5;
+                                Transform.Translation.X.Value = (boundsFromDoc.First.X + boundsFromDoc.Second.X)*0.5;
                                 break;
                             case AxisDirection.Y:
                                 CylinderHeight.Value = Size.Y.Value = (boundsFromDoc.Second.Y - boundsFromDoc.First.Y) / Transform.Scale.Y.Value;
-                                Transform.Translation.Y.Value = boundsFromDoc.First.Y + CylinderHeight.Value * 0.5;
+                                Transform.Translation.Y.Value = (boundsFromDoc.First.Y + boundsFromDoc.Second.Y) * 0.5;
                                 break;
                             case AxisDirection.Z:
                                 CylinderHeight.Value = Size.Z.Value = (boundsFromDoc.Second.Z - boundsFromDoc.First.Z) / Transform.Scale.Z.Value;
-                                Transform.Translation.Z.Value = boundsFromDoc.First.Z + CylinderHeight.Value * 0.5;
+                                Transform.Translation.Z.Value = (boundsFromDoc.First.Z + boundsFromDoc.Second.Z) * 0.5;
                                 break;
                             default:
                                 break;
