@@ -838,6 +838,7 @@ namespace Welvoro.CoolSim.Comms
         private void addItemToGroup(GeometryGroup duplicateGroup, IGeometryComm comm, IGeometryComm duplicateComm)
         {
             var groupitem = duplicateGroup.GetItem(((IGuidComm)comm).GUID);
+            if (groupitem == null) return;
             groupitem.DataPath.Value = ((IGuidComm)duplicateComm).GUID;
             groupitem.Name = ((IGuidComm)duplicateComm).GUID;
             duplicateComm.Add("GroupRelation", new StringComm(groupitem.Name));
