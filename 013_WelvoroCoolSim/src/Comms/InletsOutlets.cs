@@ -211,9 +211,9 @@ namespace Welvoro.CoolSim.Comms
             var doubleTriple1 = new DoubleTriple();
             var doubleTriple2 = new DoubleTriple();
 
-            // Unrotated panels use the plain axis-aligned box around the centre; a panel 2 wide
-            // centred at X = 5 spans 4 to 6.
-            if (Transform.Angle.Value == 0)
+            // Unrotated and custom-plane panels use the plain axis-aligned box around the centre;
+            // a panel 2 wide centred at X = 5 spans 4 to 6.
+            if (Transform.Angle.Value == 0 || Plane == InletsOutletsPlane.Custom)
             {
                 doubleTriple1.X = Transform.Translation.X.Value - Size.X.Value * 0.5;
                 doubleTriple1.Y = Transform.Translation.Y.Value - Size.Y.Value * 0.5;
@@ -1307,6 +1307,10 @@ namespace Welvoro.CoolSim.Comms
             // not the one it is entering.
             computeCornerPointsWRTPlane();
             Transform.Angle.Value = degAngle;
+            if (Plane == InletsOutletsPlane.Custom)
+            {
+                return !isBoundOutsideRoom(GetBounds(context), context);
+            }
             // Re-derives the centre from the freshly computed corners before rotating, so the
             // rotation pivots about the hinge edge's min point rather than about a stale
             // translation.
@@ -1422,7 +1426,7 @@ namespace Welvoro.CoolSim.Comms
                     }
                     if (RotationEdge == InletsOutletsEdge.Y_End_Edge)
                     {
-                        return newCordLocYZ[0];
+                        return newCordLocYZ[3];
                     }
                     if (RotationEdge == InletsOutletsEdge.Z_Start_Edge)
                     {
