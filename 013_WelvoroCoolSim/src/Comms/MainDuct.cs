@@ -126,6 +126,9 @@ namespace Welvoro.CoolSim.Comms
                 Size.Y.Value = ((DoubleComm)Legacy["Main Duct Height"]).Value;
                 Transform.Translation.Y.Value = ((DoubleComm)Legacy["Main Duct Start Y"]).Value +
                                                 0.5 * Size.Y.Value;
+                Diffusers.ClearAll();
+                CracDucts.ClearAll();
+                InlineCracContainer.ClearAll();
                 // Diffusers are read only when the legacy count is positive. Otherwise the
                 // diffuser container is ignored even if it holds entries.
                 if (((IntegerComm)Legacy["Main Duct Diffuser Count"]).Value > 0)
