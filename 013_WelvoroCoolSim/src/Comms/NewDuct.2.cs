@@ -366,10 +366,11 @@ namespace Welvoro.CoolSim.Comms
                     }
                     foreach (NewDuct duct in validLockedDucts)
                     {
-                        boundsValue.X.Value = -boundsValue.X.Value;
-                        boundsValue.Y.Value = -boundsValue.Y.Value;
-                        boundsValue.Z.Value = -boundsValue.Z.Value;
-                        setSizeWithOffset(duct, boundsValue, context);
+                        TripletComm lockedOffset = new TripletComm();
+                        lockedOffset.X.Value = -boundsValue.X.Value;
+                        lockedOffset.Y.Value = -boundsValue.Y.Value;
+                        lockedOffset.Z.Value = -boundsValue.Z.Value;
+                        setSizeWithOffset(duct, lockedOffset, context);
                     }
                     // The sign of the size correction depends on which face is connected: max
                     // faces grow by the offset and min faces shrink by it. With no matching face,
