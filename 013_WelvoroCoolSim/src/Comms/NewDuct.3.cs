@@ -35,7 +35,7 @@ namespace Welvoro.CoolSim.Comms
                         {
                             if(Axis == geom.Axis)
                                 initialTargetObjects.Add(geom);
-                            if (geom.ConnectedFace == translatingFace && geom.LockState == false)
+                            else if (geom.ConnectedFace == translatingFace && geom.LockState == false)
                                 initialTargetObjects.Add(geom);
                         }
                         else
