@@ -93,6 +93,10 @@ namespace Welvoro.CoolSim.Comms
                     }
                 }
             }
+            if (Parent == null)
+            {
+                return false;
+            }
             // Builds the collision candidates. These are every geometry child of the room plus the
             // children of each duct, so that subducts can also stop the extension.
             List<IGeometryComm> allGeometries = Parent.GetAllGeometryChildren(context);
