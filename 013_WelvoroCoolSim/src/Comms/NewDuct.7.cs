@@ -23,8 +23,7 @@ namespace Welvoro.CoolSim.Comms
             IContainerComm parent = GetNextCommParentByType("CoolSimDoc");
             Room room = null;
             // The room comes from the enclosing CoolSimDoc if there is one, otherwise from the
-            // GeometryParent id. If neither is found, room stays null and the room accesses below
-            // throw.
+            // GeometryParent id. If neither is found, an empty list is returned.
             if (parent is CoolSimDoc)
                 room = (parent as CoolSimDoc).GetRoom();
             else if (!string.IsNullOrEmpty(GeometryParent))
@@ -33,6 +32,8 @@ namespace Welvoro.CoolSim.Comms
                 if (r != null && r is Room)
                     room = r as Room;
             }
+
+            if (room == null) return new List<Baffle>();
 
             List<Baffle> baffles = new List<Baffle>();
 
