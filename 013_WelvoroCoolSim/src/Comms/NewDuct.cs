@@ -324,8 +324,8 @@ namespace Welvoro.CoolSim.Comms
             // This must run before the Axis string is overwritten, because this.Axis still returns
             // the old orientation here.
             this.updateGeometryWithRespectToAxis(this.Axis, updatedAxis);
-            // Only the positive axes are stored; a NegX, NegY or NegZ request resizes the box but
-            // leaves the stored axis unchanged.
+            // Both positive and negative axes are stored, so the stored axis always matches the
+            // resized box.
             switch (updatedAxis)
             {
                 case Axis.X:
@@ -336,6 +336,15 @@ namespace Welvoro.CoolSim.Comms
                     break;
                 case Axis.Z:
                     ((StringComm)this["Axis"]).Value = "Z";
+                    break;
+                case Axis.NEG_X:
+                    ((StringComm)this["Axis"]).Value = "NegX";
+                    break;
+                case Axis.NEG_Y:
+                    ((StringComm)this["Axis"]).Value = "NegY";
+                    break;
+                case Axis.NEG_Z:
+                    ((StringComm)this["Axis"]).Value = "NegZ";
                     break;
                 default:
                     break;
@@ -363,7 +372,8 @@ namespace Welvoro.CoolSim.Comms
                 if (this.isBoundOutsideRoom(out newMin, context))
                 {
                     addNewObject = false;
-                    // On rejection, the GeometryParent set above still points to this duct.
+                    // On rejection, the GeometryParent set above is cleared again.
+                    geometry.GeometryParent = null;
                     this.Subducts.Remove(geometry);
                     this.RemoveChildGeometry(((IGuidComm)geometry).GUID);
                 }
