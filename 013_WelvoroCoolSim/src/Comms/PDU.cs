@@ -870,9 +870,9 @@ namespace Welvoro.CoolSim.Comms
       }
 			else if (this.Flow == FlowType.Upflow)
 			{
-        UpFlowDirection.X.Value = UpFlowDirection.X.Value * -1;
-        UpFlowDirection.Y.Value = UpFlowDirection.Y.Value * -1;
-        UpFlowDirection.Z.Value = UpFlowDirection.Z.Value * -1;
+        FlowDirection.X.Value = FlowDirection.X.Value * -1;
+        FlowDirection.Y.Value = FlowDirection.Y.Value * -1;
+        FlowDirection.Z.Value = FlowDirection.Z.Value * -1;
 
 			}
 
