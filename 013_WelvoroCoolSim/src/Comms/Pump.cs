@@ -213,9 +213,13 @@ namespace Welvoro.CoolSim.Comms {
 
             foreach (StringComm strComm in AttachedObjectsList)
             {
-               // Each entry holds the GUID of an attached object; the result is used without a
-               // null check.
+               // Each entry holds the GUID of an attached object; entries that no longer resolve
+               // are skipped.
                var attachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(strComm.DisplayValue, context);
+               if (attachedObject == null)
+               {
+                   continue;
+               }
                CBTuple<DoubleTriple> attachedObjectBound = attachedObject.GetBounds(context);
 
                 DoubleTriple attachedObjectTopNorthVertice = new DoubleTriple {
@@ -239,13 +243,14 @@ namespace Welvoro.CoolSim.Comms {
                     Z = attachedObjectBound.Second.Z
                 };
 
+                list2.Clear();
                 list2.Add(attachedObjectTopNorthVertice);
                 list2.Add(attachedObjectTopWestVertice);
                 list2.Add(attachedObjectTopSouthVertice);
                 list2.Add(attachedObjectTopEastVertice);
 
-                // list2 is not cleared between objects, so each call receives the anchors of all
-                // objects seen so far.
+                // list2 is cleared for each object, so each call receives only the current
+                // object's anchors.
                 Welvoro.Comm.Graphics.ViewSpec.CanvasLineManager.Instance.CreateLinePath(list1, list2, pumpBound, attachedObjectBound, this, attachedObject, context, false);
             }
         }
