@@ -410,6 +410,8 @@ namespace Welvoro.CoolSim.Comms
             CBPair<CBTriple<double>, CBTriple<string>> startEdge = GetRackRowStartEdge(context);
             Rack rack = (Rack)this.Racks[index];
             bool RowHorizontalXDirection = NumericUtilities.CompareIsClose(Math.Abs(RowDirection.X.Value), 1);
+            double oldSizeX = rack.Size.X.Value;
+            double oldSizeZ = rack.Size.Z.Value;
 
             if (RowHorizontalXDirection)
             {
@@ -432,26 +434,26 @@ namespace Welvoro.CoolSim.Comms
 
             if (rowHorizontalXDirection)
             {
-                // sizeX was just set to width, so this difference is always zero along the row
-                // axis. The shifts below then add nothing.
-                widthChange = sizeX - width;
-                rack.Transform.Translation.X.Value += widthChange;
+                // The loop below moves this rack and those after it by the full change. This rack
+                // is first pulled back by half, so its start edge stays fixed.
+                widthChange = sizeX - oldSizeX;
+                rack.Transform.Translation.X.Value -= widthChange * 0.5;
             }
             else
             {
-                depthChange = sizeZ - width;
-                rack.Transform.Translation.Z.Value += depthChange;
+                depthChange = sizeZ - oldSizeZ;
+                rack.Transform.Translation.Z.Value -= depthChange * 0.5;
             }
 
             for (int i = index; i < this.Racks.Count; i++)
             {
                 if (rowHorizontalXDirection)
                 {
-                    (Racks[i] as Rack).Transform.Translation.X.Value += widthChange * 0.5;
+                    (Racks[i] as Rack).Transform.Translation.X.Value += widthChange;
                 }
                 else
                 {
-                    (Racks[i] as Rack).Transform.Translation.Z.Value += depthChange * 0.5;
+                    (Racks[i] as Rack).Transform.Translation.Z.Value += depthChange;
                 }
             }
         }
@@ -1210,13 +1212,13 @@ namespace Welvoro.CoolSim.Comms
             }
 
             // The row grows by one rack along its axis, and its centre moves half a rack in the
-            // row direction. For an opposing-side add, the centre still moves in the row
+            // row direction. For an opposing-side add, the centre moves against the row
             // direction.
             Size.X.Value += Math.Abs(RowDirection.X.Value * newRack.Size.X.Value);
             Size.Z.Value += Math.Abs(RowDirection.Z.Value * newRack.Size.Z.Value);
 
-            Transform.Translation.X.Value += RowDirection.X.Value * 0.5 * newRack.Size.X.Value;
-            Transform.Translation.Z.Value += RowDirection.Z.Value * 0.5 * newRack.Size.Z.Value;
+            Transform.Translation.X.Value += (opposingDirection ? -1 : 1) * RowDirection.X.Value * 0.5 * newRack.Size.X.Value;
+            Transform.Translation.Z.Value += (opposingDirection ? -1 : 1) * RowDirection.Z.Value * 0.5 * newRack.Size.Z.Value;
 
             if (VerticalExhaustDuct.Value)
             {
@@ -1627,7 +1629,7 @@ namespace Welvoro.CoolSim.Comms
             {
                 RackGeometry.Add(RackRowEntryData);
                 double RackHeightItem = 0;
-                foreach (Rack rack in Racks)
+                foreach (Rack rack in RackRowEntryData.Racks)
                 {
                     GeometryComm geom = rack;
                     double DesiredStep = 0.04445;
@@ -1638,8 +1640,7 @@ namespace Welvoro.CoolSim.Comms
                     RackHeightItem = DesiredStep * NumberOfSteps;
                     geom.Size.Y.Value = RackHeightItem;
                 }
-                // Every row in the container gets the Y centre of this row's last rack height.
-                // This row's racks are rounded again for each entry.
+                // Each row in the container gets the Y centre of its own last rack height.
                 RackRowEntryData.Transform.Translation.Y.Value = RackHeightItem * 0.5;
             }
 
@@ -1895,15 +1896,18 @@ namespace Welvoro.CoolSim.Comms
                 rack.FlowDirection.Z.Value = this.FlowDirection.Z.Value;
 
                 //Rotate Cutout
-                if (angle == 90 || angle != 270)
+                if (angle == 90 || angle == 180 || angle == 270)
                 {
                     foreach (Cutout c in rack.Cutouts)
                     {
                         // Cutouts and ducts are positioned relative to their rack, so they rotate
                         // about the origin rather than the row centre.
                         double xy = c.Size.X.Value;
-                        c.Size.X.Value = c.Size.Z.Value;
-                        c.Size.Z.Value = xy;
+                        if (angle != 180)
+                        {
+                            c.Size.X.Value = c.Size.Z.Value;
+                            c.Size.Z.Value = xy;
+                        }
 
                         CBPair<double, double> cutoutGeometry1 = new CBPair<double, double>(c.Transform.Translation.X.Value, c.Transform.Translation.Z.Value);
                         CBPair<double, double> cutoutGeometry2 = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), cutoutGeometry1, angle);
@@ -1915,8 +1919,11 @@ namespace Welvoro.CoolSim.Comms
                     foreach (IGeometryComm d in rack.Ducts)
                     {
                         double xy = d.Size.X.Value;
-                        d.Size.X.Value = d.Size.Z.Value;
-                        d.Size.Z.Value = xy;
+                        if (angle != 180)
+                        {
+                            d.Size.X.Value = d.Size.Z.Value;
+                            d.Size.Z.Value = xy;
+                        }
 
                         CBPair<double, double> ductGeometry1 = new CBPair<double, double>(d.Transform.Translation.X.Value, d.Transform.Translation.Z.Value);
                         CBPair<double, double> ductGeometry2 = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), ductGeometry1, angle);
