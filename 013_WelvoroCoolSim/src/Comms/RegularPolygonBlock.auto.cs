@@ -117,8 +117,8 @@ namespace Welvoro.CoolSim.Comms
 				updateSize(context);
 			}
 
-			// The field GraphicsEngine is passed to the base instead of the engine parameter.
-			base.updateEngine(GraphicsEngine, context);
+			// The engine parameter is passed on to the base.
+			base.updateEngine(engine, context);
 		}
 
 		// **********************************************************************
