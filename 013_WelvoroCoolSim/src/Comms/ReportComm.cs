@@ -575,6 +575,14 @@ namespace Welvoro.CoolSim.Comms
                     break;
             }
             
+            // A failed submit leaves the package editable and records on disk that it was not sent.
+            if (!success)
+            {
+                m_package.CanModify = true;
+                sentToRSF.Value = SentToRSF;
+                runCmd.Run(this, testArgs);
+            }
+
             // Closes the progress dialog and broadcasts the end of the long operation before any
             // result dialog opens.
             EndLongOperation();
