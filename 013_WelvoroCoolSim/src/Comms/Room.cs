@@ -710,7 +710,7 @@ namespace Welvoro.CoolSim.Comms
 			double minxAxis = Double.MaxValue;
 
 			List<IGeometryComm> componentsList = GetAllGeometryChildren(context);
-			for (int j = 0; j < componentsList.Count - 1; j++)
+			for (int j = 0; j < componentsList.Count; j++)
 			{
 				IGeometryComm component = componentsList[j];
 
@@ -718,8 +718,7 @@ namespace Welvoro.CoolSim.Comms
 
 			}
 			// Every axis extent below is multiplied by 3.28, which turns metres into feet as the
-			// method returns it. The loop stops before the last child, so that child is left out
-			// of the result.
+			// method returns it. The loop covers every child.
 			return minxAxis * 3.28;
 
 		}
@@ -729,7 +728,7 @@ namespace Welvoro.CoolSim.Comms
 
 			double maxxAxis = Double.MinValue;
 			List<IGeometryComm> componentsList = GetAllGeometryChildren(context);
-			for (int j = 0; j < componentsList.Count - 1; j++)
+			for (int j = 0; j < componentsList.Count; j++)
 			{
 				IGeometryComm component = componentsList[j];
 				maxxAxis = Math.Max(component.Transform.Translation.X.Value + component.Size.X.Value * 0.5, maxxAxis);
@@ -893,7 +892,7 @@ namespace Welvoro.CoolSim.Comms
 
 			double minzAxis = Double.MaxValue;
 			List<IGeometryComm> componentsList = GetAllGeometryChildren(context);
-			for (int j = 0; j < componentsList.Count-1; j++)
+			for (int j = 0; j < componentsList.Count; j++)
 			{
 				
 				IGeometryComm component = componentsList[j];
@@ -908,7 +907,7 @@ namespace Welvoro.CoolSim.Comms
 		{
 			double maxzAxis = Double.MinValue;
 			List<IGeometryComm> componentsList = GetAllGeometryChildren(context);
-			for (int j = 0; j < componentsList.Count-1; j++)
+			for (int j = 0; j < componentsList.Count; j++)
 			{
 				IGeometryComm component = componentsList[j];
 
@@ -1056,11 +1055,12 @@ namespace Welvoro.CoolSim.Comms
 					else
 					{
 						//we are creating other object related to room return
-						plenumReturn.Translation.Set(0, 0.5 * (Size.Y.Value + plenumReturn.Size.Y - 0.005), 0);
+						double parentCentreY = ((this.RenderComponents & Room.RoomComponent.Room) == Room.RoomComponent.Room) ? Size.Y.Value * 0.5 : SupplyPlenumHeight.Value * -0.5;
+						plenumReturn.Translation.Set(0, 0.5 * (Size.Y.Value + plenumReturn.Size.Y - 0.005) + Size.Y.Value * 0.5 - parentCentreY, 0);
 						plenumReturn.Name = this.Name + " Return Plenum";
 						go.AddChild(plenumReturn);
 
-						plane.Translation.Set(0, Size.Y.Value * 0.5, 0);
+						plane.Translation.Set(0, Size.Y.Value - parentCentreY, 0);
 					}
 
 					plane.Name = this.Name + " Ceiling";
