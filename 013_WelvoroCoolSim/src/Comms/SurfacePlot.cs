@@ -161,9 +161,13 @@ namespace Welvoro.CoolSim.Comms
                 }
 
             }
-            // Rows before the last allowed one are always redrawn, so they must already have a
-            // GUID entry.
-            if(i < maxRow - 1)
+            // Rows before the last allowed one are redrawn when they already have a GUID entry,
+            // and created otherwise.
+            if(i < maxRow - 1 && !dictGUID.ContainsKey(i.ToString()))
+            {
+                MakePlotData(i, dictGUID, Details);
+            }
+            else if(i < maxRow - 1)
             {
                 UpdatePlotData(i , dictGUID , Details);    
                 if(Details.ContainsKey(i))
