@@ -204,8 +204,8 @@ namespace Welvoro.CoolSim.Comms
       AirTemp.ValueFromString("60 F");
       Add("Air Temperature", AirTemp);
 
-      // This one DoubleComm instance is registered under "Velocity" and also under all three
-      // UnitVec keys, so writing any of the four changes them all.
+      // The "Velocity" key and each of the three UnitVec keys hold their own DoubleComm
+      // instance, so each can be written independently.
       DoubleComm vel = new DoubleComm();
       vel.Quantity = "Velocity";
       Add("Velocity", vel);
@@ -222,9 +222,9 @@ namespace Welvoro.CoolSim.Comms
       NormalVectorComm normalvector = new NormalVectorComm(0, 0, -1);
       this.Add("UnitVector", normalvector);      
 
-      this.Add("UnitVecX", vel);
-      this.Add("UnitVecY", vel);
-      this.Add("UnitVecZ", vel); 
+      this.Add("UnitVecX", new DoubleComm { Quantity = "Velocity" });
+      this.Add("UnitVecY", new DoubleComm { Quantity = "Velocity" });
+      this.Add("UnitVecZ", new DoubleComm { Quantity = "Velocity" }); 
 
       this.Add("Returns", new SupplyReturnContainer());
       this.Add("Supplies", new SupplyReturnContainer());
@@ -829,8 +829,8 @@ namespace Welvoro.CoolSim.Comms
         double Z90,X90;
 
         // The XY plane uses its own guards. A 90 or 270 degree first angle would make tan
-        // infinite, so a large finite value is used instead. Here tan is applied again to these
-        // already-tangent values.
+        // infinite, so a large finite value is used instead. These tangent values feed the
+        // normalizing term directly.
         if (UnitVector.Y.Value == 0 || UnitVector.Y.Value == 180 || UnitVector.Y.Value == 360 || UnitVector.Y.Value == -180 || UnitVector.Y.Value == -360)
           X90 = 1.7453292519943297e-07;
         else
@@ -840,7 +840,7 @@ namespace Welvoro.CoolSim.Comms
         else
           Z90 = Math.Tan(UnitVector.X.Value * Math.PI / 180);
 
-        double X_axis = 1 / Math.Sqrt(1 + 1 / (Math.Pow((Math.Tan(X90) * Math.Cos(Z90)), 2)));
+        double X_axis = 1 / Math.Sqrt(1 + (1 + Math.Pow(Z90, 2)) / Math.Pow(X90, 2));
         if ((UnitVector.X.Value > 90 && UnitVector.X.Value < 270) || (UnitVector.X.Value < -90 && UnitVector.X.Value > -270))
           X90 = 0 - X90;
         if ((UnitVector.Y.Value > 180 && UnitVector.Y.Value < 360) || (UnitVector.Y.Value < 0 && UnitVector.Y.Value > -180))
