@@ -474,9 +474,8 @@ namespace Welvoro.CoolSim
             }
 
 
-            // props is not cleared here, but the rack-row block above cleared it before that group
-            // was built, and AddDefaultForType has consumed its values since. Entries added after
-            // the last Clear still carry into this group unless cleared.
+            // props is cleared here so the rack-row values do not carry into this group.
+            props.Clear();
             propTypes.Clear();
             string strSCGroup = Welvoro.Comm.Context.DefaultsStateApplier.GetIdForTypeProps("Welvoro.CoolSim.Comms.SupplementalCooler", propTypes);
             if (prefs.HasPreference("General", strSCGroup, context))
@@ -506,9 +505,9 @@ namespace Welvoro.CoolSim
                 defaults.AddDefaultForType(strSCGroup, props);
             }
 
-            // props still holds the supplemental-cooler values at this point. Any key the PDU
-            // block does not overwrite is carried into the PDU default. The same happens for the
-            // units module, which only clears props afterwards.
+            // props is cleared here so the supplemental-cooler values do not carry into the PDU
+            // default.
+            props.Clear();
             propTypes.Clear();
             string strPDUGroup = Welvoro.Comm.Context.DefaultsStateApplier.GetIdForTypeProps("Welvoro.CoolSim.Comms.PDU", propTypes);
             if (prefs.HasPreference("General", strPDUGroup, context))
