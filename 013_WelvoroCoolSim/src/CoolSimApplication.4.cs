@@ -1182,14 +1182,14 @@ namespace Welvoro.CoolSim
                 , UseScriptEntry = true
             };
             buildSpec8.Add(supplementalCoolerEditor);
-            // The restriction on this container is "RefreshValues", while the rule inside it is
-            // named "PostRefreshValues". In every other editor's refresh container the restriction
+            // The restriction on this container and the rule inside it are both named
+            // "PostRefreshValues". In every other editor's refresh container the restriction
             // and the rule name are the same string.
             RulesContainer supplementalCoolerRefreshValuesRules = new RulesContainer
             {
 
                 Name = "SupplementalCooler RefreshValues"
-                , ActionRestriction = "RefreshValues"
+                , ActionRestriction = "PostRefreshValues"
             };
             editorsRules.Add(supplementalCoolerRefreshValuesRules);
             ActionRunRule supplementalCoolerPostRefreshValues = new ActionRunRule
