@@ -1346,13 +1346,13 @@ namespace Welvoro.CoolSim
         {
             List<IGeometryComm> geomCommList = new List<IGeometryComm>();
             IStateApplierTestRoot root = new StateApplierTestRoot<IDocumentComm>();
-            // Each excluded state adds its own test group, which rejects objects whose flag reads
-            // True. The type test then keeps only the listed comma-separated types.
+            // Each excluded state adds its own test group, which rejects inactive or hidden
+            // objects. The type test then keeps only the listed comma-separated types.
             if (!includeInactive)
             {
                 IStateApplierTestGroup activeTestGroup = new StateApplierTestGroup<IDocumentComm>();
                 activeTestGroup.Test = new StateApplierTest<IDocumentComm>();
-                activeTestGroup.Test.ManuallyAddPropertyTest("IsGeometryActive", bool.FalseString);
+                activeTestGroup.Test.ManuallyAddPropertyTest("IsGeometryActive", bool.TrueString);
                 root.Add(activeTestGroup);
             }
             if (!includeHidden)
