@@ -63,8 +63,8 @@ namespace Welvoro.CoolSim
             if (foundDocs.Count > 0)
             {
                 context.CurrentRootDocument = (foundDocs[foundDocs.Count - 1] as IRootDocumentComm);
-                // The package itself, not the found document, is stored under this key.
-                context.AddObjectItem("CurrentCoolSimDocument", this);
+                // The found document is stored under this key.
+                context.AddObjectItem("CurrentCoolSimDocument", foundDocs[foundDocs.Count - 1] as ICommBase);
             }
             else
             {
