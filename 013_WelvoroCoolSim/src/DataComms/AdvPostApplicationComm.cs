@@ -473,13 +473,12 @@ namespace Welvoro.CoolSim.DataComms
             if (axis == "X")
             {
                 TempratureSliceData[0] = "CS_temp_x_slices_count =" + Count.ToString();
-                // The loop runs to the NumberTemperature setting, not to the container count, so
-                // the container must hold at least that many entries; a shorter container makes
-                // GetContourData return null and the Axis read throws.
+                // The loop runs to the NumberTemperature setting, not to the container count; an
+                // index past the container count gets null from GetContourData and is skipped.
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Temprature", i, context);
-                    if (temp.Axis.Value == "X")
+                    if (temp != null && temp.Axis.Value == "X")
                     {
                         // Slice positions are written in feet and rounded to four decimal places,
                         // e.g. 3.048 m becomes 10 and 1 m becomes 3.2808.
@@ -503,7 +502,7 @@ namespace Welvoro.CoolSim.DataComms
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Temprature", i, context);
-                    if (temp.Axis.Value == "Y")
+                    if (temp != null && temp.Axis.Value == "Y")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         TempratureSliceData[Count + 2] = "CS_temp_y_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -519,7 +518,7 @@ namespace Welvoro.CoolSim.DataComms
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Temprature", i, context);
-                    if (temp.Axis.Value == "Z")
+                    if (temp != null && temp.Axis.Value == "Z")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         TempratureSliceData[Count + 2] = "CS_temp_z_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -558,12 +557,12 @@ namespace Welvoro.CoolSim.DataComms
             if (axis == "X")
             {
                 PressureSliceData[0] = "CS_pres_x_slices_count = " + Count.ToString();
-                // Bounded by NumberPressure, so the pressure container must hold at least that
-                // many entries.
+                // Bounded by NumberPressure; indices past the pressure container count are
+                // skipped.
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Pressure", i, context);
-                    if (temp.Axis.Value == "X")
+                    if (temp != null && temp.Axis.Value == "X")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         PressureSliceData[Count + 2] = "CS_pres_x_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -579,7 +578,7 @@ namespace Welvoro.CoolSim.DataComms
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Pressure", i, context);
-                    if (temp.Axis.Value == "Y")
+                    if (temp != null && temp.Axis.Value == "Y")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         PressureSliceData[Count + 2] = "CS_pres_y_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -595,7 +594,7 @@ namespace Welvoro.CoolSim.DataComms
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Pressure", i, context);
-                    if (temp.Axis.Value == "Z")
+                    if (temp != null && temp.Axis.Value == "Z")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         PressureSliceData[Count + 2] = "CS_pres_z_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -631,12 +630,12 @@ namespace Welvoro.CoolSim.DataComms
             if (axis == "X")
             {
                 VelocitySliceData[0] = "CS_velocity_x_slices_count = " + Count.ToString();
-                // Bounded by NumberVelocity, so the velocity container must hold at least that
-                // many entries.
+                // Bounded by NumberVelocity; indices past the velocity container count are
+                // skipped.
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Velocity", i, context);
-                    if (temp.Axis.Value == "X")
+                    if (temp != null && temp.Axis.Value == "X")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         VelocitySliceData[Count + 2] = "CS_velocity_x_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -652,7 +651,7 @@ namespace Welvoro.CoolSim.DataComms
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Velocity", i, context);
-                    if (temp.Axis.Value == "Y")
+                    if (temp != null && temp.Axis.Value == "Y")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         VelocitySliceData[Count + 2] = "CS_velocity_y_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -668,7 +667,7 @@ namespace Welvoro.CoolSim.DataComms
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
                     AdvPostData temp = (AdvPostData)GetContourData("Velocity", i, context);
-                    if (temp.Axis.Value == "Z")
+                    if (temp != null && temp.Axis.Value == "Z")
                     {
                         SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
                         VelocitySliceData[Count + 2] = "CS_velocity_z_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
