@@ -62,8 +62,8 @@ namespace Welvoro.CoolSim.ExecutionContainers
 
             ViewSpecBuilderActionSystem asys = this.GetCommParent<ViewSpecBuilderActionSystem>();
             // Only a successful run of this very container, under a builder not flagged as
-            // container spec, produces a view spec; run must be non-null here.
-            if (run.ExecCont != GUID || asys == null || asys.IsContainerViewSpec || !run.ResultSuccessfull)
+            // container spec, produces a view spec; a missing run produces nothing.
+            if (run == null || run.ExecCont != GUID || asys == null || asys.IsContainerViewSpec || !run.ResultSuccessfull)
                 return;
 
             ICommBase viewSpecContainer = args.Context.GetObject("ViewSpecContainer");
