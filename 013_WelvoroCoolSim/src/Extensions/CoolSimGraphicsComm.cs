@@ -168,8 +168,8 @@ namespace Welvoro.CoolSim.Extensions
                     }
                 }
 
-                // Tiles are handled before racks and this block returns. When a move includes both
-                // tiles and racks, the RackRow is not realigned.
+                // Tiles are handled before racks. This block returns only when no RackRow was
+                // moved, so a move that includes both tiles and racks goes on to the RackRow.
                 if (geometryTransformedTile)
                 {
                     if (tileParent != null)
@@ -217,7 +217,10 @@ namespace Welvoro.CoolSim.Extensions
                         args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotToRedu(tileParent.RootDocument, tileParent, null, new Dictionary<string, object>(), args.Context);
                         // doSnap is set after the snapshot and is the last step for this row.
                         tileParent.doSnap = true;
-                        return;
+                        if (rackParent == null)
+                        {
+                            return;
+                        }
                     }
                 }
 
