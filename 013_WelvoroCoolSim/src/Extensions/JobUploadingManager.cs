@@ -490,7 +490,7 @@ namespace Welvoro.CoolSim.Extensions
         private RSFStatus collectRSFStatus()
         {
             RSFStatus value = RSFStatus.Failed;
-            m_jobData.Status.Clear();
+            List<CBPair<string, string>> slots = new List<CBPair<string, string>>();
             // The subscriber reply is split on '_': the first part is the status code, the second
             // the parallel-run flag.
             string[] results = m_rsf.IsUserSubscriber().Split('_');
@@ -534,7 +534,7 @@ namespace Welvoro.CoolSim.Extensions
                                 {
                                     message2 = "Available";
                                 }
-                                m_jobData.Status.Add(new CBPair<string, string>(message, message2));
+                                slots.Add(new CBPair<string, string>(message, message2));
                             }
                             string text5 = results[1].ToString();
                             ((CoolSimDoc)m_context.CurrentRootDocument).ParellelRun.Value = (text5 == "1");
@@ -571,6 +571,8 @@ namespace Welvoro.CoolSim.Extensions
                     break;
             }
 
+            // The shared slot list is only changed on the UI thread.
+            post(new Action(() => { m_jobData.Status.Clear(); m_jobData.Status.AddRange(slots); }), null);
             return value;
         }
 
