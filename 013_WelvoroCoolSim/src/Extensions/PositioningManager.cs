@@ -561,7 +561,7 @@ namespace Welvoro.CoolSim.Extensions
             }
             //If the last selected object is SequenceRackCabinet or TileArray then assigning its parent 
             //which is thier master object and updating its bounds
-            if (this.m_masterObject is Rack || this.m_masterObject is Tile)
+            if (tempMasterObj == this.m_masterObject && (this.m_masterObject is Rack || this.m_masterObject is Tile))
             {
                 tempMasterObj = this.m_masterObject.GetGeometryParent(this.m_context);
                 // Bounds are updated before being read, so the parent's extents take in all of its
