@@ -208,17 +208,12 @@ namespace Welvoro.CoolSim.Forms.Models
             string placeDisplay = LibraryEntry.Place(libName, catalog,
                 CoolSimApplication.GetLibraries().Count <= 2);
 
-            // The existing entry is deleted before anything is inserted, so the catalog keeps at
-            // most one entry per name and maker.
+            // The existing entry is looked up before anything is inserted and deleted only once the
+            // new one is confirmed, so the catalog keeps at most one entry per name and maker.
             string existingGuid = entryGuid(libraryData);
-            if (existingGuid != null)
-            {
-                libComm.DeleteGuidFromLibrary(catalog, existingGuid, Context);
-            }
 
-            // This check must run after the delete. If the entry just deleted was the selection's
-            // own GUID, the count drops to 0 and the selection goes into the library itself in the
-            // last branch.
+            // This check also sees the existing entry. If that entry has the selection's own GUID,
+            // a copy with its own GUID goes into the library and the old entry is deleted after.
             bool selectionInLibrary = m_sqlConnect.GetCommCountWhere(lib,
                 LibraryEntry.GuidWhere(m_object.GUID), catalog, Context) > 0;
 
@@ -300,6 +295,12 @@ namespace Welvoro.CoolSim.Forms.Models
                 DaylightMessageBox.Show("Couldn't add “" + modelName + "” to " + placeDisplay + ".\nThe library didn't take it. The Messages panel has the details.",
                     "Add to Library", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 return false;
+            }
+
+            if (existingGuid != null && existingGuid != addedGuid)
+            {
+                libComm.DeleteGuidFromLibrary(catalog, existingGuid, Context);
+                lib.Publish(Context);
             }
 
             // Add reports "Replaced" only when an entry with this name and maker existed before
