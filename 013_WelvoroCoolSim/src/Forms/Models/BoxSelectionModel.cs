@@ -378,8 +378,9 @@ namespace Welvoro.CoolSim.Forms.Models
 			}
 			if (m_categoryNames.ContainsKey((geomObj).Type))
 			{
-				// Add throws if two groups of the same type share a name.
-				m_categoryNames[(geomObj).Type].Add(name, groupMembers);
+				// A later group of the same type sharing a name is not listed again.
+				if (!m_categoryNames[(geomObj).Type].ContainsKey(name))
+					m_categoryNames[(geomObj).Type].Add(name, groupMembers);
 			}
 			else
 			{
