@@ -26,7 +26,7 @@ namespace Welvoro.CoolSim.Forms.Models
         #region <<<<<<<<<<<<<<<<    Commands Handling   >>>>>>>>>>>>>>>>>>>>>>
         /// <summary>
         /// Command names are matched exactly, with case counting. Unknown names are ignored, and
-        /// exceptions from either handler are swallowed here, so the caller gets no error.
+        /// exceptions from either handler are caught here and shown to the user in a message box.
         /// </summary>
         public override void HandleCommandEvent(Controllers.IView sender, CommandEventArgs args)
         {
@@ -43,7 +43,7 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             catch (Exception exp)
             {
-
+                MessageBox.Show(exp.Message);
             }
 
         }
