@@ -179,7 +179,7 @@ namespace Welvoro.CoolSim.Forms.Models
                                                                 , this.getTemperatureUnitString(TemperatureUnit.K), unit);
             this.m_condensorWaterSupplyTempVal = GetDisplayStringForUnits(this.m_chiller.CondensorWaterSupplyTemperature.Value, "Temperature"
                                                                 , this.getTemperatureUnitString(TemperatureUnit.K), unit);
-            this.m_chillerWaterDeltaTVal = GetDisplayStringForUnits(this.m_chiller.ChillerWaterDeltaT.Value, "Temperature"
+            this.m_chillerWaterDeltaTVal = GetDisplayStringForUnits(this.m_chiller.ChillerWaterDeltaT.Value, "RelativeTemperature"
                                                                 , this.getTemperatureUnitString(TemperatureUnit.K), unit);
             this.m_ratedcapacityVal = GetDisplayStringForUnits(this.m_chiller.RatedCapacity.Value, "CoolingCapacity"
                                                                 , this.getCoolingCapacityUnitString(CoolingCapacityUnit.W), unitCC);
@@ -479,7 +479,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 m_lastTUnit = m_tunit;
                 m_tunit = this.getTemperatureUnitEnum(s);
                 m_chillerWaterDeltaTVal = GetDisplayStringForUnits(Math.Round(System.Convert.ToDouble(m_chillerWaterDeltaTVal), 4)
-                                            , "Temperature", this.getTemperatureUnitString(m_lastTUnit)
+                                            , "RelativeTemperature", this.getTemperatureUnitString(m_lastTUnit)
                                             , this.getTemperatureUnitString(m_tunit));
 
                 data.Add("ReloadedChillerWaterDeltaTUnit", this.getTemperatureUnitString(m_tunit));
@@ -633,7 +633,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     var condensorWaterSupplyTempData = GetDisplayStringForUnits(condensorWaterSupplyTemp, "Temperature"
                                                                     , this.getTemperatureUnitString(m_tunit)
                                                                     , this.getTemperatureUnitString(TemperatureUnit.K));
-                    var chillerWaterDeltaTData = GetDisplayStringForUnits(chillerWaterDeltaT, "Temperature"
+                    var chillerWaterDeltaTData = GetDisplayStringForUnits(chillerWaterDeltaT, "RelativeTemperature"
                                                                     , this.getTemperatureUnitString(m_tunit)
                                                                     , this.getTemperatureUnitString(TemperatureUnit.K));
                     // Capacity is converted back to W. For example, 10 kW is saved as 10000 W.
