@@ -30,8 +30,8 @@ namespace Welvoro.CoolSim.Forms.Models
         #region Event Handlers
 
         /// <summary>
-        /// Exceptions from either command are swallowed here, so a failed apply leaves the dialog
-        /// open with no message and the chiller data as it was before the call.
+        /// Exceptions from either command are shown in a message box here, and a failed apply leaves
+        /// the dialog open and the chiller data as it was before the call.
         /// </summary>
         public override void HandleCommandEvent(IView sender, CommandEventArgs args)
         {
@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 if (args.CommandName == "RestoreData")
                     restoreData();
             }
-            catch (Exception) { }
+            catch (Exception ex) { MessageBox.Show(ex.Message); }
         }
 
         #endregion Event Handlers
