@@ -30,8 +30,8 @@ namespace Welvoro.CoolSim.Forms.Models
         #region Event Handlers
 
         /// <summary>
-        /// Exceptions from either command are swallowed here, so a failed apply gives no feedback
-        /// and the chiller keeps its previous coefficients.
+        /// Exceptions from either command are shown to the user here, and a failed apply leaves
+        /// the chiller with its previous coefficients.
         /// </summary>
         public override void HandleCommandEvent(IView sender, CommandEventArgs args)
         {
@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 if (args.CommandName == "RestoreData")
                     restoreData();
             }
-            catch (Exception) { }
+            catch (Exception ex) { MessageBox.Show(ex.Message); }
         }
 
         #endregion Event Handlers
