@@ -395,6 +395,13 @@ namespace Welvoro.CoolSim.Forms.Models
           {
             GeometryGroup group = (GeometryGroup)comm;
             groups.Add(group);
+            // An empty group stands for the single object its DataPath names.
+            if (group.GetAllItems().Count == 0)
+            {
+              ICommBase target = geometryDocument.FindObject<ICommBase>(group.DataPath.Value,Context);
+              if (target is IGeometryComm)
+                objs.Add((IGeometryComm)target);
+            }
 
             foreach (GeometryGroup subobject in group.GetAllItems())
             {
@@ -436,6 +443,7 @@ namespace Welvoro.CoolSim.Forms.Models
         childParentChild.Clear();
 
         List<IGeometryComm> ducts = new List<IGeometryComm>();
+        Dictionary<IGeometryComm, IGeometryComm> rootCopies = new Dictionary<IGeometryComm, IGeometryComm>();
         foreach (IGeometryComm geometryObj in objs)
         {
           if (geometryObj.CanBeSelectedIndividually)
@@ -461,6 +469,7 @@ namespace Welvoro.CoolSim.Forms.Models
               geometryDocument.AddGeometryObject(comm, true, false, true, Context);
 
               ducts.Add(geometryObj);
+              rootCopies[geometryObj] = comm;
 
               if (replacements.ContainsKey(geometryObj))
                 replacements[geometryObj] = comm;
@@ -501,8 +510,9 @@ namespace Welvoro.CoolSim.Forms.Models
               root = (geometryObj as NewDuct).GetRootDuct(geometryObj as NewDuct, Context);
             else if (geometryObj is Diffuser)
             {
-              NewDuct parentDuct = (NewDuct)(geometryObj as Diffuser).GetGeometryParent(Context);
-              root = parentDuct.GetRootDuct(parentDuct, Context);
+              IGeometryComm parent = (geometryObj as Diffuser).GetGeometryParent(Context);
+              NewDuct parentDuct = parent as NewDuct;
+              root = parentDuct != null ? parentDuct.GetRootDuct(parentDuct, Context) : parent;
             }
 
             // A duct tree is copied once per pass through its root, however many of its parts are
@@ -514,6 +524,7 @@ namespace Welvoro.CoolSim.Forms.Models
               geometryDocument.AddGeometryObject(comm, true, false, true, Context);
 
               ducts.Add(root);
+              rootCopies[root] = comm;
               if (replacements.ContainsKey(root))
                 replacements[root] = comm;
             }
@@ -521,11 +532,11 @@ namespace Welvoro.CoolSim.Forms.Models
             {
               // When the root duct has already been copied in this pass, the copy of this part is
               // found inside the copied root by matching its name without the root prefix. Plain
-              // names are compared when either side has no such name. The lookup assumes
-              // replacements already holds the root's copy.
-              if (replacements.Count > 0)
+              // names are compared when either side has no such name. The lookup uses the copy of
+              // the root made earlier in this pass.
+              if (replacements.Count > 0 && rootCopies.ContainsKey(root))
               {
-                foreach (IGeometryComm child in replacements[root].GetAllGeometryChildren(Context))
+                foreach (IGeometryComm child in rootCopies[root].GetAllGeometryChildren(Context))
                 {
                   String nameNoRootOfChild = null;
                   String nameNoRootOfParent = null;
