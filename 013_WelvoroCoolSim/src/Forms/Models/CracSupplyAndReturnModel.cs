@@ -517,6 +517,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     else
                     {
                         curCount = (newCnt - (m_supplyReturnData.Rows.Count));
+                        m_lastLengthUnit = LengthUnit.M;
                         for (int idx = 0; idx < curCount; ++idx)
                         {
                             List<double> newData = new List<double>();
@@ -702,11 +703,12 @@ namespace Welvoro.CoolSim.Forms.Models
 
         /// <summary>
         /// m_originalData was filled in metres, so the display unit is set to metres to make the
-        /// conversion below an identity. After this, m_lengthUnit no longer matches the unit the
-        /// view shows.
+        /// conversion below an identity. The shown unit is put back afterwards, so m_lengthUnit
+        /// still matches the unit the view shows.
         /// </summary>
         private void restoreData()
         {
+            LengthUnit shownUnit = m_lengthUnit;
             try
             {
                 m_lengthUnit = LengthUnit.M;
@@ -722,6 +724,10 @@ namespace Welvoro.CoolSim.Forms.Models
             catch (Exception e)
             {
                 throw new Exception("Error occured during restoring Data.\n" + e.Message);
+            }
+            finally
+            {
+                m_lengthUnit = shownUnit;
             }
         }
 
