@@ -35,7 +35,7 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 m_graphicsViewPort = viewPort as Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec;
             }
-            m_graphicsViewPort = new Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec();
+            else m_graphicsViewPort = new Welvoro.Comm.Graphics.ViewSpecs.GraphicsViewportViewSpec();
         }
 
         #region Model Inherritance
