@@ -972,6 +972,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             Name = m_strConstant.Return_Temperature_Index_Percentage
                         };
+                        createAndStoreProperty(returnTemperatureIndex1, PreSimulationReportProperty.ValueType.AIR_FLOW_ASSESMENT);
                         
                         if (supplyAirFlowRate.Value < demandAirFlow)
                         {
@@ -979,6 +980,7 @@ namespace Welvoro.CoolSim.Forms.Models
                             {
                                 Name = m_strConstant.WARNING_Return_Temperature_Index
                             };
+                            createAndStoreProperty(returnTemperatureWarning, PreSimulationReportProperty.ValueType.WARNING);
                             
                         }
                     }
@@ -1664,7 +1666,10 @@ namespace Welvoro.CoolSim.Forms.Models
             writer.WriteLine("<tr>");
             foreach (DataColumn column in tableCRAC.Columns)
             {
-                writer.WriteLine("<td><font face= Times New Roman  size=3 color=" + (char)34 + "#000000" + (char)34 + "> " + column.ColumnName + "</td>");
+                if (column.ColumnName != "GUID")
+                {
+                    writer.WriteLine("<td><font face= Times New Roman  size=3 color=" + (char)34 + "#000000" + (char)34 + "> " + column.ColumnName + "</td>");
+                }
             }
 
             writer.WriteLine("</tr>");
@@ -1676,8 +1681,8 @@ namespace Welvoro.CoolSim.Forms.Models
 
                 for (int k = 0; k < tableCRAC.Columns.Count; k++)
                 {
-                    // The GUID column is skipped for CRAC rows, but its header cell is still
-                    // written above, so CRAC headers and values do not line up.
+                    // The GUID column is skipped for CRAC rows, and its header cell is skipped
+                    // above as well, so CRAC headers and values line up.
                     if (tableCRAC.Columns[k].ColumnName != "GUID")
                     {
                         writer.WriteLine("<td><font face= Times New Roman  size=3 color=" + (char)34 + "#000000" + (char)34 + ">" + row[k].ToString());
