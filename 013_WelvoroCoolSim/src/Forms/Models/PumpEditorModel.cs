@@ -275,8 +275,9 @@ namespace Welvoro.CoolSim.Forms.Models
                 inPt.Y = nodeBounds.Second.Y;
                 inPt.Z = nodeBounds.Second.Z;
 
-                // nodePts is declared outside the loop and never cleared, so each later node
-                // passes the points of every earlier node as well.
+                // nodePts is declared outside the loop and renewed for each node, so each line
+                // passes only the points of its own node.
+                nodePts = new List<DoubleTriple>();
                 nodePts.Add(outPt);
                 nodePts.Add(leftPt);
                 nodePts.Add(rightPt);
