@@ -29,8 +29,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
         public override void HandleCommandEvent(IView sender, CommandEventArgs args)
         {
-            // Every exception from apply or restore is swallowed, so a bad edit fails without any
-            // message.
+            // Every exception from apply or restore is reported to the user in a message box.
             try
             {
                 if (args.CommandName == "UpdateData")
@@ -43,9 +42,9 @@ namespace Welvoro.CoolSim.Forms.Models
                     restoreData();
                 }
             }
-            catch
+            catch (Exception e)
             {
-
+                MessageBox.Show(e.Message);
             }
         }
 
