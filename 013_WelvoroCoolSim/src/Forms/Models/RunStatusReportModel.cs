@@ -348,11 +348,12 @@ namespace Welvoro.CoolSim.Forms.Models
             // check error message
             string errorM = PlatformDesktop.TakeMessage();
 
-            // The browser is created and added only once, on first use, under the name "Reports".
+            // The browser is created and added only once, on first use, under the name
+            // "Reports Browser", the one the start makes and the other report commands look up.
             if (browser == null)
             {
                 browser = new WebBrowserViewSpec();
-                browser.Name = "Reports";
+                browser.Name = "Reports Browser";
                 browser.Dock = AlignmentTypes.DockFill;
                 tabReports.Add(browser);
             }
