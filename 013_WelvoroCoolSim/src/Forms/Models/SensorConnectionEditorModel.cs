@@ -704,9 +704,25 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 return;
             }
+            var freed = new List<Sensor>();
+            foreach (Sensor sensor in this.sensors())
+            {
+                if (targets.Any(t => t.AttachedSensorsGUID.Contains(sensor.GUID)))
+                {
+                    freed.Add(sensor);
+                }
+            }
             foreach (Crac crac in targets)
             {
                 crac.AttachedSensorsGUID.ClearAll();
+            }
+            List<GeometryComm> cracs = this.populateCracList();
+            foreach (Sensor sensor in freed)
+            {
+                if (!cracs.Any(c => ((Crac)c).AttachedSensorsGUID.Contains(sensor.GUID)))
+                {
+                    sensor.RSSensor_available = true;
+                }
             }
         }
 
