@@ -109,13 +109,12 @@ namespace Welvoro.CoolSim.Forms.Models
         private void populateData()
         {
             Double startX = 0, startZ = 0, startY = 0;
-            // On the first populate after initialisation, Y is set to initY and shown as-is, with
-            // no half-size offset. The flag is then cleared, so every later call uses centre minus
-            // half size like X and Z.
+            // On the first populate after initialisation, Y is set to initY. The flag is then
+            // cleared. Y is always shown as centre minus half size, like X and Z.
             if (m_sensor.SensorInitialised)
             {
                 m_sensor.Transform.Translation.Y.Value = m_sensor.initY;
-                startY = m_sensor.Transform.Translation.Y.Value;
+                startY = m_sensor.Transform.Translation.Y.Value - m_sensor.Size.Y.Value * 0.5;
                 m_sensor.SensorInitialised = false;
             }
             else
