@@ -178,6 +178,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 m_funit = FlowRateUnit.M3_S;
                 string fUnitVal = CoolSimApplication.GetPreferredUnitsForQuantity("VolumeFlowRate", Context);
                 m_funit = getFlowRateUnitEnum(fUnitVal);
+                m_lastFUnit = m_funit;
 
                 //Set Sensor Type.
                 m_sensorType = m_crac.SensorsType;
@@ -319,9 +320,10 @@ namespace Welvoro.CoolSim.Forms.Models
                                                       getFlowRateUnitString(m_lastFUnit), flowrateUnitString);
                 data.Add("FRData", val);
 
-                // The next unit change converts from this one. m_funit is left as it was, so
-                // updateData still reads the flow in the unit used when the editor opened.
+                // The next unit change converts from this one, and updateData reads the flow in
+                // the unit now shown.
                 m_lastFUnit = getFlowRateUnitEnum(flowrateUnitString);
+                m_funit = m_lastFUnit;
 
                 CommandEventArgs command = CreateCommandEventArgs("ReloadFlowRateData", data);
                 FireModelPropertyChanged(this, command);
