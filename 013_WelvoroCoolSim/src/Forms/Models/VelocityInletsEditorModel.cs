@@ -1041,7 +1041,7 @@ namespace Welvoro.CoolSim.Forms.Models
         // passes through the unit conversion below.
         if (updatedDimX < 0)
         {
-          updatedDimX = m_io.Size.X.Value;
+          updatedDimX = GetDisplayStringForUnits(m_io.Size.X.Value, "Length", getLengthUnitString(LengthUnit.M), System.Convert.ToString(data["DimensionXUnit"]));
         }
 
         // unit that is associated with the given value
@@ -1089,7 +1089,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
         if (updatedDimY < 0)
         {
-          updatedDimY = m_io.Size.Y.Value;
+          updatedDimY = GetDisplayStringForUnits(m_io.Size.Y.Value, "Length", getLengthUnitString(LengthUnit.M), System.Convert.ToString(data["DimensionYUnit"]));
         }
 
         var updatedWithUnits = System.Convert.ToString(data["DimensionYUnit"]);
@@ -1128,7 +1128,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
         if (updatedDimZ < 0)
         {
-          updatedDimZ = m_io.Size.Z.Value;
+          updatedDimZ = GetDisplayStringForUnits(m_io.Size.Z.Value, "Length", getLengthUnitString(LengthUnit.M), System.Convert.ToString(data["DimensionZUnit"]));
         }
 
         var updatedWithUnits = System.Convert.ToString(data["DimensionZUnit"]);
