@@ -311,7 +311,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
 
             if ((AllowedMaximum - AllowedMinimum) > 0)
             {
-                fAllowedPercentageValue = (m_value * 100.0) / (AllowedMaximum + AllowedMinimum);
+                fAllowedPercentageValue = ((m_value - AllowedMinimum) * 100.0) / (AllowedMaximum - AllowedMinimum);
             }
 
             int iPercentageVal = (int)fAllowedPercentageValue;
