@@ -103,26 +103,22 @@ namespace Welvoro.CoolSim.Forms.UserControls
 
                 if (isDoubleValue(strVal, out value))
                 {
-                    // Out-of-range input only rewrites the text to the nearer visible limit.
-                    // m_value, the bar and the percentage stay unchanged until the next commit,
-                    // yet true is returned.
+                    // Out-of-range input rewrites the text to the nearer visible limit, which is
+                    // then applied to m_value, the bar and the percentage like any typed value.
                     if (value > VisibleMaximum || value < VisibleMinimum)
                     {
                         if (value > VisibleMaximum)
                         {
                             textBoxValue.Text = VisibleMaximum.ToString();
+                            value = VisibleMaximum;
                         }
                         else if (value < VisibleMinimum)
                         {
                             textBoxValue.Text = VisibleMinimum.ToString();
+                            value = VisibleMinimum;
                         }
-                        // Handlers must be reattached on this early return as well, because they
-                        // were detached above.
-                        attachControls();
-                        return true;
                     }
                     //needed in case ballset location is below 0" -> Ex: -1.76"
-                    else
                     {
                         setValidInputColor(textBoxValue);
                         setValidInputColor(textBoxPercentage);
@@ -130,25 +126,16 @@ namespace Welvoro.CoolSim.Forms.UserControls
                         textBoxPercentage.Clear();
                         m_value = value;
 
-                        double isNeg = VisibleMinimum;
-
-                        // isNeg holds the magnitude of the visible minimum. Example: minimum -2
-                        // gives 2, and the bar position is then measured from +2.
-                        if (VisibleMinimum < 0)
-                        {
-                            isNeg = VisibleMinimum * -1;
-                        }
-
-                        // With a negative minimum, VisibleMaximum + VisibleMinimum is smaller than
-                        // the span. Example: -2..10 gives a divisor of 8.
-                        double perVal = (m_value * 100) / (VisibleMaximum + VisibleMinimum);
+                        // The percentage is measured from the visible minimum across the full
+                        // span. Example: -2..10 gives a divisor of 12.
+                        double perVal = ((m_value - VisibleMinimum) * 100) / (VisibleMaximum - VisibleMinimum);
 
                         perVal = Math.Round(perVal, MidpointRounding.AwayFromZero);
 
                         textBoxPercentage.Text = perVal.ToString() + "%";
 
                         //Based on trackBar value, slider is internal
-                        int val = (int)(Math.Round((((double)trackBar.Maximum * (m_value - isNeg)) / (VisibleMaximum - isNeg)), MidpointRounding.AwayFromZero));
+                        int val = (int)(Math.Round((((double)trackBar.Maximum * (m_value - VisibleMinimum)) / (VisibleMaximum - VisibleMinimum)), MidpointRounding.AwayFromZero));
 
                         if (val >= 0 && val <= trackBar.Maximum)
                         {
