@@ -255,7 +255,7 @@ namespace Welvoro.CoolSim.Forms.Views
 			// that use it require a catalog.
 			string what = catalog == null ? "part" : LibraryList.Noun(catalog, 1);
 			string place = catalog == null ? String.Empty
-				: LibraryEntry.Place(library, catalog, !libraryCombo.Visible);
+				: LibraryEntry.Place(library, catalog, libraryCombo.Items.Count <= 1);
 
 			subtitle.Text = "Save this " + what + " so you can place it in other models.";
 
@@ -333,7 +333,7 @@ namespace Welvoro.CoolSim.Forms.Views
 			subtitle.SetBounds(pad, y, wide, subtitle.PreferredHeight);
 			y = subtitle.Bottom + px(SectionGap);
 
-			if (libraryCombo.Visible)
+			if (libraryCombo.Items.Count > 1)
 				y = field(libraryLabel, libraryCombo, null, y, wide) + px(FieldGap);
 			y = field(catalogLabel, catalogCombo, null, y, wide) + px(FieldGap);
 			y = field(modelLabel, modelBox, modelNote, y, wide) + px(FieldGap);
