@@ -409,12 +409,12 @@ namespace Welvoro.CoolSim.Forms.Views {
         }
 
         /// <summary>
-        /// A node with no children counts as a part and any other as a parent. A group node under a
-        /// box therefore goes the parent route, and an empty box goes the part route, whose Parent
-        /// is null.
+        /// A node with no children and a parent counts as a part and any other as a parent. A group
+        /// node under a box therefore goes the parent route, and so does an empty box, which has no
+        /// Parent.
         /// </summary>
         private void manageSelection(TreeNode treeNode) {
-            if (treeNode.Nodes.Count == 0) {
+            if (treeNode.Nodes.Count == 0 && treeNode.Parent != null) {
                 manageChildLevelSelection(treeNode);
             } else {
                 manageParentLevelSelection(treeNode);
@@ -632,6 +632,7 @@ namespace Welvoro.CoolSim.Forms.Views {
                         HandleRef handler = new HandleRef(this, this.Handle);
                         TV_ITEM item = new TV_ITEM();
                         item.ItemHandle = tvItem.ItemHandle;
+                        item.Mask = TVIF_STATE;
                         item.StateMask = TVIS_STATEIMAGEMASK;
                         item.State = 0;
                         // A zero result means the item could not be read, and then the state image
