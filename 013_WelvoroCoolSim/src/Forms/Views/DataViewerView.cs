@@ -31,6 +31,8 @@ namespace Welvoro.CoolSim.Forms.Views
         private bool m_reloadOnActivate;
         private bool m_closeConfirmed;
         private bool? m_arrangedEditable;
+        private List<(string, string)> m_keptSelection;
+        private (string, string)? m_keptCurrent;
 
         public DataViewerView( Welvoro.Comm.Context.ICommContext context )
             : base( context )
@@ -80,6 +82,12 @@ namespace Welvoro.CoolSim.Forms.Views
 
         private void take( Dictionary<string, object> data )
         {
+            // The selection is read from the rows still on screen, before the sheet is replaced.
+            if( this.m_sheet != null && this.m_keptSelection == null )
+            {
+                this.m_keptSelection = this.selectedKeys();
+                this.m_keptCurrent = this.keyOf( this.grid.CurrentCell );
+            }
             this.m_sheet = (DetailsSheet)data["Sheet"];
             this.m_changes = (DetailsChanges)data["Changes"];
             // A SheetChanged without a message keeps the earlier banner. "Problem" is read only
@@ -185,8 +193,9 @@ namespace Welvoro.CoolSim.Forms.Views
             }
 
             //Keep the selection and the scroll position across a reload.
-            var selected = this.selectedKeys();
-            var current = keyOf( this.grid.CurrentCell );
+            var selected = this.m_keptSelection ?? this.selectedKeys();
+            var current = this.m_keptSelection != null ? this.m_keptCurrent : keyOf( this.grid.CurrentCell );
+            this.m_keptSelection = null;
             var firstRow = this.grid.FirstDisplayedScrollingRowIndex;
             var offset = this.grid.HorizontalScrollingOffset;
             // Rows are rebuilt only when the count changes. Otherwise Invalidate below repaints
