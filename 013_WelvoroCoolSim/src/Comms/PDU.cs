@@ -1192,18 +1192,9 @@ namespace Welvoro.CoolSim.Comms
           }
           else if (angle == 90)
           {
-            // For returns, a 90 turn mirrors only when the opening is longer on its second axis.
-            // Otherwise the offsets are simply swapped.
-            if (p[3] > p[2])
-            {
-              ret_newPos_x = pos.Second - (p[1] + p[3]);
-              ret_newPos_y = p[0];
-            }
-            else
-            {
-              ret_newPos_x = p[1];
-              ret_newPos_y = p[0];
-            }
+            // For returns, a 90 turn mirrors as for supplies.
+            ret_newPos_x = pos.Second - (p[1] + p[3]);
+            ret_newPos_y = p[0];
 
             ret_newPos_sx = p[3];
             ret_newPos_sz = p[2];
