@@ -279,7 +279,7 @@ namespace Welvoro.CoolSim.Comms
                     // An upright cylinder, as high as the room above, stands on the floor.
                     if (CylinderAxis == AxisDirection.Y)
                     {
-                        Transform.Translation.Y.Value = boundsFromDoc.First.Y + CylinderHeight.Value * 0.5;
+                        Transform.Translation.Y.Value = boundsFromDoc.First.Y + CylinderHeight.Value * Transform.Scale.Y.Value * 0.5;
                     }
                     break;
                 default:
