@@ -263,6 +263,23 @@ namespace Welvoro.CoolSim.Test
         }
 
         [TestMethod]
+        public void BaffleStartPointReadsBackWhereItWasSet()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Baffle baffle = Add<Baffle>(doc, "Welvoro.CoolSim.Comms.Baffle", 6, 4);
+            baffle.Plane = BafflePlane.YZ;
+            baffle.RotationEdge = BaffleEdge.Y_End_Edge;
+            baffle.Size.X.Value = 0;
+            baffle.Size.Y.Value = 1;
+            baffle.Size.Z.Value = 2;
+            baffle.SetBaffleStartPoint(new Welvoro.Comm.Atoms.DoubleComm(6), new Welvoro.Comm.Atoms.DoubleComm(2), new Welvoro.Comm.Atoms.DoubleComm(4), Context);
+            Welvoro.Comm.AtomLists.TripletComm start = baffle.GetBaffleStartPoint();
+            Assert.AreEqual(6, start.X.Value, 1e-9);
+            Assert.AreEqual(2, start.Y.Value, 1e-9);
+            Assert.AreEqual(4, start.Z.Value, 1e-9);
+        }
+
+        [TestMethod]
         public void AddToLibraryRefusesWithoutAUserLibrary()
         {
             CoolSimDoc doc = Room(12, 3, 9);
@@ -329,6 +346,15 @@ namespace Welvoro.CoolSim.Test
                 Assert.AreEqual(120, chiller.RatedCapacity.GetValueInUnits(unit), 1e-6);
             }
             finally { editor.Close(); }
+        }
+
+        [TestMethod]
+        public void ChillerDefaultWaterDeltaTIsTwelveFOfDifference()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Chiller chiller = Add<Chiller>(doc, "Welvoro.CoolSim.Comms.Chiller", 2, 2);
+            // Stored in K like the editor's Apply stores it: 12 F of difference is 6.67 K.
+            Assert.AreEqual(12 * 5.0 / 9.0, chiller.ChillerWaterDeltaT.Value, 1e-6);
         }
         [TestMethod]
         public void SensorConnectionsAttachASensorAndTurnOnTheCracsVfd()
