@@ -149,6 +149,29 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void ToolBarButtonsTakeTheirItemsOrNone()
+        {
+            // A plain button that holds items and a split button with none, added to the running
+            // toolbar as the system brings up a spec tree.
+            IViewSpec tools = (IViewSpec)((IContainerComm)s_form)["Tools"];
+            ButtonViewSpec plain = new ButtonViewSpec { Name = "Plain", Label = "Plain", Tooltip = "Plain tip" };
+            plain.Add(new MenuItemViewSpec { Name = "Item", Label = "Item" });
+            ButtonViewSpec split = new ButtonViewSpec { Name = "Split", Label = "Split", Tooltip = "Split tip", IsSplitButton = true };
+            foreach (ButtonViewSpec spec in new[] { plain, split })
+            {
+                tools.Add(spec);
+                spec.BuildSpec(s_context, true);
+                spec.InitializeSpec(s_context, true);
+                spec.UpdateSpec(s_context, true);
+                spec.Rebuild(s_context, true);
+                spec.InitializeControl(s_context, true);
+                spec.Reset(s_context, true);
+            }
+            Assert.AreEqual("Plain tip", control<ToolStripButton>("Tools/Plain").ToolTipText);
+            Assert.AreEqual("Split tip", control<ToolStripSplitButton>("Tools/Split").ToolTipText);
+        }
+
+        [TestMethod]
         public void EditInControlReachesAtom()
         {
             control<TextBox>("Fields/Title").Text = "Office";
