@@ -207,6 +207,27 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void ChoiceGoneFromTheListIsNotReplaced()
+        {
+            ChoiceViewSpec spec = new ChoiceViewSpec { Name = "Flow", Label = "Flow", Choices = "Low,Medium,High" };
+            ((IViewSpec)((IContainerComm)s_form)["Fields"]).Add(spec);
+            spec.BuildSpec(s_context, true);
+            spec.InitializeSpec(s_context, true);
+            spec.UpdateSpec(s_context, true);
+            spec.Rebuild(s_context, true);
+            spec.InitializeControl(s_context, true);
+            spec.Reset(s_context, true);
+            spec.RefreshValues(s_context, false);
+            ComboBox combo = control<ComboBox>("Fields/Flow");
+            combo.SelectedIndex = 2;
+            // The list changes and no longer holds the chosen value.
+            spec.Choices = "North,South,East";
+            spec.RefreshValues(s_context, false);
+            Assert.AreEqual(3, combo.Items.Count);
+            Assert.AreEqual(-1, combo.SelectedIndex, "the choice at the old index was selected");
+        }
+
+        [TestMethod]
         public void TabsShowOnlyTheSelectedPage()
         {
             // A spec tree added to the running form, brought up as the system does it (no
