@@ -374,7 +374,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
 
             if (this.ActiveControl.Name == textBoxValue.Name)
             {
-                int _per = (int)(Math.Round((m_value * 100) / (VisibleMaximum + VisibleMinimum), MidpointRounding.AwayFromZero));
+                int _per = (int)(Math.Round(((m_value - VisibleMinimum) * 100) / (VisibleMaximum - VisibleMinimum), MidpointRounding.AwayFromZero));
                 textBoxPercentage.Text = _per.ToString() + "%";
 
                 int val = (int)(Math.Round((((double)trackBar.Maximum * (m_value - VisibleMinimum)) / (VisibleMaximum - VisibleMinimum)), MidpointRounding.AwayFromZero));
@@ -396,7 +396,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
 
             if (this.ActiveControl.Name == trackBar.Name)
             {
-                int _per = (int)(Math.Round((m_value * 100) / (VisibleMaximum + VisibleMinimum), MidpointRounding.AwayFromZero));
+                int _per = (int)(Math.Round(((m_value - VisibleMinimum) * 100) / (VisibleMaximum - VisibleMinimum), MidpointRounding.AwayFromZero));
                 textBoxPercentage.Text = _per.ToString() + "%";
 
                 int val = (int)(Math.Round((((double)trackBar.Maximum * (m_value - VisibleMinimum)) / (VisibleMaximum - VisibleMinimum)), MidpointRounding.AwayFromZero));
@@ -468,7 +468,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
                 textBoxValue.Text = m_value.ToString();
                 
                 //Text boxes are updated based on value
-                double perVal = (m_value * 100) / (VisibleMaximum + VisibleMinimum);
+                double perVal = ((m_value - VisibleMinimum) * 100) / (VisibleMaximum - VisibleMinimum);
 
                 perVal = Math.Round(perVal, MidpointRounding.AwayFromZero);
                 
@@ -508,7 +508,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
                     setValidInputColor(textBoxPercentage);
                     setValidInputColor(textBoxValue);
 
-                    double val = (percentVal*(VisibleMaximum + VisibleMinimum)/100);
+                    double val = VisibleMinimum + (percentVal*(VisibleMaximum - VisibleMinimum)/100);
                     m_value = val;
                     textBoxValue.Text = m_value.ToString();
 
@@ -528,7 +528,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
                         trackBar.Value = trackBar.Maximum;
                     }
 
-                    double val3 = ((VisibleMaximum + VisibleMinimum) * percentVal / 100.0);
+                    double val3 = VisibleMinimum + ((VisibleMaximum - VisibleMinimum) * percentVal / 100.0);
                     m_value = val3;
                     bResult = true;
                 }
@@ -583,7 +583,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
                     m_value = value;
 
                     // The percentage text is rounded half away from zero, so 12.5 shows as "13%".
-                    double perVal = (m_value * 100) / (VisibleMaximum + VisibleMinimum);
+                    double perVal = ((m_value - VisibleMinimum) * 100) / (VisibleMaximum - VisibleMinimum);
 
                     perVal = Math.Round(perVal, MidpointRounding.AwayFromZero);
                 
