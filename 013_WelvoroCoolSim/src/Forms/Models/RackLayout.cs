@@ -37,7 +37,7 @@ namespace Welvoro.CoolSim.Forms.Models
         // as a single server, that is the server's own liquid percent.
         public static double LiquidPercent(RackColumn rack)
         {
-            if (rack.Devices.Count == 0) return rack.LiquidPercent;
+            if (!rack.HasServers) return rack.LiquidPercent;
             double heat = rack.Servers.Sum(s => s.HeatLoad);
             if (heat == 0) return 0;
             return rack.Servers.Sum(s => s.HeatLoad / 100 * s.LiquidPercent) / heat * 100;
