@@ -359,8 +359,9 @@ namespace Welvoro.CoolSim.Forms.Models
 					}
                     else if( childObject is Diffuser)
                     {
-						NewDuct parentDuct = (NewDuct)childObject.GetGeometryParent(Context);
-						childObject = parentDuct.GetRootDuct(parentDuct, Context);
+						IGeometryComm parent = childObject.GetGeometryParent(Context);
+						NewDuct parentDuct = parent as NewDuct;
+						childObject = parentDuct != null ? parentDuct.GetRootDuct(parentDuct, Context) : parent;
 					}
 
 					// Several racks in one row map to a single row name, so the set keeps it only
@@ -410,8 +411,9 @@ namespace Welvoro.CoolSim.Forms.Models
 				geomObj = ((geomObj as NewDuct)).GetRootDuct((geomObj as NewDuct), Context);
 			else if (((geomObj).Type) == "Diffuser")
 			{
-                var parentDuct = (NewDuct)geomObj.GetGeometryParent(Context);
-                geomObj = parentDuct.GetRootDuct(parentDuct, Context);
+                var parent = geomObj.GetGeometryParent(Context);
+                var parentDuct = parent as NewDuct;
+                geomObj = parentDuct != null ? parentDuct.GetRootDuct(parentDuct, Context) : parent;
 
 			}
 			if (m_categoryNames.ContainsKey((geomObj).Type))
