@@ -150,10 +150,11 @@ namespace Welvoro.CoolSim.Forms.Models
                         geometryObject = (geometryObject as NewDuct).GetRootDuct(geometryObject as NewDuct, Context);
                     else if (geometryObject is Diffuser)
                     {
-                        // A diffuser's geometry parent is cast straight to NewDuct; this step
-                        // relies on every diffuser sitting under a duct.
-                        NewDuct duct = (NewDuct)geometryObject.GetGeometryParent(Context);
-                        geometryObject = duct.GetRootDuct(duct, Context);
+                        // A diffuser that does not sit under a NewDuct is listed under its geometry
+                        // parent, the part the clone dialog copies for it.
+                        IGeometryComm parent = geometryObject.GetGeometryParent(Context);
+                        NewDuct duct = parent as NewDuct;
+                        geometryObject = duct != null ? duct.GetRootDuct(duct, Context) : parent;
                     }
 
                     // A name already collected by an earlier group keeps its first GUID, so when
@@ -191,8 +192,9 @@ namespace Welvoro.CoolSim.Forms.Models
             else if (geomObj.Type == "NewDuct") geomObj = (geomObj as NewDuct).GetRootDuct(geomObj as NewDuct, Context);
             else if (geomObj.Type == "Diffuser")
             {
-                NewDuct duct = (NewDuct)geomObj.GetGeometryParent(Context);
-                geomObj = duct.GetRootDuct(duct, Context);
+                IGeometryComm parent = geomObj.GetGeometryParent(Context);
+                NewDuct duct = parent as NewDuct;
+                geomObj = duct != null ? duct.GetRootDuct(duct, Context) : parent;
             }
 
             if (m_categoryNames.ContainsKey(geomObj.Type))
