@@ -449,7 +449,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
 		private void manageSelection(TreeNode treeNode)
 		{
-			if (treeNode.Nodes.Count == 0)
+			if (treeNode.Nodes.Count == 0 && treeNode.Parent != null)
 			{
 				manageChildLevelSelection(treeNode);
 			}
@@ -474,7 +474,6 @@ namespace Welvoro.CoolSim.Forms.Views
 
 			FireViewPropertyChanged(this, commandEventArgs);
 
-			// A root-level leaf has no parent, so this would throw.
 			TreeNodeCollection siblingNodes = treeNode.Parent.Nodes;
 			bool allSiblingSelected = true;
 			foreach (TreeNode siblingNode in siblingNodes)
