@@ -305,6 +305,23 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
+        /// The chiller water delta-T is a difference: in the editor's temperature unit (C in SI) it
+        /// shows as the stored K difference, and Apply keeps it.
+        /// </summary>
+        [TestMethod]
+        public void ChillerEditorShowsAndKeepsTheWaterDeltaTAsADifference()
+        {
+            Drop("Chiller", ChillerAt);
+            Chiller chiller = InRoom<Chiller>().Single();
+            double deltaT = chiller.ChillerWaterDeltaT.Value;
+            var editor = Shown<Welvoro.CoolSim.Forms.Views.ChillerEditorView>(() => MenuEntry(ChillerAt, "Open Chiller Editor").PerformClick());
+            string unit = Get<ComboBox>(editor, "comboBoxChillerWaterDeltaT").Text;
+            Assert.AreEqual(deltaT * (unit == "F" || unit == "R" ? 1.8 : 1), double.Parse(Get<TextBox>(editor, "textBoxChillerWaterDeltaT").Text), 1e-3, unit);
+            Get<Button>(editor, "buttonApply").PerformClick();
+            Assert.AreEqual(deltaT, chiller.ChillerWaterDeltaT.Value, 1e-3);
+        }
+
+        /// <summary>
         /// Chiller Off applied: the editor opened again shows the chiller off, and its Apply with no
         /// change keeps it off.
         /// </summary>
