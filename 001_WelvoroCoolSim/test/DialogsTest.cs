@@ -414,6 +414,16 @@ namespace Welvoro.CoolSim.Test
             }
             finally { editor.CloseOut(Context); }
         }
+        /// <summary>A rack in the Rack Builder that holds a blanking panel and no server keeps its own values.</summary>
+        [TestMethod]
+        public void RackBuilderShowsTheOwnValuesOfARackWithOnlyABlankingPanel()
+        {
+            var rack = new Welvoro.CoolSim.Forms.Models.RackColumn { Slots = 42, HeatLoad = 2000, Airflow = 0.15, LiquidPercent = 20 };
+            rack.Devices.Add(new Welvoro.CoolSim.Forms.Models.RackDevice { Kind = Welvoro.CoolSim.Forms.Models.RackDeviceKind.Blank, Bottom = 1 });
+            Assert.AreEqual(2000, Welvoro.CoolSim.Forms.Models.RackLayout.Heat(rack));
+            Assert.AreEqual(0.15, Welvoro.CoolSim.Forms.Models.RackLayout.Airflow(rack));
+            Assert.AreEqual(20, Welvoro.CoolSim.Forms.Models.RackLayout.LiquidPercent(rack));
+        }
         /// <summary>A click on the object in the 3D view, as the viewport reports it.</summary>
         static void Pick(Welvoro.Comm.Graphics.Interfaces.IGeometryComm geometry)
         {
