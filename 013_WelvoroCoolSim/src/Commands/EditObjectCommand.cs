@@ -453,10 +453,9 @@ namespace Welvoro.CoolSim.Commands
             else if (geomComm is Diffuser)
             {
                 Diffuser ie = geomComm as Diffuser;
-                // The cast assumes a diffuser's geometry parent is always a NewDuct; any other
-                // parent throws here.
-                NewDuct dt = (NewDuct)ie.GetGeometryParent(context);
-                targetComm = dt.GetRootDuct(dt, context);
+                // A diffuser whose geometry parent is not a NewDuct leaves no duct to edit.
+                NewDuct dt = ie.GetGeometryParent(context) as NewDuct;
+                targetComm = dt != null ? dt.GetRootDuct(dt, context) : null;
             }
 
             if ((targetComm == null) || !(targetComm is NewDuct))
