@@ -568,8 +568,9 @@ namespace Welvoro.CoolSim.Comms
             }
             else if (obj is Diffuser)
             {
-                var duct = (NewDuct) ((Diffuser) obj).GetGeometryParent(context);
-                rootDuct = duct.GetRootDuct(duct, context);
+                var parent = ((Diffuser) obj).GetGeometryParent(context);
+                var duct = parent as NewDuct;
+                rootDuct = duct != null ? duct.GetRootDuct(duct, context) : parent;
             }
 
             // The refresh only runs when a root duct is found. Objects that are neither a NewDuct
