@@ -467,9 +467,8 @@ namespace Welvoro.Comm.Graphics.Geometry
             foreach (IGeometryComm geo in geoms)
             {
                 var newsegs = geo.GetLineSegments(context);
-                // Any geometry with no segments makes the whole result false, even if an earlier
-                // check found an intersection.
-                if (newsegs.Count == 0) return false;
+                // A geometry with no segments is skipped.
+                if (newsegs.Count == 0) continue;
                 segs.AddRange(newsegs);
 
                 try
