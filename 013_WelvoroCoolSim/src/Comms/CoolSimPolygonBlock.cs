@@ -416,23 +416,23 @@ namespace Welvoro.CoolSim.Comms
 					{
 						case AxisDirection.X:
 						case AxisDirection.NegativeX:
-							// Extrusion length includes the scale on that axis, so it can differ
-							// from the size when the scale is not 1.
-							ExtrusionLength.Value = Size.X.Value * Transform.Scale.X.Value;
+							// Extrusion length is the size without the scale on that axis, which
+							// updateSize multiplies back in.
+							ExtrusionLength.Value = Size.X.Value / Transform.Scale.X.Value;
 							Transform.Translation.X.Value = mycorners.First.X + (Size.X.Value * 0.5);
 							Transform.Translation.Y.Value = mycorners.First.Y - box.First.Y;
 							Transform.Translation.Z.Value = mycorners.First.Z - box.First.Z;
 							break;
 						case AxisDirection.Y:
 						case AxisDirection.NegativeY:
-							ExtrusionLength.Value = Size.Y.Value * Transform.Scale.Y.Value;
+							ExtrusionLength.Value = Size.Y.Value / Transform.Scale.Y.Value;
 							Transform.Translation.X.Value = mycorners.First.X - box.First.X;
 							Transform.Translation.Y.Value = mycorners.First.Y + (Size.Y.Value * 0.5);
 							Transform.Translation.Z.Value = mycorners.First.Z - box.First.Z;
 							break;
 						case AxisDirection.Z:
 						case AxisDirection.NegativeZ:
-							ExtrusionLength.Value = Size.Z.Value * Transform.Scale.Z.Value;
+							ExtrusionLength.Value = Size.Z.Value / Transform.Scale.Z.Value;
 							Transform.Translation.X.Value = mycorners.First.X - box.First.X;
 							Transform.Translation.Y.Value = mycorners.First.Y - box.First.Y;
 							Transform.Translation.Z.Value = mycorners.First.Z + (Size.Z.Value * 0.5);
