@@ -33,9 +33,8 @@ namespace Welvoro.Comm.Graphics.Setup
          Type t = Type.GetType(type);
 			if(t != null)
 			{
-				// Uses the first declared public constructor with no arguments; if that
-				// constructor takes parameters, Invoke throws.
-				ip = (ICommBase)t.GetConstructors()[0].Invoke(null);
+				// Uses the public parameterless constructor; a type without one yields null.
+				ip = (ICommBase)t.GetConstructor(Type.EmptyTypes)?.Invoke(null);
 			}
 			return ip;
 		}
