@@ -254,8 +254,8 @@ namespace Welvoro.Comm.Gui.Singletons
 
         #region Logic
         /// <summary>
-        /// Builds an instance from a type name; an unknown name gives null, and the first
-        /// constructor found is called with no arguments.
+        /// Builds an instance from a type name; an unknown name, or a type without a public
+        /// parameterless constructor, gives null.
         /// </summary>
         public static ICommBase ConverterCommHandler(string type)
         {
@@ -263,9 +263,8 @@ namespace Welvoro.Comm.Gui.Singletons
             System.Type t = System.Type.GetType(type);
             if (t != null)
             {
-                // Throws if that first constructor needs parameters or the type is not an
-                // ICommBase.
-                comm = (ICommBase)t.GetConstructors()[0].Invoke(null);
+                // Throws if the type is not an ICommBase.
+                comm = (ICommBase)t.GetConstructor(System.Type.EmptyTypes)?.Invoke(null);
             }
             return comm;
         }
