@@ -214,9 +214,9 @@ namespace Welvoro.CoolSim.Legacy
             Type objectType = Type.GetType(type);
             if (objectType != null)
             {
-                // The object is built with the first constructor reflection returns and no
-                // arguments. That constructor must therefore take no parameters, or Invoke throws.
-                comm = (ICommBase)objectType.GetConstructors()[0].Invoke(null);
+                // The object is built with its public parameterless constructor; a type without
+                // one gives null.
+                comm = (ICommBase)objectType.GetConstructor(Type.EmptyTypes)?.Invoke(null);
             }
             return comm;
         }
