@@ -109,7 +109,7 @@ namespace Welvoro.Comm.Base
 			// mscorlib; anything else falls through to the registered handlers.
 			Type t = System.Type.GetType(type);
 			if( t != null )
-				comm = t.GetConstructors()[0].Invoke(null);
+				comm = t.GetConstructor(Type.EmptyTypes)?.Invoke(null);
 			else if( m_factoryHandlers != null )
 			{
 				foreach( CreateCommHandler handler in m_factoryHandlers )
