@@ -1305,6 +1305,10 @@ namespace Welvoro.Comm.Graphics.Setup
                                 foreach (StringComm attachedGm in groupRecComm.AttachedObjectsList)
                                 {
                                     GeometryComm attComm = (GeometryComm)SearchManager.Instance.GetGuidById(attachedGm.DisplayValue, CurrentContext);
+                                    if (attComm == null)
+                                    {
+                                        continue;
+                                    }
                                     var boundsATT = attComm.GetBounds(context);
 
                                     DoubleTriple aATFPoint = new DoubleTriple();
@@ -1327,6 +1331,7 @@ namespace Welvoro.Comm.Graphics.Setup
                                     bATSPoint.Y = boundsATT.Second.Y;
                                     bATSPoint.Z = boundsATT.Second.Z;
 
+                                    lineEnds.Clear();
                                     lineEnds.Add(aATFPoint);
                                     lineEnds.Add(aATSPoint);
                                     lineEnds.Add(bATFPoint);
