@@ -160,7 +160,7 @@ namespace Welvoro.Comm.Graphics.Geometry
             }
 
             // Always call the base class
-            base.updateEngine(GraphicsEngine, context);
+            base.updateEngine(engine, context);
         }
 
         protected virtual void updateVertices(ICommContext context)
