@@ -291,9 +291,9 @@ namespace Welvoro.CoolSim.Comms
                 else if (obj is IGeometryComm && obj.ObjectType == "Diffuser")
                 {
                     GeometryComm geometry = (Diffuser)obj;
-                    NewDuct baffle2 = (NewDuct)geometry.GetGeometryParent(this.CurrentContext);
+                    NewDuct baffle2 = geometry.GetGeometryParent(this.CurrentContext) as NewDuct;
                     Childgroup.GroupItems.Remove(item);
-                    if (geometry.GetGeometryParent(context) != null)
+                    if (baffle2 != null)
                     {
                         NewDuct subduct3 = baffle2.GetRootDuct(baffle2, context);
                         ductChilds(subduct3, Childgroup, context);
