@@ -233,6 +233,29 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(0, groups.GetCommChildren<GeometryGroup>(false).Count, "ungroup");
         }
 
+        /// <summary>Two groups ungrouped at once (a member of each selected) are both taken apart; Undo brings both back.</summary>
+        [TestMethod]
+        public void UngroupOfTwoGroupsTakesBothApartAndUndoBringsThemBack()
+        {
+            var a = Drop(CracId, 3, 3);
+            var b = Drop(CracId, 6, 3);
+            Select(a, b);
+            Choose("GroupMenuItem");
+            var c = Drop(CracId, 3, 7);
+            var d = Drop(CracId, 6, 7);
+            Select(c, d);
+            Choose("GroupMenuItem");
+            var groups = m_doc.GetCommChildren<GeometryGroupContainer>(false).Single();
+            Assert.AreEqual(2, groups.GetCommChildren<GeometryGroup>(false).Count, "group");
+            Select(a, c);
+            Choose("UngroupMenuItem");
+            Assert.AreEqual(0, groups.GetCommChildren<GeometryGroup>(false).Count, "ungroup");
+            // one undo step for each group taken apart
+            Choose("UndoMenu");
+            Choose("UndoMenu");
+            Assert.AreEqual(2, groups.GetCommChildren<GeometryGroup>(false).Count, "undo");
+        }
+
         /// <summary>Align (which leaves nothing selected), its undo and redo, then close gaps.</summary>
         [TestMethod]
         public void AlignUndoRedoAndCloseGaps()
