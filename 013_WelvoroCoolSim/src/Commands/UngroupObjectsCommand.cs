@@ -31,6 +31,9 @@ namespace Welvoro.CoolSim.Commands
                 selectionGroup = (!args.Data.ContainsKey("SelectionGroup")) ? graphicsComm.SelectionName : ((string)args.Data["SelectionGroup"]);
             }
             graphicsComm.FireSimpleEvent("StartSuspendAllGraphicsViews", "");
+            bool viewsResumed = false;
+            try
+            {
             graphicsEngine.UnGroupSelected();
             graphicsEngine.DeselectAll();
             IGeometryDocument geometryRoot = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
@@ -44,6 +47,7 @@ namespace Welvoro.CoolSim.Commands
                     GeometryGroupContainer groupContainer = (GeometryGroupContainer)doc.GetCommChildrenByType("GeometryGroupContainer", false)[0];
                     if (groupContainer.Count <= 0)
                     {
+                        viewsResumed = true;
                         graphicsComm.FireSimpleEvent("EndSuspendAllGraphicsViews", "");
                         this.RaiseEvent(sender, args.Context);
                         return;
@@ -159,6 +163,15 @@ namespace Welvoro.CoolSim.Commands
                 // Clears the "Graphics" selection so the removed groups are no longer selected.
                 doc.RemoveSelections("Graphics", args.Context);
 
+            }
+            }
+            catch
+            {
+                if (!viewsResumed)
+                {
+                    graphicsComm.FireSimpleEvent("EndSuspendAllGraphicsViews", "");
+                }
+                throw;
             }
 
             graphicsComm.FireSimpleEvent("EndSuspendAllGraphicsViews", "");
