@@ -46,6 +46,8 @@ namespace Welvoro.CoolSim.Commands
 
             // Throw a suspend-graphics event.
             engine.FireSimpleEvent("StartSuspendAllGraphicsViews", "");
+            try
+            {
 
             // Clear the view's selection; the document's is cleared once the group is made.
             e.DeselectAll();
@@ -182,8 +184,12 @@ namespace Welvoro.CoolSim.Commands
 
             selectionContainer.ClearAll();
 
+            }
+            finally
+            {
             // Throw a unsuspend-graphics event.
             engine.FireSimpleEvent("EndSuspendAllGraphicsViews", "");      
+            }
         }
 
         /// <summary>
