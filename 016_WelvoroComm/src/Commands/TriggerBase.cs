@@ -18,8 +18,8 @@ namespace Welvoro.Comm.Commands
 
         public override bool IsMatch(CommandEventArgs args)
         {
-            // Only the first resolved target is compared; First throws when there are no targets.
-            return args.ResolveTargets().First() == this.Parent && args.CommandName == this.CommandKey;
+            // Only the first resolved target is compared; none resolved gives null and no match.
+            return args.ResolveTargets().FirstOrDefault() == this.Parent && args.CommandName == this.CommandKey;
         }
 
         protected override void run(ICommBase sender, CommandEventArgs args)
