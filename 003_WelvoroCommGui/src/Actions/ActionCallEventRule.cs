@@ -22,11 +22,13 @@ namespace Welvoro.Comm.Gui.Actions
         {
             var context = args.Context;
             context.CurrentNode = this;
-            // Copies every command data item into the context before the rule runs; args.Data must
-            // not be null.
-            foreach (var key in args.Data.Keys)
+            // Copies every command data item into the context before the rule runs.
+            if (args.Data != null)
             {
-                context.AddDataItem(key, args.Data[key]);
+                foreach (var key in args.Data.Keys)
+                {
+                    context.AddDataItem(key, args.Data[key]);
+                }
             }
 
             var target = GetTarget(args);
