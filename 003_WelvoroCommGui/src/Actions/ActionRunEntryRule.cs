@@ -33,10 +33,10 @@ namespace Welvoro.Comm.Gui.Actions
             // Arguments are rebuilt on each run. m_funcName is cleared when Data has no
             // FunctionName.
             m_argsCopy.Clear();
-            m_funcName = args.Data.ContainsKey("FunctionName") ? (string) args.Data["FunctionName"] : null;
+            m_funcName = args.Data != null && args.Data.ContainsKey("FunctionName") ? (string) args.Data["FunctionName"] : null;
             // ArgNames holds comma-separated data keys. For example, "a,b" adds Data["a"] and then
             // Data["b"], in that order.
-            if (args.Data.ContainsKey("ArgNames"))
+            if (args.Data != null && args.Data.ContainsKey("ArgNames"))
                 foreach (var arg in StringUtilities.SplitByComma((string) args.Data["ArgNames"]))
                     m_argsCopy.Add(args.Data[arg]);
             base.run(sender, args);
