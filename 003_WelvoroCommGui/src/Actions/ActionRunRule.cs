@@ -68,9 +68,9 @@ namespace Welvoro.Comm.Gui.Actions {
                     targetSpec = context.GetObject("ViewSpec");
                 }
             }
-            // Assumes the data is a dictionary, which IsMatch already required; "RuleAction" is
-            // always set, empty when absent, before the remaining entries are copied in.
-            var data = args.Data as Dictionary<string, object>;
+            // Missing data counts as empty; "RuleAction" is always set, empty when absent, before
+            // the remaining entries are copied in.
+            var data = args.Data ?? new Dictionary<string, object>();
             if (data.ContainsKey("RuleAction")) {
                 context.AddDataItem("RuleAction", data["RuleAction"]);
             }
