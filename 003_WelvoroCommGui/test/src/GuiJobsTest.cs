@@ -172,6 +172,14 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void ShownFormIsOpaque()
+        {
+            // The form is made hidden (opacity 0) and laid out; once shown it is opaque again.
+            Form form = (Form)s_form.ControlProxy.RawControl;
+            Assert.AreEqual(1.0, form.Opacity);
+        }
+
+        [TestMethod]
         public void EditInControlReachesAtom()
         {
             control<TextBox>("Fields/Title").Text = "Office";
