@@ -79,6 +79,10 @@ namespace Welvoro.Comm.Gui.WinProxy
             {
                 foreach (IControlProxy child in this.Children)
                 {
+                    if (child == null)
+                    {
+                        continue;
+                    }
                     string s = child.Name;
                     if (child.ViewSpec.Height != 0 && child.ViewSpec.Width != 0)
                     {
