@@ -118,6 +118,10 @@ namespace Welvoro.Comm.Gui.WinProxy
         Control control = (Control) GetSizableObject();
         foreach (IControlProxy child in Children)
         {
+          if (child == null)
+          {
+            continue;
+          }
           string childStr = child.Name;
           // Children whose spec height or width is zero are skipped entirely.
           if (child.ViewSpec.Height != 0 && child.ViewSpec.Width != 0)
