@@ -434,6 +434,9 @@ namespace Welvoro.Comm.Gui.WinProxy {	// namespace start
                 System.Drawing.Rectangle childRect ;
 
                 foreach(var child in Children) {
+                    if(child == null) {
+                        continue;
+                    }
                     var cspec=child.ViewSpec;
                     if(cspec.Height!=0 && cspec.Width!=0) {
                         // A trailing unlabeled label with -1 width and height is skipped, so it
