@@ -195,6 +195,17 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void ScriptsPanelTakesAnEmptyList()
+        {
+            // An object with no scripts gives the scripts panel an empty list.
+            using (EditScriptsCtrl scripts = new EditScriptsCtrl())
+            {
+                scripts.Texts = new List<CBPair<string, string>>();
+                Assert.AreEqual(0, scripts.Texts.Count);
+            }
+        }
+
+        [TestMethod]
         public void PreferencesDialogOpensAndSaves()
         {
             IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)s_app)["Preferences"];
