@@ -301,6 +301,22 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void DialogThemedBeforeShownClosesOnEscape()
+        {
+            // The theme is applied in the form's constructor, before the form is shown.
+            using (Form dialog = new Form())
+            {
+                Button cancel = new Button { Text = "Cancel" };
+                dialog.Controls.Add(cancel);
+                DaylightTheme.Apply(dialog);
+                dialog.Show();
+                Application.DoEvents();
+                Assert.AreSame(cancel, dialog.CancelButton);
+                dialog.Close();
+            }
+        }
+
+        [TestMethod]
         public void ErrorReportShowsDetails()
         {
             using (MessageViewer report = new MessageViewer())
