@@ -87,20 +87,7 @@ namespace Welvoro.Comm.Gui.Forms
 
             // The offset is page times page size. For example, page 2 with 20 rows per page starts
             // at row 40.
-            DataTable data = null;
-            if (!String.IsNullOrEmpty(m_browserQueryTxt.Text))
-            {
-                SQLExpressionComm expr = new SQLExpressionComm()
-                {
-                    TableName = m_currentTable.Name,
-                    ExpressionText = m_browserQueryTxt.Text
-                };
-                data = m_current.GetPagedCommListWhere(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, expr, fields, m_app.CurrentContext);
-            }
-            else
-            {
-                data = m_current.GetPagedCommList(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, m_currentTable.Name, fields, m_app.CurrentContext);
-            }
+            DataTable data = getPage(fields);
             int count = m_current.GetCommCount(m_currentTable.Name, m_app.CurrentContext);
             int pages = count / m_maxRows;
             int overflow = count % m_maxRows;
@@ -121,20 +108,7 @@ namespace Welvoro.Comm.Gui.Forms
             if (!fields.Contains("ListableFields"))
                 fields.Add("ListableFields");
 
-            DataTable data = null;
-            if (!String.IsNullOrEmpty(m_browserQueryTxt.Text))
-            {
-                SQLExpressionComm expr = new SQLExpressionComm()
-                {
-                    TableName = m_currentTable.Name,
-                    ExpressionText = m_browserQueryTxt.Text
-                };
-                data = m_current.GetPagedCommListWhere(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, expr, fields, m_app.CurrentContext);
-            }
-            else
-            {
-                data = m_current.GetPagedCommList(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, m_currentTable.Name, fields, m_app.CurrentContext);
-            }
+            DataTable data = getPage(fields);
             int count = m_current.GetCommCount(m_currentTable.Name, m_app.CurrentContext);
             // This is the page count, rounded up. For example, 45 records at 20 per page gives 2
             // full pages plus 1 partial page, so 3 pages.
@@ -328,25 +302,11 @@ namespace Welvoro.Comm.Gui.Forms
                 // size.
                 m_maxRows = (m_pageSizeAllChk.Checked) ? 1000000 : (int)m_pageSizeSpn.Value;
 
-                DataTable data = null;
                 List<string> fields = m_currentTable.DisplayFields.Split(',').ToList();
                 if (!fields.Contains("ListableFields"))
                     fields.Add("ListableFields");
 
-                if(!String.IsNullOrEmpty(m_browserQueryTxt.Text))
-                {
-                    string exprText = m_browserQueryTxt.Text;
-                    SQLExpressionComm expr = new SQLExpressionComm()
-                    {
-                        TableName = m_currentTable.Name,
-                        ExpressionText = exprText
-                    };
-                    data = m_current.GetPagedCommListWhere(0, m_maxRows, m_sortField, m_isAscending, expr, fields, m_app.CurrentContext);
-                }
-                else
-                {
-                    data = m_current.GetPagedCommList(0, m_maxRows, m_sortField, m_isAscending, m_currentTable.Name, fields, m_app.CurrentContext);
-                }
+                DataTable data = getPage(fields);
 
                 // The count is for the whole table and ignores the where clause, so the pagination
                 // totals can differ from the filtered rows shown.
@@ -355,6 +315,24 @@ namespace Welvoro.Comm.Gui.Forms
 
                 updatePagination(m_currentPage, m_maxRows, count, data);
             }
+        }
+
+        /// <summary>
+        /// Fetches the current page of the current table, sorted by the sort field and direction.
+        /// When the query box has text, it is used as a where clause on the table.
+        /// </summary>
+        private DataTable getPage(List<string> fields)
+        {
+            if(!String.IsNullOrEmpty(m_browserQueryTxt.Text))
+            {
+                SQLExpressionComm expr = new SQLExpressionComm()
+                {
+                    TableName = m_currentTable.Name,
+                    ExpressionText = m_browserQueryTxt.Text
+                };
+                return m_current.GetPagedCommListWhere(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, expr, fields, m_app.CurrentContext);
+            }
+            return m_current.GetPagedCommList(m_currentPage * m_maxRows, m_maxRows, m_sortField, m_isAscending, m_currentTable.Name, fields, m_app.CurrentContext);
         }
 
         /// <summary>
