@@ -324,31 +324,9 @@ namespace Welvoro.CoolSim.Comms
             // This must run before the Axis string is overwritten, because this.Axis still returns
             // the old orientation here.
             this.updateGeometryWithRespectToAxis(this.Axis, updatedAxis);
-            // Both positive and negative axes are stored, so the stored axis always matches the
-            // resized box.
-            switch (updatedAxis)
-            {
-                case Axis.X:
-                    ((StringComm)this["Axis"]).Value = "X";
-                    break;
-                case Axis.Y:
-                    ((StringComm)this["Axis"]).Value = "Y";
-                    break;
-                case Axis.Z:
-                    ((StringComm)this["Axis"]).Value = "Z";
-                    break;
-                case Axis.NEG_X:
-                    ((StringComm)this["Axis"]).Value = "NegX";
-                    break;
-                case Axis.NEG_Y:
-                    ((StringComm)this["Axis"]).Value = "NegY";
-                    break;
-                case Axis.NEG_Z:
-                    ((StringComm)this["Axis"]).Value = "NegZ";
-                    break;
-                default:
-                    break;
-            }
+            // Both positive and negative axes are stored through the Axis setter, so the stored
+            // axis always matches the resized box.
+            this.Axis = updatedAxis;
             return;
         }
 
