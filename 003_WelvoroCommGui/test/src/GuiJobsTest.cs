@@ -118,6 +118,18 @@ namespace Welvoro.Comm.Gui.Test
             Directory.Delete(s_dir, true);
         }
 
+        /// <summary>Adds a spec to a part of the running form and brings it up as the system does.</summary>
+        private static void bringUp(string parent, IViewSpec spec)
+        {
+            ((IViewSpec)((IContainerComm)s_form)[parent]).Add(spec);
+            spec.BuildSpec(s_context, true);
+            spec.InitializeSpec(s_context, true);
+            spec.UpdateSpec(s_context, true);
+            spec.Rebuild(s_context, true);
+            spec.InitializeControl(s_context, true);
+            spec.Reset(s_context, true);
+        }
+
         private static T control<T>(string path) where T : class
         {
             IViewSpec spec = (IViewSpec)((IContainerComm)s_form).FindObject<ICommBase>(path, s_context);
@@ -153,20 +165,11 @@ namespace Welvoro.Comm.Gui.Test
         {
             // A plain button that holds items and a split button with none, added to the running
             // toolbar as the system brings up a spec tree.
-            IViewSpec tools = (IViewSpec)((IContainerComm)s_form)["Tools"];
             ButtonViewSpec plain = new ButtonViewSpec { Name = "Plain", Label = "Plain", Tooltip = "Plain tip" };
             plain.Add(new MenuItemViewSpec { Name = "Item", Label = "Item" });
             ButtonViewSpec split = new ButtonViewSpec { Name = "Split", Label = "Split", Tooltip = "Split tip", IsSplitButton = true };
             foreach (ButtonViewSpec spec in new[] { plain, split })
-            {
-                tools.Add(spec);
-                spec.BuildSpec(s_context, true);
-                spec.InitializeSpec(s_context, true);
-                spec.UpdateSpec(s_context, true);
-                spec.Rebuild(s_context, true);
-                spec.InitializeControl(s_context, true);
-                spec.Reset(s_context, true);
-            }
+                bringUp("Tools", spec);
             Assert.AreEqual("Plain tip", control<ToolStripButton>("Tools/Plain").ToolTipText);
             Assert.AreEqual("Split tip", control<ToolStripSplitButton>("Tools/Split").ToolTipText);
         }
@@ -229,13 +232,7 @@ namespace Welvoro.Comm.Gui.Test
         public void ChoiceGoneFromTheListIsNotReplaced()
         {
             ChoiceViewSpec spec = new ChoiceViewSpec { Name = "Flow", Label = "Flow", Choices = "Low,Medium,High" };
-            ((IViewSpec)((IContainerComm)s_form)["Fields"]).Add(spec);
-            spec.BuildSpec(s_context, true);
-            spec.InitializeSpec(s_context, true);
-            spec.UpdateSpec(s_context, true);
-            spec.Rebuild(s_context, true);
-            spec.InitializeControl(s_context, true);
-            spec.Reset(s_context, true);
+            bringUp("Fields", spec);
             spec.RefreshValues(s_context, false);
             ComboBox combo = control<ComboBox>("Fields/Flow");
             combo.SelectedIndex = 2;
@@ -254,13 +251,7 @@ namespace Welvoro.Comm.Gui.Test
             TabsViewSpec spec = new TabsViewSpec { Name = "Tabs" };
             spec.Add(new TabViewSpec { Name = "Design", Label = "Design" });
             spec.Add(new TabViewSpec { Name = "Reports", Label = "Reports" });
-            ((IViewSpec)((IContainerComm)s_form)["Fields"]).Add(spec);
-            spec.BuildSpec(s_context, true);
-            spec.InitializeSpec(s_context, true);
-            spec.UpdateSpec(s_context, true);
-            spec.Rebuild(s_context, true);
-            spec.InitializeControl(s_context, true);
-            spec.Reset(s_context, true);
+            bringUp("Fields", spec);
             TabControl tabs = control<TabControl>("Fields/Tabs");
             Assert.AreEqual(2, tabs.TabPages.Count);
             CollectionAssert.AreEqual(new[] { tabs.SelectedTab }, tabs.TabPages.Cast<Control>().Where(p => p.Visible).ToArray());
