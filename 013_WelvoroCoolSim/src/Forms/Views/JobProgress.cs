@@ -68,7 +68,7 @@ namespace Welvoro.CoolSim.Forms.Views
         };
 
         // Which segment of the bar each of the four steps lights.
-        static readonly int[] s_stepSegment = new int[] { 0, 2, 3, 4 };
+        static readonly int[] s_stepSegment = new int[] { 1, 2, 3, 4 };
 
         /// <summary>
         /// These are the steps of one run, worded for "during ...", in the order of Steps.
