@@ -217,7 +217,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     if (row.Joined && i == 1)
                     {
                         right2 = edges[5];
-                        state = row.Segments[2];
+                        state = (row.Segments != null ? row.Segments[2] : StageState.Waiting);
                     }
                     drawSegment(graphics, new Rectangle(left + edges[2 * i], y, right2 - edges[2 * i], bar), state, row.Ready);
                     // Skips cell 2, which the joined cell already covers.
