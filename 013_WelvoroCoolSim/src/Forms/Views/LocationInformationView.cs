@@ -134,6 +134,10 @@ namespace Welvoro.CoolSim.Forms.Views
             // "location" still holds the header row at index 0, so pos - 1 is the matching row in
             // the id, latitude and longitude arrays.
             int pos = location.IndexOf(comboBoxLocation.Text);
+            if (locationIdArr == null || pos < 1 || pos > locationIdArr.Length)
+            {
+                return;
+            }
             dictionary.Add("LocationId", locationIdArr[pos - 1]);
             dictionary.Add("Lattitude", lattitudeArr[pos - 1]);
             dictionary.Add("Longitude", longitudeArr[pos - 1]);
@@ -233,7 +237,8 @@ namespace Welvoro.CoolSim.Forms.Views
                 comboBoxLocation.Enabled = true;
 
                 // One CSV per state, named after the state text, e.g. "WeatherData\Ohio.csv".
-                StreamReader sr = new StreamReader(File.OpenRead(finalPath + "\\" + comboBoxState.Text + ".csv"));
+                using (StreamReader sr = new StreamReader(File.OpenRead(finalPath + "\\" + comboBoxState.Text + ".csv")))
+                {
                 while (!sr.EndOfStream)
                 {
                     // Each row is read as name, id, latitude, longitude in columns 0 to 3.
@@ -243,6 +248,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     locationId.Add(result[1]);
                     latitude.Add(result[2]);
                     longitude.Add(result[3]);
+                }
                 }
                 // The first row is a header, so the arrays skip it while the lists keep it. Array
                 // index = list index - 1.
