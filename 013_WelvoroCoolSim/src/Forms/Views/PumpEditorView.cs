@@ -192,7 +192,7 @@ namespace Welvoro.CoolSim.Forms.Views
             }
             catch
             {
-
+                invalid();
             }
         }
         private void buttonCancel_Click(object sender, EventArgs e)
