@@ -1109,7 +1109,11 @@ namespace Welvoro.CoolSim.Forms.Views
 			catch { /* Mid-typing: read wholesale at the next step. */ }
 		}
 
-		private void totalHeightTextBox_TextChanged(object sender, EventArgs e) { }
+		private void totalHeightTextBox_TextChanged(object sender, EventArgs e)
+		{
+			try { m_totalHeight = Convert.ToDouble(totalHeightTextBox.Text); }
+			catch { /* Mid-typing: read wholesale at the next step. */ }
+		}
 
         //---------- Changes the value in the interface for tileOffsetX ---------
 
@@ -1306,9 +1310,9 @@ namespace Welvoro.CoolSim.Forms.Views
         private void roomSupply_CheckedChanged(object sender, EventArgs e)
         {
             // This runs when the button is unchecked as well as when it is checked.
-            m_supplyPlenumHeight = 0;
             if (roomSupply.Checked)
             {
+                m_supplyPlenumHeight = 0;
                 nonRaisedFloorRadioButton.Checked = true;
                 ceilingPlenumHeightTextBox.Text = "0.0";
                 ceilingPlenumHeightTextBox.Enabled = false;
