@@ -81,6 +81,7 @@ namespace Welvoro.CoolSim.Forms.Views
       render();
 
       ActiveControl = cracList;
+      m_closed = false;
 
       // ShowDialog blocks until the window closes; later Refresh commands update the open dialog
       // through readState and render.
@@ -310,7 +311,7 @@ namespace Welvoro.CoolSim.Forms.Views
       // one sensor attached.
       bool used = m_cracs.Any(c => onVFD(c) && c.SensorsType == SensorType.PressureType
                                    && c.AttachedSensorsGUID.Count > 0);
-      referenceNote.Visible = !used;
+      referenceNote.Visible = m_referenceNoteShown = !used;
       referenceNote.Text = "No CRAC here follows pressure on a VFD, so reference sensors change nothing until one does.";
 
       // An empty or missing criterion shows as "Avg", and a value matching no choice falls back to
@@ -432,7 +433,7 @@ namespace Welvoro.CoolSim.Forms.Views
       referenceIntro.SetBounds(edge, y, width, wrapped(referenceIntro, width));
       y = referenceIntro.Bottom + px(8);
       // A hidden warning takes no room, and the controls below move up.
-      if (referenceNote.Visible)
+      if (m_referenceNoteShown)
       {
         referenceNote.SetBounds(edge, y, width, wrapped(referenceNote, width));
         y = referenceNote.Bottom + px(8);
@@ -940,6 +941,7 @@ namespace Welvoro.CoolSim.Forms.Views
     private SensorType m_pendingType;
     private bool m_loading;
     private bool m_closed;
+    private bool m_referenceNoteShown;
 
     private void InitializeComponent()
     {
