@@ -337,7 +337,8 @@ namespace Welvoro.CoolSim.Forms.Views
             // Setting the number box raises its own handler, which sets the slider to the same
             // value. TrackBar raises no event for an unchanged value, so the loop stops after one
             // round.
-            startXNumericUpDown.Value = startXTrackBar.Value;
+            if (Convert.ToInt32(startXNumericUpDown.Value) != startXTrackBar.Value)
+                startXNumericUpDown.Value = startXTrackBar.Value;
             fireStartValueChanged();
         }
 
@@ -356,7 +357,8 @@ namespace Welvoro.CoolSim.Forms.Views
         /// </summary>
         private void startYTrackBar_ValueChanged(System.Object sender, EventArgs e)
         {
-            startYNumericUpDown.Value = startYTrackBar.Value;
+            if (Convert.ToInt32(startYNumericUpDown.Value) != startYTrackBar.Value)
+                startYNumericUpDown.Value = startYTrackBar.Value;
             fireStartValueChanged();
         }
 
@@ -374,7 +376,8 @@ namespace Welvoro.CoolSim.Forms.Views
         /// </summary>
         private void startZTrackBar_ValueChanged(System.Object sender, EventArgs e)
         {
-            startZNumericUpDown.Value = startZTrackBar.Value;
+            if (Convert.ToInt32(startZNumericUpDown.Value) != startZTrackBar.Value)
+                startZNumericUpDown.Value = startZTrackBar.Value;
             fireStartValueChanged();
         }
 
