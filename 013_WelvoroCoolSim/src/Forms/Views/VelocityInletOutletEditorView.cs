@@ -408,6 +408,7 @@ namespace Welvoro.CoolSim.Forms.Views
           airFlowRateUnitComboBox.SelectedIndex = 0;
           break;
         case "m3/s":
+        case "m3/sec":
           airFlowRateUnitComboBox.SelectedIndex = 1;
           break;
         default:
