@@ -93,13 +93,13 @@ namespace Welvoro.CoolSim.Legacy
             // Convert room length, width to ft
             {
                 Welvoro.Comm.Atoms.DoubleComm roomLength = (Welvoro.Comm.Atoms.DoubleComm)pLegModule["Room Length"];
-                // Converted without a units check, unlike the tile size and CRAC sizes; a value
-                // already in feet would be divided again by 3.2808398950131235, so 32.8 becomes
-                // about 10.
-                roomLength.Value = roomLength.PreferredValue / 3.2808398950131235;
+                // Like the tile size and CRAC sizes, only values not already in feet are divided.
+                if (roomLength.PreferredUnits != "ft")
+                    roomLength.Value = roomLength.PreferredValue / 3.2808398950131235;
 
                 Welvoro.Comm.Atoms.DoubleComm roomWidth = (Welvoro.Comm.Atoms.DoubleComm)pLegModule["Room Width"];
-                roomWidth.Value = roomWidth.PreferredValue / 3.2808398950131235;
+                if (roomWidth.PreferredUnits != "ft")
+                    roomWidth.Value = roomWidth.PreferredValue / 3.2808398950131235;
             }
 
 
