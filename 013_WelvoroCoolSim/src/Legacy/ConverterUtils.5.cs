@@ -153,7 +153,7 @@ namespace Welvoro.CoolSim.Legacy
                 }
                 else if (comm.Parent == null) //must be top parent object
                 {
-                    if(comm.Name == "Units Module")
+                    if(comm.Name == "Units Module" && m_room != null)
                     {
                         m_room.Legacy.Add(comm);
                     }
