@@ -489,7 +489,7 @@ namespace Welvoro.CoolSim.Scripts
             new[] { "Baffles", "Baffle" },
             new[] { "Blocks", "IBlock" },
             new[] { "CRACs", "Crac" },
-            new[] { "Cable Cutouts", "Cutouts" },
+            new[] { "Cable Cutouts", "Cutout" },
             new[] { "Grilles", "Grill" },
             new[] { "PDU", "PDU" },
             new[] { "Racks", "RackRow" },
