@@ -196,8 +196,8 @@ namespace Welvoro.CoolSim.Scripts
                     // For a rotated baffle the end fields show lengths along its own axes, taken
                     // from the baffle's dimensions, and the end/size toggle is hidden.
                     EndPointXTemp.Value = dimensions[0];
-                    EndPointYTemp.Value = dimensions[1];
-                    EndPointZTemp.Value = startZ + ZDim;
+                    EndPointZTemp.Value = dimensions[1];
+                    EndPointYTemp.Value = startZ + ZDim;
                     EndPointZSpec.Enabled = true;
                     EndPointYSpec.Visible = false;
                     UseEndPointsSpec.Visible = false;
@@ -226,8 +226,8 @@ namespace Welvoro.CoolSim.Scripts
                     EndPointYSpec.Visible = false;
                     dynamic dimensions = target.GetBaffleDimensions();
                     EndPointXTemp.Value = dimensions[0];
-                    // The size branch places the second dimension in the Z field, while the
-                    // end-point branch above places it in the Y field.
+                    // The size branch places the second dimension in the Z field, as the
+                    // end-point branch above does.
                     EndPointZTemp.Value = dimensions[1];
                     EndPointYTemp.Value = startZ + ZDim;
                     EndPointXSpec.Enabled = true;
