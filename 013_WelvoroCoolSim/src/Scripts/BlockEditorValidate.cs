@@ -23,7 +23,7 @@ namespace Welvoro.CoolSim.Scripts {
             if (!notApplicable && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
                 notApplicable = true;
             }
-            dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+            dynamic frontCopy = notApplicable ? null : ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
             if (!notApplicable && CommFactory.IsOfType(frontCopy.GetType(), "PDU")) {
                 notApplicable = true;
             }
@@ -183,8 +183,8 @@ namespace Welvoro.CoolSim.Scripts {
                                 propertyNames.Add("Transform.Translation.Y");
                             }
                             propertyNames.Add("Transform.Translation.Z");
-                            DefaultsStateApplier.GetIdForTypeProps(newType, typePropValues);
-                            guiAid.CreateAndAddNewObject(newType, typePropValues, propertyNames, context);
+                            string newId = DefaultsStateApplier.GetIdForTypeProps(newType, typePropValues);
+                            guiAid.CreateAndAddNewObject(newId, typePropValues, propertyNames, context);
                             EditorAid.Temp(guiAid, "DoImmediateRepair", context).Value = true;
                             guiAid.ScriptRequestsRefreshFromCopy = true;
                         }
