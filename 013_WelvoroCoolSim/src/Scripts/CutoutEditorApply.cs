@@ -23,7 +23,8 @@ namespace Welvoro.CoolSim.Scripts
             if (!(Equals(action, "ApplyValues"))) err = true;
 	        dynamic o = context.GetObject("Target");
 	        // The checks run in order and each needs the one before it to have passed.
-	        if (!err && !CommFactory.IsOfType(o.GetType(), "EditorViewSpec")) err = true;
+	        if (!err && (o == null || !CommFactory.IsOfType(o.GetType(), "EditorViewSpec"))) err = true;
+	        if (err) return false;
 	        IGuiSetupAid setupAid = o.GetGuiAid();
 	        var addIn = setupAid.GetFrontCopy(context);
 	        if (!err && !CommFactory.IsOfType(addIn.GetType(), "Cutout")) err = true;
