@@ -27,8 +27,12 @@ namespace Welvoro.CoolSim.Scripts
             {
                 result = true;
             }
-            // This still runs when the action was already rejected, so the target must expose
-            // GetGuiAid even then.
+            if (result)
+            {
+                return false;
+            }
+            // This runs only once the action and target are accepted, so the target is an
+            // editor view that exposes GetGuiAid.
             IGuiSetupAid guideAid = objContainer.GetGuiAid();
             dynamic objFront = guideAid.GetFrontCopy(context);
             if (!result && !CommFactory.IsOfType(objFront.GetType(), "EnergyResultsComm"))
