@@ -22,21 +22,23 @@ namespace Welvoro.CoolSim.Scripts {
             {
                 hasError = true;
             }
-            // Target is read and used even when the action check already failed, so a null Target
-            // throws here rather than returning false.
+            // Target is read even when the action check already failed, but is used only once
+            // that check has passed.
             dynamic parent = context.GetObject("Target");
             if (hasError == false && !CommFactory.IsOfType(parent.GetType(), "EditorViewSpec"))
             {
                 hasError = true;
             }
 
-            // The front copy is fetched whatever the earlier checks found; only the type test
-            // below is skipped once hasError is set.
-            IGuiSetupAid guiAid = parent.GetGuiAid();
-            dynamic current = guiAid.GetFrontCopy(context);
-            if ((hasError == false) && !CommFactory.IsOfType(current.GetType(), "EnergyResultsComm"))
+            // The front copy is fetched only once the earlier checks have passed.
+            if (hasError == false)
             {
-                hasError = true;
+                IGuiSetupAid guiAid = parent.GetGuiAid();
+                dynamic current = guiAid.GetFrontCopy(context);
+                if (!CommFactory.IsOfType(current.GetType(), "EnergyResultsComm"))
+                {
+                    hasError = true;
+                }
             }
             return !hasError;
         }
