@@ -156,9 +156,9 @@ PrintIndented("    flowtype volume");
 PrintIndented("    vol_flow "+m_flowrateXYplane);
 PrintIndented("    inlet_temp "+m_temperature);
 PrintIndented("    dir_spec given");
-// Both fans here pass plane 0 to SetAngle, with the angle offset from m_e by 90 degrees. The six
+// Each fan here passes its own wall's plane to SetAngle, with the angle offset from m_e by 90 degrees. The six
 // returned strings are printed in x, z, y order.
-var t3 = SetAngle( 0, m_e + 90);
+var t3 = SetAngle( 2, m_e + 90);
         string xvec  = t3.Item1;
         string zvec  = t3.Item2;
         string yvec  = t3.Item3;
@@ -286,7 +286,7 @@ PrintIndented("    end shape");
 PrintIndented("    flowtype volume");
 PrintIndented("    vol_flow "+m_flowrateXYplane);
 PrintIndented("    inlet_temp "+m_temperature);
-// Unlike the fourth-quadrant version, this fan on a z-constant wall passes plane 2 to SetAngle.
+// As in the fourth-quadrant version, this fan on a z-constant wall passes plane 2 to SetAngle.
 var t4 = SetAngle( 2, m_e + 90);
          xvec  = t4.Item1;
          zvec  = t4.Item2;
