@@ -201,6 +201,11 @@ namespace Welvoro.CoolSim.Scripts
                         createdAngle = true;
                     }
 
+                    if (!createdAngle)
+                    {
+                        throw new System.InvalidOperationException("local variable 'sign' referenced before assignment");
+                    }
+
                     if (baffle.AllowFlow.Value == true && baffle.PercentOpenArea.Value > 0)
                     {
                         StartObject("resistance", baffle.Name, "BAFFLE");
@@ -292,15 +297,15 @@ namespace Welvoro.CoolSim.Scripts
                         setValNoPoint += "rotate_sign {" + Py.Str(baffle.RotateSign) + "} ";
 
 
-                        // Same guard as in the resistance branch. The plate branch writes the raw
-                        // transform angle as rotate_angle, not the adjusted one.
+                        // Same guard as in the resistance branch. The plate branch writes the
+                        // adjusted angle as rotate_angle, like the resistance branch.
                         if (!createdAngle)
                         {
                             throw new System.InvalidOperationException("local variable 'sign' referenced before assignment");
                         }
 
                         setValNoPoint += "rotate_sign {" + Py.Str(sign) + "} ";
-                        setValNoPoint += "rotate_angle {" + Py.Str(baffle.Transform.Angle.Value) + "}";
+                        setValNoPoint += "rotate_angle {" + Py.Str(angle) + "}";
 
                         PrintIndented(setValNoPoint);
 
@@ -447,9 +452,9 @@ namespace Welvoro.CoolSim.Scripts
                     + Py.Str(center[1]) + " "
                     + Py.Str(center[2])
                     + "} center2 {"
-                    + Py.Str(center[0]) + " "
-                    + Py.Str(center[1] + block.CylinderHeight.Value) + " "
-                    + Py.Str(center[2])
+                    + Py.Str(center[0] + block.CylinderHeight.Value * arr[0]) + " "
+                    + Py.Str(center[1] + block.CylinderHeight.Value * arr[1]) + " "
+                    + Py.Str(center[2] + block.CylinderHeight.Value * arr[2])
                     + "} volume_flag {0} changes {0} plane {" + Py.Str(plane) + "}"
                     + " radius {" + Py.Str(block.CylinderRadius.Value) + "}"
                     + " iradius {0}"
@@ -461,10 +466,10 @@ namespace Welvoro.CoolSim.Scripts
                     + " coord_system {}"
                     + " offset {0 0 0}");
 
-                // Radius, height and the first centre are given in feet here, and the remaining
-                // fields in metres.
+                // Radius, height and both centres and radii are given in feet here, and the
+                // remaining fields in metres.
                 PrintIndented(
-                    "setunits radius ft height ft radius2 m iradius2 m xoff m yc ft zoff m xc2 m yc2 m zc2 m iradius ft xc ft yoff m zc ft");
+                    "setunits radius ft height ft radius2 ft iradius2 m xoff m yc ft zoff m xc2 ft yc2 ft zc2 ft iradius ft xc ft yoff m zc ft");
                 EndShape();
                 PrintIndented("creation_order 0");
                 EndObject();
