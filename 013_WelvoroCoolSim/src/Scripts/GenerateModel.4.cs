@@ -66,8 +66,8 @@ namespace Welvoro.CoolSim.Scripts
                     tana = Math.Tan((a * Math.PI / 180));
                 }
                 var tanb = Math.Tan((b * Math.PI / 180));
-                // Math.Tan is applied to tana, which is already a tangent, not an angle.
-                var normalVelocity = Py.Div(1, Py.Sqrt(1 + Py.Div(1, Py.Pow(Math.Tan(tana) * Math.Cos(tanb), 2))));
+                // tana is already a tangent, so it is used directly.
+                var normalVelocity = Py.Div(1, Py.Sqrt(1 + Py.Div(1, Py.Pow(tana * Math.Cos(tanb), 2))));
 
                 if ((a > 180 && a < 360) || (a < 0 && a > -180))
                 {
