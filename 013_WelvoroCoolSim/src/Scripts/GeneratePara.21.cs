@@ -22,11 +22,11 @@ namespace Welvoro.CoolSim.Scripts
 			Print("#------------------------------------------------------------------------");
 			var ducts = new List<object>();
 			var diffusers = new List<object>();
-			// Only inactive ducts are exported; each contributes itself, then its NewDuct
+			// Only active ducts are exported; each contributes itself, then its NewDuct
 			// children, and its Diffuser children go to a separate list.
 			foreach (dynamic item in m_ductContainer)
 			{
-				if (!(item.IsGeometryActive))
+				if (item.IsGeometryActive)
 				{
 					ducts.Add(item);
 					var list = item.GetAllGeometryChildren(context);
@@ -79,7 +79,7 @@ namespace Welvoro.CoolSim.Scripts
 				Print(("CS_new_duct_diffuser_name[" + str + "] = \"" + ConvertName(alias, "Diffuser", diffuserCounter) + "\""));
 				// The porous-jump coefficient is derived from the diffuser's open-area percentage;
 				// the dynamic value is cast to double before the call.
-				string porousJumpCoeff = FormatNumber(GetPorousCoeff((double)item.Value.PercentOpenArea));
+				string porousJumpCoeff = FormatNumber(GetPorousCoeff((double)item.PercentOpenArea.Value));
 				Print(("CS_new_duct_diffuser_pjc[" + str + "] = " + porousJumpCoeff));
 				diffuserCounter = (diffuserCounter + 1);
 			}
