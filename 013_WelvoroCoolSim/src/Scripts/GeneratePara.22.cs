@@ -36,9 +36,9 @@ namespace Welvoro.CoolSim.Scripts {
             }
             else if (plane == 1) {
                 double beta = 0;
-                double alpha = angle;
-                // Here alpha is used raw, so an angle of 0 gives tan 0 and 1/0 inside the root;
-                // only plane 0 nudges a zero angle.
+                double alpha = (angle == 0 ? 0.0001 : angle);
+                // As in plane 0, a zero angle becomes 0.0001 so tan stays non-zero and the 1/tan
+                // term inside the root stays finite.
                 double z = Py.Div(1, Math.Sqrt(1 + Py.Pow(Math.Tan(beta * Math.PI / 180.0), 2) + Py.Div(1, Py.Pow(Math.Tan(alpha * Math.PI / 180.0), 2))));
                 double beta_rad = Math.Tan(beta * Math.PI / 180.0);
                 if (alpha > 180 && alpha < 360 || alpha < 0 && alpha > -180) {
@@ -76,9 +76,9 @@ namespace Welvoro.CoolSim.Scripts {
                 else {
                     beta_rad =  Math.Tan(beta * Math.PI / 180.0);
                 }
-                // alpha_rad and beta_rad already hold tangents, and they are passed to Tan and Cos
-                // again here.
-                z = Py.Div(1, Math.Sqrt(1 + Py.Div(1, Py.Pow(Math.Tan(alpha_rad) * Math.Cos(beta_rad), 2))));
+                // alpha_rad already holds the tangent of alpha, so it is used directly; the cosine
+                // is taken of beta in radians.
+                z = Py.Div(1, Math.Sqrt(1 + Py.Div(1, Py.Pow(alpha_rad * Math.Cos(beta * Math.PI / 180.0), 2))));
                 // beta is fixed at 0.000001, so this flip never runs; only the alpha range check
                 // below changes the sign.
                 if (beta > 90 && beta < 270 || beta < -90 && beta > -270) {
