@@ -60,8 +60,8 @@ namespace Welvoro.CoolSim.Scripts {
 					panelLength = length - 0.25;
 					panelWidth = width - 0.25;
 				}
-                // This line prints 0.5 even when the 0.25 margin was used above.
-                @Print(("CS_rackrow_cutout_dim[" + Py.Str(i) + "] = 0.5"));
+                // This line prints the margin used above, 0.5 or 0.25.
+                @Print(("CS_rackrow_cutout_dim[" + Py.Str(i) + "] = " + ((length >= 1.5 && width >= 1.5) ? "0.5" : "0.25")));
 				@Print(("CS_rackrow_cutout_x[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelX)));
 				@Print(("CS_rackrow_cutout_z[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelL)));
 				// Only the first cutout in the list is read; any others are ignored.
