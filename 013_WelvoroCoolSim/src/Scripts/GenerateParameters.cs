@@ -97,11 +97,11 @@ namespace Welvoro.CoolSim.Scripts
                 // Only one of width or depth is non-zero, so the grid position advances along a
                 // single axis. The default is z; a direction value of 1 means x.
                 dynamic tile_width = 0;
-                dynamic tile_depth = room["Floor Tile Size"].Value;
+                dynamic tile_depth = tileSize;
                 if (tile["Row Direction"][0].Value == 1)
                 {
                     row_direction = "x";
-                    tile_width = room["Floor Tile Size"].Value;
+                    tile_width = tileSize;
                     tile_depth = 0;
                 }
 
@@ -138,11 +138,11 @@ namespace Welvoro.CoolSim.Scripts
                         var tileName = Py.Cat(tile.Name) + "_" + Py.Str(vent_count);
                         tileName = ConvertName(tileName, String.Format(CultureInfo.InvariantCulture, "Tile Row {0}", tile_row_no), vent_count);
                         Print("CS_tilerow_vent_name[" + Py.Str(tile_row_no) + "][" + Py.Str(tile_count) + "] = \"" + Py.Str(tileName) + "\"");
-                        // Position is start plus slot times tile size. For example, start 10, slot
-                        // 3 and size 2 give 16 along the row axis, while the other axis stays at
-                        // its start.
-                        Print("CS_tilerow_row[" + Py.Str(tile_row_no) + "][" + Py.Str(tile_count) + "] = \"" + Py.Str(FindRow(tileSpacingZ + vent_count * tile_depth, room)) + "\"");
-                        Print("CS_tilerow_col[" + Py.Str(tile_row_no) + "][" + Py.Str(tile_count) + "] = \"" + Py.Str(FindCol(tileSpacingX + vent_count * tile_width, room)) + "\"");
+                        // Position is start plus the number of earlier slots times tile size. For
+                        // example, start 10, slot 3 and size 2 give 14 along the row axis, while
+                        // the other axis stays at its start.
+                        Print("CS_tilerow_row[" + Py.Str(tile_row_no) + "][" + Py.Str(tile_count) + "] = \"" + Py.Str(FindRow(tileSpacingZ + (vent_count - 1) * tile_depth, room)) + "\"");
+                        Print("CS_tilerow_col[" + Py.Str(tile_row_no) + "][" + Py.Str(tile_count) + "] = \"" + Py.Str(FindCol(tileSpacingX + (vent_count - 1) * tile_width, room)) + "\"");
 
                         Print("CS_tilerow_open_area[" + Py.Str(tile_row_no) + "][" + Py.Str(tile_count) + "] = " + FormatNumber(rackRow["Percent Open Area"].Value));
                         Print("CS_tilerow_make[" + Py.Str(tile_row_no) + "][" + Py.Str(tile_count) + "] = \"" + Py.Str(rackRow["Make"].Value) + "\"");
