@@ -132,12 +132,16 @@ namespace Welvoro.CoolSim.Scripts
 				temp5.Value = temp2.Value;
 				temp6.Value = temp3.Value + data3.Value;
 
-				// This branch enables all four point fields and leaves the size field states as
-				// they were.
+				// This branch enables all four point fields and locks Size.Y, since Y is fixed on
+				// an XZ plane.
 				p4.Enabled = true;
 				p5.Enabled = true;
 				p1.Enabled = true;
 				p2.Enabled = true;
+
+				s1.Enabled = true;
+				s2.Enabled = false;
+				s3.Enabled = true;
 			}
 			else if (frontCopy.GrillePlane == GrillePlaneType.XY)
 			{
