@@ -25,12 +25,13 @@ namespace Welvoro.CoolSim.Scripts
             dynamic target = context.GetObject("Target"); // action target taken from the context
             // hasError stops the later type checks from deciding the result once an earlier check
             // has failed.
-            if (!hasError && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
+            if (!hasError && ((object)target == null || !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")))
             {
                 hasError = true;
             }
-            IGuiSetupAid targetAid = target.GetGuiAid();
-            dynamic targetSetup = targetAid.GetFrontCopy(context);
+            IGuiSetupAid targetAid = hasError ? null : target.GetGuiAid();
+            hasError = hasError || targetAid == null;
+            dynamic targetSetup = targetAid?.GetFrontCopy(context);
             if (!hasError && !CommFactory.IsOfType(targetSetup.GetType(), "ImportComm"))
             {
                 hasError = true;
