@@ -186,6 +186,7 @@ namespace Welvoro.CoolSim.Scripts
             setterUIAid.GetViewSpecForPath("Default Duct Color", ductcolorGroup, true, context);
             // Arrow group
             LineGroupViewSpec arrowGroup = new LineGroupViewSpec() { Name = "ArrowGroup", Label = "Top Arrow", ShowBorder = true };
+            vertLayout.Add(arrowGroup);
             setterUIAid.GetViewSpecForPath("Top Arrow Color", arrowGroup, true, context);
             setterUIAid.GetViewSpecForPath("Top Arrow Color First", arrowGroup, true, context);
             setterUIAid.GetViewSpecForPath("Top Arrow Radius", arrowGroup, true, context);
