@@ -328,6 +328,9 @@ namespace Welvoro.CoolSim.Scripts
                 ga.GetViewSpecForPath("Start Point X", startPointGroup, true, context);
                 ga.GetViewSpecForPath("Start Point Z", startPointGroup, true, context);
                 ga.GetViewSpecForPath("Start Point Y", startPointGroup, true, context);
+                ga.GetViewSpecForPath("End Point X", startPointGroup, true, context);
+                ga.GetViewSpecForPath("End Point Z", startPointGroup, true, context);
+                ga.GetViewSpecForPath("End Point Y", startPointGroup, true, context);
 
                 //~~~
                 //THERMAL PROPERTIES PAGE
