@@ -187,6 +187,7 @@ namespace Welvoro.CoolSim.Specs
                 m_itemGuidTabMap.Clear();
                 m_tabIdTabMap.Clear();
                m_tabToitemTabMap.Clear();
+                m_uninitializedTab = null;
 
                 // PrepareForCloseOut must run before CloseOut on the same context. Nulling m_tabs
                 // afterwards lets buildSpec create a fresh container on the next build.
@@ -232,7 +233,7 @@ namespace Welvoro.CoolSim.Specs
             TabViewSpec spec = null;
 
             // A tab is built only while m_uninitializedTab is empty. Line 349 sets it to the new
-            // tab's GUID, so every later call skips the block and returns null.
+            // tab's GUID, so every later call until "Done" skips the block and returns null.
             if (string.IsNullOrEmpty(m_uninitializedTab))
             {
     
@@ -442,11 +443,14 @@ namespace Welvoro.CoolSim.Specs
                 // steps. The tab container is then reset and refreshed, so the new tab appears
                 // without rebuilding the form.
                 IViewSpec tab = addNewTab(context);
-                ((ISpecBase)tab).BuildSpec(context, true);
-                ((ISpecBase)tab).InitializeSpec(context, true);
-                ((ISpecBase)tab).UpdateSpec(context, true);
-                tab.Rebuild(context, true);
-                tab.InitializeControl(context, true);
+                if (tab != null)
+                {
+                    ((ISpecBase)tab).BuildSpec(context, true);
+                    ((ISpecBase)tab).InitializeSpec(context, true);
+                    ((ISpecBase)tab).UpdateSpec(context, true);
+                    tab.Rebuild(context, true);
+                    tab.InitializeControl(context, true);
+                }
                 m_tabs.Reset(context, true);
                 m_tabs.RefreshValues(context, true);
 
