@@ -304,8 +304,7 @@ namespace Welvoro.CoolSim.Specs
       {
          m_rehookTimer = true;
          // A new SafeTimer is only created on the GUI thread; from any other thread this call just
-         // records m_rehookTimer. If m_timer is null there and the timer is paused, the else
-         // branch dereferences the null timer.
+         // records m_rehookTimer. If m_timer is null there, nothing else is done.
          if(m_timer == null && Thread.CurrentThread == m_guiThread)
          {
             m_timer = new SafeTimer();
@@ -315,7 +314,7 @@ namespace Welvoro.CoolSim.Specs
             // after engaging rather than on the first tick.
             m_lastTimerFire = DateTime.Now;
          }
-         else if(m_isTimerPaused == true)
+         else if(m_timer != null && m_isTimerPaused == true)
          {
             // Pausing only unhooks the handler and leaves the SafeTimer running, so resuming is
             // just a re-subscribe. This does not clear m_isTimerPaused.
@@ -415,6 +414,7 @@ namespace Welvoro.CoolSim.Specs
             if(m_timer != null && rehookTimer == true && m_rehookTimer == true)
             {
                m_timer.TimerUpdate += m_timer_TimerUpdate;
+               m_isTimerPaused = false;
             }
             this.RefreshValues(args.Context, true);
             this.PerformLayout(args.Context, true);
@@ -465,7 +465,7 @@ namespace Welvoro.CoolSim.Specs
                   m_timer.DoWork(m_timerMilliseconds, this.GUID);
                }
                m_timer.TimerUpdate += m_timer_TimerUpdate;
-               m_rehookTimer = false;
+               m_isTimerPaused = false;
             }
             m_appIsBusy = false;
             this.RefreshValues(args.Context, true);
@@ -495,6 +495,11 @@ namespace Welvoro.CoolSim.Specs
                   {
                      args.Handled = true;
                      m_skipNextValidKey = false;
+                     if(m_timer != null && rehookTimer == true && m_rehookTimer == true)
+                     {
+                        m_timer.TimerUpdate += m_timer_TimerUpdate;
+                        m_isTimerPaused = false;
+                     }
                      return;
                   }
 
@@ -588,6 +593,7 @@ namespace Welvoro.CoolSim.Specs
             if(m_timer != null && rehookTimer == true && m_rehookTimer == true)
             {
                m_timer.TimerUpdate += m_timer_TimerUpdate;
+               m_isTimerPaused = false;
             }
             this.RefreshValues(args.Context, true);
             this.PerformLayout(args.Context, true);
@@ -649,11 +655,12 @@ namespace Welvoro.CoolSim.Specs
          }
          else if(args.CommandName == "SendMouseRelease")
          {
-            // Release resubscribes but leaves m_isTimerPaused true, so a later move does not
-            // unhook again. Repeated releases would add duplicate subscriptions.
+            // Release resubscribes and clears m_isTimerPaused, so a later move unhooks again and
+            // repeated releases add no further subscriptions.
             if(m_timer != null && m_isTimerPaused == true && m_rehookTimer == true)
             {
                m_timer.TimerUpdate += m_timer_TimerUpdate;
+               m_isTimerPaused = false;
             }
             this.updateSimpleProgressView(args.Context);
             return;
