@@ -316,10 +316,12 @@ namespace Welvoro.CoolSim.Specs
                     }
                 }
             }
-            // With an empty selection the clipboard is not written, so Apply then works from
+            // With an empty selection the clipboard is cleared, so Apply does not work from
             // whatever text the clipboard already held.
             if (guidList.Count > 0)
                 Clipboard.SetText(StringUtilities.JoinByComma(guidList), TextDataFormat.Text);
+            else
+                Clipboard.Clear();
         }
 
 
@@ -591,9 +593,9 @@ namespace Welvoro.CoolSim.Specs
                         }
                     }
                 }
-                foreach (IGeometryComm duplucatedGeo in clonedObjs.Values)
+                foreach (IGeometryComm parentGeo in geometryItems.Keys)
                 {
-                    geometryDocument.AddGeometryObject(duplucatedGeo, true, false, true, CurrentContext);
+                    geometryDocument.AddGeometryObject(clonedObjs[parentGeo], true, false, true, CurrentContext);
                 }
 
 
@@ -602,8 +604,6 @@ namespace Welvoro.CoolSim.Specs
                 // assumes at least two inlets and two outlets.
                 foreach (IGeometryComm duplucatedGeo in clonedObjs.Values)
                 {
-                    geometryDocument.AddGeometryObject(duplucatedGeo, true, false, true, CurrentContext);
-
                     if ((duplucatedGeo is SupplementalCooler))
                     {
                         SupplementalCooler sc = (SupplementalCooler)duplucatedGeo;
@@ -653,6 +653,7 @@ namespace Welvoro.CoolSim.Specs
                 if (selectedGroups.Count > 0)
                 {
                     List<GeometryGroup> newGroups = new List<GeometryGroup>();
+                    List<IGeometryComm> groupedClones = new List<IGeometryComm>();
                     foreach (GeometryGroup group in selectedGroups)
                     {
 
@@ -668,6 +669,7 @@ namespace Welvoro.CoolSim.Specs
                             {
                                 item.Name = realSelectedObjects[key].GUID;
                                 item.DataPath.Value = realSelectedObjects[key].GUID;
+                                groupedClones.Add(realSelectedObjects[key]);
                                 listToDeleteFrom.Add(key);
 
 
@@ -687,6 +689,14 @@ namespace Welvoro.CoolSim.Specs
                         newGroup.isCloned = true;
                         newGroup.Repair(CurrentContext);
                         geometryDocument.AddGeometryObject(newGroup, true, false, CurrentContext);
+                    }
+                    foreach (IGeometryComm geo in geometryPasted)
+                    {
+                        if (groupedClones.Contains(geo))
+                            continue;
+                        isCopied = true;
+                        geo.Repair(CurrentContext);
+                        geo.RefreshObject(CurrentContext);
                     }
 
 
