@@ -327,6 +327,7 @@ namespace Welvoro.CoolSim.Specs
             importCatalogDef.Name = "ImportCatalogDef";
             importCatalogDef.Label = "Import Catalog Definition:";
             importCatalogDef.DataPath = GUID;
+            m_choices.Add(importCatalogDef);
             
             FileViewSpec exportCatalogDef = new FileViewSpec();
             exportCatalogDef.Name = "ExportCatalogDef";
@@ -335,6 +336,7 @@ namespace Welvoro.CoolSim.Specs
             exportCatalogDef.FileViewType = FileViewSpecType.SaveFile;
             exportCatalogDef.FileName = "catalog_def.xml";
             exportCatalogDef.FilterString = "Library Catalog Descriptors (*.xml)|*.xml";
+            m_choices.Add(exportCatalogDef);
             
 
             FileViewSpec exportCatalogData = new FileViewSpec();
@@ -344,6 +346,7 @@ namespace Welvoro.CoolSim.Specs
             exportCatalogData.FileName = "catalog_data.csv";
             exportCatalogData.DataPath = GUID;
             exportCatalogData.FilterString = "Formatted Catalog Snapshot (*.csv)|*.csv";
+            m_choices.Add(exportCatalogData);
 
             m_removeCur = new LabelViewSpec();
             m_removeCur.Name = "RemoveCatalog";
