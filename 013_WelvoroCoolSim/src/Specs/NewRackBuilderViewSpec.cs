@@ -191,7 +191,7 @@ namespace Welvoro.CoolSim.Specs
                 FloatViewSpec heatLoadVS = new FloatViewSpec();
                 heatLoadVS.Name = "Server Heat Load";
                 heatLoadVS.Label = "Server Heat Load";
-                heatLoadVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(heatLoadVS.Quantity, context));
+                heatLoadVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(heatLoadRB.Quantity, context));
                 heatLoadVS.DataPath = DataPath + package.Name + "/heatLoadRB"+serverName.Name;
                 heatLoadVS.Alignment = AlignmentTypes.LeftTop;
                 line0.Add(heatLoadVS);
@@ -199,7 +199,7 @@ namespace Welvoro.CoolSim.Specs
                 FloatViewSpec tempRiseVS = new FloatViewSpec();
                 tempRiseVS.Name = "ExpctdTempRise";
                 tempRiseVS.Label = "Expctd Temp Rise";
-                tempRiseVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(tempRiseVS.Quantity, context));
+                tempRiseVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(expctdTempRiseRB.Quantity, context));
                 tempRiseVS.DataPath = DataPath + package.Name + "/expctdTempRiseRB"+serverName.Name;
                 tempRiseVS.Alignment = AlignmentTypes.LeftTop;
                 line0.Add(tempRiseVS);
@@ -207,7 +207,7 @@ namespace Welvoro.CoolSim.Specs
                 FloatViewSpec flowRateVS = new FloatViewSpec();
                 flowRateVS.Name = "Flow Rate";
                 flowRateVS.Label = "Flow Rate";
-                flowRateVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(flowRateVS.Quantity, context));
+                flowRateVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(flowRateRB.Quantity, context));
                 flowRateVS.DataPath = DataPath + package.Name + "/flowRateRB"+serverName.Name;
                 flowRateVS.Alignment = AlignmentTypes.LeftTop;
                 line0.Add(flowRateVS);
