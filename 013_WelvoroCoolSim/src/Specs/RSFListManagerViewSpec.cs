@@ -32,7 +32,7 @@ namespace Welvoro.CoolSim.Specs
 					getListData(args.Context);
 
 					// Download the report of the selected job
-					if (m_selMap.ContainsKey(SelectedId))
+					if (SelectedId != null && m_selMap.ContainsKey(SelectedId))
 					{
 						var index = m_selMap[SelectedId];
 
@@ -52,9 +52,10 @@ namespace Welvoro.CoolSim.Specs
 				else if (args.CommandName == "Pressed" && sender.Name == "Kill")
 				{
 					getListData(args.Context);
-					// Indexing the map directly throws KeyNotFoundException when SelectedId is
-					// empty or no longer in the list, unlike the ContainsKey check used for
-					// Retrieve.
+					// Indexing the map directly would throw KeyNotFoundException when SelectedId is
+					// empty or no longer in the list, so the ContainsKey check used for Retrieve
+					// comes first.
+					if (SelectedId == null || !m_selMap.ContainsKey(SelectedId)) return;
 					var index = m_selMap[SelectedId];
 
 					RefreshValues(args.Context, true);
@@ -63,6 +64,7 @@ namespace Welvoro.CoolSim.Specs
 				else if (args.CommandName == "Pressed" && sender.Name == "Delete")
 				{
 					getListData(args.Context);
+					if (SelectedId == null || !m_selMap.ContainsKey(SelectedId)) return;
 					var index = m_selMap[SelectedId];
 
 					//Delete project from RSF cluster
