@@ -391,7 +391,7 @@ namespace Welvoro.CoolSim.Utility
       double roomSizeZ = autoRoom.BoundsMax.Z - autoRoom.BoundsMin.Z;
       double centerZ = compoent.BoundsMin.Z - autoRoom.BoundsMin.Z + (size.Third * 0.5);
       if (centerZ > (roomSizeZ) * 0.5)
-        centerZ = roomSizeZ * 0.5 + (roomSizeZ * 0.5 - (centerZ - (roomSizeZ * 0.5)));
+        centerZ = roomSizeZ * 0.5 - (centerZ - (roomSizeZ * 0.5));
       else
         centerZ = (roomSizeZ * 0.5 + (roomSizeZ * 0.5 - centerZ));
       posi.Third = centerZ;
