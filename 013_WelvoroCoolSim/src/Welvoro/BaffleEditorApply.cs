@@ -24,14 +24,16 @@ namespace Welvoro
 					}
 
 					dynamic target = context.GetObject("Target");
-					if ((!ret) && (!Welvoro.Comm.Base.CommFactory.IsOfType(target.GetType(), "EditorViewSpec")))
+					if ((!ret) && ((target == null) || (!Welvoro.Comm.Base.CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))))
 					{
 						ret = true;
 					}
 
-					// This call runs even when an earlier check already failed, so the target must
-					// still provide a gui aid and front copy.
-					dynamic ba = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+					// This call runs only when the earlier checks passed, so the target is an
+					// editor view spec that provides a gui aid and front copy.
+					dynamic ba = null;
+					if (!ret)
+						ba = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
 					if ((!ret) && (!Welvoro.Comm.Base.CommFactory.IsOfType(ba.GetType(), "Baffle")))
 					{
 						ret = true;
