@@ -172,12 +172,14 @@ namespace Welvoro.CoolSim.Forms.Models
                 if ((null != server) && (data["HeatLoad"] is double) && (data["ExpectedTemperatureRise"] is double) && (data["FlowRate"] is double)
                     && ((double)data["HeatLoad"]) != 0 && ((double)data["ExpectedTemperatureRise"]) != 0)
                 {
+                    string heatRejectstr = (string)data["HeatReject"];
+                    double heatReject = heatRejectstr.Length != 0 ? Double.Parse(heatRejectstr) : 0;
                     server.HeatLoad.Value = (double)data["HeatLoad"];
                     server.TemperatureRise.Value = (double)data["ExpectedTemperatureRise"];
                     server.FlowRate.Value = (double)data["FlowRate"];
-                    // Unlike refreshData, an empty heat-reject string is not treated as 0 here, so
-                    // double.Parse throws on it.
-                    server.HeatRejectedByLiquid.Value = Double.Parse((string)data["HeatReject"]);
+                    // As in refreshData, an empty heat-reject string is treated as 0; it is parsed
+                    // before any value is written.
+                    server.HeatRejectedByLiquid.Value = heatReject;
                 }
             }
             // The editor always closes after an update, whether or not anything was written.
