@@ -490,9 +490,9 @@ namespace Welvoro.CoolSim
                             break;
 
                         case "catalog":
-                            // At this point count indexes "catalog", so this check makes sure only
-                            // one more token exists. The next two pre-increments read two tokens.
-                            if (count < values.Count - 1)
+                            // At this point count indexes "catalog", so this check makes sure two
+                            // more tokens exist. The next two pre-increments read those two tokens.
+                            if (count < values.Count - 2)
                             {
                                 setArgHandled(count, true, this.Session.CurrentContext);
                                 setArgHandled(count + 1, true, this.Session.CurrentContext);
@@ -517,7 +517,7 @@ namespace Welvoro.CoolSim
                             break;
 
                         case "newlibrary":
-                            if (count < values.Count - 1)
+                            if (count < values.Count - 2)
                             {
                                 setArgHandled(count, true, this.Session.CurrentContext);
                                 setArgHandled(count + 1, true, this.Session.CurrentContext);
