@@ -132,10 +132,10 @@ namespace Welvoro.RSFLib
                                 theProjectJobs = theProjectJobs + "Yes,";
                             else
                                 theProjectJobs = theProjectJobs + "No,";
+                            // The cpu time and dates follow the id, state and retrieved flag of
+                            // each listed job.
+                            theProjectJobs = theProjectJobs + jis.cpuTime.ToString() + "," + jis.dateStarted + "," + jis.dateEnded + ",";
                         }
-                        // The cpu time and dates are appended for every job, including those whose
-                        // id and state were left out above.
-                        theProjectJobs = theProjectJobs + jis.cpuTime.ToString() + "," + jis.dateStarted + "," + jis.dateEnded + ",";
                     }
                     // Each entry has the form "name,count,job fields...", with a trailing comma
                     // after every field. The count is the server's job count, even when retrieved
@@ -564,14 +564,14 @@ namespace Welvoro.RSFLib
 
             if (headortail == "head")
             {
-                for (j = 1; j < maxcnt; j++)
+                for (j = 0; j < maxcnt; j++)
                 {
                     if (retVal.Substring(j, 1) == "\n")
                     {
                         linecnt++;
                         if (linecnt >= curLines)
                         {
-                            retVal = retVal.Substring(1, j);
+                            retVal = retVal.Substring(0, j + 1);
                             break;
                         }
                     }
@@ -586,12 +586,11 @@ namespace Welvoro.RSFLib
                         linecnt++;
                         if (linecnt >= curLines)
                         {
-                            retVal = retVal.Substring(j);
                             break;
                         }
                     }
                 }
-                retVal = retVal.Substring(j, 2);
+                retVal = retVal.Substring(j);
             }
 
             return retVal;
@@ -702,10 +701,14 @@ namespace Welvoro.RSFLib
 					try
 					{
 						returnval = DIME.DoFileDownload(SessionId, projID, fileString, tstPath, msgApiService.Url);
-						// On download the return value is not checked, and a file is counted
-						// whenever the call does not throw. A NullReferenceException skips the
+						// On download a nonzero return value aborts with false, and a file is
+						// counted only when the call succeeds. A NullReferenceException skips the
 						// file without counting it and the loop continues; any other exception
 						// aborts with false.
+						if (returnval != 0)
+						{
+							return false;
+						}
 						nFilesOut++;
 					}
                     catch (NullReferenceException e)
