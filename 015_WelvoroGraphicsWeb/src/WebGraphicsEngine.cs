@@ -399,10 +399,10 @@ namespace Welvoro.Graphics.Web
             byHandle.Remove(n.Handle);
             foreach (ViewSync s in views)
             {
-                // A node still waiting in Add was never sent to this viewport, so dropping it from
-                // Add is enough. Only nodes the viewport has already received need a "del" op.
-                if (!s.Add.Remove(n))
-                    s.Del.Add(n.Handle);
+                // A node still waiting in Add may already have been sent to this viewport (it can be
+                // re-queued), so it is dropped from Add and a "del" op is always queued.
+                s.Add.Remove(n);
+                s.Del.Add(n.Handle);
             }
             notify |= views.Count > 0;
             Raise(Ev.Deleted, n.Id);
@@ -1251,6 +1251,8 @@ namespace Welvoro.Graphics.Web
                     continue;
                 }
                 int[] idx = g.I;
+                if (idx == null)
+                    continue;
                 for (int i = 0; i + 2 < idx.Length; i += 3)
                     if (PolyCrosses(m, w, h, rect, clip, Vtx(pos, idx[i]), Vtx(pos, idx[i + 1]), Vtx(pos, idx[i + 2])))
                         return true;
