@@ -247,8 +247,8 @@ namespace Welvoro.Comm.AtomLists
                     break;
 
                 case FileDirectoryAreas.Install:
-                    // This is the path of the entry assembly file itself, not its folder.
-                    directory = Assembly.GetEntryAssembly().Location;
+                    // This is the folder that holds the entry assembly file.
+                    directory = System.IO.Path.GetDirectoryName(Assembly.GetEntryAssembly().Location);
                     break;
 
                 case FileDirectoryAreas.ReportManual:
