@@ -58,9 +58,8 @@ namespace Welvoro.Comm.Atoms {
 
 		[LaunchableMethod("FileComm")]
 		public void InitializeWatcher(ICommContext context) {
-			// The watcher is rooted at m_fullpath, so that must be an existing directory here or
-			// the constructor throws.
-			m_watcher = new System.IO.FileSystemWatcher(m_fullpath);
+			// The watcher is rooted at the directory that holds m_fullpath.
+			m_watcher = new System.IO.FileSystemWatcher(System.IO.Path.GetDirectoryName(m_fullpath));
 
 			// Only watch the stored file.
 			m_watcher.Filter = this.Value;
@@ -246,7 +245,9 @@ namespace Welvoro.Comm.Atoms {
 								this.FullPath = fullref;
 								copySharedFile(fullpath, fullref);
 							}
-
+							else {
+								context.CurrentApplication.GetMessageLibrary().AddException(ex, "File.Copy failed (0x02): " + fullpath + " to " + fullref, context);
+							}
 						}
 					}
 
@@ -287,10 +288,13 @@ namespace Welvoro.Comm.Atoms {
 								this.FullPath = fullref;
 								copySharedFile(fullpath, fullref);
 							}
-
-							// Any copy failure returns before the temporary copy is made, leaving
-							// the previous m_tempFile in place.
-							return;
+							else {
+								// Any other copy failure returns before the temporary copy is made, leaving
+								// the previous m_tempFile in place.
+								context.CurrentApplication.GetMessageLibrary().AddException(ex, "File.Copy failed (0x04): " + fullpath + " to " + fullref, context);
+								if (m_watcher != null) m_watcher.EnableRaisingEvents = true;
+								return;
+							}
 						}
 						
 						this.FullPath = fullref;
@@ -320,12 +324,12 @@ namespace Welvoro.Comm.Atoms {
 						//
 						try {
 							File.Move(info2.FullName, fullname);
+							this.FullPath = fullname;
 						}
 						catch(Exception ex) {
 							context.CurrentApplication.GetMessageLibrary().AddException(ex, "File.Move failed (0x06): " + info2.FullName + " to " + fullname, context);
 						}
 						
-						this.FullPath = fullname;
 					}
 
 					// Set the file so its editable
@@ -349,6 +353,8 @@ namespace Welvoro.Comm.Atoms {
 				}
 				catch(Exception ex) {
 					context.CurrentApplication.GetMessageLibrary().AddException(ex, "File.Copy failed (0x08): " + fullpath + " to " + tempfile, context);
+					if (m_watcher != null) m_watcher.EnableRaisingEvents = true;
+					return;
 				}
 						
 				// Now set the file so its editable
@@ -365,7 +371,9 @@ namespace Welvoro.Comm.Atoms {
 
 				if (m_watcher != null) m_watcher.EnableRaisingEvents = true;
 			}
-			catch {
+			catch (Exception ex) {
+				context.CurrentApplication.GetMessageLibrary().AddException(ex, "SetFile failed: " + fullpath, context);
+				if (m_watcher != null) m_watcher.EnableRaisingEvents = true;
 			}
 
 		}
@@ -388,22 +396,22 @@ namespace Welvoro.Comm.Atoms {
 		}
 
 		/// <summary>
-		/// SetFile runs before the object is added to the parent, so GetFullPath sees no group or
+		/// The object is added to the parent before SetFile runs, so GetFullPath sees the group or
 		/// package at that point.
 		/// </summary>
 		public static IFileComm CreateAndInitialize(string filename, bool isOwner, IContainerComm parent, ICommContext context) {
 			FileComm comm = new FileComm();
 			comm.IsOwner = isOwner;
 
-			comm.SetFile(filename, context);
 			parent.Add(comm);
+			comm.SetFile(filename, context);
 
 			return comm;
 		}
 
 		/// <summary>
-		/// The group is added to the parent first, but the file is still added to the group only
-		/// after SetFile.
+		/// The group is added to the parent first, and the file is added to the group before
+		/// SetFile.
 		/// </summary>
 		public static IFileGroupingComm CreateAndInitializeFileWithGroup(string filename, bool isOwner, IContainerComm parent, string groupName, FileDirectoryAreas area, ICommContext context) {
 			IFileGroupingComm group = new FileGroupingComm();
@@ -437,11 +445,11 @@ namespace Welvoro.Comm.Atoms {
 
 		[LaunchableMethod("FileComm")]
 		public virtual void RestoreFile(ICommContext context) {
-			if (System.IO.File.Exists(this.FullPath))
+			if (System.IO.File.Exists(this.FullPath) && System.IO.File.Exists(m_tempFile))
 				System.IO.File.Delete(this.FullPath);
 			
-			// Overwrites the stored file with the working copy; if m_tempFile is empty, the Copy
-			// throws after the original is already deleted.
+			// Overwrites the stored file with the working copy; if m_tempFile is missing, the Copy
+			// throws and the original is kept.
 			System.IO.File.Copy(m_tempFile, this.FullPath);
 			System.IO.File.SetAttributes(this.FullPath, System.IO.FileAttributes.Normal);
 		}			
