@@ -54,9 +54,9 @@ namespace Welvoro.Comm.Atoms {
 		}
 
 		public static T GetFromGUID<T>(string guid, ICommContext context) where T:IGuidComm {
-			if(m_staticPaths.ContainsKey(guid)) {
-				// A cached entry of another type makes this cast throw, and an empty list throws
-				// when indexed.
+			if(m_staticPaths.ContainsKey(guid) && m_staticPaths[guid].Count > 0 && m_staticPaths[guid][0] is T) {
+				// Only a cached entry of type T is returned; otherwise a fresh lookup is made
+				// below.
 				return (T)m_staticPaths[guid][0];
 			}
 			ICommBase comm = GuidComm.GetComm(guid, context);
