@@ -165,9 +165,9 @@ namespace Welvoro.Comm.Base
                             if (RangeMinIsFixed)
                             {
                                 IComparable min = (IComparable)RangeMin;
-                                // The min correction ignores ResetIfOutOfRange: a value below a
-                                // fixed min is always replaced by Default or RangeMin.
-                                if (actualValue.CompareTo(min) < 0)
+                                // With ResetIfOutOfRange true, a value below a fixed min is
+                                // replaced by Default or RangeMin; otherwise it is kept.
+                                if (ResetIfOutOfRange && actualValue.CompareTo(min) < 0)
                                 {
                                     if (IsDefaultSet)
                                     {
