@@ -55,16 +55,18 @@ namespace Welvoro.Comm.Base
 
 		public static bool operator ==(CBTriple<T> a, CBTriple<T> b)
 		{
-			// Only First is checked for IComparable; if it is not, two holders are never equal,
-			// even to themselves.
-			if (!(a.First is IComparable)) return false;
-				IComparable a1 = (IComparable)a.First, a2 = (IComparable)a.Second, a3 = (IComparable)a.Third;
-				IComparable b1 = (IComparable)b.First, b2 = (IComparable)b.Second, b3 = (IComparable)b.Third;
-
-				// All three positions must compare as zero; the cast of each value throws if it is
-				// not IComparable.
-				return (a1.CompareTo(b1) == 0) && (a2.CompareTo(b2) == 0) && (a3.CompareTo(b3) == 0);
+			// Each position is compared in turn; nulls are equal only to nulls.
+				// All three positions must compare as equal.
+				return Same(a.First, b.First) && Same(a.Second, b.Second) && Same(a.Third, b.Third);
 			}
+
+		private static bool Same(T x, T y)
+		{
+			if (x == null || y == null) return x == null && y == null;
+			IComparable c = x as IComparable;
+			if (c != null) return c.CompareTo(y) == 0;
+			return x.Equals(y);
+		}
 
 		public static bool operator !=(CBTriple<T> a, CBTriple<T> b)
 		{
@@ -85,7 +87,7 @@ namespace Welvoro.Comm.Base
 			return base.GetHashCode();
 		}
 
-		public string ToString()
+		public override string ToString()
 		{
 			return string.Format("{0}, {1}, {2}", FirstObject, SecondObject, ThirdObject);
 		}
