@@ -492,20 +492,23 @@ namespace Welvoro.Comm.Base {
       // A null parent, or info["SkipParenting"] set to true, leaves the copy unparented and names
       // it directly; the flag must be a bool or the cast throws.
       bool skipParenting = ((parent == null) || ((info != null) && (info.ContainsKey("SkipParenting")) && ((bool)info["SkipParenting"])));
+      string newName = ((info != null) && info.ContainsKey("Name") && (info["Name"] is string)) ? (string)info["Name"] : this.Name;
       ICommBase copy = this.GetDefaultCopy(true, infoRec, context);
       if (infoRec != null)
         infoRec.DuplicateStatusInformer(this, copy, dupType, DuplicationStatus.BeforeApplyingState, info, context);
       if (!skipParenting) {
         // A sibling with the same name in the target parent is replaced by the copy, not renamed.
-        if (parent.Contains(this.Name))
-          parent[this.Name] = copy;
+        if (parent.Contains(newName))
+          parent[newName] = copy;
         else
-          parent.Add(this.Name, copy);
+          parent.Add(newName, copy);
       } else
-        copy.Name = this.Name;
+        copy.Name = newName;
       // Properties are copied after parenting, so the copied Name goes through the parent's naming
       // rules.
       this.CopyAllPropertiesTo(copy, true, dupType, context);
+      if (copy.Name != newName)
+        copy.Name = newName;
       return copy;
     }
 
@@ -695,7 +698,7 @@ namespace Welvoro.Comm.Base {
       while (cur != null) {
         PropertyInfo prop = PropertyLookup.GetPropertyCached(cur.GetType(), byName);
         if ((prop != null) && prop.CanRead &&
-            (prop.GetValue(cur, null) == byVal)) {
+            object.Equals(prop.GetValue(cur, null), byVal)) {
           supply.Add(cur);
         }
         cur = cur.Parent;
@@ -1434,7 +1437,7 @@ namespace Welvoro.Comm.Base {
             break;
           }
           else if (packet.ProperNameShort == properName) 
-            return m_properNames[packet.ProperName];
+            return packet.FieldName;
         }
 
       }
