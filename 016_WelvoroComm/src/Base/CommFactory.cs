@@ -34,7 +34,7 @@ namespace Welvoro.Comm.Base
 		{
 			m_assemblies.Add(Assembly.GetExecutingAssembly());
 
-			if( !m_assemblies.Contains(Assembly.GetEntryAssembly()) )
+			if( Assembly.GetEntryAssembly() != null && !m_assemblies.Contains(Assembly.GetEntryAssembly()) )
 				m_assemblies.Add(Assembly.GetEntryAssembly());
 		}
 
@@ -271,7 +271,8 @@ namespace Welvoro.Comm.Base
 
 		static public bool IsCommTypeOfType(string commType, string isofCommType)
 		{
-			return IsOfType(CommFactory.GetCommType(commType), isofCommType);
+			Type type = CommFactory.GetCommType(commType);
+			return type != null && IsOfType(type, isofCommType);
 		}
 
 		static public bool IsOfType(Type type, string typeName)
