@@ -112,8 +112,8 @@ namespace Welvoro.Comm.Base {
         // branch rarely receives an empty name.
         if (this.IsValidObjectName(checkName) || (string.IsNullOrEmpty(checkName))) {
           // When a parent exists, a name already taken by a sibling is replaced by the parent's
-          // next free variant.
-          if ((this.Parent != null) && (checkName != this.Parent.GetNextAvailableName(checkName))) 
+          // next free variant; a change of case alone keeps the child's own name.
+          if ((this.Parent != null) && (string.Compare(checkName, this.m_name, true) != 0) && (checkName != this.Parent.GetNextAvailableName(checkName))) 
             this.m_name = this.Parent.GetNextAvailableName(checkName);
           else if (string.IsNullOrEmpty(checkName)) 
             this.m_name = this.Parent.GetNextAvailableName(this.getCommonName());
