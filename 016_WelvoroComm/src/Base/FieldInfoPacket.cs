@@ -37,7 +37,7 @@ namespace Welvoro.Comm.Base
         /// String conversion method to parse both the name of the field and its value as string.
         /// </summary>
         /// <returns>String form of FieldName=ValueAsString</returns>
-        public string ToString()
+        public override string ToString()
         {
             // The result reads FieldName<Type>=ValueAsString, with the field type name between
             // angle brackets ahead of the equals sign.
