@@ -63,7 +63,7 @@ namespace Welvoro.Comm.Commands
 
         #region Cached Caching
 
-        [StateProperty(FieldTypes.Boolean)]
+        [StateProperty(FieldTypes.Text)]
         [Category("ExecutionContainer")]
         [Description("")]
         public virtual string PathKey
