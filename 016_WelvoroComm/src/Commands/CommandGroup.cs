@@ -101,7 +101,7 @@ namespace Welvoro.Comm.Commands
                     commSender = matches[0];
                 }
 
-                foreach (ICommandHandler handler in m_groupMap[group])
+                foreach (ICommandHandler handler in new List<ICommandHandler>(m_groupMap[group]))
                 {
                     handler.EventHandlingDepth++;
                     handler.HandleCommandEvent(commSender, args);
