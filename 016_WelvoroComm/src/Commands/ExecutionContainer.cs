@@ -301,8 +301,8 @@ namespace Welvoro.Comm.Commands
                 run.Name = "Run";
                 run.ResultSuccessfull = result;
                 run.ExecCont = GUID;
-                // forObject is null unless ForObjectId was in the args; this line then throws.
-                run.ForObjectId = forObject.GUID;
+                // forObject is null unless ForObjectId was in the args; the run then has no object id.
+                run.ForObjectId = forObject != null ? forObject.GUID : null;
                 if(Expression!=null)
                 {
                     run.ExpressionString = TemplateComm.ReplaceVariablesInString(Expression.Text, args.Context);
@@ -350,7 +350,7 @@ namespace Welvoro.Comm.Commands
             if (run != null && actions.Count > 0 && 
                 ((CopyToRunOnPass & result)||(CopyToRunOnFailure&!result)))
             {
-                CopyToRun(run, actions, forObject.GUID, args.Context);
+                CopyToRun(run, actions, forObject != null ? forObject.GUID : null, args.Context);
                 if(PlayActionsOnRun)
                 {
                     // Rules get the BeforeRunActions hook only when the copied actions are also
@@ -406,7 +406,7 @@ namespace Welvoro.Comm.Commands
                 if (container.Runs.Count > 0)
                 {
                     IRunResultComm run = args.Context.CurrentApplication.FindObject<IRunResultComm>((string)args.Data["Run"], args.Context);
-                    IRunResultComm parentRun = args.Context.CurrentApplication.FindObject<IRunResultComm>((string)args.Data["RunParent"], args.Context);
+                    IRunResultComm parentRun = args.Data.ContainsKey("RunParent") ? args.Context.CurrentApplication.FindObject<IRunResultComm>((string)args.Data["RunParent"], args.Context) : null;
                     if (run != null && parentRun != null)
                     {
                         // Removes a stale entry of the same name before re-adding the run under
@@ -435,6 +435,8 @@ namespace Welvoro.Comm.Commands
                 args["ResultSuccessfull"] = run.ResultSuccessfull.ToString();
                 args["Result"] = run.GUID;
                 args["RunExpression"] = run.ExpressionString;
+                if (run.ParentRun != null)
+                    args["RunParent"] = run.ParentRun.GUID;
                 // When an originating target exists, every context data item and every Originating
                 // object GUID is copied; Add throws on a name already present, such as Run.
                 if (context.GetObject("OriginatingTarget") != null)
