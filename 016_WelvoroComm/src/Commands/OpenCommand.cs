@@ -341,8 +341,6 @@ namespace Welvoro.Comm.Commands
 				{
 					(dataObject as IGuidComm)
 						.LoadCommAsChild(fileName, IgnoreParentInXML, args.Context);
-					ICommBase sectionComm = CommFactory.LoadCommFromDisk(fileName, args.Context);
-					(dataObject as IGuidComm).Add(sectionComm);
 					ResultData = (dataObject as IGuidComm).GUID;
 				}
 				else if (dataObject is IContainerComm)
