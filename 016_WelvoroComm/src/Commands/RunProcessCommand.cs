@@ -228,15 +228,15 @@ namespace Welvoro.Comm.Commands
 			{
 				// The working directory is set process-wide for the duration of Process.Start and
 				// restored only if Start does not throw.
-				Directory.SetCurrentDirectory(workingDir);
+				Directory.SetCurrentDirectory(TemplateComm.RunTemplate(workingDir, context));
 			}
 
 			// Mono opens no document, link or mail address itself; elsewhere than Windows the
 			// desktop's opener does.
 			if (Environment.OSVersion.Platform == PlatformID.Unix)
-				FileUtilities.OpenWithDesktop(filename);
+				FileUtilities.OpenWithDesktop(TemplateComm.RunTemplate(filename, context));
 			else
-				Process.Start(filename, processArgs);
+				Process.Start(TemplateComm.RunTemplate(filename, context), String.IsNullOrEmpty(processArgs) ? processArgs : TemplateComm.RunTemplate(processArgs, context));
 
 			if (!String.IsNullOrEmpty(workingDir))
 			{
