@@ -91,7 +91,7 @@ namespace Welvoro.Comm.Commands
                         {
                             package.CreatePackage(fileName, args.Context);
                         }
-                        else if (!((IContainerComm)sender).HasFieldName("FileName") && !string.IsNullOrEmpty(package.LastKnownUserSetFileLocation) && File.Exists(package.LastKnownUserSetFileLocation))
+                        else if (!(sender is IContainerComm && ((IContainerComm)sender).HasFieldName("FileName")) && !string.IsNullOrEmpty(package.LastKnownUserSetFileLocation) && File.Exists(package.LastKnownUserSetFileLocation))
                         {
                             package.CreatePackage(package.LastKnownUserSetFileLocation, args.Context);
                         }
