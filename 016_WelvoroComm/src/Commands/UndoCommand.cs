@@ -32,19 +32,25 @@ namespace Welvoro.Comm.Commands
 
         protected override void run(ICommBase sender, CommandEventArgs args)
         {
-            // The flag skips re-entrant runs raised while an undo is in progress. It is not reset
-            // if UndoSnapShot throws, so later undos would then be skipped.
+            // The flag skips re-entrant runs raised while an undo is in progress. It is reset
+            // even if UndoSnapShot throws, so later undos still run.
             if (!m_isBeingHandled)
             {
                 fireStartLongOperationEvent(args.Context);
                 m_isBeingHandled = true;
                 // HasPerformedUndo is false while the snapshot is restored and true afterwards, so
                 // it can be read as a completion flag.
-                HasPerformedUndo = false;
-                args.Context.CurrentApplication.GetRecycleLibrary().UndoSnapShot(args.Context);
-                HasPerformedUndo = true;
-                m_isBeingHandled = false;
-                fireEndLongOperationEvent(args.Context);
+                try
+                {
+                    HasPerformedUndo = false;
+                    args.Context.CurrentApplication.GetRecycleLibrary().UndoSnapShot(args.Context);
+                    HasPerformedUndo = true;
+                }
+                finally
+                {
+                    m_isBeingHandled = false;
+                    fireEndLongOperationEvent(args.Context);
+                }
             }
         }
     }
