@@ -122,6 +122,7 @@ namespace Welvoro.Comm.Containers
             StateBuilder archiveSB = null;
             StateBuilder storageNB = null;
             IApplicationLibraryComm archiveLib = null;
+            List<IGuidComm> movedItems = new List<IGuidComm>();
 
             // Create the zip archive in the temp folder
             string tempSaveFile = System.IO.Path.GetTempFileName();
@@ -201,6 +202,7 @@ namespace Welvoro.Comm.Containers
                     {
                         Remove(item);
                         archiveLib.Add(item);
+                        movedItems.Add(item);
                     }
                 }
 
@@ -249,6 +251,20 @@ namespace Welvoro.Comm.Containers
                 }
                 // Remembered so finalizeSavedLibrary knows which temp file to copy and delete.
                 m_curSaveFileName = tempSaveFile;
+            }
+            catch
+            {
+                // Return the moved items to this library and detach the archive library before the error propagates.
+                if (archiveLib != null)
+                {
+                    foreach (var item in movedItems)
+                    {
+                        archiveLib.Remove(item);
+                        Add(item);
+                    }
+                    archiveLib.RemoveFromParent();
+                }
+                throw;
             }
             finally
             {
