@@ -364,17 +364,31 @@ namespace Welvoro.Comm.Containers
       }
       base.MergeWith(comm, mergeType, excluded, required, recInfo, context);
       if (this.RemoveUnmatchedDuringMerge || mergeType.HasFlag(MergeTypes.RemoveUnmatched)) {
-        // Trimming happens only if the target had children before the merge. Children are removed
-        // from the end until the count recorded before the merge is down to this container's
-        // count.
+        // Trimming happens only if the target had children before the merge. Of the children the
+        // target had before the merge, those with no matching child in this container are removed.
         if (xi > 0) {
-          int xj = xi;
+          int xj = xi - 1;
           IContainerComm xyz = comm.AsContainer;
-          for (; xj > this.Count; xj--) {
-            xyz.Remove(xyz[xyz.Count - 1]);
+          for (; xj >= 0; xj--) {
+            if (!hasMatchingChild(xyz[xj], xj, mergeType)) {
+              xyz.Remove(xyz[xj]);
+            }
           }
         }
       }
+    }
+
+    private bool hasMatchingChild(ICommBase target, int index, MergeTypes mergeType) {
+      if (this.IgnoreNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreChildNames)) {
+        return index < this.Count;
+      }
+      bool xb = this.IgnoreCaseForNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreCaseForChildNames);
+      foreach (ICommBase xc in this.Children) {
+        if (xb ? xc.Name.ToUpper() == target.Name.ToUpper() : xc.Name == target.Name) {
+          return true;
+        }
+      }
+      return false;
     }
 
     protected override void mergeWithChild(
