@@ -474,7 +474,7 @@ namespace Welvoro.Comm.Containers
         [LaunchableMethod("Document")]
         public virtual void UpdateDisplayShortInfo(ICommContext context)
         {
-            DisplayLastShortInfo = ParseField(DisplaySummaryInfoTemplate, ParseTypes.RunAsTemplateNoNewLines, context);
+            DisplayLastShortInfo = ParseField(DisplayShortInfoTemplate, ParseTypes.RunAsTemplateNoNewLines, context);
         }
         [LaunchableMethod("Document")]
         public virtual void UpdateDisplaySummaryInfo(ICommContext context)
@@ -720,14 +720,14 @@ namespace Welvoro.Comm.Containers
                 }
                 if (s[0] == '*')
                 {
-                    string le = s.Substring(1, 37);
+                    string le = s.Substring(1, 36);
 
                     IGuidComm gc = GetComm(le, this.CurrentContext);
                     if (s.Length == 37 && gc != null)
                     {
                         objects.Add(gc);
                     }
-                    else
+                    else if (s.Length > 37)
                     {
                         // The text after the identity and its separator is passed on to that
                         // document's own Search, so nested identity sections resolve one document
@@ -1036,7 +1036,7 @@ namespace Welvoro.Comm.Containers
             // Only stored state values are compared. The order of this list is what FoundPos
             // indexes into, so it has to stay stable between calls for resuming to land on the
             // right property.
-            List<CBPair<string, object>> pNames = GetNamesAndValues(StateTypes.Storage);
+            List<CBPair<string, object>> pNames = self.GetNamesAndValues();
             for (int i = start; i < pNames.Count; i++)
             {
                 CBPair<string, object> pPair = pNames[i];
@@ -1387,8 +1387,9 @@ namespace Welvoro.Comm.Containers
             {
                 if(changedProperties.ContainsKey(propertySelf))
                 {
-                    CBTriplet<string, string, ICommBase> gl = new CBTriplet<string, string, ICommBase>(propertySelf, TemplateComm.ReplaceLocalVariablesInString(m_browsablePropertyDisplayNames[index++], this, context), this);
+                    CBTriplet<string, string, ICommBase> gl = new CBTriplet<string, string, ICommBase>(propertySelf, TemplateComm.ReplaceLocalVariablesInString(m_browsablePropertyDisplayNames[index], this, context), this);
                     propertyPairs.Add(gl);
+                    changedProperties.Remove(propertySelf);
                 }
 
 
@@ -1401,6 +1402,7 @@ namespace Welvoro.Comm.Containers
                         changedProperties.Remove(propertySelf);
                     }
                 }
+                index++;
             }
             return propertyPairs;
         }
