@@ -517,6 +517,7 @@ public abstract class GuidComm : VersionedComm, IGuidComm
       public override void ConvertState( string state, IReporter reporter, ICommContext context ) {
         StateBuilder builder = new StateBuilder();
         builder.InitiateStateAsStringInMemory( context );
+        builder.SetCurrentStateFromString( ref state, context.CurrentApplication.GetTemporaryDirectory(context), context );
         ConvertState( getStateMap( builder, reporter, context ), reporter, context );  
       }
       
@@ -698,9 +699,11 @@ public abstract class GuidComm : VersionedComm, IGuidComm
         var thisVersion = useReferenceVersion ? ReferenceVersion : Version;
         if (!useReferenceVersion) {
           return CompareWith(other, compType, reporter, context); }
-        // With the reference version, the object's own ReferenceVersion is compared with itself;
-        // the other object's version does not enter into the result.
-        return ReferenceVersion.CompareWith(thisVersion, compType);
+        // With the reference version, the object's own ReferenceVersion is compared with the
+        // other object's version.
+        if (!(other is VersionedComm)) {
+          return -99; }
+        return thisVersion.CompareWith(((VersionedComm)other).Version, compType);
       }
 
       /// This function returns a name that reflects the path on the file system
