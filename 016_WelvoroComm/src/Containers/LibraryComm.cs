@@ -316,7 +316,7 @@ namespace Welvoro.Comm.Containers
             first = false;
           }
           fieldsStr +=
-            DatabaseManager.Instance.Provider.QuoteIdentifier(ColumnPrefix + fieldInfo.FieldName) +
+            DatabaseManager.Instance.Provider.QuoteIdentifier(ColumnPrefix + fieldInfo.ProperNameShort) +
             " = '" + fieldInfo.Value.ToString().Replace("'", "''") + "'";
         }
       }
@@ -405,6 +405,7 @@ namespace Welvoro.Comm.Containers
       List<string> retGuids = new List<string>();
 
       SQLExpressionComm exp = new SQLExpressionComm();
+      exp.TableName = getTableName(catalog);
       retGuids.AddRange(SearchInLibrary(exp, context));
       return retGuids;
     }
@@ -698,9 +699,18 @@ namespace Welvoro.Comm.Containers
       String setter = setExp.SqlText;
       String tableName = (TablePrefix + setExp.TableName).ToUpper().Replace(" ", "_");
       String where = "";
-      if (whereExp != null && whereExp.Count == 0)
+      IExpressionComm searchExp = whereExp;
+      if (searchExp == null)
       {
-        where = " WHERE " + whereExp;
+        SQLExpressionComm allExp = new SQLExpressionComm();
+        allExp.TableName = setExp.TableName;
+        searchExp = allExp;
+      }
+      guids.AddRange(SearchInLibrary(searchExp, context));
+      if (whereExp != null)
+      {
+        String wStr = whereExp.SqlText;
+        where = " WHERE " + (wStr == "1" ? "1=1" : wStr);
       }
       String sqlStr = "UPDATE " + tableName + " SET " + setter + where + ";";
 
@@ -711,12 +721,7 @@ namespace Welvoro.Comm.Containers
         cmd.Connection = dbConnection;
         cmd.CommandText = sqlStr;
         dbConnection.Open();
-        DbDataReader dbReader = cmd.ExecuteReader();
-        while (dbReader.Read())
-        {
-          guids.Add(String.Format("{0}", dbReader[0]));
-        }
-        dbReader.Close();
+        cmd.ExecuteNonQuery();
         dbConnection.Close();
       }
 
@@ -1312,7 +1317,7 @@ namespace Welvoro.Comm.Containers
         {
           if (((string)row["TABLE_NAME"]) == tableName && ((string)row["TABLE_TYPE"]).EndsWith("TABLE"))
           {
-            columnNames = new HashSet<string>();
+            columnNames = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
             var restrictions = new string[] { null, null, tableName, null };
             foreach (DataRow colRow in dbConnection.GetSchema("Columns", restrictions).Rows)
             {
