@@ -262,13 +262,12 @@ namespace Welvoro.Comm.Containers
 
             if (parseType == CellExpressionParseType.ExpressionReturnValue)
             {
-                // The expression argument is not used here; the column's Expression is always what
-                // runs, even for headings.
-                return context.CurrentApplication.RunGenericExpression<T>(col.Expression, varHash, context);
+                // The expression argument is what runs, so headings use their own expression.
+                return context.CurrentApplication.RunGenericExpression<T>(expression, varHash, context);
             }
             else
             {
-                return context.CurrentApplication.RunGenericExpression<T>(col.Expression, varHash, expressionReturnVariableName, context);
+                return context.CurrentApplication.RunGenericExpression<T>(expression, varHash, expressionReturnVariableName, context);
             }
         }
 
@@ -284,9 +283,9 @@ namespace Welvoro.Comm.Containers
                 {
                     if (!string.IsNullOrEmpty(col.HeadingExpression))
                     {
-                        // For a set-variable heading, the result is read from the cell
+                        // For a set-variable heading, the result is read from the heading
                         // expression's variable name.
-                        return this.runGenericExpression<T>(data, col, rowId, col.HeadingExpression, (col.HeadingExpressionParseType == CellExpressionParseType.ExpressionSetVariableAsReturn) ? col.ExpressionVariable : string.Empty, col.HeadingExpressionParseType, context);
+                        return this.runGenericExpression<T>(data, col, rowId, col.HeadingExpression, (col.HeadingExpressionParseType == CellExpressionParseType.ExpressionSetVariableAsReturn) ? col.HeadingExpressionVariable : string.Empty, col.HeadingExpressionParseType, context);
                     }
                 }
                 return (T)(object)(col.Label);
@@ -370,8 +369,8 @@ namespace Welvoro.Comm.Containers
                     {
                         Type dataType = String.IsNullOrEmpty(col.Quantity) ? dataCol.DataType : typeof(string);
                         dataColumn = new DataColumn(dataCol.ColumnName, dataType, dataCol.Expression, dataCol.ColumnMapping);
-                        // count is raised only for added columns, so a skipped name shifts the
-                        // hidden boundary onto the next one.
+                        // count is raised for every listed name, skipped ones included, so the
+                        // hidden boundary stays on the hidden names.
                         dataColumn.ExtendedProperties.Add("IsHidden", count++ < hiddenLength);
                         dataColumn.ExtendedProperties.Add("FieldName", disCol);
                         dataColumn.ExtendedProperties.Add("ProperName", GetProperFieldName(disCol));
@@ -395,6 +394,10 @@ namespace Welvoro.Comm.Containers
 
                         inputTranslated.Columns.Add(dataColumn);
                     }
+                }
+                else
+                {
+                    count++;
                 }
             }
             // count now tracks the input row index; it is reset from the output row count so both
