@@ -430,17 +430,17 @@ namespace Welvoro.Comm.Containers
         {
             foreach (String section in data.Keys)
             {
-                // Section names match without regard to case; only values that themselves start
-                // with "ARG", in any case, are appended to the argument list.
+                // Section names match without regard to case; only entries whose keys start
+                // with "ARG", in any case, have their values appended to the argument list.
                 if (section.ToUpper() == "ARGS")
                 {
-                    foreach (string arg in data[section].Keys)
+                    foreach (string arg in data[section].Keys.ToList())
                     {
-                        if (data[section][arg].First.ToUpper().StartsWith("ARG"))
+                        if (arg.ToUpper().StartsWith("ARG"))
                         {
-                            // Appending here bypasses addArg, so the handled list does not grow
-                            // with it.
-                            this.m_commandLineArgs.Add(data[section][arg].First);
+                            // Appending through addArg keeps the handled list in step with the
+                            // argument list.
+                            this.addArg(data[section][arg].First, context);
 
                             data[section][arg] = new CBPair<String, bool>(data[section][arg].First, true);
                         }
@@ -531,7 +531,7 @@ namespace Welvoro.Comm.Containers
             base.InitializeApplication(context);
 
             // move along with process config file
-            processConfigFile(System.Reflection.Assembly.GetEntryAssembly().FullName, context);
+            processConfigFile(System.Reflection.Assembly.GetEntryAssembly().GetName().Name, context);
            
             
 
