@@ -616,9 +616,8 @@ namespace Welvoro.Comm.Containers
             // The ignore flag is saved here and restored in the finally block; the loaded state
             // then clears every modified flag.
             bool savedIgnoreUpdates = m_ignoreUpdates;
-            // Unsafe characters are removed from the whole trimmed path before it is opened and
-            // remembered.
-            string safeFilename = StringUtilities.RemoveNonSafeFilenameChars(filename.Trim());
+            // The trimmed path is opened and remembered as given.
+            string safeFilename = filename.Trim();
             m_progressStartedAt = (long)context.CurrentReporter.PercentValue;
 
             LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension(System.IO.Path.GetFileName(safeFilename));
@@ -942,7 +941,7 @@ namespace Welvoro.Comm.Containers
         {
             bool saveIgnore = m_ignoreUpdates;
             // Updates are suppressed while state is gathered and zipped; the previous value is
-            // restored in the finally block.
+            // restored if zipping throws, or in the finally block.
             m_ignoreUpdates = true;
 
             string safeFilename = filename.Trim();
@@ -973,6 +972,8 @@ namespace Welvoro.Comm.Containers
             PackageZip.ZipProgress progress = isAutosave ? (PackageZip.ZipProgress)null : reportSaveProgress;
 
             bool success;
+            try
+            {
             using (ZipArchive zip = PackageZip.CreateNew(tempFilename))
             {
                 // References are refreshed before the state is captured so the saved XML holds the
@@ -1004,6 +1005,12 @@ namespace Welvoro.Comm.Containers
                 // Files go in after Package.xml, under either their grouping segment or their
                 // owning GUID, which is the same layout traverseAndSetFiles reads back.
                 traverseAndZip(zip, this, this, context, progress);
+            }
+            }
+            catch
+            {
+                m_ignoreUpdates = saveIgnore;
+                throw;
             }
 
             string savingToken = safeFilename + ".saving";
