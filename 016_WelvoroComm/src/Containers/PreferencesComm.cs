@@ -120,22 +120,31 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                using (var sw = new System.IO.StreamWriter(@"C:\Exception.txt", true))
+                try
                 {
-                    sw.WriteLine("-----------------------------------------------------------------------------");
-                    sw.WriteLine("Date : " + DateTime.Now.ToString());
-                    sw.WriteLine();
-
-                    // Walks the whole chain of inner exceptions so each nested cause is logged in
-                    // turn.
-                    while (ex != null)
+                    using (var sw = new System.IO.StreamWriter(@"C:\Exception.txt", true))
                     {
-                        sw.WriteLine(ex.GetType().FullName);
-                        sw.WriteLine("Message : " + ex.Message);
-                        sw.WriteLine("StackTrace : " + ex.StackTrace);
+                        sw.WriteLine("-----------------------------------------------------------------------------");
+                        sw.WriteLine("Date : " + DateTime.Now.ToString());
+                        sw.WriteLine();
 
-                        ex = ex.InnerException;
+                        // Walks the whole chain of inner exceptions so each nested cause is logged in
+                        // turn.
+                        while (ex != null)
+                        {
+                            sw.WriteLine(ex.GetType().FullName);
+                            sw.WriteLine("Message : " + ex.Message);
+                            sw.WriteLine("StackTrace : " + ex.StackTrace);
+
+                            ex = ex.InnerException;
+                        }
                     }
+                }
+                catch (IOException)
+                {
+                }
+                catch (UnauthorizedAccessException)
+                {
                 }
             }
         }
