@@ -232,13 +232,12 @@ namespace Welvoro.Comm.Containers
                     continue;
                 }
 
-                // This throws on obj.ToString() if the key cannot be resolved, leaving the group
-                // partly rebuilt.
+                // If the key cannot be resolved, the key itself serves as the description.
                 IGuidComm obj = SearchManager.Instance.GetGuidById(key, context);
                 SelectionComm selcomm = new SelectionComm();
                 selcomm.Name = key;
                 selcomm.DataPath = key;
-                selcomm.Description = obj.ToString();
+                selcomm.Description = obj != null ? obj.ToString() : key;
                 top.Add(selcomm);
                 foreach(IDocumentComm d in sels[key])
                 {
@@ -255,7 +254,7 @@ namespace Welvoro.Comm.Containers
 
         /// <summary>
         /// Inverse of SetSelections: entries with no children go under "_Singles_", and entries
-        /// with children are keyed by their GUID.
+        /// with children are keyed by the GUID in their data path.
         /// </summary>
         public virtual Dictionary<string, List<IDocumentComm>> GetSelections(string group, ICommContext context)
         {
@@ -281,9 +280,8 @@ namespace Welvoro.Comm.Containers
                             IGuidComm d = SearchManager.Instance.GetGuidById(childNode.DataPath, context);
                             list.Add((IDocumentComm)d);
                         }
-                        // The key is the node's GUID and not its DataPath, which SetSelections
-                        // used as the name.
-                        result.Add(node.GUID, list);
+                        // The key is the node's DataPath, which SetSelections used as the name.
+                        result.Add(node.DataPath, list);
                     }
                 }
             }
