@@ -92,11 +92,15 @@ namespace Welvoro.Comm.Containers
             {
                 List<string> names = StringUtilities.SplitByComma(value);
                 // Assigning the text replaces the whole list, and a GUID that cannot be resolved
-                // is added as a null entry.
+                // is skipped.
                 m_childRuns.Clear();
                 foreach (string name in names)
                 {
-                    m_childRuns.Add((IRunResultComm)PathComm.FindObject(name, this.CurrentContext));
+                    IRunResultComm child = (IRunResultComm)PathComm.FindObject(name, this.CurrentContext);
+                    if (child != null)
+                    {
+                        m_childRuns.Add(child);
+                    }
                 }
             }
         }
