@@ -85,10 +85,15 @@ namespace Welvoro.Comm.Containers
             {
                 //breaks if alias to alias, below is a fix for that...
                 ISelectionComm retVal = Parent.FindObject<ISelectionComm>(this.AliasFor, context);
-                // Follows a chain of aliases to the last one; an alias cycle loops forever, and a
+                // Follows a chain of aliases to the last one; an alias cycle or a
                 // broken link returns null.
+                HashSet<ISelectionComm> visited = new HashSet<ISelectionComm>();
                 while (retVal != null && !string.IsNullOrEmpty(retVal.AliasFor))
                 {
+                    if (!visited.Add(retVal))
+                    {
+                        return null;
+                    }
                     retVal = Parent.FindObject<ISelectionComm>(retVal.AliasFor, context);
                 }
                 return retVal;
