@@ -191,6 +191,10 @@ namespace Welvoro.Comm.Containers
             {
                 if (!parent.Contains(node))
                 {
+                    if (!createIfNotExist)
+                    {
+                        return null;
+                    }
                     IContainerComm newchild = getNewChildContainer(list, pos, context);
                     parent.Add(newchild);
                 }
