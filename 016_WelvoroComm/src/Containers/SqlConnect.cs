@@ -335,7 +335,7 @@ namespace Welvoro.Comm.Containers
         private   static string getRandomKey()
         {
             StringBuilder strKey = new StringBuilder();
-            Random ra = new Random();
+            Random ra = new Random(Guid.NewGuid().GetHashCode());
             for (int i = 0; i < 10; i++)
             {
                 char c = Convert.ToChar(Convert.ToInt32(System.Math.Floor(26 * ra.NextDouble() + 65)));
