@@ -68,9 +68,14 @@ namespace Welvoro.Comm.Containers
 
         public virtual void JoinAllThreads()
         {
-            // Blocks the calling thread until each worker stops running; each id must still be
-            // present in the map while waiting.
-            foreach (string id in m_threadWorkers.Keys)
+            // Blocks the calling thread until each worker stops running; the ids are copied first,
+            // since a worker that completes meanwhile leaves the map.
+            List<string> ids;
+            lock (m_threadWorkers)
+            {
+                ids = new List<string>(m_threadWorkers.Keys);
+            }
+            foreach (string id in ids)
             {
                 this.JoinThread(id);
             }
@@ -80,7 +85,15 @@ namespace Welvoro.Comm.Containers
         {
             // Busy-waits on the calling thread; if completion is delivered to this same thread,
             // the worker would never be removed.
-            while (m_threadWorkers[id].IsRunning())
+            IThreadComm worker;
+            lock (m_threadWorkers)
+            {
+                if (!m_threadWorkers.TryGetValue(id, out worker))
+                {
+                    return;
+                }
+            }
+            while (worker.IsRunning())
             {
                 Thread.SpinWait(1);
             }
@@ -171,10 +184,13 @@ namespace Welvoro.Comm.Containers
 
             // Removing after sending keeps the worker counted as running while the completion
             // command is handled.
-            m_threadWorkers.Remove((string)completionArgs.UserState);
+            lock (m_threadWorkers)
+            {
+                m_threadWorkers.Remove((string)completionArgs.UserState);
+            }
             // The reporter is reset only when a cancelled task was the last one left; normal
             // completion leaves progress as it is.
-            if (completionArgs.Cancelled == true && !this.HasRunningThreads())
+            if (completionArgs.Cancelled == true && !this.HasRunningThreads() && Parent is IApplicationComm)
             {
                 ((IApplicationComm)Parent).Session.Reporter.ResetAll();
             }
