@@ -332,11 +332,12 @@ namespace Welvoro.Comm.Containers
                 ICommBase c = m_dataList[i];
                 if (c is IGuidComm)
                 {
-                    // Both caches must have an entry for every guid child, which
-                    // UpdateVersioningCache fills; a child added later makes this lookup throw.
-                    VersionComm currentInfo = m_childVersions[c.Name];
+                    // UpdateVersioningCache fills both caches for versioned children; a child
+                    // missing from them is reported as changed.
+                    VersionComm currentInfo;
+                    VersionComm cachedInfo;
                     // Compares references, not version values.
-                    if (m_cachedChildrenInfo[c.Name] != currentInfo)
+                    if (!m_childVersions.TryGetValue(c.Name, out currentInfo) || !m_cachedChildrenInfo.TryGetValue(c.Name, out cachedInfo) || cachedInfo != currentInfo)
                     {
                         CBPair<string, ICommBase> newComm = new CBPair<string, ICommBase>(c.Name, c);
                         changedChildren.Add(newComm);
@@ -467,10 +468,9 @@ namespace Welvoro.Comm.Containers
             m_cachedPropertyInfo.Clear();
             foreach (string item in m_versionedPropertyNames)
             {
-                // Throws if a versioned name has never been incremented, because the lookup has no
-                // default.
-                int instance = m_propertyVersions[item];
-                m_cachedPropertyInfo.Add(item, new CBPair<int, string>(instance, (string)this.GetPropertyOrAtomValue(item, true)));
+                // A versioned name that has never been incremented has a count of zero.
+                int instance = m_propertyVersions.ContainsKey(item) ? m_propertyVersions[item] : 0;
+                m_cachedPropertyInfo.Add(item, new CBPair<int, string>(instance, this.GetPropertyOrAtomValue(item, true) as string));
             }
         }
 
@@ -483,8 +483,8 @@ namespace Welvoro.Comm.Containers
         {
             if(m_versionedPropertyNames.Contains(name))
             {
-                // Also requires an existing count for the name.
-                CBPair<int, string> newCache = new CBPair<int, string>(m_propertyVersions[name], (string)this.GetPropertyOrAtomValue(name, true));
+                // A name with no count yet is cached with zero.
+                CBPair<int, string> newCache = new CBPair<int, string>(m_propertyVersions.ContainsKey(name) ? m_propertyVersions[name] : 0, this.GetPropertyOrAtomValue(name, true) as string);
                 if(m_cachedPropertyInfo.ContainsKey(name))
                 {
                     m_cachedPropertyInfo[name] = newCache;
@@ -501,9 +501,8 @@ namespace Welvoro.Comm.Containers
         {
             object value = this.GetPropertyOrAtomValue(name, true);
 
-            // Only non-empty string values count as changes; a non-string value makes the cast
-            // throw.
-            if (value != null && string.IsNullOrEmpty((string)value) == false && m_versionedPropertyNames.Contains(name))
+            // Only non-empty string values count as changes; non-string values are not counted.
+            if (value is string && string.IsNullOrEmpty((string)value) == false && m_versionedPropertyNames.Contains(name))
             {
                 if (m_propertyVersions.ContainsKey(name))
                 {
