@@ -172,7 +172,7 @@ namespace Welvoro.Comm.Context {
 						// recursing into the child of the target with that name.
 						version = targetGuid.Version.ToString();
 						this.m_childNameToVersion[name] = version;
-						this.UpdateStateApplier(context, ((IContainerComm)targetGuid)[name]);
+						applier.UpdateStateApplier(context, ((IContainerComm)targetGuid)[name]);
 					}
 				}
 
@@ -341,7 +341,7 @@ namespace Welvoro.Comm.Context {
 			List<string> diffs = new List<string>();
 			foreach (IStateApplierContainer child in this.GetCommChildren<IStateApplierContainer>(false)) {
 				if (comm.Contains(child.Name)) {
-					string name = comm.Name;
+					string name = child.Name;
 					string version = comm.Version.ToString();
 					if (!(this.m_childNameToVersion.ContainsKey(name) && this.m_childNameToVersion[name] == version)) {
 						diffs.Add(name);
