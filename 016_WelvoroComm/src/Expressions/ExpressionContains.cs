@@ -1,3 +1,4 @@
+using System.Collections;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Utils;
 using Welvoro.Comm.Context;
@@ -24,14 +25,41 @@ namespace Welvoro.Comm.Expressions
         {
             object left = Left.Execute(context);
             object right = Right.Execute(context);
-            if (left is bool && right is bool)
+            if (left is string && right is string)
             {
-                return (bool)left || (bool)right;
+                return ((string)left).Contains((string)right);
+            }
+            else if (left is IEnumerable && !(left is string))
+            {
+                if (right is IEnumerable && !(right is string))
+                {
+                    foreach (object item in (IEnumerable)right)
+                    {
+                        if (!HasItem((IEnumerable)left, item))
+                        {
+                            return false;
+                        }
+                    }
+                    return true;
+                }
+                return HasItem((IEnumerable)left, right);
             }
             else
             {
                 return base.Execute(context);
             }           
+        }
+
+        private static bool HasItem(IEnumerable items, object value)
+        {
+            foreach (object item in items)
+            {
+                if (Equals(item, value))
+                {
+                    return true;
+                }
+            }
+            return false;
         }
 
 
