@@ -29,7 +29,14 @@ namespace Welvoro.Comm.Expressions
             {
                 // CompareTo on built-in types throws ArgumentException when the two types differ,
                 // for example a string against an int.
-                return ((System.IComparable)left).CompareTo((System.IComparable)right) == 0;
+                try
+                {
+                    return ((System.IComparable)left).CompareTo((System.IComparable)right) == 0;
+                }
+                catch (System.ArgumentException)
+                {
+                    return false;
+                }
             }
             else
             {
