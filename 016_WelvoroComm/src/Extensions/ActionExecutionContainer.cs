@@ -69,9 +69,9 @@ namespace Welvoro.Comm.Extensions
 			if( !( (IRunResultComm)(args.Context.GetObject( "Run" ))).ResultSuccessfull )
 				return;
 
-			// Run is called once per child action container, not once on each child.
+			// Run is called on each child action container.
 			foreach( IActionExecutionContainer container in GetCommChildren<IActionExecutionContainer>( false ) ) {
-				Run( caller, args ); 
+				container.Run( caller, args ); 
 			}
 		}
 		protected virtual void onSuccessfullRun( ICommBase caller, CommandEventArgs args )
