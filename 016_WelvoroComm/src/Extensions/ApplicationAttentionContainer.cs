@@ -132,6 +132,7 @@ namespace Welvoro.Comm.Extensions
 			if( IsPendingUpdate ) {
 				// Clears only the IReferenceHolderComm children; other children are left in place.
 				Clear<IReferenceHolderComm>();
+				IsPendingUpdate = false;
 			}
 		}
 
