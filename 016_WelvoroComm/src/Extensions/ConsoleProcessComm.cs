@@ -60,6 +60,12 @@ namespace Welvoro.Comm.Extensions
                     Arguments = procArgs
                 });
                 
+                if(redirError)
+                {
+                    p.ErrorDataReceived += (s, e) => { };
+                    p.BeginErrorReadLine();
+                }
+
                 readerOut = p.StandardOutput;
 
                 List<string> output = new List<string>();
