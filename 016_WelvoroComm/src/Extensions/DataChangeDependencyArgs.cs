@@ -28,6 +28,7 @@ namespace Welvoro.Comm.Extensions
         {
             m_transactionId = transactionId;
             m_changeType = changeType;
+            m_doc = doc;
             m_stack.Push(doc);
         }
         public override string ToString()
