@@ -110,7 +110,7 @@ namespace Welvoro.Comm.Extensions
                 return;
             }
 
-            List<StringComm> children = GetCommChildren<StringComm>(false);
+            List<StringComm> children = container.GetCommChildren<StringComm>(false);
             foreach (StringComm comm in children)
             {
                 if (comm.Value == value)
