@@ -111,9 +111,9 @@ namespace Welvoro.Comm.Extensions
             // enumeration ends.
             foreach (String name in m_currentlyKnown.Keys)
             {
-                // Only names absent from the proxied list are added, with the prefix prepended; a
+                // Only names in the proxied list are added, with the prefix prepended; a
                 // name "Width" with prefix "_" becomes "_Width".
-                if (!m_propertyProxies.Contains(name))
+                if (m_propertyProxies.Contains(name))
                 {
                     if (!Contains(m_propertyProxyPrefix + name))
                     {
@@ -121,13 +121,18 @@ namespace Welvoro.Comm.Extensions
                     }
                 }
             }
+            IDocumentPropertyProxyHolder doc = GetDocumentObject(context);
+            if (doc == null)
+            {
+                return;
+            }
             foreach (String property in missingProperties)
             {
                 // add them to self
                 Type type;
                 IAtomComm value;
                 // grab this one from doc.
-                Add(m_propertyProxyPrefix + property, CommFactory.ConvertToComm(((ICommBase)GetDocumentObject(context)).GetPropertyOrAtomValue(property, false, out type, out value)));
+                Add(m_propertyProxyPrefix + property, CommFactory.ConvertToComm(((ICommBase)doc).GetPropertyOrAtomValue(property, false, out type, out value)));
             }
         }
 
