@@ -67,9 +67,10 @@ namespace Welvoro.Comm.Extensions
 
         public virtual bool CanPlayType<T>(String type) where T : IExecutionContainer
         {
-            if (m_registeredTypes.ContainsKey(type))
+            String registeredKey = typeof(T).FullName + "|" + type;
+            if (m_registeredTypes.ContainsKey(registeredKey))
             {
-                return m_registeredTypes[type];
+                return m_registeredTypes[registeredKey];
             }
 
             List<T> executionContainers = GetExecutionContainers<T>();
@@ -87,7 +88,7 @@ namespace Welvoro.Comm.Extensions
             }
             // Both true and false answers are remembered, so the container scan runs once per
             // type.
-            m_registeredTypes[type] = result;
+            m_registeredTypes[registeredKey] = result;
             return result;
         }
 
@@ -111,25 +112,25 @@ namespace Welvoro.Comm.Extensions
 
                 // First look for a run cached for this exact object and originator; a hit reuses
                 // that run instead of executing containers.
-                if (originator != null && HasCachedObject( buildCacheString( 
+                if (originator != null && obj is IGuidComm && HasCachedObject( buildCacheString( 
                     cacheKey,
-                    ((IGuidComm)obj).GUID, 
-                    obj.FullType,                     
                     originator.FullType,
-                    originator.GUID), ((IGuidComm)obj).GetCachePivot( context ) ))                   
+                    obj.FullType,
+                    originator.GUID,
+                    ((IGuidComm)obj).GUID), ((IGuidComm)obj).GetCachePivot( context ) ))
                 {
                      String guid = GetCachedObject( buildCacheString( 
                         cacheKey,
-                        ( (IGuidComm) obj ).GUID, 
-                         obj.FullType, 
                         originator.FullType,
-                        originator.GUID));
+                         obj.FullType, 
+                        originator.GUID,
+                        ( (IGuidComm) obj ).GUID));
                      run = context.CurrentApplication.FindObject<IRunResultComm>(guid, context);
                      context.AddObjectItem( "CurrentRun", run );
                      result = true;
                 }
                 // this assumes that only one expression container handles an obj type.
-                else if (cacheKey != "Manual" && originator != null && HasCachedObject( buildCacheString( 
+                else if (cacheKey != "Manual" && originator != null && obj is IGuidComm && HasCachedObject( buildCacheString( 
                     cacheKey, 
                     "NonSpecific", 
                     obj.FullType, 
@@ -221,6 +222,10 @@ namespace Welvoro.Comm.Extensions
             String forObjectType = (String)args.Data["ForObjectType"];
 
             IGuidComm originator = (IGuidComm)args.Context.GetObject("OriginatingActor");
+            if (originator == null)
+            {
+                return;
+            }
 
             // firstly build local cache
 
