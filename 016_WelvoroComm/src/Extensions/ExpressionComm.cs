@@ -148,8 +148,8 @@ namespace Welvoro.Comm.Extensions
                     // value.
                     String valueAsString = (String)encodeNull(RightId);
                     // One pair of surrounding quotes is stripped before quoting again: 'abc' gives
-                    // abc, so it renders as id = 'abc'. An empty RightId fails here on the index.
-                    if (valueAsString[0] == '\'')
+                    // abc, so it renders as id = 'abc'. A value shorter than two characters is kept as it is.
+                    if (valueAsString.Length > 1 && valueAsString[0] == '\'')
                     {
                         valueAsString = valueAsString.Substring(1, valueAsString.Length - 2);
                     }
@@ -234,28 +234,27 @@ namespace Welvoro.Comm.Extensions
                             }
                             else
                             {
-                                // A bracket group becomes a fresh child of the same type: the left
-                                // child when it comes first, and the right child after an
-                                // operator.
-                                IExpressionComm leftExpression = (IExpressionComm)expParent.Duplicate("LeftExpression");
-                                leftExpression.ClearAll();
-                                leftExpression.Operator = OperatorType.None;
-                                if (depth == 0)
+                                // A bracket group fills the child that its operator already made,
+                                // or else becomes a fresh child of the same type: the left child
+                                // when it comes first, and the right child after an operator.
+                                String childName = depth == 0 ? "LeftExpression" : "RightExpression";
+                                IExpressionComm leftExpression = (IExpressionComm)expParent[childName];
+                                if (leftExpression == null)
                                 {
-                                    expParent.Add("LeftExpression", leftExpression);
-                                }
-                                else
-                                {
-                                    expParent.Add("RightExpression", leftExpression);
+                                    leftExpression = (IExpressionComm)expParent.Duplicate(childName);
+                                    leftExpression.ClearAll();
+                                    leftExpression.Operator = OperatorType.None;
+                                    expParent.Add(childName, leftExpression);
                                 }
                                 if (tokenStart != -1)
                                 {
                                     processToken = true;
                                 }
-                                // The length is one short of the bracket contents, so the last
-                                // character before ')' is not passed on.
-                                parseExpression(leftExpression, expression.Substring(parenthesisCounterCurrent + 1, i - parenthesisCounterCurrent - 2));
+                                // The length covers the bracket contents up to the last
+                                // character before ')'.
+                                parseExpression(leftExpression, expression.Substring(parenthesisCounterCurrent + 1, i - parenthesisCounterCurrent - 1));
                                 parenthesisCounterCurrent = -1;
+                                ++depth;
                                 quoteTracker = false;
                             }
 
@@ -270,6 +269,10 @@ namespace Welvoro.Comm.Extensions
                                     if (chr != ' ')
                                     {
                                         tokenStart = i;
+                                        if (i == (expression.Length - 1))
+                                        {
+                                            processToken = true;
+                                        }
                                         // literal strings require parsing up to the end of the string quotation mark.
                                         if (chr == '\'')
                                         {
@@ -298,7 +301,7 @@ namespace Welvoro.Comm.Extensions
                 if (processToken)
                 {
                     // process bracketless tokens, as literal values
-                    String token = expression.Substring(tokenStart, i - tokenStart + 1);
+                    String token = expression.Substring(tokenStart, i - tokenStart + (chr == ' ' ? 0 : 1));
                     List<OperatorType> unaryOperators = getUnaryOperators();
                     // Depth counts tokens: 0 is the id or a unary operator, 1 the operator, and
                     // anything after that is the value. "a = 5" gives LeftId a, Operator =,
@@ -309,34 +312,34 @@ namespace Welvoro.Comm.Extensions
                             {
                                 if (unaryOperators.Contains(getOperatorFromText(token)))
                                 {
-                                    // This sets the operator on the object running the parse, not
-                                    // on expParent, and the same holds for LeftId and RightId.
-                                    Operator = getOperatorFromText(token);
+                                    // This sets the operator on expParent, and the same holds for
+                                    // LeftId and RightId.
+                                    expParent.Operator = getOperatorFromText(token);
                                     // After a unary operator, depth goes to -1 and the increment
                                     // below brings it back to 0.
                                     depth = -1;
                                 }
                                 else
                                 {
-                                    LeftId = token;
+                                    expParent.LeftId = token;
                                 }
                                 break;
                             }
                         case 1:
                             {
-                                if (!unaryOperators.Contains(Operator))
+                                if (!unaryOperators.Contains(expParent.Operator))
                                 {
-                                    Operator = getOperatorFromText(token);
+                                    expParent.Operator = getOperatorFromText(token);
                                 }
                                 else
                                 {
-                                    LeftId = token;
+                                    expParent.LeftId = token;
                                 }
                                 break;
                             }
                         default:
                             {
-                                RightId = token;
+                                expParent.RightId = token;
                                 break;
                             }
                     }
