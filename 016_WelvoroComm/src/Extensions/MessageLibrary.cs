@@ -95,11 +95,11 @@ namespace Welvoro.Comm.Extensions
             if (e.StackTrace != null)
                 messageComm.DebugInfo = e.StackTrace.EscapeXML().Replace("\n", "<br/>\n");
 
-            // The inner exception's stack trace is assumed non-null here.
+            // The inner exception's stack trace may be null if it was never thrown.
             if (e.InnerException != null)
                 messageComm.DebugInfo += "<br/><br/>\n\n" +
                     e.InnerException.Message.EscapeXML().Replace("\n", "<br/>\n") +
-                    "<br/>\n" + e.InnerException.StackTrace.EscapeXML().Replace("\n", "<br/>\n");
+                    "<br/>\n" + (e.InnerException.StackTrace ?? string.Empty).EscapeXML().Replace("\n", "<br/>\n");
 
             // The escaped context dump is appended below a rule so the message shows where the
             // error happened.
