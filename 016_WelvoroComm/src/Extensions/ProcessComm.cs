@@ -78,7 +78,10 @@ namespace Welvoro.Comm.Extensions
             if (m_redirectInput)
                 m_inReader = process.StandardInput;
             if ( m_redirectError )
+            {
                 m_errorReader = process.StandardError;
+                m_errorReader.ReadToEndAsync();
+            }
             return process;
         }
 
