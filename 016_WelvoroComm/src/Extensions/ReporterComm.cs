@@ -175,6 +175,7 @@ namespace Welvoro.Comm.Extensions
             // PercentEnd and IncrementBy are restored before PercentValue, so the single update
             // event fires when the reporter is already back in its initial state.
             PercentEnd = 100;
+            Width = 100;
             ReportStack.Clear();
             IncrementBy = 1;
             PercentValue = 0;
