@@ -83,15 +83,16 @@ namespace Welvoro.Comm.Extensions
         }
 
         /// <summary>
-        /// A rule can run only when it is a direct child and the action restriction is empty or
-        /// equal to the action; the object type restriction never changes the result.
+        /// A rule can run only when it is a direct child or nested rule containers exist, and the
+        /// action restriction is empty or equal to the action; the object type restriction never
+        /// changes the result.
         /// </summary>
         protected virtual bool canRunRule(string rule, string action, Context.ICommContext context)
         {
             bool result = false;
-            if (Contains(rule))
+            if (Contains(rule) || this.GetCommChildren<IRulesContainerBase>(false).Count > 0)
             {
-                ICommandBase command = (ICommandBase)this[rule];
+                ICommandBase command = Contains(rule) ? this[rule] as ICommandBase : null;
                 if (String.IsNullOrEmpty(this.ActionRestriction) || this.ActionRestriction == action)
                 {
                     if (!String.IsNullOrEmpty(this.ObjectTypeRestriction))
