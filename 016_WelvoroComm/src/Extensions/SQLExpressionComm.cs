@@ -57,6 +57,7 @@ namespace Welvoro.Comm.Extensions
                     Dictionary<string, object> newMap = new Dictionary<string, object>();
                     newMap.Add(name, RightId);
                     comm.StateMap = newMap;
+                    valueChanged = true;
                 }
             }
             else
