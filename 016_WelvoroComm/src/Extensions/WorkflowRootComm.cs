@@ -194,9 +194,9 @@ namespace Welvoro.Comm.Extensions
 			LastChange = WorkflowChange.Finalizing;
 			if (Contains("FinalizingActions"))
 			{
-				// LastChange is set to Initializing while the finalizing actions run, so they
-				// receive that value rather than Finalizing.
-				LastChange = WorkflowChange.Initializing;
+				// LastChange is Finalizing while the finalizing actions run, so they receive that
+				// value.
+				LastChange = WorkflowChange.Finalizing;
 				FinalizingActions.Run(this, getArgs(context));
 			}
 			RaiseEvent(this, context);
@@ -214,9 +214,8 @@ namespace Welvoro.Comm.Extensions
 		{
 			if (IsActive)
 			{
-				// An empty NextNode on the current node ends the workflow. This reads CurrentNode
-				// without a null check, so a current node must have been set.
-				if (String.IsNullOrEmpty(CurrentNode.NextNode))
+				// An empty NextNode on the current node, or no current node, ends the workflow.
+				if (CurrentNode == null || String.IsNullOrEmpty(CurrentNode.NextNode))
 				{
 					Cancel(context);
 				}
@@ -234,9 +233,9 @@ namespace Welvoro.Comm.Extensions
 		{
 			if (IsActive)
 			{
-				string prevNode = CurrentNode.PreviousNode;
-				// Unlike MoveNext, a missing or unresolved previous node leaves the current node
-				// where it is.
+				string prevNode = CurrentNode != null ? CurrentNode.PreviousNode : null;
+				// Unlike MoveNext, no current node or a missing or unresolved previous node leaves
+				// the current node where it is.
 				if (!String.IsNullOrEmpty(prevNode))
 				{
 					var sverComm = PathComm.FindObject(prevNode, context) as IWorkflowNodeComm;
