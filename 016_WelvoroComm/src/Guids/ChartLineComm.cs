@@ -57,9 +57,9 @@ namespace Welvoro.Comm.Guids
         }
 
         /// <summary>
-        /// Holds an int although the attribute declares a Boolean field type.
+        /// Holds an int, declared as an Integer field type.
         /// </summary>
-        [StateProperty(FieldTypes.Boolean)]
+        [StateProperty(FieldTypes.Integer)]
         [Category("ChartLineComm")]
         [Description(".")]
         public virtual int MarkerWidth
