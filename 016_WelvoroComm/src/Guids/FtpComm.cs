@@ -122,13 +122,17 @@ namespace Welvoro.Comm.Guids
             // Files are sent in chunks of at most 100000 bytes; a 250000-byte file goes as 100000,
             // 100000, 50000.
             long bytesRead = 100000;
-            // Needs OpenConnection to have set m_ftp first, and every file is written through this
-            // one request.
+            // Needs OpenConnection to have set m_ftp first; each file gets its own request built
+            // from it.
             m_ftp.Method = WebRequestMethods.Ftp.UploadFile;
             foreach (StringComm filename in FileNames.Atoms)
             {
                 var localfile = File.OpenRead(filename.Value);
-                Stream writingStream = m_ftp.GetRequestStream();
+                var request = (FtpWebRequest)WebRequest.Create(new Uri(m_ftp.RequestUri, Uri.EscapeDataString(System.IO.Path.GetFileName(filename.Value))));
+                request.Credentials = m_ftp.Credentials;
+                request.KeepAlive = m_ftp.KeepAlive;
+                request.Method = m_ftp.Method;
+                Stream writingStream = request.GetRequestStream();
                 long size = localfile.Length;
 
                 while (size > 0)
@@ -142,14 +146,17 @@ namespace Welvoro.Comm.Guids
                     }
                     catch (Exception)
                     {
-                        // On a read or write error the loop stops and the streams below are still
-                        // closed.
-                        break;
+                        // On a read or write error the streams are closed and the error is passed
+                        // on.
+                        writingStream.Close();
+                        localfile.Close();
+                        throw;
                     }
                     size -= bytesToRead;
                 }
 
                 writingStream.Close();
+                request.GetResponse().Close();
                 localfile.Close();
             }
         }
