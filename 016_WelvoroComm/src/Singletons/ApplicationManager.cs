@@ -99,10 +99,15 @@ namespace Welvoro.Comm.Singletons
 
 		public void RemoveApplicationByThreadId(string id)
 		{
-			if (m_appIds.Contains(id))
+			lock (syncRoot)
 			{
-				m_appIds.Remove(id);
-				m_applications.Remove(id);
+				if (m_appIds.Contains(id))
+				{
+					m_appIds.Remove(id);
+					m_applications.Remove(id);
+					if (m_currentApplication == id)
+						m_currentApplication = m_appIds.Count > 0 ? m_appIds[0] : string.Empty;
+				}
 			}
 		}
 
@@ -117,9 +122,10 @@ namespace Welvoro.Comm.Singletons
 					m_currentApplication = threadId;
 				}
 				// The first application added becomes current. A repeated threadId replaces the
-				// dictionary entry but is appended to m_appIds again, so the list holds it twice.
+				// dictionary entry and keeps its place in m_appIds.
+				if (!m_applications.ContainsKey(threadId))
+					m_appIds.Add(threadId);
 				m_applications[threadId] = application;
-				m_appIds.Add(threadId);
 			}
 		}
 
