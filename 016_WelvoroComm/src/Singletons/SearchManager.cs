@@ -289,14 +289,14 @@ namespace Welvoro.Comm.Singletons
 
             int low_end = 0, high_end = num_comms; // splice index
 
-            if (split.Length == 1)
+            if (split.Length == 1 && split[0].Length > 0)
             {
                 int low_value = Int32.Parse(split[0]);
                 if (low_value < 0)
                 {
-                    // A single negative index is subtracted, so with 5 children "-1" gives 6; the
-                    // lookup at that position is not range-checked here.
-                    int value = (num_comms - low_value);
+                    // A single negative index counts from the end, so with 5 children "-1" gives 4;
+                    // the lookup at that position is not range-checked here.
+                    int value = (num_comms + low_value);
                     low_end = value;
                     high_end = value;
                 }
@@ -311,27 +311,25 @@ namespace Welvoro.Comm.Singletons
             {
                 if (String.IsNullOrEmpty(split[0]))
                 {
-                    int high_value = Int32.Parse(split[1]);
-                    // A negative bound here counts from the end plus one: with 10 children, ":-2"
-                    // gives a high end of 10 - (-2) - 1 = 11, which the loop then caps at the
-                    // child count.
-                    high_end = high_value >= 0 ? high_value : num_comms - high_value - 1;
+                    int high_value = String.IsNullOrEmpty(split[1]) ? num_comms : Int32.Parse(split[1]);
+                    // A negative bound here counts from the end: with 10 children, ":-2"
+                    // gives a high end of 10 + (-2) = 8.
+                    high_end = high_value >= 0 ? high_value : num_comms + high_value;
 
                 }
                 else if (String.IsNullOrEmpty(split[1]))
                 {
                     int low_value = Int32.Parse(split[0]);
-                    low_end = low_value >= 0 ? low_value : num_comms - low_value - 1;
+                    low_end = low_value >= 0 ? low_value : num_comms + low_value;
                 }
                 else
                 {
                     int low_value = Int32.Parse(split[0]);
-                    // With both bounds given, a negative value gives num_comms - value, without
-                    // the "- 1" used when only one side is given: with 10 children, "-2:" starts
-                    // at 11 but "-2:4" starts at 12.
-                    low_end = low_value >= 0 ? low_value : num_comms - low_value;
+                    // With both bounds given, a negative value also counts from the end: with 10
+                    // children, "-2:" and "-2:10" both start at 8.
+                    low_end = low_value >= 0 ? low_value : num_comms + low_value;
                     int high_value = Int32.Parse(split[1]);
-                    high_end = high_value >= 0 ? high_value : num_comms - high_value;
+                    high_end = high_value >= 0 ? high_value : num_comms + high_value;
                 }
             }
             List<ICommBase> comms = new List<ICommBase>();
