@@ -108,8 +108,8 @@ namespace Welvoro.Comm.Singletons
         /// <summary>
         /// Rebuilds the tables from a document whose root children are either a "Systems" element
         /// or quantity elements with Name and DisplayName. Only some tables are cleared here.
-        /// Categories, relative flags, aliases and local units keep entries from earlier loads, and
-        /// later values overwrite them.
+        /// Relative flags, aliases and local units keep entries from earlier loads, and later values
+        /// overwrite them.
         /// </summary>
         public void ReloadUnitsFromXmlDoc(XmlDocument doc)
         {
@@ -121,6 +121,7 @@ namespace Welvoro.Comm.Singletons
                 m_unitFactor.Clear();
                 m_unitOffset.Clear();
                 m_quantityNames.Clear();
+                m_quantityCategories.Clear();
                 m_unitSystem.Clear();
                 m_unitSystems.Clear();
                 foreach (XmlNode quantityNode in doc.DocumentElement.ChildNodes)
@@ -792,7 +793,7 @@ namespace Welvoro.Comm.Singletons
                         }
                     }
                 } 
-                else
+                else if (fromUnit == toUnit)
                 {
                     ret.First = true;
                 }
