@@ -157,7 +157,7 @@ namespace Welvoro.Comm.Utils
                 }
                 builder.AppendLine("</table>");
             }
-            else
+            else if (obj != null)
             {
                 if (obj is IAtomComm)
                 {
@@ -241,7 +241,7 @@ namespace Welvoro.Comm.Utils
                         {
                             foreach (IAtomComm atom in ((IAtomList)item).RawAtoms)
                             {
-                                printObjectProperties(item, builder);
+                                printObjectProperties(atom, builder);
                             }
                         }
                     }
