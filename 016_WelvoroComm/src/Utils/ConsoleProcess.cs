@@ -156,7 +156,8 @@ namespace Welvoro.Comm.Utils
             }
             catch (Exception)
             {
-                return;
+                consoleProcess = null;
+                throw;
             }
 
             currentProcessFileName = fileName;
@@ -164,6 +165,11 @@ namespace Welvoro.Comm.Utils
             inputWriter = consoleProcess.StandardInput;
             outputReader = TextReader.Synchronized(consoleProcess.StandardOutput);
             errorReader = TextReader.Synchronized(consoleProcess.StandardError);
+
+            if (!outputWorker.IsBusy)
+                outputWorker.RunWorkerAsync();
+            if (!errorWorker.IsBusy)
+                errorWorker.RunWorkerAsync();
         }
 
         void currentProcess_ErrorDataReceived(object sender, DataReceivedEventArgs e)
@@ -268,6 +274,11 @@ namespace Welvoro.Comm.Utils
 
         private void outputWorker_ProgressChanged(object sender, ProgressChangedEventArgs e)
         {
+            if (e.UserState is OutputEvent)
+            {
+                OutputEvent output = e.UserState as OutputEvent;
+                FireConsoleOutputEvent(output.Output);
+            }
         }
 
         private void errorWorker_ProgressChanged(object sender, ProgressChangedEventArgs e)
