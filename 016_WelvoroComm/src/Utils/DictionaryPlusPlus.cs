@@ -98,13 +98,13 @@ namespace Welvoro.Comm.Utils
 
         public int Add(List<T> key, V item)
         {
-            // The key is copied into a SerializableList, and that copy becomes the direct-lookup
-            // key, so the caller's original list does not match it afterwards.
+            // The key is copied into a SerializableList for the ordered list, while the caller's
+            // original list becomes the direct-lookup key.
             var t1 = new CBPair<SerializableList<T>, V>(new SerializableList<T>(key), item);
             m_originalUnsorted.Add(t1);
             int pos = m_originalUnsorted.Count - 1;
             m_originalUnsortedRev[t1.Second] = pos;
-            m_directObject[t1.First] = t1.Second;
+            m_directObject[key] = t1.Second;
             return pos;
         }
 
