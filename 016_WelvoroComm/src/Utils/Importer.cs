@@ -159,10 +159,10 @@ namespace Welvoro.Comm.Utils {
                                     value = components[1];
                                     if (!multilineStarts) value = value.Trim();
                                 }
-                                if (!multilineStarts || multilineStarts && multilineIgnore)
+                                if (!multilineIgnore || !importSettings.ContainsKey(components[0].Trim()))
                                     importSettings[components[0].Trim()] = value;
 
-                                if (!multilineStarts && multilineIgnore) {
+                                else if (!multilineStarts && multilineIgnore) {
                                     importSettings[components[0].Trim()] += value;
                                 }
                             }
@@ -174,7 +174,7 @@ namespace Welvoro.Comm.Utils {
                             headers = fields;
                             for (int j = 0; j < fields.Count; j++) items_index[fields[j]] = j;
                         }
-                        else if ((internCSV && skippingLines && fields.Count == 0)) {
+                        else if ((internCSV && skippingLines && headers.Count == 0)) {
                             headers = fields;
                             for (int j = 0; j < fields.Count; j++) items_index[fields[j]] = j;
                         }
@@ -183,8 +183,8 @@ namespace Welvoro.Comm.Utils {
 
                             Dictionary<string, string> item = new Dictionary<string, string>();
 
-                            string autoName = (!string.IsNullOrEmpty(AutoName) ? AutoName : ((string.IsNullOrEmpty(importSettings["AutoName"])) ? "" : importSettings["AutoName"]));
-                            for (int j = 0; j < headers.Count; j++) {
+                            string autoName = (!string.IsNullOrEmpty(AutoName) ? AutoName : ((!importSettings.ContainsKey("AutoName") || string.IsNullOrEmpty(importSettings["AutoName"])) ? "" : importSettings["AutoName"]));
+                            for (int j = 0; j < Math.Min(headers.Count, fields.Count); j++) {
                                 item[headers[j]] = fields[j];
                                 if (headers[j] == "GUID" && string.IsNullOrEmpty(fields[j])) { }
                                 else {
@@ -192,7 +192,7 @@ namespace Welvoro.Comm.Utils {
                                 }
                             }
                             item["Name"] = autoName;
-                            if (items_index.ContainsKey("Name")) fields[items_index["Name"]] = autoName;
+                            if (items_index.ContainsKey("Name") && items_index["Name"] < fields.Count) fields[items_index["Name"]] = autoName;
 
                             items.Add(item);
 
@@ -326,18 +326,18 @@ namespace Welvoro.Comm.Utils {
             }
             else if (internalParent is ILibraryTableComm) {
 
-                ILibraryTableComm libraryTable = (ILibraryTableComm)parent;
+                ILibraryTableComm libraryTable = (ILibraryTableComm)internalParent;
                 ILibraryComm library = (ILibraryComm)libraryTable.Parent;
 
                 foreach (IGuidComm comm in m_comms) {
                     string names = !string.IsNullOrEmpty(comm.MatchablePropertyNames)
                         ? comm.MatchablePropertyNames
-                        : ((string.IsNullOrEmpty(importSettings["MatchablePropertyNames"]))
+                        : ((!importSettings.ContainsKey("MatchablePropertyNames") || string.IsNullOrEmpty(importSettings["MatchablePropertyNames"]))
                             ? ""
                             : importSettings["MatchablePropertyNames"])
                     ;
 
-                    if (m_mergeProperties || (!string.IsNullOrEmpty(importSettings["Merge"])) && bool.Parse(importSettings["Merge"])) {
+                    if (m_mergeProperties || (importSettings.ContainsKey("Merge") && !string.IsNullOrEmpty(importSettings["Merge"])) && bool.Parse(importSettings["Merge"])) {
 
                         #region "VerifyDatabaseIsReady"
 
