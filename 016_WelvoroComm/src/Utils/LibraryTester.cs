@@ -32,7 +32,8 @@ namespace Welvoro.Comm.Utils {
                 System.IO.Directory.CreateDirectory(tmpPath);
             }
 
-            m_library.LibraryPath = tmpPath;
+            aLibrary.LibraryPath = tmpPath;
+            m_library = aLibrary;
         }
 
         [LaunchableMethod("LibraryTester")]
