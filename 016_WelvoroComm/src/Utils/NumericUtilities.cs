@@ -280,7 +280,7 @@ namespace Welvoro.Comm.Utils
             int digit = 0;
             long intValue = 0;
             int index = value.Length - 1;
-            while (index > 0) {
+            while (index >= 0) {
                 long temp = (value[index] - 'A');
                 long multiplier = (long)System.Math.Pow(26, digit);
 
