@@ -149,6 +149,10 @@ namespace Welvoro.Comm.Utils
         /// </summary>
         public ObjectItemInfo(SerializationInfo info, StreamingContext context) : this() {
             m_objPath = (string)info.GetValue("ObjectPath", typeof(string));
+            foreach (SerializationEntry entry in info) {
+                if (entry.Name == "ObjectSummary")
+                    m_objSummary = (string)entry.Value;
+            }
             m_itemImg = (int)info.GetValue("ImageIndex", typeof(int));
             m_label = (string)info.GetValue("Label", typeof(string));
             m_description = (string)info.GetValue("Description", typeof(string));
@@ -175,6 +179,7 @@ namespace Welvoro.Comm.Utils
         /// </summary>
         virtual public void GetObjectData(SerializationInfo info, StreamingContext context) {
             info.AddValue("ObjectPath", m_objPath);
+            info.AddValue("ObjectSummary", m_objSummary);
             info.AddValue("ImageIndex", m_itemImg);
             info.AddValue("Label", m_label);
             info.AddValue("Description", m_description);
