@@ -27,8 +27,8 @@ namespace Welvoro.Comm.Utils {
 		public delegate void ZipProgress(long entryBytesDone, long entryBytesTotal, int entriesDoneBefore, int totalEntries);
 
 		/// <summary>
-		/// Encoding used for zip entry names: IBM Code Page 437, which maps every
-		/// single byte 0x00 - 0xFF to a character.
+		/// Encoding used to read zip entry names that lack the UTF-8 flag: IBM Code Page 437,
+		/// which maps every single byte 0x00 - 0xFF to a character.
 		/// </summary>
 		public static readonly Encoding EntryNameEncoding = Encoding.GetEncoding(437);
 
@@ -54,7 +54,8 @@ namespace Welvoro.Comm.Utils {
 				System.IO.File.Open(path, FileMode.Create, FileAccess.Write),
 				ZipArchiveMode.Create,
 				false,
-				EntryNameEncoding
+				// No encoding: ASCII names are written as before, others as UTF-8 with its flag.
+				null
 			);
 		}
 
