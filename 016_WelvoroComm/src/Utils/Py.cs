@@ -1211,7 +1211,7 @@ namespace Welvoro.Comm.Utils
                     // A precision becomes the zero-padded width, replacing any field width given,
                     // plus one slot when a sign or space is shown. For example, "%.3d" of 7 gives
                     // "007", and "%+.3d" gives "+007".
-                    m_opts.FieldWidth = m_opts.Space || m_opts.SignChar ? m_opts.Precision + 1 : m_opts.Precision;
+                    m_opts.FieldWidth = m_opts.Space || m_opts.SignChar || !fPos ? m_opts.Precision + 1 : m_opts.Precision;
                     AppendZeroPad(val, fPos, 'D');
                 }
                 else if (m_opts.ZeroPad)
@@ -1241,7 +1241,7 @@ namespace Welvoro.Comm.Utils
                             string mantissa = t.Substring(0, t.IndexOf('E')).TrimEnd(s_zero);
                             // Counts the mantissa digits after "d." once trailing zeros are
                             // trimmed, so "1.00" becomes "1." and gives precision 0, as %g does.
-                            m_opts.Precision = mantissa.Length - 2;
+                            m_opts.Precision = Math.Max(mantissa.Length - 2, 0);
 
                             type = type == 'G' ? 'E' : 'e';
                         }
