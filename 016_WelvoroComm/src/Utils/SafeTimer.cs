@@ -137,6 +137,7 @@ namespace Welvoro.Comm.Utils
             if (m_paused)
             {
                 DoWork(delay, taskId);
+                m_paused = false;
             }
         }
 
@@ -145,7 +146,7 @@ namespace Welvoro.Comm.Utils
         /// </summary>
         protected virtual void doWork(int delay, AsyncOperation asyncOp)
         {
-            while (!isTaskCancelled(asyncOp.UserSuppliedState) && !m_permanentlyDisabled)
+            while (m_userStateToLifetime[asyncOp.UserSuppliedState] == asyncOp && !m_permanentlyDisabled)
             {
                 // The tick counter is shared across all tasks on this instance and is raised on
                 // the worker thread.
@@ -190,7 +191,10 @@ namespace Welvoro.Comm.Utils
 
             lock (m_userStateToLifetime.SyncRoot)
             {
-                m_userStateToLifetime.Remove(asyncOp.UserSuppliedState);
+                if (m_userStateToLifetime[asyncOp.UserSuppliedState] == asyncOp)
+                {
+                    m_userStateToLifetime.Remove(asyncOp.UserSuppliedState);
+                }
             }
         }
 
