@@ -76,7 +76,10 @@ namespace Welvoro.Comm.Utils
                 {
                     if (cg.Children.Count > 0)
                     {
-                        ResGroups(cg, pl);
+                        if (ResGroups(cg, pl))
+                        {
+                            return true;
+                        }
                     }
                     else
                     {
