@@ -91,7 +91,7 @@ namespace Welvoro.Comm.Utils
             foreach (Dictionary<string, string> vals in all_values) {
                 // Names are returned without schema, so equal names in different schemas appear
                 // twice.
-                if (vals["IS_SYSTEM_TABLE"] == "0" && vals["TABLE_TYPE"] == "TABLE")
+                if (vals["TABLE_TYPE"] == "BASE TABLE")
                     items.Add(vals["TABLE_NAME"]);
             }
             connection.Close();
@@ -176,9 +176,9 @@ namespace Welvoro.Comm.Utils
                     // Integer throws InvalidCastException.
                     return sql + (((bool)value) ? "1" : "0");
                 case FieldTypes.Double:
-                    // Six decimals in scientific notation using the current culture, so 1234.56789
-                    // becomes "1.234568E+003".
-                    return sql + string.Format("{0:E}", (double)value);
+                    // Round-trip format using the invariant culture, so 1234.56789
+                    // becomes "1234.56789".
+                    return sql + string.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:R}", (double)value);
                 case FieldTypes.Integer:
                     return sql + string.Format("{0:0}", (int)value);
                 default:
