@@ -120,7 +120,7 @@ namespace Welvoro.Comm.Utils
                     }
                 case BuilderType.InMemoryDictionary:
                     {
-                        m_rootMap.Clear();
+                        m_rootMap = new Dictionary<string, object>();
                         m_containerStack.Clear();
                         m_itemStack.Clear();
                         break;
@@ -308,6 +308,12 @@ namespace Welvoro.Comm.Utils
                         di.Create();
                     }
 
+                    if (m_reader != null)
+                    {
+                        m_reader.Close();
+                        m_reader = null;
+                    }
+
                     // Remove Temp file
                     if ((string.IsNullOrEmpty(m_tempFilename) == false) && File.Exists(m_tempFilename))
                     {
@@ -328,7 +334,9 @@ namespace Welvoro.Comm.Utils
                     File.WriteAllText(m_tempFilename, state);
 
                     // create necessary writer and reader, set status
-                    m_reader = System.Xml.XmlReader.Create(m_tempFilename);
+                    XmlReaderSettings settings = new XmlReaderSettings();
+                    settings.ConformanceLevel = System.Xml.ConformanceLevel.Fragment;
+                    m_reader = System.Xml.XmlReader.Create(m_tempFilename, settings);
 
                     m_status = BuilderStatusType.Reading;
                     m_inMemoryState = new StringBuilder();
@@ -354,6 +362,12 @@ namespace Welvoro.Comm.Utils
 
         public void SetCurrentStateFromFilePath(string filename, ICommContext context)
         {
+            if (m_reader != null)
+            {
+                m_reader.Close();
+                m_reader = null;
+            }
+
             // Remove Temp file
             if ((string.IsNullOrEmpty(m_tempFilename) == false) && File.Exists(m_tempFilename))
             {
@@ -478,8 +492,14 @@ namespace Welvoro.Comm.Utils
                     }
                 case BuilderType.OnDiskSAX:
                     {
-                        // This reads the file as it is on disk. If a writer is still open, content
-                        // it has not yet flushed is missing.
+                        // This reads the file as it is on disk. Any open writer is closed first so
+                        // that its content is flushed.
+                        if (m_writer != null)
+                        {
+                            m_writer.Close();
+                            m_writer = null;
+                        }
+
                         state = File.ReadAllText(m_tempFilename);
                         break;
                     }
@@ -521,8 +541,8 @@ namespace Welvoro.Comm.Utils
         public void InitiateStateAsDictionary(Dictionary<string, object> init, ICommContext context)
         {
             m_builderType = BuilderType.InMemoryDictionary;
-            // Initialize clears the stacks and the root map before the given dictionary becomes
-            // the root.
+            // Initialize clears the stacks and replaces the root map before the given dictionary
+            // becomes the root.
             Initialize(context);
             SetRootStateFromDictionary(init, context);
         }
@@ -633,6 +653,9 @@ namespace Welvoro.Comm.Utils
                 case BuilderType.InMemoryDictionary:
                     m_containerStack.Pop();
                     break;
+                case BuilderType.InMemoryXmlDoc:
+                    m_curNode = m_curNode.ParentNode;
+                    break;
                 case BuilderType.InMemorySAX:
                     m_writer.WriteEndElement();
                     break;
@@ -715,6 +738,9 @@ namespace Welvoro.Comm.Utils
                     break;
                 case BuilderType.InMemoryDictionary:
                     m_itemStack.Pop();
+                    break;
+                case BuilderType.InMemoryXmlDoc:
+                    m_curNode = m_curNode.ParentNode;
                     break;
                 case BuilderType.InMemorySAX:
                     m_writer.WriteEndElement();
