@@ -294,7 +294,7 @@ namespace Welvoro.Comm.Utils
         /// </summary>
         public static String RemoveNonSafeFilenameChars(this String filename)
         {
-            char[] invalidchars = Path.GetInvalidPathChars();
+            char[] invalidchars = Path.GetInvalidFileNameChars();
             int idx = filename.LastIndexOfAny(invalidchars);
             while (idx >= 0)
             {
@@ -631,10 +631,15 @@ namespace Welvoro.Comm.Utils
                 }
                 return ret;
             }
-            // Reads a colour by name only, whereas ConvertObjectToString writes "R,G,B,A" numbers,
-            // which this does not parse back.
+            // Reads the "R,G,B,A" numbers written by ConvertObjectToString, or otherwise a colour
+            // by name.
             if (type == typeof(Color))
             {
+                String[] parts = value.Split(',');
+                if (parts.Length == 4)
+                {
+                    return Color.FromArgb((int)Double.Parse(parts[3], formatter), (int)Double.Parse(parts[0], formatter), (int)Double.Parse(parts[1], formatter), (int)Double.Parse(parts[2], formatter));
+                }
                 return Color.FromName(value);
             }
             if (type == typeof(TimeSpan))
@@ -645,9 +650,9 @@ namespace Welvoro.Comm.Utils
             {
                 try
                 {
-                    // A comma or leading minus marks the binary form written by
+                    // A comma, leading minus or all-digit text marks the binary form written by
                     // ConvertObjectToString; only the part before the first comma is read.
-                    if (value.Contains(",") || (value[0] == '-'))
+                    if (value.Contains(",") || (value[0] == '-') || value.All(Char.IsDigit))
                     {
                         Int64 binaryDate;
                         if (Int64.TryParse(value.Contains(",") ? value.SplitByComma()[0] : value, out binaryDate))
