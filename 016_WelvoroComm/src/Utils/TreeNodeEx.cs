@@ -52,7 +52,7 @@ namespace Welvoro.Comm.Utils
         {
             // Start with this node's dimensions and ofefset for the children.
             SizeF node_size = Data.GetSize(gr, MyFont);
-            float child_ymin = ymin + node_size.Height;
+            float child_ymin = ymin;
             float subtree_right = xmin + node_size.Width;
             float child_xmin = xmin + node_size.Width + Hoffset;
 
@@ -83,7 +83,8 @@ namespace Welvoro.Comm.Utils
                 {
                     // Lays the children out again at the centered height; their earlier layout is
                     // overwritten.
-                    child.Arrange(gr, ref child_xmin, ref child_ymin);
+                    float child_xmax = child_xmin;
+                    child.Arrange(gr, ref child_xmax, ref child_ymin);
                     child_ymin += 10;
                 }
 
@@ -134,7 +135,8 @@ namespace Welvoro.Comm.Utils
                 child_xmin = xmin + (node_size.Width - child_width) / 2;
                 foreach (TreeNodeEx<T> child in Children)
                 {
-                    child.Arrange(gr, ref child_xmin, ref child_ymin);
+                    float child_ymax = child_ymin;
+                    child.Arrange(gr, ref child_xmin, ref child_ymax);
                     child_xmin += 5;
                 }
 
