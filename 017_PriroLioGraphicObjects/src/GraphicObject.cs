@@ -385,6 +385,7 @@ namespace PriroLio.GraphicObjects
 
         public virtual void SetSize(SizeF Value)
         {
+            this.m_Size = new Size((int)Math.Round((double)Value.Width), (int)Math.Round((double)Value.Height));
             this.m_Sizef = Value;
         }
 
