@@ -377,8 +377,9 @@ namespace PriroLio.GraphicObjects
         /// <param name="value">The GraphicObject to insert into the GraphicObjectCollection.</param>
         public void Insert(int index, GraphicObject value)
         {
-            // Unlike Add, Insert does not set Container, so an auto-sized picture inserted this
-            // way has no resolution source.
+            // Like Add, Insert sets Container so an auto-sized picture can read this
+            // collection's resolution when drawn.
+            value.Container = this;
             this.List.Insert(index, value);
         }
 
