@@ -32,7 +32,10 @@ namespace Pririno.MhtmlLib.Collections
 		{
 			// Clearing removes only the outgoing edges of the current artifact. The neighbor nodes
 			// stay in the graph.
-			Graph.Nodes[m_currentKey].Neighbors.Clear();
+			if (Graph.Contains(m_currentKey))
+			{
+				Graph.Nodes[m_currentKey].Neighbors.Clear();
+			}
 		    
             m_list = null;
             m_hash = null;
@@ -109,6 +112,7 @@ namespace Pririno.MhtmlLib.Collections
 
                 // The list keeps the order of the edges. Two neighbors with equal locations would
                 // make the dictionary Add throw.
+                if (dag.Contains(m_currentKey))
                 foreach (EdgeToNeighbor e in dag.Nodes[m_currentKey].Neighbors)
                 {
                     Node n = e.Neighbor;
