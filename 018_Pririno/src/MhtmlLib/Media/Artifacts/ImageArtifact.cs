@@ -40,6 +40,7 @@ namespace Pririno.MhtmlLib.Media.Artifacts
 
 					try
 					{
+						this.BaseStream.Position = 0;
 						img = Image.FromStream(this.BaseStream);
 					}
 					catch(System.ArgumentException)
@@ -64,6 +65,8 @@ namespace Pririno.MhtmlLib.Media.Artifacts
 					throw new ArgumentNullException("value");
 
 				ImageDataInfo didi = (ImageDataInfo)value;
+				this.BaseStream.Position = 0;
+				this.BaseStream.SetLength(0);
 				didi.Image.Save(this.BaseStream, didi.ImageFormat);
 				m_imgCache = didi;
 			}
