@@ -36,9 +36,9 @@ namespace Pririno.MhtmlLib.Media.Artifacts
     {
       // Rewinding first lets repeated calls return the full text; the stream must be seekable.
       this.BaseStream.Seek(0, SeekOrigin.Begin);
-      // The reader detects the encoding from a byte order mark or falls back to UTF-8, not to the
-      // Encoding property.
-      StreamReader sr = new StreamReader(this.BaseStream);
+      // The reader detects the encoding from a byte order mark or falls back to the Encoding
+      // property, or to UTF-8 when it is null.
+      StreamReader sr = m_encoder != null ? new StreamReader(this.BaseStream, m_encoder) : new StreamReader(this.BaseStream);
       return sr.ReadToEnd();
     }
 
