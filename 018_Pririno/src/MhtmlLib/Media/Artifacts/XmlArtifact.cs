@@ -14,10 +14,13 @@ namespace Pririno.MhtmlLib.Media.Artifacts
     public XmlDocument Document
     {
       get{
-        // m_docVersion is never updated, so once the stream version moves past zero the document
-        // is rebuilt on every access.
+        // m_docVersion records the stream version the cached document was built from, so the
+        // document is rebuilt only when the stream version changes.
         if (m_docCache == null || BaseStream.Version != m_docVersion)
+        {
           m_docCache = CreateDocument();
+          m_docVersion = BaseStream.Version;
+        }
 
         return m_docCache;
       }
@@ -36,6 +39,8 @@ namespace Pririno.MhtmlLib.Media.Artifacts
       // External resolvers are disabled on the document and both readers, so DTDs and external
       // entities are never fetched.
       doc.XmlResolver = null;
+      // Parsing starts from the beginning of the content, wherever the stream was left.
+      BaseStream.Seek(0, SeekOrigin.Begin);
       XmlReader reader = new XmlTextReader(BaseStream);
       ((XmlTextReader)reader).XmlResolver = null;
       
