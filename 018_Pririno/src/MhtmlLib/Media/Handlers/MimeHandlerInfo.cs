@@ -17,8 +17,8 @@ namespace Pririno.MhtmlLib.Media.Handlers
 		private Regex m_regex;
 
 		/// <summary>
-		/// Accepts any string containing a '/' or a '*'; this is only a shape check, and the text
-		/// is not escaped before being used as a regex.
+		/// Accepts any string containing a '/' or a '*'; this is only a shape check, and the literal
+		/// parts are escaped when the regex is built.
 		/// </summary>
 		private static Regex m_patternFormat = new Regex(@".*/.*|\*", RegexOptions.Compiled | RegexOptions.Singleline | RegexOptions.IgnoreCase);
 		#endregion
@@ -60,14 +60,14 @@ namespace Pririno.MhtmlLib.Media.Handlers
 				if(tokens[0] == "*")
 					sb.Append(@".+");
 				else
-					sb.Append(tokens[0]);
+					sb.Append(Regex.Escape(tokens[0]));
 
 				sb.Append(@"/");
 
 				if(tokens[1] == "*")
 					sb.Append(@".+");
 				else
-					sb.Append(tokens[1]);
+					sb.Append(Regex.Escape(tokens[1]));
 			}
 
 			return new Regex(sb.ToString(), RegexOptions.Compiled | RegexOptions.Singleline | RegexOptions.IgnoreCase);
