@@ -48,12 +48,12 @@ namespace Pririno.Web.Mhtml.Configuration
 					//call the default constructor explicitly.
 					ILinkResolver resolver = (ILinkResolver)Activator.CreateInstance(t);
 					
-					// This tests the Type object, not the instance, so the branch body does not
-					// run for resolver types.
-					if(t is IExpandedConfiguration)
+					// This tests the created instance, so the branch body runs for resolver
+					// types that support it.
+					if(resolver is IExpandedConfiguration)
 					{
 						//Supply the configuration parameters to the type if it supports it.
-						((IExpandedConfiguration)t).InitializeContext(node);
+						((IExpandedConfiguration)resolver).InitializeContext(node);
 
 						// Only the first child node of the add element is passed, and it is cast
 						// to XmlElement.
