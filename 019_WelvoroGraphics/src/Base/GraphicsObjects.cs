@@ -120,7 +120,7 @@ namespace Welvoro.Graphics.Base {
 			Y = y;
 		}
 
-		public string ToString() {
+		public override string ToString() {
 			return ( X.ToString() + ", " + Y.ToString() );
 		}
 
@@ -177,7 +177,7 @@ namespace Welvoro.Graphics.Base {
 			Z = z;
 		}
 
-		public string ToString() {
+		public override string ToString() {
 			return ( X.ToString() + ", " + Y.ToString() + ", " + Z.ToString() );
 		}
 
@@ -238,7 +238,7 @@ namespace Welvoro.Graphics.Base {
 			W = w;
 		}
 
-		public string ToString() {
+		public override string ToString() {
 			return ( X.ToString() + ", " + Y.ToString() + ", " + Z.ToString() + ", " + W.ToString() );
 		}
 
@@ -323,7 +323,7 @@ namespace Welvoro.Graphics.Base {
 			A = Convert.ToSingle( a );
 		}
 
-		public string ToString() {
+		public override string ToString() {
 			return ( R.ToString() + ", " + G.ToString() + ", " + B.ToString() + ", " + A.ToString() );
 		}
 	}
@@ -777,9 +777,12 @@ namespace Welvoro.Graphics.Base {
 
 		public LineObject( LineObject obj ) 
 			: base( obj ) {
-			mStartPoint = obj.StartPoint;
-			mEndpoint = obj.EndPoint;
+			mStartPoint = ( obj.StartPoint == null ) ? null : new Vec3<double>( obj.StartPoint );
+			mEndpoint = ( obj.EndPoint == null ) ? null : new Vec3<double>( obj.EndPoint );
 			mAxis = obj.Axis;
+			mWidth = obj.LineWidth;
+			mX1 = obj.X1; mY1 = obj.Y1; mZ1 = obj.Z1;
+			mX2 = obj.X2; mY2 = obj.Y2; mZ2 = obj.Z2;
 		}
 
 		public double X1 {
