@@ -1547,7 +1547,7 @@ namespace Welvoro.CoolSim.Comms
                 DirectoryInfo resultsDir;
                 // Without CRAC analysis, result.zip is unpacked into "files", and only that folder
                 // becomes the report.
-                using (System.IO.Compression.ZipArchive zip = Welvoro.Comm.Utils.PackageZip.OpenRead(StringUtilities.RemoveNonSafeFilenameChars((m_tempDirPath + "result.zip").Trim())))
+                using (System.IO.Compression.ZipArchive zip = Welvoro.Comm.Utils.PackageZip.OpenRead((m_tempDirPath + "result.zip").Trim()))
                 {
                     string tempDir = m_tempDirPath + "files";
                     Directory.CreateDirectory(tempDir);
@@ -1573,7 +1573,7 @@ namespace Welvoro.CoolSim.Comms
                     bool ignoreCase = true;
                     if (String.Compare(System.IO.Path.GetExtension(filename), ".zip", ignoreCase) == 0)
                     {
-                        using (System.IO.Compression.ZipArchive zip = Welvoro.Comm.Utils.PackageZip.OpenRead(StringUtilities.RemoveNonSafeFilenameChars(filename.Trim())))
+                        using (System.IO.Compression.ZipArchive zip = Welvoro.Comm.Utils.PackageZip.OpenRead(filename.Trim()))
                         {
                             // Per-run archives each get a folder named after the archive. The
                             // numbered archives all unpack into "files".
