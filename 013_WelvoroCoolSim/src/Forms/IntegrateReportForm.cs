@@ -169,7 +169,7 @@ namespace Welvoro.CoolSim.Forms
                         // report zip 파일 경로입니다.
                         string LogFilePath = fileDirectory + @"\result.zip";
                         // report zip 파일 읽기
-                        using (ZipArchive archive = PackageZip.OpenRead(Welvoro.Comm.Utils.StringUtilities.RemoveNonSafeFilenameChars(LogFilePath.Trim())))
+                        using (ZipArchive archive = PackageZip.OpenRead(LogFilePath.Trim()))
                         {
                             // Everything is unpacked into a "files" folder beside the archive; it
                             // is deleted at the end whether or not the report matched.
@@ -265,7 +265,7 @@ namespace Welvoro.CoolSim.Forms
                                     LogFilePath = fileDirectory + @"\files\result\" + sortedReportsInFolder.GetByIndex(i);
                                     if (String.Compare(System.IO.Path.GetExtension(LogFilePath), ".zip", true) == 0) //.zip확장자 파일만
                                     {
-                                        using (ZipArchive archive = PackageZip.OpenRead(Welvoro.Comm.Utils.StringUtilities.RemoveNonSafeFilenameChars(LogFilePath.Trim())))
+                                        using (ZipArchive archive = PackageZip.OpenRead(LogFilePath.Trim()))
                                         {
                                             string path = fileDirectory + @"\files\result";
 
