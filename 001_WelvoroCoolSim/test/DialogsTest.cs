@@ -78,6 +78,29 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
+        /// A room supplied directly (no raised floor), switched back to a raised floor and
+        /// applied, gets the raised floor's supply plenum (a plenum of 0 is no raised floor).
+        /// </summary>
+        [TestMethod]
+        public void RoomEditorSwitchedBackToARaisedFloorKeepsAPlenum()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            Room room = doc.GetRoom();
+            Form editor = Opened(() => Graphics.OpenEditor(doc, room, Context));
+            try
+            {
+                Get<RadioButton>(editor, "nonRaisedFloorRadioButton").PerformClick();
+                Click(editor, "applyButton");
+                Assert.IsFalse(room.RaisedFloor);
+                Get<RadioButton>(editor, "raisedFloorRadioButton").PerformClick();
+                Click(editor, "applyButton");
+                string unit = Get<ComboBox>(editor, "supplyPlenumHeightUnitComboBox").Text;
+                Assert.AreEqual(0.4572, room.SupplyPlenumHeight.GetValueInUnits(unit), 1e-6);
+            }
+            finally { editor.Close(); }
+        }
+
+        /// <summary>
         /// Edit > Options, General: the session-days setting has a field to type into; 9 typed,
         /// OK, is the preference.
         /// </summary>
