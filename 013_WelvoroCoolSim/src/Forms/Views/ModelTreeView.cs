@@ -42,9 +42,10 @@ namespace Welvoro.CoolSim.Forms.Views
 
 			treeView.CheckBoxes = true;
 			treeView.Location = new Point(3, 32);
-			treeView.Dock = DockStyle.Fill;
+			treeView.Size = new Size(271, 224);
 			treeView.ItemHeight = 19;
 			treeView.Indent = 20;
+			groupBoxModelTree.Controls.Add(treeView);
 		}
 		#endregion
 
