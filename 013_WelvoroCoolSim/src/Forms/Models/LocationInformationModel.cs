@@ -210,6 +210,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 var split = sr.ReadLine().Split(',');
                 list.Add(split[1]);
             }
+            sr.Close();
             // The first line is a header and is skipped.
             string[] arrays = list.Skip(1).ToArray();
             var states = new AutoCompleteStringCollection();
