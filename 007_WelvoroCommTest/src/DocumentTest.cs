@@ -33,6 +33,20 @@ namespace Welvoro.Comm.Test
 		}
 
 		[TestMethod]
+		public void TestRenameChildCaseOnly()
+		{
+			var dc = new Welvoro.Comm.Containers.DocumentComm();
+			var intComm = new IntegerComm();
+			dc.Add("Crac", intComm);
+
+			// A change of case alone keeps the new name, and the child is still found by it.
+			intComm.Name = "CRAC";
+
+			Assert.AreEqual("CRAC", intComm.Name);
+			Assert.AreSame(intComm, dc["CRAC"]);
+		}
+
+		[TestMethod]
 		public void TestDocumentPath()
 		{
 			var dc = new Welvoro.Comm.Containers.DocumentComm();
