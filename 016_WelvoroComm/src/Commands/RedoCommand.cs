@@ -49,14 +49,20 @@ namespace Welvoro.Comm.Commands
 		{
 			
 			// Guards against re-entry when the redo itself raises this command again; the flag is
-			// not reset if RedoSnapShot throws.
+			// reset even if RedoSnapShot throws, so later redos still run.
 			if (!m_isBeingHandled)
 			{
 				m_isBeingHandled = true;
-				HasPerformedUndo = false;
-				args.Context.CurrentApplication.GetRecycleLibrary().RedoSnapShot(args.Context);
-				HasPerformedUndo = true;
-				m_isBeingHandled = false;
+				try
+				{
+					HasPerformedUndo = false;
+					args.Context.CurrentApplication.GetRecycleLibrary().RedoSnapShot(args.Context);
+					HasPerformedUndo = true;
+				}
+				finally
+				{
+					m_isBeingHandled = false;
+				}
 			}
 		}
 		
