@@ -311,8 +311,6 @@ namespace Welvoro.CoolSim.Commands
             else if (foundObject is IGuidComm)
             {
               ((IGuidComm)foundObject as IContainerComm).LoadCommAsChild(fileName, IgnoreParentInXML, args.Context);
-              ICommBase newComm = CommFactory.LoadCommFromDisk(fileName, args.Context);
-              ((IContainerComm)foundObject).Add(newComm);
               ResultData = ((IGuidComm)foundObject).GUID;
             }
             else if (foundObject is IContainerComm)
