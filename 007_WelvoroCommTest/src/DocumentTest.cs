@@ -47,6 +47,21 @@ namespace Welvoro.Comm.Test
 		}
 
 		[TestMethod]
+		public void TestAddTakenNameWithPlus()
+		{
+			var dc = new Welvoro.Comm.Containers.DocumentComm();
+			var first = new IntegerComm();
+			var second = new IntegerComm();
+			dc.Add("C++", first);
+
+			// The taken name holds regex metacharacters; the second child gets the next index.
+			dc.Add("C++", second);
+
+			Assert.AreEqual("C++ 1", second.Name);
+			Assert.AreSame(second, dc["C++ 1"]);
+		}
+
+		[TestMethod]
 		public void TestDocumentPath()
 		{
 			var dc = new Welvoro.Comm.Containers.DocumentComm();
