@@ -46,6 +46,28 @@ namespace Welvoro.Comm.Test
 		}
 
 		[TestMethod]
+		public void RestoreFileWithoutWorkingCopyKeepsTheStoredFile()
+		{
+			string stored = System.IO.Path.GetTempFileName();
+			try
+			{
+				Atoms.FileComm file = new Atoms.FileComm(stored);
+				try
+				{
+					file.RestoreFile(null);
+				}
+				catch (System.ArgumentException)
+				{
+				}
+				Assert.IsTrue(System.IO.File.Exists(stored));
+			}
+			finally
+			{
+				System.IO.File.Delete(stored);
+			}
+		}
+
+		[TestMethod]
 		public void TestStringComm()
 		{
 			string expected = string.Empty;
