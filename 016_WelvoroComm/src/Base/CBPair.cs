@@ -40,11 +40,7 @@ namespace Welvoro.Comm.Base {
 
         }
 
-        /// <summary>
-        /// This ToString hides object.ToString instead of overriding it, so calls through object or
-        /// a boxed value do not reach it.
-        /// </summary>
-        public string ToString() {
+        public override string ToString() {
             return string.Format("{0}, {1}", FirstObject, SecondObject);
         }
     }
