@@ -46,7 +46,7 @@ namespace Welvoro.Comm.Base
 
 		#region ToString
 
-		public string ToString()
+		public override string ToString()
 		{
 			return string.Format("{0}, {1}", FirstObject, SecondObject);
 		}
