@@ -55,11 +55,7 @@ namespace Welvoro.Comm.Base {
 			info.AddValue("Fourth", this.Fourth);
         }
 
-        /// <summary>
-        /// This ToString hides object.ToString instead of overriding it, so only calls made through
-        /// the struct type use this format.
-        /// </summary>
-        public string ToString() {
+        public override string ToString() {
             return string.Format("{0}, {1}, {2}, {3}", FirstObject, SecondObject, ThirdObject, FourthObject);
         }
     }
