@@ -52,7 +52,7 @@ namespace Welvoro.Comm.Base
 
 		#region ToString
 
-		public string ToString()
+		public override string ToString()
 		{
 			// Values are shown in order, separated by a comma and a space.
 			return string.Format("{0}, {1}, {2}", FirstObject, SecondObject, ThirdObject);
