@@ -41,7 +41,7 @@ namespace Welvoro.Comm.Utils
         /// Number formatting follows the current culture, so the comma separator can clash with a
         /// decimal comma.
         /// </summary>
-        public string ToString()
+        public override string ToString()
         {
             return string.Format("{0},{1}", First, Second);
         }
