@@ -45,7 +45,7 @@ namespace Welvoro.Comm.Utils
         /// Output is comma-separated in the current culture's number format, so a culture using
         /// commas as the decimal mark makes the text ambiguous.
         /// </summary>
-        public string ToString()
+        public override string ToString()
         {
             return string.Format("{0},{1},{2}", First, Second, Third);
         }
