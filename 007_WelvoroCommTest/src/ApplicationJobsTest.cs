@@ -5,6 +5,7 @@ using Welvoro.Comm.Base;
 using Welvoro.Comm.Commands;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
+using Welvoro.Comm.Extensions;
 using Welvoro.Comm.Singletons;
 
 namespace Welvoro.Comm.Test
@@ -101,6 +102,22 @@ namespace Welvoro.Comm.Test
 			System.Data.DataTable page = library.GetPagedCommList(0, 10, "Name", true, "Racks", new System.Collections.Generic.List<string>() { "Name", "Width" }, m_context);
 			Assert.AreEqual(1, page.Rows.Count);
 			Assert.AreEqual(rack.GUID, page.Rows[0]["GUID"]);
+		}
+
+		[TestMethod]
+		public void LibraryIsSearchedWithAQuery()
+		{
+			ILibraryComm library = ((IMainApplicationComm)m_app).CreateLibrary("Parts", m_dir, true, m_context);
+			foreach (string name in new string[] { "Rack A", "Rack B" })
+			{
+				DocumentComm rack = new DocumentComm();
+				rack.Name = name;
+				library.InsertInLibrary("Racks", rack, m_context);
+			}
+			SQLExpressionComm query = new SQLExpressionComm() { TableName = "Racks", ExpressionText = "( NAME = 'Rack A' ) Or ( NAME = 'Rack C' )" };
+
+			System.Data.DataTable page = library.GetPagedCommListWhere(0, 10, "Name", true, query, new System.Collections.Generic.List<string>() { "Name" }, m_context);
+			Assert.AreEqual(1, page.Rows.Count);
 		}
 
 		[TestMethod]
