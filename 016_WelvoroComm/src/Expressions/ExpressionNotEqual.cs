@@ -26,8 +26,16 @@ namespace Welvoro.Comm.Expressions
             object right = Right.Execute(context);
             if (left is System.IComparable && right is System.IComparable)
             {
-                // Mixed built-in operand types make CompareTo throw ArgumentException.
-                return ((System.IComparable)left).CompareTo(right) != 0;
+                // Mixed built-in operand types make CompareTo throw ArgumentException; such
+                // operands are not equal.
+                try
+                {
+                    return ((System.IComparable)left).CompareTo(right) != 0;
+                }
+                catch (System.ArgumentException)
+                {
+                    return true;
+                }
             }
             else
             {
