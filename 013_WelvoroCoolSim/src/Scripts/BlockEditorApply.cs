@@ -29,8 +29,8 @@ namespace Welvoro.CoolSim.Scripts
             if (!applyValues && !CommFactory.IsOfType(filter.GetType(),
                 "EditorViewSpec")) applyValues = true;
 
-            // This runs for every target, even one already refused above.
-            dynamic gui = ((IGuiSetupAid)filter.GetGuiAid()).GetFrontCopy(context);
+            // This runs only for a target that passed the checks above.
+            dynamic gui = applyValues ? null : ((IGuiSetupAid)filter.GetGuiAid()).GetFrontCopy(context);
 
             if (!applyValues && CommFactory.IsOfType(gui.GetType(),
                 "PDU")) applyValues = true;
