@@ -34,14 +34,17 @@ namespace Welvoro.CoolSim.Scripts
                 IsWindowDoubleClicked = true;
             }
             // The flag test comes first, so the type check is skipped once an earlier check has
-            // failed. Target itself is still dereferenced below whatever the flag says.
+            // failed.
             dynamic Target = context.GetObject("Target");
             if (IsWindowDoubleClicked==false && !CommFactory.IsOfType(Target.GetType(), "EditorViewSpec"))
             {
                 IsWindowDoubleClicked = true;
             }
-            // GetGuiAid and GetFrontCopy run even when an earlier check has already failed, so
-            // Target must expose a GUI aid in every case.
+            // GetGuiAid and GetFrontCopy run only once the checks above have passed.
+            if (IsWindowDoubleClicked)
+            {
+                return false;
+            }
             IGuiSetupAid GuiAid = Target.GetGuiAid();
             dynamic Guids = GuiAid.GetFrontCopy(context);
             if (IsWindowDoubleClicked == false && CommFactory.IsOfType(Guids.GetType(), "PDU"))
