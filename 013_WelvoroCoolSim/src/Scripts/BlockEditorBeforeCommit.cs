@@ -25,9 +25,9 @@ namespace Welvoro.CoolSim.Scripts {
         result = true;
       }
 
-      // Evaluated even when result is already true, so the target must always offer a GUI aid
-      // here.
-      dynamic targetEntryGui = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+      // Evaluated only while result is still false, so only an EditorViewSpec target is asked
+      // for its GUI aid.
+      dynamic targetEntryGui = result ? null : ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
       if (!result && CommFactory.IsOfType(targetEntryGui.GetType(), "PDU")) {
         result = true;
       }
