@@ -26,8 +26,9 @@ namespace Welvoro.CoolSim.Scripts
             obj = context.GetObject("Target");
             if ((!res && !CommFactory.IsOfType(obj.GetType(), "EditorViewSpec")))
                 res = true;
-            // The front copy is fetched even after an earlier rejection, so Target must always
-            // answer GetGuiAid.
+            // The front copy is fetched only once the checks above have passed.
+            if (res)
+                return false;
             IGuiSetupAid guiAid = obj.GetGuiAid();
             obj = guiAid.GetFrontCopy(context);
             // This checks the front copy, not Target itself.
