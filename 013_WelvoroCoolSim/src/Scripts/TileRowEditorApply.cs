@@ -28,7 +28,7 @@ if ( !cancel && !( CommFactory.IsOfType( target.GetType(), "EditorViewSpec" ) ) 
 {
             cancel = true;
         }
-        dynamic dataItem = ( ( IGuiSetupAid )( target.GetGuiAid() ) ).GetFrontCopy( context );
+        dynamic dataItem = cancel ? null : ( ( IGuiSetupAid )( target.GetGuiAid() ) ).GetFrontCopy( context );
 if ( !cancel && !( CommFactory.IsOfType( dataItem.GetType(), "TileRow" ) ) )
 {
             cancel = true;
