@@ -167,6 +167,22 @@ namespace Welvoro.CoolSim.Test
             finally { tree.Close(); }
         }
 
+        /// <summary>
+        /// A baffle in end-point mode turned 30 degrees about its bottom edge: its editor's
+        /// "Length Along Inclined Axis" shows the baffle's length across that edge.
+        /// </summary>
+        [TestMethod]
+        public void BaffleEditorShowsARotatedBafflesInclinedLength()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var baffle = Add<Baffle>(doc, Id("Welvoro.CoolSim.Comms.Baffle", "Location", "InRoom"), 6, 6.5);
+            baffle.UseEndPoints = true;
+            baffle.RotationEdge = BaffleEdge.Y_Start_Edge;
+            baffle.UpdateRotation(30, Context);
+            Open(doc, baffle);
+            Assert.AreEqual(baffle.GetBaffleDimensions()[1], ShownLength("End Point Z"), 1e-4);
+        }
+
         /// <summary>The block's "Dimension" fields show its size, and a typed size is its new size.</summary>
         [TestMethod]
         public void BlockEditorShowsAndSetsTheBlocksDimensions()
