@@ -212,6 +212,19 @@ namespace Welvoro.CoolSim.Test
             Assert.AreEqual(2.0, crac.Size.Y.Value, 1e-6);
         }
 
+        /// <summary>The rack row's "Top Arrow Length" shows its arrow length and sets it.</summary>
+        [TestMethod]
+        public void RackEditorShowsAndSetsTheTopArrowLength()
+        {
+            CoolSimDoc doc = Room(12, 3, 9);
+            var row = Add<RackRow>(doc, RackRowId, 4, 4);
+            Open(doc, row);
+            Assert.AreEqual(0.7, double.Parse(Shown("Top Arrow Length"), CultureInfo.InvariantCulture), 1e-4);
+
+            Type("Top Arrow Length", "0.5");
+            Assert.AreEqual(0.5, ((Welvoro.Comm.Atoms.DoubleComm)row["Top Arrow Length"]).Value, 1e-6);
+        }
+
         /// <summary>
         /// The supplemental cooler editor, opened from the Tasks panel, shows the cooler's place
         /// and method, and keeps an air flow typed on the thermal page.
