@@ -32,6 +32,23 @@ namespace Welvoro.Comm.Test
 		}
 
 		[TestMethod]
+		public void DateReadsBackAsWritten()
+		{
+			// A UTC date is written as its ToBinary value, a positive number, and must load as
+			// the same date.
+			System.DateTime date = new System.DateTime(2024, 5, 17, 8, 30, 0, System.DateTimeKind.Utc);
+			Assert.AreEqual(date, Utils.StringUtilities.ConvertStringToObject(Utils.StringUtilities.ConvertObjectToString(date), typeof(System.DateTime)));
+		}
+
+		[TestMethod]
+		public void ColorReadsBackAsWritten()
+		{
+			// A colour is written as its "R,G,B,A" numbers and must load with the same channels.
+			System.Drawing.Color color = System.Drawing.Color.FromArgb(200, 10, 120, 250);
+			Assert.AreEqual(color.ToArgb(), ((System.Drawing.Color)Utils.StringUtilities.ConvertStringToObject(Utils.StringUtilities.ConvertObjectToString(color), typeof(System.Drawing.Color))).ToArgb());
+		}
+
+		[TestMethod]
 		public void TestLength()
 		{
 			// 10 m / 0.3048 m per foot = 32.808398950131235. AreEqual on doubles has no tolerance
