@@ -574,7 +574,7 @@ namespace Welvoro.CoolSim.Scripts
             PrintIndented("    vol_flow " + m_flowrateXYplane);
             PrintIndented("    inlet_temp " + m_temperature);
             PrintIndented("    dir_spec given");
-            var (xvec1, zvec1, yvec1, xangle1, zangle1, yangle1) = SetAngle(0, m_e + 90);
+            var (xvec1, zvec1, yvec1, xangle1, zangle1, yangle1) = SetAngle(2, m_e + 90);
             PrintIndented("    xvec " + xvec1);
             PrintIndented("    zvec " + zvec1);
             PrintIndented("    yvec " + yvec1);
