@@ -1,7 +1,9 @@
 using System.Linq;
+using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
 using Welvoro.CoolSim.Comms;
 using static Welvoro.CoolSim.Test.CoolSimStart;
+using static Welvoro.CoolSim.Test.DialogsTest;
 
 namespace Welvoro.CoolSim.Test
 {
@@ -39,6 +41,14 @@ namespace Welvoro.CoolSim.Test
             return text.Replace("\r", "").TrimEnd().Split('\n');
         }
 
+        /// <summary>The lines of the para script, whose generation must succeed.</summary>
+        static string[] ParaLines()
+        {
+            string para;
+            Assert.IsTrue(Package.GeneratePara(out para, Context));
+            return Lines(para);
+        }
+
         [TestMethod]
         public void ParaHoldsTheRoomsValuesInFeetAndEndLine()
         {
@@ -50,6 +60,33 @@ namespace Welvoro.CoolSim.Test
                 "CS_tilerow_grp_vent_count[0] = " + m_tiles.Tiles.Count })
                 CollectionAssert.Contains(lines, line);
             StringAssert.StartsWith(lines.Last(), "#END OF PARA");
+        }
+
+        /// <summary>A duct given a diffuser in the Duct Designer is listed with its diffuser.</summary>
+        [TestMethod]
+        public void ParaListsAnActiveDuctWithItsDiffuser()
+        {
+            NewDuct duct = Add<NewDuct>(m_doc, Id("Welvoro.CoolSim.Comms.NewDuct"), 6, 6);
+            Form designer = Editor(m_doc, duct);
+            Get<Button>(designer, "buttonAddDiffuser").PerformClick();
+            Get<Button>(designer, "buttonApply").PerformClick();
+            designer.Close();
+            string[] lines = ParaLines();
+            CollectionAssert.Contains(lines, "CS_new_duct_count = 1");
+            CollectionAssert.Contains(lines, "CS_new_duct_diffuser_count = 1");
+        }
+
+        /// <summary>
+        /// The tile row starts at 18 ft on 2 ft floor tiles, so its first tile lies in column J
+        /// and the next in K.
+        /// </summary>
+        [TestMethod]
+        public void ParaLabelsEachTileWithItsOwnColumn()
+        {
+            string[] lines = ParaLines();
+            CollectionAssert.Contains(lines, "CS_tilerow_x[0] = 18");
+            CollectionAssert.Contains(lines, "CS_tilerow_col[0][1] = \"J\"");
+            CollectionAssert.Contains(lines, "CS_tilerow_col[0][2] = \"K\"");
         }
 
         [TestMethod]
