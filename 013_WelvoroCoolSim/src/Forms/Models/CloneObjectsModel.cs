@@ -674,7 +674,8 @@ namespace Welvoro.CoolSim.Forms.Models
               addedObjs, false, Context);
 
         // When groups are copied, each group is cloned, pointed at this pass's copies, selected
-        // and added. Without groups, each added object is repaired and refreshed in place.
+        // and added. Every added object outside the groups is repaired and refreshed in place.
+        List<IGeometryComm> grouped = new List<IGeometryComm>();
         if (groups.Count > 0)
         {
           List<GeometryGroup> newGroups = new List<GeometryGroup>();
@@ -691,6 +692,7 @@ namespace Welvoro.CoolSim.Forms.Models
               {
                 item.Name = replacements[id].GUID;
                 item.DataPath.Value = replacements[id].GUID;
+                grouped.Add(replacements[id]);
                 removeIds.Add(id);
                 curDocument.AddSelection(replacements[id], "Graphics", false, Context);
               }
@@ -710,14 +712,13 @@ namespace Welvoro.CoolSim.Forms.Models
             geometryDocument.AddGeometryObject(cloneGr, true, false, Context);
           }
         }
-        else
+        foreach (IGeometryComm o in addedObjs)
         {
-          foreach (IGeometryComm o in addedObjs)
-          {
-            isCopied = true;
-            o.Repair(Context);
-            o.RefreshObject(Context);
-          }
+          if (grouped.Contains(o))
+            continue;
+          isCopied = true;
+          o.Repair(Context);
+          o.RefreshObject(Context);
         }
       }
     }
