@@ -143,6 +143,30 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
+        /// Copy Paste on a group of two CRACs and a loose one, X step 1.5: the loose CRAC's copy
+        /// is drawn where it was placed, 1.5 m along X.
+        /// </summary>
+        [TestMethod]
+        public void CopyPasteOfAGroupAndALooseObjectDrawsTheLooseCopyInItsPlace()
+        {
+            CoolSimDoc doc = Room(12, 3, 10);
+            Crac a = Add<Crac>(doc, CracId, 3, 3), b = Add<Crac>(doc, CracId, 3, 6), loose = Add<Crac>(doc, CracId, 8, 3);
+            EditJobsTest.Select(a, b);
+            EditJobsTest.Choose("GroupMenuItem");
+            EditJobsTest.Select(a, b, loose);
+            var cmd = (CommandBase)PathComm.FindObject("$(CurrentApplication)/Commands/[0]/CommonCommands/OpenCopyPastePanel", Context);
+            Modal(() => cmd.Run(App, new CommandEventArgs(cmd.CommandKey, App.GUID, Context, new Dictionary<string, object>(), "", CommandMode.Targeted)), f =>
+            {
+                Get<TextBox>(f, "xTextBox").Text = "1.5";
+                Get<Button>(f, "okButton").PerformClick();
+            });
+            Crac copy = doc.GetCommChildren<Crac>(true).Single(c => c.Transform.Translation.Z.Value == 3 && c.Transform.Translation.X.Value > 8);
+            Assert.AreEqual(9.5, copy.Transform.Translation.X.Value, 1e-6);
+            Assert.IsTrue(doc.GraphicsEngine.GetObjectBoundingBox(copy.GUID, out var lo, out var hi), "the copy is not drawn");
+            Assert.AreEqual(9.5, (lo.X + hi.X) / 2, 1e-6, "the copy is drawn off its place");
+        }
+
+        /// <summary>
         /// Duct Designer: Length 4 typed, then Apply clicked (the box loses the focus to the
         /// button, no Enter): the duct keeps 4.
         /// </summary>
