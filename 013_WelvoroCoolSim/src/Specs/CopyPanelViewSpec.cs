@@ -650,10 +650,10 @@ namespace Welvoro.CoolSim.Specs
                 GeometryComm.DoPlacementAdjustmentManual(_placement, new CBTriplet<double, double, double>(x, y, z), new CBTriplet<double, double, double>(bounds.First.First, bounds.First.Second, bounds.First.Third), new CBTriplet<double, double, double>(bounds.Second.First, bounds.Second.Second, bounds.Second.Third), geometryPasted, false, CurrentContext);
 
 
+                List<IGeometryComm> groupedClones = new List<IGeometryComm>();
                 if (selectedGroups.Count > 0)
                 {
                     List<GeometryGroup> newGroups = new List<GeometryGroup>();
-                    List<IGeometryComm> groupedClones = new List<IGeometryComm>();
                     foreach (GeometryGroup group in selectedGroups)
                     {
 
@@ -690,27 +690,18 @@ namespace Welvoro.CoolSim.Specs
                         newGroup.Repair(CurrentContext);
                         geometryDocument.AddGeometryObject(newGroup, true, false, CurrentContext);
                     }
-                    foreach (IGeometryComm geo in geometryPasted)
-                    {
-                        if (groupedClones.Contains(geo))
-                            continue;
-                        isCopied = true;
-                        geo.Repair(CurrentContext);
-                        geo.RefreshObject(CurrentContext);
-                    }
 
 
                 }
-                else
+                // Objects that are not in a group are repaired and refreshed here. Grouped
+                // clones are handled by the group's own Repair above instead.
+                foreach (IGeometryComm geo in geometryPasted)
                 {
-                    // Objects that are not in a group are repaired and refreshed here. Grouped
-                    // clones are handled by the group's own Repair above instead.
-                    foreach (IGeometryComm geo in geometryPasted)
-                    {
-                        isCopied = true;
-                        geo.Repair(CurrentContext);
-                        geo.RefreshObject(CurrentContext);
-                    }
+                    if (groupedClones.Contains(geo))
+                        continue;
+                    isCopied = true;
+                    geo.Repair(CurrentContext);
+                    geo.RefreshObject(CurrentContext);
                 }
             }
         }
