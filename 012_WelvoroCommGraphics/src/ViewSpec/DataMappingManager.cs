@@ -48,24 +48,18 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 			// main object starts a list but creates no dictionary entry.
 			if (DataMapFirstObject == null)
 			{
-				if (MappedObjectList == null || MappedObjectList.Count == 0)
-				{
-					if (geom.Name.Contains("Chiller") || geom.Name.Contains("AHU") ||
-						geom.Name.Contains("CRAC") || geom.Name.Contains("CoolingTower"))
-					{
-						DataMapFirstObject = geom.GUID;
-						MappedObjectList = new List<string>();
-					}
-					else if (geom.Name.Contains("Pump"))
-					{
-						MappedObjectList = new List<string>();
-						MappedObjectList.Add(geom.GUID);
-					}
-				}
-				else if (geom.Name.Contains("Chiller") || geom.Name.Contains("AHU") ||
+				bool noList = MappedObjectList == null || MappedObjectList.Count == 0;
+				if (geom.Name.Contains("Chiller") || geom.Name.Contains("AHU") ||
 					geom.Name.Contains("CRAC") || geom.Name.Contains("CoolingTower"))
 				{
 					DataMapFirstObject = geom.GUID;
+					if (noList)
+						MappedObjectList = new List<string>();
+				}
+				else if (noList && geom.Name.Contains("Pump"))
+				{
+					MappedObjectList = new List<string>();
+					MappedObjectList.Add(geom.GUID);
 				}
 			}
 			// No main object yet, so there is nothing to key the mapping by.
@@ -88,12 +82,8 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 						{
 							MappedObjectList = tempList;
 						}
-						MappedObjectList.Add(geom.GUID);
 					}
-					else
-					{
-						MappedObjectList.Add(geom.GUID);
-					}
+					MappedObjectList.Add(geom.GUID);
 				}
 				else if (geom.Name.Contains("Chiller") || geom.Name.Contains("AHU") || geom.Name.Contains("CRAC") || geom.Name.Contains("CoolingTower"))
 				{
