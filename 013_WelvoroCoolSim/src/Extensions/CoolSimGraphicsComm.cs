@@ -168,8 +168,8 @@ namespace Welvoro.CoolSim.Extensions
                     }
                 }
 
-                // Tiles are handled before racks. This block returns only when no RackRow was
-                // moved, so a move that includes both tiles and racks goes on to the RackRow.
+                // Tiles are handled before racks; a move that includes both tiles and racks goes on
+                // to the RackRow.
                 if (geometryTransformedTile)
                 {
                     if (tileParent != null)
@@ -217,10 +217,6 @@ namespace Welvoro.CoolSim.Extensions
                         args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotToRedu(tileParent.RootDocument, tileParent, null, new Dictionary<string, object>(), args.Context);
                         // doSnap is set after the snapshot and is the last step for this row.
                         tileParent.doSnap = true;
-                        if (rackParent == null)
-                        {
-                            return;
-                        }
                     }
                 }
 
