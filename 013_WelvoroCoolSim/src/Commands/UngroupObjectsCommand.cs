@@ -89,12 +89,10 @@ namespace Welvoro.CoolSim.Commands
                         }
                     }
 
-                    // Declared once outside the loop and cleared at the start of each pass, so only
-                    // the subgroups of the current group are added to the root.
-                    List<GeometryGroup> groupList = new List<GeometryGroup>(); 
                     foreach (var group in uniqueGroups)
                     {
-                        groupList.Clear();
+                        // Only the subgroups of the current group are added to the root.
+                        List<GeometryGroup> groupList = new List<GeometryGroup>();
                         graphicsComm.updateGroupStructure(group, args.Context, false);
                         foreach (GeometryGroup item in group.GroupItems.Cast<GeometryGroup>())
                         {
@@ -113,36 +111,31 @@ namespace Welvoro.CoolSim.Commands
                         }
                         IGeometryComm groupObj = group;
                         List<string> deviceNames = new List<string>();
-                        // This inner loop runs over the current outer group only, so groupObj is
-                        // snapshotted and detached once for each pass of the outer loop.
-                        foreach (var geometryItem in new[] { group })
+                        var items = group.GetAllItems();
+                        foreach (GeometryGroup itemGroup in items)
                         {
-                            var items = geometryItem.GetAllItems();
-                            foreach (GeometryGroup itemGroup in items)
+                            ICommBase unGroupedChildItem = geometryRoot.FindObject<ICommBase>(((AtomComm<string>)itemGroup.DataPath).Value, this.CurrentContext);
+                            // The names of VelocityIO devices inside the group are collected
+                            // so their engine state can be refreshed after ungrouping.
+                            if (unGroupedChildItem is VelocityIO)
                             {
-                                ICommBase unGroupedChildItem = geometryRoot.FindObject<ICommBase>(((AtomComm<string>)itemGroup.DataPath).Value, this.CurrentContext);
-                                // The names of VelocityIO devices inside the group are collected
-                                // so their engine state can be refreshed after ungrouping.
-                                if (unGroupedChildItem is VelocityIO)
-                                {
-                                    deviceNames.Add(((ICommBase)unGroupedChildItem).Name);
-                                }
+                                deviceNames.Add(((ICommBase)unGroupedChildItem).Name);
                             }
-                            args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)groupObj, (IDocumentComm)groupObj.GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
-                            Dictionary<string, object> eventArgsData = new Dictionary<string, object>
-                                                                                {
-                                                                                    {"RemovedObjectType", groupObj.Type},
-                                                                                    {"RemovedObjectName", groupObj.Name},
-                                                                                    {"RemovedObjectGuid", ((IGuidComm) groupObj).GUID}
-                                                                                };
-                            string target = buildTarget("ObjectRemoved", this.CurrentContext);
-                            CommandEventArgs eventArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, eventArgsData, "", CommandMode.Targeted);
-                            this.RaiseEvent(this, eventArgs);
-                            groupObj.DetachObject(true, args.Context);
-                            groupObj.CloseOut(args.Context);
-                            groupObj.DetachObject(true, args.Context);
-                            groupObj.CloseOut(args.Context);
                         }
+                        args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)groupObj, (IDocumentComm)groupObj.GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
+                        Dictionary<string, object> eventArgsData = new Dictionary<string, object>
+                                                                            {
+                                                                                {"RemovedObjectType", groupObj.Type},
+                                                                                {"RemovedObjectName", groupObj.Name},
+                                                                                {"RemovedObjectGuid", ((IGuidComm) groupObj).GUID}
+                                                                            };
+                        string target = buildTarget("ObjectRemoved", this.CurrentContext);
+                        CommandEventArgs eventArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, eventArgsData, "", CommandMode.Targeted);
+                        this.RaiseEvent(this, eventArgs);
+                        groupObj.DetachObject(true, args.Context);
+                        groupObj.CloseOut(args.Context);
+                        groupObj.DetachObject(true, args.Context);
+                        groupObj.CloseOut(args.Context);
                         // Takes the first VelocityIOContainer in the tree; one must exist, or the
                         // indexer throws.
                         VelocityIOContainer groupContainer1 = (VelocityIOContainer)((IContainerComm)geometryRoot).GetCommChildrenByType("VelocityIOContainer", true)[0];
