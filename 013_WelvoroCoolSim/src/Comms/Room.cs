@@ -1055,7 +1055,7 @@ namespace Welvoro.CoolSim.Comms
 					else
 					{
 						//we are creating other object related to room return
-						double parentCentreY = ((this.RenderComponents & Room.RoomComponent.Room) == Room.RoomComponent.Room) ? Size.Y.Value * 0.5 : SupplyPlenumHeight.Value * -0.5;
+						double parentCentreY = go.Translation.Y;
 						plenumReturn.Translation.Set(0, 0.5 * (Size.Y.Value + plenumReturn.Size.Y - 0.005) + Size.Y.Value * 0.5 - parentCentreY, 0);
 						plenumReturn.Name = this.Name + " Return Plenum";
 						go.AddChild(plenumReturn);
