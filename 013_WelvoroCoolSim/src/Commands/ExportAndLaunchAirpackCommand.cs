@@ -106,9 +106,7 @@ namespace Welvoro.CoolSim.Commands
             {
                 string dir = System.IO.Path.GetDirectoryName(Process.GetCurrentProcess().MainModule.FileName);
                 airpakRoot = System.IO.Path.Combine(dir, "Fluent.Inc", "Viewer");
-                // The variable is set for this process and also set in the launching command line;
-                // it is reset once the launch is done.
-                Environment.SetEnvironmentVariable("AIRPAK_ROOT", airpakRoot);
+                // The variable is set in the launching command line below, for the viewer alone.
             }
             else
             {
