@@ -102,22 +102,21 @@ namespace Welvoro.Comm.Gui.WinProxy
         protected override void initializeControls()
         {
             var infoSpecs = ((IContainerComm)ViewSpec).GetCommChildren<ITreeNodeViewSpec>(false);
-            if (infoSpecs.Count > 0)
+            if (infoSpecs.Count > 0 && m_doctree != null)
             {
                 // Each distinct icon resource gets the next index, in order of first appearance.
                 // Duplicates and empty names are skipped.
                 int imageIndex = 0;
                 foreach (var item in ((IContainerComm)ViewSpec).GetCommChildren<ITreeNodeViewSpec>(true))
                 {
-                    if (m_doctree != null && !string.IsNullOrEmpty(((IGuidComm)item).SmallIconResource) && !m_imageNames.Contains(((IGuidComm)item).SmallIconResource))
+                    if (!string.IsNullOrEmpty(((IGuidComm)item).SmallIconResource) && !m_imageNames.Contains(((IGuidComm)item).SmallIconResource))
                     {
                         m_imageNames.Add(((IGuidComm)item).SmallIconResource);
                         m_doctree.AddImage(((IGuidComm)item).SmallIconResource, imageIndex++, ViewSpec.CurrentContext.CurrentApplication.GetResourceAsImage(((IGuidComm)item).SmallIconResource));
                     }
                 }
 
-                if (m_doctree != null)
-                    m_doctree.InitializeTree(infoSpecs[0]);
+                m_doctree.InitializeTree(infoSpecs[0]);
             }
         }
 
