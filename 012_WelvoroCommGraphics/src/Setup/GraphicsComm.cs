@@ -37,11 +37,10 @@ namespace Welvoro.Comm.Graphics.Setup
         protected IGeometryDocument m_currentDoc = null;
         protected bool m_isHooked;
         /// <summary>
-        /// These locks are static, so the transform slot and queue are guarded by locks shared
+        /// This lock is static, so the transform slot and queue are guarded by one lock shared
         /// across every instance of this class.
         /// </summary>
         private static object m_lock2 = new object();
-        private static object m_lock3 = new object();
         #endregion Members
 
         #region Public Properties
