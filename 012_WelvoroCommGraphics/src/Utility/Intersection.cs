@@ -129,10 +129,10 @@ namespace Welvoro.Comm.Graphics.Utility
             List<LineSeg> sweepLine = new List<LineSeg>();
             IComparer<LineSeg> byLastY = Comparer<LineSeg>.Create(CompareSegmentsByLastY);
 
-            while (eventQueue.Count > 0)
+            foreach (KeyValuePair<double, LineSeg> e in eventQueue)
             {
-                double x = eventQueue.First().Key;
-                LineSeg s = eventQueue.First().Value;
+                double x = e.Key;
+                LineSeg s = e.Value;
                 // A segment not yet in the sweep line is at its start event; otherwise this is its
                 // end event.
                 if (!sweepLine.Contains(s)) // start of some segment(s)
@@ -209,8 +209,6 @@ namespace Welvoro.Comm.Graphics.Utility
 
                     sweepLine.Remove(s);
                 }
-                // Drops the event just handled.
-                eventQueue.RemoveAt(0);
             }
             return false;
         }
