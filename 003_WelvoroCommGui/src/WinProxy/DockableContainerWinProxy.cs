@@ -228,11 +228,10 @@ namespace Welvoro.Comm.Gui.WinProxy
     /// </summary>
     public bool StopUpdates()
     {
-      // The cast gives null if the control is not a Form.
-      System.Windows.Forms.Form f = m_control as System.Windows.Forms.Form;
-      if (f is DockableForm)
+      DockableForm f = m_control as DockableForm;
+      if (f != null)
       {
-        return ((DockableForm)f).StopUpdates();
+        return f.StopUpdates();
       }
       else
       {
@@ -242,10 +241,10 @@ namespace Welvoro.Comm.Gui.WinProxy
 
     public void BeginUpdates()
     {
-      System.Windows.Forms.Form f = m_control as System.Windows.Forms.Form;
-      if (f is DockableForm)
+      DockableForm f = m_control as DockableForm;
+      if (f != null)
       {
-        ((DockableForm)f).BeginUpdates();
+        f.BeginUpdates();
       }
     }
     #endregion
