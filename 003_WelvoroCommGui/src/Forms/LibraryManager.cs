@@ -85,13 +85,10 @@ namespace Welvoro.Comm.Gui.Forms
             if (!fields.Contains("ListableFields"))
                 fields.Add("ListableFields");
 
-            // The offset is page times page size. For example, page 2 with 20 rows per page starts
-            // at row 40.
             DataTable data = getPage(fields);
             int count = m_current.GetCommCount(m_currentTable.Name, m_app.CurrentContext);
             int pages = count / m_maxRows;
             int overflow = count % m_maxRows;
-            Math.Max(m_currentPage, 0);
 
             updatePagination(m_currentPage, m_maxRows, count, data);
         }
@@ -319,7 +316,8 @@ namespace Welvoro.Comm.Gui.Forms
 
         /// <summary>
         /// Fetches the current page of the current table, sorted by the sort field and direction.
-        /// When the query box has text, it is used as a where clause on the table.
+        /// When the query box has text, it is used as a where clause on the table. The offset is
+        /// page times page size. For example, page 2 with 20 rows per page starts at row 40.
         /// </summary>
         private DataTable getPage(List<string> fields)
         {
