@@ -69,7 +69,6 @@ namespace Welvoro.Comm.Gui.Forms
             // This is set after InitializeComponent. While it is false, SetVisibleCore forces
             // every show to a hide.
             mShowAllowed = startVisible;
-            m_defaultSize = new Size(700, 500);
 		}
 
 		protected override void OnVisibleChanged(EventArgs e)
