@@ -67,7 +67,6 @@ namespace Welvoro.Comm.Gui.UserControls
                     cf.Dispose();
             }
             m_curLink = null;
-            Controls.Clear();
             m_linkMap.Clear();
             m_linkMapRev.Clear();
             m_curTabStop = 0;
