@@ -180,8 +180,8 @@ namespace Welvoro.Comm.Gui.Utils
 
         /// <summary>
         /// Turns the extras into property attributes: DisplayName, Description, IdAttribute1 and
-        /// IdAttribute2 (default 1 and 2), typed Minimum and Maximum, Quantity with DefaultUnits,
-        /// and any extra Attributes.
+        /// IdAttribute2 (default 1 and 2), ReadOnly (true gives ReadOnlyAttribute), typed Minimum
+        /// and Maximum, Quantity with DefaultUnits, and any extra Attributes.
         /// </summary>
         public virtual void AddDynamicPropertyValue(string name, object value, Dictionary<string,object> extras, ICommContext context)
 		{
