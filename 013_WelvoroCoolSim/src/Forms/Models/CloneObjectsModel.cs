@@ -442,7 +442,6 @@ namespace Welvoro.CoolSim.Forms.Models
         comms.Clear();
         childParentChild.Clear();
 
-        List<IGeometryComm> ducts = new List<IGeometryComm>();
         Dictionary<IGeometryComm, IGeometryComm> rootCopies = new Dictionary<IGeometryComm, IGeometryComm>();
         foreach (IGeometryComm geometryObj in objs)
         {
@@ -462,13 +461,12 @@ namespace Welvoro.CoolSim.Forms.Models
               if (replacements.ContainsKey(geometryObj))
                 replacements[geometryObj] = comm;
             }
-            else if (!ducts.Contains(geometryObj))
+            else if (!rootCopies.ContainsKey(geometryObj))
             {
               IGeometryComm comm = (IGeometryComm)geometryObj.Duplicate(geometryObj.Name);
               addedObjs.Add(comm);
               geometryDocument.AddGeometryObject(comm, true, false, true, Context);
 
-              ducts.Add(geometryObj);
               rootCopies[geometryObj] = comm;
 
               if (replacements.ContainsKey(geometryObj))
@@ -505,25 +503,16 @@ namespace Welvoro.CoolSim.Forms.Models
           }
           else if (geometryObj is NewDuct || geometryObj is Diffuser)
           {
-            IGeometryComm root = null;
-            if (geometryObj is NewDuct)
-              root = (geometryObj as NewDuct).GetRootDuct(geometryObj as NewDuct, Context);
-            else if (geometryObj is Diffuser)
-            {
-              IGeometryComm parent = (geometryObj as Diffuser).GetGeometryParent(Context);
-              NewDuct parentDuct = parent as NewDuct;
-              root = parentDuct != null ? parentDuct.GetRootDuct(parentDuct, Context) : parent;
-            }
+            IGeometryComm root = unitOf(geometryObj);
 
             // A duct tree is copied once per pass through its root, however many of its parts are
             // selected.
-            if (!ducts.Contains(root))
+            if (!rootCopies.ContainsKey(root))
             {
               IGeometryComm comm = (IGeometryComm)root.Duplicate(root.Name);
               addedObjs.Add(comm);
               geometryDocument.AddGeometryObject(comm, true, false, true, Context);
 
-              ducts.Add(root);
               rootCopies[root] = comm;
               if (replacements.ContainsKey(root))
                 replacements[root] = comm;
@@ -534,7 +523,7 @@ namespace Welvoro.CoolSim.Forms.Models
               // found inside the copied root by matching its name without the root prefix. Plain
               // names are compared when either side has no such name. The lookup uses the copy of
               // the root made earlier in this pass.
-              if (replacements.Count > 0 && rootCopies.ContainsKey(root))
+              if (replacements.Count > 0)
               {
                 foreach (IGeometryComm child in rootCopies[root].GetAllGeometryChildren(Context))
                 {
