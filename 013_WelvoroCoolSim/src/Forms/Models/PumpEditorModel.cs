@@ -214,7 +214,6 @@ namespace Welvoro.CoolSim.Forms.Models
             GeometryComm pump = (GeometryComm)m_pump;
             CBTuple<DoubleTriple> pumpBounds = pump.GetBounds(Context);
             List<DoubleTriple> pumpPts = new List<DoubleTriple>();
-            List<DoubleTriple> nodePts = new List<DoubleTriple>();
             DoubleTriple pumpOutPt = default(DoubleTriple);
             // Out point: the centre of X and the top of Y on the lower corner's Z face. For
             // example, First.X = 2 with Size.X = 4 gives X = 4.
@@ -275,9 +274,8 @@ namespace Welvoro.CoolSim.Forms.Models
                 inPt.Y = nodeBounds.Second.Y;
                 inPt.Z = nodeBounds.Second.Z;
 
-                // nodePts is declared outside the loop and renewed for each node, so each line
-                // passes only the points of its own node.
-                nodePts = new List<DoubleTriple>();
+                // A new list for each node, so each line passes only the points of its own node.
+                List<DoubleTriple> nodePts = new List<DoubleTriple>();
                 nodePts.Add(outPt);
                 nodePts.Add(leftPt);
                 nodePts.Add(rightPt);
