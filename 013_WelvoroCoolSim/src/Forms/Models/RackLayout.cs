@@ -30,8 +30,8 @@ namespace Welvoro.CoolSim.Forms.Models
             return Math.Round((heat - heat / 100 * liquidPercent) / (rhoCp * rise), 6);
         }
 
-        public static double Heat(RackColumn rack) => !rack.Servers.Any() ? rack.HeatLoad : rack.Servers.Sum(s => s.HeatLoad);
-        public static double Airflow(RackColumn rack) => !rack.Servers.Any() ? rack.Airflow : rack.Servers.Sum(s => s.Airflow);
+        public static double Heat(RackColumn rack) => !rack.HasServers ? rack.HeatLoad : rack.Servers.Sum(s => s.HeatLoad);
+        public static double Airflow(RackColumn rack) => !rack.HasServers ? rack.Airflow : rack.Servers.Sum(s => s.Airflow);
 
         // The share of a rack's heat the liquid removes, weighted by each server's own heat;
         // as a single server, that is the server's own liquid percent.
