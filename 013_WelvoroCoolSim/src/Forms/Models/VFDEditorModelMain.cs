@@ -66,7 +66,8 @@ namespace Welvoro.CoolSim.Forms.Models
         private TemperatureUnit m_tunit;
         private PressureUnit m_punit;
         /// <summary>
-        /// Flow is stored in m3/s, which is why both unit fields start there.
+        /// Flow is stored in m3/s, which is why the unit field starts there; updateFlowrateUnits
+        /// converts from it.
         /// </summary>
         private FlowRateUnit m_funit = FlowRateUnit.M3_S;
         private TriggerCriteria m_trigCriteria;
@@ -76,10 +77,6 @@ namespace Welvoro.CoolSim.Forms.Models
         /// </summary>
         private TemperatureUnit m_lastTUnit;
         private PressureUnit m_lastPUnit;
-        /// <summary>
-        /// The unit the dialog's flow value is in now; updateFlowrateUnits converts from it.
-        /// </summary>
-        private FlowRateUnit m_lastFUnit = FlowRateUnit.M3_S;
         private double m_tempPressVal;
         private double m_flowrateVal;
         #endregion
@@ -178,7 +175,6 @@ namespace Welvoro.CoolSim.Forms.Models
                 m_funit = FlowRateUnit.M3_S;
                 string fUnitVal = CoolSimApplication.GetPreferredUnitsForQuantity("VolumeFlowRate", Context);
                 m_funit = getFlowRateUnitEnum(fUnitVal);
-                m_lastFUnit = m_funit;
 
                 //Set Sensor Type.
                 m_sensorType = m_crac.SensorsType;
@@ -317,13 +313,12 @@ namespace Welvoro.CoolSim.Forms.Models
                 // The value is rounded to 3 places before it is converted, so e.g. 1.23456 m3/s
                 // becomes 1.235 before it goes to cfm.
                 double val = GetDisplayStringForUnits(Math.Round(oldFlowrateData, 3), "VolumeFlowRate",
-                                                      getFlowRateUnitString(m_lastFUnit), flowrateUnitString);
+                                                      getFlowRateUnitString(m_funit), flowrateUnitString);
                 data.Add("FRData", val);
 
                 // The next unit change converts from this one, and updateData reads the flow in
                 // the unit now shown.
-                m_lastFUnit = getFlowRateUnitEnum(flowrateUnitString);
-                m_funit = m_lastFUnit;
+                m_funit = getFlowRateUnitEnum(flowrateUnitString);
 
                 CommandEventArgs command = CreateCommandEventArgs("ReloadFlowRateData", data);
                 FireModelPropertyChanged(this, command);
