@@ -201,6 +201,8 @@ namespace Welvoro.CoolSim.Scripts
                         createdAngle = true;
                     }
 
+                    // Raised only for an axis and plane pair outside the six cases above, before any
+                    // object of the baffle is written.
                     if (!createdAngle)
                     {
                         throw new System.InvalidOperationException("local variable 'sign' referenced before assignment");
@@ -229,13 +231,6 @@ namespace Welvoro.CoolSim.Scripts
                             + Py.Str(axis) + "} ";
                         setValNoPoint += "rotate_sign {" + Py.Str(baffle.RotateSign) + "} ";
 
-
-                        // This throw is raised only for an axis and plane pair outside the six
-                        // cases above. No incline resistance is written for such a baffle.
-                        if (!createdAngle)
-                        {
-                            throw new System.InvalidOperationException("local variable 'sign' referenced before assignment");
-                        }
 
                         setValNoPoint += "rotate_sign {" + Py.Str(sign) + "} ";
                         setValNoPoint += "rotate_angle {" + Py.Str(angle) + "}";
@@ -297,13 +292,8 @@ namespace Welvoro.CoolSim.Scripts
                         setValNoPoint += "rotate_sign {" + Py.Str(baffle.RotateSign) + "} ";
 
 
-                        // Same guard as in the resistance branch. The plate branch writes the
-                        // adjusted angle as rotate_angle, like the resistance branch.
-                        if (!createdAngle)
-                        {
-                            throw new System.InvalidOperationException("local variable 'sign' referenced before assignment");
-                        }
-
+                        // The plate branch writes the adjusted angle as rotate_angle, like the
+                        // resistance branch.
                         setValNoPoint += "rotate_sign {" + Py.Str(sign) + "} ";
                         setValNoPoint += "rotate_angle {" + Py.Str(angle) + "}";
 
