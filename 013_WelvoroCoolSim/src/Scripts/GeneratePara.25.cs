@@ -26,7 +26,8 @@ namespace Welvoro.CoolSim.Scripts {
 				double panelLength = 0;
 				double panelWidth = 0;
 				// If cutout size >= 1.5, panel_dim = 0.5
-				if (length >= 1.5 && width >= 1.5) {
+				bool wideMargin = length >= 1.5 && width >= 1.5;
+				if (wideMargin) {
 					if (align == "x") {
 						// With align "x" racks step along x by length, so only x values take
 						// k*length; z stays at the row origin.
@@ -61,7 +62,7 @@ namespace Welvoro.CoolSim.Scripts {
 					panelWidth = width - 0.25;
 				}
                 // This line prints the margin used above, 0.5 or 0.25.
-                @Print(("CS_rackrow_cutout_dim[" + Py.Str(i) + "] = " + ((length >= 1.5 && width >= 1.5) ? "0.5" : "0.25")));
+                @Print(("CS_rackrow_cutout_dim[" + Py.Str(i) + "] = " + (wideMargin ? "0.5" : "0.25")));
 				@Print(("CS_rackrow_cutout_x[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelX)));
 				@Print(("CS_rackrow_cutout_z[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelL)));
 				// Only the first cutout in the list is read; any others are ignored.
