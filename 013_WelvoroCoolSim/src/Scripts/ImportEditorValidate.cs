@@ -29,10 +29,17 @@ namespace Welvoro.CoolSim.Scripts
             {
                 hasError = true;
             }
-            IGuiSetupAid targetAid = hasError ? null : target.GetGuiAid();
-            hasError = hasError || targetAid == null;
-            dynamic targetSetup = targetAid?.GetFrontCopy(context);
-            if (!hasError && !CommFactory.IsOfType(targetSetup.GetType(), "ImportComm"))
+            if (hasError)
+            {
+                return false;
+            }
+            IGuiSetupAid targetAid = target.GetGuiAid();
+            if (targetAid == null)
+            {
+                return false;
+            }
+            dynamic targetSetup = targetAid.GetFrontCopy(context);
+            if (!CommFactory.IsOfType(targetSetup.GetType(), "ImportComm"))
             {
                 hasError = true;
             }
