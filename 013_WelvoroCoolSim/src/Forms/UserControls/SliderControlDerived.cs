@@ -118,39 +118,36 @@ namespace Welvoro.CoolSim.Forms.UserControls
                             value = VisibleMinimum;
                         }
                     }
-                    //needed in case ballset location is below 0" -> Ex: -1.76"
+                    setValidInputColor(textBoxValue);
+                    setValidInputColor(textBoxPercentage);
+
+                    textBoxPercentage.Clear();
+                    m_value = value;
+
+                    // The percentage is measured from the visible minimum across the full
+                    // span. Example: -2..10 gives a divisor of 12.
+                    double perVal = ((m_value - VisibleMinimum) * 100) / (VisibleMaximum - VisibleMinimum);
+
+                    perVal = Math.Round(perVal, MidpointRounding.AwayFromZero);
+
+                    textBoxPercentage.Text = perVal.ToString() + "%";
+
+                    //Based on trackBar value, slider is internal
+                    int val = (int)(Math.Round((((double)trackBar.Maximum * (m_value - VisibleMinimum)) / (VisibleMaximum - VisibleMinimum)), MidpointRounding.AwayFromZero));
+
+                    if (val >= 0 && val <= trackBar.Maximum)
                     {
-                        setValidInputColor(textBoxValue);
-                        setValidInputColor(textBoxPercentage);
-
-                        textBoxPercentage.Clear();
-                        m_value = value;
-
-                        // The percentage is measured from the visible minimum across the full
-                        // span. Example: -2..10 gives a divisor of 12.
-                        double perVal = ((m_value - VisibleMinimum) * 100) / (VisibleMaximum - VisibleMinimum);
-
-                        perVal = Math.Round(perVal, MidpointRounding.AwayFromZero);
-
-                        textBoxPercentage.Text = perVal.ToString() + "%";
-
-                        //Based on trackBar value, slider is internal
-                        int val = (int)(Math.Round((((double)trackBar.Maximum * (m_value - VisibleMinimum)) / (VisibleMaximum - VisibleMinimum)), MidpointRounding.AwayFromZero));
-
-                        if (val >= 0 && val <= trackBar.Maximum)
-                        {
-                            trackBar.Value = val;
-                        }
-                        else if (val < 0)
-                        {
-                            trackBar.Value = 0;
-                        }
-                        else if (val > trackBar.Maximum)
-                        {
-                            trackBar.Value = trackBar.Maximum;
-                        }
-                        bResult = true;
+                        trackBar.Value = val;
                     }
+                    else if (val < 0)
+                    {
+                        trackBar.Value = 0;
+                    }
+                    else if (val > trackBar.Maximum)
+                    {
+                        trackBar.Value = trackBar.Maximum;
+                    }
+                    bResult = true;
                 }
                 else
                 {
