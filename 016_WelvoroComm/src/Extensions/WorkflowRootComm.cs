@@ -194,9 +194,6 @@ namespace Welvoro.Comm.Extensions
 			LastChange = WorkflowChange.Finalizing;
 			if (Contains("FinalizingActions"))
 			{
-				// LastChange is Finalizing while the finalizing actions run, so they receive that
-				// value.
-				LastChange = WorkflowChange.Finalizing;
 				FinalizingActions.Run(this, getArgs(context));
 			}
 			RaiseEvent(this, context);
