@@ -92,7 +92,6 @@ namespace Welvoro.Comm.Extensions
             bool result = false;
             if (Contains(rule) || this.GetCommChildren<IRulesContainerBase>(false).Count > 0)
             {
-                ICommandBase command = Contains(rule) ? this[rule] as ICommandBase : null;
                 if (String.IsNullOrEmpty(this.ActionRestriction) || this.ActionRestriction == action)
                 {
                     if (!String.IsNullOrEmpty(this.ObjectTypeRestriction))
