@@ -159,12 +159,11 @@ namespace Welvoro.Comm.Utils {
                                     value = components[1];
                                     if (!multilineStarts) value = value.Trim();
                                 }
-                                if (!multilineIgnore || !importSettings.ContainsKey(components[0].Trim()))
-                                    importSettings[components[0].Trim()] = value;
-
-                                else if (!multilineStarts && multilineIgnore) {
-                                    importSettings[components[0].Trim()] += value;
-                                }
+                                string key = components[0].Trim();
+                                if (!multilineIgnore || !importSettings.ContainsKey(key))
+                                    importSettings[key] = value;
+                                else
+                                    importSettings[key] += value;
                             }
                         }
                         else if (i == 1 && !internCSV) {
