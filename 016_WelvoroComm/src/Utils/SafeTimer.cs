@@ -94,8 +94,8 @@ namespace Welvoro.Comm.Utils
         /// </summary>
         public void CancelAsync(object taskId)
         {
-            // Removing the id makes isTaskCancelled true, so the worker loop stops after its
-            // current sleep.
+            // Removing the id ends the worker loop after its current sleep, as the entry is no
+            // longer that loop's own operation.
             if (m_userStateToLifetime[taskId] is AsyncOperation)
             {
                 lock (m_userStateToLifetime.SyncRoot)
