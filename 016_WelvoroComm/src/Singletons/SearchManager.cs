@@ -292,20 +292,10 @@ namespace Welvoro.Comm.Singletons
             if (split.Length == 1 && split[0].Length > 0)
             {
                 int low_value = Int32.Parse(split[0]);
-                if (low_value < 0)
-                {
-                    // A single negative index counts from the end, so with 5 children "-1" gives 4;
-                    // the lookup at that position is not range-checked here.
-                    int value = (num_comms + low_value);
-                    low_end = value;
-                    high_end = value;
-                }
-                else
-                {
-                    int value = low_value;
-                    low_end = value;
-                    high_end = value;
-                }
+                // A single negative index counts from the end, so with 5 children "-1" gives 4;
+                // the lookup at that position is not range-checked here.
+                low_end = low_value >= 0 ? low_value : num_comms + low_value;
+                high_end = low_end;
             }
             else if (split.Length == 2)
             {
