@@ -322,6 +322,19 @@ namespace Welvoro.CoolSim.Specs
          }
       }
 
+      /// <summary>
+      /// Resubscribes the handler that the calling event paused, unless something disengaged the
+      /// timer meanwhile (DisengageTimer clears m_rehookTimer).
+      /// </summary>
+      private void resumeTimer(Boolean rehookTimer)
+      {
+         if(m_timer != null && rehookTimer == true && m_rehookTimer == true)
+         {
+            m_timer.TimerUpdate += m_timer_TimerUpdate;
+            m_isTimerPaused = false;
+         }
+      }
+
       [LaunchableMethod("Timer")]
       public virtual void DisengageTimer(ICommContext context)
       {
@@ -408,14 +421,7 @@ namespace Welvoro.CoolSim.Specs
                   m_currentKeyCommand.RefreshValues(args.Context, true);
                }
             }
-            // The handler is resubscribed only if it was paused here and nothing disengaged the
-            // timer while the position was being computed, since DisengageTimer clears
-            // m_rehookTimer.
-            if(m_timer != null && rehookTimer == true && m_rehookTimer == true)
-            {
-               m_timer.TimerUpdate += m_timer_TimerUpdate;
-               m_isTimerPaused = false;
-            }
+            resumeTimer(rehookTimer);
             this.RefreshValues(args.Context, true);
             this.PerformLayout(args.Context, true);
             return;
@@ -495,11 +501,7 @@ namespace Welvoro.CoolSim.Specs
                   {
                      args.Handled = true;
                      m_skipNextValidKey = false;
-                     if(m_timer != null && rehookTimer == true && m_rehookTimer == true)
-                     {
-                        m_timer.TimerUpdate += m_timer_TimerUpdate;
-                        m_isTimerPaused = false;
-                     }
+                     resumeTimer(rehookTimer);
                      return;
                   }
 
@@ -590,11 +592,7 @@ namespace Welvoro.CoolSim.Specs
             }
 
             m_skipNextValidKey = false;
-            if(m_timer != null && rehookTimer == true && m_rehookTimer == true)
-            {
-               m_timer.TimerUpdate += m_timer_TimerUpdate;
-               m_isTimerPaused = false;
-            }
+            resumeTimer(rehookTimer);
             this.RefreshValues(args.Context, true);
             this.PerformLayout(args.Context, true);
             return;
