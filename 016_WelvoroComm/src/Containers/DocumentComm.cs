@@ -1391,17 +1391,6 @@ namespace Welvoro.Comm.Containers
                     propertyPairs.Add(gl);
                     changedProperties.Remove(propertySelf);
                 }
-
-
-                if(changedProperties.ContainsKey(propertySelf))
-                {
-                    CBTriplet<string, string, ICommBase> propNames = new CBTriplet<string, string, ICommBase>(propertySelf, TemplateComm.ReplaceLocalVariablesInString(m_browsablePropertyDisplayNames[index], this[propertySelf], context), this[propertySelf]);
-                    propertyPairs.Add(propNames);
-                    if(changedProperties.ContainsKey(propertySelf))
-                    {
-                        changedProperties.Remove(propertySelf);
-                    }
-                }
                 index++;
             }
             return propertyPairs;
