@@ -468,8 +468,7 @@ namespace Welvoro.Comm.Containers
             m_cachedPropertyInfo.Clear();
             foreach (string item in m_versionedPropertyNames)
             {
-                // A versioned name that has never been incremented has a count of zero.
-                int instance = m_propertyVersions.ContainsKey(item) ? m_propertyVersions[item] : 0;
+                int instance = GetPropertyVersion(item);
                 m_cachedPropertyInfo.Add(item, new CBPair<int, string>(instance, this.GetPropertyOrAtomValue(item, true) as string));
             }
         }
@@ -483,8 +482,7 @@ namespace Welvoro.Comm.Containers
         {
             if(m_versionedPropertyNames.Contains(name))
             {
-                // A name with no count yet is cached with zero.
-                CBPair<int, string> newCache = new CBPair<int, string>(m_propertyVersions.ContainsKey(name) ? m_propertyVersions[name] : 0, this.GetPropertyOrAtomValue(name, true) as string);
+                CBPair<int, string> newCache = new CBPair<int, string>(GetPropertyVersion(name), this.GetPropertyOrAtomValue(name, true) as string);
                 if(m_cachedPropertyInfo.ContainsKey(name))
                 {
                     m_cachedPropertyInfo[name] = newCache;
