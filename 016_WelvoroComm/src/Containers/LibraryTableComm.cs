@@ -360,6 +360,9 @@ namespace Welvoro.Comm.Containers
             int hiddenLength = hidden.Count;
             foreach (string disCol in lstDisplay)
             {
+                // count is raised for every listed name, skipped ones included, so the hidden
+                // boundary stays on the hidden names.
+                bool isHidden = count++ < hiddenLength;
                 string disColShort = StringUtilities.GetFinalProperShortName(disCol);
                 IDataColumnComm col = GetColumn(disColShort, context);
                 DataColumn dataCol = input.Columns[disColShort];
@@ -369,9 +372,7 @@ namespace Welvoro.Comm.Containers
                     {
                         Type dataType = String.IsNullOrEmpty(col.Quantity) ? dataCol.DataType : typeof(string);
                         dataColumn = new DataColumn(dataCol.ColumnName, dataType, dataCol.Expression, dataCol.ColumnMapping);
-                        // count is raised for every listed name, skipped ones included, so the
-                        // hidden boundary stays on the hidden names.
-                        dataColumn.ExtendedProperties.Add("IsHidden", count++ < hiddenLength);
+                        dataColumn.ExtendedProperties.Add("IsHidden", isHidden);
                         dataColumn.ExtendedProperties.Add("FieldName", disCol);
                         dataColumn.ExtendedProperties.Add("ProperName", GetProperFieldName(disCol));
                         dataColumn.ExtendedProperties.Add("ProperShortName", GetProperShortFieldName(disCol));
@@ -385,7 +386,7 @@ namespace Welvoro.Comm.Containers
                         // A column missing from the input is created from its definition, with its
                         // filter expression as the DataColumn expression.
                         dataColumn = new DataColumn(col.Name, DataUtilities.GetMappedType(col.DataType), col.ColumnFilterExpression);
-                        dataColumn.ExtendedProperties.Add("IsHidden", count++ < hiddenLength);
+                        dataColumn.ExtendedProperties.Add("IsHidden", isHidden);
                         dataColumn.ExtendedProperties.Add("FieldName", disCol);
                         dataColumn.ExtendedProperties.Add("ProperName", GetProperFieldName(disCol));
                         dataColumn.ExtendedProperties.Add("ProperShortName", GetProperShortFieldName(disCol));
@@ -394,10 +395,6 @@ namespace Welvoro.Comm.Containers
 
                         inputTranslated.Columns.Add(dataColumn);
                     }
-                }
-                else
-                {
-                    count++;
                 }
             }
             // count now tracks the input row index; it is reset from the output row count so both
