@@ -507,8 +507,7 @@ namespace Welvoro.Comm.Base {
       // Properties are copied after parenting, so the copied Name goes through the parent's naming
       // rules.
       this.CopyAllPropertiesTo(copy, true, dupType, context);
-      if (copy.Name != newName)
-        copy.Name = newName;
+      copy.Name = newName;
       return copy;
     }
 
