@@ -503,19 +503,30 @@ namespace Welvoro.Comm.Containers
             return HasResourceAsStream(name);
         }
 
+        /// <summary>
+        /// Images already decoded, by resource name: a button asks for its image on every refresh,
+        /// and a new image each time left the old ones to the finalizer thread.
+        /// </summary>
+        private readonly Dictionary<string, Image> m_images = new Dictionary<string, Image>();
+
         public virtual Image GetResourceAsImage(string name)
         {
+            Image image;
+            if (m_images.TryGetValue(name, out image))
+                return image;
             byte[] bytes = GetResourceAsBytes(name);
             if (bytes == null)
                 return null;
             try
             {
-                return Image.FromStream(new MemoryStream(bytes));
+                image = Image.FromStream(new MemoryStream(bytes));
             }
             catch (ArgumentException)
             {
                 return null;
             }
+            m_images[name] = image;
+            return image;
         }
 
         #endregion
