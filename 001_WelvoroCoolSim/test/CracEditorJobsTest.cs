@@ -11,7 +11,7 @@ using static Welvoro.CoolSim.Test.EditorUnitsTest;
 
 namespace Welvoro.CoolSim.Test
 {
-    /// <summary>The CRAC editor's status and capacity, and the blocks of the Design tool bar (issue 35).</summary>
+    /// <summary>The CRAC editor's status and capacity, and the blocks of the Design tool bar.</summary>
     [TestClass]
     public class CracEditorJobsTest
     {
@@ -51,7 +51,7 @@ namespace Welvoro.CoolSim.Test
         }
 
         /// <summary>
-        /// The Thermostat Position shows the unit's Return set (issue 40, item 4); Supply chosen, OK:
+        /// The Thermostat Position shows the unit's Return set; Supply chosen, OK:
         /// the unit holds Supply, and opened again the editor shows it set.
         /// </summary>
         [TestMethod]

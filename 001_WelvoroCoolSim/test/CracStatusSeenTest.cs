@@ -8,7 +8,7 @@ using static Welvoro.CoolSim.Test.EditorUnitsTest;
 
 namespace Welvoro.CoolSim.Test
 {
-    /// <summary>The CRAC editor's On / Off / Fan Only status on screen (issue 35).</summary>
+    /// <summary>The CRAC editor's On / Off / Fan Only status on screen.</summary>
     [TestClass]
     public class CracStatusSeenTest
     {
