@@ -55,17 +55,17 @@ namespace Welvoro.CoolSim.Commands
 				FileDialogViewSpec fileDialogViewSpec = new FileDialogViewSpec();
 				System.Windows.Forms.FolderBrowserDialog folderBrowserDialog = new System.Windows.Forms.FolderBrowserDialog();
 				folderBrowserDialog.Description = "Choose folder for export.";
-				string text = currentFile.FileLoadedFrom;
+				string fileLocation = currentFile.FileLoadedFrom;
 				// Only an empty string falls back to the last known location; a null
 				// FileLoadedFrom is passed on unchanged.
-				if (string.Empty == text)
+				if (string.Empty == fileLocation)
 				{
-					text = currentFile.LastKnownFileLocation;
+					fileLocation = currentFile.LastKnownFileLocation;
 				}
-				if (string.Empty != text)
+				if (string.Empty != fileLocation)
 				{
 					// The dialog starts in the folder holding the package file.
-					folderBrowserDialog.SelectedPath = System.IO.Path.GetDirectoryName(text);
+					folderBrowserDialog.SelectedPath = System.IO.Path.GetDirectoryName(fileLocation);
 				}
 				if (folderBrowserDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
 				{
@@ -74,24 +74,22 @@ namespace Welvoro.CoolSim.Commands
 				tempPath = folderBrowserDialog.SelectedPath;
 				exportPath = string.Empty;
 				// Generation must succeed and leave a "Generate Energy Para Results" value; if
-				// either is missing, flag is false and no file is written.
-				bool flag = currentFile.GenerateEnergyPara(args.Context);
-				if (flag)
+				// either is missing, exported is false and no file is written.
+				bool exported = currentFile.GenerateEnergyPara(args.Context);
+				if (exported)
 				{
-					string path = tempPath;
-					char directorySeparatorChar = System.IO.Path.DirectorySeparatorChar;
-					exportPath = path + directorySeparatorChar + "EP_para.py";
+					exportPath = tempPath + System.IO.Path.DirectorySeparatorChar + "EP_para.py";
 					StringComm stringComm = (StringComm)currentFile.Remote["Generate Energy Para Results"];
 					if (stringComm == null)
 					{
-						flag = false;
+						exported = false;
 					}
 					else
 					{
 						writeStringToFile(exportPath, stringComm.Value);
 					}
 				}
-				if (flag)
+				if (exported)
 				{
 					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported EP_para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
 					newMessageDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
@@ -103,20 +101,20 @@ namespace Welvoro.CoolSim.Commands
 				}
 				else
 				{
-					string text2 = "Export failed." + "\nCoolSim couldn't export ";
-					bool flag2 = false;
-					// By this point flag is always false, so the first branch always runs and the
+					string message = "Export failed." + "\nCoolSim couldn't export ";
+					bool named = false;
+					// By this point exported is always false, so the first branch always runs and the
 					// second never adds text.
-					if (!flag)
+					if (!exported)
 					{
-						text2 += "EP_para.py.";
-						flag2 = true;
+						message += "EP_para.py.";
+						named = true;
 					}
-					if (!flag && !flag2)
+					if (!exported && !named)
 					{
-						text2 += "EP_para.py.";
+						message += "EP_para.py.";
 					}
-					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(text2, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
 					newMessageDialog2.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
 					newMessageDialog2.IsModal = false;
 					newMessageDialog2.Visible = true;

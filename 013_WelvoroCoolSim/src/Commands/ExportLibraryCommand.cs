@@ -119,74 +119,74 @@ namespace Welvoro.CoolSim.Commands
 		protected override void run(ICommBase sender, CommandEventArgs args)
 		{
 			string exportLocation = getExportLocation(args.Context);
-			Dictionary<string, FieldInfoPacket> dictionary = new Dictionary<string, FieldInfoPacket>();
+			Dictionary<string, FieldInfoPacket> columns = new Dictionary<string, FieldInfoPacket>();
 			if (string.IsNullOrEmpty(exportLocation))
 			{
 				return;
 			}
 			StreamWriter streamWriter = new StreamWriter(exportLocation, append: false, Encoding.ASCII);
-			List<IDocumentComm> list = getItems(args.Context);
-			List<string> list2 = new List<string>();
-			foreach (IDocumentComm item in list)
+			List<IDocumentComm> items = getItems(args.Context);
+			List<string> excludedFields = new List<string>();
+			foreach (IDocumentComm item in items)
 			{
-				list2.Clear();
+				excludedFields.Clear();
 				// Names in NonDatabaseFields are left out of the export. A dotted field is also
 				// left out when any leading part of it is listed, so listing "A" hides "A.B.C".
-				list2.AddRange(StringUtilities.SplitByComma(item.NonDatabaseFields));
+				excludedFields.AddRange(StringUtilities.SplitByComma(item.NonDatabaseFields));
 				List<FieldInfoPacket> allFieldsAndType = item.GetAllFieldsAndType();
-				foreach (FieldInfoPacket item2 in allFieldsAndType)
+				foreach (FieldInfoPacket field in allFieldsAndType)
 				{
 					// Spaces are removed before matching, so "Inlet Temp" matches a listed
 					// "InletTemp".
-					string text = item2.FieldName.Replace(" ", "");
-					if (text.Contains("."))
+					string fieldName = field.FieldName.Replace(" ", "");
+					if (fieldName.Contains("."))
 					{
-						List<string> list3 = StringUtilities.SplitByString(text, ".");
-						bool flag = false;
-						while (list3.Count > 0)
+						List<string> nameParts = StringUtilities.SplitByString(fieldName, ".");
+						bool excluded = false;
+						while (nameParts.Count > 0)
 						{
-							if (list2.Contains(StringUtilities.JoinByString(list3, ".")))
+							if (excludedFields.Contains(StringUtilities.JoinByString(nameParts, ".")))
 							{
-								flag = true;
+								excluded = true;
 								break;
 							}
-							list3.Remove(list3[list3.Count - 1]);
+							nameParts.Remove(nameParts[nameParts.Count - 1]);
 						}
-						if (flag)
+						if (excluded)
 						{
 							continue;
 						}
 					}
-					else if (list2.Contains(item2.FieldName) || list2.Contains(item2.FieldName.Replace(" ", "")))
+					else if (excludedFields.Contains(field.FieldName) || excludedFields.Contains(field.FieldName.Replace(" ", "")))
 					{
 						continue;
 					}
 					// Columns are keyed by field name across all items, so a field shared by
 					// several items makes one column and the last item's field info wins.
-					if (dictionary.ContainsKey(item2.FieldName))
+					if (columns.ContainsKey(field.FieldName))
 					{
-						dictionary[item2.FieldName] = item2;
+						columns[field.FieldName] = field;
 					}
 					else
 					{
-						dictionary.Add(item2.FieldName, item2);
+						columns.Add(field.FieldName, field);
 					}
 				}
 			}
 			// Column order follows the dictionary's key order, and every row is written in that
 			// same order so values line up under the header.
-			streamWriter.WriteLine(StringUtilities.JoinByComma(new List<string>(dictionary.Keys)));
-			List<string> list4 = new List<string>();
-			foreach (IDocumentComm item3 in list)
+			streamWriter.WriteLine(StringUtilities.JoinByComma(new List<string>(columns.Keys)));
+			List<string> row = new List<string>();
+			foreach (IDocumentComm rowItem in items)
 			{
-				list4.Clear();
-				foreach (string key in dictionary.Keys)
+				row.Clear();
+				foreach (string key in columns.Keys)
 				{
-					string formattedPropertyValue = item3.GetFormattedPropertyValue(key, args.Context);
+					string formattedPropertyValue = rowItem.GetFormattedPropertyValue(key, args.Context);
 					// Values of this type that start with "-" are read as DateTime binary form;
 					// when a comma is present, only the part before it is parsed. Text that
 					// doesn't parse is written as it is.
-					if (dictionary[key].FieldType == FieldTypes.Date && formattedPropertyValue.StartsWith("-"))
+					if (columns[key].FieldType == FieldTypes.Date && formattedPropertyValue.StartsWith("-"))
 					{
 						if (long.TryParse(formattedPropertyValue.Contains(",") ? StringUtilities.SplitByComma(formattedPropertyValue)[0] : formattedPropertyValue, out var result))
 						{
@@ -197,9 +197,9 @@ namespace Welvoro.CoolSim.Commands
 							formattedPropertyValue = $"{dateTime.ToString("ddd dd MMM yyyy h:mm tt zzz", CultureInfo.InvariantCulture)} {TimeZoneInfo.Local.Id}";
 						}
 					}
-					list4.Add(formattedPropertyValue);
+					row.Add(formattedPropertyValue);
 				}
-				streamWriter.WriteLine(StringUtilities.JoinByCommaEncoded(list4));
+				streamWriter.WriteLine(StringUtilities.JoinByCommaEncoded(row));
 			}
 			streamWriter.Close();
 			if (File.Exists(exportLocation))

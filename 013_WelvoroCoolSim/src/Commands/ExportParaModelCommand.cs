@@ -50,14 +50,14 @@ namespace Welvoro.CoolSim.Commands
 				FileDialogViewSpec fileDialogViewSpec = new FileDialogViewSpec();
 				System.Windows.Forms.FolderBrowserDialog folderBrowserDialog = new System.Windows.Forms.FolderBrowserDialog();
 				folderBrowserDialog.Description = "Choose folder for export.";
-				string text = currentFile.FileLoadedFrom;
-				if (string.Empty == text)
+				string fileLocation = currentFile.FileLoadedFrom;
+				if (string.Empty == fileLocation)
 				{
-					text = currentFile.LastKnownFileLocation;
+					fileLocation = currentFile.LastKnownFileLocation;
 				}
-				if (string.Empty != text)
+				if (string.Empty != fileLocation)
 				{
-					folderBrowserDialog.SelectedPath = System.IO.Path.GetDirectoryName(text);
+					folderBrowserDialog.SelectedPath = System.IO.Path.GetDirectoryName(fileLocation);
 				}
 				if (folderBrowserDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
 				{
@@ -65,16 +65,14 @@ namespace Welvoro.CoolSim.Commands
 				}
 				tempPath = folderBrowserDialog.SelectedPath;
 				exportPath = string.Empty;
-				bool flag = currentFile.GeneratePara(args.Context);
-				if (flag)
+				bool paraExported = currentFile.GeneratePara(args.Context);
+				if (paraExported)
 				{
-					string path = tempPath;
-					char directorySeparatorChar = System.IO.Path.DirectorySeparatorChar;
-					exportPath = path + directorySeparatorChar + "para.py";
+					exportPath = tempPath + System.IO.Path.DirectorySeparatorChar + "para.py";
 					StringComm stringComm = (StringComm)currentFile.Remote["Generate Para Results"];
 					if (stringComm == null)
 					{
-						flag = false;
+						paraExported = false;
 					}
 					else
 					{
@@ -83,24 +81,22 @@ namespace Welvoro.CoolSim.Commands
 				}
 				// The model is generated even when para.py failed, so a single run reports both
 				// outcomes.
-				bool flag2 = currentFile.GenerateModel(args.Context);
-				if (flag2)
+				bool modelExported = currentFile.GenerateModel(args.Context);
+				if (modelExported)
 				{
-					string path2 = tempPath;
-					char directorySeparatorChar2 = System.IO.Path.DirectorySeparatorChar;
 					// The model file is written with no extension.
-					exportPath = path2 + directorySeparatorChar2 + "model";
+					exportPath = tempPath + System.IO.Path.DirectorySeparatorChar + "model";
 					StringComm stringComm2 = (StringComm)currentFile.Remote["Generate Model Results"];
 					if (stringComm2 == null)
 					{
-						flag2 = false;
+						modelExported = false;
 					}
 					else
 					{
 						writeStringToFile(exportPath, stringComm2.Value);
 					}
 				}
-				if (flag && flag2)
+				if (paraExported && modelExported)
 				{
 					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported the model and para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
 					newMessageDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
@@ -111,16 +107,16 @@ namespace Welvoro.CoolSim.Commands
 				}
 				else
 				{
-					string text2 = "Export failed." + "\nCoolSim couldn't export ";
-					// The text names whichever file failed: flag2 true means only para.py failed,
-					// flag true means only the model failed, and both false names both.
-					text2 = ((flag || flag2) ? (flag2 ? (text2 + "para.py.") : (text2 + "the model file.")) : (text2 + "para.py or the model files."));
+					string message = "Export failed." + "\nCoolSim couldn't export ";
+					// The message names whichever file failed: modelExported true means only para.py
+					// failed, paraExported true means only the model failed, and both false names both.
+					message = ((paraExported || modelExported) ? (modelExported ? (message + "para.py.") : (message + "the model file.")) : (message + "para.py or the model files."));
 					// ParaProblem is added only when para.py failed and it has text.
-					if (!flag && !string.IsNullOrEmpty(currentFile.ParaProblem))
+					if (!paraExported && !string.IsNullOrEmpty(currentFile.ParaProblem))
 					{
-						text2 = text2 + "\n\n" + currentFile.ParaProblem;
+						message = message + "\n\n" + currentFile.ParaProblem;
 					}
-					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(text2, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
 					newMessageDialog2.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
 					newMessageDialog2.IsModal = false;
 					newMessageDialog2.Visible = true;

@@ -51,14 +51,14 @@ namespace Welvoro.CoolSim.Commands
 					FileDialogViewSpec fileDialogViewSpec = new FileDialogViewSpec();
 					FolderBrowserDialog folderBrowserDialog = new FolderBrowserDialog();
 					folderBrowserDialog.Description = "Choose folder for export.";
-					string text3 = currentFile.FileLoadedFrom;
-					if (string.Empty == text3)
+					string fileLocation = currentFile.FileLoadedFrom;
+					if (string.Empty == fileLocation)
 					{
-						text3 = currentFile.LastKnownFileLocation;
+						fileLocation = currentFile.LastKnownFileLocation;
 					}
-					if (string.Empty != text3)
+					if (string.Empty != fileLocation)
 					{
-						folderBrowserDialog.SelectedPath = System.IO.Path.GetDirectoryName(text3);
+						folderBrowserDialog.SelectedPath = System.IO.Path.GetDirectoryName(fileLocation);
 					}
 					if (folderBrowserDialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
 					{
@@ -66,28 +66,27 @@ namespace Welvoro.CoolSim.Commands
 					}
 					// An existing folder is reused, and files already in it with the same names
 					// are overwritten.
-					string text4 = System.IO.Path.Combine(folderBrowserDialog.SelectedPath, name);
-					if (!Directory.Exists(text4))
+					string exportFolder = System.IO.Path.Combine(folderBrowserDialog.SelectedPath, name);
+					if (!Directory.Exists(exportFolder))
 					{
 						// A failure to create the folder is ignored here; the copy that follows
 						// then fails and the user is told.
 						try
 						{
-							Directory.CreateDirectory(text4);
+							Directory.CreateDirectory(exportFolder);
 						}
 						catch
 						{
 						}
 					}
-					if (recusivelyCopy(fileGroupingComm, text4, args.Context))
+					if (recursivelyCopy(fileGroupingComm, exportFolder, args.Context))
 					{
 						// The page is opened only when every copy succeeded.
-						Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(text4 + System.IO.Path.DirectorySeparatorChar + "data_center_report.html");
+						Welvoro.Comm.Utils.FileUtilities.OpenWithDesktop(exportFolder + System.IO.Path.DirectorySeparatorChar + "data_center_report.html");
 					}
 					else
 					{
-						string text5 = "The report couldn't be exported.";
-						IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(text5, "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+						IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("The report couldn't be exported.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
 						newMessageDialog2.FormButtonType = StandardFormButtonType.CloseOnly;
 						applicationViewSpec.OpenDialog(newMessageDialog2, args.Context);
 					}
@@ -100,7 +99,7 @@ namespace Welvoro.CoolSim.Commands
 		/// Returns false as soon as any copy throws. Files already copied stay in place, and a
 		/// failure inside a subgroup is not reported to the parent.
 		/// </summary>
-		private bool recusivelyCopy(IFileGroupingComm reportGroup, string fullPath, Welvoro.Comm.Context.ICommContext context)
+		private bool recursivelyCopy(IFileGroupingComm reportGroup, string fullPath, Welvoro.Comm.Context.ICommContext context)
 		{
 			try
 			{
@@ -108,25 +107,25 @@ namespace Welvoro.CoolSim.Commands
 				{
 					if (child is IFileGroupingComm subReportGroup)
 					{
-						string text = System.IO.Path.Combine(fullPath, ((FileGroupingComm)subReportGroup).GetSegment(context));
-						if (!Directory.Exists(text))
+						string subFolder = System.IO.Path.Combine(fullPath, ((FileGroupingComm)subReportGroup).GetSegment(context));
+						if (!Directory.Exists(subFolder))
 						{
 							try
 							{
-								Directory.CreateDirectory(text);
+								Directory.CreateDirectory(subFolder);
 							}
 							catch
 							{
 							}
 						}
-						recusivelyCopy(subReportGroup, text, context);
+						recursivelyCopy(subReportGroup, subFolder, context);
 						continue;
 					}
 					// Any child that is not a group is cast to FileComm; a different kind of child
 					// throws, and the copy counts as failed.
-					string fullPath2 = ((FileComm)child).FullPath;
+					string sourcePath = ((FileComm)child).FullPath;
 					string destFileName = fullPath + System.IO.Path.DirectorySeparatorChar + ((AtomComm<string>)(FileComm)child).Value;
-					File.Copy(fullPath2, destFileName, overwrite: true);
+					File.Copy(sourcePath, destFileName, overwrite: true);
 				}
 				return true;
 			}
