@@ -27,18 +27,18 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 			if (text == null) {
 				return false;
 			}
-			string text2 = text.Trim();
-			if (text2.StartsWith("#", StringComparison.Ordinal)) {
-				text2 = text2.Substring(1);
+			string digits = text.Trim();
+			if (digits.StartsWith("#", StringComparison.Ordinal)) {
+				digits = digits.Substring(1);
 			}
-			if (text2.Length == 3) {
+			if (digits.Length == 3) {
 				// Short form doubles each digit: "F0A" becomes "FF00AA".
-				text2 = new string(new char[6] { text2[0], text2[0], text2[1], text2[1], text2[2], text2[2] });
+				digits = new string(new char[6] { digits[0], digits[0], digits[1], digits[1], digits[2], digits[2] });
 			}
-			if ((text2.Length != 6 && text2.Length != 8) || !uint.TryParse(text2, NumberStyles.AllowHexSpecifier, CultureInfo.InvariantCulture, out var result)) {
+			if ((digits.Length != 6 && digits.Length != 8) || !uint.TryParse(digits, NumberStyles.AllowHexSpecifier, CultureInfo.InvariantCulture, out var result)) {
 				return false;
 			}
-			if (text2.Length == 6) {
+			if (digits.Length == 6) {
 				color = Color.FromArgb(alpha, (int)(result >> 16) & 0xFF, (int)(result >> 8) & 0xFF, (int)result & 0xFF);
 			} else {
 				// Eight digits read as RRGGBBAA, so alpha is the low byte, matching Format.

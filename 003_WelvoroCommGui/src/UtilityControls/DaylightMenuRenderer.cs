@@ -167,47 +167,47 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 
 		protected override void OnRenderArrow(ToolStripArrowRenderEventArgs e) {
 			Rectangle arrowRectangle = e.ArrowRectangle;
-			float num = (float)arrowRectangle.Left + (float)arrowRectangle.Width / 2f;
+			float centerX = arrowRectangle.Left + arrowRectangle.Width / 2f;
 			// On drop-downs the arrow is centred on the whole row height rather than its
 			// rectangle, lining it up with the text and image.
-			float num2 = ((e.Item != null && e.Item.IsOnDropDown) ? ((float)e.Item.Height / 2f) : ((float)arrowRectangle.Top + (float)arrowRectangle.Height / 2f));
-			PointF[] array;
+			float centerY = ((e.Item != null && e.Item.IsOnDropDown) ? (e.Item.Height / 2f) : (arrowRectangle.Top + arrowRectangle.Height / 2f));
+			PointF[] points;
 			switch (e.Direction) {
 			case ArrowDirection.Left:
-				array = new PointF[3]
+				points = new PointF[3]
 				{
-					new PointF(num + 1.5f, num2 - 4f),
-					new PointF(num - 2f, num2),
-					new PointF(num + 1.5f, num2 + 4f)
+					new PointF(centerX + 1.5f, centerY - 4f),
+					new PointF(centerX - 2f, centerY),
+					new PointF(centerX + 1.5f, centerY + 4f)
 				};
 				break;
 			case ArrowDirection.Up:
-				array = new PointF[3]
+				points = new PointF[3]
 				{
-					new PointF(num - 4f, num2 + 1.5f),
-					new PointF(num, num2 - 2f),
-					new PointF(num + 4f, num2 + 1.5f)
+					new PointF(centerX - 4f, centerY + 1.5f),
+					new PointF(centerX, centerY - 2f),
+					new PointF(centerX + 4f, centerY + 1.5f)
 				};
 				break;
 			case ArrowDirection.Down:
-				array = new PointF[3]
+				points = new PointF[3]
 				{
-					new PointF(num - 4f, num2 - 1.5f),
-					new PointF(num, num2 + 2f),
-					new PointF(num + 4f, num2 - 1.5f)
+					new PointF(centerX - 4f, centerY - 1.5f),
+					new PointF(centerX, centerY + 2f),
+					new PointF(centerX + 4f, centerY - 1.5f)
 				};
 				break;
 			default:
-				array = new PointF[3]
+				points = new PointF[3]
 				{
-					new PointF(num - 1.5f, num2 - 4f),
-					new PointF(num + 2f, num2),
-					new PointF(num - 1.5f, num2 + 4f)
+					new PointF(centerX - 1.5f, centerY - 4f),
+					new PointF(centerX + 2f, centerY),
+					new PointF(centerX - 1.5f, centerY + 4f)
 				};
 				break;
 			}
 			// An arrow without an item is drawn in the enabled colour.
-			drawLines(e.Graphics, array, (e.Item == null || e.Item.Enabled) ? s_textSecondary : s_textMuted);
+			drawLines(e.Graphics, points, (e.Item == null || e.Item.Enabled) ? s_textSecondary : s_textMuted);
 		}
 
 		/// <summary>
@@ -243,13 +243,13 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 			}
 			// The tick is laid out in a 16×16 box centred in the check rectangle; a 20-pixel-wide
 			// rectangle starts it 2 pixels in.
-			float num = (float)r.Left + ((float)r.Width - 16f) / 2f;
-			float num2 = (float)r.Top + ((float)r.Height - 16f) / 2f;
+			float left = r.Left + (r.Width - 16f) / 2f;
+			float top = r.Top + (r.Height - 16f) / 2f;
 			PointF[] points = new PointF[3]
 			{
-				new PointF(num + 3.5f, num2 + 8.5f),
-				new PointF(num + 6.5f, num2 + 11.5f),
-				new PointF(num + 12.5f, num2 + 4.5f)
+				new PointF(left + 3.5f, top + 8.5f),
+				new PointF(left + 6.5f, top + 11.5f),
+				new PointF(left + 12.5f, top + 4.5f)
 			};
 			drawLines(e.Graphics, points, e.Item.Enabled ? s_accent : s_textMuted);
 		}
@@ -258,8 +258,8 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 			ToolStripItem item = e.Item;
 			using (Pen pen = new Pen(s_separator)) {
 				if (e.Vertical) {
-					int num = item.Width / 2;
-					e.Graphics.DrawLine(pen, num, 4, num, item.Height - 4);
+					int x = item.Width / 2;
+					e.Graphics.DrawLine(pen, x, 4, x, item.Height - 4);
 					return;
 				}
 				int y = item.Height / 2;
@@ -271,12 +271,12 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 			if (r.Width > 0 && r.Height > 0) {
 				// The corner diameter is capped by the smaller side, so a 6-pixel-high rectangle
 				// with radius 4 uses a 6-pixel arc instead of 8.
-				int num = Math.Min(radius * 2, Math.Min(r.Width, r.Height));
+				int diameter = Math.Min(radius * 2, Math.Min(r.Width, r.Height));
 				using (GraphicsPath graphicsPath = new GraphicsPath()) {
-					graphicsPath.AddArc(r.Left, r.Top, num, num, 180f, 90f);
-					graphicsPath.AddArc(r.Right - num, r.Top, num, num, 270f, 90f);
-					graphicsPath.AddArc(r.Right - num, r.Bottom - num, num, num, 0f, 90f);
-					graphicsPath.AddArc(r.Left, r.Bottom - num, num, num, 90f, 90f);
+					graphicsPath.AddArc(r.Left, r.Top, diameter, diameter, 180f, 90f);
+					graphicsPath.AddArc(r.Right - diameter, r.Top, diameter, diameter, 270f, 90f);
+					graphicsPath.AddArc(r.Right - diameter, r.Bottom - diameter, diameter, diameter, 0f, 90f);
+					graphicsPath.AddArc(r.Left, r.Bottom - diameter, diameter, diameter, 90f, 90f);
 					graphicsPath.CloseFigure();
 					// Smoothing is restored afterwards so later drawing on the shared Graphics
 					// keeps its mode.
