@@ -454,7 +454,7 @@ namespace Welvoro.CoolSimRSFLib
         {
             byte[] buffer = new byte[32768];
             int offset = 0;
-            bool flag = false;
+            bool anyRead = false;
 
             try
             {
@@ -470,9 +470,9 @@ namespace Welvoro.CoolSimRSFLib
                                 count = responseStream.Read(buffer, 0, buffer.Length);
                                 // Only an empty first read returns false. After that, a zero read
                                 // ends the loop and writes nothing.
-                                if (count == 0 && !flag)
+                                if (count == 0 && !anyRead)
                                     return false;
-                                flag = true;
+                                anyRead = true;
                                 outputStream.Write(buffer, 0, count);
                             }
                             while (count > 0);
