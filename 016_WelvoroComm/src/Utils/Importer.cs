@@ -111,14 +111,14 @@ namespace Welvoro.Comm.Utils {
                 case ImportType.CommaDelimList: {
 
                     m_comms.Clear();
-                    string[] array = File.ReadAllLines(InputPath);
+                    string[] lines = File.ReadAllLines(InputPath);
                     List<string> headers = new List<string>();
 
                     bool skippingLines = false;
                     bool multilineIgnore = false;
                     bool internCSV = false;
-                    for (int i = 0; i < array.Length; i++) {
-                        string line = array[i];
+                    for (int i = 0; i < lines.Length; i++) {
+                        string line = lines[i];
                         List<string> fields = StringUtilities.SplitByComma(line, true);
 
                         if (i == 0 && line.StartsWith("#!welvoro")) {
@@ -344,12 +344,12 @@ namespace Welvoro.Comm.Utils {
                             library.VerifyDatabaseIsReadyForComm(libraryTable.Name, (IDocumentComm)comm, context);
 
                         #endregion
-                        long num = library.GetCommCountMatch(
+                        long matchCount = library.GetCommCountMatch(
                             libraryTable.Name,
                             StringUtilities.SplitByComma(names, true),
                             StringUtilities.SplitByComma(comm.GetValuesString(names, context), true),
                             context);
-                        if (num > 0) {
+                        if (matchCount > 0) {
                             List<string> aliases = new List<string>(StringUtilities.SplitByComma(names, true));
                             aliases.Add("Name"); aliases.Add("GUID");
                             DataTable dataTable = library.GetPagedCommListMatch(
@@ -359,9 +359,9 @@ namespace Welvoro.Comm.Utils {
                                 aliases,
                                 context);
                             if (dataTable.Rows.Count > 0) {
-                                string text5 = (string)dataTable.Rows[0]["GUID"];
-                                ((ICommBase)library.GetCommFromGuid(libraryTable.Name, text5, context)).MergeWith((ICommBase)comm, MergeTypes.DoOnlyRequired, new List<string>(), new List<string>(), parent, context);
-                                library.DeleteGuidFromLibrary(libraryTable.Name, text5, context);
+                                string guid = (string)dataTable.Rows[0]["GUID"];
+                                ((ICommBase)library.GetCommFromGuid(libraryTable.Name, guid, context)).MergeWith((ICommBase)comm, MergeTypes.DoOnlyRequired, new List<string>(), new List<string>(), parent, context);
+                                library.DeleteGuidFromLibrary(libraryTable.Name, guid, context);
                             }
                         }
                     }
