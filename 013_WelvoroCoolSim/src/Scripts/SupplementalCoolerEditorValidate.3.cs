@@ -1,8 +1,0 @@
-using Welvoro.Comm.Utils;
-
-namespace Welvoro.CoolSim.Scripts
-{
-  public partial class SupplementalCoolerEditorValidate : CompiledScriptEntry
-  {
-  }
-}
