@@ -82,10 +82,10 @@ private static double[] GetVectorFromAxis( object axis ) {
 private static int GetCracGridDimension( dynamic length, int meshDensity ) {
     
     double lengthIn = length.GetValueInUnits( "in" );
-    if ( meshDensity == 0 ) {
+    if ( meshDensity == Coarse ) {
         return Py.Int(Py.Round( Math.Max ( lengthIn / 8, 2 ) ) );
     }
-    else if ( meshDensity == 1 ) {
+    else if ( meshDensity == Medium ) {
         return Py.Int(Py.Round( Math.Max( lengthIn/6, 3 ) ) );
     }
     else {
@@ -95,7 +95,7 @@ private static int GetCracGridDimension( dynamic length, int meshDensity ) {
 
 private static int[] GetTileGridDimensions( double tilepersft, int meshDensity ) {
  
-    if ( meshDensity == 0 ) {
+    if ( meshDensity == Coarse ) {
         return new int[3]{ 2,2,2 };
     }
     else if ( tilepersft <= 0.035 ) {
@@ -343,7 +343,7 @@ static private int GetIndex2FromPlane( int plane ) {
 private static object GetFloorGridDimension( dynamic length, int meshDensity )
 {
     double lengthIn = length.GetValueInUnits( "in" );
-    if ( meshDensity == 0 ) {
+    if ( meshDensity == Coarse ) {
         // For lengths under 48 in, lengthIn / (lengthIn / 4) is always 4, so short spans get a
         // fixed 4 cells. For example, 36 in gives 4, while 96 in gives 24. The nonzero check keeps
         // a zero length out of that division.
@@ -353,7 +353,7 @@ private static object GetFloorGridDimension( dynamic length, int meshDensity )
         }
         return Py.Int(Py.Round( lengthIn / 4 ) );
     }
-    else if ( meshDensity == 1 ) {
+    else if ( meshDensity == Medium ) {
         // Densities 1 and 2 return an unrounded double, while density 0 returns an int. That mix
         // is why the return type is object, so callers must handle both.
         return lengthIn / 5;
@@ -367,10 +367,10 @@ private static int GetRackGridDimension( dynamic length, double tilepersft, int 
     // The rack count is about one cell per foot, rounded, with a minimum that rises with density.
     // For example, 2.4 ft at density 0 gives 2.
     double lengthFt = length.GetValueInUnits( "ft" ) ;
-    if ( meshDensity == 0 ) {
+    if ( meshDensity == Coarse ) {
         return Py.Int(Py.Round( Math.Max( lengthFt, 2) ) );    
     }
-    else if ( meshDensity == 1 ) {
+    else if ( meshDensity == Medium ) {
         return Py.Int(Py.Round( Math.Max( lengthFt, 3 ) ) );
     }   
     else {
@@ -390,7 +390,7 @@ private static int GetRackGridDimension( dynamic length, double tilepersft, int 
 /// density.
 /// </summary>
 private static int GetSupCoolGridDimension( int meshDensity ) {
-    if ( meshDensity == 0 ) {
+    if ( meshDensity == Coarse ) {
         return 3;
     }
     else {
