@@ -18,7 +18,7 @@ namespace Welvoro.CoolSim.Scripts{
         /// AdvPostProcessingComm.
         /// </summary>
         public override void DoWork(ICommContext context){
-            dynamic rootDoc = ((ICommBase)context.CurrentApplication.Session).CurrentContext.CurrentRootDocument;
+            dynamic rootDoc = context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
             dynamic target = context.GetObject("Target");
 
             IGuiSetupAid guiSetupAid = target.GetGuiAid();

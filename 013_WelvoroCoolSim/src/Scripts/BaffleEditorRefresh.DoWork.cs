@@ -96,7 +96,7 @@ namespace Welvoro.CoolSim.Scripts
 
             string plane = Py.Str(planeCtl.Value);
             dynamic rotateFlag = editor.GetCachedViewSpec("Rotate", context);
-            if (object.Equals((object)plane, (object)"YZ"))
+            if (object.Equals(plane, "YZ"))
             {
                 EndPointXSpec.Enabled = false;
                 EndPointZSpec.Enabled = true;
@@ -120,7 +120,7 @@ namespace Welvoro.CoolSim.Scripts
                 // data.
                 XDim = 0;
             }
-            else if (object.Equals((object)plane, (object)"XZ")){
+            else if (object.Equals(plane, "XZ")){
                 EndPointXSpec.Enabled = true;
                 EndPointZSpec.Enabled = true;
                 StartPointYSpec.Enabled = true;
@@ -128,7 +128,7 @@ namespace Welvoro.CoolSim.Scripts
                 rotateFlag.Enabled = XDim != ZDim;
                 YDim = 0;
             }
-            else if (object.Equals((object)plane, (object)"XY"))
+            else if (object.Equals(plane, "XY"))
             {
                 EndPointXSpec.Enabled = true;
                 if (Equals(myLocation.Value, "Custom"))

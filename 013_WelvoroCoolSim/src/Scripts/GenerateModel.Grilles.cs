@@ -14,7 +14,7 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         private void Grilles( ICommContext context)
         {
-            foreach (dynamic grill in ((RootDocumentComm)m_doc).GetActiveChildrenUnderRoot<Welvoro.CoolSim.Comms.Grill>(context))
+            foreach (dynamic grill in m_doc.GetActiveChildrenUnderRoot<Welvoro.CoolSim.Comms.Grill>(context))
             {
                 if (grill.IsGeometryActive)
                 {

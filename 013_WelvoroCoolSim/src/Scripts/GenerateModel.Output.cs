@@ -168,9 +168,7 @@ namespace Welvoro.CoolSim.Scripts
         {
             // Lower corner on one axis: centre minus half the size, so a translation of 2 and size
             // 1 gives 1.5.
-            var temp1 = geomComm.Transform.Translation[index].Value - geomComm.Size[index].Value * 0.5;
-
-            return temp1;
+            return geomComm.Transform.Translation[index].Value - geomComm.Size[index].Value * 0.5;
         }
     }
 }

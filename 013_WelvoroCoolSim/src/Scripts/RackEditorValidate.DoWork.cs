@@ -117,7 +117,7 @@ namespace Welvoro.CoolSim.Scripts
                         // Individual rack specification is turned on both on the front copy and
                         // through SetData, which keeps the spec and the editor field in agreement.
                         lSpec.IndividualRackSpecification.Value = true;
-                        target.SetData("Individual Rack Specification", (object)true, context);
+                        target.SetData("Individual Rack Specification", true, context);
                         EditorAid.Temp(target, "RefreshAll", context).Value = true;
                         // The fields show the built racks before the edit is applied.
                         target.ScriptRequestsRefreshFromCopy = true;
