@@ -14,13 +14,13 @@ namespace Welvoro.CoolSim.Scripts
         private void SetValuesParentedForCrac( dynamic parentComm , dynamic childComm , string additionalValues)
         {
 
-            dynamic vpc = parentComm.Transform.Translation;
+            dynamic translation = parentComm.Transform.Translation;
             // Y ignores the child's points and the parent's Y translation.
-            var vs =  new object[] { vpc[0].Value + GetPoint1(childComm, 0), parentComm.Size.Y.Value + parentComm.CeilingExtensionHeight.Value,
-                vpc[2].Value + GetPoint1(childComm, 2) };
+            var point1 =  new object[] { translation[0].Value + GetPoint1(childComm, 0), parentComm.Size.Y.Value + parentComm.CeilingExtensionHeight.Value,
+                translation[2].Value + GetPoint1(childComm, 2) };
 
-            PrintSetval(vs ,  new object[]{vpc[0].Value + GetPoint2(childComm, 0), parentComm.Size.Y.Value + parentComm.CeilingExtensionHeight.Value,
-                vpc[2].Value + GetPoint2(childComm, 2)},
+            PrintSetval(point1 ,  new object[]{translation[0].Value + GetPoint2(childComm, 0), parentComm.Size.Y.Value + parentComm.CeilingExtensionHeight.Value,
+                translation[2].Value + GetPoint2(childComm, 2)},
                 additionalValues);
 
         }

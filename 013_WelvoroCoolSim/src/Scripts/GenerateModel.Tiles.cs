@@ -13,19 +13,19 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         private void Tiles(Welvoro.Comm.Context.ICommContext context)
         {
-            double block = m_tileBottom;
+            double tileBottom = m_tileBottom;
             List<Welvoro.CoolSim.Comms.TileRow> tileRowList = m_tilerows;
             int  rowNum = 0;
             foreach (dynamic row in tileRowList)
             {
                 int Column = 0;
-                double num = 0.0;
+                double rowOpenArea = 0.0;
                 // When tiles are not specified individually, the first tile's open area stands for
-                // the whole row. Otherwise num stays 0 and the else branch reads each tile's own
+                // the whole row. Otherwise rowOpenArea stays 0 and the else branch reads each tile's own
                 // value.
                 if (!row.IndividualTileSpecification.Value)
                 {
-                    num = row.Tiles[0].PercentOpenArea.Value;
+                    rowOpenArea = row.Tiles[0].PercentOpenArea.Value;
                 }
                 foreach (dynamic tile in row.Tiles)
                 {
@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Scripts
                         // The block's lower y comes from the shared tile bottom rather than the
                         // tile's own point1, so every block spans from the same floor level up to
                         // its point2.
-                        point_string = point_string + Py.Str(HandleNumber(block)) + " ";
+                        point_string = point_string + Py.Str(HandleNumber(tileBottom)) + " ";
                         point_string = point_string + Py.Str(HandleNumber(GetPoint1(tile, 2))) + "} point2 {";
                         point_string = point_string + Py.Str(HandleNumber(GetPoint2(tile, 0))) + " ";
                         point_string = point_string + Py.Str(HandleNumber(GetPoint2(tile, 1))) + " ";
@@ -59,11 +59,11 @@ namespace Welvoro.CoolSim.Scripts
                         double ycoeffq = 0.0;
                         // A row-level open area of 0 also falls through here, so each tile is then
                         // checked on its own.
-                        if ((num != 0) && (Py.Pow(num / 100.0, 2.0) != 0.0))
+                        if ((rowOpenArea != 0) && (Py.Pow(rowOpenArea / 100.0, 2.0) != 0.0))
                         {
                             // Loss coefficient from open fraction f: ((0.707*(1-f)^0.375 + 1 -
                             // f)^2) / f^2. For 25% open, f=0.25 gives about 21.8.
-                            ycoeffq = Py.Div(Py.Pow(0.707 * Py.Pow(1.0 - num / 100.0, 0.375) + 1.0 - num / 100.0, 2.0), Py.Pow(num / 100.0, 2.0));
+                            ycoeffq = Py.Div(Py.Pow(0.707 * Py.Pow(1.0 - rowOpenArea / 100.0, 0.375) + 1.0 - rowOpenArea / 100.0, 2.0), Py.Pow(rowOpenArea / 100.0, 2.0));
                         }
                         else
                         {
@@ -124,8 +124,8 @@ namespace Welvoro.CoolSim.Scripts
                         string bot_face_names = Py.Cat(row.Name) + "_" + Py.Str(Column + 1);
                         StartObject("opening", "bot_face_" + ConvertName(bot_face_names), "Tile");
                         StartShape("body_shape", "shape_quad");
-                        // Bottom faces sit at the tile bottom height passed in as block.
-                        SetFaceValues(tile, 1, block, "plane {1}");
+                        // Bottom faces sit at the tile bottom height passed in as tileBottom.
+                        SetFaceValues(tile, 1, tileBottom, "plane {1}");
                         PrintIndented("setunits xoff ft ys ft yd ft zoff ft ye ft xs ft xd ft yoff ft zs ft xe ft zd ft ze ft");
                         EndShape();
                         EndObject();
