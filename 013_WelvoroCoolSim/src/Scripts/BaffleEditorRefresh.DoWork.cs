@@ -17,8 +17,8 @@ namespace Welvoro.CoolSim.Scripts
         public override void DoWork(ICommContext context)
         {
             dynamic document = context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
-            dynamic target0 = context.GetObject("Target");
-            IGuiSetupAid editor = target0.GetGuiAid();
+            dynamic targetObject = context.GetObject("Target");
+            IGuiSetupAid editor = targetObject.GetGuiAid();
             dynamic target = editor.GetFrontCopy(context);
             if (!CommFactory.IsOfType(target.GetType(), "Baffle"))
             {

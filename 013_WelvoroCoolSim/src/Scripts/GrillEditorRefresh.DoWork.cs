@@ -25,34 +25,34 @@ namespace Welvoro.CoolSim.Scripts
             if (!CommFactory.IsOfType( frontCopy.GetType(), "Grill")) return;
 
             //these are the nominal input geometric view specs.
-            dynamic temp1 = EditorAid.Temp(guiAid, "Start Point X", context);
-            dynamic temp2 = EditorAid.Temp(guiAid, "Start Point Y", context);
-            dynamic temp3 = EditorAid.Temp(guiAid, "Start Point Z", context);
-            dynamic temp4 = EditorAid.Temp(guiAid, "End Point X", context);
-            dynamic temp5 = EditorAid.Temp(guiAid, "End Point Y", context);
-            dynamic temp6 = EditorAid.Temp(guiAid, "End Point Z", context);
-            dynamic data1 = EditorAid.Data(guiAid, "Size.X", context);
-            dynamic data2 = EditorAid.Data(guiAid, "Size.Y", context);
-            dynamic data3 = EditorAid.Data(guiAid, "Size.Z", context);
-            dynamic data4 = EditorAid.Data(guiAid, "Transform.Translation.X", context);
-            dynamic data5 = EditorAid.Data(guiAid, "Transform.Translation.Y", context);
-            dynamic data6 = EditorAid.Data(guiAid, "Transform.Translation.Z", context);
+            dynamic startXTemp = EditorAid.Temp(guiAid, "Start Point X", context);
+            dynamic startYTemp = EditorAid.Temp(guiAid, "Start Point Y", context);
+            dynamic startZTemp = EditorAid.Temp(guiAid, "Start Point Z", context);
+            dynamic endXTemp = EditorAid.Temp(guiAid, "End Point X", context);
+            dynamic endYTemp = EditorAid.Temp(guiAid, "End Point Y", context);
+            dynamic endZTemp = EditorAid.Temp(guiAid, "End Point Z", context);
+            dynamic sizeXData = EditorAid.Data(guiAid, "Size.X", context);
+            dynamic sizeYData = EditorAid.Data(guiAid, "Size.Y", context);
+            dynamic sizeZData = EditorAid.Data(guiAid, "Size.Z", context);
+            dynamic translationXData = EditorAid.Data(guiAid, "Transform.Translation.X", context);
+            dynamic translationYData = EditorAid.Data(guiAid, "Transform.Translation.Y", context);
+            dynamic translationZData = EditorAid.Data(guiAid, "Transform.Translation.Z", context);
 
             //the start point is the translation less half of the size
-            double param1 = data4.Value - data1.Value * 0.5;
-            double param2 = data5.Value - data2.Value * 0.5;
-            double param3 = data6.Value - data3.Value * 0.5;
+            double startX = translationXData.Value - sizeXData.Value * 0.5;
+            double startY = translationYData.Value - sizeYData.Value * 0.5;
+            double startZ = translationZData.Value - sizeZData.Value * 0.5;
 
             //these represent the location values
-            temp1.Value = param1;
-            temp2.Value = param2;
-            temp3.Value = param3;
+            startXTemp.Value = startX;
+            startYTemp.Value = startY;
+            startZTemp.Value = startZ;
 
             // The end point is the start plus the full size, e.g. translation 2 and size 1 give
             // start 1.5 and end 2.5 on that axis.
-            temp4.Value = param1 + data1.Value;
-            temp5.Value = param2 + data2.Value;
-            temp6.Value = param3 + data3.Value;
+            endXTemp.Value = startX + sizeXData.Value;
+            endYTemp.Value = startY + sizeYData.Value;
+            endZTemp.Value = startZ + sizeZData.Value;
 
             //setup the numeric entry mode
             EditorSnap.Refresh(guiAid, frontCopy, context);
@@ -60,25 +60,25 @@ namespace Welvoro.CoolSim.Scripts
             //don't allow either point editing when we are in size mode
             dynamic grillePlane = guiAid.GetCachedViewSpec("GrillePlane", context);
 
-            dynamic end = guiAid.GetContainerViewSpec("Use Size Input", context);
-            dynamic size = guiAid.GetContainerViewSpec("Use End Input", context);
+            dynamic useSizeInput = guiAid.GetContainerViewSpec("Use Size Input", context);
+            dynamic useEndInput = guiAid.GetContainerViewSpec("Use End Input", context);
 
-            dynamic p1 = guiAid.GetCachedViewSpec("Start Point X", context);
-            dynamic p2 = guiAid.GetCachedViewSpec("Start Point Z", context);
-            dynamic p4 = guiAid.GetCachedViewSpec("End Point X", context);
-            dynamic p5 = guiAid.GetCachedViewSpec("End Point Z", context);
+            dynamic startXSpec = guiAid.GetCachedViewSpec("Start Point X", context);
+            dynamic startZSpec = guiAid.GetCachedViewSpec("Start Point Z", context);
+            dynamic endXSpec = guiAid.GetCachedViewSpec("End Point X", context);
+            dynamic endZSpec = guiAid.GetCachedViewSpec("End Point Z", context);
 
-            dynamic s1 = guiAid.GetCachedViewSpec("Size.X", context);
-            dynamic s2 = guiAid.GetCachedViewSpec("Size.Y", context);
-            dynamic s3 = guiAid.GetCachedViewSpec("Size.Z", context);
+            dynamic sizeXSpec = guiAid.GetCachedViewSpec("Size.X", context);
+            dynamic sizeYSpec = guiAid.GetCachedViewSpec("Size.Y", context);
+            dynamic sizeZSpec = guiAid.GetCachedViewSpec("Size.Z", context);
 
             dynamic useEnd = EditorAid.Temp(guiAid, "Use End Points", context);
             dynamic useSize = EditorAid.Temp(guiAid, "Use Size", context);
             bool curValue = useSize.Value;
             // The two mode flags are kept opposite, so exactly one input container is shown.
             useEnd.Value = !curValue;
-            end.Visible = curValue;
-            size.Visible = !curValue;
+            useSizeInput.Visible = curValue;
+            useEndInput.Visible = !curValue;
 
             // Only a custom location lets the user pick the plane; every fixed location overwrites
             // GrillePlane before the plane checks below read it.
@@ -109,58 +109,58 @@ namespace Welvoro.CoolSim.Scripts
 			{
 				// X is normal to this plane, so the end point keeps the start X instead of the
 				// start plus size set earlier; Y and Z still span the size.
-				temp4.Value = temp1.Value;
-				temp5.Value = temp2.Value + data2.Value;
-				temp6.Value = temp3.Value + data3.Value;
+				endXTemp.Value = startXTemp.Value;
+				endYTemp.Value = startYTemp.Value + sizeYData.Value;
+				endZTemp.Value = startZTemp.Value + sizeZData.Value;
 
 				// X is fixed on a YZ plane, so the X entries of both points and Size.X are locked
 				// while Y and Z stay editable.
-				p4.Enabled = false;
-				p5.Enabled = true;
-				p1.Enabled = false;
-				p2.Enabled = true;
+				endXSpec.Enabled = false;
+				endZSpec.Enabled = true;
+				startXSpec.Enabled = false;
+				startZSpec.Enabled = true;
 
-				s1.Enabled = false;
-				s2.Enabled = true;
-				s3.Enabled = true;
+				sizeXSpec.Enabled = false;
+				sizeYSpec.Enabled = true;
+				sizeZSpec.Enabled = true;
 			}
 			else if (frontCopy.GrillePlane == GrillePlaneType.XZ)
 			{
 				// Y is normal to this plane, so the end point keeps the start Y and only X and Z
 				// span the size.
-				temp4.Value = temp1.Value + data1.Value;
-				temp5.Value = temp2.Value;
-				temp6.Value = temp3.Value + data3.Value;
+				endXTemp.Value = startXTemp.Value + sizeXData.Value;
+				endYTemp.Value = startYTemp.Value;
+				endZTemp.Value = startZTemp.Value + sizeZData.Value;
 
 				// This branch enables all four point fields and locks Size.Y, since Y is fixed on
 				// an XZ plane.
-				p4.Enabled = true;
-				p5.Enabled = true;
-				p1.Enabled = true;
-				p2.Enabled = true;
+				endXSpec.Enabled = true;
+				endZSpec.Enabled = true;
+				startXSpec.Enabled = true;
+				startZSpec.Enabled = true;
 
-				s1.Enabled = true;
-				s2.Enabled = false;
-				s3.Enabled = true;
+				sizeXSpec.Enabled = true;
+				sizeYSpec.Enabled = false;
+				sizeZSpec.Enabled = true;
 			}
 			else if (frontCopy.GrillePlane == GrillePlaneType.XY)
 			{
 				// Z is normal to this plane, so the end point keeps the start Z and only X and Y
 				// span the size.
-				temp4.Value = temp1.Value + data1.Value;
-				temp5.Value = temp2.Value + data2.Value;
-				temp6.Value = temp3.Value;
+				endXTemp.Value = startXTemp.Value + sizeXData.Value;
+				endYTemp.Value = startYTemp.Value + sizeYData.Value;
+				endZTemp.Value = startZTemp.Value;
 
 				// Z is fixed on an XY plane, so the Z entries of both points and Size.Z are
 				// locked.
-				p4.Enabled = true;
-				p5.Enabled = false;
-				p1.Enabled = true;
-				p2.Enabled = false;
+				endXSpec.Enabled = true;
+				endZSpec.Enabled = false;
+				startXSpec.Enabled = true;
+				startZSpec.Enabled = false;
 
-				s1.Enabled = true;
-				s2.Enabled = true;
-				s3.Enabled = false;
+				sizeXSpec.Enabled = true;
+				sizeYSpec.Enabled = true;
+				sizeZSpec.Enabled = false;
 			}
 
             dynamic geo = guiAid.GetContainerViewSpec("Geometry", context);
