@@ -423,28 +423,28 @@ namespace Welvoro.CoolSim.Scripts
                 PrintIndented("current_stype cyl");
 
                 StartShape("body_shape", "shape_cyl");
-                var arr = GetVectorFromAxis(block.CylinderAxis);
+                var axisVector = GetVectorFromAxis(block.CylinderAxis);
                 // Translation is taken as the middle of the cylinder, so the first end sits half a
                 // height back along the axis. For example, Y 5 with height 2 along Y gives a
                 // centre Y of 4.
                 var center = new[]
                 {
-                    block.Transform.Translation.X.Value - .5 * block.CylinderHeight.Value * arr[0],
-                    block.Transform.Translation.Y.Value - .5 * block.CylinderHeight.Value * arr[1],
-                    block.Transform.Translation.Z.Value - .5 * block.CylinderHeight.Value * arr[2],
+                    block.Transform.Translation.X.Value - .5 * block.CylinderHeight.Value * axisVector[0],
+                    block.Transform.Translation.Y.Value - .5 * block.CylinderHeight.Value * axisVector[1],
+                    block.Transform.Translation.Z.Value - .5 * block.CylinderHeight.Value * axisVector[2],
                 };
 
                 // The plane index is derived from the same axis vector used to offset the centre.
-                var plane = GetPlaneFromNormalVector(arr);
+                var plane = GetPlaneFromNormalVector(axisVector);
 
                 PrintIndented("setval center {"
                     + Py.Str(center[0]) + " "
                     + Py.Str(center[1]) + " "
                     + Py.Str(center[2])
                     + "} center2 {"
-                    + Py.Str(center[0] + block.CylinderHeight.Value * arr[0]) + " "
-                    + Py.Str(center[1] + block.CylinderHeight.Value * arr[1]) + " "
-                    + Py.Str(center[2] + block.CylinderHeight.Value * arr[2])
+                    + Py.Str(center[0] + block.CylinderHeight.Value * axisVector[0]) + " "
+                    + Py.Str(center[1] + block.CylinderHeight.Value * axisVector[1]) + " "
+                    + Py.Str(center[2] + block.CylinderHeight.Value * axisVector[2])
                     + "} volume_flag {0} changes {0} plane {" + Py.Str(plane) + "}"
                     + " radius {" + Py.Str(block.CylinderRadius.Value) + "}"
                     + " iradius {0}"

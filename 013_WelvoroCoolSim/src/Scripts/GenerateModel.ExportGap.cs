@@ -15,9 +15,9 @@ namespace Welvoro.CoolSim.Scripts
 	{
         /// <summary>
         /// Writes the gap's near face as a plate, and a wall at its far face only when the rack's
-        /// position across the row equals lastRackRowChck, so the end rack of a row closes the gap.
+        /// position across the row equals lastRackRowCheck, so the end rack of a row closes the gap.
         /// </summary>
-        void ExportGap(dynamic gap, dynamic rack, dynamic rackrow, string name, string group, double lastRackRowChck)
+        void ExportGap(dynamic gap, dynamic rack, dynamic rackrow, string name, string group, double lastRackRowCheck)
         {
             int uFaceDir = GetPlaneFromNormalComm(gap["Front Direction"]);
             int planeFlag = 0;
@@ -28,14 +28,14 @@ namespace Welvoro.CoolSim.Scripts
             StartShape("body_shape", "shape_quad");
             // Near face sits half the gap size before the gap centre, offset by the rack position;
             // e.g. rack 4.0, gap 1.0, size 0.6 gives 4.7.
-            double iradius = rack.Transform.Translation[planeFlag].Value + gap.Transform.Translation[planeFlag].Value - 0.5 * gap.Size[planeFlag].Value;
+            double facePosition = rack.Transform.Translation[planeFlag].Value + gap.Transform.Translation[planeFlag].Value - 0.5 * gap.Size[planeFlag].Value;
             if (uFaceDir == 0) //x
             {
-                SetFaceValuesParented(rack, gap, planeFlag, iradius, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {2} iradius {0} thickness {0}");
+                SetFaceValuesParented(rack, gap, planeFlag, facePosition, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {2} iradius {0} thickness {0}");
             }
             else
             {
-                SetFaceValuesParented(rack, gap, planeFlag, iradius, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {0} iradius {0} thickness {0}");
+                SetFaceValuesParented(rack, gap, planeFlag, facePosition, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {0} iradius {0} thickness {0}");
             }
             EndShape();
             EndObject();
@@ -51,20 +51,20 @@ namespace Welvoro.CoolSim.Scripts
             }
             // Exact double comparison, so the caller must pass a value taken from the same
             // translation component.
-            if (lastRackRowChck == lastGapRackRowCheck)
+            if (lastRackRowCheck == lastGapRackRowCheck)
             {
                 StartObject("wall", name + "_Wall_2", "");
                 StartShape("body_shape", "shape_quad");
                 // Far face mirrors the near one at plus half the gap size; with the numbers above,
                 // 5.3.
-                iradius = rack.Transform.Translation[planeFlag].Value + gap.Transform.Translation[planeFlag].Value + 0.5 * gap.Size[planeFlag].Value;
+                facePosition = rack.Transform.Translation[planeFlag].Value + gap.Transform.Translation[planeFlag].Value + 0.5 * gap.Size[planeFlag].Value;
                 if (uFaceDir == 0) //x
                 {
-                    SetFaceValuesParented(rack, gap, planeFlag, iradius, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {2} iradius {0} thickness {0}");
+                    SetFaceValuesParented(rack, gap, planeFlag, facePosition, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {2} iradius {0} thickness {0}");
                 }
                 else
                 {
-                    SetFaceValuesParented(rack, gap, planeFlag, iradius, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {0} iradius {0} thickness {0}");
+                    SetFaceValuesParented(rack, gap, planeFlag, facePosition, "volume_flag {1} split_flag {0} plate_flag {1} diff_flag {0} plane {0} iradius {0} thickness {0}");
                 }
                 EndShape();
                 EndObject();
