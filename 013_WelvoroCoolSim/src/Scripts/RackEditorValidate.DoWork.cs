@@ -95,9 +95,9 @@ namespace Welvoro.CoolSim.Scripts
                 }
                 else if (Equals(name, "Cable Cutout Button"))
                 {
-                    dynamic aCutout = target.GetContainerViewSpec("Cable Cutouts", context);
-                    aCutout.Activate(context, false);
-                    aCutout.MinimalReset(context, true);
+                    dynamic cableCutouts = target.GetContainerViewSpec("Cable Cutouts", context);
+                    cableCutouts.Activate(context, false);
+                    cableCutouts.MinimalReset(context, true);
                 }
                 else if (Equals(name, "Rack Builder"))
                 {
@@ -153,12 +153,12 @@ namespace Welvoro.CoolSim.Scripts
                     EditorAid.Temp(target, "Rack Number", context).Value = Py.Str(context.GetDataItem("ValueOfViewThatChanged"));
                     // The value picked is read from the control, and may be either a display label
                     // or a raw value.
-                    dynamic v = context.GetDataItem("ValueOfViewThatChanged");
-                    if(v is string)
+                    dynamic pickedValue = context.GetDataItem("ValueOfViewThatChanged");
+                    if(pickedValue is string)
                     {
                         // The "All" choice is stored as index 0, the same value that the first
                         // rack's label "1" produces.
-                        if (Equals(v, "All"))
+                        if (Equals(pickedValue, "All"))
                         {
                             EditorAid.Temp(target, "LastRackNum", context).Value = 0;
                         }
@@ -168,7 +168,7 @@ namespace Welvoro.CoolSim.Scripts
                             // stored zero-based, so "3" becomes 2. short.Parse throws on text that
                             // is not a whole number or lies outside the short range, and a label
                             // of "0" gives -1.
-                            EditorAid.Temp(target, "LastRackNum", context).Value = short.Parse(v) - 1;
+                            EditorAid.Temp(target, "LastRackNum", context).Value = short.Parse(pickedValue) - 1;
                         }
 
                     }
@@ -176,7 +176,7 @@ namespace Welvoro.CoolSim.Scripts
                     {
                         // A non-string original value is stored exactly as it arrives, with no
                         // one-based shift, and a null value is stored as null.
-                        EditorAid.Temp(target, "LastRackNum", context).Value = v;
+                        EditorAid.Temp(target, "LastRackNum", context).Value = pickedValue;
                     }
                     
                     EditorAid.Temp(target, "RefreshAll", context).Value = true;
