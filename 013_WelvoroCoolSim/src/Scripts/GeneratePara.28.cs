@@ -1,7 +1,0 @@
-using Welvoro.Comm.Context;
-using Welvoro.Comm.Utils;
-
-namespace Welvoro.CoolSim.Scripts {
-	public partial class GeneratePara : CompiledScriptEntry {
-	}
-}
