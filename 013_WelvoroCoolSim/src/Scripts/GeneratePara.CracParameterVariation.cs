@@ -17,15 +17,15 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         private void CracParameterVariation(Welvoro.Comm.Context.ICommContext context)
         {
-            dynamic var_app = m_app;
-            dynamic var_package = m_package;
-            dynamic var_cracFailureAnalysisData = m_cracFailureAnalysisData;
-            dynamic var_density = m_density;
-            String var_strTotalCracs = m_strTotalCracs;
+            dynamic app = m_app;
+            dynamic package = m_package;
+            dynamic cracFailureAnalysisData = m_cracFailureAnalysisData;
+            dynamic density = m_density;
+            String totalCracs = m_strTotalCracs;
             Print("");
             Print("#------------------CRAC Parameter Variation Parameters -----------------------------");
             Print("");
-            if (var_cracFailureAnalysisData != null)
+            if (cracFailureAnalysisData != null)
             {
                 int otherCoolingMethodCount = 0;
                 foreach (dynamic crac in m_cracContainer)
@@ -40,15 +40,15 @@ namespace Welvoro.CoolSim.Scripts
                 // a cooling method other than 3, so the flag stays off after this call.
                 if (otherCoolingMethodCount > 0)
                 {
-                    var_cracFailureAnalysisData.UseCracFailureAnalysis = false;
+                    cracFailureAnalysisData.UseCracFailureAnalysis = false;
                 }
 
                 int fanCoilOffCount = 0;
                 foreach (dynamic crac in m_cracContainer)
                 {
-                    dynamic var_fanOn = crac["Fan On"].Value;
-                    dynamic var_coilOn = crac["Coil On"].Value;
-                    if (!(Py.Truth(var_coilOn) || Py.Truth(var_fanOn)))
+                    dynamic fanOn = crac["Fan On"].Value;
+                    dynamic coilOn = crac["Coil On"].Value;
+                    if (!(Py.Truth(coilOn) || Py.Truth(fanOn)))
                     {
                         fanCoilOffCount += 1;
                     }
@@ -58,71 +58,71 @@ namespace Welvoro.CoolSim.Scripts
                 // way as the cooling-method check above.
                 if (fanCoilOffCount > 0)
                 {
-                    var_cracFailureAnalysisData.UseCracFailureAnalysis = false;
+                    cracFailureAnalysisData.UseCracFailureAnalysis = false;
                 }
                 
 
-                if (Py.Truth(var_cracFailureAnalysisData.UseCracFailureAnalysis))
+                if (Py.Truth(cracFailureAnalysisData.UseCracFailureAnalysis))
                 {
                     Print("CS_parametric_onoff = \"on\"");
                     // Run containers are refreshed before NumberOfTrials is read, so the trial
                     // count and per-trial values below come from the updated data.
-                    var_cracFailureAnalysisData.UpdateRunContainers(context);
-                    dynamic var_iter = var_cracFailureAnalysisData["NumberOfTrials"].Value;
-                    if (var_iter > 0)
+                    cracFailureAnalysisData.UpdateRunContainers(context);
+                    dynamic trialCount = cracFailureAnalysisData["NumberOfTrials"].Value;
+                    if (trialCount > 0)
                     {
                         // Runs are written as the last zero-based trial index; for example 4
                         // trials give CS_parametric_runs = 3.
-                        Print("CS_parametric_runs = " + Py.Str(var_iter - 1));
+                        Print("CS_parametric_runs = " + Py.Str(trialCount - 1));
                         // Each table is pre-sized as trials × units, so every index written below
-                        // must stay under var_iter and m_strTotalCracs.
-                        Print("" + ("CS_crac_activity_status_CFA = [[0]*" + var_strTotalCracs + " for i in range (" + Py.Str(var_iter) + ")]") + "");
-                        Print("" + ("CS_crac_flow_rate_CFA = [[0]*" + var_strTotalCracs + " for i in range (" + Py.Str(var_iter) + ")]") + "");
-                        Print("" + ("CS_crac_mass_flow_rate_CFA = [[0]*" + var_strTotalCracs + " for i in range (" + Py.Str(var_iter) + ")]") + "");
-                        Print("" + ("CS_crac_flow_out_temp_CFA = [[0]*" + var_strTotalCracs + " for i in range (" + Py.Str(var_iter) + ")]") + "");
-                        String var_activeString = "\"active\"";
-                        String var_inactiveString = "\"inactive\"";
+                        // must stay under trialCount and m_strTotalCracs.
+                        Print("" + ("CS_crac_activity_status_CFA = [[0]*" + totalCracs + " for i in range (" + Py.Str(trialCount) + ")]") + "");
+                        Print("" + ("CS_crac_flow_rate_CFA = [[0]*" + totalCracs + " for i in range (" + Py.Str(trialCount) + ")]") + "");
+                        Print("" + ("CS_crac_mass_flow_rate_CFA = [[0]*" + totalCracs + " for i in range (" + Py.Str(trialCount) + ")]") + "");
+                        Print("" + ("CS_crac_flow_out_temp_CFA = [[0]*" + totalCracs + " for i in range (" + Py.Str(trialCount) + ")]") + "");
+                        String activeString = "\"active\"";
+                        String inactiveString = "\"inactive\"";
 
-                        for (int i = 0; i < var_iter; i++)
+                        for (int i = 0; i < trialCount; i++)
                         {
                             // The column index restarts at zero for each trial and follows the
                             // order of m_cracContainer, so unit columns line up across trials.
-                            int var_tempCount = 0;
+                            int cracIndex = 0;
                             Print("");
                             Print("#Trial Num = " + Py.Str(i));
                             foreach (dynamic crac in m_cracContainer)
                             {
                                 Print("#CRAC_NAME = " + Py.Str(crac.Name));
-                                dynamic var_tempStatus = var_cracFailureAnalysisData.GetCracStatus(crac.GUID, i, context).Value;
-                                if (var_tempStatus == true)
+                                dynamic cracStatus = cracFailureAnalysisData.GetCracStatus(crac.GUID, i, context).Value;
+                                if (cracStatus == true)
                                 {
-                                    Print("CS_crac_activity_status_CFA[" + Py.Str(i) + "][" + Py.Str(var_tempCount) +
-                                        "]=" + var_activeString);
+                                    Print("CS_crac_activity_status_CFA[" + Py.Str(i) + "][" + Py.Str(cracIndex) +
+                                        "]=" + activeString);
                                 }
                                 else
                                 {
                                     Print("CS_crac_activity_status_CFA[" + Py.Str(i) + "][" +
-                                    Py.Str(var_tempCount) + "]=" + var_inactiveString);
+                                    Py.Str(cracIndex) + "]=" + inactiveString);
                                 }
 
 
-                                dynamic var_tempFlowRate = var_cracFailureAnalysisData.GetCracFlowRate(crac.GUID, i, context).Value;
-                                Print("CS_crac_flow_rate_CFA[" + Py.Str(i) + "][" + Py.Str(var_tempCount) +
-                                    "]=" + FormatNumber(var_tempFlowRate));
+                                dynamic flowRate = cracFailureAnalysisData.GetCracFlowRate(crac.GUID, i, context).Value;
+                                Print("CS_crac_flow_rate_CFA[" + Py.Str(i) + "][" + Py.Str(cracIndex) +
+                                    "]=" + FormatNumber(flowRate));
 
                                 // Mass flow is the volume flow times m_density; for example a flow
                                 // of 2 with a density of 1.2 gives 2.4.
-                                Print("CS_crac_mass_flow_rate_CFA[" + Py.Str(i) + "][" + Py.Str(var_tempCount) +
-                                    "]=" + FormatNumber(var_tempFlowRate * var_density));
+                                Print("CS_crac_mass_flow_rate_CFA[" + Py.Str(i) + "][" + Py.Str(cracIndex) +
+                                    "]=" + FormatNumber(flowRate * density));
 
                                 // The supply temperature is taken in kelvin whatever the unit set
                                 // in the model.
-                                dynamic var_tempCracTemp = var_cracFailureAnalysisData.GetCracSupplyTemperature(crac.GUID, i, context).GetValueInUnits(
+                                dynamic supplyTemperature = cracFailureAnalysisData.GetCracSupplyTemperature(crac.GUID, i, context).GetValueInUnits(
                                     "K");
-                                Print("CS_crac_flow_out_temp_CFA[" + Py.Str(i) + "][" + Py.Str(var_tempCount) +
-                                    "]=" + FormatNumber(var_tempCracTemp));
+                                Print("CS_crac_flow_out_temp_CFA[" + Py.Str(i) + "][" + Py.Str(cracIndex) +
+                                    "]=" + FormatNumber(supplyTemperature));
 
-                                var_tempCount = var_tempCount + 1;
+                                cracIndex = cracIndex + 1;
                             }
                         }
                     }
@@ -135,13 +135,13 @@ namespace Welvoro.CoolSim.Scripts
             Print("");
             Print("#------------------ CRAC Store Case Data on Server -----------------------------");
             Print("");
-            var var_globalPref = var_app["Preferences"];
+            var globalPref = app["Preferences"];
 
-            var var_remote = var_package.Remote.GetChildByName("Store Simulation Files");
-            String var_strR = "False";
+            var storeSimulationFiles = package.Remote.GetChildByName("Store Simulation Files");
+            String falseText = "False";
             // The check matches the text of the child, not a boolean: any string form that
             // contains "False" gives 0, and everything else, including a missing child, gives 1.
-            if ((Py.Str(var_remote)).IndexOf(var_strR, StringComparison.Ordinal) >= 0)
+            if ((Py.Str(storeSimulationFiles)).IndexOf(falseText, StringComparison.Ordinal) >= 0)
             {
                 Print("CS_store_case_data_on_server = 0");
             }
@@ -150,10 +150,10 @@ namespace Welvoro.CoolSim.Scripts
                 Print("CS_store_case_data_on_server = 1");
             }
 
-            var var_hostFileRemote = var_package.Remote.GetChildByName("Store Hyperlink Files");
-            String var_strH = "True";
+            var storeHyperlinkFiles = package.Remote.GetChildByName("Store Hyperlink Files");
+            String trueText = "True";
             // The opposite default applies here: hosting is 1 only when the text contains "True".
-            if ((Py.Str(var_hostFileRemote)).IndexOf(var_strH, StringComparison.Ordinal) >= 0)
+            if ((Py.Str(storeHyperlinkFiles)).IndexOf(trueText, StringComparison.Ordinal) >= 0)
             {
                 Print("CS_report_hosting = 1");
             }
@@ -163,8 +163,8 @@ namespace Welvoro.CoolSim.Scripts
             }
 
             Print("CS_new_report = 1");
-            var var_cvfPref = var_globalPref.GetPreferenceAsBool("Advanced/3D File Format", "Turn on CVF", context);
-            if (Py.Truth(var_cvfPref))
+            var cvfPref = globalPref.GetPreferenceAsBool("Advanced/3D File Format", "Turn on CVF", context);
+            if (Py.Truth(cvfPref))
             {
                 Print("CS_cvf_on = 1");
             }
@@ -173,9 +173,9 @@ namespace Welvoro.CoolSim.Scripts
                 Print("CS_cvf_on = 0");
             }
 
-            var var_chinReportPref = var_globalPref.GetPreferenceAsBool("Advanced/Report in Chinese", "Report in Chinese",
+            var chineseReportPref = globalPref.GetPreferenceAsBool("Advanced/Report in Chinese", "Report in Chinese",
                 context);
-            if (Py.Truth(var_chinReportPref))
+            if (Py.Truth(chineseReportPref))
             {
                 Print("CS_chineseReport_on = 1");
             }
@@ -184,10 +184,10 @@ namespace Welvoro.CoolSim.Scripts
                 Print("CS_chineseReport_on = 0");
             }
 
-            var var_postReqPref = var_package.Remote.GetChildByName("Post Request");
+            var postRequest = package.Remote.GetChildByName("Post Request");
             // Unlike the two checks above, this tests the truth of the child object itself, not
             // its text.
-            if (Py.Truth(var_postReqPref))
+            if (Py.Truth(postRequest))
             {
                 Print("CS_is_post_job = 1");
             }

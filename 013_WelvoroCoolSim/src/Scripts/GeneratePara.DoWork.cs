@@ -85,21 +85,21 @@ namespace Welvoro.CoolSim.Scripts
             Print("CS_gam_path_temp = CS_gam_path_bin + \"temp\" + os.sep");
             
             //Floor Offset Parameters (We use m_room object to get floor offset parameters)
-            var nIdX = m_room["Tile Offset X"].Value;
-            Print("CS_offx = " + FormatNumber(nIdX));
-            string nIdZ = FormatNumber(m_room["Tile Offset Z"].Value);
-            Print("CS_offz = " + nIdZ);
+            var tileOffsetX = m_room["Tile Offset X"].Value;
+            Print("CS_offx = " + FormatNumber(tileOffsetX));
+            string tileOffsetZ = FormatNumber(m_room["Tile Offset Z"].Value);
+            Print("CS_offz = " + tileOffsetZ);
 
             //Floor Size Parameters
-            var xs = m_room["Floor Tile Size"].Value;
-            Print("CS_delx = " + FormatNumber(xs));
-            var zs = m_room["Floor Tile Size"].Value;
-            Print("CS_delz = " + FormatNumber(zs));
+            var tileSizeX = m_room["Floor Tile Size"].Value;
+            Print("CS_delx = " + FormatNumber(tileSizeX));
+            var tileSizeZ = m_room["Floor Tile Size"].Value;
+            Print("CS_delz = " + FormatNumber(tileSizeZ));
 
             int row_add = 0;
             int col_add = 1;
 
-            if (nIdX > 0)
+            if (tileOffsetX > 0)
             {
                 row_add = 1;
             }

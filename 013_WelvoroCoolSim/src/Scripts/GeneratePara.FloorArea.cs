@@ -7,13 +7,13 @@ namespace Welvoro.CoolSim.Scripts
     {
         private static dynamic GetFloorArea(dynamic room, Welvoro.Comm.Context.ICommContext context)
         {
-            dynamic wid_hei;
-            dynamic prisum_area;
+            dynamic roomArea;
+            dynamic blockedArea;
 
             // Size[0] times Size[2] gives the floor footprint; Size[1] is not used.
-            wid_hei = room["Size"][0].Value * room["Size"][2].Value;
+            roomArea = room["Size"][0].Value * room["Size"][2].Value;
 
-            prisum_area = 0.0;
+            blockedArea = 0.0;
 
             foreach(dynamic geometry_child in room.GetGeometryChildren<RectangularBlock>(context))
             {
@@ -21,7 +21,7 @@ namespace Welvoro.CoolSim.Scripts
                 // leave the floor area unchanged.
                 if (geometry_child.IsGeometryActive && geometry_child["Block Location"].Value == 2)
                 {
-                    prisum_area += geometry_child["Size"][0].Value * geometry_child["Size"][2].Value;
+                    blockedArea += geometry_child["Size"][0].Value * geometry_child["Size"][2].Value;
                 }
             }
 
@@ -30,13 +30,13 @@ namespace Welvoro.CoolSim.Scripts
                 if (geometry_child.IsGeometryActive && geometry_child["Block Location"].Value == 2)
                 {
                     // A cylinder's footprint is pi times radius squared.
-                    prisum_area += Math.PI * Welvoro.Comm.Utils.Py.MathPow(geometry_child["Cylinder Radius"].Value, 2);
+                    blockedArea += Math.PI * Welvoro.Comm.Utils.Py.MathPow(geometry_child["Cylinder Radius"].Value, 2);
                 }
             }
 
             // 0.09290304 is the exact square metres in one square foot, so dividing converts m² to
             // ft²; e.g. 10 m² gives about 107.64 ft².
-            return (wid_hei - prisum_area) / 0.09290304;
+            return (roomArea - blockedArea) / 0.09290304;
         }
 
     }

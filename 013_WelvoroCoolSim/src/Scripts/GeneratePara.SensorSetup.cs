@@ -28,8 +28,8 @@ namespace Welvoro.CoolSim.Scripts
 
 
             // GUID sets that decide each sensor's type tag further down.
-            HashSet<String> IgnoreGuids = referenceSensorGuids();
-            HashSet<String> IgnoreVfdGuids = cracSensorGuids(context);
+            HashSet<String> referenceGuids = referenceSensorGuids();
+            HashSet<String> vfdGuids = cracSensorGuids(context);
 
             var nSensor = m_sensorContainer.Count;
             var nSensorStr = Py.Str(nSensor);
@@ -78,7 +78,7 @@ namespace Welvoro.CoolSim.Scripts
                     if (obj.IsGeometryActive)
                     {
 
-                        if (IgnoreGuids.Contains((string)obj.GUID))
+                        if (referenceGuids.Contains((string)obj.GUID))
                         {
                             // m_cnt is still 0 throughout this loop, so every name here is
                             // converted with index 0.
@@ -118,11 +118,11 @@ namespace Welvoro.CoolSim.Scripts
 
                         // Reference membership is checked first, so a GUID present in both sets is
                         // tagged "reference_sensor", not "vfd".
-                        if (IgnoreGuids.Contains((string)obj.GUID))
+                        if (referenceGuids.Contains((string)obj.GUID))
                         {
                             Print("CS_sensor_obj_type[" + cnt + "] = \"reference_sensor\"");
                         }
-                        else if (IgnoreVfdGuids.Contains((string)obj.GUID))
+                        else if (vfdGuids.Contains((string)obj.GUID))
                         {
                             Print("CS_sensor_obj_type[" + cnt + "] = \"vfd\"");
                         }
