@@ -45,7 +45,6 @@ namespace Welvoro.CoolSim.Scripts
                     {
                         continue;
                     }
-                    dynamic name = cutout.Name;
                     // Converts the centre translation to the minimum corner: centre 10 ft, width 4
                     // ft gives x = 8 ft.
                     double x = (double)(cutout["Transform"]["Translation"][0].GetValueInUnits("ft") - 0.5 * cutout["Size"][0].GetValueInUnits("ft"));
@@ -53,7 +52,7 @@ namespace Welvoro.CoolSim.Scripts
                     double width = (double)cutout["Size"][0].GetValueInUnits("ft");
                     double breadth = (double)cutout["Size"][2].GetValueInUnits("ft");
                     double openArea = (double)cutout["Percent Open Area"].Value;
-                    Print("CS_cutout_name[" + Py.Str(i) + "] = \"" + ConvertName(name, "Cutout", i) + "\"");
+                    Print("CS_cutout_name[" + Py.Str(i) + "] = \"" + ConvertName(cutout.Name, "Cutout", i) + "\"");
                     // Row comes from the z corner and column from the x corner, and both are
                     // written as quoted strings, not numbers.
                     Print("CS_cutout_row[" + Py.Str(i) + "] = \"" + Py.Str(FindRow(z, room)) + "\"");

@@ -17,10 +17,8 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         private void CracParameterVariation(Welvoro.Comm.Context.ICommContext context)
         {
-            dynamic app = m_app;
             dynamic package = m_package;
             dynamic cracFailureAnalysisData = m_cracFailureAnalysisData;
-            dynamic density = m_density;
             String totalCracs = m_strTotalCracs;
             Print("");
             Print("#------------------CRAC Parameter Variation Parameters -----------------------------");
@@ -80,8 +78,6 @@ namespace Welvoro.CoolSim.Scripts
                         Print("" + ("CS_crac_flow_rate_CFA = [[0]*" + totalCracs + " for i in range (" + Py.Str(trialCount) + ")]") + "");
                         Print("" + ("CS_crac_mass_flow_rate_CFA = [[0]*" + totalCracs + " for i in range (" + Py.Str(trialCount) + ")]") + "");
                         Print("" + ("CS_crac_flow_out_temp_CFA = [[0]*" + totalCracs + " for i in range (" + Py.Str(trialCount) + ")]") + "");
-                        String activeString = "\"active\"";
-                        String inactiveString = "\"inactive\"";
 
                         for (int i = 0; i < trialCount; i++)
                         {
@@ -97,12 +93,12 @@ namespace Welvoro.CoolSim.Scripts
                                 if (cracStatus == true)
                                 {
                                     Print("CS_crac_activity_status_CFA[" + Py.Str(i) + "][" + Py.Str(cracIndex) +
-                                        "]=" + activeString);
+                                        "]=\"active\"");
                                 }
                                 else
                                 {
                                     Print("CS_crac_activity_status_CFA[" + Py.Str(i) + "][" +
-                                    Py.Str(cracIndex) + "]=" + inactiveString);
+                                    Py.Str(cracIndex) + "]=\"inactive\"");
                                 }
 
 
@@ -113,7 +109,7 @@ namespace Welvoro.CoolSim.Scripts
                                 // Mass flow is the volume flow times m_density; for example a flow
                                 // of 2 with a density of 1.2 gives 2.4.
                                 Print("CS_crac_mass_flow_rate_CFA[" + Py.Str(i) + "][" + Py.Str(cracIndex) +
-                                    "]=" + FormatNumber(flowRate * density));
+                                    "]=" + FormatNumber(flowRate * m_density));
 
                                 // The supply temperature is taken in kelvin whatever the unit set
                                 // in the model.
@@ -135,13 +131,12 @@ namespace Welvoro.CoolSim.Scripts
             Print("");
             Print("#------------------ CRAC Store Case Data on Server -----------------------------");
             Print("");
-            var globalPref = app["Preferences"];
+            var globalPref = m_app["Preferences"];
 
             var storeSimulationFiles = package.Remote.GetChildByName("Store Simulation Files");
-            String falseText = "False";
             // The check matches the text of the child, not a boolean: any string form that
             // contains "False" gives 0, and everything else, including a missing child, gives 1.
-            if ((Py.Str(storeSimulationFiles)).IndexOf(falseText, StringComparison.Ordinal) >= 0)
+            if ((Py.Str(storeSimulationFiles)).IndexOf("False", StringComparison.Ordinal) >= 0)
             {
                 Print("CS_store_case_data_on_server = 0");
             }
@@ -151,9 +146,8 @@ namespace Welvoro.CoolSim.Scripts
             }
 
             var storeHyperlinkFiles = package.Remote.GetChildByName("Store Hyperlink Files");
-            String trueText = "True";
             // The opposite default applies here: hosting is 1 only when the text contains "True".
-            if ((Py.Str(storeHyperlinkFiles)).IndexOf(trueText, StringComparison.Ordinal) >= 0)
+            if ((Py.Str(storeHyperlinkFiles)).IndexOf("True", StringComparison.Ordinal) >= 0)
             {
                 Print("CS_report_hosting = 1");
             }

@@ -33,8 +33,7 @@ namespace Welvoro.CoolSim.Scripts
                     // own row, hence the increment when r differs from room_size.
                     if (r - z > 0)
                     {
-                        dynamic n1 = Py.Int(Math.Floor(Py.Div(r - z, floor_size)));
-                        nz = n1;
+                        nz = Py.Int(Math.Floor(Py.Div(r - z, floor_size)));
                         if (r != room_size)
                         {
                             nz++;

@@ -112,14 +112,13 @@ namespace Welvoro.CoolSim.Scripts {
         }
 
         private void ParallelProcessing(ICommContext context) {
-            dynamic app = this.m_app;
             dynamic doc = this.m_doc;
             Print("");
             Print("#------------------------Parallel Processing ----------------------------");
             Print("");
             int minCpus = 1;
             int maxCpus = 4;
-            dynamic numCpus = app["Preferences"].GetPreferenceAsInt("RSF", "CPUs", context);
+            dynamic numCpus = m_app["Preferences"].GetPreferenceAsInt("RSF", "CPUs", context);
             // Clamps the preference into [1, 4]: 8 prints 4 and 0 prints 1. If numCpus fits none
             // of the comparisons, no cpucount line is written.
             if (minCpus <= numCpus && maxCpus >= numCpus) {
@@ -131,8 +130,7 @@ namespace Welvoro.CoolSim.Scripts {
             }
             // The key "ParellelRun" is spelled as the document stores it; anything Py.Truth treats
             // as false prints 'no'.
-            dynamic runparallel = doc["ParellelRun"].Value;
-            if (Py.Truth(runparallel)) {
+            if (Py.Truth(doc["ParellelRun"].Value)) {
                 Print("CS_parallel_request='yes'");
             }
             else {
