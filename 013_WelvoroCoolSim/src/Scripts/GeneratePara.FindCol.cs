@@ -38,7 +38,7 @@ namespace Welvoro.CoolSim.Scripts
                     // offset.
                     col = 0;
                 }
-                col = (int)(col += room.XAxisLabelStartIndex);
+                col += room.XAxisLabelStartIndex;
                 if (labelType == AxisLabelType.Integer || labelType == AxisLabelType.IntegerReverse)
                 {
                     // Labels are one-based, so index 0 shows as "1" or the first letter.

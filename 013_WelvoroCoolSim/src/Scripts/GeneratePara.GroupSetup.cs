@@ -52,16 +52,16 @@ namespace Welvoro.CoolSim.Scripts
                 {
                     // Inactive or unnamed items are skipped, so they never make another name
                     // collide.
-                    if (comm.IsGeometryActive && !string.IsNullOrEmpty(((ICommBase)comm).Name))
+                    if (comm.IsGeometryActive && !string.IsNullOrEmpty(comm.Name))
                     {
-                        string converted = Welvoro.CoolSim.Forms.Models.RackLayout.SolverName(((ICommBase)comm).Name);
+                        string converted = Welvoro.CoolSim.Forms.Models.RackLayout.SolverName(comm.Name);
                         if (!convertedNameToOriginalNames.TryGetValue(converted, out var originalSet))
                         {
                             convertedNameToOriginalNames[converted] = originalSet = new HashSet<string>();
                         }
                         // A set keeps duplicates of the same original name from counting as a
                         // collision; only distinct originals mapping to one converted name do.
-                        originalSet.Add(((ICommBase)comm).Name);
+                        originalSet.Add(comm.Name);
                     }
                 }
 

@@ -19,12 +19,12 @@ namespace Welvoro.CoolSim.Scripts
             if (Math.Abs(retSup["Normal"][2].Value) == 1)
             {
                 res = (double)retSup["Transform"]["Translation"][1].GetValueInUnits("ft");
-                res = (double)res + 0.5 * (double)crac["Size"][1].GetValueInUnits("ft") - 0.5 * (double)retSup["Size"][1].GetValueInUnits("ft");
+                res = res + 0.5 * (double)crac["Size"][1].GetValueInUnits("ft") - 0.5 * (double)retSup["Size"][1].GetValueInUnits("ft");
             }
             else
             {
                 res = (double)retSup["Transform"]["Translation"][2].GetValueInUnits("ft");
-                res = (double)res + 0.5 * (double)crac["Size"][2].GetValueInUnits("ft") - 0.5 * (double)retSup["Size"][2].GetValueInUnits("ft");
+                res = res + 0.5 * (double)crac["Size"][2].GetValueInUnits("ft") - 0.5 * (double)retSup["Size"][2].GetValueInUnits("ft");
             }
 
             return res;

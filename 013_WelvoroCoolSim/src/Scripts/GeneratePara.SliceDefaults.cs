@@ -14,7 +14,7 @@ namespace Welvoro.CoolSim.Scripts {
                 // Despite its name, maxZVal holds the span from min to max Z, so each slice is
                 // offset from minZVal. For example, min 2 and max 10 give a span of 8 and slices
                 // at 4, 6 and 8.
-                double maxZVal = ((dynamic)room.getMaxZAxis(context) - minZVal);
+                double maxZVal = (room.getMaxZAxis(context) - minZVal);
                 this.Print(("CS_temp_z_value[0] = " + Py.Str((minZVal + (maxZVal / 4)))));
                 this.Print(("CS_temp_z_value[1] = " + Py.Str((minZVal + (maxZVal / 2)))));
                 this.Print(("CS_temp_z_value[2] = " + Py.Str((minZVal + ((maxZVal * 3) / 4)))));
