@@ -18,7 +18,7 @@ namespace Welvoro.CoolSim.Scripts {
 		/// </summary>
 		private void RackPrintCutout(int i, dynamic item, ref int k, string align, double length, double width, double height, double xPos, double zPos) {
 			if (item["Cutouts"].Count > 0)  {
-				@Print(("CS_rackrow_cable_cutout_status[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = \"yes\""));
+				Print(("CS_rackrow_cable_cutout_status[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = \"yes\""));
 				double panelX = 0;
 				double panelZ = 0;
 				double panelL = 0;
@@ -62,22 +62,22 @@ namespace Welvoro.CoolSim.Scripts {
 					panelWidth = width - 0.25;
 				}
                 // This line prints the margin used above, 0.5 or 0.25.
-                @Print(("CS_rackrow_cutout_dim[" + Py.Str(i) + "] = " + (wideMargin ? "0.5" : "0.25")));
-				@Print(("CS_rackrow_cutout_x[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelX)));
-				@Print(("CS_rackrow_cutout_z[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelL)));
+                Print(("CS_rackrow_cutout_dim[" + Py.Str(i) + "] = " + (wideMargin ? "0.5" : "0.25")));
+				Print(("CS_rackrow_cutout_x[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelX)));
+				Print(("CS_rackrow_cutout_z[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelL)));
 				// Only the first cutout in the list is read; any others are ignored.
-				@Print(("CS_rackrow_cutout_popen[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(item["Cutouts"][0]["Percent Open Area"].Value)));
+				Print(("CS_rackrow_cutout_popen[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(item["Cutouts"][0]["Percent Open Area"].Value)));
 				// Area is Size[0] times Size[2], e.g. 0.6 by 0.4 gives 0.24.
-				@Print(("CS_rackrow_cutout_area[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(item["Cutouts"][0]["Size"][0].Value * item["Cutouts"][0]["Size"][2].Value)));
-				@Print(("CS_rr_cc_out_vol_wd[" + Py.Str(i) + "] = " + FormatNumber(panelLength)));
-				@Print(("CS_rr_cc_out_vol_br[" + Py.Str(i) + "] = " + FormatNumber(panelWidth)));
+				Print(("CS_rackrow_cutout_area[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(item["Cutouts"][0]["Size"][0].Value * item["Cutouts"][0]["Size"][2].Value)));
+				Print(("CS_rr_cc_out_vol_wd[" + Py.Str(i) + "] = " + FormatNumber(panelLength)));
+				Print(("CS_rr_cc_out_vol_br[" + Py.Str(i) + "] = " + FormatNumber(panelWidth)));
 				// Height is one less than the rack height passed in.
-				@Print(("CS_rr_cc_out_vol_ht[" + Py.Str(i) + "] = " + FormatNumber(height-1)));
-				@Print(("CS_rr_cc_out_vol_x[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelZ)));
-				@Print(("CS_rr_cc_out_vol_z[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelW)));
+				Print(("CS_rr_cc_out_vol_ht[" + Py.Str(i) + "] = " + FormatNumber(height-1)));
+				Print(("CS_rr_cc_out_vol_x[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelZ)));
+				Print(("CS_rr_cc_out_vol_z[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = " + FormatNumber(panelW)));
 				k = k + 1;
 			} else {
-				@Print(("CS_rackrow_cable_cutout_status[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = \"no\""));
+				Print(("CS_rackrow_cable_cutout_status[" + Py.Str(i) + "][" + Py.Str((k+1)) + "] = \"no\""));
 				k = k + 1;
 			}
         }
