@@ -182,7 +182,7 @@ Public Class JobsTest2
 
     <TestMethod>
     Public Sub DragChecksAcceptACracInsideTheRoom()
-        ' A drag (MainWindow.9.vb) tests the moved CRAC with intersect_new and a moved group
+        ' A drag (MainWindow.DesignSurfaceMouseMove.vb) tests the moved CRAC with intersect_new and a moved group
         ' with intersect_select at every step of the mouse.
         Drop(m, Slot(m, "crackObject", "crack_count"), 300, 300)
         Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
