@@ -32,8 +32,8 @@ Partial Public Class MainWindow
             ' selected object.
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 'update crac in input
-                Dim temp7 As Double
-                Dim temp8 As Integer
+                Dim storedValue As Double
+                Dim storedUnit As Integer
                 Dim length As Double
                 Dim width As Double
 
@@ -52,27 +52,27 @@ Partial Public Class MainWindow
                         SaveTheScratch()
                         ' The stored values are read after SaveTheScratch and before the check, so
                         ' a rejected entry is put back to what the unit holds at that point.
-                        temp7 = crackObject(Crac_id).heatRejec
-                        temp8 = crackObject(Crac_id).heatRejecUnit
+                        storedValue = crackObject(Crac_id).heatRejec
+                        storedUnit = crackObject(Crac_id).heatRejecUnit
                         ' With Option Strict Off the field text is converted to Double for this
                         ' comparison; an empty or non-numeric field makes the conversion throw, so
                         ' neither the message nor the restore runs.
                         If editCrackHeatRejecInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                            editCrackHeatRejecInput.Text = CStr(temp7)
+                            editCrackHeatRejecInput.Text = CStr(storedValue)
                             ' The unit combo is restored by index, so heatRejecUnit must be a
                             ' valid index into the items of editCrackHeatRejecUnit.
-                            editCrackHeatRejecUnit.SelectedIndex = temp8
+                            editCrackHeatRejecUnit.SelectedIndex = storedUnit
                             Exit Sub
                         End If
                         ' The thermostat field is checked on every Enter here, even when only
                         ' capacity was edited; CDbl throws on text that is not a number.
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                            Dim temp9 = crackObject(Crac_id).thermoStat
-                            Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                            Dim storedTstat = crackObject(Crac_id).thermoStat
+                            Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                            editthermotemp.Text = CStr(temp9)
-                            editthermotempUnit.SelectedIndex = temp10
+                            editthermotemp.Text = CStr(storedTstat)
+                            editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
                         End If
                         ' The four drawn pieces of this unit are removed before recentCrackUpdate
@@ -102,22 +102,22 @@ Partial Public Class MainWindow
                         ' the Else branch.
                         If msg = 1 Then
                             SaveTheScratch()
-                            temp7 = crackObject(Crac_id).heatRejec
-                            temp8 = crackObject(Crac_id).heatRejecUnit
+                            storedValue = crackObject(Crac_id).heatRejec
+                            storedUnit = crackObject(Crac_id).heatRejecUnit
                             ' The checks run before the save; a rejected value exits with both
                             ' modes unchanged, so the save prompt appears again on the next Enter.
                             If editCrackHeatRejecInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                                editCrackHeatRejecInput.Text = CStr(temp7)
-                                editCrackHeatRejecUnit.SelectedIndex = temp8
+                                editCrackHeatRejecInput.Text = CStr(storedValue)
+                                editCrackHeatRejecUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                                Dim temp9 = crackObject(Crac_id).thermoStat
-                                Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                                Dim storedTstat = crackObject(Crac_id).thermoStat
+                                Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                                editthermotemp.Text = CStr(temp9)
-                                editthermotempUnit.SelectedIndex = temp10
+                                editthermotemp.Text = CStr(storedTstat)
+                                editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
                             End If
                             If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -178,20 +178,20 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 1 Then   ' simulation evaluation mode 
                     'update crac in input
                     SaveTheScratch()
-                    temp7 = crackObject(Crac_id).heatRejec
-                    temp8 = crackObject(Crac_id).heatRejecUnit
+                    storedValue = crackObject(Crac_id).heatRejec
+                    storedUnit = crackObject(Crac_id).heatRejecUnit
                     If editCrackHeatRejecInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                        editCrackHeatRejecInput.Text = CStr(temp7)
-                        editCrackHeatRejecUnit.SelectedIndex = temp8
+                        editCrackHeatRejecInput.Text = CStr(storedValue)
+                        editCrackHeatRejecUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                        Dim temp9 = crackObject(Crac_id).thermoStat
-                        Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                        Dim storedTstat = crackObject(Crac_id).thermoStat
+                        Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                        editthermotemp.Text = CStr(temp9)
-                        editthermotempUnit.SelectedIndex = temp10
+                        editthermotemp.Text = CStr(storedTstat)
+                        editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub
                     End If
                     If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -222,8 +222,8 @@ Partial Public Class MainWindow
         If e.KeyValue = 13 Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 'update crac in input
-                Dim temp7 As Double
-                Dim temp8 As Integer
+                Dim storedValue As Double
+                Dim storedUnit As Integer
                 Dim length As Double
                 Dim width As Double
 
@@ -234,22 +234,22 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 0 Then   ' Circular mode : default, simple mode  
                     If ModeModule.dis_mode2 = 0 Then ' No Scratch pad changes 
                         SaveTheScratch()
-                        temp7 = crackObject(Crac_id).heatRejec
-                        temp8 = crackObject(Crac_id).heatRejecUnit
+                        storedValue = crackObject(Crac_id).heatRejec
+                        storedUnit = crackObject(Crac_id).heatRejecUnit
                         ' Text is converted to Double for the comparison; empty or non-numeric
                         ' text throws.
                         If editCrackHeatRejecInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                            editCrackHeatRejecInput.Text = CStr(temp7)
-                            editCrackHeatRejecUnit.SelectedIndex = temp8
+                            editCrackHeatRejecInput.Text = CStr(storedValue)
+                            editCrackHeatRejecUnit.SelectedIndex = storedUnit
                             Exit Sub
                         End If
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                            Dim temp9 = crackObject(Crac_id).thermoStat
-                            Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                            Dim storedTstat = crackObject(Crac_id).thermoStat
+                            Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                            editthermotemp.Text = CStr(temp9)
-                            editthermotempUnit.SelectedIndex = temp10
+                            editthermotemp.Text = CStr(storedTstat)
+                            editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
                         End If
                         If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -274,20 +274,20 @@ Partial Public Class MainWindow
                         ' nothing.
                         If msg = 1 Then
                             SaveTheScratch()
-                            temp7 = crackObject(Crac_id).heatRejec
-                            temp8 = crackObject(Crac_id).heatRejecUnit
+                            storedValue = crackObject(Crac_id).heatRejec
+                            storedUnit = crackObject(Crac_id).heatRejecUnit
                             If editCrackHeatRejecInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                                editCrackHeatRejecInput.Text = CStr(temp7)
-                                editCrackHeatRejecUnit.SelectedIndex = temp8
+                                editCrackHeatRejecInput.Text = CStr(storedValue)
+                                editCrackHeatRejecUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                                Dim temp9 = crackObject(Crac_id).thermoStat
-                                Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                                Dim storedTstat = crackObject(Crac_id).thermoStat
+                                Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                                editthermotemp.Text = CStr(temp9)
-                                editthermotempUnit.SelectedIndex = temp10
+                                editthermotemp.Text = CStr(storedTstat)
+                                editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
                             End If
                             If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -336,20 +336,20 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 1 Then   ' simulation evaluation mode 
                     'update crac in input
                     SaveTheScratch()
-                    temp7 = crackObject(Crac_id).heatRejec
-                    temp8 = crackObject(Crac_id).heatRejecUnit
+                    storedValue = crackObject(Crac_id).heatRejec
+                    storedUnit = crackObject(Crac_id).heatRejecUnit
                     If editCrackHeatRejecInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                        editCrackHeatRejecInput.Text = CStr(temp7)
-                        editCrackHeatRejecUnit.SelectedIndex = temp8
+                        editCrackHeatRejecInput.Text = CStr(storedValue)
+                        editCrackHeatRejecUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                        Dim temp9 = crackObject(Crac_id).thermoStat
-                        Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                        Dim storedTstat = crackObject(Crac_id).thermoStat
+                        Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                        editthermotemp.Text = CStr(temp9)
-                        editthermotempUnit.SelectedIndex = temp10
+                        editthermotemp.Text = CStr(storedTstat)
+                        editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub
                     End If
                     If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -380,8 +380,8 @@ Partial Public Class MainWindow
         If e.KeyValue = 13 Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 'update crac in input
-                Dim temp7 As Double
-                Dim temp8 As Integer
+                Dim storedValue As Double
+                Dim storedUnit As Integer
                 Dim length As Double
                 Dim width As Double
 
@@ -394,24 +394,24 @@ Partial Public Class MainWindow
                         SaveTheScratch()
                         ' Read after SaveTheScratch so a rejected entry is restored to the current
                         ' stored drop and its unit index.
-                        temp7 = crackObject(Crac_id).tempDrop
-                        temp8 = crackObject(Crac_id).tempDropUnit
+                        storedValue = crackObject(Crac_id).tempDrop
+                        storedUnit = crackObject(Crac_id).tempDropUnit
                         ' The same Double conversion as for capacity applies; zero or below is
                         ' rejected, and text that does not convert throws.
                         If editCrackTempDropInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                            editCrackTempDropInput.Text = CStr(temp7)
-                            editCrackTempDropUnit.SelectedIndex = temp8
+                            editCrackTempDropInput.Text = CStr(storedValue)
+                            editCrackTempDropUnit.SelectedIndex = storedUnit
                             Exit Sub
                         End If
                         ' The thermostat field is checked here too, even when only the drop was
                         ' edited.
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                            Dim temp9 = crackObject(Crac_id).thermoStat
-                            Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                            Dim storedTstat = crackObject(Crac_id).thermoStat
+                            Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                            editthermotemp.Text = CStr(temp9)
-                            editthermotempUnit.SelectedIndex = temp10
+                            editthermotemp.Text = CStr(storedTstat)
+                            editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
                         End If
                         If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -436,20 +436,20 @@ Partial Public Class MainWindow
                         ' the drop.
                         If msg = 1 Then
                             SaveTheScratch()
-                            temp7 = crackObject(Crac_id).tempDrop
-                            temp8 = crackObject(Crac_id).tempDropUnit
+                            storedValue = crackObject(Crac_id).tempDrop
+                            storedUnit = crackObject(Crac_id).tempDropUnit
                             If editCrackTempDropInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                                editCrackTempDropInput.Text = CStr(temp7)
-                                editCrackTempDropUnit.SelectedIndex = temp8
+                                editCrackTempDropInput.Text = CStr(storedValue)
+                                editCrackTempDropUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                                Dim temp9 = crackObject(Crac_id).thermoStat
-                                Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                                Dim storedTstat = crackObject(Crac_id).thermoStat
+                                Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                                editthermotemp.Text = CStr(temp9)
-                                editthermotempUnit.SelectedIndex = temp10
+                                editthermotemp.Text = CStr(storedTstat)
+                                editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
                             End If
                             If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -495,20 +495,20 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 1 Then   ' simulation evaluation mode 
                     'update crac in input
                     SaveTheScratch()
-                    temp7 = crackObject(Crac_id).tempDrop
-                    temp8 = crackObject(Crac_id).tempDropUnit
+                    storedValue = crackObject(Crac_id).tempDrop
+                    storedUnit = crackObject(Crac_id).tempDropUnit
                     If editCrackTempDropInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                        editCrackTempDropInput.Text = CStr(temp7)
-                        editCrackTempDropUnit.SelectedIndex = temp8
+                        editCrackTempDropInput.Text = CStr(storedValue)
+                        editCrackTempDropUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                        Dim temp9 = crackObject(Crac_id).thermoStat
-                        Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                        Dim storedTstat = crackObject(Crac_id).thermoStat
+                        Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                        editthermotemp.Text = CStr(temp9)
-                        editthermotempUnit.SelectedIndex = temp10
+                        editthermotemp.Text = CStr(storedTstat)
+                        editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub
                     End If
                     If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -539,8 +539,8 @@ Partial Public Class MainWindow
         If e.KeyValue = 13 Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 'update crac in input
-                Dim temp7 As Double
-                Dim temp8 As Integer
+                Dim storedValue As Double
+                Dim storedUnit As Integer
                 Dim length As Double
                 Dim width As Double
 
@@ -551,20 +551,20 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 0 Then   ' Circular mode : default, simple mode  
                     If ModeModule.dis_mode2 = 0 Then ' No Scratch pad changes 
                         SaveTheScratch()
-                        temp7 = crackObject(Crac_id).tempDrop
-                        temp8 = crackObject(Crac_id).tempDropUnit
+                        storedValue = crackObject(Crac_id).tempDrop
+                        storedUnit = crackObject(Crac_id).tempDropUnit
                         If editCrackTempDropInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                            editCrackTempDropInput.Text = CStr(temp7)
-                            editCrackTempDropUnit.SelectedIndex = temp8
+                            editCrackTempDropInput.Text = CStr(storedValue)
+                            editCrackTempDropUnit.SelectedIndex = storedUnit
                             Exit Sub
                         End If
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                            Dim temp9 = crackObject(Crac_id).thermoStat
-                            Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                            Dim storedTstat = crackObject(Crac_id).thermoStat
+                            Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                            editthermotemp.Text = CStr(temp9)
-                            editthermotempUnit.SelectedIndex = temp10
+                            editthermotemp.Text = CStr(storedTstat)
+                            editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
                         End If
                         If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -589,20 +589,20 @@ Partial Public Class MainWindow
                         ' editor.
                         If msg = 1 Then
                             SaveTheScratch()
-                            temp7 = crackObject(Crac_id).tempDrop
-                            temp8 = crackObject(Crac_id).tempDropUnit
+                            storedValue = crackObject(Crac_id).tempDrop
+                            storedUnit = crackObject(Crac_id).tempDropUnit
                             If editCrackTempDropInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                                editCrackTempDropInput.Text = CStr(temp7)
-                                editCrackTempDropUnit.SelectedIndex = temp8
+                                editCrackTempDropInput.Text = CStr(storedValue)
+                                editCrackTempDropUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                                Dim temp9 = crackObject(Crac_id).thermoStat
-                                Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                                Dim storedTstat = crackObject(Crac_id).thermoStat
+                                Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                                editthermotemp.Text = CStr(temp9)
-                                editthermotempUnit.SelectedIndex = temp10
+                                editthermotemp.Text = CStr(storedTstat)
+                                editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
                             End If
                             If Not crackObject(Crac_id).statObject Is Nothing Then
@@ -650,20 +650,20 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 1 Then   ' simulation evaluation mode 
                     'update crac in input
                     SaveTheScratch()
-                    temp7 = crackObject(Crac_id).tempDrop
-                    temp8 = crackObject(Crac_id).tempDropUnit
+                    storedValue = crackObject(Crac_id).tempDrop
+                    storedUnit = crackObject(Crac_id).tempDropUnit
                     If editCrackTempDropInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
-                        editCrackTempDropInput.Text = CStr(temp7)
-                        editCrackTempDropUnit.SelectedIndex = temp8
+                        editCrackTempDropInput.Text = CStr(storedValue)
+                        editCrackTempDropUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
-                        Dim temp9 = crackObject(Crac_id).thermoStat
-                        Dim temp10 = crackObject(Crac_id).thermoStatUnit
+                        Dim storedTstat = crackObject(Crac_id).thermoStat
+                        Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
-                        editthermotemp.Text = CStr(temp9)
-                        editthermotempUnit.SelectedIndex = temp10
+                        editthermotemp.Text = CStr(storedTstat)
+                        editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub
                     End If
                     If Not crackObject(Crac_id).statObject Is Nothing Then

@@ -36,24 +36,24 @@ Partial Public Class MainWindow
 
                         ' The stored value and unit are read first, so a rejected entry can be put
                         ' back in the fields.
-                        Dim temp17 As Double = crackObject(Crac_id).supTemp
+                        Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                         Dim temp17unit As Integer = crackObject(Crac_id).supTempUnit
 
                         ' The text is converted to a number for this comparison, so text that is
                         ' not numeric fails the conversion instead of showing the message.
                         If editCrackSupTempInput.Text <= 0 Then
                             MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                            editCrackSupTempInput.Text = temp17
+                            editCrackSupTempInput.Text = storedSupTemp
                             editCrackSupTempUnit.SelectedIndex = temp17unit
                             Exit Sub
                         Else
                             ' The thermostat field is checked only after the supply value passes,
                             ' so one Enter shows at most one message.
                             If checkForTstat(editthermotemp.Text) = False Then
-                                Dim temp14 As Double = crackObject(Crac_id).thermoStat
+                                Dim storedTstat As Double = crackObject(Crac_id).thermoStat
                                 Dim temp14unit As Integer = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                                editthermotemp.Text = temp14
+                                editthermotemp.Text = storedTstat
                                 editthermotempUnit.SelectedIndex = temp14unit
                                 Exit Sub
 
@@ -86,20 +86,20 @@ Partial Public Class MainWindow
                         If answer = 1 Then
                             SaveTheScratch()
 
-                            Dim temp18 As Double = crackObject(Crac_id).supTemp
+                            Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                             Dim temp18unit As Integer = crackObject(Crac_id).supTempUnit
 
                             If editCrackSupTempInput.Text <= 0 Then
                                 MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                                editCrackSupTempInput.Text = temp18
+                                editCrackSupTempInput.Text = storedSupTemp
                                 editCrackSupTempUnit.SelectedIndex = temp18unit
                                 Exit Sub
                             Else
                                 If checkForTstat(editthermotemp.Text) = False Then
-                                    Dim temp15 As Double = crackObject(Crac_id).thermoStat
+                                    Dim storedTstat As Double = crackObject(Crac_id).thermoStat
                                     Dim temp15unit As Integer = crackObject(Crac_id).thermoStatUnit
                                     MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                                    editthermotemp.Text = temp15
+                                    editthermotemp.Text = storedTstat
                                     editthermotempUnit.SelectedIndex = temp15unit
                                     Exit Sub
 
@@ -168,20 +168,20 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 1 Then
                     SaveTheScratch()
 
-                    Dim temp19 As Double = crackObject(Crac_id).supTemp
+                    Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                     Dim temp19unit As Integer = crackObject(Crac_id).supTempUnit
 
                     If editCrackSupTempInput.Text <= 0 Then
                         MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                        editCrackSupTempInput.Text = temp19
+                        editCrackSupTempInput.Text = storedSupTemp
                         editCrackSupTempUnit.SelectedIndex = temp19unit
                         Exit Sub
                     Else
                         If checkForTstat(editthermotemp.Text) = False Then
-                            Dim temp16 As Double = crackObject(Crac_id).thermoStat
+                            Dim storedTstat As Double = crackObject(Crac_id).thermoStat
                             Dim temp16unit As Integer = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                            editthermotemp.Text = temp16
+                            editthermotemp.Text = storedTstat
                             editthermotempUnit.SelectedIndex = temp16unit
                             Exit Sub
 
@@ -228,20 +228,20 @@ Partial Public Class MainWindow
                     If ModeModule.dis_mode2 = 0 Then
                         SaveTheScratch()
 
-                        Dim temp17 As Double = crackObject(Crac_id).supTemp
+                        Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                         Dim temp17unit As Integer = crackObject(Crac_id).supTempUnit
 
                         If editCrackSupTempInput.Text <= 0 Then
                             MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                            editCrackSupTempInput.Text = temp17
+                            editCrackSupTempInput.Text = storedSupTemp
                             editCrackSupTempUnit.SelectedIndex = temp17unit
                             Exit Sub
                         Else
                             If checkForTstat(editthermotemp.Text) = False Then
-                                Dim temp14 As Double = crackObject(Crac_id).thermoStat
+                                Dim storedTstat As Double = crackObject(Crac_id).thermoStat
                                 Dim temp14unit As Integer = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                                editthermotemp.Text = temp14
+                                editthermotemp.Text = storedTstat
                                 editthermotempUnit.SelectedIndex = temp14unit
                                 Exit Sub
 
@@ -271,20 +271,20 @@ Partial Public Class MainWindow
                         If answer = 1 Then
                             SaveTheScratch()
 
-                            Dim temp18 As Double = crackObject(Crac_id).supTemp
+                            Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                             Dim temp18unit As Integer = crackObject(Crac_id).supTempUnit
 
                             If editCrackSupTempInput.Text <= 0 Then
                                 MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                                editCrackSupTempInput.Text = temp18
+                                editCrackSupTempInput.Text = storedSupTemp
                                 editCrackSupTempUnit.SelectedIndex = temp18unit
                                 Exit Sub
                             Else
                                 If checkForTstat(editthermotemp.Text) = False Then
-                                    Dim temp15 As Double = crackObject(Crac_id).thermoStat
+                                    Dim storedTstat As Double = crackObject(Crac_id).thermoStat
                                     Dim temp15unit As Integer = crackObject(Crac_id).thermoStatUnit
                                     MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                                    editthermotemp.Text = temp15
+                                    editthermotemp.Text = storedTstat
                                     editthermotempUnit.SelectedIndex = temp15unit
                                     Exit Sub
 
@@ -339,20 +339,20 @@ Partial Public Class MainWindow
                 If ModeModule.dis_mode1 = 1 Then
                     SaveTheScratch()
 
-                    Dim temp19 As Double = crackObject(Crac_id).supTemp
+                    Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                     Dim temp19unit As Integer = crackObject(Crac_id).supTempUnit
 
                     If editCrackSupTempInput.Text <= 0 Then
                         MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                        editCrackSupTempInput.Text = temp19
+                        editCrackSupTempInput.Text = storedSupTemp
                         editCrackSupTempUnit.SelectedIndex = temp19unit
                         Exit Sub
                     Else
                         If checkForTstat(editthermotemp.Text) = False Then
-                            Dim temp16 As Double = crackObject(Crac_id).thermoStat
+                            Dim storedTstat As Double = crackObject(Crac_id).thermoStat
                             Dim temp16unit As Integer = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
-                            editthermotemp.Text = temp16
+                            editthermotemp.Text = storedTstat
                             editthermotempUnit.SelectedIndex = temp16unit
                             Exit Sub
 
