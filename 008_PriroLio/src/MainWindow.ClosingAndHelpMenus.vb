@@ -235,9 +235,9 @@ Partial Public Class MainWindow
             ' CDbl throws on text that is not a number. The values are stored only when the dialog
             ' returns OK, and a unit SelectedIndex of -1 means no unit was chosen.
             AdroomTemp = CDbl(AdjacentRoomsForm.addRoomTemp.Text)
-            AdroomTempUnit = CInt(AdjacentRoomsForm.addRoomUnit.SelectedIndex)
+            AdroomTempUnit = AdjacentRoomsForm.addRoomUnit.SelectedIndex
             WallRes = CDbl(AdjacentRoomsForm.wallRes.Text)
-            wallResUnit = CInt(AdjacentRoomsForm.wallResUnit.SelectedIndex)
+            wallResUnit = AdjacentRoomsForm.wallResUnit.SelectedIndex
         End If
     End Sub
 

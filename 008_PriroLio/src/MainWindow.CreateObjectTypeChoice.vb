@@ -10,7 +10,7 @@ Partial Public Class MainWindow
         ' Case numbers follow the item order of objTypesCreate, so reordering its items changes
         ' which tabs appear. A cleared selection gives -1, which matches no case and leaves the
         ' tabs as they were.
-        objId = CInt(objTypesCreate.SelectedIndex)
+        objId = objTypesCreate.SelectedIndex
 
         ' Every case hides the other five tab controls so only one is shown; a new object type
         ' needs its control hidden in every case.
