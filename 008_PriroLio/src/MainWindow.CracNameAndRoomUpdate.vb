@@ -173,14 +173,14 @@ Partial Public Class MainWindow
                     ' These values are reset to 0 only when fname changes below.
                     ModeModule.dis_mode2 = 2
                     ModeModule.dis_mode1 = 1
-                    Dim str As String = fname
+                    Dim fnameBefore As String = fname
                     Call saveAsMenu_Click(Nothing, Nothing)
-                    Dim str2 As String = fname
+                    Dim fnameAfter As String = fname
 
                     ' A differing fname after the save-as call counts as a completed save; if
                     ' fname is unchanged, the modes stay at 2 and 1 and the final block redraws
                     ' the room once more.
-                    If str <> str2 Then
+                    If fnameBefore <> fnameAfter Then
 
                         ModeModule.dis_mode2 = 0
                         ModeModule.dis_mode1 = 0

@@ -370,7 +370,7 @@ Partial Public Class MainWindow
                 ' among the vents. For example, 72 in long with num 2 and Delta_x 6 gives (72 -
                 ' 18) / 2 = 27. A width of 36 in with Delta_z 6 gives 24. With inl.num = 0 the
                 ' Double division yields Infinity or NaN instead of an error.
-                crackObject(Crac_id).inl.len = (((CType(crackObject(Crac_id).Len, Double) * 12 / convertGraphLength - ((crackObject(Crac_id).inl.num + 1) * Delta_x)) / crackObject(Crac_id).inl.num))
+                crackObject(Crac_id).inl.len = (((crackObject(Crac_id).Len * 12 / convertGraphLength - ((crackObject(Crac_id).inl.num + 1) * Delta_x)) / crackObject(Crac_id).inl.num))
                 crackObject(Crac_id).inl.wid = (crackObject(Crac_id).Wid * 12 / convertGraphLength - (2 * Delta_z))
             ElseIf crackObject(Crac_id).FlowType = 1 Then
                 If crackObject(Crac_id).Frontflowdir = "+X" Or _
@@ -473,7 +473,7 @@ Partial Public Class MainWindow
         End If
         If gObject.Width > gObject.Height And crlen < crwid Then
             If crackObject(Crac_id).FlowType = 0 Then
-                crackObject(Crac_id).out.len = (CType(crackObject(Crac_id).Len, Double) * 12 / convertGraphLength - ((crackObject(Crac_id).out.num + 1) * Delta_x)) / crackObject(Crac_id).out.num
+                crackObject(Crac_id).out.len = (crackObject(Crac_id).Len * 12 / convertGraphLength - ((crackObject(Crac_id).out.num + 1) * Delta_x)) / crackObject(Crac_id).out.num
                 crackObject(Crac_id).out.wid = crackObject(Crac_id).Wid * 12 / convertGraphLength - (2 * Delta_z)
             ElseIf crackObject(Crac_id).FlowType = 1 Then
                 If crackObject(Crac_id).Frontflowdir = "+X" Or _

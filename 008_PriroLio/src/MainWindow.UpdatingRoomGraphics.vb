@@ -531,7 +531,7 @@ Partial Public Class MainWindow
                 Dim ptsy() As Double
                 If blockObject(i).type = 2 Then
                     If blockObject(i).poly.type = 0 Then
-                        pt = CInt(blockObject(i).poly.reg.num)
+                        pt = blockObject(i).poly.reg.num
                         ReDim ptsx(pt - 1)
                         ReDim ptsy(pt - 1)
 
