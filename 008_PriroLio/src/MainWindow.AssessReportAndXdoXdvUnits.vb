@@ -153,7 +153,7 @@ Partial Public Class MainWindow
             If (SupCoolobject(i).flag) Then
                 ' Units with make 0 feed supflow and supcooling. Units with make 1 are summed by
                 ' the next loop into rackcoolflow and rackcooling.
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     scratoVis = True
                     ' Each unit adds one to the count, while flow and capacity are added once per
                     ' entry j.
@@ -269,7 +269,7 @@ Partial Public Class MainWindow
             If (SupCoolobject(i).flag) Then
                 ' This loop repeats the make 0 steps, so a change to one loop must be made in the
                 ' other as well.
-                If SupCoolobject(i).make = 1 Then
+                If SupCoolobject(i).make = SupCoolList.XDO Then
                     scratoVis = True
                     crackcount = crackcount + 1
                     For j = 0 To SupCoolobject(i).num - 1

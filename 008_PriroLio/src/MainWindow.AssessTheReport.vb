@@ -198,7 +198,7 @@ Partial Public Class MainWindow
         ' make value is counted in neither.
         For checkIntFun = 0 To SupCool_count - 1
             If SupCoolobject(checkIntFun).flag = True Then
-                If SupCoolobject(checkIntFun).make = 0 Then
+                If SupCoolobject(checkIntFun).make = SupCoolList.XDV Then
                     Dim cwFlag As Boolean
                     cwFlag = True
                     count = count + 1
@@ -457,7 +457,7 @@ Partial Public Class MainWindow
         ' are kept apart.
         For checkIntFun = 0 To SupCool_count - 1
             If SupCoolobject(checkIntFun).flag = True Then
-                If (SupCoolobject(checkIntFun).make = 1) Then
+                If (SupCoolobject(checkIntFun).make = SupCoolList.XDO) Then
                     Dim dxFlag As Boolean
                     dxFlag = True
                     count = count + 1

@@ -232,7 +232,7 @@ Partial Public Class MainWindow
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag = True Then
 
-                If (SupCoolobject(i).make = 0) Then
+                If (SupCoolobject(i).make = SupCoolList.XDV) Then
                     Dim ahu_flag As Boolean = True
                     ' total_sup_count counts coolers, while ahu_fan_count counts each of their num
                     ' fans.
@@ -493,7 +493,7 @@ Partial Public Class MainWindow
 
                 ' This loop uses the same arithmetic as the AHU loop. It differs only in picking
                 ' make 1 coolers and in writing to the simple AHU totals.
-                If SupCoolobject(i).make = 1 Then
+                If SupCoolobject(i).make = SupCoolList.XDO Then
                     Dim simple_ahu_flag As Boolean = True
                     total_sup_count = total_sup_count + 1
                     For j = 0 To SupCoolobject(i).num - 1

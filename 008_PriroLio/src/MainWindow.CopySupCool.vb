@@ -27,7 +27,7 @@ Partial Public Class MainWindow
         ' make picks the position record: 0 uses XDV, 1 uses XDO, and any other value uses Diff.
         ' Each branch runs the same steps: fill the slot, draw it, test it, then keep it or roll
         ' it back.
-        If SupCoolobject(SupCool_id).make = 0 Then
+        If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
             Dim count As Integer = SupCool_count
             Dim rdx, rdy, wdx, wdy, x, y, dx1, dy1, supx, supy, supz As Double
             Dim A2, B2 As Integer
@@ -351,7 +351,7 @@ Partial Public Class MainWindow
                             DesignSurface1.DeleteObject(SupCoolobject(SupCool_count).fan3object(Lasta))
                         End If
                     Next
-                    If SupCoolobject(SupCool_count).make = 1 Then
+                    If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
 
                         Dim S13 As Boolean = True
 
@@ -395,7 +395,7 @@ Partial Public Class MainWindow
 
             ' make 1 keeps its position in XDO. It uses a 2 by 6 footprint and a height limit that
             ' includes RetPlenumhtinput.
-            If SupCoolobject(SupCool_id).make = 1 Then
+            If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
 
                 Dim rdx, rdy, wdx, wdy, x, y, dx1, dy1, supx, supy As Double
                 Dim A2, B2 As Integer
@@ -661,7 +661,7 @@ Partial Public Class MainWindow
                                 DesignSurface1.DeleteObject(SupCoolobject(SupCool_count).fan3object(Lasta))
                             End If
                         Next
-                        If SupCoolobject(SupCool_count).make = 1 Then
+                        If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
 
                             Dim S13 As Boolean = True
 
@@ -956,7 +956,7 @@ Partial Public Class MainWindow
                             End If
                         Next
 
-                        If SupCoolobject(SupCool_count).make = 1 Then
+                        If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
 
                             Dim S13 As Boolean = True
 

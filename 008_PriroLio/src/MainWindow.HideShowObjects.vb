@@ -23,7 +23,7 @@ Partial Public Class MainWindow
             If SupCoolobject(i).flag = True Then
                 ' Only units with make = 1 are removed here. Units with any other make stay drawn
                 ' and keep visibility True.
-                If SupCoolobject(i).make = 1 Then
+                If SupCoolobject(i).make = SupCoolList.XDO Then
                     ' visibility guards against a second call, which would otherwise try to delete
                     ' objects already taken off the surface.
                     If SupCoolobject(i).visibility = True Then
@@ -75,7 +75,7 @@ Partial Public Class MainWindow
                             End If
                         Next
 
-                        If SupCoolobject(i).make = 1 Then
+                        If SupCoolobject(i).make = SupCoolList.XDO Then
                             ' XDO must be set for make = 1 units. Its lineobject array is walked
                             ' over its full length, not num.
                             For j = 0 To SupCoolobject(i).XDO.lineobject.Length - 1

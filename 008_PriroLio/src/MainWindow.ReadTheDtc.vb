@@ -727,9 +727,9 @@ Partial Public Class MainWindow
                 SupCoolobject(i).make = myfile.ReadLine()
                 SupCoolobject(i).model = myfile.ReadLine()
                 If dbver <= 2.02 Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         If SupCoolobject(i).model = 1 Then
-                            SupCoolobject(i).make = 1
+                            SupCoolobject(i).make = SupCoolList.XDO
                             SupCoolobject(i).model = 0
                         End If
                     End If
@@ -738,7 +738,7 @@ Partial Public Class MainWindow
                 SupCoolobject(i).flowdir = myfile.ReadLine()
 
                 ReDim SupCoolobject(i).lineobject(SupCoolobject(i).num - 1)
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     SupCoolobject(i).XDV.sx = Convert.ToDouble(myfile.ReadLine(), nfi)
                     SupCoolobject(i).XDV.sy = Convert.ToDouble(myfile.ReadLine(), nfi)
                     SupCoolobject(i).XDV.sz = Convert.ToDouble(myfile.ReadLine(), nfi)
@@ -747,7 +747,7 @@ Partial Public Class MainWindow
                     SupCoolobject(i).XDV.szunit = myfile.ReadLine()
                     SupCoolobject(i).XDV.stacked = myfile.ReadLine()
                 Else
-                    If SupCoolobject(i).make = 1 Then
+                    If SupCoolobject(i).make = SupCoolList.XDO Then
                         ReDim SupCoolobject(i).XDO.lineobject(3)
                         SupCoolobject(i).XDO.sx = Convert.ToDouble(myfile.ReadLine(), nfi)
                         SupCoolobject(i).XDO.sz = Convert.ToDouble(myfile.ReadLine(), nfi)

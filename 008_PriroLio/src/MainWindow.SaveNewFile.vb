@@ -1723,7 +1723,7 @@ Partial Public Class MainWindow
                 For ijk = 0 To SupCool_count - 1
                     'checks if the cractile exists
                     If SupCoolobject(ijk).flag = True Then
-                        If SupCoolobject(ijk).make = 0 Then
+                        If SupCoolobject(ijk).make = SupCoolList.XDV Then
                             If Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDV.sz, 1)) < 0.0000000001 Then
                                 SupCoolobject(ijk).XDV.sz = SupCoolobject(ijk).XDV.sz + Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDV.sz, 1))
                             End If
@@ -1741,7 +1741,7 @@ Partial Public Class MainWindow
                             inlt = Math.Round(inlt, 3)
                             outt = Math.Round(outt, 3)
                             massflow = Math.Round(massflow, 3)
-                        ElseIf SupCoolobject(ijk).make = 1 Then
+                        ElseIf SupCoolobject(ijk).make = SupCoolList.XDO Then
                             If Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDO.sz, 1)) < 0.0000000001 Then
                                 SupCoolobject(ijk).XDO.sz = SupCoolobject(ijk).XDO.sz + Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDO.sz, 1))
                             End If
@@ -1992,7 +1992,7 @@ Partial Public Class MainWindow
             For ijk = 0 To SupCool_count - 1
                 'checks if the cractile exists
                 If SupCoolobject(ijk).flag = True Then
-                    If SupCoolobject(ijk).make = 0 Then
+                    If SupCoolobject(ijk).make = SupCoolList.XDV Then
                         If Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDV.sz, 1)) < 0.0000000001 Then
                             SupCoolobject(ijk).XDV.sz = SupCoolobject(ijk).XDV.sz + Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDV.sz, 1))
                         End If
@@ -2011,7 +2011,7 @@ Partial Public Class MainWindow
                         outt = Math.Round(outt, 3)
                         massflow = Math.Round(massflow, 3)
 
-                    ElseIf SupCoolobject(ijk).make = 1 Then
+                    ElseIf SupCoolobject(ijk).make = SupCoolList.XDO Then
                         If Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDO.sz, 1)) < 0.0000000001 Then
                             SupCoolobject(ijk).XDO.sz = SupCoolobject(ijk).XDO.sz + Math.Abs(Math.IEEERemainder(SupCoolobject(ijk).XDO.sz, 1))
                         End If

@@ -465,7 +465,7 @@ Partial Public Class MainWindow
             ' other value writes Diff. XDO and Diff write their coordinates and units in x, z, y
             ' order, while XDV uses x, y, z. Any reader has to apply the same make test and the
             ' same order.
-            If SupCoolobject(i).make = 0 Then
+            If SupCoolobject(i).make = SupCoolList.XDV Then
                 sr_dtc.WriteLine(System.Convert.ToString(SupCoolobject(i).XDV.sx, Info))
                 sr_dtc.WriteLine(System.Convert.ToString(SupCoolobject(i).XDV.sy, Info))
                 sr_dtc.WriteLine(System.Convert.ToString(SupCoolobject(i).XDV.sz, Info))
@@ -473,7 +473,7 @@ Partial Public Class MainWindow
                 sr_dtc.WriteLine(SupCoolobject(i).XDV.syunit)
                 sr_dtc.WriteLine(SupCoolobject(i).XDV.szunit)
                 sr_dtc.WriteLine(SupCoolobject(i).XDV.stacked)
-            ElseIf SupCoolobject(i).make = 1 Then
+            ElseIf SupCoolobject(i).make = SupCoolList.XDO Then
                 sr_dtc.WriteLine(System.Convert.ToString(SupCoolobject(i).XDO.sx, Info))
                 sr_dtc.WriteLine(System.Convert.ToString(SupCoolobject(i).XDO.sz, Info))
                 sr_dtc.WriteLine(System.Convert.ToString(SupCoolobject(i).XDO.sy, Info))

@@ -1442,14 +1442,14 @@ Partial Public Class MainWindow
 
                     ' The start position is saved from the make's own block: 0 XDV, 1 XDO, any
                     ' other value Diff. Only Diff saves a size, and only XDO saves a start Y.
-                    If SupCoolobject(SupCool_id).make = 0 Then
+                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                         '' XDV start position
                         xdvoszsave = SupCoolobject(SupCool_id).XDV.sz
                         xdvoszunitsave = SupCoolobject(SupCool_id).XDV.szunit
                         xdvosxsave = SupCoolobject(SupCool_id).XDV.sx
                         xdvosxunitsave = SupCoolobject(SupCool_id).XDV.sxunit
 
-                    ElseIf SupCoolobject(SupCool_id).make = 1 Then
+                    ElseIf SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                         '' XDO start position
                         xdvoszsave = SupCoolobject(SupCool_id).XDO.sz
                         xdvoszunitsave = SupCoolobject(SupCool_id).XDO.szunit
@@ -1582,7 +1582,7 @@ Partial Public Class MainWindow
                     colorsave = SupCoolobject(SupCool_id).color
 
                     '' changing makeType to XDV
-                    If SupCoolobject(SupCool_id).make = 0 Then
+                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                         ' Each make reads its position from its own panel fields. Position may
                         ' be 0 but not negative.
                         If CDbl(editXDVStartX.Text) < 0 Then
@@ -1612,7 +1612,7 @@ Partial Public Class MainWindow
 
                     Else
                         '' changing makeType to XDO 
-                        If SupCoolobject(SupCool_id).make = 1 Then
+                        If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                             If CDbl(editXDOStartX.Text) < 0 Then
                                 MsgBox("The input value for X Position of a supcool can not be negative", MsgBoxStyle.Information, "CoolSim")
                                 editSupCoolUpdate()
@@ -1974,9 +1974,9 @@ Partial Public Class MainWindow
                     minh = 0
                     ' maxh is the top of the cooler in feet. Make 0 adds a fixed 1.16 and make
                     ' 1 a fixed 1.875 to the start Y, and Diff adds its own height.
-                    If SupCoolobject(SupCool_id).make = 0 Then
+                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                         maxh = returntofeetindex(CDbl(editXDVStartY.Text), editXDVStartYunit.SelectedIndex) + 1.16
-                    ElseIf SupCoolobject(SupCool_id).make = 1 Then
+                    ElseIf SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                         maxh = returntofeetindex(CDbl(editXDOStartY.Text), editXDOStartYunit.SelectedIndex) + 1.875
                     Else
                         maxh = returntofeetindex(CDbl(editDiffStartY.Text), editDiffStartYunit.SelectedIndex) _
@@ -1986,7 +1986,7 @@ Partial Public Class MainWindow
                     w = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
                     ' Only make 1 adds the return plenum height to the ceiling limit. For the
                     ' other makes the limit is the room height alone.
-                    If SupCoolobject(SupCool_id).make = 1 Then
+                    If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                         w += returntofeetindex(objRoom.RetPlenumhtinput, objRoom.RetPlenumhtunit)
                     End If
 

@@ -233,11 +233,11 @@ Partial Public Class MainWindow
                 ' For example, make 0, align 0, sx 5 and num 3 give an x extent of 5 + 3 * 2 = 11,
                 ' and a z extent of sz + 3.25.
                 If SupCoolobject(i).align = 0 Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         xtemp = returntofeetindex(SupCoolobject(i).XDV.sx, SupCoolobject(i).XDV.sxunit) + SupCoolobject(i).num * 2
                         ztemp = returntofeetindex(SupCoolobject(i).XDV.sz, SupCoolobject(i).XDV.szunit) + 3.25
                     Else
-                        If SupCoolobject(i).make = 1 Then
+                        If SupCoolobject(i).make = SupCoolList.XDO Then
                             xtemp = returntofeetindex(SupCoolobject(i).XDO.sx, SupCoolobject(i).XDO.sxunit) + SupCoolobject(i).num * 2
                             ztemp = returntofeetindex(SupCoolobject(i).XDO.sz, SupCoolobject(i).XDO.szunit) + 6
                         Else
@@ -246,11 +246,11 @@ Partial Public Class MainWindow
                         End If
                     End If
                 Else
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         xtemp = returntofeetindex(SupCoolobject(i).XDV.sx, SupCoolobject(i).XDV.sxunit) + 3.25
                         ztemp = returntofeetindex(SupCoolobject(i).XDV.sz, SupCoolobject(i).XDV.szunit) + SupCoolobject(i).num * 2
                     Else
-                        If SupCoolobject(i).make = 1 Then
+                        If SupCoolobject(i).make = SupCoolList.XDO Then
                             xtemp = returntofeetindex(SupCoolobject(i).XDO.sx, SupCoolobject(i).XDO.sxunit) + 6
                             ztemp = returntofeetindex(SupCoolobject(i).XDO.sz, SupCoolobject(i).XDO.szunit) + SupCoolobject(i).num * 2
                         Else
@@ -261,10 +261,10 @@ Partial Public Class MainWindow
                 End If
                 ' The top of the unit is the base sy plus a fixed height for make 0 or 1, or
                 ' Diff.hgh for other makes.
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     htemp = returntofeetindex(SupCoolobject(i).XDV.sy, SupCoolobject(i).XDV.syunit) + 1.16
                 Else
-                    If SupCoolobject(i).make = 1 Then
+                    If SupCoolobject(i).make = SupCoolList.XDO Then
                         htemp = returntofeetindex(SupCoolobject(i).XDO.sy, SupCoolobject(i).XDO.syunit) + 1.875
                     Else
                         htemp = returntofeetindex(SupCoolobject(i).Diff.sy, SupCoolobject(i).Diff.syunit) + returntofeetindex(SupCoolobject(i).Diff.hgh, SupCoolobject(i).Diff.hghunit)
@@ -274,10 +274,10 @@ Partial Public Class MainWindow
                 ry = returntofeetindex(CDbl(editroomWid.Text), editroomWidUnit.SelectedIndex)
                 ' For make 1 the limit adds the return plenum height; make 0 is held to the room
                 ' height alone.
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     rh = returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex)
                 Else
-                    If SupCoolobject(i).make = 1 Then
+                    If SupCoolobject(i).make = SupCoolList.XDO Then
                         rh = returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex)
                     End If
                 End If
