@@ -475,7 +475,7 @@ Partial Public Class MainWindow
 
                 If blockObject(Block_id).loc = 1 Then
                     Dim hghtroom, yss As Double
-                    hghtroom = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit) ' edit for issue 355
+                    hghtroom = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
                     ' On loc 1 this applies the same plenum shift to the start Y value.
                     yss = returntofeetindex(CDbl(editBlockstartYNew.Text), editBlockSYUnit.SelectedIndex)
 
