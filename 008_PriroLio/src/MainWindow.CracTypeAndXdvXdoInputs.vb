@@ -658,7 +658,7 @@ Partial Public Class MainWindow
 
             ''//Was previously rack width was being used but since width and length there not being updated when
             'align is chnaged value was not getting entered... therefore rackHt and rackLen is being used in place of these
-            Dim temp1, temp2 As Double
+            Dim graphX, graphY As Double
 
             ' Rack alignment 0 puts the unit on the ±Z list. Any other alignment uses ±X. The
             ' selected direction is the opposite index of the rack's flowDir.
@@ -674,19 +674,19 @@ Partial Public Class MainWindow
                 If rackObject(ID_r).flowDir = 0 Then
                     editSupFlowDir.SelectedIndex = 1
 
-                    temp1 = rackObject(ID_r).rackGraphicobject.X
+                    graphX = rackObject(ID_r).rackGraphicobject.X
                     ' With convertGraphLength = 10 and a rack at Y = 200 and height 30, flowDir 0
                     ' places the unit at 190. flowDir 1 places it at 200 + 30 - 22.5 = 207.5.
-                    temp2 = rackObject(ID_r).rackGraphicobject.Y - 1.0 * convertGraphLength
+                    graphY = rackObject(ID_r).rackGraphicobject.Y - 1.0 * convertGraphLength
 
                 End If
 
-                ' A flowDir other than 0 or 1 leaves temp1 and temp2 at 0.
+                ' A flowDir other than 0 or 1 leaves graphX and graphY at 0.
                 If rackObject(ID_r).flowDir = 1 Then
                     editSupFlowDir.SelectedIndex = 0
 
-                    temp1 = rackObject(ID_r).rackGraphicobject.X
-                    temp2 = rackObject(ID_r).rackGraphicobject.Y + rackObject(ID_r).rackGraphicobject.Height - 2.25 * convertGraphLength
+                    graphX = rackObject(ID_r).rackGraphicobject.X
+                    graphY = rackObject(ID_r).rackGraphicobject.Y + rackObject(ID_r).rackGraphicobject.Height - 2.25 * convertGraphLength
                 End If
             Else
 
@@ -699,8 +699,8 @@ Partial Public Class MainWindow
                 If rackObject(ID_r).flowDir = 0 Then
                     editSupFlowDir.SelectedIndex = 1
 
-                    temp2 = rackObject(ID_r).rackGraphicobject.Y
-                    temp1 = rackObject(ID_r).rackGraphicobject.X - 1.0 * convertGraphLength
+                    graphY = rackObject(ID_r).rackGraphicobject.Y
+                    graphX = rackObject(ID_r).rackGraphicobject.X - 1.0 * convertGraphLength
 
                 End If
 
@@ -709,14 +709,14 @@ Partial Public Class MainWindow
                     editSupFlowDir.SelectedIndex = 0
 
 
-                    temp2 = rackObject(ID_r).rackGraphicobject.Y
-                    temp1 = rackObject(ID_r).rackGraphicobject.X + rackObject(ID_r).rackGraphicobject.Width - 2.25 * convertGraphLength
+                    graphY = rackObject(ID_r).rackGraphicobject.Y
+                    graphX = rackObject(ID_r).rackGraphicobject.X + rackObject(ID_r).rackGraphicobject.Width - 2.25 * convertGraphLength
 
                 End If
             End If
 
-            XDVx = temp1
-            XDVy = temp2
+            XDVx = graphX
+            XDVy = graphY
 
             ' Graph coordinates are turned into room units from the origin, snapped, scaled back,
             ' and then shifted by sdx/sdz. X and Z are snapped with different modes.

@@ -11,7 +11,7 @@ Partial Public Class MainWindow
 	''' </summary>
 	Public Sub ReadBaffle11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim buff_counter As Integer
-		Dim text1 As String = ""
+		Dim sLine As String = ""
         Dim baffle_col As Boolean = False
 
 		Try
@@ -41,46 +41,46 @@ Partial Public Class MainWindow
 				'instantiate baffles group vector object
                 Dim objBaffle As New BaffleVO
 				baffle_col = False
-				text1 = textreader1.ReadLine()
-				rtbTemp1.AppendText(text1)
+				sLine = textreader1.ReadLine()
+				rtbTemp1.AppendText(sLine)
 				rtbTemp1.AppendText(vbCrLf)
                 'check if baffle name there or not
-                text1 = textreader1.ReadLine()
+                sLine = textreader1.ReadLine()
                 b_count = 0
                 ' A blank second line means the block has no name. Its lines are skipped up to the
                 ' next Baffle caption and are never validated or counted.
-                If text1 <> "" Then
-                    rtbTemp1.AppendText(text1)
+                If sLine <> "" Then
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
                     'first: read baffle details
-                    text1 = textreader1.ReadLine()
+                    sLine = textreader1.ReadLine()
                     Do While co <> "Baffle" And (b_count <> 2)
-                        If text1 = "CABLE" Then
+                        If sLine = "CABLE" Then
                             Exit Do
                         Else
                             ' At the end of the text ReadLine returns Nothing, and VB compares
                             ' Nothing equal to "", so running out of text closes and saves the
                             ' block the same way a blank line does.
-                            If text1 <> "" Then
+                            If sLine <> "" Then
                                 co = ""
                                 ' Baffle_ is 7 characters, so only lines of 8 or more, such as
                                 ' Baffle_3, can be captions. Any such line whose text before the
                                 ' first underscore is Baffle ends the block, so detail lines must
                                 ' not start with Baffle_.
-                                If text1.Length > 7 Then 'baff
-                                    word = text1.Split(CChar("_"))
+                                If sLine.Length > 7 Then 'baff
+                                    word = sLine.Split(CChar("_"))
                                     co = word(0)
                                     If co = "Baffle" Then
                                         b_count = b_count + 1
                                     End If
                                 End If
                                 If co <> "Baffle" Then
-                                    rtbTemp1.AppendText(text1)
+                                    rtbTemp1.AppendText(sLine)
                                     rtbTemp1.AppendText(vbCrLf)
-                                    text1 = textreader1.ReadLine()
+                                    sLine = textreader1.ReadLine()
                                 End If
                             Else
-                                If text1 = "" Then
+                                If sLine = "" Then
                                     baffle_col = ValidateBaffle(rtbTemp1, ver_num)
                                     If baffle_col = True Then
 
@@ -118,7 +118,7 @@ Partial Public Class MainWindow
                         End If
                         co = ""
                         rtbTemp1 = New System.Windows.Forms.RichTextBox
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
                     Else
                         stop_col = 0
@@ -126,30 +126,30 @@ Partial Public Class MainWindow
                     ' CABLE begins the next section, so the baffle scan ends here even if fewer
                     ' than baffle_count blocks were read. The block before it was saved just
                     ' above.
-                    If text1 = "CABLE" Then Exit For
+                    If sLine = "CABLE" Then Exit For
                 Else
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
-                    text1 = textreader1.ReadLine()
+                    sLine = textreader1.ReadLine()
                     co = ""
                     Do While co <> "Baffle"
-                        ' If the text ends during this skip, text1 is Nothing and Length throws.
+                        ' If the text ends during this skip, sLine is Nothing and Length throws.
                         ' The Catch then shows the message and baffle_count keeps its old value.
-                        If text1.Length > 7 Then
-                            word = text1.Split(CChar("_"))
+                        If sLine.Length > 7 Then
+                            word = sLine.Split(CChar("_"))
                             co = word(0)
                         End If
                         If co <> "Baffle" Then
-                            rtbTemp1.AppendText(text1)
+                            rtbTemp1.AppendText(sLine)
                             rtbTemp1.AppendText(vbCrLf)
-                            text1 = textreader1.ReadLine()
+                            sLine = textreader1.ReadLine()
                         Else
                             Exit Do
                         End If
                     Loop
                     co = ""
                     rtbTemp1 = New System.Windows.Forms.RichTextBox
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
                 End If
 			Next
@@ -176,7 +176,7 @@ Partial Public Class MainWindow
 	''' </summary>
 	Public Sub ReadCable(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim cable_counter, i As Integer
-		Dim text1 As String = ""
+		Dim sLine As String = ""
 		Dim cable_col As Boolean = False
 
 		Try
@@ -198,21 +198,21 @@ Partial Public Class MainWindow
 			For cable_counter = 0 To cable_count - 1
 				cable_col = False
 
-				text1 = textreader1.ReadLine()
+				sLine = textreader1.ReadLine()
 				stop_col = 0
 				' A blank first line marks an unnamed block. It is skipped up to the next numbered
 				' caption without validation, but i still advances for it.
-				If text1 <> "" Then
+				If sLine <> "" Then
 
 					'first : read cable details
-					Do While text1 <> "Cable_" & (i + 1).ToString
-						If Not text1 = "GRILL" Then
-							If text1 <> "" Then
-								rtbTemp1.AppendText(text1)
+					Do While sLine <> "Cable_" & (i + 1).ToString
+						If Not sLine = "GRILL" Then
+							If sLine <> "" Then
+								rtbTemp1.AppendText(sLine)
 								rtbTemp1.AppendText(vbCrLf)
-								text1 = textreader1.ReadLine()
+								sLine = textreader1.ReadLine()
 							Else
-								If text1 = "" Then
+								If sLine = "" Then
 									' A blank line closes the block, but the loop keeps reading
 									' until the next numbered caption. Several blank-separated
 									' blocks can therefore be saved in one pass of the For loop.
@@ -227,7 +227,7 @@ Partial Public Class MainWindow
 										temp_fan_count = temp_fan_count + 1
 									End If
                                     rtbTemp1 = New System.Windows.Forms.RichTextBox
-                                    text1 = textreader1.ReadLine()
+                                    sLine = textreader1.ReadLine()
                                     ' Marks this block as already saved so the save after the loop
                                     ' does not run a second time.
                                     stop_col1 = 1
@@ -252,12 +252,12 @@ Partial Public Class MainWindow
                     End If
 					' GRILL begins the next section, so the cable scan stops here even if fewer
 					' than cable_count blocks were read.
-					If text1 = "GRILL" Then
+					If sLine = "GRILL" Then
 						Exit For
 					End If
 					'end first
 					rtbTemp1 = New System.Windows.Forms.RichTextBox
-					rtbTemp1.AppendText(text1)
+					rtbTemp1.AppendText(sLine)
 					rtbTemp1.AppendText(vbCrLf)
 
 					' Advances past the caption just used, keeping the expected number one ahead.
@@ -265,18 +265,18 @@ Partial Public Class MainWindow
 
 					'second : to get to next cable caption
 				Else
-					rtbTemp1.AppendText(text1)
+					rtbTemp1.AppendText(sLine)
 					rtbTemp1.AppendText(vbCrLf)
-					text1 = textreader1.ReadLine()
+					sLine = textreader1.ReadLine()
 					' Skips the unnamed block line by line until the expected numbered caption
 					' appears.
-					Do While text1 <> "Cable_" & (i + 1).ToString Or text1 = ""
-						rtbTemp1.AppendText(text1)
+					Do While sLine <> "Cable_" & (i + 1).ToString Or sLine = ""
+						rtbTemp1.AppendText(sLine)
 						rtbTemp1.AppendText(vbCrLf)
-						text1 = textreader1.ReadLine()
+						sLine = textreader1.ReadLine()
 					Loop
 					rtbTemp1 = New System.Windows.Forms.RichTextBox
-					rtbTemp1.AppendText(text1)
+					rtbTemp1.AppendText(sLine)
 					rtbTemp1.AppendText(vbCrLf)
 					i = i + 1
 				End If
@@ -300,7 +300,7 @@ Partial Public Class MainWindow
 	''' </summary>
 	Public Sub ReadCable11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim cable_counter As Integer
-		Dim text1 As String = ""
+		Dim sLine As String = ""
         Dim cable_col As Boolean = False
 
         Try
@@ -324,30 +324,30 @@ Partial Public Class MainWindow
             For cable_counter = 0 To cable_count - 1
                 cable_col = False
 
-                text1 = textreader1.ReadLine()
+                sLine = textreader1.ReadLine()
                 stop_col = 0
-                If text1 <> "" Then
-                    rtbTemp1.AppendText(text1)
+                If sLine <> "" Then
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
-                    text1 = textreader1.ReadLine()
+                    sLine = textreader1.ReadLine()
                     'first : read cable details
                     Do While co <> "Cable"
-                        If Not text1 = "GRILL" Then
-                            If text1 <> "" Then
+                        If Not sLine = "GRILL" Then
+                            If sLine <> "" Then
                                 co = ""
                                 ' Cable_ is 6 characters, so Cable_1, at 7, is the shortest line
                                 ' that can count as a caption.
-                                If text1.Length > 6 Then 'cable_
-                                    word = text1.Split(CChar("_"))
+                                If sLine.Length > 6 Then 'cable_
+                                    word = sLine.Split(CChar("_"))
                                     co = word(0)
                                 End If
                                 If co <> "Cable" Then
-                                    rtbTemp1.AppendText(text1)
+                                    rtbTemp1.AppendText(sLine)
                                     rtbTemp1.AppendText(vbCrLf)
-                                    text1 = textreader1.ReadLine()
+                                    sLine = textreader1.ReadLine()
                                 End If
                             Else
-                                If text1 = "" Then
+                                If sLine = "" Then
                                     cable_col = ValidateCable(rtbTemp1, ver_num)
                                     If cable_col = True Then
                                         'save cable
@@ -377,32 +377,32 @@ Partial Public Class MainWindow
                         End If
                         co = ""
                         rtbTemp1 = New System.Windows.Forms.RichTextBox
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
                     Else
                         stop_col1 = 0
                     End If
-                    If text1 = "GRILL" Then
+                    If sLine = "GRILL" Then
                         Exit For
                     End If
                     'end first
 
                 Else
 
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
-                    text1 = textreader1.ReadLine()
+                    sLine = textreader1.ReadLine()
                     co = ""
                     Do While co <> "Cable"
 
-                        If text1.Length > 6 Then
-                            word = text1.Split(CChar("_"))
+                        If sLine.Length > 6 Then
+                            word = sLine.Split(CChar("_"))
                             co = word(0)
                         End If
                         If co <> "Cable" Then
-                            rtbTemp1.AppendText(text1)
+                            rtbTemp1.AppendText(sLine)
                             rtbTemp1.AppendText(vbCrLf)
-                            text1 = textreader1.ReadLine()
+                            sLine = textreader1.ReadLine()
                         Else
 
                             co = ""
@@ -410,7 +410,7 @@ Partial Public Class MainWindow
                         End If
                     Loop
                     rtbTemp1 = New System.Windows.Forms.RichTextBox
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
                 End If
             Next
@@ -434,7 +434,7 @@ Partial Public Class MainWindow
 	''' </summary>
 	Public Sub ReadTile(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim tile_counter, i As Integer
-		Dim text1 As String = ""
+		Dim sLine As String = ""
 		Dim tile_col As Boolean = False
 
 		Try
@@ -458,17 +458,17 @@ Partial Public Class MainWindow
 				' reports the failure with tile_count unchanged.
 				tileobject(tile_counter).visibility = True
                 tile_col = False
-				text1 = textreader1.ReadLine()
-				If text1 <> "" Then
+				sLine = textreader1.ReadLine()
+				If sLine <> "" Then
 					'first : read tile detail
-                    Do While text1 <> "TileRow_" & (i + 1).ToString
-                        If Not text1 = "BLOCKS" Then
-                            If text1 <> "" Then
-                                rtbTemp1.AppendText(text1)
+                    Do While sLine <> "TileRow_" & (i + 1).ToString
+                        If Not sLine = "BLOCKS" Then
+                            If sLine <> "" Then
+                                rtbTemp1.AppendText(sLine)
                                 rtbTemp1.AppendText(vbCrLf)
-                                text1 = textreader1.ReadLine()
+                                sLine = textreader1.ReadLine()
                             Else
-                                If text1 = "" Then
+                                If sLine = "" Then
                                     tile_col = ValidateTile(rtbTemp1, ver_num)
                                     If tile_col = True Then
                                         'save tile
@@ -477,7 +477,7 @@ Partial Public Class MainWindow
                                         temp_tile_count = temp_tile_count + 1
                                     End If
                                     rtbTemp1 = New System.Windows.Forms.RichTextBox
-                                    text1 = textreader1.ReadLine()
+                                    sLine = textreader1.ReadLine()
                                     stop_col = 1
                                     i = i + 1
                                 End If
@@ -500,29 +500,29 @@ Partial Public Class MainWindow
                     End If
                     ' BLOCKS begins the next section, so the tile scan stops here even if fewer
                     ' than tile_count blocks were read.
-                    If text1 = "BLOCKS" Then
+                    If sLine = "BLOCKS" Then
                         Exit For
                     End If
                     'end first
                     rtbTemp1 = New System.Windows.Forms.RichTextBox
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
                     i = i + 1
                     'second : go to next tile caption
 
                 Else
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
-                    text1 = textreader1.ReadLine()
-                    Do While text1 <> "TileRow_" & (i + 1).ToString Or text1 = ""
+                    sLine = textreader1.ReadLine()
+                    Do While sLine <> "TileRow_" & (i + 1).ToString Or sLine = ""
 
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
-                        text1 = textreader1.ReadLine()
+                        sLine = textreader1.ReadLine()
 
                     Loop
                     rtbTemp1 = New System.Windows.Forms.RichTextBox
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
                     i = i + 1
 				End If
@@ -547,7 +547,7 @@ Partial Public Class MainWindow
 	''' </summary>
 	Public Sub ReadTile11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim tile_counter As Integer
-        Dim text1 As String = ""
+        Dim sLine As String = ""
         Dim tile_col As Boolean = False
 
 
@@ -573,31 +573,31 @@ Partial Public Class MainWindow
             For tile_counter = 0 To tile_count - 1
                 tileobject(tile_counter).visibility = True
                 tile_col = False
-                text1 = textreader1.ReadLine()
-                If text1 <> "" Then
-                    rtbTemp1.AppendText(text1)
+                sLine = textreader1.ReadLine()
+                If sLine <> "" Then
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
-                    text1 = textreader1.ReadLine
+                    sLine = textreader1.ReadLine
 
                     'first : read tile detail
                     Do While co <> "TileRow"
 
-                        If Not text1 = "BLOCKS" Then
-                            If text1 <> "" Then
+                        If Not sLine = "BLOCKS" Then
+                            If sLine <> "" Then
                                 co = ""
                                 ' TileRow_ is 8 characters, so TileRow_1, at 9, is the shortest
                                 ' line that can count as a caption.
-                                If text1.Length > 8 Then  'Tile_r
-                                    word = text1.Split(CChar("_"))
+                                If sLine.Length > 8 Then  'Tile_r
+                                    word = sLine.Split(CChar("_"))
                                     co = word(0)
                                 End If
                                 If co <> "TileRow" Then
-                                    rtbTemp1.AppendText(text1)
+                                    rtbTemp1.AppendText(sLine)
                                     rtbTemp1.AppendText(vbCrLf)
-                                    text1 = textreader1.ReadLine()
+                                    sLine = textreader1.ReadLine()
                                 End If
                             Else
-                                If text1 = "" Then
+                                If sLine = "" Then
                                     tile_col = ValidateTile(rtbTemp1, ver_num)
                                     If tile_col = True Then
                                         'save tile
@@ -627,31 +627,31 @@ Partial Public Class MainWindow
                         End If
                         co = ""
                         rtbTemp1 = New System.Windows.Forms.RichTextBox
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
                     Else
                         stop_col1 = 0
                     End If
-                    If text1 = "BLOCKS" Then
+                    If sLine = "BLOCKS" Then
                         Exit For
                     End If
                     'end first
 
                 Else
 
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
-                    text1 = textreader1.ReadLine()
+                    sLine = textreader1.ReadLine()
                     Do While co <> "TileRow"
 
-                        If text1.Length > 8 Then
-                            word = text1.Split(CChar("_"))
+                        If sLine.Length > 8 Then
+                            word = sLine.Split(CChar("_"))
                             co = word(0)
                         End If
                         If co <> "TileRow" Then
-                            rtbTemp1.AppendText(text1)
+                            rtbTemp1.AppendText(sLine)
                             rtbTemp1.AppendText(vbCrLf)
-                            text1 = textreader1.ReadLine()
+                            sLine = textreader1.ReadLine()
                         Else
 
                             co = ""
@@ -660,7 +660,7 @@ Partial Public Class MainWindow
                     Loop
 
                     rtbTemp1 = New System.Windows.Forms.RichTextBox
-                    rtbTemp1.AppendText(text1)
+                    rtbTemp1.AppendText(sLine)
                     rtbTemp1.AppendText(vbCrLf)
                 End If
             Next
@@ -683,7 +683,7 @@ Partial Public Class MainWindow
 	''' </summary>
 	Public Sub ReadGrill(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim i As Integer
-		Dim text1 As String = ""
+		Dim sLine As String = ""
 		Dim text2 As String = ""
 		Dim gril_col As Boolean = False
         Dim rtbTemp1 As New System.Windows.Forms.RichTextBox
@@ -710,18 +710,18 @@ Partial Public Class MainWindow
                     gril_col = False
 
 
-                    text1 = textreader1.ReadLine()
-                    If text1 <> "" Then
+                    sLine = textreader1.ReadLine()
+                    If sLine <> "" Then
                         'first: to read grill detail
-                        Do While text1 <> "Grill_" & (countval + 1).ToString
-                            If Not text1 = "Supplemental Cooling" Then
-                                If text1 <> "" Then
-                                    rtbTemp1.AppendText(text1)
+                        Do While sLine <> "Grill_" & (countval + 1).ToString
+                            If Not sLine = "Supplemental Cooling" Then
+                                If sLine <> "" Then
+                                    rtbTemp1.AppendText(sLine)
                                     rtbTemp1.AppendText(vbCrLf)
-                                    text1 = textreader1.ReadLine()
-                                    text2 = text1
+                                    sLine = textreader1.ReadLine()
+                                    text2 = sLine
                                 Else
-                                    If text1 = "" Then
+                                    If sLine = "" Then
                                         gril_col = ValidateGrill(rtbTemp1, ver_num)
                                         If gril_col = True Then
 
@@ -735,7 +735,7 @@ Partial Public Class MainWindow
                                         End If
 
                                         rtbTemp1 = New System.Windows.Forms.RichTextBox
-                                        text1 = textreader1.ReadLine()
+                                        sLine = textreader1.ReadLine()
                                         stop_col1 = 1
                                         countval = countval + 1
                                     End If
@@ -761,11 +761,11 @@ Partial Public Class MainWindow
                         End If
                         ' Supplemental Cooling begins the next section. Otherwise the caption that
                         ' stopped the loop is already consumed and starts the next buffer.
-                        If text1 = "Supplemental Cooling" Then
+                        If sLine = "Supplemental Cooling" Then
                             Exit For
                         Else
                             rtbTemp1 = New System.Windows.Forms.RichTextBox
-                            rtbTemp1.AppendText(text1)
+                            rtbTemp1.AppendText(sLine)
                             rtbTemp1.AppendText(vbCrLf)
                             countval = countval + 1
                         End If
@@ -773,16 +773,16 @@ Partial Public Class MainWindow
                         'end first
                     Else
                         'second: to find grill name and detail
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
-                        text1 = textreader1.ReadLine()
-                        Do While text1 <> "Grill_" & (countval + 1).ToString Or text1 = ""
-                            rtbTemp1.AppendText(text1)
+                        sLine = textreader1.ReadLine()
+                        Do While sLine <> "Grill_" & (countval + 1).ToString Or sLine = ""
+                            rtbTemp1.AppendText(sLine)
                             rtbTemp1.AppendText(vbCrLf)
-                            text1 = textreader1.ReadLine()
+                            sLine = textreader1.ReadLine()
                         Loop
                         rtbTemp1 = New System.Windows.Forms.RichTextBox
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
                         countval = countval + 1
 
@@ -799,9 +799,9 @@ Partial Public Class MainWindow
             memstream1.Dispose()
 
         Catch eGrill As Exception
-            ' text1 holds the last line read, so the message shows where the read failed. If that
+            ' sLine holds the last line read, so the message shows where the read failed. If that
             ' line was Nothing, only the fixed text appears.
-            MsgBox(text1 & "Error is in ReadGrill")
+            MsgBox(sLine & "Error is in ReadGrill")
         End Try
 
     End Sub
@@ -812,7 +812,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Sub ReadGrill11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim i As Integer
-        Dim text1 As String = ""
+        Dim sLine As String = ""
         Dim text2 As String = ""
         Dim gril_col As Boolean = False
         Dim rtbTemp1 As New System.Windows.Forms.RichTextBox
@@ -841,29 +841,29 @@ Partial Public Class MainWindow
                     gril_col = False
 
 
-                    text1 = textreader1.ReadLine()
-                    If text1 <> "" Then
-                        rtbTemp1.AppendText(text1)
+                    sLine = textreader1.ReadLine()
+                    If sLine <> "" Then
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
-                        text1 = textreader1.ReadLine()
+                        sLine = textreader1.ReadLine()
                         'first: to read grill detail
                         Do While co <> "Grill"
-                            If Not text1 = "Supplemental Cooling" Then
-                                If text1 <> "" Then
+                            If Not sLine = "Supplemental Cooling" Then
+                                If sLine <> "" Then
                                     co = ""
                                     ' Grill_ is 6 characters, so Grill_1, at 7, is the shortest
                                     ' line that can count as a caption.
-                                    If text1.Length > 6 Then  'grill_
-                                        word = text1.Split(CChar("_"))
+                                    If sLine.Length > 6 Then  'grill_
+                                        word = sLine.Split(CChar("_"))
                                         co = word(0)
                                     End If
                                     If co <> "Grill" Then
-                                        rtbTemp1.AppendText(text1)
+                                        rtbTemp1.AppendText(sLine)
                                         rtbTemp1.AppendText(vbCrLf)
-                                        text1 = textreader1.ReadLine()
+                                        sLine = textreader1.ReadLine()
                                     End If
                                 Else
-                                    If text1 = "" Then
+                                    If sLine = "" Then
                                         gril_col = ValidateGrill(rtbTemp1, ver_num)
                                         If gril_col = True Then
 
@@ -899,38 +899,38 @@ Partial Public Class MainWindow
                             End If
                             co = ""
                             rtbTemp1 = New System.Windows.Forms.RichTextBox
-                            rtbTemp1.AppendText(text1)
+                            rtbTemp1.AppendText(sLine)
                             rtbTemp1.AppendText(vbCrLf)
                         Else
                             stop_col1 = 0
                         End If
                         ' Supplemental Cooling ends the grill section even if fewer than
                         ' gril_count blocks were read. The block before it was saved above.
-                        If text1 = "Supplemental Cooling" Then
+                        If sLine = "Supplemental Cooling" Then
                             Exit For
                         End If
                         'end first
                     Else
                         'second: to find grill name and detail
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
-                        text1 = textreader1.ReadLine()
+                        sLine = textreader1.ReadLine()
 
                         co = ""
                         ' Skips an unnamed block until a Grill caption. That caption then seeds
                         ' the next buffer, and the block is never validated.
                         Do While co <> "Grill"
 
-                            If text1.Length > 6 Then  'grill_
-                                word = text1.Split(CChar("_"))
+                            If sLine.Length > 6 Then  'grill_
+                                word = sLine.Split(CChar("_"))
                                 co = word(0)
                             End If
                             If co <> "Grill" Then
 
 
-                                rtbTemp1.AppendText(text1)
+                                rtbTemp1.AppendText(sLine)
                                 rtbTemp1.AppendText(vbCrLf)
-                                text1 = textreader1.ReadLine()
+                                sLine = textreader1.ReadLine()
                             Else
                                 co = ""
                                 Exit Do
@@ -940,7 +940,7 @@ Partial Public Class MainWindow
 
                         rtbTemp1 = New System.Windows.Forms.RichTextBox
 
-                        rtbTemp1.AppendText(text1)
+                        rtbTemp1.AppendText(sLine)
                         rtbTemp1.AppendText(vbCrLf)
 
                     End If
@@ -956,7 +956,7 @@ Partial Public Class MainWindow
             memstream1.Dispose()
 
         Catch eGrill As Exception
-            MsgBox(text1 & "Error is in ReadGrill")
+            MsgBox(sLine & "Error is in ReadGrill")
         End Try
 
     End Sub

@@ -144,7 +144,7 @@ Partial Public Class MainWindow
     Function ArrangeSubDucts(ByVal objDuct As MainDuctVO, ByVal Flag As Integer) As ArrayList
 
 
-        Dim intI, int2 As Integer
+        Dim intI, intJ As Integer
         Dim SubDuct1, SubDuct2 As New SubDuctVO
         Dim dblStartX1, dblStartX2 As Double
         Dim SubDuctDetail As New SubDuctVO
@@ -172,19 +172,19 @@ Partial Public Class MainWindow
             ' swaps into ascending order, so 6, 2, 4 becomes 2, 4, 6. With Flag 0 both items are
             ' written back in place, so the filtered list keeps its input order.
             For intI = 0 To arrSubDuct.Count - 1
-                For int2 = 0 To arrSubDuct.Count - 2 - intI
-                    SubDuct1 = CType(arrSubDuct.Item(int2), SubDuctVO)
-                    SubDuct2 = CType(arrSubDuct.Item(int2 + 1), SubDuctVO)
+                For intJ = 0 To arrSubDuct.Count - 2 - intI
+                    SubDuct1 = CType(arrSubDuct.Item(intJ), SubDuctVO)
+                    SubDuct2 = CType(arrSubDuct.Item(intJ + 1), SubDuctVO)
 
                     dblStartX1 = ReturntoFeetIndex(SubDuct1.StartX, SubDuct1.StartXUnit)
                     dblStartX2 = ReturntoFeetIndex(SubDuct2.StartX, SubDuct2.StartXUnit)
                     If dblStartX1 > dblStartX2 Then
                         If Flag = 1 Then
-                            arrSubDuct.Item(int2) = SubDuct2
-                            arrSubDuct.Item(int2 + 1) = SubDuct1
+                            arrSubDuct.Item(intJ) = SubDuct2
+                            arrSubDuct.Item(intJ + 1) = SubDuct1
                         Else
-                            arrSubDuct.Item(int2) = SubDuct1
-                            arrSubDuct.Item(int2 + 1) = SubDuct2
+                            arrSubDuct.Item(intJ) = SubDuct1
+                            arrSubDuct.Item(intJ + 1) = SubDuct2
                         End If
 
                     End If
@@ -207,20 +207,20 @@ Partial Public Class MainWindow
 
             arrSubDuct = temp
             For intI = 0 To arrSubDuct.Count - 1
-                For int2 = 0 To arrSubDuct.Count - 2 - intI
-                    SubDuct1 = CType(arrSubDuct.Item(int2), SubDuctVO)
-                    SubDuct2 = CType(arrSubDuct.Item(int2 + 1), SubDuctVO)
+                For intJ = 0 To arrSubDuct.Count - 2 - intI
+                    SubDuct1 = CType(arrSubDuct.Item(intJ), SubDuctVO)
+                    SubDuct2 = CType(arrSubDuct.Item(intJ + 1), SubDuctVO)
 
                     dblStartX1 = ReturntoFeetIndex(SubDuct1.StartX, SubDuct1.StartXUnit)
                     dblStartX2 = ReturntoFeetIndex(SubDuct2.StartX, SubDuct2.StartXUnit)
                     If dblStartX1 > dblStartX2 Then
                         If Flag = 1 Then
-                            arrSubDuct.Item(int2) = SubDuct2
-                            arrSubDuct.Item(int2 + 1) = SubDuct1
+                            arrSubDuct.Item(intJ) = SubDuct2
+                            arrSubDuct.Item(intJ + 1) = SubDuct1
 
                         Else
-                            arrSubDuct.Item(int2) = SubDuct1
-                            arrSubDuct.Item(int2 + 1) = SubDuct2
+                            arrSubDuct.Item(intJ) = SubDuct1
+                            arrSubDuct.Item(intJ + 1) = SubDuct2
                         End If
                     End If
 

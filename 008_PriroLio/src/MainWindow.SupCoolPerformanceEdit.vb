@@ -213,12 +213,12 @@ Partial Public Class MainWindow
 						'when switch individual data points from false to true, 
 						' copy check create to have individual data points
 						If editSupinds.Checked Then
-							' Selecting the cooler, keeping it in temp1 and then clearing the
+							' Selecting the cooler, keeping it in heldCooler and then clearing the
 							' selection means the handlers fired by the control assignments
 							' below see no selected object. The handlers shown here all return
 							' early in that case.
 							DesignSurface1.SelectedObject = SupCoolobject(SupCool_id).SupCoolGraphicobject
-							Dim temp1 As GraphicObject = DesignSurface1.SelectedObject
+							Dim heldCooler As GraphicObject = DesignSurface1.SelectedObject
 							DesignSurface1.SelectedObject = Nothing
 
 							editSupFlowRate.Text = SupCoolobject(SupCool_id).flowRate(0)
@@ -236,7 +236,7 @@ Partial Public Class MainWindow
 							editsupcoolCoilStatus.Checked = SupCoolobject(SupCool_id).coilstatus(0)
 							editsupcoolFanNum.SelectedIndex = SupCoolobject(SupCool_id).fan(0)
 
-							DesignSurface1.SelectedObject = temp1
+							DesignSurface1.SelectedObject = heldCooler
 
 							' updating_obj runs only after the selection is restored. The loop
 							' then copies the controls into every section, so each section
@@ -271,7 +271,7 @@ Partial Public Class MainWindow
 						If result = MsgBoxResult.Ok Then
 							If editSupinds.Checked Then
 								DesignSurface1.SelectedObject = SupCoolobject(SupCool_id).SupCoolGraphicobject
-								Dim temp1 As GraphicObject = DesignSurface1.SelectedObject
+								Dim heldCooler As GraphicObject = DesignSurface1.SelectedObject
 								DesignSurface1.SelectedObject = Nothing
 
 								editSupFlowRate.Text = SupCoolobject(SupCool_id).flowRate(0)
@@ -289,7 +289,7 @@ Partial Public Class MainWindow
 								editsupcoolCoilStatus.Checked = SupCoolobject(SupCool_id).coilstatus(0)
 								editsupcoolFanNum.SelectedIndex = SupCoolobject(SupCool_id).fan(0)
 
-								DesignSurface1.SelectedObject = temp1
+								DesignSurface1.SelectedObject = heldCooler
 
 								updating_obj()
 
@@ -375,7 +375,7 @@ Partial Public Class MainWindow
 					' copy check create to have individual data points
 					If editSupinds.Checked Then
 						DesignSurface1.SelectedObject = SupCoolobject(SupCool_id).SupCoolGraphicobject
-						Dim temp1 As GraphicObject = DesignSurface1.SelectedObject
+						Dim heldCooler As GraphicObject = DesignSurface1.SelectedObject
 						DesignSurface1.SelectedObject = Nothing
 
 						editSupFlowRate.Text = SupCoolobject(SupCool_id).flowRate(0)
@@ -393,7 +393,7 @@ Partial Public Class MainWindow
 						editsupcoolCoilStatus.Checked = SupCoolobject(SupCool_id).coilstatus(0)
 						editsupcoolFanNum.SelectedIndex = SupCoolobject(SupCool_id).fan(0)
 
-						DesignSurface1.SelectedObject = temp1
+						DesignSurface1.SelectedObject = heldCooler
 
 						updating_obj()
 
@@ -578,7 +578,7 @@ Partial Public Class MainWindow
 				' The selection is cleared only around the frequency, fan and status
 				' assignments, so their change handlers run with no selected object. It is
 				' restored straight afterwards.
-				Dim temp1 As GraphicObject = DesignSurface1.SelectedObject
+				Dim heldCooler As GraphicObject = DesignSurface1.SelectedObject
 				DesignSurface1.SelectedObject = Nothing
 
 				editsupCoolFreq.SelectedIndex = SupCoolobject(SupCool_id).freq(j)
@@ -587,7 +587,7 @@ Partial Public Class MainWindow
 				editsupcoolOn.Checked = SupCoolobject(SupCool_id).fanstatus(j)
 				editsupcoolCoilStatus.Checked = SupCoolobject(SupCool_id).coilstatus(j)
 
-				DesignSurface1.SelectedObject = temp1
+				DesignSurface1.SelectedObject = heldCooler
 			End If
 
 		End If
