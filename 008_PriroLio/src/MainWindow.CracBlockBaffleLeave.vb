@@ -22,7 +22,7 @@ Partial Public Class MainWindow
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         ' The rename is committed before the length check. The check below therefore does not stop
         ' a short name reaching KeyDown; it only warns and returns focus to the box.
-        If CBool(editCrackName.Text <> crackObject(Crac_id).name) Then
+        If editCrackName.Text <> crackObject(Crac_id).name Then
             editcrackname_Keydown(sender, keyeventarg)
         End If
         ' The limit is at least 4 characters: "CR-1" passes, "CR1" does not.
@@ -38,7 +38,7 @@ Partial Public Class MainWindow
         ' The text is compared with the stored value rounded to 2 places, so a field left
         ' untouched does not re-commit. For example, XPos 3.14159 against text 3.14 is equal.
         ' Math.Round rounds midpoints to even, so 0.125 becomes 0.12.
-        If CBool(CDbl(editCrackXInput.Text) = Math.Round(crackObject(Crac_id).XPos, 2)) = False Then
+        If (CDbl(editCrackXInput.Text) = Math.Round(crackObject(Crac_id).XPos, 2)) = False Then
             editcrackXInput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -46,7 +46,7 @@ Partial Public Class MainWindow
     Private Sub editCrackYInput_Leave(sender As Object, e As EventArgs) Handles editCrackYInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editCrackYInput.Text) = Math.Round(crackObject(Crac_id).YPos, 2)) = False Then
+        If (CDbl(editCrackYInput.Text) = Math.Round(crackObject(Crac_id).YPos, 2)) = False Then
             editcrackyInput_Keydown(sender, keyeventarg)
 
         End If
@@ -57,7 +57,7 @@ Partial Public Class MainWindow
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         ' Len is held in graph units and shown divided by convertGraphLength. For example, Len 250
         ' with convertGraphLength 100 shows as 2.5, so typing 2.5 counts as unchanged.
-        If CBool(CDbl(editCrackLenInput.Text) = Math.Round((crackObject(Crac_id).Len / convertGraphLength), 2)) = False Then
+        If (CDbl(editCrackLenInput.Text) = Math.Round((crackObject(Crac_id).Len / convertGraphLength), 2)) = False Then
             editcracklenInput_Keydown(sender, keyeventarg)
             ' Size edits also fire updateBttn's Click handler. It runs after the KeyDown commit,
             ' so it sees the new value.
@@ -68,7 +68,7 @@ Partial Public Class MainWindow
     Private Sub editCrackWidInput_Leave(sender As Object, e As EventArgs) Handles editCrackWidInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editCrackWidInput.Text) = Math.Round((crackObject(Crac_id).Wid / convertGraphLength), 2)) = False Then
+        If (CDbl(editCrackWidInput.Text) = Math.Round((crackObject(Crac_id).Wid / convertGraphLength), 2)) = False Then
             editcrackwidInput_Keydown(sender, keyeventarg)
             updateBttn.PerformClick()
         End If
@@ -78,7 +78,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         ' Unlike Len and Wid, height is compared without dividing by convertGraphLength.
-        If CBool(CDbl(editCrackHghInput.Text) = Math.Round((crackObject(Crac_id).Hgh), 2)) = False Then
+        If (CDbl(editCrackHghInput.Text) = Math.Round((crackObject(Crac_id).Hgh), 2)) = False Then
             editcrackhghInput_Keydown(sender, keyeventarg)
             updateBttn.PerformClick()
         End If
@@ -87,7 +87,7 @@ Partial Public Class MainWindow
     Private Sub editCrackairflowInput_Leave(sender As Object, e As EventArgs) Handles editCrackairflowInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editCrackairflowInput.Text) = Math.Round((crackObject(Crac_id).airFlow), 2)) = False Then
+        If (CDbl(editCrackairflowInput.Text) = Math.Round((crackObject(Crac_id).airFlow), 2)) = False Then
             editcrackairflowInput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -95,7 +95,7 @@ Partial Public Class MainWindow
     Private Sub editCrackTempDropInput_Leave(sender As Object, e As EventArgs) Handles editCrackTempDropInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editCrackTempDropInput.Text) = Math.Round((crackObject(Crac_id).tempDrop), 2)) = False Then
+        If (CDbl(editCrackTempDropInput.Text) = Math.Round((crackObject(Crac_id).tempDrop), 2)) = False Then
             editcracktempdropInput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -104,7 +104,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         ' Heat rejection is compared at 3 places: 1.23456 matches 1.235, not 1.23.
-        If CBool(CDbl(editCrackHeatRejecInput.Text) = Math.Round((crackObject(Crac_id).heatRejec), 3)) = False Then
+        If (CDbl(editCrackHeatRejecInput.Text) = Math.Round((crackObject(Crac_id).heatRejec), 3)) = False Then
             editcrackheatrejecInput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -112,7 +112,7 @@ Partial Public Class MainWindow
     Private Sub editCrackSupTempInput_Leave(sender As Object, e As EventArgs) Handles editCrackSupTempInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editCrackSupTempInput.Text) = Math.Round((crackObject(Crac_id).supTemp), 2)) = False Then
+        If (CDbl(editCrackSupTempInput.Text) = Math.Round((crackObject(Crac_id).supTemp), 2)) = False Then
             editcracksuptempInput_Keydown(sender, keyeventarg)
             ' Duct entries are refreshed only for units with Ductflag = 1, and only after the
             ' KeyDown commit. The copy therefore follows an accepted change, never an unchanged
@@ -161,7 +161,7 @@ Partial Public Class MainWindow
     Private Sub editthermotemp_Leave(sender As Object, e As EventArgs) Handles editthermotemp.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editthermotemp.Text) = Math.Round((crackObject(Crac_id).thermoStat), 2)) = False Then
+        If (CDbl(editthermotemp.Text) = Math.Round((crackObject(Crac_id).thermoStat), 2)) = False Then
             editthermotemp_KeyDown(sender, keyeventarg)
         End If
     End Sub
@@ -169,7 +169,7 @@ Partial Public Class MainWindow
     Private Sub editBlockName_Leave(sender As Object, e As EventArgs) Handles editBlockName.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(editBlockName.Text <> blockObject(Block_id).name) Then
+        If editBlockName.Text <> blockObject(Block_id).name Then
             editblockname_Keydown(sender, keyeventarg)
         End If
         ' Block names follow the same order as unit names: commit first, then warn and refocus if
@@ -183,7 +183,7 @@ Partial Public Class MainWindow
     Private Sub editblockXDistInput_Leave(sender As Object, e As EventArgs) Handles editblockXDistInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockXDistInput.Text) = Math.Round((blockObject(Block_id).cub.Xdist), 2)) = False Then
+        If (CDbl(editblockXDistInput.Text) = Math.Round((blockObject(Block_id).cub.Xdist), 2)) = False Then
             editblockxdistinput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -191,7 +191,7 @@ Partial Public Class MainWindow
     Private Sub editBlockYDistInput_Leave(sender As Object, e As EventArgs) Handles editBlockYDistInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockYDistInput.Text) = Math.Round((blockObject(Block_id).cub.Ydist), 2)) = False Then
+        If (CDbl(editBlockYDistInput.Text) = Math.Round((blockObject(Block_id).cub.Ydist), 2)) = False Then
             editblockydistinput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -199,7 +199,7 @@ Partial Public Class MainWindow
     Private Sub editblockZDistInput_Leave(sender As Object, e As EventArgs) Handles editblockZDistInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockZDistInput.Text) = Math.Round((blockObject(Block_id).cub.Zdist), 2)) = False Then
+        If (CDbl(editblockZDistInput.Text) = Math.Round((blockObject(Block_id).cub.Zdist), 2)) = False Then
             editblockzdistinput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -207,7 +207,7 @@ Partial Public Class MainWindow
     Private Sub editblockLenInput_Leave(sender As Object, e As EventArgs) Handles editblockLenInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockLenInput.Text) = Math.Round((blockObject(Block_id).cub.length), 2)) = False Then
+        If (CDbl(editblockLenInput.Text) = Math.Round((blockObject(Block_id).cub.length), 2)) = False Then
             editblockleninput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -215,7 +215,7 @@ Partial Public Class MainWindow
     Private Sub editblockWidInput_Leave(sender As Object, e As EventArgs) Handles editblockWidInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If Not CBool(CDbl(editblockWidInput.Text) = Math.Round(blockObject(Block_id).cub.width, 2)) Then
+        If Not (CDbl(editblockWidInput.Text) = Math.Round(blockObject(Block_id).cub.width, 2)) Then
             editblockwidinput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -223,7 +223,7 @@ Partial Public Class MainWindow
     Private Sub editblockHghInput_Leave(sender As Object, e As EventArgs) Handles editblockHghInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockHghInput.Text) = Math.Round((blockObject(Block_id).cub.height), 2)) = False Then
+        If (CDbl(editblockHghInput.Text) = Math.Round((blockObject(Block_id).cub.height), 2)) = False Then
             editblockhghinput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -234,7 +234,7 @@ Partial Public Class MainWindow
         ' A vertex must be selected in irregList. Otherwise SelectedIndex is -1 and vert(-1)
         ' throws.
         Dim selectedIndex As Integer = irregList.SelectedIndex
-        If CBool(CDbl(editBlockIrregX.Text) = Math.Round((blockObject(Block_id).poly.irreg.vert(selectedIndex).x), 2)) = False Then
+        If (CDbl(editBlockIrregX.Text) = Math.Round((blockObject(Block_id).poly.irreg.vert(selectedIndex).x), 2)) = False Then
             editblockirregx_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -243,7 +243,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         Dim selectedIndex As Integer = irregList.SelectedIndex
-        If CBool(CDbl(editBlockIrregY.Text) = Math.Round((blockObject(Block_id).poly.irreg.vert(selectedIndex).y), 2)) = False Then
+        If (CDbl(editBlockIrregY.Text) = Math.Round((blockObject(Block_id).poly.irreg.vert(selectedIndex).y), 2)) = False Then
             editblockirregy_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -252,7 +252,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         Dim selectedIndex As Integer = irregList.SelectedIndex
-        If CBool(CDbl(editBlockIrregZ.Text) = Math.Round((blockObject(Block_id).poly.irreg.vert(selectedIndex).z), 2)) = False Then
+        If (CDbl(editBlockIrregZ.Text) = Math.Round((blockObject(Block_id).poly.irreg.vert(selectedIndex).z), 2)) = False Then
             editblockirregz_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -260,7 +260,7 @@ Partial Public Class MainWindow
     Private Sub editBlockIrregHgh_Leave(sender As Object, e As EventArgs) Handles editBlockIrregHgh.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockIrregHgh.Text) = Math.Round((blockObject(Block_id).poly.irreg.height), 2)) = False Then
+        If (CDbl(editBlockIrregHgh.Text) = Math.Round((blockObject(Block_id).poly.irreg.height), 2)) = False Then
             editblockirreghgh_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -270,7 +270,7 @@ Partial Public Class MainWindow
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         ' The side count is compared as entered, with no rounding, so any difference in the text's
         ' numeric value counts as a change.
-        If CBool(editBlocknumSides.Text = blockObject(Block_id).poly.reg.num) = False Then
+        If (editBlocknumSides.Text = blockObject(Block_id).poly.reg.num) = False Then
             editblocknumsides_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -278,7 +278,7 @@ Partial Public Class MainWindow
     Private Sub editblockstartX_Leave(sender As Object, e As EventArgs) Handles editblockstartX.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockstartX.Text) = Math.Round((blockObject(Block_id).poly.reg.startX), 2)) = False Then
+        If (CDbl(editblockstartX.Text) = Math.Round((blockObject(Block_id).poly.reg.startX), 2)) = False Then
             editblockstartx_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -286,7 +286,7 @@ Partial Public Class MainWindow
     Private Sub editBlockstartY_Leave(sender As Object, e As EventArgs) Handles editBlockstartY.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockstartY.Text) = Math.Round((blockObject(Block_id).poly.reg.StartY), 2)) = False Then
+        If (CDbl(editBlockstartY.Text) = Math.Round((blockObject(Block_id).poly.reg.StartY), 2)) = False Then
             editblockstarty_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -294,7 +294,7 @@ Partial Public Class MainWindow
     Private Sub editBlockstartZ_Leave(sender As Object, e As EventArgs) Handles editBlockstartZ.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockstartZ.Text) = Math.Round((blockObject(Block_id).poly.reg.startz), 2)) = False Then
+        If (CDbl(editBlockstartZ.Text) = Math.Round((blockObject(Block_id).poly.reg.startz), 2)) = False Then
             editblockstartz_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -302,7 +302,7 @@ Partial Public Class MainWindow
     Private Sub editblockReghgh_Leave(sender As Object, e As EventArgs) Handles editblockReghgh.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockReghgh.Text) = Math.Round((blockObject(Block_id).poly.reg.height), 2)) = False Then
+        If (CDbl(editblockReghgh.Text) = Math.Round((blockObject(Block_id).poly.reg.height), 2)) = False Then
             editblockreghgh_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -310,7 +310,7 @@ Partial Public Class MainWindow
     Private Sub editblockreglen_Leave(sender As Object, e As EventArgs) Handles editblockreglen.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockreglen.Text) = Math.Round((blockObject(Block_id).poly.reg.length), 2)) = False Then
+        If (CDbl(editblockreglen.Text) = Math.Round((blockObject(Block_id).poly.reg.length), 2)) = False Then
             editblockreglen_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -318,7 +318,7 @@ Partial Public Class MainWindow
     Private Sub editBlockRad_Leave(sender As Object, e As EventArgs) Handles editBlockRad.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockRad.Text) = Math.Round((blockObject(Block_id).cyl.Rad), 2)) = False Then
+        If (CDbl(editBlockRad.Text) = Math.Round((blockObject(Block_id).cyl.Rad), 2)) = False Then
             editblockrad_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -326,7 +326,7 @@ Partial Public Class MainWindow
     Private Sub editBlockXcent_Leave(sender As Object, e As EventArgs) Handles editBlockXcent.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockXcent.Text) = Math.Round((blockObject(Block_id).cyl.Xcent), 2)) = False Then
+        If (CDbl(editBlockXcent.Text) = Math.Round((blockObject(Block_id).cyl.Xcent), 2)) = False Then
             editblockxcent_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -334,7 +334,7 @@ Partial Public Class MainWindow
     Private Sub editBlockYcent_Leave(sender As Object, e As EventArgs) Handles editBlockYcent.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockYcent.Text) = Math.Round((blockObject(Block_id).cyl.Ycent), 2)) = False Then
+        If (CDbl(editBlockYcent.Text) = Math.Round((blockObject(Block_id).cyl.Ycent), 2)) = False Then
             editblockycent_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -342,7 +342,7 @@ Partial Public Class MainWindow
     Private Sub editBlockZcent_Leave(sender As Object, e As EventArgs) Handles editBlockZcent.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockZcent.Text) = Math.Round((blockObject(Block_id).cyl.zcent), 2)) = False Then
+        If (CDbl(editBlockZcent.Text) = Math.Round((blockObject(Block_id).cyl.zcent), 2)) = False Then
             editblockzcent_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -350,7 +350,7 @@ Partial Public Class MainWindow
     Private Sub editBlockHgh_Leave(sender As Object, e As EventArgs) Handles editBlockHgh.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editBlockHgh.Text) = Math.Round((blockObject(Block_id).cyl.height), 2)) = False Then
+        If (CDbl(editBlockHgh.Text) = Math.Round((blockObject(Block_id).cyl.height), 2)) = False Then
             editblockhgh_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -358,7 +358,7 @@ Partial Public Class MainWindow
     Private Sub editblockheatgenInput_Leave(sender As Object, e As EventArgs) Handles editblockheatgenInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If CBool(CDbl(editblockheatgenInput.Text) = Math.Round((blockObject(Block_id).heat), 3)) = False Then
+        If (CDbl(editblockheatgenInput.Text) = Math.Round((blockObject(Block_id).heat), 3)) = False Then
             editblockheatgeninput_Keydown(sender, keyeventarg)
 
         End If

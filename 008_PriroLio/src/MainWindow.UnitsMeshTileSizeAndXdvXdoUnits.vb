@@ -28,7 +28,7 @@ Partial Public Class MainWindow
         unitdialog.ListBox2.SelectedIndex = ldUnit
         Dim sGO As GraphicObject
         If DesignSurface1.SelectedObject IsNot Nothing Then
-            sGO = DirectCast(DesignSurface1.SelectedObject, GraphicObject)
+            sGO = DesignSurface1.SelectedObject
         Else
             sGO = Nothing
         End If
