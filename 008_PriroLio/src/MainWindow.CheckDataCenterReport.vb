@@ -752,7 +752,6 @@ Partial Public Class MainWindow
                 ' make 0 marks an XDV row and make 1 an XDO row. Each object is one row holding
                 ' num units.
                 If SupCoolobject(i).make = 0 Then
-                    Dim flg As Boolean = True
                     total_rack = total_rack + 1
                     For j = 0 To SupCoolobject(i).num - 1
                         ' ndo_XDV counts every unit in the row, including units whose fan is off.
@@ -1034,7 +1033,6 @@ Partial Public Class MainWindow
             If SupCoolobject(i).flag Then
                 ' XDO pass: same rules as the XDV pass, for rows with make 1.
                 If SupCoolobject(i).make = 1 Then
-                    Dim flg As Boolean = True
                     total_rack = total_rack + 1
                     For j = 0 To SupCoolobject(i).num - 1
                         ndo_XDO = ndo_XDO + 1
@@ -2438,7 +2436,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flg As Boolean = True
                         If SupCoolobject(i).coolSpec <> 0 Then
                             flag = True
                             Exit For
@@ -2469,7 +2466,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 1 Then
-                        Dim flg As Boolean = True
                         If SupCoolobject(i).coolSpec <> 0 Then
                             flag = True
                             Exit For

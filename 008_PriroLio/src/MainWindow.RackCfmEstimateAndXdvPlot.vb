@@ -117,7 +117,6 @@ Partial Public Class MainWindow
                     ' Units with flag cleared or make other than 0 are left out of the range.
                     If SupCoolobject(i).flag Then
                         If SupCoolobject(i).make = 0 Then
-                            Dim flag As Boolean = True
                             ' ReDim with upper bound num creates num + 1 slots. Only 0 to num - 1
                             ' are filled, so the last slot stays at zero and takes part in the
                             ' sort.
@@ -177,7 +176,6 @@ Partial Public Class MainWindow
                 For i = 0 To SupCool_count - 1
                     If SupCoolobject(i).flag Then
                         If SupCoolobject(i).make = 0 Then
-                            Dim flag As Boolean = True
                             ReDim tempxy(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
 
@@ -221,7 +219,6 @@ Partial Public Class MainWindow
                 For i = 0 To SupCool_count - 1
                     If SupCoolobject(i).flag Then
                         If SupCoolobject(i).make = 0 Then
-                            Dim flag As Boolean = True
                             ReDim tempxy(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
 
@@ -297,7 +294,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -320,7 +316,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -343,7 +338,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -413,7 +407,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -435,7 +428,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -457,7 +449,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -522,7 +513,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -544,7 +534,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -566,7 +555,6 @@ Partial Public Class MainWindow
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
                     If SupCoolobject(i).make = 0 Then
-                        Dim flag As Boolean = True
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 

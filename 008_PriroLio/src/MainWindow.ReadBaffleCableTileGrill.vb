@@ -684,7 +684,6 @@ Partial Public Class MainWindow
 	Public Sub ReadGrill(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim i As Integer
 		Dim sLine As String = ""
-		Dim text2 As String = ""
 		Dim gril_col As Boolean = False
         Dim rtbTemp1 As New System.Windows.Forms.RichTextBox
 
@@ -719,7 +718,6 @@ Partial Public Class MainWindow
                                     rtbTemp1.AppendText(sLine)
                                     rtbTemp1.AppendText(vbCrLf)
                                     sLine = textreader1.ReadLine()
-                                    text2 = sLine
                                 Else
                                     If sLine = "" Then
                                         gril_col = ValidateGrill(rtbTemp1, ver_num)
@@ -813,7 +811,6 @@ Partial Public Class MainWindow
     Public Sub ReadGrill11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim i As Integer
         Dim sLine As String = ""
-        Dim text2 As String = ""
         Dim gril_col As Boolean = False
         Dim rtbTemp1 As New System.Windows.Forms.RichTextBox
 

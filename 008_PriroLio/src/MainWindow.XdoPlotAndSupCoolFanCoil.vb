@@ -34,7 +34,6 @@ Partial Public Class MainWindow
                 For c = 0 To SupCool_count - 1
                     If SupCoolobject(c).flag = True Then
                         If SupCoolobject(c).make = 1 Then
-                            Dim flag8 As Boolean = True
                             ' ReDim gives num + 1 slots, indices 0 to num, but only 0 to num - 1
                             ' are filled. The spare slot always holds 0.0. After the sort, b(num)
                             ' is the largest element, and zeros are skipped when the minimum is
@@ -102,7 +101,6 @@ Partial Public Class MainWindow
                 For c = 0 To SupCool_count - 1
                     If SupCoolobject(c).flag = True Then
                         If SupCoolobject(c).make = 1 Then
-                            Dim flag8 As Boolean = True
                             ReDim b(SupCoolobject(c).num)
 
                             For i = 0 To SupCoolobject(c).num - 1
@@ -159,7 +157,6 @@ Partial Public Class MainWindow
                 For c = 0 To SupCool_count - 1
                     If SupCoolobject(c).flag = True Then
                         If SupCoolobject(c).make = 1 Then
-                            Dim flag8 As Boolean = True
                             ReDim b(SupCoolobject(c).num)
 
                             For i = 0 To SupCoolobject(c).num - 1
@@ -240,7 +237,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
@@ -271,7 +267,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
@@ -302,7 +297,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
 
                         For i = 0 To SupCoolobject(c).num - 1
@@ -377,7 +371,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
@@ -407,7 +400,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
@@ -437,7 +429,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
 
                         For i = 0 To SupCoolobject(c).num - 1
@@ -508,7 +499,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
@@ -538,7 +528,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
@@ -568,7 +557,6 @@ Partial Public Class MainWindow
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
                     If SupCoolobject(c).make = 1 Then
-                        Dim flag8 As Boolean = True
                         ReDim b(SupCoolobject(c).num)
 
                         For i = 0 To SupCoolobject(c).num - 1
