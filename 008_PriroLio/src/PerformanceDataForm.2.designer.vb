@@ -1,4 +1,0 @@
-Partial Class PerformanceDataForm
-    Inherits System.Windows.Forms.Form
-
-End Class
