@@ -30,7 +30,6 @@ Public Class RackBuilderVO
 
     Dim m_IndividualFlag As Integer
 
-    ''''''New Task M93
     'Thermal Specification
     Dim m_ThermalSpec As Integer
     ''' <summary>
@@ -56,8 +55,6 @@ Public Class RackBuilderVO
     Dim m_RackFlowRateUnit As Integer
     Dim m_RackRowHeatLoadUnit As Integer
     Dim m_RackRowFlowRateUnit As Integer
-
-    ''''''New Task M93 End
 
     Public Property RackUnitName() As String
         Get
@@ -152,7 +149,6 @@ Public Class RackBuilderVO
         End Set
     End Property
 
-    ''''''New Task M93
     Public Property ThermalSpec() As Integer
         Get
             Return (m_ThermalSpec)
@@ -257,7 +253,6 @@ Public Class RackBuilderVO
         End Set
     End Property
 
-    ''''''New Task M93 end
 
 
 End Class

@@ -41,7 +41,7 @@ Public Class ServerVO
     ''' <summary>
     ''' Type is free text; nothing here limits it to the kinds listed.
     ''' </summary>
-    Dim m_Type As String ' rack server, tower server, rack type1. field added for for Task 702
+    Dim m_Type As String ' rack server, tower server, rack type1.
     'Time-based Server Heat load properties
     Dim m_DeratedHeatLoad As Double
     ''' <summary>
