@@ -5,17 +5,17 @@
 Public Class CableCutoutSpeciForm
     Inherits System.Windows.Forms.Form
     ''' <summary>
-    ''' One entry per row: text1 is percent open, text2 is length, text3 is width, and lbl is the
+    ''' One entry per row: the percent-open, length and width text boxes, and lbl, the
     ''' row caption.
     ''' </summary>
     Dim lbl() As Windows.Forms.Label
-    Dim text1() As Windows.Forms.TextBox
-    Dim text2() As Windows.Forms.TextBox
-    Dim text3() As Windows.Forms.TextBox
+    Dim openPercentBoxes() As Windows.Forms.TextBox
+    Dim lengthBoxes() As Windows.Forms.TextBox
+    Dim widthBoxes() As Windows.Forms.TextBox
     ''' <summary>
     ''' Unit-change handlers return while this is True, because Load sets SelectedIndex on both unit
     ''' boxes at points where the row text boxes may not exist yet, and the handlers write into
-    ''' text2 and text3. Load clears it as its last step.
+    ''' lengthBoxes and widthBoxes. Load clears it as its last step.
     ''' </summary>
     Dim firsttime As Boolean = True
     ''' <summary>
@@ -64,9 +64,9 @@ Public Class CableCutoutSpeciForm
         ' ReDim gives an upper bound of num, so each array has num + 1 slots; rows use 0 to num -
         ' 1.
         ReDim lbl(num_row)
-        ReDim text1(num_row)
-        ReDim text2(num_row)
-        ReDim text3(num_row)
+        ReDim openPercentBoxes(num_row)
+        ReDim lengthBoxes(num_row)
+        ReDim widthBoxes(num_row)
 
         Dim temp1_height, temp_gap As Integer
         temp1_height = 40
@@ -86,16 +86,16 @@ Public Class CableCutoutSpeciForm
         ' It is converted here to pick the matching text boxes.
         Dim Index As Integer = chkbox.Name
         If chkbox.Checked = False Then
-            text1(Index).Enabled = False
-            text2(Index).Enabled = False
-            text3(Index).Enabled = False
+            openPercentBoxes(Index).Enabled = False
+            lengthBoxes(Index).Enabled = False
+            widthBoxes(Index).Enabled = False
             updateval()
 
             RaiseEvent myKeyhaspressed()
         Else
-            text1(Index).Enabled = True
-            text2(Index).Enabled = True
-            text3(Index).Enabled = True
+            openPercentBoxes(Index).Enabled = True
+            lengthBoxes(Index).Enabled = True
+            widthBoxes(Index).Enabled = True
             updateval()
 
             RaiseEvent myKeyhaspressed()
@@ -111,19 +111,19 @@ Public Class CableCutoutSpeciForm
         Dim i As Integer
         If Me.indCableSpec.Checked = True Then
             For i = 0 To RackModule.num - 1
-                If text1(i).Enabled = True Then
-                    If checkforLenandWid(returntofeetindex(text2(i).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(text3(i).Text, Me.cablewidunit.SelectedIndex)) = False Then
+                If openPercentBoxes(i).Enabled = True Then
+                    If checkforLenandWid(returntofeetindex(lengthBoxes(i).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(widthBoxes(i).Text, Me.cablewidunit.SelectedIndex)) = False Then
                         MsgBox("Length or width of the cable cutout under " & i + 1 & " rack is exceeding the rack length or width. " & vbLf & vbCr & "Please modify the length or width of cable cutout.", MsgBoxStyle.Information, "CoolSim")
                         Exit Sub
                     End If
-                    lofcab(i) = text2(i).Text
-                    wofcab(i) = text3(i).Text
+                    lofcab(i) = lengthBoxes(i).Text
+                    wofcab(i) = widthBoxes(i).Text
                     ' The unit indexes are stored with the values, so later unit changes convert
                     ' from the unit the text was entered in.
                     lcu = cablelenunit.SelectedIndex
                     wcu = cablewidunit.SelectedIndex
                     cable(i) = True
-                    perflow(i) = CDbl(text1(i).Text)
+                    perflow(i) = CDbl(openPercentBoxes(i).Text)
                 Else
                     cable(i) = False
                     ' A rack without a cutout resets to 20 percent open, the same default an empty
@@ -135,15 +135,15 @@ Public Class CableCutoutSpeciForm
             For i = 0 To RackModule.num - 1
                 ' In all-racks mode row 0 stands for every rack, and its checkbox and entries are
                 ' copied to each one.
-                If text1(0).Enabled = True Then
-                    If checkforLenandWid(returntofeetindex(text2(0).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(text3(0).Text, Me.cablewidunit.SelectedIndex)) = False Then
+                If openPercentBoxes(0).Enabled = True Then
+                    If checkforLenandWid(returntofeetindex(lengthBoxes(0).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(widthBoxes(0).Text, Me.cablewidunit.SelectedIndex)) = False Then
                         MsgBox("Length or width of the cable cutout is exceeding the rack length or width. " & vbLf & vbCr & "Please modify the length or width of cable cutout.", MsgBoxStyle.Information, "CoolSim")
                         Exit For
                     End If
                     cable(i) = True
-                    perflow(i) = CDbl(text1(0).Text)
-                    lofcab(i) = text2(0).Text
-                    wofcab(i) = text3(0).Text
+                    perflow(i) = CDbl(openPercentBoxes(0).Text)
+                    lofcab(i) = lengthBoxes(0).Text
+                    wofcab(i) = widthBoxes(0).Text
                     lcu = cablelenunit.SelectedIndex
                     wcu = cablewidunit.SelectedIndex
                 Else
@@ -174,17 +174,17 @@ Public Class CableCutoutSpeciForm
         Dim i As Integer
         If Me.indCableSpec.Checked = True Then
             For i = 0 To RackModule.num - 1
-                If text1(i).Enabled = True Then
-                    If checkforLenandWid(returntofeetindex(text2(i).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(text3(i).Text, Me.cablewidunit.SelectedIndex)) = False Then
+                If openPercentBoxes(i).Enabled = True Then
+                    If checkforLenandWid(returntofeetindex(lengthBoxes(i).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(widthBoxes(i).Text, Me.cablewidunit.SelectedIndex)) = False Then
                         MsgBox("Length or width of the cable cutout under " & i + 1 & " rack is exceeding the rack length or width. " & vbLf & vbCr & "Please modify the length or width of cable cutout.", MsgBoxStyle.Information, "CoolSim")
                         Exit Sub
                     End If
-                    lofcab(i) = text2(i).Text
-                    wofcab(i) = text3(i).Text
+                    lofcab(i) = lengthBoxes(i).Text
+                    wofcab(i) = widthBoxes(i).Text
                     lcu = cablelenunit.SelectedIndex
                     wcu = cablewidunit.SelectedIndex
                     cable(i) = True
-                    perflow(i) = CDbl(text1(i).Text)
+                    perflow(i) = CDbl(openPercentBoxes(i).Text)
                 Else
                     cable(i) = False
                     perflow(i) = 20
@@ -193,15 +193,15 @@ Public Class CableCutoutSpeciForm
             Next
         Else
             For i = 0 To RackModule.num - 1
-                If text1(0).Enabled = True Then
-                    If checkforLenandWid(returntofeetindex(text2(0).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(text3(0).Text, Me.cablewidunit.SelectedIndex)) = False Then
+                If openPercentBoxes(0).Enabled = True Then
+                    If checkforLenandWid(returntofeetindex(lengthBoxes(0).Text, Me.cablelenunit.SelectedIndex), returntofeetindex(widthBoxes(0).Text, Me.cablewidunit.SelectedIndex)) = False Then
                         MsgBox("Length or width of the cable cutout is exceeding the rack length or width. " & vbLf & vbCr & "Please modify the length or width of cable cutout.", MsgBoxStyle.Information, "CoolSim")
                         Exit Sub
                     End If
                     cable(i) = True
-                    perflow(i) = CDbl(text1(0).Text)
-                    lofcab(i) = text2(0).Text
-                    wofcab(i) = text3(0).Text
+                    perflow(i) = CDbl(openPercentBoxes(0).Text)
+                    lofcab(i) = lengthBoxes(0).Text
+                    wofcab(i) = widthBoxes(0).Text
                     lcu = cablelenunit.SelectedIndex
                     wcu = cablewidunit.SelectedIndex
                 Else
@@ -247,9 +247,9 @@ Public Class CableCutoutSpeciForm
             num_row = RackModule.num
             indCable = True
             ReDim lbl(num_row)
-            ReDim text1(num_row)
-            ReDim text2(num_row)
-            ReDim text3(num_row)
+            ReDim openPercentBoxes(num_row)
+            ReDim lengthBoxes(num_row)
+            ReDim widthBoxes(num_row)
 
             temp1_height = 40
             temp_gap = 32
@@ -276,39 +276,39 @@ Public Class CableCutoutSpeciForm
                 AddHandler chkbox.CheckedChanged, AddressOf checkbox_CheckedChanged
                 Me.Panel1.Controls.Add(chkbox)
 
-                text1(i) = New Windows.Forms.TextBox
-                text1(i).Location = New System.Drawing.Point(496, 56 + i * temp_gap)
-                text1(i).Size = New System.Drawing.Size(80, 20)
-                text1(i).Text = perflow(i)
+                openPercentBoxes(i) = New Windows.Forms.TextBox
+                openPercentBoxes(i).Location = New System.Drawing.Point(496, 56 + i * temp_gap)
+                openPercentBoxes(i).Size = New System.Drawing.Size(80, 20)
+                openPercentBoxes(i).Text = perflow(i)
                 If cable(i) = False Then
-                    text1(i).Enabled = False
+                    openPercentBoxes(i).Enabled = False
                 End If
-                AddHandler text1(i).Leave, AddressOf OpeningPer_Leave
-                AddHandler text1(i).KeyPress, AddressOf txtBox_KeyPress
-                Me.Panel1.Controls.Add(text1(i))
+                AddHandler openPercentBoxes(i).Leave, AddressOf OpeningPer_Leave
+                AddHandler openPercentBoxes(i).KeyPress, AddressOf txtBox_KeyPress
+                Me.Panel1.Controls.Add(openPercentBoxes(i))
 
-                text2(i) = New Windows.Forms.TextBox
-                text2(i).Location = New System.Drawing.Point(208, 56 + i * temp_gap)
-                text2(i).Size = New System.Drawing.Size(120, 20)
-                text2(i).Text = lofcab(i)
+                lengthBoxes(i) = New Windows.Forms.TextBox
+                lengthBoxes(i).Location = New System.Drawing.Point(208, 56 + i * temp_gap)
+                lengthBoxes(i).Size = New System.Drawing.Size(120, 20)
+                lengthBoxes(i).Text = lofcab(i)
                 If cable(i) = False Then
-                    text2(i).Enabled = False
+                    lengthBoxes(i).Enabled = False
                 End If
-                AddHandler text2(i).Leave, AddressOf Length_Leave
-                AddHandler text2(i).KeyPress, AddressOf txtBox_KeyPress
-                Me.Panel1.Controls.Add(text2(i))
+                AddHandler lengthBoxes(i).Leave, AddressOf Length_Leave
+                AddHandler lengthBoxes(i).KeyPress, AddressOf txtBox_KeyPress
+                Me.Panel1.Controls.Add(lengthBoxes(i))
 
-                text3(i) = New Windows.Forms.TextBox
-                text3(i).Location = New System.Drawing.Point(352, 56 + i * temp_gap)
-                text3(i).Size = New System.Drawing.Size(120, 20)
-                text3(i).Text = wofcab(i)
-                text3(i).Name = CStr(i)
+                widthBoxes(i) = New Windows.Forms.TextBox
+                widthBoxes(i).Location = New System.Drawing.Point(352, 56 + i * temp_gap)
+                widthBoxes(i).Size = New System.Drawing.Size(120, 20)
+                widthBoxes(i).Text = wofcab(i)
+                widthBoxes(i).Name = CStr(i)
                 If cable(i) = False Then
-                    text3(i).Enabled = False
+                    widthBoxes(i).Enabled = False
                 End If
-                AddHandler text3(i).Leave, AddressOf Width_Leave
-                AddHandler text3(i).KeyPress, AddressOf txtBox_KeyPress
-                Me.Panel1.Controls.Add(text3(i))
+                AddHandler widthBoxes(i).Leave, AddressOf Width_Leave
+                AddHandler widthBoxes(i).KeyPress, AddressOf txtBox_KeyPress
+                Me.Panel1.Controls.Add(widthBoxes(i))
             Next
         Else
             Me.Panel1.Controls.Clear()
@@ -323,9 +323,9 @@ Public Class CableCutoutSpeciForm
 
             num_row = RackModule.num
             ReDim lbl(num_row)
-            ReDim text1(num_row)
-            ReDim text2(num_row)
-            ReDim text3(num_row)
+            ReDim openPercentBoxes(num_row)
+            ReDim lengthBoxes(num_row)
+            ReDim widthBoxes(num_row)
 
             temp1_height = 40
             temp_gap = 32
@@ -350,38 +350,38 @@ Public Class CableCutoutSpeciForm
             AddHandler chkbox.CheckedChanged, AddressOf checkbox_CheckedChanged
             Me.Panel1.Controls.Add(chkbox)
 
-            text1(i) = New Windows.Forms.TextBox
-            text1(i).Location = New System.Drawing.Point(496, 56 + i * temp_gap)
-            text1(i).Size = New System.Drawing.Size(80, 20)
-            text1(i).Text = perflow(i)
+            openPercentBoxes(i) = New Windows.Forms.TextBox
+            openPercentBoxes(i).Location = New System.Drawing.Point(496, 56 + i * temp_gap)
+            openPercentBoxes(i).Size = New System.Drawing.Size(80, 20)
+            openPercentBoxes(i).Text = perflow(i)
             If cable(i) = False Then
-                text1(i).Enabled = False
+                openPercentBoxes(i).Enabled = False
             End If
-            AddHandler text1(i).Leave, AddressOf OpeningPer_Leave
-            AddHandler text1(i).KeyPress, AddressOf txtBox_KeyPress
-            Me.Panel1.Controls.Add(text1(i))
+            AddHandler openPercentBoxes(i).Leave, AddressOf OpeningPer_Leave
+            AddHandler openPercentBoxes(i).KeyPress, AddressOf txtBox_KeyPress
+            Me.Panel1.Controls.Add(openPercentBoxes(i))
 
-            text2(i) = New Windows.Forms.TextBox
-            text2(i).Location = New System.Drawing.Point(208, 56 + i * temp_gap)
-            text2(i).Size = New System.Drawing.Size(120, 20)
-            text2(i).Text = lofcab(i)
+            lengthBoxes(i) = New Windows.Forms.TextBox
+            lengthBoxes(i).Location = New System.Drawing.Point(208, 56 + i * temp_gap)
+            lengthBoxes(i).Size = New System.Drawing.Size(120, 20)
+            lengthBoxes(i).Text = lofcab(i)
             If cable(i) = False Then
-                text2(i).Enabled = False
+                lengthBoxes(i).Enabled = False
             End If
-            AddHandler text2(i).Leave, AddressOf Length_Leave
-            AddHandler text2(i).KeyPress, AddressOf txtBox_KeyPress
-            Me.Panel1.Controls.Add(text2(i))
+            AddHandler lengthBoxes(i).Leave, AddressOf Length_Leave
+            AddHandler lengthBoxes(i).KeyPress, AddressOf txtBox_KeyPress
+            Me.Panel1.Controls.Add(lengthBoxes(i))
 
-            text3(i) = New Windows.Forms.TextBox
-            text3(i).Location = New System.Drawing.Point(352, 56 + i * temp_gap)
-            text3(i).Size = New System.Drawing.Size(120, 20)
-            text3(i).Text = wofcab(i)
+            widthBoxes(i) = New Windows.Forms.TextBox
+            widthBoxes(i).Location = New System.Drawing.Point(352, 56 + i * temp_gap)
+            widthBoxes(i).Size = New System.Drawing.Size(120, 20)
+            widthBoxes(i).Text = wofcab(i)
             If cable(i) = False Then
-                text3(i).Enabled = False
+                widthBoxes(i).Enabled = False
             End If
-            AddHandler text3(i).Leave, AddressOf Width_Leave
-            AddHandler text3(i).KeyPress, AddressOf txtBox_KeyPress
-            Me.Panel1.Controls.Add(text3(i))
+            AddHandler widthBoxes(i).Leave, AddressOf Width_Leave
+            AddHandler widthBoxes(i).KeyPress, AddressOf txtBox_KeyPress
+            Me.Panel1.Controls.Add(widthBoxes(i))
 
         End If
         ' Stores the rebuilt rows straight away, so switching to all-racks mode copies rack 0's
@@ -551,16 +551,16 @@ Public Class CableCutoutSpeciForm
                 ' Converts from the old unit lcu to the newly selected one by way of feet. lcu is
                 ' updated only after the loop; updating it first would make the conversion start
                 ' from the new unit. Example: 2 ft to inch gives 24.
-                Me.text2(i).Text = returnUsingUnit(returntofeetindex(lofcab(i), lcu), Me.cablelenunit.SelectedIndex)
-                lofcab(i) = text2(i).Text
+                Me.lengthBoxes(i).Text = returnUsingUnit(returntofeetindex(lofcab(i), lcu), Me.cablelenunit.SelectedIndex)
+                lofcab(i) = lengthBoxes(i).Text
             Next i
             lcu = cablelenunit.SelectedIndex
         Else
             For i = 0 To RackModule.num - 1
                 ' Every rack's stored length is converted, not only row 0, so all stored values
                 ' stay in the one unit held in lcu.
-                Me.text2(0).Text = returnUsingUnit(returntofeetindex(lofcab(i), lcu), Me.cablelenunit.SelectedIndex)
-                lofcab(i) = text2(0).Text
+                Me.lengthBoxes(0).Text = returnUsingUnit(returntofeetindex(lofcab(i), lcu), Me.cablelenunit.SelectedIndex)
+                lofcab(i) = lengthBoxes(0).Text
             Next i
             lcu = cablelenunit.SelectedIndex
 
@@ -575,16 +575,16 @@ Public Class CableCutoutSpeciForm
         If Me.indCableSpec.Checked = True Then
 
             For i = 0 To RackModule.num - 1
-                Me.text3(i).Text = returnUsingUnit(returntofeetindex(wofcab(i), wcu), Me.cablewidunit.SelectedIndex)
-                wofcab(i) = text3(i).Text
+                Me.widthBoxes(i).Text = returnUsingUnit(returntofeetindex(wofcab(i), wcu), Me.cablewidunit.SelectedIndex)
+                wofcab(i) = widthBoxes(i).Text
             Next i
             wcu = cablewidunit.SelectedIndex
 
 
         Else
             For i = 0 To RackModule.num - 1
-                Me.text3(0).Text = returnUsingUnit(returntofeetindex(wofcab(i), wcu), Me.cablewidunit.SelectedIndex)
-                wofcab(i) = text3(0).Text
+                Me.widthBoxes(0).Text = returnUsingUnit(returntofeetindex(wofcab(i), wcu), Me.cablewidunit.SelectedIndex)
+                wofcab(i) = widthBoxes(0).Text
             Next i
             wcu = cablewidunit.SelectedIndex
         End If
