@@ -382,15 +382,15 @@ Partial Public Class CracRSDimYZForm
                 inletLenunit.SelectedIndex = old_unit
                 update_crack = False
             Else
-                Dim temp1 As Double = inletLen.Text
+                Dim sizeInInches As Double = inletLen.Text
                 ' The size is converted only to compare it with the limit. The module keeps the
                 ' number the user typed together with its unit index.
-                temp1 = returntoInch(temp1, inletLenunit.SelectedIndex)
+                sizeInInches = returntoInch(sizeInInches, inletLenunit.SelectedIndex)
                 ' The 0.000001 tolerance stops an entry that equals the limit from failing because
                 ' of unit conversion rounding. For example, with a limit of 24, an entry that
                 ' converts to 24.0000005 is accepted and one that converts to 24.00001 is
                 ' rejected.
-                If temp1 > (max_inlet_len + 0.000001) Then
+                If sizeInInches > (max_inlet_len + 0.000001) Then
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
                     inletLen.Text = old_len
                     inletLenunit.SelectedIndex = old_unit
@@ -423,9 +423,9 @@ Partial Public Class CracRSDimYZForm
                 inletwidUnit.SelectedIndex = old_unit
                 update_crack = False
             Else
-                Dim temp1 As Double = inletWid.Text
-                temp1 = returntoInch(temp1, inletwidUnit.SelectedIndex)
-                If temp1 > (max_inlet_wid + 0.000001) Then
+                Dim sizeInInches As Double = inletWid.Text
+                sizeInInches = returntoInch(sizeInInches, inletwidUnit.SelectedIndex)
+                If sizeInInches > (max_inlet_wid + 0.000001) Then
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
                     inletWid.Text = old_wid
                     inletwidUnit.SelectedIndex = old_unit
@@ -456,11 +456,11 @@ Partial Public Class CracRSDimYZForm
                 outletLenUnit.SelectedIndex = old_unit
                 update_crack = False
             Else
-                Dim temp1 As Double = outletLen.Text
-                temp1 = returntoInch(temp1, outletLenUnit.SelectedIndex)
+                Dim sizeInInches As Double = outletLen.Text
+                sizeInInches = returntoInch(sizeInInches, outletLenUnit.SelectedIndex)
                 ' The same 0.000001 tolerance as for returns keeps a value equal to the limit from
                 ' failing after conversion.
-                If temp1 > (max_outlet_len + 0.000001) Then
+                If sizeInInches > (max_outlet_len + 0.000001) Then
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
                     outletLen.Text = old_len
                     outletLenUnit.SelectedIndex = old_unit
@@ -490,9 +490,9 @@ Partial Public Class CracRSDimYZForm
                 outletWidUnit.SelectedIndex = old_unit
                 update_crack = False
             Else
-                Dim temp1 As Double = outletWid.Text
-                temp1 = returntoInch(temp1, outletWidUnit.SelectedIndex)
-                If temp1 > (max_outlet_wid + 0.000001) Then
+                Dim sizeInInches As Double = outletWid.Text
+                sizeInInches = returntoInch(sizeInInches, outletWidUnit.SelectedIndex)
+                If sizeInInches > (max_outlet_wid + 0.000001) Then
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
                     outletWid.Text = old_wid
                     outletWidUnit.SelectedIndex = old_unit

@@ -497,7 +497,7 @@ Partial Public Class DuctForm
 
         Dim i, j, k As Integer
         Dim flag As Integer
-        Dim flag1 As Boolean = True
+        Dim allLengthsValid As Boolean = True
         Dim MainDuctDgv As New DataGridView
         MainDuctDgv = Mainduct
         Dim SubDuctDgv As New DataGridView
@@ -516,7 +516,7 @@ Partial Public Class DuctForm
         Dim subBoxStartx As TextBox
 
 
-        If DuctInfo Is Nothing Then Return flag1
+        If DuctInfo Is Nothing Then Return allLengthsValid
 
         ' The boxes are found by name among the direct children of each tab. A box not found there
         ' leaves its variable Nothing.
@@ -575,26 +575,26 @@ Partial Public Class DuctForm
             flag = ValidateLength(returntofeetindex(Mduct.MainDuctLen, Mduct.LenUnit), "MainDuct Length")
             If flag = 1 Then
                 mainBoxLen.Focus()
-                flag1 = False
-                Return flag1
+                allLengthsValid = False
+                Return allLengthsValid
             End If
             flag = ValidateLength(returntofeetindex(Mduct.MainDuctWid, Mduct.WidUnit), "MainDuct Width")
             If flag = 1 Then
                 mainBoxWid.Focus()
-                flag1 = False
-                Return flag1
+                allLengthsValid = False
+                Return allLengthsValid
             End If
             flag = ValidateLength(returntofeetindex(Mduct.MainDuctHgh, Mduct.HghUnit), "MainDuct Height")
             If flag = 1 Then
                 mainBoxHgh.Focus()
-                flag1 = False
-                Return flag1
+                allLengthsValid = False
+                Return allLengthsValid
             End If
             flag = ValidateLength(returntofeetindex(Mduct.StartY, Mduct.StartYUnit), "MainDuct StartY")
             If flag = 1 Then
                 mainBoxStartY.Focus()
-                flag1 = False
-                Return flag1
+                allLengthsValid = False
+                Return allLengthsValid
             End If
             If Mduct.ArrDiffOnMain IsNot Nothing Then
                 For j = 0 To Mduct.ArrDiffOnMain.Count - 1
@@ -606,8 +606,8 @@ Partial Public Class DuctForm
                         ' this duct's diffusers. Row j must match list index j.
                         lstDuct.SelectedIndex = i
                         MainDuctDgv.CurrentCell = MainDuctDgv.Rows(j).Cells(1)
-                        flag1 = False
-                        Return flag1
+                        allLengthsValid = False
+                        Return allLengthsValid
                     End If
 
                     ' Diffuser length and width are passed in their own stored unit, not converted
@@ -616,16 +616,16 @@ Partial Public Class DuctForm
                     If flag = 1 Then
                         lstDuct.SelectedIndex = i
                         MainDuctDgv.CurrentCell = MainDuctDgv.Rows(j).Cells(2)
-                        flag1 = False
-                        Return flag1
+                        allLengthsValid = False
+                        Return allLengthsValid
                     End If
 
                     flag = ValidateLength(objdiff.Width, "Diffuser Width[Z]")
                     If flag = 1 Then
                         lstDuct.SelectedIndex = i
                         MainDuctDgv.CurrentCell = MainDuctDgv.Rows(j).Cells(3)
-                        flag1 = False
-                        Return flag1
+                        allLengthsValid = False
+                        Return allLengthsValid
                     End If
 
                 Next
@@ -645,8 +645,8 @@ Partial Public Class DuctForm
                         lstDuct.SelectedIndex = i
                         cmbSubDuct.SelectedIndex = k
                         subBoxLen.Focus()
-                        flag1 = False
-                        Return flag1
+                        allLengthsValid = False
+                        Return allLengthsValid
                     End If
 
                     flag = ValidateLength(returntofeetindex(Sduct.Width, Sduct.WidUnit), "SubDuct Width")
@@ -654,8 +654,8 @@ Partial Public Class DuctForm
                         lstDuct.SelectedIndex = i
                         cmbSubDuct.SelectedIndex = k
                         subBoxWid.Focus()
-                        flag1 = False
-                        Return flag1
+                        allLengthsValid = False
+                        Return allLengthsValid
                     End If
 
                     flag = ValidateLength(returntofeetindex(Sduct.Height, Sduct.HghUnit), "SubDuct Height")
@@ -663,8 +663,8 @@ Partial Public Class DuctForm
                         lstDuct.SelectedIndex = i
                         cmbSubDuct.SelectedIndex = k
                         subBoxHgh.Focus()
-                        flag1 = False
-                        Return flag1
+                        allLengthsValid = False
+                        Return allLengthsValid
                     End If
 
                     flag = ValidateLength(returntofeetindex(Sduct.StartY, Sduct.StartYUnit), "SubDuct StartY")
@@ -672,8 +672,8 @@ Partial Public Class DuctForm
                         lstDuct.SelectedIndex = i
                         cmbSubDuct.SelectedIndex = k
                         subBoxStartY.Focus()
-                        flag1 = False
-                        Return flag1
+                        allLengthsValid = False
+                        Return allLengthsValid
                     End If
 
                     If Sduct.ArrDiffOnSub IsNot Nothing Then
@@ -688,8 +688,8 @@ Partial Public Class DuctForm
                                 ' The sub duct grid row j is assumed to follow the order of
                                 ' ArrDiffOnSub for the selected sub duct.
                                 SubDuctDgv.CurrentCell = SubDuctDgv.Rows(j).Cells(1)
-                                flag1 = False
-                                Return flag1
+                                allLengthsValid = False
+                                Return allLengthsValid
                             End If
 
                             flag = ValidateLength(objdiff.Length, "Diffuser Length[X]")
@@ -697,8 +697,8 @@ Partial Public Class DuctForm
                                 lstDuct.SelectedIndex = i
                                 cmbSubDuct.SelectedIndex = k
                                 SubDuctDgv.CurrentCell = SubDuctDgv.Rows(j).Cells(2)
-                                flag1 = False
-                                Return flag1
+                                allLengthsValid = False
+                                Return allLengthsValid
                             End If
 
                             flag = ValidateLength(objdiff.Width, "Diffuser Width[Z]")
@@ -706,8 +706,8 @@ Partial Public Class DuctForm
                                 lstDuct.SelectedIndex = i
                                 cmbSubDuct.SelectedIndex = k
                                 SubDuctDgv.CurrentCell = SubDuctDgv.Rows(j).Cells(3)
-                                flag1 = False
-                                Return flag1
+                                allLengthsValid = False
+                                Return allLengthsValid
                             End If
 
                         Next
@@ -717,7 +717,7 @@ Partial Public Class DuctForm
             End If
 
         Next
-        Return flag1
+        Return allLengthsValid
 
     End Function
 

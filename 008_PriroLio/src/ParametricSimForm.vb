@@ -482,11 +482,11 @@ Public Class ParametricSimForm
                             mainFrm.ParaSimFlag = 0
                         End If
                         mainFrm.ArrAllParaSim = ParaSimInfo
-                        Dim Str1 As String
-                        Dim str2 As String
-                        ' Str1 keeps the model name from before the save-as; name and location are
+                        Dim nameBeforeSave As String
+                        Dim nameAfterSave As String
+                        ' nameBeforeSave keeps the model name from before the save-as; name and location are
                         ' cleared before saveAsMenu_Click runs.
-                        Str1 = SimUserModule.SimName
+                        nameBeforeSave = SimUserModule.SimName
                     ' The selection is cleared for the save and set back to the room object
                     ' afterwards.
                     mainFrm.designsurface1.SelectedObject = Nothing
@@ -505,11 +505,11 @@ Public Class ParametricSimForm
                     mainFrm.editroomupdate()
                     mainFrm.editPanel.Visible = False
 
-                        str2 = SimUserModule.SimName
+                        nameAfterSave = SimUserModule.SimName
                         ' A name that changed across the save-as resets both modes to 0 and clears
                         ' name and location again; an unchanged name leaves dis_mode2 = 2 and
                         ' dis_mode1 = 1.
-                        If Str1 <> str2 Then
+                        If nameBeforeSave <> nameAfterSave Then
                             dis_mode2 = 0
                             dis_mode1 = 0
                             SimUserModule.SimName = ""

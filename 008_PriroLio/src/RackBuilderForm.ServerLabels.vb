@@ -19,12 +19,12 @@ Partial Public Class RackBuilderForm
         For i = 0 To ArrAllRackInfo.Count - 1
             Dim ColArr() As Object
             ColArr = ArrAllRackInfo.Item(i)
-            Dim temp1 As New RackBuilderVO
+            Dim storedRack As New RackBuilderVO
             ' Each ArrAllRackInfo entry must hold at least one column, because element 0 is read
             ' to identify the rack.
-            temp1 = ColArr(0)
-            If Not temp1 Is Nothing Then
-                If temp1.RackUnitName = ObjRackBuilder.RackUnitName Then
+            storedRack = ColArr(0)
+            If Not storedRack Is Nothing Then
+                If storedRack.RackUnitName = ObjRackBuilder.RackUnitName Then
                     'loading the columns to Variant
                     ColArr = ArrAllRackInfo.Item(i)
                     ReDim ArrRackInfo(ColArr.Count - 1)
