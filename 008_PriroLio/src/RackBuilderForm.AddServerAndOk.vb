@@ -586,11 +586,11 @@ Partial Public Class RackBuilderForm
                         If Answer = 1 Then ' To avoid duplication which is caused on clicking of open button immediately after saving the model and without closing it. ( Re-saving of the model opens a new simualtion by creating another instance of it) .
                             dis_mode2 = 2
                             dis_mode1 = 1
-                            Dim temp As String
-                            ' temp keeps the simulation name from before the save. A different
+                            Dim nameBeforeSave As String
+                            ' nameBeforeSave keeps the simulation name from before the save. A different
                             ' name afterwards means a new model was saved, so both modes and the
                             ' name are reset. On this path the dialog is not closed.
-                            temp = SimName
+                            nameBeforeSave = SimName
 
 
                             tempooObject.DesignSurface1.SelectedObject = Nothing 'removes selected object, just to avoid rack addition to some other object like bloc else the rack shows blank in main window.
@@ -611,9 +611,7 @@ Partial Public Class RackBuilderForm
                             tempooObject.editroomupdate()
                             tempooObject.editPanel.Visible = False
 
-                            Dim temp1 As String
-                            temp1 = SimName
-                            If (temp <> temp1) Then
+                            If (nameBeforeSave <> SimName) Then
                                 dis_mode2 = 0
                                 dis_mode1 = 0
                                 SimName = ""

@@ -66,8 +66,7 @@ Public Class TileLayoutForm
     Private Sub tileoffsetxdist_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tileoffsetxdist.KeyDown
         ' 13 is Enter. Values are committed only on Enter or via Leave.
         If e.KeyValue = 13 Then
-            Dim temp As Double = tilelayout_xoffsetdist
-            Dim temp1 As Integer = tilelayout_xoffsetunit
+            Dim committedUnit As Integer = tilelayout_xoffsetunit
             If feetchecbox Then
                 ' 2 is the 2 ft tile width. Assigning the text to a Double parameter converts it,
                 ' and non-numeric text throws here.
@@ -76,7 +75,7 @@ Public Class TileLayoutForm
                     ' If the restored unit differs from the current one, its change handler then
                     ' replaces this 0 with the committed value in that unit.
                     tileoffsetxdist.Text = 0
-                    tileoffsetxunit.SelectedIndex = temp1
+                    tileoffsetxunit.SelectedIndex = committedUnit
                 Else
                     tilelayout_xoffsetdist = tileoffsetxdist.Text
                     tilelayout_xoffsetunit = tileoffsetxunit.SelectedIndex
@@ -88,7 +87,7 @@ Public Class TileLayoutForm
                 If returntofeetindex(tileoffsetxdist.Text, tileoffsetxunit.SelectedIndex) >= 1.9685 Then
                     MsgBox(" Offset should be less than a Tile width", MsgBoxStyle.Information)
                     tileoffsetxdist.Text = 0
-                    tileoffsetxunit.SelectedIndex = temp1
+                    tileoffsetxunit.SelectedIndex = committedUnit
                 Else
                     tilelayout_xoffsetdist = tileoffsetxdist.Text
                     tilelayout_xoffsetunit = tileoffsetxunit.SelectedIndex
@@ -105,13 +104,12 @@ Public Class TileLayoutForm
     End Sub
     Private Sub tileoffsetzdist_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tileoffsetzdist.KeyDown
         If e.KeyValue = 13 Then
-            Dim temp As Double = tilelayout_zoffsetdist
-            Dim temp1 As Integer = tilelayout_zoffsetunit
+            Dim committedUnit As Integer = tilelayout_zoffsetunit
             If feetchecbox Then
                 If returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) >= 2 Then
                     MsgBox(" Offset should be less than a Tile width", MsgBoxStyle.Information)
                     tileoffsetzdist.Text = 0
-                    tileoffsetzunit.SelectedIndex = temp1
+                    tileoffsetzunit.SelectedIndex = committedUnit
                 Else
                     tilelayout_zoffsetdist = tileoffsetzdist.Text
                     tilelayout_zoffsetunit = tileoffsetzunit.SelectedIndex
@@ -121,7 +119,7 @@ Public Class TileLayoutForm
                 If returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) >= 1.9685 Then
                     MsgBox(" Offset should be less than a Tile width", MsgBoxStyle.Information)
                     tileoffsetzdist.Text = 0
-                    tileoffsetzunit.SelectedIndex = temp1
+                    tileoffsetzunit.SelectedIndex = committedUnit
                 Else
                     tilelayout_zoffsetdist = tileoffsetzdist.Text
                     tilelayout_zoffsetunit = tileoffsetzunit.SelectedIndex
