@@ -215,7 +215,7 @@ Public Class Form11
                     Dim matches() As String
                     Dim i As Integer
                     ' An empty list gives -1, and the loop does not run.
-                    Dim total_proj_number As Integer = CInt(arrayProjectList.Count) - 1
+                    Dim total_proj_number As Integer = arrayProjectList.Count - 1
                     For i = 0 To total_proj_number
                         Application.DoEvents()
                         matches = commaSplit.Split(CStr(arrayProjectList.Item(i)))
@@ -307,7 +307,7 @@ Public Class Form11
                     Dim commaSplit As Regex = New Regex(",")
                     Dim matches() As String
                     Dim i As Integer
-                    For i = 0 To CInt(arrayProjectList.Count) - 1
+                    For i = 0 To arrayProjectList.Count - 1
                         matches = commaSplit.Split(CStr(arrayProjectList.Item(i)))
                         If matches(0) = SimUserModule.SimName Then
                             frmw.Close()
@@ -400,7 +400,7 @@ Public Class Form11
                 Dim commaSplit As Regex = New Regex(",")
                 Dim matches() As String
                 Dim i As Integer
-                Dim noOfRec As Integer = CInt(arrayProjectList.Count) - 1
+                Dim noOfRec As Integer = arrayProjectList.Count - 1
                 For i = 0 To noOfRec
                     matches = commaSplit.Split(CStr(arrayProjectList.Item(i)))
                     If matches(0) = SimUserModule.SimName Then
@@ -929,7 +929,7 @@ Public Class Form11
             Dim commaSplit As Regex = New Regex(",")
             Dim matches() As String
             Dim i As Integer
-            Dim total_proj_number As Integer = CInt(arrayProjectNames.Count) - 1
+            Dim total_proj_number As Integer = arrayProjectNames.Count - 1
             For i = 0 To total_proj_number
                 matches = commaSplit.Split(CStr(arrayProjectNames.Item(i)))
                 If matches(0) = simname Then

@@ -347,21 +347,21 @@ Partial Public Class RackBuilderForm
                 objServer.Make = CStr(cmbMake.SelectedItem)
                 objServer.Model = txtServerName.Text
                 objServer.Size = CInt(txtServerSize.Text)
-                objServer.ThermalSpec = CInt(cmbSpec.SelectedIndex)
+                objServer.ThermalSpec = cmbSpec.SelectedIndex
 
 
-                objServer.HeatLoad = returntoWatt(CDbl(txtHeatLoad.Text), CInt(cmbHeatUnit.SelectedIndex)) 'Pls Note returntoWatt is a function name and not a varible name
+                objServer.HeatLoad = returntoWatt(CDbl(txtHeatLoad.Text), cmbHeatUnit.SelectedIndex) 'Pls Note returntoWatt is a function name and not a varible name
                 objServer.HeatLoadUnit = 1
                 objServer.HeatLoadUnit = cmbHeatUnit.SelectedIndex
                 objServer.HeatLoad = CDbl(txtHeatLoad.Text)
 
-                objServer.TempRise = returntoKelvin(CDbl(txtTempRise.Text), CInt(cmbTempRiseUnit.SelectedIndex))
+                objServer.TempRise = returntoKelvin(CDbl(txtTempRise.Text), cmbTempRiseUnit.SelectedIndex)
                 objServer.TempRiseUnit = 1
                 'pushing values change for SI unit as internal unit is SI 
                 objServer.TempRiseUnit = cmbTempRiseUnit.SelectedIndex
                 objServer.TempRise = CDbl(txtTempRise.Text)
 
-                objServer.FlowRate = returnFlowtoSi(CDbl(txtFlowRate.Text), CInt(cmbFlowRateUnit.SelectedIndex))
+                objServer.FlowRate = returnFlowtoSi(CDbl(txtFlowRate.Text), cmbFlowRateUnit.SelectedIndex)
                 objServer.FlowRateUnit = 1
                 'pushing values change for SI unit as internal unit is SI 
                 objServer.FlowRateUnit = cmbFlowRateUnit.SelectedIndex
