@@ -98,7 +98,7 @@ namespace PriroLio.GraphicObjects
         {
             get
             {
-                if (m_Position.X != Math.Round((double)m_Positionf.X))
+                if (m_Position.X != Math.Round(m_Positionf.X))
                 {
                     return m_Position.X;
                 }
@@ -137,7 +137,7 @@ namespace PriroLio.GraphicObjects
         {
             get
             {
-                if (m_Position.Y != Math.Round((double)m_Positionf.Y))
+                if (m_Position.Y != Math.Round(m_Positionf.Y))
                 {
                     return m_Position.Y;
                 }
@@ -188,7 +188,7 @@ namespace PriroLio.GraphicObjects
         {
             get
             {
-                if (m_Size.Height != Math.Round((double)m_Sizef.Height))
+                if (m_Size.Height != Math.Round(m_Sizef.Height))
                 {
                     return m_Size.Height;
                 }
@@ -208,7 +208,7 @@ namespace PriroLio.GraphicObjects
         {
             get
             {
-                if (m_Size.Width != Math.Round((double)m_Sizef.Width))
+                if (m_Size.Width != Math.Round(m_Sizef.Width))
                 {
                     return m_Size.Width;
                 }
@@ -385,7 +385,7 @@ namespace PriroLio.GraphicObjects
 
         public virtual void SetSize(SizeF Value)
         {
-            this.m_Size = new Size((int)Math.Round((double)Value.Width), (int)Math.Round((double)Value.Height));
+            this.m_Size = new Size((int)Math.Round(Value.Width), (int)Math.Round(Value.Height));
             this.m_Sizef = Value;
         }
 
