@@ -415,7 +415,7 @@ namespace PriroLio.GraphicObjects
         public class GraphicObjectEnumerator : System.Collections.IEnumerator
         {
             private System.Collections.IEnumerator baseEnumerator;
-            private System.Collections.IEnumerable temp;
+            private System.Collections.IEnumerable collection;
 
             public GraphicObject Current
             {
@@ -436,8 +436,8 @@ namespace PriroLio.GraphicObjects
 
             public GraphicObjectEnumerator(GraphicObjectCollection mappings)
             {
-                this.temp = mappings;
-                this.baseEnumerator = temp.GetEnumerator();
+                this.collection = mappings;
+                this.baseEnumerator = collection.GetEnumerator();
             }
 
             bool System.Collections.IEnumerator.MoveNext()
