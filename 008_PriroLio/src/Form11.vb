@@ -977,12 +977,12 @@ Public Class Form11
         Dim PF As String
         PF = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
         Dim drive As String
-        Dim s1 As Integer
+        Dim driveIndex As Integer
         Dim ds() As String
         ds = System.IO.Directory.GetLogicalDrives()
 
-        For s1 = 0 To ds.Length - 1
-            drive = ds(s1) & PF
+        For driveIndex = 0 To ds.Length - 1
+            drive = ds(driveIndex) & PF
             If (System.IO.Directory.Exists(drive)) Then
                 drive = drive & "\" & Environment.UserName
                 Exit For
