@@ -441,7 +441,7 @@ Partial Public Class CRACPerformDataForm
     ''' their event args on.
     ''' </summary>
     Private Sub DataNum_KeyDown(sender As Object, e As KeyEventArgs) Handles DataNum.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             DataNum_ValueChanged(sender, e)
         End If
     End Sub

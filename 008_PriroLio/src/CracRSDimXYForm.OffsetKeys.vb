@@ -7,9 +7,9 @@ Partial Public Class CracRSDimXYForm
     ''' alone. Zero is accepted; only negative values are refused.
     ''' </summary>
     Private Sub outletoffx5_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        ' Key code 13 is Enter, so the check runs only when the user commits the value, not on
+        ' The check runs only when the user commits the value, not on
         ' each keystroke.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ' The stored value and unit are read first so both can be put back if the new entry is
             ' refused.
             Dim off_x5 As Double = CracInletSpeciModule.outlet_offx(4)
@@ -61,7 +61,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the X offset of supply 6 (slot 5).
     ''' </summary>
     Private Sub outletoffx6_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_x6 As Double = CracInletSpeciModule.outlet_offx(5)
             Dim off_x6u As Integer = CracInletSpeciModule.outlet_offxu(5)
             If CDbl(Me.outletOffX6.Text()) < 0 Then
@@ -97,7 +97,7 @@ Partial Public Class CracRSDimXYForm
     ''' box, so a value typed in that supply's X box without pressing Enter plays no part.
     ''' </summary>
     Private Sub outletoffz1_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_z1 As Double = CracInletSpeciModule.outlet_offz(0)
             Dim off_z1u As Integer = CracInletSpeciModule.outlet_offzu(0)
             If CDbl(Me.outletOffZ1.Text()) < 0 Then
@@ -135,7 +135,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the Z offset of supply 2 (slot 1), paired with the stored X of slot 1.
     ''' </summary>
     Private Sub outletoffz2_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_z2 As Double = CracInletSpeciModule.outlet_offz(1)
             Dim off_z2u As Integer = CracInletSpeciModule.outlet_offzu(1)
 
@@ -169,7 +169,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the Z offset of supply 3 (slot 2), paired with the stored X of slot 2.
     ''' </summary>
     Private Sub outletoffz3_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_z3 As Double = CracInletSpeciModule.outlet_offz(2)
             Dim off_z3u As Integer = CracInletSpeciModule.outlet_offzu(2)
 
@@ -205,7 +205,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the Z offset of supply 4 (slot 3), paired with the stored X of slot 3.
     ''' </summary>
     Private Sub outletoffz4_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_z4 As Double = CracInletSpeciModule.outlet_offz(3)
             Dim off_z4u As Integer = CracInletSpeciModule.outlet_offzu(3)
 
@@ -243,7 +243,7 @@ Partial Public Class CracRSDimXYForm
     ''' is set by outletoffx5_keydown.
     ''' </summary>
     Private Sub outletoffz5_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_z5 As Double = CracInletSpeciModule.outlet_offz(4)
             Dim off_z5u As Integer = CracInletSpeciModule.outlet_offzu(4)
 
@@ -278,7 +278,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the Z offset of supply 6 (slot 5), paired with the stored X of slot 5.
     ''' </summary>
     Private Sub outletoffz6_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_z6 As Double = CracInletSpeciModule.outlet_offz(5)
             Dim off_z6u As Integer = CracInletSpeciModule.outlet_offzu(5)
 
@@ -313,7 +313,7 @@ Partial Public Class CracRSDimXYForm
     ''' intersect_inlet, not the supply size or intersect_outlet.
     ''' </summary>
     Private Sub inletoffx1_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_x1 As Double = CracInletSpeciModule.inlet_offx(0)
             Dim off_x1u As Integer = CracInletSpeciModule.inlet_offxu(0)
             If CDbl(Me.inletOffX1.Text()) < 0 Then
@@ -351,7 +351,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the X offset of return 2 (slot 1).
     ''' </summary>
     Private Sub inletoffx2_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_x2 As Double = CracInletSpeciModule.inlet_offx(1)
             Dim off_x2u As Integer = CracInletSpeciModule.inlet_offxu(1)
             If CDbl(Me.inletOffX2.Text()) < 0 Then
@@ -384,7 +384,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the X offset of return 3 (slot 2).
     ''' </summary>
     Private Sub inletoffx3_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_x3 As Double = CracInletSpeciModule.inlet_offx(2)
             Dim off_x3u As Integer = CracInletSpeciModule.inlet_offxu(2)
             If CDbl(Me.inletOffX3.Text()) < 0 Then
@@ -417,7 +417,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the X offset of return 4 (slot 3).
     ''' </summary>
     Private Sub inletoffx4_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_x4 As Double = CracInletSpeciModule.inlet_offx(3)
             Dim off_x4u As Integer = CracInletSpeciModule.inlet_offxu(3)
             If CDbl(Me.inletOffX4.Text()) < 0 Then
@@ -450,7 +450,7 @@ Partial Public Class CracRSDimXYForm
     ''' Same check for the X offset of return 5 (slot 4).
     ''' </summary>
     Private Sub inletoffx5_keydown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim off_x5 As Double = CracInletSpeciModule.inlet_offx(4)
             Dim off_x5u As Integer = CracInletSpeciModule.inlet_offxu(4)
             If CDbl(Me.inletOffX5.Text()) < 0 Then

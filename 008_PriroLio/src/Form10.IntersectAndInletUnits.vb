@@ -5,7 +5,7 @@ Partial Public Class Form10
     Private Sub inletoffx6_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' Only Enter (key code 13) triggers the check; other keys let the field be edited without
         ' validation.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ' The accepted value and unit are saved first so either rejection below can put them
             ' back in the field.
             Dim temp As Double = inlet_offx(5)
@@ -45,7 +45,7 @@ Partial Public Class Form10
 
     End Sub
     Private Sub inletoffz1_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim temp As Double = inlet_offz(0)
             Dim tempunit As Integer = inlet_offzu(0)
             If CDbl(inletOffZ1.Text) < 0 Then
@@ -78,7 +78,7 @@ Partial Public Class Form10
 
     End Sub
     Private Sub inletoffz2_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim temp As Double = inlet_offz(1)
             Dim tempunit As Integer = inlet_offzu(1)
             If CDbl(inletOffZ2.Text) < 0 Then
@@ -109,7 +109,7 @@ Partial Public Class Form10
 
     End Sub
     Private Sub inletoffz3_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim temp As Double = inlet_offz(2)
             Dim tempunit As Integer = inlet_offzu(2)
             If CDbl(inletOffz3.Text) < 0 Then
@@ -140,7 +140,7 @@ Partial Public Class Form10
 
     End Sub
     Private Sub inletoffz4_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim temp As Double = inlet_offz(3)
             Dim tempunit As Integer = inlet_offzu(3)
             If CDbl(inletOffZ4.Text) < 0 Then
@@ -170,7 +170,7 @@ Partial Public Class Form10
 
     End Sub
     Private Sub inletoffz5_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim temp As Double = inlet_offz(4)
             Dim tempunit As Integer = inlet_offzu(4)
             If CDbl(inletOffZ5.Text) < 0 Then
@@ -200,7 +200,7 @@ Partial Public Class Form10
 
     End Sub
     Private Sub inletoffz6_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim temp As Double = inlet_offz(5)
             Dim tempunit As Integer = inlet_offzu(5)
             If CDbl(inletOffZ6.Text) < 0 Then

@@ -64,8 +64,8 @@ Public Class TileLayoutForm
         End Select
     End Function
     Private Sub tileoffsetxdist_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tileoffsetxdist.KeyDown
-        ' 13 is Enter. Values are committed only on Enter or via Leave.
-        If e.KeyValue = 13 Then
+        ' Values are committed only on Enter or via Leave.
+        If e.KeyValue = Keys.Enter Then
             Dim committedUnit As Integer = tilelayout_xoffsetunit
             If feetchecbox Then
                 ' 2 is the 2 ft tile width. Assigning the text to a Double parameter converts it,
@@ -103,7 +103,7 @@ Public Class TileLayoutForm
 
     End Sub
     Private Sub tileoffsetzdist_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles tileoffsetzdist.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             Dim committedUnit As Integer = tilelayout_zoffsetunit
             If feetchecbox Then
                 If returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) >= 2 Then
