@@ -1,3 +1,0 @@
-namespace Welvoro.CoolSim.Forms.Models
-{
-}
