@@ -157,21 +157,21 @@ namespace Welvoro.CoolSim.Comms
             // FrontFlowDirection.
             if(Flow == FlowType.Downflow)
             {
-                normal.First = ((AtomComm<double>)this.FlowDirection.X).Value;
-                normal.Second = ((AtomComm<double>)this.FlowDirection.Y).Value;
-                normal.Third = ((AtomComm<double>)this.FlowDirection.Z).Value;
+                normal.First = this.FlowDirection.X.Value;
+                normal.Second = this.FlowDirection.Y.Value;
+                normal.Third = this.FlowDirection.Z.Value;
             }
             else if(Flow == FlowType.Upflow)
             {
-                normal.First = ((AtomComm<double>)this.FlowDirection.X).Value;
-                normal.Second = ((AtomComm<double>)this.FlowDirection.Y).Value;
-                normal.Third = ((AtomComm<double>)this.FlowDirection.Z).Value;
+                normal.First = this.FlowDirection.X.Value;
+                normal.Second = this.FlowDirection.Y.Value;
+                normal.Third = this.FlowDirection.Z.Value;
             }
             else
             {
-                normal.First = ((AtomComm<double>)this.FrontFlowDirection.X).Value;
-                normal.Second = ((AtomComm<double>)this.FrontFlowDirection.Y).Value;
-                normal.Third = ((AtomComm<double>)this.FrontFlowDirection.Z).Value;
+                normal.First = this.FrontFlowDirection.X.Value;
+                normal.Second = this.FrontFlowDirection.Y.Value;
+                normal.Third = this.FrontFlowDirection.Z.Value;
             }
             // ReversedFlow negates the whole vector after the flow type has chosen it.
             if(this.ReversedFlow.Value)
@@ -191,21 +191,21 @@ namespace Welvoro.CoolSim.Comms
             // faces opposite FrontFlowDirection.
             if(this.Flow == FlowType.Downflow)
             {
-                normal.First = -((AtomComm<double>)this.FlowDirection.X).Value;
-                normal.Second = -((AtomComm<double>)this.FlowDirection.Y).Value;
-                normal.Third = -((AtomComm<double>)this.FlowDirection.Z).Value;
+                normal.First = -this.FlowDirection.X.Value;
+                normal.Second = -this.FlowDirection.Y.Value;
+                normal.Third = -this.FlowDirection.Z.Value;
             }
             else if(this.Flow == FlowType.Upflow)
             {
-                normal.First = -((AtomComm<double>)this.FrontFlowDirection.X).Value;
-                normal.Second = -((AtomComm<double>)this.FrontFlowDirection.Y).Value;
-                normal.Third = -((AtomComm<double>)this.FrontFlowDirection.Z).Value;
+                normal.First = -this.FrontFlowDirection.X.Value;
+                normal.Second = -this.FrontFlowDirection.Y.Value;
+                normal.Third = -this.FrontFlowDirection.Z.Value;
             }
             else
             {
-                normal.First = -((AtomComm<double>)this.FrontFlowDirection.X).Value;
-                normal.Second = -((AtomComm<double>)this.FrontFlowDirection.Y).Value;
-                normal.Third = -((AtomComm<double>)this.FrontFlowDirection.Z).Value;
+                normal.First = -this.FrontFlowDirection.X.Value;
+                normal.Second = -this.FrontFlowDirection.Y.Value;
+                normal.Third = -this.FrontFlowDirection.Z.Value;
             }
             // ReversedFlow flips the return normal in the same way, so supply and return stay tied
             // to the same choice of source.
@@ -235,26 +235,26 @@ namespace Welvoro.CoolSim.Comms
             TripletComm normal = null;
             normal = new TripletComm();
             var nr = GetReturnNormal(context);
-            ((AtomComm<double>)normal.X).Value = nr.First;
-            ((AtomComm<double>)normal.Y).Value = nr.Second;
-            ((AtomComm<double>)normal.Z).Value = nr.Third;
+            normal.X.Value = nr.First;
+            normal.Y.Value = nr.Second;
+            normal.Z.Value = nr.Third;
             
             // Flow in X
-            if (GeometryComm.compareIsClose(Math.Abs(((AtomComm<double>)normal.X).Value), 1))
+            if (GeometryComm.compareIsClose(Math.Abs(normal.X.Value), 1))
             {
                 // Returns the two unit dimensions lying in the face that the normal points
                 // through. A normal along X gives (Y, Z).
-                return new CBPair<double, double>(((AtomComm<double>)this.Size.Y).Value, ((AtomComm<double>)this.Size.Z).Value);
+                return new CBPair<double, double>(this.Size.Y.Value, this.Size.Z.Value);
             }
             // Flow in Y
-            else if (GeometryComm.compareIsClose(Math.Abs(((AtomComm<double>)normal.Y).Value), 1))
+            else if (GeometryComm.compareIsClose(Math.Abs(normal.Y.Value), 1))
             {
-                return new CBPair<double, double>(((AtomComm<double>)this.Size.X).Value, ((AtomComm<double>)this.Size.Z).Value);
+                return new CBPair<double, double>(this.Size.X.Value, this.Size.Z.Value);
             }
             // Flow in Z
-            else if (GeometryComm.compareIsClose(Math.Abs(((AtomComm<double>)normal.Z).Value), 1))
+            else if (GeometryComm.compareIsClose(Math.Abs(normal.Z.Value), 1))
             {
-                return new CBPair<double, double>(((AtomComm<double>)this.Size.X).Value, ((AtomComm<double>)this.Size.Y).Value);
+                return new CBPair<double, double>(this.Size.X.Value, this.Size.Y.Value);
             }
             // Invalid normal
             else
@@ -284,20 +284,20 @@ namespace Welvoro.CoolSim.Comms
                     var normal = GetReturnNormal(context);
                     try
                     {
-                        double cx = ((AtomComm<double>)this.Size.X).Value;
-                        double cy = ((AtomComm<double>)this.Size.Y).Value;
-                        double cz = ((AtomComm<double>)this.Size.Z).Value;
-                        double sx = ((AtomComm<double>)item.Size.X).Value;
-                        double sy = ((AtomComm<double>)item.Size.Y).Value;
-                        double sz = ((AtomComm<double>)item.Size.Z).Value;
-                        double ox = ((AtomComm<double>)item.BoundaryOffset.X).Value;
-                        double oy = ((AtomComm<double>)item.BoundaryOffset.Y).Value;
-                        double oz = ((AtomComm<double>)item.BoundaryOffset.Z).Value;
+                        double cx = this.Size.X.Value;
+                        double cy = this.Size.Y.Value;
+                        double cz = this.Size.Z.Value;
+                        double sx = item.Size.X.Value;
+                        double sy = item.Size.Y.Value;
+                        double sz = item.Size.Z.Value;
+                        double ox = item.BoundaryOffset.X.Value;
+                        double oy = item.BoundaryOffset.Y.Value;
+                        double oz = item.BoundaryOffset.Z.Value;
 
                         // Mapping to boundary geom
-                        double bx = ((AtomComm<double>)this.Transform.Translation.X).Value;
-                        double by = ((AtomComm<double>)this.Transform.Translation.Y).Value;
-                        double bz = ((AtomComm<double>)this.Transform.Translation.Z).Value;
+                        double bx = this.Transform.Translation.X.Value;
+                        double by = this.Transform.Translation.Y.Value;
+                        double bz = this.Transform.Translation.Z.Value;
 
                         // Get Normal
                         double nx = normal.First;
@@ -440,18 +440,18 @@ namespace Welvoro.CoolSim.Comms
             // The grille normal is always overwritten from the unit's current return normal before
             // it is placed.
             var normal = GetReturnNormal(context);
-            ((AtomComm<double>)item.Normal.X).Value = normal.First;
-            ((AtomComm<double>)item.Normal.Y).Value = normal.Second;
-            ((AtomComm<double>)item.Normal.Z).Value = normal.Third;
+            item.Normal.X.Value = normal.First;
+            item.Normal.Y.Value = normal.Second;
+            item.Normal.Z.Value = normal.Third;
             ((CommBase)item).Description = String.Format("SetRetPos: x={0}, z={1}, sx={2}, sz={3}, nr={4}", x, z, sx, sz, item.Normal.ShortString);
             // Get Size
-            double cx = ((AtomComm<double>)this.Size.X).Value;
-            double cy = ((AtomComm<double>)this.Size.Y).Value;
-            double cz = ((AtomComm<double>)this.Size.Z).Value;
+            double cx = this.Size.X.Value;
+            double cy = this.Size.Y.Value;
+            double cz = this.Size.Z.Value;
             // Mapping to boundary geom
-            double bx = ((AtomComm<double>)this.Transform.Translation.X).Value;
-            double by = ((AtomComm<double>)this.Transform.Translation.Y).Value;
-            double bz = ((AtomComm<double>)this.Transform.Translation.Z).Value;
+            double bx = this.Transform.Translation.X.Value;
+            double by = this.Transform.Translation.Y.Value;
+            double bz = this.Transform.Translation.Z.Value;
             // Get Normal
             double nx = normal.First;
             double ny = normal.Second;
@@ -471,62 +471,62 @@ namespace Welvoro.CoolSim.Comms
             // Switch depending on flow direction
             if (xFlow)
             {
-                ((AtomComm<double>)item.Size.X).Value = 0;
-                ((AtomComm<double>)item.Size.Y).Value = sx;
+                item.Size.X.Value = 0;
+                item.Size.Y.Value = sx;
                 if (!String.IsNullOrEmpty(usx)) { item.Size.Y.PreferredUnits = usx; }
-                ((AtomComm<double>)item.Size.Z).Value = sz;
+                item.Size.Z.Value = sz;
                 if (!String.IsNullOrEmpty(usz)) { item.Size.Z.PreferredUnits = usz; }
-                ((AtomComm<double>)item.BoundaryOffset.X).Value = 0;
-                ((AtomComm<double>)item.BoundaryOffset.Y).Value = x;
+                item.BoundaryOffset.X.Value = 0;
+                item.BoundaryOffset.Y.Value = x;
                 if (!String.IsNullOrEmpty(ux)) { item.BoundaryOffset.Y.PreferredUnits = ux; }
-                ((AtomComm<double>)item.BoundaryOffset.Z).Value = z;
+                item.BoundaryOffset.Z.Value = z;
                 if (!String.IsNullOrEmpty(uz)) { item.BoundaryOffset.Z.PreferredUnits = uz; }
-                ((AtomComm<double>)item.Transform.Translation.X).Value = ((xnegFlow ? -cx : cx) * 0.5);
-                ((AtomComm<double>)item.Transform.Translation.Y).Value = (xnegFlow ? -cy * 0.5 + sx * 0.5 + x : -cy * 0.5 + sx * 0.5 + x);
-                ((AtomComm<double>)item.Transform.Translation.Z).Value = (xnegFlow ? -cz * 0.5 + sz * 0.5 + z : -cz * 0.5 + sz * 0.5 + z);
+                item.Transform.Translation.X.Value = ((xnegFlow ? -cx : cx) * 0.5);
+                item.Transform.Translation.Y.Value = (xnegFlow ? -cy * 0.5 + sx * 0.5 + x : -cy * 0.5 + sx * 0.5 + x);
+                item.Transform.Translation.Z.Value = (xnegFlow ? -cz * 0.5 + sz * 0.5 + z : -cz * 0.5 + sz * 0.5 + z);
             }
             else if (yFlow)
             {
-                ((AtomComm<double>)item.Size.X).Value = sx;
+                item.Size.X.Value = sx;
                 if (!String.IsNullOrEmpty(usx)) { item.Size.X.PreferredUnits = usx; }
-                ((AtomComm<double>)item.Size.Y).Value = 0;
-                ((AtomComm<double>)item.Size.Z).Value = sz;
+                item.Size.Y.Value = 0;
+                item.Size.Z.Value = sz;
                 if (!String.IsNullOrEmpty(usz)) { item.Size.Z.PreferredUnits = usz; }
-                ((AtomComm<double>)item.BoundaryOffset.X).Value = x;
+                item.BoundaryOffset.X.Value = x;
                 if (!String.IsNullOrEmpty(ux)) { item.BoundaryOffset.X.PreferredUnits = ux; }
-                ((AtomComm<double>)item.BoundaryOffset.Y).Value = 0;
-                ((AtomComm<double>)item.BoundaryOffset.Z).Value = z;
+                item.BoundaryOffset.Y.Value = 0;
+                item.BoundaryOffset.Z.Value = z;
                 if (!String.IsNullOrEmpty(uz)) { item.BoundaryOffset.Z.PreferredUnits = uz; }
                 // Upflow mirrors the in-face X placement (cx/2 - sx/2 + x). It also puts a
                 // negative-Y normal on the +cy/2 face, the reverse of the other flow types.
                 if (Flow == FlowType.Upflow)
                 {
-                    ((AtomComm<double>)item.Transform.Translation.X).Value = (ynegFlow ? cx * 0.5 - sx * 0.5 + x : cx * 0.5 - sx * 0.5 + x);
-                    ((AtomComm<double>)item.Transform.Translation.Y).Value = (ynegFlow ? cy * 0.5 : -cy * 0.5);
-                    ((AtomComm<double>)item.Transform.Translation.Z).Value = (-cz * 0.5 + sz * 0.5 + z);
+                    item.Transform.Translation.X.Value = (ynegFlow ? cx * 0.5 - sx * 0.5 + x : cx * 0.5 - sx * 0.5 + x);
+                    item.Transform.Translation.Y.Value = (ynegFlow ? cy * 0.5 : -cy * 0.5);
+                    item.Transform.Translation.Z.Value = (-cz * 0.5 + sz * 0.5 + z);
                 }
                 else
                 {
-                    ((AtomComm<double>)item.Transform.Translation.X).Value = (-cx * 0.5 + sx * 0.5 + x);
-                    ((AtomComm<double>)item.Transform.Translation.Y).Value = (ynegFlow ? -cy * 0.5 : cy * 0.5);
-                    ((AtomComm<double>)item.Transform.Translation.Z).Value = (-cz * 0.5 + sz * 0.5 + z);
+                    item.Transform.Translation.X.Value = (-cx * 0.5 + sx * 0.5 + x);
+                    item.Transform.Translation.Y.Value = (ynegFlow ? -cy * 0.5 : cy * 0.5);
+                    item.Transform.Translation.Z.Value = (-cz * 0.5 + sz * 0.5 + z);
                 }
             }
             else if (zFlow)
             {
-                ((AtomComm<double>)item.Size.X).Value = sx;
+                item.Size.X.Value = sx;
                 if (!String.IsNullOrEmpty(usx)) { item.Size.X.PreferredUnits = usx; }
-                ((AtomComm<double>)item.Size.Y).Value = sz;
+                item.Size.Y.Value = sz;
                 if (!String.IsNullOrEmpty(usz)) { item.Size.Y.PreferredUnits = usz; }
-                ((AtomComm<double>)item.Size.Z).Value = 0;
-                ((AtomComm<double>)item.BoundaryOffset.X).Value = x;
+                item.Size.Z.Value = 0;
+                item.BoundaryOffset.X.Value = x;
                 if (!String.IsNullOrEmpty(ux)) { item.BoundaryOffset.X.PreferredUnits = ux; }
-                ((AtomComm<double>)item.BoundaryOffset.Y).Value = z;
+                item.BoundaryOffset.Y.Value = z;
                 if (!String.IsNullOrEmpty(uz)) { item.BoundaryOffset.Y.PreferredUnits = uz; }
-                ((AtomComm<double>)item.BoundaryOffset.Z).Value = 0;
-                ((AtomComm<double>)item.Transform.Translation.X).Value = (znegFlow ? -cx * 0.5 + sx * 0.5 + x : -cx * 0.5 + sx * 0.5 + x);
-                ((AtomComm<double>)item.Transform.Translation.Y).Value = (znegFlow ? -cy * 0.5 + sz * 0.5 + z : -cy * 0.5 + sz * 0.5 + z);
-                ((AtomComm<double>)item.Transform.Translation.Z).Value = (znegFlow ? -cz * 0.5 : cz * 0.5);
+                item.BoundaryOffset.Z.Value = 0;
+                item.Transform.Translation.X.Value = (znegFlow ? -cx * 0.5 + sx * 0.5 + x : -cx * 0.5 + sx * 0.5 + x);
+                item.Transform.Translation.Y.Value = (znegFlow ? -cy * 0.5 + sz * 0.5 + z : -cy * 0.5 + sz * 0.5 + z);
+                item.Transform.Translation.Z.Value = (znegFlow ? -cz * 0.5 : cz * 0.5);
             }
             else
             {
@@ -557,15 +557,15 @@ namespace Welvoro.CoolSim.Comms
                     var normal = GetSupplyNormal(context);
                     try
                     {
-                        double cx = ((AtomComm<double>)this.Size.X).Value;
-                        double cy = ((AtomComm<double>)this.Size.Y).Value;
-                        double cz = ((AtomComm<double>)this.Size.Z).Value;
-                        double ox = ((AtomComm<double>)item.BoundaryOffset.X).Value;
-                        double oy = ((AtomComm<double>)item.BoundaryOffset.Y).Value;
-                        double oz = ((AtomComm<double>)item.BoundaryOffset.Z).Value;
-                        double sx = ((AtomComm<double>)item.Size.X).Value;
-                        double sy = ((AtomComm<double>)item.Size.Y).Value;
-                        double sz = ((AtomComm<double>)item.Size.Z).Value;
+                        double cx = this.Size.X.Value;
+                        double cy = this.Size.Y.Value;
+                        double cz = this.Size.Z.Value;
+                        double ox = item.BoundaryOffset.X.Value;
+                        double oy = item.BoundaryOffset.Y.Value;
+                        double oz = item.BoundaryOffset.Z.Value;
+                        double sx = item.Size.X.Value;
+                        double sy = item.Size.Y.Value;
+                        double sz = item.Size.Z.Value;
 
                         // Get Normal
                         double nx = normal.First;

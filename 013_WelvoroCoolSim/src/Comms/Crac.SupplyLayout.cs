@@ -34,11 +34,11 @@ namespace Welvoro.CoolSim.Comms {
             // Only an axis-aligned normal gives a face. The pair holds the unit's two sizes across
             // that axis, in X, Y, Z order with the normal's axis left out.
             if (GeometryComm.compareIsClose(Math.Abs(first), 1.0))
-                return new CBPair<double, double>((double)this.Size.Y.Value, (double)this.Size.Z.Value);
+                return new CBPair<double, double>(this.Size.Y.Value, this.Size.Z.Value);
             else if (GeometryComm.compareIsClose(Math.Abs(second), 1.0))
-                return new CBPair<double, double>((double)this.Size.X.Value, (double)this.Size.Z.Value);
+                return new CBPair<double, double>(this.Size.X.Value, this.Size.Z.Value);
             else if (GeometryComm.compareIsClose(Math.Abs(third), 1.0))
-                return new CBPair<double, double>((double)this.Size.X.Value, (double)this.Size.Y.Value);
+                return new CBPair<double, double>(this.Size.X.Value, this.Size.Y.Value);
             else return new CBPair<double, double>(0.0, 0.0);
         }
         #endregion
@@ -52,7 +52,6 @@ namespace Welvoro.CoolSim.Comms {
             // A face size of (0, 0) from an invalid normal makes any opening with a positive
             // extent overflow, so each one is shortened to the remaining length.
             CBPair<double, double> sizeXYZ = this.GetAvailableSupplySize(context);
-            CBPair<double, double> cbpair2 = new CBPair<double, double>(0.0, 0.0);
             // Walk from the end so that removing an opening does not shift the indices of openings
             // still to be visited.
             for (int supply = this.Supplies.Count - 1; supply >= 0; --supply) {
@@ -67,11 +66,11 @@ namespace Welvoro.CoolSim.Comms {
                         // entries 1 and 3 along its second. Only the size is shortened so that
                         // offset plus size ends at the face edge. For example, offset 1.5 and size
                         // 1.0 on a 2.0 face become size 0.5.
-                        if (supplyPositionSizeAngle[0] + supplyPositionSizeAngle[2] > (double)sizeXYZ.First || supplyPositionSizeAngle[1] + supplyPositionSizeAngle[3] > (double)sizeXYZ.Second) {
-                            if (supplyPositionSizeAngle[0] + supplyPositionSizeAngle[2] > (double)sizeXYZ.First)
-                                supplyPos[2] = (double)sizeXYZ.First - supplyPositionSizeAngle[0];
-                            if (supplyPositionSizeAngle[1] + supplyPositionSizeAngle[3] > (double)sizeXYZ.Second)
-                                supplyPos[3] = (double)sizeXYZ.Second - supplyPositionSizeAngle[1];
+                        if (supplyPositionSizeAngle[0] + supplyPositionSizeAngle[2] > sizeXYZ.First || supplyPositionSizeAngle[1] + supplyPositionSizeAngle[3] > sizeXYZ.Second) {
+                            if (supplyPositionSizeAngle[0] + supplyPositionSizeAngle[2] > sizeXYZ.First)
+                                supplyPos[2] = sizeXYZ.First - supplyPositionSizeAngle[0];
+                            if (supplyPositionSizeAngle[1] + supplyPositionSizeAngle[3] > sizeXYZ.Second)
+                                supplyPos[3] = sizeXYZ.Second - supplyPositionSizeAngle[1];
                             this.SetSupplyPosition(supply, supplyPos[0], supplyPos[1], supplyPos[2], supplyPos[3], context);
                         } else
                             this.SetSupplyPosition(supply, supplyPos[0], supplyPos[1], supplyPos[2], supplyPos[3], context);
@@ -115,12 +114,12 @@ namespace Welvoro.CoolSim.Comms {
             // The description records the requested values before any conversion, so a stored
             // opening shows what it was set from.
             rs1.Description = String.Format("SetSupPos: x={0}, z={1}, sx={2}, sz={3}", x, z, sx, sz);
-            double sizeX = (double)this.Size.X.Value;
-            double sizeY = (double)this.Size.Y.Value;
-            double sizeZ = (double)this.Size.Z.Value;
-            double translationX = (double)this.Transform.Translation.X.Value;
-            double translationY = (double)this.Transform.Translation.Y.Value;
-            double translationZ = (double)this.Transform.Translation.Z.Value;
+            double sizeX = this.Size.X.Value;
+            double sizeY = this.Size.Y.Value;
+            double sizeZ = this.Size.Z.Value;
+            double translationX = this.Transform.Translation.X.Value;
+            double translationY = this.Transform.Translation.Y.Value;
+            double translationZ = this.Transform.Translation.Z.Value;
             first1 = normalXYZ.First;
             second1 = normalXYZ.Second;
             third1 = normalXYZ.Third;
@@ -135,64 +134,64 @@ namespace Welvoro.CoolSim.Comms {
             bool IsNormalXNeg = NumericUtilities.CompareIsClose(first1, -1.0);
             bool IsNormalYNeg = NumericUtilities.CompareIsClose(second1, -1.0);
             bool IsNormalZNeg = NumericUtilities.CompareIsClose(third1, -1.0);
-            ((AtomComm<double>)rs1.Normal.X).Value = normalXYZ.First;
-            ((AtomComm<double>)rs1.Normal.Y).Value = normalXYZ.Second;
-            ((AtomComm<double>)rs1.Normal.Z).Value = normalXYZ.Third;
+            rs1.Normal.X.Value = normalXYZ.First;
+            rs1.Normal.Y.Value = normalXYZ.Second;
+            rs1.Normal.Z.Value = normalXYZ.Third;
             // On an X-facing face, x and sx run along Y and z and sz run along Z. The opening's
             // depth along the normal is zero.
             if (IsNormalX) {
-                ((AtomComm<double>)rs1.Size.X).Value = 0.0;
-                ((AtomComm<double>)rs1.Size.Y).Value = sx;
+                rs1.Size.X.Value = 0.0;
+                rs1.Size.Y.Value = sx;
                 if (!String.IsNullOrEmpty(usx)) rs1.Size.Y.PreferredUnits = usx;
-                ((AtomComm<double>)rs1.Size.Z).Value = sz;
+                rs1.Size.Z.Value = sz;
                 if (!String.IsNullOrEmpty(usz)) rs1.Size.Z.PreferredUnits = usz;
-                ((AtomComm<double>)rs1.BoundaryOffset.X).Value = 0.0;
-                ((AtomComm<double>)rs1.BoundaryOffset.Y).Value = x;
+                rs1.BoundaryOffset.X.Value = 0.0;
+                rs1.BoundaryOffset.Y.Value = x;
                 if (!String.IsNullOrEmpty(ux)) rs1.BoundaryOffset.Y.PreferredUnits = ux;
-                ((AtomComm<double>)rs1.BoundaryOffset.Z).Value = z;
+                rs1.BoundaryOffset.Z.Value = z;
                 if (!String.IsNullOrEmpty(uz)) rs1.BoundaryOffset.Z.PreferredUnits = uz;
-                ((AtomComm<double>)rs1.Transform.Translation.X).Value = IsNormalXNeg ? (0.0 - sizeX) * 0.5 : sizeX * 0.5;
-                ((AtomComm<double>)rs1.Transform.Translation.Y).Value = (0.0 - sizeY) * 0.5 + sx * 0.5 + x;
-                ((AtomComm<double>)rs1.Transform.Translation.Z).Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
+                rs1.Transform.Translation.X.Value = IsNormalXNeg ? (0.0 - sizeX) * 0.5 : sizeX * 0.5;
+                rs1.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sx * 0.5 + x;
+                rs1.Transform.Translation.Z.Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
             } else if (IsNormalY) {
-                ((AtomComm<double>)rs1.Size.X).Value = sx;
+                rs1.Size.X.Value = sx;
                 if (!String.IsNullOrEmpty(usx)) rs1.Size.X.PreferredUnits = usx;
-                ((AtomComm<double>)rs1.Size.Y).Value = 0.0;
-                ((AtomComm<double>)rs1.Size.Z).Value = sz;
+                rs1.Size.Y.Value = 0.0;
+                rs1.Size.Z.Value = sz;
                 if (!String.IsNullOrEmpty(usz)) rs1.Size.Z.PreferredUnits = usz;
-                ((AtomComm<double>)rs1.BoundaryOffset.X).Value = x;
+                rs1.BoundaryOffset.X.Value = x;
                 if (!String.IsNullOrEmpty(ux)) rs1.BoundaryOffset.X.PreferredUnits = ux;
-                ((AtomComm<double>)rs1.BoundaryOffset.Y).Value = 0.0;
-                ((AtomComm<double>)rs1.BoundaryOffset.Z).Value = z;
+                rs1.BoundaryOffset.Y.Value = 0.0;
+                rs1.BoundaryOffset.Z.Value = z;
                 if (!String.IsNullOrEmpty(uz)) rs1.BoundaryOffset.Z.PreferredUnits = uz;
 
-                ((AtomComm<double>)rs1.Transform.Translation.X).Value = (double)x - (double)sizeX * 0.5 + sx * 0.5;
-                ((AtomComm<double>)rs1.Transform.Translation.Y).Value = IsNormalYNeg ? (0.0 - sizeY) * 0.5 : sizeY * 0.5;
-                ((AtomComm<double>)rs1.Transform.Translation.Z).Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
+                rs1.Transform.Translation.X.Value = x - sizeX * 0.5 + sx * 0.5;
+                rs1.Transform.Translation.Y.Value = IsNormalYNeg ? (0.0 - sizeY) * 0.5 : sizeY * 0.5;
+                rs1.Transform.Translation.Z.Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
             } else if (IsNormalZ) {
-                ((AtomComm<double>)rs1.Size.X).Value = sx;
+                rs1.Size.X.Value = sx;
                 if (!String.IsNullOrEmpty(usx)) rs1.Size.X.PreferredUnits = usx;
-                ((AtomComm<double>)rs1.Size.Y).Value = sz;
+                rs1.Size.Y.Value = sz;
                 if (!String.IsNullOrEmpty(usz)) rs1.Size.Y.PreferredUnits = usz;
-                ((AtomComm<double>)rs1.Size.Z).Value = 0.0;
-                ((AtomComm<double>)rs1.BoundaryOffset.X).Value = x;
+                rs1.Size.Z.Value = 0.0;
+                rs1.BoundaryOffset.X.Value = x;
                 if (!String.IsNullOrEmpty(ux)) rs1.BoundaryOffset.X.PreferredUnits = ux;
-                ((AtomComm<double>)rs1.BoundaryOffset.Y).Value = z;
+                rs1.BoundaryOffset.Y.Value = z;
                 if (!String.IsNullOrEmpty(uz)) rs1.BoundaryOffset.Y.PreferredUnits = uz;
-                ((AtomComm<double>)rs1.BoundaryOffset.Z).Value = 0.0;
+                rs1.BoundaryOffset.Z.Value = 0.0;
                 // The placement along the face depends on the flow type as well as on the normal.
                 if (this.Flow ==  FlowType.Upflow) {
-                    ((AtomComm<double>)rs1.Transform.Translation.X).Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
-                    ((AtomComm<double>)rs1.Transform.Translation.Y).Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
-                    ((AtomComm<double>)rs1.Transform.Translation.Z).Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
+                    rs1.Transform.Translation.X.Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
+                    rs1.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
+                    rs1.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 } else if (this.Flow == FlowType.Frontflow) {
-                    ((AtomComm<double>)rs1.Transform.Translation.X).Value = IsNormalZNeg ? (0.0 - sizeX) * 0.5 + sx * 0.5 + x : (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
-                    ((AtomComm<double>)rs1.Transform.Translation.Y).Value = IsNormalZNeg ? (0.0 - sizeY) * 0.5 + sz * 0.5 + z : (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
-                    ((AtomComm<double>)rs1.Transform.Translation.Z).Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
+                    rs1.Transform.Translation.X.Value = IsNormalZNeg ? (0.0 - sizeX) * 0.5 + sx * 0.5 + x : (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
+                    rs1.Transform.Translation.Y.Value = IsNormalZNeg ? (0.0 - sizeY) * 0.5 + sz * 0.5 + z : (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
+                    rs1.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 } else {
-                    ((AtomComm<double>)rs1.Transform.Translation.X).Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
-                    ((AtomComm<double>)rs1.Transform.Translation.Y).Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
-                    ((AtomComm<double>)rs1.Transform.Translation.Z).Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
+                    rs1.Transform.Translation.X.Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
+                    rs1.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
+                    rs1.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 }
             } else {
                 // A normal with no component close to ±1 matches no face. It is reported as an
