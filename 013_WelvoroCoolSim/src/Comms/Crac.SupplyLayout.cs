@@ -48,7 +48,7 @@ namespace Welvoro.CoolSim.Comms {
         [LaunchableMethod("CRAC Supply")]
         public virtual void RebuildSupplies(ICommContext context) {
             IApplicationComm currentApplication = context.CurrentApplication;
-            bool flag1 = currentApplication.IsRunningInDebugMode(context);
+            bool isDebugMode = currentApplication.IsRunningInDebugMode(context);
             // A face size of (0, 0) from an invalid normal makes any opening with a positive
             // extent overflow, so each one is shortened to the remaining length.
             CBPair<double, double> sizeXYZ = this.GetAvailableSupplySize(context);
@@ -60,7 +60,7 @@ namespace Welvoro.CoolSim.Comms {
                 if (supplyPositionSizeAngle.Count > 0) {
                     // In debug mode the stored position and size are kept as they are, but the
                     // translation below is still refreshed.
-                    if (!flag1) {
+                    if (!isDebugMode) {
                         List<double> supplyPos = new List<double>(supplyPositionSizeAngle);
                         // Entries 0 and 2 are the offset and size along the face's first axis, and
                         // entries 1 and 3 along its second. Only the size is shortened so that
@@ -99,7 +99,7 @@ namespace Welvoro.CoolSim.Comms {
         /// </summary>
         [LaunchableMethod("CRAC Supply")]
         public virtual void SetSupplyPosition(int supply, double x, string ux, double z, string uz, double sx, string usx, double sz, string usz, double angle, ICommContext context) {
-            double first1, second1, third1;
+            double normalX, normalY, normalZ;
             CBTriple<double> normalXYZ = this.GetSupplyNormal(context);
             // Asking for an index past the end grows the list with default openings, each given
             // the current normal, until the index exists.
@@ -120,20 +120,20 @@ namespace Welvoro.CoolSim.Comms {
             double translationX = this.Transform.Translation.X.Value;
             double translationY = this.Transform.Translation.Y.Value;
             double translationZ = this.Transform.Translation.Z.Value;
-            first1 = normalXYZ.First;
-            second1 = normalXYZ.Second;
-            third1 = normalXYZ.Third;
+            normalX = normalXYZ.First;
+            normalY = normalXYZ.Second;
+            normalZ = normalXYZ.Third;
             // Axis tests use the absolute value, so a normal of +1 or -1 on an axis picks the same
             // branch. Only the sign tests below choose between the two opposite faces.
-            bool IsNormalX = NumericUtilities.CompareIsClose(Math.Abs(first1), 1.0);
-            bool IsNormalY = NumericUtilities.CompareIsClose(Math.Abs(second1), 1.0);
-            bool IsNormalZ = NumericUtilities.CompareIsClose(Math.Abs(third1), 1.0);
-            bool IsNormalXPos = NumericUtilities.CompareIsClose(first1, 0.0);
-            bool IsNormalYPos = NumericUtilities.CompareIsClose(second1, 0.0);
-            bool IsNormalZPos = NumericUtilities.CompareIsClose(third1, 0.0);
-            bool IsNormalXNeg = NumericUtilities.CompareIsClose(first1, -1.0);
-            bool IsNormalYNeg = NumericUtilities.CompareIsClose(second1, -1.0);
-            bool IsNormalZNeg = NumericUtilities.CompareIsClose(third1, -1.0);
+            bool IsNormalX = NumericUtilities.CompareIsClose(Math.Abs(normalX), 1.0);
+            bool IsNormalY = NumericUtilities.CompareIsClose(Math.Abs(normalY), 1.0);
+            bool IsNormalZ = NumericUtilities.CompareIsClose(Math.Abs(normalZ), 1.0);
+            bool IsNormalXPos = NumericUtilities.CompareIsClose(normalX, 0.0);
+            bool IsNormalYPos = NumericUtilities.CompareIsClose(normalY, 0.0);
+            bool IsNormalZPos = NumericUtilities.CompareIsClose(normalZ, 0.0);
+            bool IsNormalXNeg = NumericUtilities.CompareIsClose(normalX, -1.0);
+            bool IsNormalYNeg = NumericUtilities.CompareIsClose(normalY, -1.0);
+            bool IsNormalZNeg = NumericUtilities.CompareIsClose(normalZ, -1.0);
             rs1.Normal.X.Value = normalXYZ.First;
             rs1.Normal.Y.Value = normalXYZ.Second;
             rs1.Normal.Z.Value = normalXYZ.Third;
