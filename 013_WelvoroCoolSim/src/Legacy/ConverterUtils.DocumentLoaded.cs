@@ -24,7 +24,7 @@ namespace Welvoro.CoolSim.Legacy
             units.Remove(ftSize);
 
             Welvoro.CoolSim.Comms.CracContainer cracContainer = (Welvoro.CoolSim.Comms.CracContainer)doc["Crac Container"];
-            int num = 0;
+            int cracIndex = 0;
             foreach (Welvoro.CoolSim.Comms.Crac pCrac in cracContainer)
             {
                 Welvoro.Comm.Graphics.Interfaces.ILegacyContainer cracLegacyContainer = (Welvoro.Comm.Graphics.Interfaces.ILegacyContainer)pCrac["Legacy"];
@@ -32,8 +32,8 @@ namespace Welvoro.CoolSim.Legacy
                 // Vane entries are keyed by CRAC position: the first CRAC reads "Vane.CRAC Turning
                 // Vane Height", the second "Vane 1.CRAC Turning Vane Height", the third "Vane
                 // 2...", so the order of the CRAC container must match the stored vane data.
-                if (num > 0)
-                    turningVaneName = string.Format("Vane {0}.{1}", num, turningVaneName);
+                if (cracIndex > 0)
+                    turningVaneName = string.Format("Vane {0}.{1}", cracIndex, turningVaneName);
                 else
                     turningVaneName = "Vane." + turningVaneName;
 
@@ -52,13 +52,13 @@ namespace Welvoro.CoolSim.Legacy
                 {
                     //the CRAC's legacy container does not contain module 1, this is the usual case,
                     //no need to copy
-                    num++;
+                    cracIndex++;
                     continue;
                 }
                 if (cracLegacyContainer.Contains("CRAC Performance Curve Module") == false)
                 {
                     // "CRAC Performance Curve Module" not found, nothing to copy into
-                    num++;
+                    cracIndex++;
                     continue;
                 }
                 Welvoro.Comm.Base.IContainerComm cracPerformance = (Welvoro.Comm.Base.ContainerComm)cracLegacyContainer["CRAC Performance Curve Module"];
@@ -74,7 +74,7 @@ namespace Welvoro.CoolSim.Legacy
 
                 if (cracPerformanceModule1.Contains("CRAC Library Supply Temp Flag") == true)
                     cracPerformance.Add(cracPerformanceModule1["CRAC Library Supply Temp Flag"]);
-                num++;
+                cracIndex++;
             }
             // Sizes are converted in a second pass over the CRACs; like the tile size, only values
             // not already in feet are divided.
