@@ -324,7 +324,7 @@ namespace Welvoro.CoolSim.Comms
             {
                 var perfData = (IContainerComm)Legacy["CRAC Performance Curve Module"];
                 var method = ((IntegerComm)perfData["CRAC PCurve Method"]).Value;
-                var num = ((IntegerComm)perfData["CRAC PCurve Number of Points"]).Value;
+                var pointCount = ((IntegerComm)perfData["CRAC PCurve Number of Points"]).Value;
                 var flowrate = (DoubleComm)perfData["CRAC PCurve Flowrate"];
                 var thermostattemp = (DoubleComm)perfData["CRAC PCurve Thermostat Temp"];
 
@@ -346,7 +346,7 @@ namespace Welvoro.CoolSim.Comms
 
                 // Existing points are cleared so re-importing does not append duplicates.
                 Performance.DataPoints.Clear<PerformanceDataItem>();
-                for (int i = 0; i < num; i++)
+                for (int i = 0; i < pointCount; i++)
                 {
                     // Point containers are named "Data", "Data 1", "Data 2" and so on; a missing
                     // name for any index up to the stored count fails the cast.
