@@ -184,9 +184,9 @@ namespace Welvoro.CoolSim.Comms
             if (groups.Count <= 0) { return; }
             ICommBase cgeom = groups[0];
             if (!(cgeom is GeometryGroupContainer)) { return; }
-            foreach (GeometryGroup item1 in (GeometryGroupContainer)cgeom)
+            foreach (GeometryGroup group in (GeometryGroupContainer)cgeom)
             {
-                var items = item1.GetAllItems();
+                var items = group.GetAllItems();
                 var list = new List<IGeometryComm>();
                 foreach (GeometryGroup item in items)
                 {
@@ -278,12 +278,12 @@ namespace Welvoro.CoolSim.Comms
                 var obj = doc.FindObject<ICommBase>(item.DataPath.Value, this.CurrentContext);
                 if (obj is IGeometryComm && obj.ObjectType == "NewDuct")
                 {
-                    NewDuct subduct1 = (obj as NewDuct);
-                    NewDuct rootduct = subduct1.GetRootDuct(subduct1, context);
+                    NewDuct duct = (obj as NewDuct);
+                    NewDuct rootduct = duct.GetRootDuct(duct, context);
                     // This removes from the live GroupItems collection while iterating the
                     // separately built items list.
                     Childgroup.GroupItems.Remove(item);
-                    if (subduct1.GetGeometryParent(context) != null)
+                    if (duct.GetGeometryParent(context) != null)
                     {
                         ductChilds(rootduct, Childgroup, context);
                     }
@@ -291,12 +291,12 @@ namespace Welvoro.CoolSim.Comms
                 else if (obj is IGeometryComm && obj.ObjectType == "Diffuser")
                 {
                     GeometryComm geometry = (Diffuser)obj;
-                    NewDuct baffle2 = geometry.GetGeometryParent(this.CurrentContext) as NewDuct;
+                    NewDuct parentDuct = geometry.GetGeometryParent(this.CurrentContext) as NewDuct;
                     Childgroup.GroupItems.Remove(item);
-                    if (baffle2 != null)
+                    if (parentDuct != null)
                     {
-                        NewDuct subduct3 = baffle2.GetRootDuct(baffle2, context);
-                        ductChilds(subduct3, Childgroup, context);
+                        NewDuct rootduct = parentDuct.GetRootDuct(parentDuct, context);
+                        ductChilds(rootduct, Childgroup, context);
                     }
 
                 }
@@ -308,10 +308,10 @@ namespace Welvoro.CoolSim.Comms
 
                 if (item is IGeometryComm && item.ObjectType == "NewDuct")
                 {
-                    NewDuct subduct1 = (NewDuct)item;
-                    var rootduct = subduct1.GetRootDuct(subduct1, context);
+                    NewDuct duct = (NewDuct)item;
+                    var rootduct = duct.GetRootDuct(duct, context);
                     ParentGroup.GroupItems.Remove(Childgroup);
-                    if (subduct1.GetGeometryParent(context) != null)
+                    if (duct.GetGeometryParent(context) != null)
                     {
                         ductChilds(rootduct, ParentGroup, context);
                     }
@@ -341,8 +341,7 @@ namespace Welvoro.CoolSim.Comms
             addItem(duct, parentGroup, context);
             foreach (NewDuct item in duct.Subducts)
             {
-                ICommBase item1 = item;
-                addItem(item1, parentGroup, context);
+                addItem(item, parentGroup, context);
                 ductChilds(item, parentGroup, context);
             }
             foreach (Diffuser item in duct.Diffusers)
@@ -634,11 +633,11 @@ namespace Welvoro.CoolSim.Comms
             }
             if (x1 != 0 || y1 != 0 || z1 != 0)
             {
-                var item = GetAllItems();
+                var items = GetAllItems();
                 var list = new List<IGeometryComm>();
-                foreach (GeometryGroup itema in item)
+                foreach (GeometryGroup item in items)
                 {
-                    var obj = currDoc.FindObject<ICommBase>(itema.DataPath.Value, this.CurrentContext);
+                    var obj = currDoc.FindObject<ICommBase>(item.DataPath.Value, this.CurrentContext);
                     if (obj is IGeometryComm)
                     {
                         IGeometryComm comm = (IGeometryComm)obj;
@@ -649,44 +648,44 @@ namespace Welvoro.CoolSim.Comms
                 // so the layout inside the group is kept. Example: a member at 4 with the centre
                 // at 5 stores -1, and after a shift of +2 it is placed at 6.
                 var translations = new Dictionary<IGeometryComm, TransformComm>();
-                foreach (var itemg in list)
+                foreach (var member in list)
                 {
                     TransformComm subtransform = new TransformComm();
-                    subtransform.Translation.X.Value = itemg.Transform.Translation.X.Value - Transform.Translation.X.Value;
-                    subtransform.Translation.Y.Value = itemg.Transform.Translation.Y.Value - Transform.Translation.Y.Value;
-                    subtransform.Translation.Z.Value = itemg.Transform.Translation.Z.Value - Transform.Translation.Z.Value;
+                    subtransform.Translation.X.Value = member.Transform.Translation.X.Value - Transform.Translation.X.Value;
+                    subtransform.Translation.Y.Value = member.Transform.Translation.Y.Value - Transform.Translation.Y.Value;
+                    subtransform.Translation.Z.Value = member.Transform.Translation.Z.Value - Transform.Translation.Z.Value;
 
-                    translations.Add(itemg,subtransform);
+                    translations.Add(member,subtransform);
                 }
                 Transform.Translation.X.Value = Transform.Translation.X.Value + x1;
                 Transform.Translation.Y.Value = Transform.Translation.Y.Value + y1;
                 Transform.Translation.Z.Value = Transform.Translation.Z.Value + z1;
-                foreach (var itemg in list)
+                foreach (var member in list)
                 { 
                     // Repair runs before the member is re-placed, so any position change it makes
                     // is overwritten by the stored offset.
-                    itemg.Repair(this.CurrentContext);
-                    var subtransform = translations[itemg];
-                    itemg.Transform.Translation.X.Value = Transform.Translation.X.Value + subtransform.Translation.X.Value;
-                    itemg.Transform.Translation.Y.Value = Transform.Translation.Y.Value + subtransform.Translation.Y.Value;
-                    itemg.Transform.Translation.Z.Value = Transform.Translation.Z.Value + subtransform.Translation.Z.Value;
-                    if (itemg is IrregularPolygonBlock)
+                    member.Repair(this.CurrentContext);
+                    var subtransform = translations[member];
+                    member.Transform.Translation.X.Value = Transform.Translation.X.Value + subtransform.Translation.X.Value;
+                    member.Transform.Translation.Y.Value = Transform.Translation.Y.Value + subtransform.Translation.Y.Value;
+                    member.Transform.Translation.Z.Value = Transform.Translation.Z.Value + subtransform.Translation.Z.Value;
+                    if (member is IrregularPolygonBlock)
                     {
                         // Irregular polygon blocks are also given their translation through
                         // SetTranslation after the translation values are assigned.
-                        itemg.SetTranslation(itemg.Transform.Translation.X.Value, itemg.Transform.Translation.Y.Value, itemg.Transform.Translation.Z.Value);
+                        member.SetTranslation(member.Transform.Translation.X.Value, member.Transform.Translation.Y.Value, member.Transform.Translation.Z.Value);
                     }
-                    itemg.RefreshObject(this.CurrentContext);
+                    member.RefreshObject(this.CurrentContext);
                 }
                 isCloned = false;
             }
             else
             {
-                var item = GetAllItems();
+                var items = GetAllItems();
                 var list = new List<IGeometryComm>();
-                foreach (GeometryGroup itema in item)
+                foreach (GeometryGroup item in items)
                 {
-                    var obj = currDoc.FindObject<ICommBase>(itema.DataPath.Value, this.CurrentContext);
+                    var obj = currDoc.FindObject<ICommBase>(item.DataPath.Value, this.CurrentContext);
                     if (obj is IGeometryComm)
                     {
                         IGeometryComm comm = (IGeometryComm)obj;
@@ -696,16 +695,16 @@ namespace Welvoro.CoolSim.Comms
                 // Both branches refresh every member, and the clone flag is cleared either way.
                 if (!isCloned)
                 {
-                    foreach (var itemg in list)
+                    foreach (var member in list)
                     {
-                        itemg.RefreshObject(this.CurrentContext);
+                        member.RefreshObject(this.CurrentContext);
                     }
                 }
                 else
                 {
-                    foreach (var itemg in list)
+                    foreach (var member in list)
                     {
-                        itemg.RefreshObject(this.CurrentContext);
+                        member.RefreshObject(this.CurrentContext);
                     }
                     isCloned = false;
                 }
@@ -855,20 +854,20 @@ namespace Welvoro.CoolSim.Comms
             {
                 if (item is RackRow)
                 {
-                    var item1 = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
-                    ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(item1, true, false, true, context);
-                    foreach (Rack item2 in (item1 as RackRow).Racks)
+                    var copy = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
+                    ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(copy, true, false, true, context);
+                    foreach (Rack rack in (copy as RackRow).Racks)
                     {
-                        validateGroupItem(item2, groupComm);
+                        validateGroupItem(rack, groupComm);
                     }
                 }
                 else if (item is TileRow)
                 {
-                    var item1 = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
-                    ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(item1, true, false, true, context);
-                    foreach (Tile item2 in (item1 as TileRow).Tiles)
+                    var copy = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
+                    ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(copy, true, false, true, context);
+                    foreach (Tile tile in (copy as TileRow).Tiles)
                     {
-                        validateGroupItem(item2, groupComm);
+                        validateGroupItem(tile, groupComm);
                     }
                 }
                 else if (item is NewDuct)
@@ -887,9 +886,9 @@ namespace Welvoro.CoolSim.Comms
                 }
                 else
                 {
-                    var item1 = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
-                    ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(item1, true, false, true, context);
-                    validateGroupItem(item1, groupComm);
+                    var copy = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
+                    ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(copy, true, false, true, context);
+                    validateGroupItem(copy, groupComm);
                 }
             }
             // Duct hierarchies are torn down before removal, so no orphaned subducts remain.
