@@ -181,12 +181,12 @@ namespace Welvoro.CoolSim.Forms.Models
                     }
                 }
             }
-            var list = this.room.AttachedObjectsList;
-            foreach (Sensor sensor2 in sensors)
+            var attachedGuids = this.room.AttachedObjectsList;
+            foreach (Sensor sensor in sensors)
             {
-                if (list.Contains(sensor2.GUID))
+                if (attachedGuids.Contains(sensor.GUID))
                 {
-                    sensor2.RSSensor = true;
+                    sensor.RSSensor = true;
                 }
             }
         }
@@ -212,11 +212,11 @@ namespace Welvoro.CoolSim.Forms.Models
         {
             var commChildrenByType = CoolSimDocument.GetCommChildrenByType("CracContainer", true);
             // The first CRAC container found is used. A null search result throws.
-            var crac = commChildrenByType is null ? throw new Exception("No CRAC Container Found") : commChildrenByType[0];
+            var container = commChildrenByType is null ? throw new Exception("No CRAC Container Found") : commChildrenByType[0];
             var list = new List<GeometryComm>();
-            foreach (Crac crac2 in (CracContainer)crac)
+            foreach (Crac crac in (CracContainer)container)
             {
-                list.Add(crac2);
+                list.Add(crac);
             }
             return list;
         }
@@ -484,26 +484,26 @@ namespace Welvoro.CoolSim.Forms.Models
                 // These are the GUIDs still attached to any CRAC after the removal above. A
                 // removed sensor becomes available again only if none of them resolves to an
                 // object with the same name.
-                var text = new List<string>();
+                var attachedGuids = new List<string>();
                 foreach (GeometryComm geometryComm in this.populateCracList())
                 {
                     foreach (StringComm stringComm in ((Crac)geometryComm).AttachedSensorsGUID)
                     {
-                        text.Add(stringComm.Name);
+                        attachedGuids.Add(stringComm.Name);
                     }
                 }
                 foreach (Sensor sensor in list)
                 {
-                    bool flag = false;
-                    foreach (string guid in text)
+                    bool stillAttached = false;
+                    foreach (string guid in attachedGuids)
                     {
-                        IGeometryComm geometryComm2 = this.Context.CurrentDocument.FindObject<IGeometryComm>(guid, this.Context);
-                        if (geometryComm2 != null && geometryComm2.Name == sensor.Name)
+                        IGeometryComm attached = this.Context.CurrentDocument.FindObject<IGeometryComm>(guid, this.Context);
+                        if (attached != null && attached.Name == sensor.Name)
                         {
-                            flag = true;
+                            stillAttached = true;
                         }
                     }
-                    if (!flag)
+                    if (!stillAttached)
                     {
                         sensor.RSSensor_available = true;
                     }
