@@ -208,21 +208,21 @@ namespace Welvoro.CoolSim.Comms
         public override CBTuple<DoubleTriple> GetBounds(ICommContext context)
         {
             var cbTuple = new CBTuple<DoubleTriple>();
-            var doubleTriple1 = new DoubleTriple();
-            var doubleTriple2 = new DoubleTriple();
+            var min = new DoubleTriple();
+            var max = new DoubleTriple();
 
             // Unrotated and custom-plane panels use the plain axis-aligned box around the centre;
             // a panel 2 wide centred at X = 5 spans 4 to 6.
             if (Transform.Angle.Value == 0 || Plane == InletsOutletsPlane.Custom)
             {
-                doubleTriple1.X = Transform.Translation.X.Value - Size.X.Value * 0.5;
-                doubleTriple1.Y = Transform.Translation.Y.Value - Size.Y.Value * 0.5;
-                doubleTriple1.Z = Transform.Translation.Z.Value - Size.Z.Value * 0.5;
-                doubleTriple2.X = doubleTriple1.X + Size.X.Value;
-                doubleTriple2.Y = doubleTriple1.Y + Size.Y.Value;
-                doubleTriple2.Z = doubleTriple1.Z + Size.Z.Value;
-                cbTuple.First = doubleTriple1;
-                cbTuple.Second = doubleTriple2;
+                min.X = Transform.Translation.X.Value - Size.X.Value * 0.5;
+                min.Y = Transform.Translation.Y.Value - Size.Y.Value * 0.5;
+                min.Z = Transform.Translation.Z.Value - Size.Z.Value * 0.5;
+                max.X = min.X + Size.X.Value;
+                max.Y = min.Y + Size.Y.Value;
+                max.Z = min.Z + Size.Z.Value;
+                cbTuple.First = min;
+                cbTuple.Second = max;
                 return cbTuple;
             }
             // Rotated panels get the box of their four tilted corners; this may also set
@@ -365,8 +365,8 @@ namespace Welvoro.CoolSim.Comms
                 frame.Size.Set(Size.X.Value, Size.Y.Value, Size.Z.Value);
                 frame.Translation.Set(0.0, 0.0, 0.0);
                 frame.Margin = BaffleFrameSize();
-                double num1 = 1;
-                frame.Color.Set(Color.R.Value, Color.G.Value, Color.B.Value, num1);
+                double alpha = 1;
+                frame.Color.Set(Color.R.Value, Color.G.Value, Color.B.Value, alpha);
                 box.AddChild(frame);
 
                 // The hinge is highlighted whenever an edge is chosen, whatever
@@ -741,12 +741,12 @@ namespace Welvoro.CoolSim.Comms
         private bool isBoundOutsideRoom(CBTuple<DoubleTriple> bBox, ICommContext context)
         {
             var result = false;
-            var comm1 = GetNextCommParentByType("CoolSimDoc");
+            var doc = GetNextCommParentByType("CoolSimDoc");
 
             Room roomComm = null;
-            if (comm1 is CoolSimDoc)
+            if (doc is CoolSimDoc)
             {
-                roomComm = ((CoolSimDoc) comm1).GetRoom();
+                roomComm = ((CoolSimDoc) doc).GetRoom();
             }
             else if (!string.IsNullOrEmpty(GeometryParent))
             {
@@ -817,7 +817,7 @@ namespace Welvoro.CoolSim.Comms
 
         private List<TripletComm> rotatePoints(List<TripletComm> points)
         {
-            var list1 = new List<TripletComm>();
+            var shifted = new List<TripletComm>();
             if (m_cornerPoints.Count == 0)
             {
                 computeCornerPointsWRTPlane();
@@ -832,7 +832,7 @@ namespace Welvoro.CoolSim.Comms
                 p.X.Value = m_cornerPoints[i].X.Value - m_rotationEdgeMinPoint.X.Value;
                 p.Y.Value = m_cornerPoints[i].Y.Value - m_rotationEdgeMinPoint.Y.Value;
                 p.Z.Value = m_cornerPoints[i].Z.Value - m_rotationEdgeMinPoint.Z.Value;
-                list1.Add(p);
+                shifted.Add(p);
             }
 
             // Create the rotation matrix
@@ -843,74 +843,74 @@ namespace Welvoro.CoolSim.Comms
             // Z.
             rotationMatrix = GetRotationMatrix();
             // Rotate the baffle plate about the Axis to get the new corner points
-            var list2 = new List<TripletComm>();
+            var rotated = new List<TripletComm>();
             for (var i = 0; i < 4; i++)
             {
                 // Homogeneous column vector with w = 1, matching the 4x4 matrix; the translation
                 // column of the matrix is zero, so w has no effect here.
-                double[,] arrMatIn = { { list1[i].X.Value }, { list1[i].Y.Value }, { list1[i].Z.Value }, { 1 } };
+                double[,] arrMatIn = { { shifted[i].X.Value }, { shifted[i].Y.Value }, { shifted[i].Z.Value }, { 1 } };
                 var matrixResult = MatrixMultiplication(rotationMatrix, arrMatIn);
 
                 var newPoint = new TripletComm();
                 newPoint.X.Value = matrixResult[0, 0];
                 newPoint.Y.Value = matrixResult[1, 0];
                 newPoint.Z.Value = matrixResult[2, 0];
-                list2.Add(newPoint);
+                rotated.Add(newPoint);
             }
 
             // Translate the rotated corner points back relative to the baffle frame
-            var list3 = new List<TripletComm>();
+            var result = new List<TripletComm>();
             for (var i = 0; i < 4; i++)
             {
                 var p = new TripletComm();
-                p.X.Value = list2[i].X.Value + m_rotationEdgeMinPoint.X.Value;
-                p.Y.Value = list2[i].Y.Value + m_rotationEdgeMinPoint.Y.Value;
-                p.Z.Value = list2[i].Z.Value + m_rotationEdgeMinPoint.Z.Value;
-                list3.Add(p);
+                p.X.Value = rotated[i].X.Value + m_rotationEdgeMinPoint.X.Value;
+                p.Y.Value = rotated[i].Y.Value + m_rotationEdgeMinPoint.Y.Value;
+                p.Z.Value = rotated[i].Z.Value + m_rotationEdgeMinPoint.Z.Value;
+                result.Add(p);
             }
-            return list3;
+            return result;
         }
 
         private CBTuple<DoubleTriple> computeBoundingBox(List<TripletComm> points)
         {
             var cbTuple = new CBTuple<DoubleTriple>();
-            var doubleTriple1 = new DoubleTriple();
-            doubleTriple1.First = double.MaxValue;
-            doubleTriple1.Second = double.MaxValue;
-            doubleTriple1.Third = double.MaxValue;
-            var doubleTriple2 = new DoubleTriple();
-            doubleTriple2.First = double.MinValue;
-            doubleTriple2.Second = double.MinValue;
-            doubleTriple2.Third = double.MinValue;
+            var min = new DoubleTriple();
+            min.First = double.MaxValue;
+            min.Second = double.MaxValue;
+            min.Third = double.MaxValue;
+            var max = new DoubleTriple();
+            max.First = double.MinValue;
+            max.Second = double.MinValue;
+            max.Third = double.MinValue;
             foreach (var p in points)
             {
-                if (doubleTriple1.First > p.X.Value)
+                if (min.First > p.X.Value)
                 {
-                    doubleTriple1.First = p.X.Value;
+                    min.First = p.X.Value;
                 }
-                if (doubleTriple1.Second > p.Y.Value)
+                if (min.Second > p.Y.Value)
                 {
-                    doubleTriple1.Second = p.Y.Value;
+                    min.Second = p.Y.Value;
                 }
-                if (doubleTriple1.Third > p.Z.Value)
+                if (min.Third > p.Z.Value)
                 {
-                    doubleTriple1.Third = p.Z.Value;
+                    min.Third = p.Z.Value;
                 }
-                if (doubleTriple2.First < p.X.Value)
+                if (max.First < p.X.Value)
                 {
-                    doubleTriple2.First = p.X.Value;
+                    max.First = p.X.Value;
                 }
-                if (doubleTriple2.Second < p.Y.Value)
+                if (max.Second < p.Y.Value)
                 {
-                    doubleTriple2.Second = p.Y.Value;
+                    max.Second = p.Y.Value;
                 }
-                if (doubleTriple2.Third < p.Z.Value)
+                if (max.Third < p.Z.Value)
                 {
-                    doubleTriple2.Third = p.Z.Value;
+                    max.Third = p.Z.Value;
                 }
             }
-            cbTuple.First = doubleTriple1;
-            cbTuple.Second = doubleTriple2;
+            cbTuple.First = min;
+            cbTuple.Second = max;
             return cbTuple;
         }
 
@@ -1072,8 +1072,8 @@ namespace Welvoro.CoolSim.Comms
             // radius; BaffleFrameSize uses >= there instead.
             if (size < lowerSizeLimit && size > lowerRadiusLimit)
             {
-                var num1 = (size - lowerRadiusLimit) / (lowerSizeLimit - lowerRadiusLimit);
-                radius = num1 * (lowerVirtualWidth - lowestLowerRadiusLimit) + lowestLowerRadiusLimit;
+                var fraction = (size - lowerRadiusLimit) / (lowerSizeLimit - lowerRadiusLimit);
+                radius = fraction * (lowerVirtualWidth - lowestLowerRadiusLimit) + lowestLowerRadiusLimit;
             }
             else if (size > lowerSizeLimit)
             {
@@ -1212,8 +1212,8 @@ namespace Welvoro.CoolSim.Comms
             }
             if (SizeForMargin < lowerSizeLimit && SizeForMargin > lowerRadiusLimit)
             {
-                var num1 = (SizeForMargin - lowerRadiusLimit) / (lowerSizeLimit - lowerRadiusLimit);
-                result = num1 * (lowerVirtualWidth - lowestLowerRadiusLimit) + lowestLowerRadiusLimit;
+                var fraction = (SizeForMargin - lowerRadiusLimit) / (lowerSizeLimit - lowerRadiusLimit);
+                result = fraction * (lowerVirtualWidth - lowestLowerRadiusLimit) + lowestLowerRadiusLimit;
             }
             else if (SizeForMargin >= lowerSizeLimit)
             {
