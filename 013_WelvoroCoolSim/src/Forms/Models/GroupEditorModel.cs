@@ -538,8 +538,8 @@ namespace Welvoro.CoolSim.Forms.Models
             var zPos = GetDisplayStringForUnits(startZPos, "Length", getLengthUnitString(LengthUnit.M), displayUnitStr);
 
             m_startPosition = new TripletComm(xPos, yPos, zPos);
-            var d1 = new Dictionary<string, object>() { { "StartPosition", m_startPosition }, { "GroupName", m_group.Name }, { "Unit", getLengthUnitString(m_lengthUnit) } };
-            var args = this.CreateCommandEventArgs("UpdateAndShowDialog", d1);
+            var values = new Dictionary<string, object>() { { "StartPosition", m_startPosition }, { "GroupName", m_group.Name }, { "Unit", getLengthUnitString(m_lengthUnit) } };
+            var args = this.CreateCommandEventArgs("UpdateAndShowDialog", values);
 
             this.FireModelPropertyChanged(this, args);
         }
@@ -680,9 +680,9 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             if (numPDUs > 0)
             {
-                var num = new IntegerComm(numPDUs);
-                num.Name = m_strConstant.Number_of_PDUs;
-                m_propertyComm.Add(m_strConstant.Number_of_PDUs, num);
+                var count = new IntegerComm(numPDUs);
+                count.Name = m_strConstant.Number_of_PDUs;
+                m_propertyComm.Add(m_strConstant.Number_of_PDUs, count);
             }
         }
 
@@ -701,9 +701,9 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             if (numBaffles > 0)
             {
-                var num = new IntegerComm(numBaffles);
-                num.Name = m_strConstant.Number_of_Baffles;
-                m_propertyComm.Add(m_strConstant.Number_of_Baffles, num);
+                var count = new IntegerComm(numBaffles);
+                count.Name = m_strConstant.Number_of_Baffles;
+                m_propertyComm.Add(m_strConstant.Number_of_Baffles, count);
             }
         }
 
@@ -723,13 +723,13 @@ namespace Welvoro.CoolSim.Forms.Models
             // tiles add nothing.
             if (numTiles > 0)
             {
-                var num = new IntegerComm(numTileRows);
-                num.Name = m_strConstant.Number_of_TILE_rows;
-                var num1 = new IntegerComm(numTiles);
-                num1.Name = m_strConstant.Total_number_of_TILE;
+                var rowCount = new IntegerComm(numTileRows);
+                rowCount.Name = m_strConstant.Number_of_TILE_rows;
+                var tileCount = new IntegerComm(numTiles);
+                tileCount.Name = m_strConstant.Total_number_of_TILE;
 
-                m_propertyComm.Add(m_strConstant.Number_of_TILE_rows, num);
-                m_propertyComm.Add(m_strConstant.Total_number_of_TILE, num1);
+                m_propertyComm.Add(m_strConstant.Number_of_TILE_rows, rowCount);
+                m_propertyComm.Add(m_strConstant.Total_number_of_TILE, tileCount);
             }
         }
 
@@ -748,13 +748,13 @@ namespace Welvoro.CoolSim.Forms.Models
             // The row count is reported only when there is at least one rack.
             if (numRacks > 0)
             {
-                var num = new IntegerComm(numRackRows);
-                num.Name = m_strConstant.Number_of_RACK_rows;
-                var num1 = new IntegerComm(numRacks);
-                num1.Name = m_strConstant.Total_number_of_RACK;
+                var rowCount = new IntegerComm(numRackRows);
+                rowCount.Name = m_strConstant.Number_of_RACK_rows;
+                var rackCount = new IntegerComm(numRacks);
+                rackCount.Name = m_strConstant.Total_number_of_RACK;
 
-                m_propertyComm.Add(m_strConstant.Number_of_RACK_rows, num);
-                m_propertyComm.Add(m_strConstant.Total_number_of_RACK, num1);
+                m_propertyComm.Add(m_strConstant.Number_of_RACK_rows, rowCount);
+                m_propertyComm.Add(m_strConstant.Total_number_of_RACK, rackCount);
             }
         }
 
@@ -770,9 +770,9 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             if (numVelocityIO > 0)
             {
-                var num = new IntegerComm(numVelocityIO);
-                num.Name = m_strConstant.Number_of_VelocityIOs;
-                m_propertyComm.Add(m_strConstant.Number_of_VelocityIOs, num);
+                var count = new IntegerComm(numVelocityIO);
+                count.Name = m_strConstant.Number_of_VelocityIOs;
+                m_propertyComm.Add(m_strConstant.Number_of_VelocityIOs, count);
             }
         }
 
@@ -845,9 +845,9 @@ namespace Welvoro.CoolSim.Forms.Models
             }
             if (numPDUs > 0)
             {
-                var num = new IntegerComm(numPDUs);
-                num.Name = m_strConstant.Number_of_Grills;
-                m_propertyComm.Add(m_strConstant.Number_of_Grills, num);
+                var count = new IntegerComm(numPDUs);
+                count.Name = m_strConstant.Number_of_Grills;
+                m_propertyComm.Add(m_strConstant.Number_of_Grills, count);
             }
         }
         /// <summary>
@@ -862,10 +862,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Total_number_of_CRAC_units] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_CRAC_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_CRAC_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
 
@@ -874,10 +874,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_VelocityIOs] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_VelocityIO_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_VelocityIO_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
 
@@ -886,10 +886,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_Baffles] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_BAFFLE_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_BAFFLE_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
             if (m_propertyComm.ContainsKey(m_strConstant.Number_of_Grills))
@@ -897,10 +897,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_Grills] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_GRILL_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_GRILL_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
             if (m_propertyComm.ContainsKey(m_strConstant.Number_of_Cables))
@@ -908,10 +908,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_Cables] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_CABLE_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_CABLE_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
 
@@ -920,10 +920,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_TILE_rows] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_Tile_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_Tile_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
             if (m_propertyComm.ContainsKey(m_strConstant.Number_of_Diffusers))
@@ -931,10 +931,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_Diffusers] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_DIFFUSER_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_DIFFUSER_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
             if (m_propertyComm.ContainsKey(m_strConstant.Number_of_SupCooler))
@@ -942,10 +942,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_SupCooler] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_SupCooler_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_SupCooler_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
 
@@ -954,10 +954,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_RACK_rows] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_RACK_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_RACK_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
             if (m_propertyComm.ContainsKey(m_strConstant.Number_of_PDUs))
@@ -965,10 +965,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 comm = m_propertyComm[m_strConstant.Number_of_PDUs] as IntegerComm;
                 if (comm != null && comm.Value > 0)
                 {
-                    StringComm temp = new StringComm("");
-                    temp.Name = m_strConstant.View_Edit_PDU_Details;
+                    StringComm detailsRow = new StringComm("");
+                    detailsRow.Name = m_strConstant.View_Edit_PDU_Details;
 
-                    createAndStoreProperty(temp, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
+                    createAndStoreProperty(detailsRow, GroupEditorReportProperty.ValueType.VIEW_IN_DETAIL);
                 }
             }
         }
