@@ -37,32 +37,26 @@ namespace Welvoro.CoolSim.Commands
             var packs = args.Context.CurrentMainApplication.GetCommChildren<IPackageComm>(false);
             var pack = (CoolSimPackage)packs[packs.Count - 1];
 
-            var temp = pack.GetChildByName("Report");
             // A cast on null gives null, so a missing "Report" is skipped; a child of the wrong
             // type throws.
-            var report = (Welvoro.Comm.AtomLists.FileGroupingComm)temp;
+            var report = (Welvoro.Comm.AtomLists.FileGroupingComm)pack.GetChildByName("Report");
             if (report != null)
                 pack.Remove(report);
             // Each remote flag and field is reset only when it exists, which leaves the package
             // with no trace of a sent or downloaded report.
-            var temp1 = pack.Remote.GetChildByName("Sent To RSF");
-            var send_rsf = (BoolComm)temp1;
+            var send_rsf = (BoolComm)pack.Remote.GetChildByName("Sent To RSF");
             if (send_rsf != null)
                 send_rsf.Value = false;
-            var temp2 = pack.Remote.GetChildByName("Downloaded From RSF");
-            var download_rsf = (BoolComm)temp2;
+            var download_rsf = (BoolComm)pack.Remote.GetChildByName("Downloaded From RSF");
             if (download_rsf != null)
                 download_rsf.Value = false;
-            var temp3 = pack.Remote.GetChildByName("Report Directory");
-            var remote_report_path = (StringComm)temp3;
+            var remote_report_path = (StringComm)pack.Remote.GetChildByName("Report Directory");
             if (remote_report_path != null)
                 remote_report_path.Value = string.Empty;
-            var temp4 = pack.Remote.GetChildByName("Report Name");
-            var remote_report_file_name = (StringComm)temp4;
+            var remote_report_file_name = (StringComm)pack.Remote.GetChildByName("Report Name");
             if (remote_report_file_name != null)
                 remote_report_file_name.Value = string.Empty;
-            var temp5 = pack.Remote.GetChildByName("Job ID");
-            var job_id = (StringComm)temp5;
+            var job_id = (StringComm)pack.Remote.GetChildByName("Job ID");
             if (job_id != null)
                 job_id.Value = string.Empty;
             // Once the report is gone the package can be edited again, and the next save writes it
