@@ -170,35 +170,35 @@ namespace Welvoro.CoolSim.Comms
 
             CBTriple<double> displayOff = getDisplayOffset(context);
 
-            GridObject obj1 = new GridObject();
-            obj1.Name = Name;
-            obj1.Filled = true;
-            obj1.Color.Set(Color.R.Value, Color.G.Value, Color.B.Value, Color.A.Value);
+            GridObject grid = new GridObject();
+            grid.Name = Name;
+            grid.Filled = true;
+            grid.Color.Set(Color.R.Value, Color.G.Value, Color.B.Value, Color.A.Value);
             double minDispOff = 0.0;
 
-            obj1.SizeX = Convert.ToSingle(Size.X.Value);
-            obj1.SizeY = Convert.ToSingle(Size.Y.Value);
-            obj1.SizeZ = Convert.ToSingle(Size.Z.Value);
+            grid.SizeX = Convert.ToSingle(Size.X.Value);
+            grid.SizeY = Convert.ToSingle(Size.Y.Value);
+            grid.SizeZ = Convert.ToSingle(Size.Z.Value);
 
 
             // A flat axis with size 0 or less gets no display offset on that axis.
-            if (obj1.SizeX <= minDispOff)
+            if (grid.SizeX <= minDispOff)
             {
                 displayOff.First = minDispOff;
             }
-            if (obj1.SizeY <= minDispOff)
+            if (grid.SizeY <= minDispOff)
             {
                 displayOff.Second = minDispOff;
             }
-            if (obj1.SizeZ <= minDispOff)
+            if (grid.SizeZ <= minDispOff)
             {
                 displayOff.Third = minDispOff;
             }
 
             // GrillOffset lifts the drawn panel off the surface along Y.
-            obj1.Translation.Set(Transform.Translation.X.Value + displayOff.First, Transform.Translation.Y.Value + displayOff.Second + CoolSimConstants.Instance.GrillOffset.Value, Transform.Translation.Z.Value + displayOff.Third);
+            grid.Translation.Set(Transform.Translation.X.Value + displayOff.First, Transform.Translation.Y.Value + displayOff.Second + CoolSimConstants.Instance.GrillOffset.Value, Transform.Translation.Z.Value + displayOff.Third);
             
-            obj1.TextFaces = AlignFaces.Right | AlignFaces.Top | AlignFaces.Front | AlignFaces.Left | AlignFaces.Bottom | AlignFaces.Back;
+            grid.TextFaces = AlignFaces.Right | AlignFaces.Top | AlignFaces.Front | AlignFaces.Left | AlignFaces.Bottom | AlignFaces.Back;
 
             Room roomGeo = (Room)SearchManager.Instance.GetGuidById<IGeometryComm>(GeometryParent, CurrentContext);
 
@@ -224,13 +224,13 @@ namespace Welvoro.CoolSim.Comms
             // spacing.
             float gridSize = Convert.ToSingle(roomGeo.FloorTileSize.Value)*0.5f;
             // An axis whose display offset is exactly 0.0275 is drawn with no grid lines.
-            obj1.SpacingX = (displayOff.First == 0.0275) ? 0 : gridSize;
-            obj1.SpacingY = (displayOff.Second == 0.0275) ? 0 : gridSize;
-            obj1.SpacingZ = (displayOff.Third == 0.0275) ? 0 : gridSize;
+            grid.SpacingX = (displayOff.First == 0.0275) ? 0 : gridSize;
+            grid.SpacingY = (displayOff.Second == 0.0275) ? 0 : gridSize;
+            grid.SpacingZ = (displayOff.Third == 0.0275) ? 0 : gridSize;
 
-            ColorComm col1 = (ColorComm)CoolSimColors.Instance["Grill Outline"];
-            obj1.LineColor.Set(col1.R.Value, col1.G.Value, col1.B.Value, col1.A.Value);
-            CreateObject(obj1);
+            ColorComm outlineColor = (ColorComm)CoolSimColors.Instance["Grill Outline"];
+            grid.LineColor.Set(outlineColor.R.Value, outlineColor.G.Value, outlineColor.B.Value, outlineColor.A.Value);
+            CreateObject(grid);
         }
 
         /// <summary>
