@@ -174,8 +174,8 @@ namespace Welvoro.CoolSim.Comms {
 
         public void createLines(ICommContext context) {
             CBTuple<DoubleTriple> pumpBound = GetBounds(context);
-            List<DoubleTriple> list1 = new List<DoubleTriple>();
-            List<DoubleTriple> list2 = new List<DoubleTriple>();
+            List<DoubleTriple> pumpAnchors = new List<DoubleTriple>();
+            List<DoubleTriple> attachedAnchors = new List<DoubleTriple>();
 
             // Edge midpoints of the pump's box used as line anchors; the north and west points use
             // the top of the min corner, the south and east the max corner.
@@ -200,10 +200,10 @@ namespace Welvoro.CoolSim.Comms {
                 Z = pumpBound.Second.Z
             };
 
-            list1.Add(pumpTopNorthVertice);
-            list1.Add(pumpTopWestVertice);
-            list1.Add(pumpTopSouthVertice);
-            list1.Add(pumpTopEastVertice);
+            pumpAnchors.Add(pumpTopNorthVertice);
+            pumpAnchors.Add(pumpTopWestVertice);
+            pumpAnchors.Add(pumpTopSouthVertice);
+            pumpAnchors.Add(pumpTopEastVertice);
 
             // With no attached objects, no lines are drawn.
             if (AttachedObjectsList.Count == 0 || AttachedObjectsList.Count == 0)
@@ -243,15 +243,15 @@ namespace Welvoro.CoolSim.Comms {
                     Z = attachedObjectBound.Second.Z
                 };
 
-                list2.Clear();
-                list2.Add(attachedObjectTopNorthVertice);
-                list2.Add(attachedObjectTopWestVertice);
-                list2.Add(attachedObjectTopSouthVertice);
-                list2.Add(attachedObjectTopEastVertice);
+                attachedAnchors.Clear();
+                attachedAnchors.Add(attachedObjectTopNorthVertice);
+                attachedAnchors.Add(attachedObjectTopWestVertice);
+                attachedAnchors.Add(attachedObjectTopSouthVertice);
+                attachedAnchors.Add(attachedObjectTopEastVertice);
 
-                // list2 is cleared for each object, so each call receives only the current
+                // attachedAnchors is cleared for each object, so each call receives only the current
                 // object's anchors.
-                Welvoro.Comm.Graphics.ViewSpec.CanvasLineManager.Instance.CreateLinePath(list1, list2, pumpBound, attachedObjectBound, this, attachedObject, context, false);
+                Welvoro.Comm.Graphics.ViewSpec.CanvasLineManager.Instance.CreateLinePath(pumpAnchors, attachedAnchors, pumpBound, attachedObjectBound, this, attachedObject, context, false);
             }
         }
 
