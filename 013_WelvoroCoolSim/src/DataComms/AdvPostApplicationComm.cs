@@ -59,14 +59,14 @@ namespace Welvoro.CoolSim.DataComms
             this.Add("Temperature Auto Scale", new BoolComm(true));
             // Temperature limits are set from a unit string so that the value is stored through
             // the Temperature quantity's unit handling.
-            var temp1 = new DoubleComm();
-            temp1.Quantity = "Temperature";
-            temp1.ValueFromString("32 F");
-            this.Add("Min Temperature", temp1);
-            var temp2 = new DoubleComm();
-            temp2.Quantity = "Temperature";
-            temp2.ValueFromString("32 F");
-            this.Add("Max Temperature", temp2);
+            var minTemperature = new DoubleComm();
+            minTemperature.Quantity = "Temperature";
+            minTemperature.ValueFromString("32 F");
+            this.Add("Min Temperature", minTemperature);
+            var maxTemperature = new DoubleComm();
+            maxTemperature.Quantity = "Temperature";
+            maxTemperature.ValueFromString("32 F");
+            this.Add("Max Temperature", maxTemperature);
 
             //Add Cotainer for AirVelocity Limit
             this.Add("Air Velocity Auto Scale", new BoolComm(true));
@@ -288,13 +288,13 @@ namespace Welvoro.CoolSim.DataComms
             bool Visible = false;
             for (int i = 0; i < TemparatureContourData.Count; i++)
             {
-                AdvPostData temp = (AdvPostData)GetContourData("Temprature", i, context);
+                AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
                 Dictionary<string, object> keyValue = new Dictionary<string, object>();
                 keyValue.Add("Row", i);
                 keyValue.Add("Maximum_Rows", TemparatureContourData.Count);
                 keyValue.Add("Data_Type", "Temprature");
-                keyValue.Add("Axis", temp.Axis.Value);
-                keyValue.Add("Value", temp.SliceValue.Value);
+                keyValue.Add("Axis", slice.Axis.Value);
+                keyValue.Add("Value", slice.SliceValue.Value);
                 keyValue.Add("is_Visible", Visible);
                 // Each row goes to the shared SurfacePlot instance; each row carries its index and
                 // the total row count for its quantity.
@@ -302,25 +302,25 @@ namespace Welvoro.CoolSim.DataComms
             }
             for (int i = 0; i < PressureContourData.Count; i++)
             {
-                AdvPostData temp = (AdvPostData)GetContourData("Pressure", i, context);
+                AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
                 Dictionary<string, object> keyValue = new Dictionary<string, object>();
                 keyValue.Add("Row", i);
                 keyValue.Add("Maximum_Rows", PressureContourData.Count);
                 keyValue.Add("Data_Type", "Pressure");
-                keyValue.Add("Axis", temp.Axis.Value);
-                keyValue.Add("Value", temp.SliceValue.Value);
+                keyValue.Add("Axis", slice.Axis.Value);
+                keyValue.Add("Value", slice.SliceValue.Value);
                 keyValue.Add("is_Visible", Visible);
                 surface.setValues(keyValue);
             }
             for (int i = 0; i < AirVelocityContourData.Count; i++)
             {
-                AdvPostData temp = (AdvPostData)GetContourData("Velocity", i, context);
+                AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
                 Dictionary<string, object> keyValue = new Dictionary<string, object>();
                 keyValue.Add("Row", i);
                 keyValue.Add("Maximum_Rows", AirVelocityContourData.Count);
                 keyValue.Add("Data_Type", "Velocity");
-                keyValue.Add("Axis", temp.Axis.Value);
-                keyValue.Add("Value", temp.SliceValue.Value);
+                keyValue.Add("Axis", slice.Axis.Value);
+                keyValue.Add("Value", slice.SliceValue.Value);
                 keyValue.Add("is_Visible", Visible);
                 surface.setValues(keyValue);
             }
@@ -388,7 +388,7 @@ namespace Welvoro.CoolSim.DataComms
         /// <param name="context">The Context</param>
         public virtual void SetContourData(string Datatype,int Index, string Axis, double SliceValue, bool Visible,ICommContext context)
         {
-            AdvPostData temp = null;
+            AdvPostData slice = null;
             switch (Datatype)
             {
                 case "Temprature":
@@ -397,10 +397,10 @@ namespace Welvoro.CoolSim.DataComms
                         // the end, so its final position is the current count, not Index.
                         if (Index < TemparatureContourData.Count)
                         {
-                            temp = (AdvPostData)TemparatureContourData[Index];
-                            temp.Axis.Value = Axis;
-                            temp.SliceValue.Value = SliceValue;
-                            temp.Visible.Value = Visible;
+                            slice = (AdvPostData)TemparatureContourData[Index];
+                            slice.Axis.Value = Axis;
+                            slice.SliceValue.Value = SliceValue;
+                            slice.Visible.Value = Visible;
 
 
                         }
@@ -408,46 +408,46 @@ namespace Welvoro.CoolSim.DataComms
                         {
                             // New entries pick up the given axis, slice value and visibility
                             // before they are added.
-                            temp = new AdvPostData();
-                            temp.Axis.Value = Axis;
-                            temp.SliceValue.Value = SliceValue;
-                            temp.Visible.Value = Visible;
-                            TemparatureContourData.Add(temp);
+                            slice = new AdvPostData();
+                            slice.Axis.Value = Axis;
+                            slice.SliceValue.Value = SliceValue;
+                            slice.Visible.Value = Visible;
+                            TemparatureContourData.Add(slice);
                         }
                     }
                     break;
                 case "Pressure":
                     if (Index < PressureContourData.Count)
                     {
-                        temp = (AdvPostData)PressureContourData[Index];
-                        temp.Axis.Value = Axis;
-                        temp.SliceValue.Value = SliceValue;
-                        temp.Visible.Value = Visible;
+                        slice = (AdvPostData)PressureContourData[Index];
+                        slice.Axis.Value = Axis;
+                        slice.SliceValue.Value = SliceValue;
+                        slice.Visible.Value = Visible;
                     }
                     else
                     {
-                        temp = new AdvPostData();
-                        temp.Axis.Value = Axis;
-                        temp.SliceValue.Value = SliceValue;
-                        temp.Visible.Value = Visible;
-                        PressureContourData.Add(temp);
+                        slice = new AdvPostData();
+                        slice.Axis.Value = Axis;
+                        slice.SliceValue.Value = SliceValue;
+                        slice.Visible.Value = Visible;
+                        PressureContourData.Add(slice);
                     }
                     break;
                 case "Velocity":
                     if (Index < AirVelocityContourData.Count)
                     {
-                        temp = (AdvPostData)AirVelocityContourData[Index];
-                        temp.Axis.Value = Axis;
-                        temp.SliceValue.Value = SliceValue;
-                        temp.Visible.Value = Visible;
+                        slice = (AdvPostData)AirVelocityContourData[Index];
+                        slice.Axis.Value = Axis;
+                        slice.SliceValue.Value = SliceValue;
+                        slice.Visible.Value = Visible;
                     }
                     else
                     {
-                        temp = new AdvPostData();
-                        temp.Axis.Value = Axis;
-                        temp.SliceValue.Value = SliceValue;
-                        temp.Visible.Value = Visible;
-                        AirVelocityContourData.Add(temp);
+                        slice = new AdvPostData();
+                        slice.Axis.Value = Axis;
+                        slice.SliceValue.Value = SliceValue;
+                        slice.Visible.Value = Visible;
+                        AirVelocityContourData.Add(slice);
                     }
                     break;
             }
@@ -477,12 +477,12 @@ namespace Welvoro.CoolSim.DataComms
                 // index past the container count gets null from GetContourData and is skipped.
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Temprature", i, context);
-                    if (temp != null && temp.Axis.Value == "X")
+                    AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
+                    if (slice != null && slice.Axis.Value == "X")
                     {
                         // Slice positions are written in feet and rounded to four decimal places,
                         // e.g. 3.048 m becomes 10 and 1 m becomes 3.2808.
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         // The en-US culture keeps the decimal separator a point, so the script
                         // line stays readable where the machine locale uses a comma.
                         TempratureSliceData[Count + 2] = "CS_temp_x_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
@@ -501,10 +501,10 @@ namespace Welvoro.CoolSim.DataComms
                 TempratureSliceData[0] = "CS_temp_y_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Temprature", i, context);
-                    if (temp != null && temp.Axis.Value == "Y")
+                    AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
+                    if (slice != null && slice.Axis.Value == "Y")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         TempratureSliceData[Count + 2] = "CS_temp_y_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
@@ -517,10 +517,10 @@ namespace Welvoro.CoolSim.DataComms
                 TempratureSliceData[0] = "CS_temp_z_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Temprature", i, context);
-                    if (temp != null && temp.Axis.Value == "Z")
+                    AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
+                    if (slice != null && slice.Axis.Value == "Z")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         TempratureSliceData[Count + 2] = "CS_temp_z_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
@@ -561,10 +561,10 @@ namespace Welvoro.CoolSim.DataComms
                 // skipped.
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Pressure", i, context);
-                    if (temp != null && temp.Axis.Value == "X")
+                    AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
+                    if (slice != null && slice.Axis.Value == "X")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         PressureSliceData[Count + 2] = "CS_pres_x_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
@@ -577,10 +577,10 @@ namespace Welvoro.CoolSim.DataComms
                 PressureSliceData[0] = "CS_pres_y_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Pressure", i, context);
-                    if (temp != null && temp.Axis.Value == "Y")
+                    AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
+                    if (slice != null && slice.Axis.Value == "Y")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         PressureSliceData[Count + 2] = "CS_pres_y_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
@@ -593,10 +593,10 @@ namespace Welvoro.CoolSim.DataComms
                 PressureSliceData[0] = "CS_pres_z_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Pressure", i, context);
-                    if (temp != null && temp.Axis.Value == "Z")
+                    AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
+                    if (slice != null && slice.Axis.Value == "Z")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         PressureSliceData[Count + 2] = "CS_pres_z_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
@@ -634,10 +634,10 @@ namespace Welvoro.CoolSim.DataComms
                 // skipped.
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Velocity", i, context);
-                    if (temp != null && temp.Axis.Value == "X")
+                    AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
+                    if (slice != null && slice.Axis.Value == "X")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         VelocitySliceData[Count + 2] = "CS_velocity_x_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
@@ -650,10 +650,10 @@ namespace Welvoro.CoolSim.DataComms
                 VelocitySliceData[0] = "CS_velocity_y_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Velocity", i, context);
-                    if (temp != null && temp.Axis.Value == "Y")
+                    AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
+                    if (slice != null && slice.Axis.Value == "Y")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         VelocitySliceData[Count + 2] = "CS_velocity_y_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
@@ -666,10 +666,10 @@ namespace Welvoro.CoolSim.DataComms
                 VelocitySliceData[0] = "CS_velocity_z_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
-                    AdvPostData temp = (AdvPostData)GetContourData("Velocity", i, context);
-                    if (temp != null && temp.Axis.Value == "Z")
+                    AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
+                    if (slice != null && slice.Axis.Value == "Z")
                     {
-                        SliceValue = Math.Round(temp.SliceValue.GetValueInUnits("ft"), 4);
+                        SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
                         VelocitySliceData[Count + 2] = "CS_velocity_z_value[" + Count.ToString() + "]=" + SliceValue.ToString(System.Globalization.CultureInfo.GetCultureInfo("en-US"));
                         Count++;
                     }
