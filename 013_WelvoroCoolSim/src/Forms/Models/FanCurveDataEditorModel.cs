@@ -418,9 +418,9 @@ namespace Welvoro.CoolSim.Forms.Models
 
                 for (int row = 0; row < m_fanCurveData.Rows.Count; row++)
                 {
-                    double f1 = this.GetDisplayStringForUnits(Convert.ToDouble(m_fanCurveData.Rows[row][1]), "Pressure", getPressureUnitString(m_punit), getPressureUnitString(PressureJumpUnit.PA));
-                    double f2 = this.GetDisplayStringForUnits(Convert.ToDouble(m_fanCurveData.Rows[row][2]), "VolumeFlowRate", getFlowRateUnitString(m_funit), getFlowRateUnitString(FlowRateUnit.M3_S));
-                    PairComm fc = new PairComm(f1, f2);
+                    double pressure = this.GetDisplayStringForUnits(Convert.ToDouble(m_fanCurveData.Rows[row][1]), "Pressure", getPressureUnitString(m_punit), getPressureUnitString(PressureJumpUnit.PA));
+                    double flowRate = this.GetDisplayStringForUnits(Convert.ToDouble(m_fanCurveData.Rows[row][2]), "VolumeFlowRate", getFlowRateUnitString(m_funit), getFlowRateUnitString(FlowRateUnit.M3_S));
+                    PairComm fc = new PairComm(pressure, flowRate);
 
                     data.Add(fc);
                 }
