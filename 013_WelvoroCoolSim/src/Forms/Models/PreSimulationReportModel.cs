@@ -609,18 +609,18 @@ namespace Welvoro.CoolSim.Forms.Models
                 throw new Exception("No PDU Container Found!!");
             }
 
-            var pd = new List<PDU>();
+            var pdus = new List<PDU>();
 
             foreach (var pdu in pduList.Where(lPdu => lPdu.Type == nameof(PDU)))
             {
-                pd.Add((PDU) pdu);
+                pdus.Add((PDU) pdu);
             }
 
             var count = 0;
             var demandAirflow = new DoubleComm(0, m_strConstant.VolumeFlowRate);
             double heatLoad = 0;
 
-            foreach (var item in pd)
+            foreach (var item in pdus)
             {
                 count++;
                 demandAirflow.Value += item.FlowRate.Value;
@@ -695,17 +695,17 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 throw new Exception("No Grill Container Found!!");
             }
-            var g = new List<Grill>();
+            var grills = new List<Grill>();
 
             foreach (var grill in grillList.Where(lgrill => lgrill.Type == nameof(Grill)))
             {
-                g.Add((Grill) grill);
+                grills.Add((Grill) grill);
             }
 
             var count = 0;
             double grillPercentage = 0;
 
-            foreach (var item in g)
+            foreach (var item in grills)
             {
                 count++;
                 grillPercentage = item.PercentOpenArea.Value;
