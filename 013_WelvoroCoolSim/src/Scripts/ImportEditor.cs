@@ -78,16 +78,16 @@ namespace Welvoro.CoolSim.Scripts
 			foreach (string tempName in new string[] { "CSV", "XSL", "Direct", "XML", "IgnoreRootInXML" })
 			{
 				// All four choice flags and the Ignore Root option start as false.
-				BoolComm temp1 = new BoolComm(false);
-				temp1.Name = tempName;
-				guiLibrarySetupAid.AddToTemp(temp1, context);
+				BoolComm option = new BoolComm(false);
+				option.Name = tempName;
+				guiLibrarySetupAid.AddToTemp(option, context);
 			}
-			FileComm temp0 = new FileComm();
-			temp0.Name = "Input File";
-			guiLibrarySetupAid.AddToTemp(temp0, context);
-			FileComm temp01 = new FileComm();
-			temp01.Name = "Transform File";
-			guiLibrarySetupAid.AddToTemp(temp01, context);
+			FileComm inputFile = new FileComm();
+			inputFile.Name = "Input File";
+			guiLibrarySetupAid.AddToTemp(inputFile, context);
+			FileComm transformFile = new FileComm();
+			transformFile.Name = "Transform File";
+			guiLibrarySetupAid.AddToTemp(transformFile, context);
 			StringComm placement = new StringComm();
 			placement.Name = "Placement";
 			guiLibrarySetupAid.AddToTemp(placement, context);
