@@ -289,8 +289,8 @@ namespace Welvoro.CoolSim.Forms
                                         ReportFilesInFolder.TargetDirectory = FileDirectoryAreas.Output;
                                         ReportFiles.Add(ReportFilesInFolder);
 
-                                        DirectoryInfo temp1 = new DirectoryInfo(fileDirectory + @"\files\result\" + fi.Name);
-                                        FileInfo[] JobIndex = temp1.GetFiles("*.*");
+                                        DirectoryInfo resultFolder = new DirectoryInfo(fileDirectory + @"\files\result\" + fi.Name);
+                                        FileInfo[] JobIndex = resultFolder.GetFiles("*.*");
 
                                         foreach (FileInfo fiInfolder in JobIndex)
                                         {

@@ -312,10 +312,10 @@ namespace Welvoro.CoolSim.Forms
                 {
                     for (int i = 0; i < m_pumpData.Rows.Count; i++)
                     {
-                        double temp1 = this.GetDisplayStringForUnits(Convert.ToDouble(m_pumpData.Rows[i][2]), "PowerRate",
+                        double converted = this.GetDisplayStringForUnits(Convert.ToDouble(m_pumpData.Rows[i][2]), "PowerRate",
                                                              getPumpUnitString(m_lastFUnit), getPumpUnitString(m_funit)); 
                         
-                        m_pumpData.Rows[i][2] = temp1;
+                        m_pumpData.Rows[i][2] = converted;
                     }
                 }
                 catch

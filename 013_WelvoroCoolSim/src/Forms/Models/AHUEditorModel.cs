@@ -354,13 +354,13 @@ namespace Welvoro.CoolSim.Forms.Models
                                         string flow = csa.GetPreferredUnitsForQuantity("VolumeFlowRate", Context);
                                         cr.AHUFlowRate.Value = this.GetDisplayStringForUnits(FlowRateListN[ind], "VolumeFlowRate", Flowunits, flow);
                                         m_flowRate = cr.AHUFlowRate.Value;
-                                        string temp = csa.GetPreferredUnitsForQuantity("Temperature", Context);
+                                        string supplyTempUnits = csa.GetPreferredUnitsForQuantity("Temperature", Context);
                                         // The outlet column feeds the supply temperature and the
                                         // inlet column feeds the return temperature.
-                                        cr.AHUSupplyTemperature.Value = this.GetDisplayStringForUnits(OutletTempListN[ind], "Temperature", Tempunits, temp);
+                                        cr.AHUSupplyTemperature.Value = this.GetDisplayStringForUnits(OutletTempListN[ind], "Temperature", Tempunits, supplyTempUnits);
                                         m_supplyTemp = cr.AHUSupplyTemperature.Value;
-                                        string temp1 = csa.GetPreferredUnitsForQuantity("Temperature", Context);
-                                        cr.AHUReturnTemperature.Value = this.GetDisplayStringForUnits(InletTempListN[ind], "Temperature", Tempunits, temp1);
+                                        string returnTempUnits = csa.GetPreferredUnitsForQuantity("Temperature", Context);
+                                        cr.AHUReturnTemperature.Value = this.GetDisplayStringForUnits(InletTempListN[ind], "Temperature", Tempunits, returnTempUnits);
                                         m_returnTemp = cr.AHUReturnTemperature.Value;
                                         string press = csa.GetPreferredUnitsForQuantity("Pressure", Context);
                                         cr.AHUStaticPressure.Value = this.GetDisplayStringForUnits(DeltaPListN[ind], "Pressure", Pressureunits, press);
