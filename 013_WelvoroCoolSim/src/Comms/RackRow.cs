@@ -985,11 +985,11 @@ namespace Welvoro.CoolSim.Comms
                                                 // half the rack. For example, with startLoc 10, size
                                                 // 2 and a rack 2.0 high: 10*U + (2U - 2.0)/2.
                                                 serverGap.Transform.Translation.Y.Value = System.Convert.ToDouble(startLoc) * CoolSimConstants.Instance.UHeight.Value + (serverGap.Size.Y.Value - rack.Size.Y.Value) * 0.5;
-                                                ColorComm color1 = (ColorComm)CoolSimColors.Instance["Rack Gap"];
-                                                serverGap.Color.R.Value = color1.R.Value;
-                                                serverGap.Color.G.Value = color1.G.Value;
-                                                serverGap.Color.B.Value = color1.B.Value;
-                                                serverGap.Color.A.Value = color1.A.Value;
+                                                ColorComm gapColor = (ColorComm)CoolSimColors.Instance["Rack Gap"];
+                                                serverGap.Color.R.Value = gapColor.R.Value;
+                                                serverGap.Color.G.Value = gapColor.G.Value;
+                                                serverGap.Color.B.Value = gapColor.B.Value;
+                                                serverGap.Color.A.Value = gapColor.A.Value;
 
                                                 rack.Servers.Add(serverGap);
                                                 rack.AddChildGeometry(serverGap.GUID);
@@ -1010,11 +1010,11 @@ namespace Welvoro.CoolSim.Comms
                                                     startLoc = ((IntegerComm)RackLegacyData["Total Size of Rack in Us"]).Value;
 
                                                 serverBlank.Transform.Translation.Y.Value = System.Convert.ToDouble(startLoc) * CoolSimConstants.Instance.UHeight.Value + (serverBlank.Size.Y.Value - rack.Size.Y.Value) * 0.5;
-                                                ColorComm color2 = (ColorComm)CoolSimColors.Instance["Rack Blank"];
-                                                serverBlank.Color.R.Value = color2.R.Value;
-                                                serverBlank.Color.G.Value = color2.G.Value;
-                                                serverBlank.Color.B.Value = color2.B.Value;
-                                                serverBlank.Color.A.Value = color2.A.Value;
+                                                ColorComm blankColor = (ColorComm)CoolSimColors.Instance["Rack Blank"];
+                                                serverBlank.Color.R.Value = blankColor.R.Value;
+                                                serverBlank.Color.G.Value = blankColor.G.Value;
+                                                serverBlank.Color.B.Value = blankColor.B.Value;
+                                                serverBlank.Color.A.Value = blankColor.A.Value;
 
                                                 rack.Servers.Add(serverBlank);
                                                 rack.AddChildGeometry(serverBlank.GUID);
@@ -1049,11 +1049,11 @@ namespace Welvoro.CoolSim.Comms
                                                     startLoc = ((IntegerComm)RackLegacyData["Total Size of Rack in Us"]).Value;
 
                                                 serverItem.Transform.Translation.Y.Value = System.Convert.ToDouble(startLoc) * CoolSimConstants.Instance.UHeight.Value + (serverItem.Size.Y.Value - rack.Size.Y.Value) * 0.5;
-                                                ColorComm color3 = (ColorComm)CoolSimColors.Instance["Rack Server"];
-                                                serverItem.Color.R.Value = color3.R.Value;
-                                                serverItem.Color.G.Value = color3.G.Value;
-                                                serverItem.Color.B.Value = color3.B.Value;
-                                                serverItem.Color.A.Value = color3.A.Value;
+                                                ColorComm serverColor = (ColorComm)CoolSimColors.Instance["Rack Server"];
+                                                serverItem.Color.R.Value = serverColor.R.Value;
+                                                serverItem.Color.G.Value = serverColor.G.Value;
+                                                serverItem.Color.B.Value = serverColor.B.Value;
+                                                serverItem.Color.A.Value = serverColor.A.Value;
 
                                                 rack.Servers.Add(serverItem);
                                                 rack.AddChildGeometry(serverItem.GUID);
@@ -1909,11 +1909,11 @@ namespace Welvoro.CoolSim.Comms
                             c.Size.Z.Value = xy;
                         }
 
-                        CBPair<double, double> cutoutGeometry1 = new CBPair<double, double>(c.Transform.Translation.X.Value, c.Transform.Translation.Z.Value);
-                        CBPair<double, double> cutoutGeometry2 = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), cutoutGeometry1, angle);
+                        CBPair<double, double> cutoutPosition = new CBPair<double, double>(c.Transform.Translation.X.Value, c.Transform.Translation.Z.Value);
+                        CBPair<double, double> rotatedCutoutPosition = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), cutoutPosition, angle);
 
-                        c.Transform.Translation.X.Value = cutoutGeometry2.First;
-                        c.Transform.Translation.Z.Value = cutoutGeometry2.Second;
+                        c.Transform.Translation.X.Value = rotatedCutoutPosition.First;
+                        c.Transform.Translation.Z.Value = rotatedCutoutPosition.Second;
                     }
 
                     foreach (IGeometryComm d in rack.Ducts)
@@ -1925,11 +1925,11 @@ namespace Welvoro.CoolSim.Comms
                             d.Size.Z.Value = xy;
                         }
 
-                        CBPair<double, double> ductGeometry1 = new CBPair<double, double>(d.Transform.Translation.X.Value, d.Transform.Translation.Z.Value);
-                        CBPair<double, double> ductGeometry2 = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), ductGeometry1, angle);
+                        CBPair<double, double> ductPosition = new CBPair<double, double>(d.Transform.Translation.X.Value, d.Transform.Translation.Z.Value);
+                        CBPair<double, double> rotatedDuctPosition = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), ductPosition, angle);
 
-                        d.Transform.Translation.X.Value = ductGeometry2.First;
-                        d.Transform.Translation.Z.Value = ductGeometry2.Second;
+                        d.Transform.Translation.X.Value = rotatedDuctPosition.First;
+                        d.Transform.Translation.Z.Value = rotatedDuctPosition.Second;
                     }
 
                     foreach(ServerBase server in rack.Servers)
