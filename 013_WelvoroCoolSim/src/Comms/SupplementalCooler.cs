@@ -371,11 +371,11 @@ namespace Welvoro.CoolSim.Comms
                 }
                 outletObject.Name = go.Name + " Outlet";
             
-                ColorComm temp = Singletons.CoolSimColors.Instance["CRAC Return"] as ColorComm;
-                outletObject.Color.Set(temp.R.Value, temp.G.Value, temp.B.Value, temp.A.Value);
+                ColorComm color = Singletons.CoolSimColors.Instance["CRAC Return"] as ColorComm;
+                outletObject.Color.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
                 
-                temp = Singletons.CoolSimColors.Instance["CRAC Return Outline"] as ColorComm;
-                outletObject.LineColor.Set(temp.R.Value, temp.G.Value, temp.B.Value, temp.A.Value);
+                color = Singletons.CoolSimColors.Instance["CRAC Return Outline"] as ColorComm;
+                outletObject.LineColor.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
 
                 outletObject.Filled = false;
                 outletObject.Normal.Set(outlet.Normal.X.Value, outlet.Normal.Y.Value, outlet.Normal.Z.Value);
@@ -413,11 +413,11 @@ namespace Welvoro.CoolSim.Comms
                 }
                 inletObject.Name = go.Name + " Inlet";
 
-                ColorComm temp = Singletons.CoolSimColors.Instance["CRAC Supply"] as ColorComm;
-                inletObject.Color.Set(temp.R.Value, temp.G.Value, temp.B.Value, temp.A.Value);
+                ColorComm color = Singletons.CoolSimColors.Instance["CRAC Supply"] as ColorComm;
+                inletObject.Color.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
         
-                temp = Singletons.CoolSimColors.Instance["CRAC Supply Outline"] as ColorComm;
-                inletObject.LineColor.Set(temp.R.Value, temp.G.Value, temp.B.Value, temp.A.Value);
+                color = Singletons.CoolSimColors.Instance["CRAC Supply Outline"] as ColorComm;
+                inletObject.LineColor.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
 
                 inletObject.Filled = false;
                 inletObject.Normal.Set(inlet.Normal.X.Value, inlet.Normal.Y.Value, inlet.Normal.Z.Value);
@@ -1043,18 +1043,18 @@ namespace Welvoro.CoolSim.Comms
                             
                             for (int i = 0; i < size; i++)
                             {
-                                string label3 = "Data";
-                                string label2 = "PerformanceDataItem";
+                                string dataName = "Data";
+                                string itemName = "PerformanceDataItem";
                                 if (i > 0)
                                 {
-                                    label3 += " " + i;
-                                    label2 += " " + i;
+                                    dataName += " " + i;
+                                    itemName += " " + i;
                                 }
 
-                                IContainerComm dataItem = sourceData[label3] as IContainerComm;
+                                IContainerComm dataItem = sourceData[dataName] as IContainerComm;
                                 PerformanceDataItem newDataItem = new PerformanceDataItem();
                                 
-                                newDataItem.Name = label2;
+                                newDataItem.Name = itemName;
                                 // Each point takes the curve's method, which was set just above,
                                 // so it must stay after that assignment.
                                 newDataItem.Method = Performance.Method;
@@ -1139,12 +1139,12 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         protected virtual Room getRoom(ICommContext context)
         {
-            IContainerComm obj = GetNextCommParentByType("CoolSimDoc");
+            IContainerComm doc = GetNextCommParentByType("CoolSimDoc");
 
             Room room = null;
-            if (obj is CoolSimDoc)
+            if (doc is CoolSimDoc)
             {
-                room = (obj as CoolSimDoc).GetRoom();
+                room = (doc as CoolSimDoc).GetRoom();
             }
             else if (!string.IsNullOrEmpty(GeometryParent))
             {
@@ -1933,17 +1933,17 @@ namespace Welvoro.CoolSim.Comms
 
                         for (int n = 0; n < size; n++)
                         {
-                            string label3 = "Data";
-                            string label2 = "PerformanceDataItem";
+                            string dataName = "Data";
+                            string itemName = "PerformanceDataItem";
                             if (n > 0)
                             {
-                                label3 += " " + n;
-                                label2 += " " + n;
+                                dataName += " " + n;
+                                itemName += " " + n;
                             }
 
                             PerformanceDataItem newDataItem = new PerformanceDataItem();
 
-                            newDataItem.Name = label2;
+                            newDataItem.Name = itemName;
                             newDataItem.Method = cooler.Performance.Method;
 
                             // Column 0 is the temperature and column 1 the capacity. Columns 2 to
