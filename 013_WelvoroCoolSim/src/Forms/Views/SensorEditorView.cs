@@ -199,33 +199,33 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             // All three boxes share the largest number of decimals found among X, Y and Z. For
             // example, 1.5, 2.125 and 3 give 3 places.
-            double value = val.X.Value;
-            string stringValue = value.ToString(System.Globalization.CultureInfo.InvariantCulture);
+            double x = val.X.Value;
+            string stringValue = x.ToString(System.Globalization.CultureInfo.InvariantCulture);
             int numDecimals = 0;
 
             // The invariant culture guarantees '.' as the separator. A value printed in exponent
             // form, such as 1E-05, has no '.' and adds no places.
             if (stringValue.Contains('.'))
             {
-                int currentVal = (value.ToString(System.Globalization.CultureInfo.InvariantCulture).Split('.')[1].Length);
+                int currentVal = (x.ToString(System.Globalization.CultureInfo.InvariantCulture).Split('.')[1].Length);
                 if (numDecimals < currentVal)
                     numDecimals = currentVal;
 
             }
             {
-                double value2 = val.Y.Value;
-                if (value2.ToString(System.Globalization.CultureInfo.InvariantCulture).Contains('.'))
+                double y = val.Y.Value;
+                if (y.ToString(System.Globalization.CultureInfo.InvariantCulture).Contains('.'))
                 {
-                    int currentVal = (value2.ToString(System.Globalization.CultureInfo.InvariantCulture).Split('.')[1].Length);
+                    int currentVal = (y.ToString(System.Globalization.CultureInfo.InvariantCulture).Split('.')[1].Length);
                     if (numDecimals < currentVal)
                         numDecimals = currentVal;
                 }
             }
             {
-                double value3 = val.Z.Value;
-                if (value3.ToString(System.Globalization.CultureInfo.InvariantCulture).Contains('.'))
+                double z = val.Z.Value;
+                if (z.ToString(System.Globalization.CultureInfo.InvariantCulture).Contains('.'))
                 {
-                    int currentVal = (value3.ToString(System.Globalization.CultureInfo.InvariantCulture).Split('.')[1].Length);
+                    int currentVal = (z.ToString(System.Globalization.CultureInfo.InvariantCulture).Split('.')[1].Length);
                     if (numDecimals < currentVal)
                         numDecimals = currentVal;
                 }
