@@ -320,12 +320,12 @@ namespace Welvoro.CoolSim.Comms
                 else if (item is IGeometryComm && item.ObjectType == "Diffuser")
                 {
                     GeometryComm geometry = (Diffuser)item;
-                    var subduct = (NewDuct)geometry.GetGeometryParent(this.CurrentContext);
+                    var parentDuct = (NewDuct)geometry.GetGeometryParent(this.CurrentContext);
                     ParentGroup.GroupItems.Remove(Childgroup);
                     if (geometry.GetGeometryParent(context) != null)
                     {
-                        NewDuct subduct3 = subduct.GetRootDuct(subduct, context);
-                        ductChilds(subduct3, ParentGroup, context);
+                        NewDuct rootduct = parentDuct.GetRootDuct(parentDuct, context);
+                        ductChilds(rootduct, ParentGroup, context);
                     }
 
                 }
