@@ -2028,7 +2028,7 @@ namespace Welvoro.CoolSim.Comms
                 return;
             }
             bounds = GetBounds(context);
-            bool flag = false;
+            bool boundsChanged = false;
             // A plane axis whose extent has collapsed to zero is widened by this amount, in model
             // units, so the baffle never ends up as a line or a point.
             double epsilonTooSmall = 1.0;
@@ -2044,17 +2044,17 @@ namespace Welvoro.CoolSim.Comms
                 if (!GeometryComm.compareIsClose(bounds.First.Z, bounds.Second.Z))
                 {
                     bounds.Second.Z = bounds.First.Z;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(bounds.Second.X, bounds.First.X))
                 {
                     bounds.Second.X += epsilonTooSmall;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(bounds.Second.Y, bounds.First.Y))
                 {
                     bounds.Second.Y += epsilonTooSmall;
-                    flag = true;
+                    boundsChanged = true;
                 }
             }
             else if (Plane == BafflePlane.XZ)
@@ -2064,17 +2064,17 @@ namespace Welvoro.CoolSim.Comms
                 if (!GeometryComm.compareIsClose(bounds.First.Y, bounds.Second.Y))
                 {
                     bounds.Second.Y = bounds.First.Y;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(bounds.Second.Z, bounds.First.Z))
                 {
                     bounds.Second.Z += epsilonTooSmall;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(bounds.Second.X, bounds.First.X))
                 {
                     bounds.Second.X += epsilonTooSmall;
-                    flag = true;
+                    boundsChanged = true;
                 }
             }
             else
@@ -2084,23 +2084,23 @@ namespace Welvoro.CoolSim.Comms
                 if (!GeometryComm.compareIsClose(bounds.First.X, bounds.Second.X))
                 {
                     bounds.Second.X = bounds.First.X;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(bounds.Second.Y, bounds.First.Y))
                 {
                     bounds.Second.Y += epsilonTooSmall;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(bounds.Second.Z, bounds.First.Z))
                 {
                     bounds.Second.Z += epsilonTooSmall;
-                    flag = true;
+                    boundsChanged = true;
                 }
             }
             // The adjusted bounds are written back as a size and a centre, then clipped again
             // because the widened box can now stick out of the room. For example, bounds X from 2
             // to 2 become 2 to 3, giving Size.X 1 and centre X 2.5.
-            if (flag)
+            if (boundsChanged)
             {
                 this.Size.X.Value = bounds.Second.X - bounds.First.X;
                 this.Size.Y.Value = bounds.Second.Y - bounds.First.Y;

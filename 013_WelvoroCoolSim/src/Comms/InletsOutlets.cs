@@ -333,22 +333,22 @@ namespace Welvoro.CoolSim.Comms
                 {
                     TextFaces = AlignFaces.Bottom | AlignFaces.Right | AlignFaces.Front
                 };
-                var num = 0.0;
+                var minSize = 0.0;
                 box.Name = Name;
                 box.Color = new Color(Color.R.Value, Color.G.Value, Color.B.Value, Color.A.Value);
                 // Sizes are clamped to at least zero for drawing; the offsets below then shift by
                 // half a size that is already zero or more, so they only move zero-size boxes, by
                 // nothing.
-                box.Size.Set(Math.Max(Size.X.Value, num), Math.Max(Size.Y.Value, num), Math.Max(Size.Z.Value, num));
-                if (box.Size.X <= num)
+                box.Size.Set(Math.Max(Size.X.Value, minSize), Math.Max(Size.Y.Value, minSize), Math.Max(Size.Z.Value, minSize));
+                if (box.Size.X <= minSize)
                 {
                     displayOffset.First += box.Size.X * 0.5;
                 }
-                if (box.Size.Y <= num)
+                if (box.Size.Y <= minSize)
                 {
                     displayOffset.Second += box.Size.Y * 0.5;
                 }
-                if (box.Size.Z <= num)
+                if (box.Size.Z <= minSize)
                 {
                     displayOffset.Third += box.Size.Z * 0.5;
                 }
@@ -1840,7 +1840,7 @@ namespace Welvoro.CoolSim.Comms
                 return;
             }
             geometryBounds = GetBounds(context);
-            var flag = false;
+            var boundsChanged = false;
             // A panel that collapses to zero width on an in-plane axis is given 1 unit of extent
             // so it stays visible and selectable.
             double tol = 1;
@@ -1855,17 +1855,17 @@ namespace Welvoro.CoolSim.Comms
                 if (!GeometryComm.compareIsClose(geometryBounds.First.Z, geometryBounds.Second.Z))
                 {
                     geometryBounds.Second.Z = geometryBounds.First.Z;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(geometryBounds.Second.X, geometryBounds.First.X))
                 {
                     geometryBounds.Second.X += tol;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(geometryBounds.Second.Y, geometryBounds.First.Y))
                 {
                     geometryBounds.Second.Y += tol;
-                    flag = true;
+                    boundsChanged = true;
                 }
             }
             else if (Plane == InletsOutletsPlane.XZ)
@@ -1873,17 +1873,17 @@ namespace Welvoro.CoolSim.Comms
                 if (!GeometryComm.compareIsClose(geometryBounds.First.Y, geometryBounds.Second.Y))
                 {
                     geometryBounds.Second.Y = geometryBounds.First.Y;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(geometryBounds.Second.Z, geometryBounds.First.Z))
                 {
                     geometryBounds.Second.Z += tol;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(geometryBounds.Second.X, geometryBounds.First.X))
                 {
                     geometryBounds.Second.X += tol;
-                    flag = true;
+                    boundsChanged = true;
                 }
             }
             else
@@ -1891,20 +1891,20 @@ namespace Welvoro.CoolSim.Comms
                 if (!GeometryComm.compareIsClose(geometryBounds.First.X, geometryBounds.Second.X))
                 {
                     geometryBounds.Second.X = geometryBounds.First.X;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(geometryBounds.Second.Y, geometryBounds.First.Y))
                 {
                     geometryBounds.Second.Y += tol;
-                    flag = true;
+                    boundsChanged = true;
                 }
                 if (GeometryComm.compareIsClose(geometryBounds.Second.Z, geometryBounds.First.Z))
                 {
                     geometryBounds.Second.Z += tol;
-                    flag = true;
+                    boundsChanged = true;
                 }
             }
-            if (flag)
+            if (boundsChanged)
             {
                 Size.X.Value = geometryBounds.Second.X - geometryBounds.First.X;
                 Size.Y.Value = geometryBounds.Second.Y - geometryBounds.First.Y;
