@@ -292,10 +292,10 @@ namespace Welvoro.CoolSim.Forms.Models
 
                 for (int row = 0; row < m_fanData.Rows.Count; row++)
                 {
-                    double f1 = Convert.ToDouble(m_fanData.Rows[row][1]);
-                    double f2 = this.GetDisplayStringForUnits(Convert.ToDouble(m_fanData.Rows[row][2]), "PowerRate", getFanUnitString(m_funit), getFanUnitString(FanUnit.KW));
-                    double f3 = Convert.ToDouble(m_fanData.Rows[row][3]);
-                    TripletComm fc = new TripletComm(f1, f2, f3);
+                    double quantity = Convert.ToDouble(m_fanData.Rows[row][1]);
+                    double powerKw = this.GetDisplayStringForUnits(Convert.ToDouble(m_fanData.Rows[row][2]), "PowerRate", getFanUnitString(m_funit), getFanUnitString(FanUnit.KW));
+                    double maxAirflow = Convert.ToDouble(m_fanData.Rows[row][3]);
+                    TripletComm fc = new TripletComm(quantity, powerKw, maxAirflow);
 
                     data.Add(fc);
                 }
