@@ -249,10 +249,10 @@ namespace Welvoro.CoolSim.Commands
                     closeAllParentEditors(geomComm, context);
                     // Diffusers always close the editor of their root duct, because
                     // closeAllParentEditors expects the diffuser's parent to be a NewDuct.
-                    DiffuserEditor editor1 = new DiffuserEditor(context);
-                    editor1.Tag = geomComm;
-                    editor1.Load();
-                    editorComm = editor1;
+                    DiffuserEditor diffuserEditor = new DiffuserEditor(context);
+                    diffuserEditor.Tag = geomComm;
+                    diffuserEditor.Load();
+                    editorComm = diffuserEditor;
                     break;
 
                 case "Sensor":

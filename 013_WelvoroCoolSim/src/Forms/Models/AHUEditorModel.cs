@@ -421,8 +421,8 @@ namespace Welvoro.CoolSim.Forms.Models
                 // check.
                 if (crac_name == "")
                 {
-                    Welvoro.Comm.Commands.CommandEventArgs commandEventArgs1 = this.CreateCommandEventArgs("Invalid", new Dictionary<string, object>());
-                    this.FireModelPropertyChanged(this, commandEventArgs1);
+                    Welvoro.Comm.Commands.CommandEventArgs invalidArgs = this.CreateCommandEventArgs("Invalid", new Dictionary<string, object>());
+                    this.FireModelPropertyChanged(this, invalidArgs);
 
                 }
                 else

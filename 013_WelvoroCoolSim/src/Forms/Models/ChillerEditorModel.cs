@@ -224,8 +224,8 @@ namespace Welvoro.CoolSim.Forms.Models
             }
 
             // Refresh is sent even when the key is missing or not a string.
-            var cea1 = this.CreateCommandEventArgs("Refresh", new Dictionary<string, object>());
-            FireModelPropertyChanged(this, cea1);
+            var refreshArgs = this.CreateCommandEventArgs("Refresh", new Dictionary<string, object>());
+            FireModelPropertyChanged(this, refreshArgs);
         }
 
         private void updateChillerType(Dictionary<string, object> data)
@@ -251,14 +251,14 @@ namespace Welvoro.CoolSim.Forms.Models
                     {"ReloadedChillerType", this.getChillerTypeString(m_chillerType) }
                 };
 
-                var data2 = new Dictionary<string, object>()
+                var condensors = new Dictionary<string, object>()
                 {
                     {"Condensors", condtypes }
                 };
 
                 //CONDENSOR TYPES WITH CHECK TYPES
-                var cea2 = this.CreateCommandEventArgs("ManageCondensorsType", data2);
-                FireModelPropertyChanged(this, cea2);
+                var condensorArgs = this.CreateCommandEventArgs("ManageCondensorsType", condensors);
+                FireModelPropertyChanged(this, condensorArgs);
 
                 var cea = this.CreateCommandEventArgs("ReloadChillerType", data);
                 FireModelPropertyChanged(this, cea);
