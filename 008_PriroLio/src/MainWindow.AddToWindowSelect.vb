@@ -98,41 +98,41 @@ Partial Public Class MainWindow
                         If Math.Abs(rectf3.Width - regionrect3.Width) < 1 And Math.Abs(rectf3.Height - regionrect3.Height) < 1 Then
                             'add the crackobject to mselectobject
                             mselectedobject.Add(crackObject(i).crackGraphicObject)
-                            ' Two separate shapes are made with the crack's bounds: temp1 stays an
-                            ' unfilled outline and temp2 is filled.
-                            Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            ' Two separate shapes are made with the crack's bounds: outlineShape stays an
+                            ' unfilled outline and filledShape is filled.
+                            Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
 
-                            CType(temp1, ShapeGraphic).LineColor = Color.Black
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
-                            temp1.Rotation = 360
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.Rotation = 360
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                            CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(temp2, ShapeGraphic).Fill = True
-                            CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(temp2, ShapeGraphic).LineColor = Color.Black
+                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            CType(filledShape, ShapeGraphic).Fill = True
+                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
                             ' An alpha of 128 out of 255 makes the fill half-transparent, so the
                             ' item beneath stays visible through it.
-                            CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                            temp1.Name = crackObject(i).crackGraphicObject.Name
-                            temp1.Type = crackObject(i).crackGraphicObject.Type
+                            outlineShape.Name = crackObject(i).crackGraphicObject.Name
+                            outlineShape.Type = crackObject(i).crackGraphicObject.Type
 
-                            temp2.Name = crackObject(i).crackGraphicObject.Name
-                            temp2.Type = crackObject(i).crackGraphicObject.Type
+                            filledShape.Name = crackObject(i).crackGraphicObject.Name
+                            filledShape.Type = crackObject(i).crackGraphicObject.Type
 
-                            mselectobject2.Add(temp1)
-                            mselectobject3.Add(temp2)
-                            temp1.endY = -1000
-                            temp2.endY = -500
+                            mselectobject2.Add(outlineShape)
+                            mselectobject3.Add(filledShape)
+                            outlineShape.endY = -1000
+                            filledShape.endY = -500
 
                             ' These shapes stay in drawingObjects until the next call passes them
                             ' to DeleteObject. That call finds them only through mselectobject2
                             ' and mselectobject3, so every shape added here must also be in one of
                             ' those lists.
-                            DesignSurface1.drawingObjects.Add(temp1)
-                            DesignSurface1.drawingObjects.Add(temp2)
+                            DesignSurface1.drawingObjects.Add(outlineShape)
+                            DesignSurface1.drawingObjects.Add(filledShape)
                         End If
                     End If
                 End If
@@ -172,32 +172,32 @@ Partial Public Class MainWindow
                         If Math.Abs(rectf3.Width - regionrect3.Width) < 1 And Math.Abs(rectf3.Height - regionrect3.Height) < 1 Then
                             'add the crackobject to mselectobject
                             mselectedobject.Add(rackObject(i).rackGraphicobject)
-                            Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            CType(temp1, ShapeGraphic).LineColor = Color.Black
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
-                            temp1.Rotation = 360
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                            Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.Rotation = 360
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                            CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(temp2, ShapeGraphic).Fill = True
-                            CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(temp2, ShapeGraphic).LineColor = Color.Black
-                            CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            CType(filledShape, ShapeGraphic).Fill = True
+                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                            temp1.Name = rackObject(i).rackGraphicobject.Name
-                            temp1.Type = rackObject(i).rackGraphicobject.Type
+                            outlineShape.Name = rackObject(i).rackGraphicobject.Name
+                            outlineShape.Type = rackObject(i).rackGraphicobject.Type
 
-                            temp2.Name = rackObject(i).rackGraphicobject.Name
-                            temp2.Type = rackObject(i).rackGraphicobject.Type
+                            filledShape.Name = rackObject(i).rackGraphicobject.Name
+                            filledShape.Type = rackObject(i).rackGraphicobject.Type
 
-                            mselectobject2.Add(temp1)
-                            mselectobject3.Add(temp2)
-                            temp1.endY = -1000
-                            temp2.endY = -500
+                            mselectobject2.Add(outlineShape)
+                            mselectobject3.Add(filledShape)
+                            outlineShape.endY = -1000
+                            filledShape.endY = -500
 
-                            DesignSurface1.drawingObjects.Add(temp1)
-                            DesignSurface1.drawingObjects.Add(temp2)
+                            DesignSurface1.drawingObjects.Add(outlineShape)
+                            DesignSurface1.drawingObjects.Add(filledShape)
                         End If
                     End If
                 End If
@@ -234,32 +234,32 @@ Partial Public Class MainWindow
                             'add the crackobject to mselectobject
                             mselectedobject.Add(tileobject(i).tileGraphicobject)
 
-                            Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            CType(temp1, ShapeGraphic).LineColor = Color.Black
+                            Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                            temp1.Rotation = 360
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.Rotation = 360
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                            CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(temp2, ShapeGraphic).Fill = True
-                            CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(temp2, ShapeGraphic).LineColor = Color.Black
-                            CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            CType(filledShape, ShapeGraphic).Fill = True
+                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                            temp1.Name = tileobject(i).tileGraphicobject.Name
-                            temp1.Type = tileobject(i).tileGraphicobject.Type
+                            outlineShape.Name = tileobject(i).tileGraphicobject.Name
+                            outlineShape.Type = tileobject(i).tileGraphicobject.Type
 
-                            temp2.Name = tileobject(i).tileGraphicobject.Name
-                            temp2.Type = tileobject(i).tileGraphicobject.Type
+                            filledShape.Name = tileobject(i).tileGraphicobject.Name
+                            filledShape.Type = tileobject(i).tileGraphicobject.Type
 
-                            temp1.endY = -1000
-                            temp2.endY = -500
+                            outlineShape.endY = -1000
+                            filledShape.endY = -500
 
-                            mselectobject2.Add(temp1)
-                            mselectobject3.Add(temp2)
-                            DesignSurface1.drawingObjects.Add(temp1)
-                            DesignSurface1.drawingObjects.Add(temp2)
+                            mselectobject2.Add(outlineShape)
+                            mselectobject3.Add(filledShape)
+                            DesignSurface1.drawingObjects.Add(outlineShape)
+                            DesignSurface1.drawingObjects.Add(filledShape)
                         End If
                     End If
                 End If
@@ -295,33 +295,33 @@ Partial Public Class MainWindow
                             'add the crackobject to mselectobject
                             mselectedobject.Add(grilobject(i).grilGraphicobject)
 
-                            Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
 
-                            CType(temp1, ShapeGraphic).LineColor = Color.Black
+                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                            temp1.Rotation = 360
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.Rotation = 360
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                            CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(temp2, ShapeGraphic).Fill = True
-                            CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(temp2, ShapeGraphic).LineColor = Color.Black
-                            CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            CType(filledShape, ShapeGraphic).Fill = True
+                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                            temp1.Name = grilobject(i).grilGraphicobject.Name
-                            temp1.Type = grilobject(i).grilGraphicobject.Type
+                            outlineShape.Name = grilobject(i).grilGraphicobject.Name
+                            outlineShape.Type = grilobject(i).grilGraphicobject.Type
 
-                            temp2.Name = grilobject(i).grilGraphicobject.Name
-                            temp2.Type = grilobject(i).grilGraphicobject.Type
+                            filledShape.Name = grilobject(i).grilGraphicobject.Name
+                            filledShape.Type = grilobject(i).grilGraphicobject.Type
 
-                            temp1.endY = -1000
-                            temp2.endY = -500
+                            outlineShape.endY = -1000
+                            filledShape.endY = -500
 
-                            mselectobject2.Add(temp1)
-                            mselectobject3.Add(temp2)
-                            DesignSurface1.drawingObjects.Add(temp1)
-                            DesignSurface1.drawingObjects.Add(temp2)
+                            mselectobject2.Add(outlineShape)
+                            mselectobject3.Add(filledShape)
+                            DesignSurface1.drawingObjects.Add(outlineShape)
+                            DesignSurface1.drawingObjects.Add(filledShape)
 
                         End If
                     End If
@@ -358,33 +358,33 @@ Partial Public Class MainWindow
                         If Math.Abs(rectf3.Width - regionrect3.Width) < 1 And Math.Abs(rectf3.Height - regionrect3.Height) < 1 Then
                             'add the crackobject to mselectobject
                             mselectedobject.Add(cableObject(i).cablegraphicobject)
-                            Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
 
-                            CType(temp1, ShapeGraphic).LineColor = Color.Black
+                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                            temp1.Rotation = 360
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.Rotation = 360
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                            CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(temp2, ShapeGraphic).Fill = True
-                            CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(temp2, ShapeGraphic).LineColor = Color.Black
-                            CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            CType(filledShape, ShapeGraphic).Fill = True
+                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                            temp1.Name = cableObject(i).cablegraphicobject.Name
-                            temp1.Type = cableObject(i).cablegraphicobject.Type
+                            outlineShape.Name = cableObject(i).cablegraphicobject.Name
+                            outlineShape.Type = cableObject(i).cablegraphicobject.Type
 
-                            temp2.Name = cableObject(i).cablegraphicobject.Name
-                            temp2.Type = cableObject(i).cablegraphicobject.Type
+                            filledShape.Name = cableObject(i).cablegraphicobject.Name
+                            filledShape.Type = cableObject(i).cablegraphicobject.Type
 
-                            temp1.endY = -1000
-                            temp2.endY = -500
+                            outlineShape.endY = -1000
+                            filledShape.endY = -500
 
-                            mselectobject2.Add(temp1)
-                            mselectobject3.Add(temp2)
-                            DesignSurface1.drawingObjects.Add(temp1)
-                            DesignSurface1.drawingObjects.Add(temp2)
+                            mselectobject2.Add(outlineShape)
+                            mselectobject3.Add(filledShape)
+                            DesignSurface1.drawingObjects.Add(outlineShape)
+                            DesignSurface1.drawingObjects.Add(filledShape)
                         End If
                     End If
                 End If
@@ -420,32 +420,32 @@ Partial Public Class MainWindow
                             'add the crackobject to mselectobject
                             mselectedobject.Add(SupCoolobject(i).SupCoolGraphicobject)
 
-                            Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            CType(temp1, ShapeGraphic).LineColor = Color.Black
+                            Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                            temp1.Rotation = 360
-                            CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.Rotation = 360
+                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                            CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(temp2, ShapeGraphic).Fill = True
-                            CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(temp2, ShapeGraphic).LineColor = Color.Black
-                            CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            CType(filledShape, ShapeGraphic).Fill = True
+                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                            temp1.endY = -1000
-                            temp2.endY = -500
+                            outlineShape.endY = -1000
+                            filledShape.endY = -500
 
-                            temp1.Name = SupCoolobject(i).SupCoolGraphicobject.Name
-                            temp1.Type = SupCoolobject(i).SupCoolGraphicobject.Type
+                            outlineShape.Name = SupCoolobject(i).SupCoolGraphicobject.Name
+                            outlineShape.Type = SupCoolobject(i).SupCoolGraphicobject.Type
 
-                            temp2.Name = SupCoolobject(i).SupCoolGraphicobject.Name
-                            temp2.Type = SupCoolobject(i).SupCoolGraphicobject.Type
+                            filledShape.Name = SupCoolobject(i).SupCoolGraphicobject.Name
+                            filledShape.Type = SupCoolobject(i).SupCoolGraphicobject.Type
 
-                            mselectobject2.Add(temp1)
-                            mselectobject3.Add(temp2)
-                            DesignSurface1.drawingObjects.Add(temp1)
-                            DesignSurface1.drawingObjects.Add(temp2)
+                            mselectobject2.Add(outlineShape)
+                            mselectobject3.Add(filledShape)
+                            DesignSurface1.drawingObjects.Add(outlineShape)
+                            DesignSurface1.drawingObjects.Add(filledShape)
                         End If
                     End If
                 End If
@@ -478,32 +478,32 @@ Partial Public Class MainWindow
                     If Not (reg.IsEmpty(gc)) Then
                         'add the crackobject to mselectobject
                         mselectedobject.Add(CType(arlBaffleObject(i).bafflerecObject, GraphicObject))
-                        Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                        Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                        CType(temp1, ShapeGraphic).LineColor = Color.Black
+                        Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                        Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                        CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                        temp1.Rotation = 360
-                        CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                        outlineShape.Rotation = 360
+                        CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                        CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                        CType(temp2, ShapeGraphic).Fill = True
-                        CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                        CType(temp2, ShapeGraphic).LineColor = Color.Black
-                        CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                        CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                        CType(filledShape, ShapeGraphic).Fill = True
+                        CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                        CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                        CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                        temp1.Name = arlBaffleObject(i).bafflerecObject.Name
-                        temp1.Type = arlBaffleObject(i).bafflerecObject.Type
+                        outlineShape.Name = arlBaffleObject(i).bafflerecObject.Name
+                        outlineShape.Type = arlBaffleObject(i).bafflerecObject.Type
 
-                        temp2.Name = arlBaffleObject(i).bafflerecObject.Name
-                        temp2.Type = arlBaffleObject(i).bafflerecObject.Type
+                        filledShape.Name = arlBaffleObject(i).bafflerecObject.Name
+                        filledShape.Type = arlBaffleObject(i).bafflerecObject.Type
 
-                        temp1.endY = -1000
-                        temp2.endY = -500
+                        outlineShape.endY = -1000
+                        filledShape.endY = -500
 
-                        mselectobject2.Add(temp1)
-                        mselectobject3.Add(temp2)
-                        DesignSurface1.drawingObjects.Add(temp1)
-                        DesignSurface1.drawingObjects.Add(temp2)
+                        mselectobject2.Add(outlineShape)
+                        mselectobject3.Add(filledShape)
+                        DesignSurface1.drawingObjects.Add(outlineShape)
+                        DesignSurface1.drawingObjects.Add(filledShape)
                     End If
 
                 End If
@@ -560,32 +560,32 @@ Partial Public Class MainWindow
                             mselectedobject.Add(blockObject(i).blockgraphicobject)
 
                             If blockObject(i).type = 0 Then
-                                Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                                Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                                CType(temp1, ShapeGraphic).LineColor = Color.Black
+                                Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                                Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                                CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                                temp1.Rotation = 360
-                                CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                                outlineShape.Rotation = 360
+                                CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                                CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                CType(temp2, ShapeGraphic).Fill = True
-                                CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                                CType(temp2, ShapeGraphic).LineColor = Color.Black
-                                CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                CType(filledShape, ShapeGraphic).Fill = True
+                                CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                                CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                                temp1.Name = blockObject(i).blockgraphicobject.Name
-                                temp1.Type = blockObject(i).blockgraphicobject.Type
+                                outlineShape.Name = blockObject(i).blockgraphicobject.Name
+                                outlineShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                temp2.Name = blockObject(i).blockgraphicobject.Name
-                                temp2.Type = blockObject(i).blockgraphicobject.Type
+                                filledShape.Name = blockObject(i).blockgraphicobject.Name
+                                filledShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                temp1.endY = -1000
-                                temp2.endY = -500
+                                outlineShape.endY = -1000
+                                filledShape.endY = -500
 
-                                mselectobject2.Add(temp1)
-                                mselectobject3.Add(temp2)
-                                DesignSurface1.drawingObjects.Add(temp1)
-                                DesignSurface1.drawingObjects.Add(temp2)
+                                mselectobject2.Add(outlineShape)
+                                mselectobject3.Add(filledShape)
+                                DesignSurface1.drawingObjects.Add(outlineShape)
+                                DesignSurface1.drawingObjects.Add(filledShape)
                             End If
 
                             If blockObject(i).type = 1 Then
@@ -597,61 +597,61 @@ Partial Public Class MainWindow
                                     ' with halves going to the even number. The ellipse can
                                     ' therefore sit up to half a unit off the block's bounds; for
                                     ' example, 10.5 becomes 10 and 11.5 becomes 12.
-                                    Dim temp1 As EllipseGraphic = New EllipseGraphic(CInt(rectf3.X), CInt(rectf3.Y), CInt(rectf3.Width), CInt(rectf3.Height))
-                                    Dim temp2 As EllipseGraphic = New EllipseGraphic(CInt(rectf3.X), CInt(rectf3.Y), CInt(rectf3.Width), CInt(rectf3.Height))
+                                    Dim outlineShape As EllipseGraphic = New EllipseGraphic(CInt(rectf3.X), CInt(rectf3.Y), CInt(rectf3.Width), CInt(rectf3.Height))
+                                    Dim filledShape As EllipseGraphic = New EllipseGraphic(CInt(rectf3.X), CInt(rectf3.Y), CInt(rectf3.Width), CInt(rectf3.Height))
 
-                                    CType(temp1, ShapeGraphic).LineColor = Color.Black
+                                    CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                                    temp1.Rotation = 360
-                                    CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                                    outlineShape.Rotation = 360
+                                    CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                                    CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                    CType(temp2, ShapeGraphic).Fill = True
-                                    CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                                    CType(temp2, ShapeGraphic).LineColor = Color.Black
-                                    CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                    CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                    CType(filledShape, ShapeGraphic).Fill = True
+                                    CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                    CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                                    CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                                    temp1.Name = blockObject(i).blockgraphicobject.Name
-                                    temp1.Type = blockObject(i).blockgraphicobject.Type
+                                    outlineShape.Name = blockObject(i).blockgraphicobject.Name
+                                    outlineShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                    temp2.Name = blockObject(i).blockgraphicobject.Name
-                                    temp2.Type = blockObject(i).blockgraphicobject.Type
+                                    filledShape.Name = blockObject(i).blockgraphicobject.Name
+                                    filledShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                    temp1.endY = -1000
-                                    temp2.endY = -500
+                                    outlineShape.endY = -1000
+                                    filledShape.endY = -500
 
-                                    mselectobject2.Add(temp1)
-                                    mselectobject3.Add(temp2)
-                                    DesignSurface1.drawingObjects.Add(temp1)
-                                    DesignSurface1.drawingObjects.Add(temp2)
+                                    mselectobject2.Add(outlineShape)
+                                    mselectobject3.Add(filledShape)
+                                    DesignSurface1.drawingObjects.Add(outlineShape)
+                                    DesignSurface1.drawingObjects.Add(filledShape)
 
                                 Else
-                                    Dim temp1 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                                    Dim temp2 As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                                    CType(temp1, ShapeGraphic).LineColor = Color.Black
+                                    Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                                    Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
+                                    CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                                    temp1.Rotation = 360
-                                    CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                                    outlineShape.Rotation = 360
+                                    CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                                    CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                    CType(temp2, ShapeGraphic).Fill = True
-                                    CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                                    CType(temp2, ShapeGraphic).LineColor = Color.Black
-                                    CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                    CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                    CType(filledShape, ShapeGraphic).Fill = True
+                                    CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                    CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                                    CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
-                                    temp1.Name = blockObject(i).blockgraphicobject.Name
-                                    temp1.Type = blockObject(i).blockgraphicobject.Type
+                                    outlineShape.Name = blockObject(i).blockgraphicobject.Name
+                                    outlineShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                    temp2.Name = blockObject(i).blockgraphicobject.Name
-                                    temp2.Type = blockObject(i).blockgraphicobject.Type
+                                    filledShape.Name = blockObject(i).blockgraphicobject.Name
+                                    filledShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                    temp1.endY = -1000
-                                    temp2.endY = -500
+                                    outlineShape.endY = -1000
+                                    filledShape.endY = -500
 
-                                    mselectobject2.Add(temp1)
-                                    mselectobject3.Add(temp2)
-                                    DesignSurface1.drawingObjects.Add(temp1)
-                                    DesignSurface1.drawingObjects.Add(temp2)
+                                    mselectobject2.Add(outlineShape)
+                                    mselectobject3.Add(filledShape)
+                                    DesignSurface1.drawingObjects.Add(outlineShape)
+                                    DesignSurface1.drawingObjects.Add(filledShape)
                                 End If
                             End If ' for type =1
 
@@ -671,36 +671,36 @@ Partial Public Class MainWindow
 
                                 ' Both polygons start with the black system pen; the lines below
                                 ' then set their colour, width and fill through ShapeGraphic.
-                                Dim temp1 As PolygonGraphic = New PolygonGraphic(System.Drawing.Pens.Black, pt1)
-                                Dim temp2 As PolygonGraphic = New PolygonGraphic(System.Drawing.Pens.Black, pt2)
+                                Dim outlineShape As PolygonGraphic = New PolygonGraphic(System.Drawing.Pens.Black, pt1)
+                                Dim filledShape As PolygonGraphic = New PolygonGraphic(System.Drawing.Pens.Black, pt2)
 
-                                CType(temp1, ShapeGraphic).LineColor = Color.Black
+                                CType(outlineShape, ShapeGraphic).LineColor = Color.Black
 
-                                temp1.Rotation = 360
-                                CType(temp1, ShapeGraphic).LineWidth = Me.line_width / 5
+                                outlineShape.Rotation = 360
+                                CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
 
-                                CType(temp2, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                CType(temp2, ShapeGraphic).Fill = True
-                                CType(temp2, ShapeGraphic).LineWidth = Me.line_width / 5
-                                CType(temp2, ShapeGraphic).LineColor = Color.Black
-                                CType(temp2, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                CType(filledShape, ShapeGraphic).Fill = True
+                                CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                                CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                                 ' The shapes are added to the lists before Name and Type are set.
                                 ' The lists hold references to the same objects, so the later
                                 ' assignments still show up through them.
-                                mselectobject2.Add(temp1)
-                                mselectobject3.Add(temp2)
+                                mselectobject2.Add(outlineShape)
+                                mselectobject3.Add(filledShape)
 
-                                temp1.Name = blockObject(i).blockgraphicobject.Name
-                                temp1.Type = blockObject(i).blockgraphicobject.Type
+                                outlineShape.Name = blockObject(i).blockgraphicobject.Name
+                                outlineShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                temp2.Name = blockObject(i).blockgraphicobject.Name
-                                temp2.Type = blockObject(i).blockgraphicobject.Type
+                                filledShape.Name = blockObject(i).blockgraphicobject.Name
+                                filledShape.Type = blockObject(i).blockgraphicobject.Type
 
-                                temp1.endY = -1000
-                                temp2.endY = -500
-                                DesignSurface1.drawingObjects.Add(temp1)
-                                DesignSurface1.drawingObjects.Add(temp2)
+                                outlineShape.endY = -1000
+                                filledShape.endY = -500
+                                DesignSurface1.drawingObjects.Add(outlineShape)
+                                DesignSurface1.drawingObjects.Add(filledShape)
                             End If
 
                         End If
