@@ -41,14 +41,14 @@ Partial Public Class MainWindow
                     ' The / operator is floating-point division, so the highlight line is a fifth
                     ' of line_width; for example, 10 gives 2 and 3 gives 0.6.
                     CType([cobj], PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(cobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                    CType(cobj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                    CType(cobj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(cobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
+                    cobj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                    cobj1.Fill = True
+                    cobj1.LineWidth = line_width / 5
+                    cobj1.LineColor = Color.Black
                     ' An alpha of 128 out of 255 makes the fill about half transparent, so the
                     ' selected shape shows through. Red comes from LightSeaGreen and green and
                     ' blue from LightGray, giving ARGB(128, 32, 211, 211).
-                    CType(cobj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                    cobj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                     [cobj].endY = -1000
                     cobj1.endY = -500
                     ' Name and Type are copied so the highlight pair carries the identity of the
@@ -80,11 +80,11 @@ Partial Public Class MainWindow
                     CType(robj, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                     robj.Rotation = 360
                     CType(robj, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(robj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                    CType(robj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                    CType(robj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(robj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                    CType(robj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                    robj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                    robj1.Fill = True
+                    robj1.LineWidth = line_width / 5
+                    robj1.LineColor = Color.Black
+                    robj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                     robj.Name = rackObject(rcnt).rackGraphicobject.Name
                     robj.Type = rackObject(rcnt).rackGraphicobject.Type
                     robj1.Name = rackObject(rcnt).rackGraphicobject.Name
@@ -112,11 +112,11 @@ Partial Public Class MainWindow
                     CType(tobj, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                     tobj.Rotation = 360
                     CType(tobj, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(tobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                    CType(tobj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                    CType(tobj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(tobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                    CType(tobj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                    tobj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                    tobj1.Fill = True
+                    tobj1.LineWidth = line_width / 5
+                    tobj1.LineColor = Color.Black
+                    tobj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                     tobj.Name = tileobject(tcnt).tileGraphicobject.Name
                     tobj.Type = tileobject(tcnt).tileGraphicobject.Type
                     tobj1.Name = tileobject(tcnt).tileGraphicobject.Name
@@ -144,11 +144,11 @@ Partial Public Class MainWindow
                     CType(gobjr, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                     gobjr.Rotation = 360
                     CType(gobjr, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(gobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                    CType(gobj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                    CType(gobj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(gobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                    CType(gobj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                    gobj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                    gobj1.Fill = True
+                    gobj1.LineWidth = line_width / 5
+                    gobj1.LineColor = Color.Black
+                    gobj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                     gobjr.Name = grilobject(gcnt).grilGraphicobject.Name
                     gobjr.Type = grilobject(gcnt).grilGraphicobject.Type
                     gobj1.Name = grilobject(gcnt).grilGraphicobject.Name
@@ -175,11 +175,11 @@ Partial Public Class MainWindow
                     CType(cacobj, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                     cacobj.Rotation = 360
                     CType(cacobj, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(cacobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                    CType(cacobj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                    CType(cacobj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(cacobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                    CType(cacobj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                    cacobj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                    cacobj1.Fill = True
+                    cacobj1.LineWidth = line_width / 5
+                    cacobj1.LineColor = Color.Black
+                    cacobj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                     cacobj.Name = cableObject(caccnt).cablegraphicobject.Name
                     cacobj.Type = cableObject(caccnt).cablegraphicobject.Type
                     cacobj1.Name = cableObject(caccnt).cablegraphicobject.Name
@@ -207,11 +207,11 @@ Partial Public Class MainWindow
                     CType(sobj, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                     sobj.Rotation = 360
                     CType(sobj, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(sobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                    CType(sobj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                    CType(sobj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(sobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                    CType(sobj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                    sobj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                    sobj1.Fill = True
+                    sobj1.LineWidth = line_width / 5
+                    sobj1.LineColor = Color.Black
+                    sobj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                     sobj.Name = SupCoolobject(scnt).SupCoolGraphicobject.Name
                     sobj.Type = SupCoolobject(scnt).SupCoolGraphicobject.Type
                     sobj1.Name = SupCoolobject(scnt).SupCoolGraphicobject.Name
@@ -244,11 +244,11 @@ Partial Public Class MainWindow
                     CType(bobj, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                     bobj.Rotation = 360
                     CType(bobj, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(bobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                    CType(bobj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                    CType(bobj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                    CType(bobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                    CType(bobj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                    bobj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                    bobj1.Fill = True
+                    bobj1.LineWidth = line_width / 5
+                    bobj1.LineColor = Color.Black
+                    bobj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                     bobj.Name = arlBaffleObject(bcnt).bafflerecObject.Name
                     bobj.Type = arlBaffleObject(bcnt).bafflerecObject.Type
                     bobj1.Name = arlBaffleObject(bcnt).bafflerecObject.Name
@@ -292,11 +292,11 @@ Partial Public Class MainWindow
                             CType(hobj, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                             hobj.Rotation = 360
                             CType(hobj, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                            CType(hobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(hobj1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                            CType(hobj1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                            CType(hobj1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                            CType(hobj1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            hobj1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            hobj1.Fill = True
+                            hobj1.LineWidth = line_width / 5
+                            hobj1.LineColor = Color.Black
+                            hobj1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                             hobj.Name = blockObject(hcnt).blockgraphicobject.Name
                             hobj.Type = blockObject(hcnt).blockgraphicobject.Type
                             hobj1.Name = blockObject(hcnt).blockgraphicobject.Name
@@ -323,11 +323,11 @@ Partial Public Class MainWindow
                                 CType(gobjr, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                                 gobjr.Rotation = 360
                                 CType(gobjr, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                gobjr1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                gobjr1.Fill = True
+                                gobjr1.LineWidth = line_width / 5
+                                gobjr1.LineColor = Color.Black
+                                gobjr1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                                 gobjr.Name = blockObject(hcnt).blockgraphicobject.Name
                                 gobjr.Type = blockObject(hcnt).blockgraphicobject.Type
                                 gobjr1.Name = blockObject(hcnt).blockgraphicobject.Name
@@ -344,11 +344,11 @@ Partial Public Class MainWindow
                                 CType(gobjr, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
                                 gobjr.Rotation = 360
                                 CType(gobjr, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                                CType(gobjr1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                gobjr1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                gobjr1.Fill = True
+                                gobjr1.LineWidth = line_width / 5
+                                gobjr1.LineColor = Color.Black
+                                gobjr1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                                 gobjr.Name = blockObject(hcnt).blockgraphicobject.Name
                                 gobjr.Type = blockObject(hcnt).blockgraphicobject.Type
                                 gobjr1.Name = blockObject(hcnt).blockgraphicobject.Name
@@ -374,14 +374,14 @@ Partial Public Class MainWindow
                             Dim poby As New PolygonGraphic(Pens.Black, pturr)
                             ' Both polygons are built from the same pturr array.
                             Dim poby1 As New PolygonGraphic(Pens.Black, pturr)
-                            CType(poby, PriroLio.GraphicObjects.ShapeGraphic).LineColor = System.Drawing.Color.Black
+                            poby.LineColor = System.Drawing.Color.Black
                             poby.Rotation = 360
-                            CType(poby, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                            CType(poby1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(poby1, PriroLio.GraphicObjects.ShapeGraphic).Fill = True
-                            CType(poby1, PriroLio.GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
-                            CType(poby1, PriroLio.GraphicObjects.ShapeGraphic).LineColor = Color.Black
-                            CType(poby1, PriroLio.GraphicObjects.ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            poby.LineWidth = line_width / 5
+                            poby1.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            poby1.Fill = True
+                            poby1.LineWidth = line_width / 5
+                            poby1.LineColor = Color.Black
+                            poby1.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
                             ' In this branch the pair joins the selection lists before Name and
                             ' Type are set, unlike the other branches.
                             mselectobject2.Add(poby)

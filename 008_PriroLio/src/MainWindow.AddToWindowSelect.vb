@@ -103,18 +103,18 @@ Partial Public Class MainWindow
                             Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                             Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
 
-                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineColor = Color.Black
+                            outlineShape.LineWidth = Me.line_width / 5
                             outlineShape.Rotation = 360
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineWidth = Me.line_width / 5
 
-                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(filledShape, ShapeGraphic).Fill = True
-                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
+                            filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            filledShape.Fill = True
+                            filledShape.LineWidth = Me.line_width / 5
+                            filledShape.LineColor = Color.Black
                             ' An alpha of 128 out of 255 makes the fill half-transparent, so the
                             ' item beneath stays visible through it.
-                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                             outlineShape.Name = crackObject(i).crackGraphicObject.Name
                             outlineShape.Type = crackObject(i).crackGraphicObject.Type
@@ -174,16 +174,16 @@ Partial Public Class MainWindow
                             mselectedobject.Add(rackObject(i).rackGraphicobject)
                             Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                             Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineColor = Color.Black
+                            outlineShape.LineWidth = Me.line_width / 5
                             outlineShape.Rotation = 360
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineWidth = Me.line_width / 5
 
-                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(filledShape, ShapeGraphic).Fill = True
-                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            filledShape.Fill = True
+                            filledShape.LineWidth = Me.line_width / 5
+                            filledShape.LineColor = Color.Black
+                            filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                             outlineShape.Name = rackObject(i).rackGraphicobject.Name
                             outlineShape.Type = rackObject(i).rackGraphicobject.Type
@@ -236,16 +236,16 @@ Partial Public Class MainWindow
 
                             Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                             Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                            outlineShape.LineColor = Color.Black
 
                             outlineShape.Rotation = 360
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineWidth = Me.line_width / 5
 
-                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(filledShape, ShapeGraphic).Fill = True
-                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            filledShape.Fill = True
+                            filledShape.LineWidth = Me.line_width / 5
+                            filledShape.LineColor = Color.Black
+                            filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                             outlineShape.Name = tileobject(i).tileGraphicobject.Name
                             outlineShape.Type = tileobject(i).tileGraphicobject.Type
@@ -298,16 +298,16 @@ Partial Public Class MainWindow
                             Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                             Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
 
-                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                            outlineShape.LineColor = Color.Black
 
                             outlineShape.Rotation = 360
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineWidth = Me.line_width / 5
 
-                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(filledShape, ShapeGraphic).Fill = True
-                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            filledShape.Fill = True
+                            filledShape.LineWidth = Me.line_width / 5
+                            filledShape.LineColor = Color.Black
+                            filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                             outlineShape.Name = grilobject(i).grilGraphicobject.Name
                             outlineShape.Type = grilobject(i).grilGraphicobject.Type
@@ -361,16 +361,16 @@ Partial Public Class MainWindow
                             Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                             Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
 
-                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                            outlineShape.LineColor = Color.Black
 
                             outlineShape.Rotation = 360
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineWidth = Me.line_width / 5
 
-                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(filledShape, ShapeGraphic).Fill = True
-                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            filledShape.Fill = True
+                            filledShape.LineWidth = Me.line_width / 5
+                            filledShape.LineColor = Color.Black
+                            filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                             outlineShape.Name = cableObject(i).cablegraphicobject.Name
                             outlineShape.Type = cableObject(i).cablegraphicobject.Type
@@ -422,16 +422,16 @@ Partial Public Class MainWindow
 
                             Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                             Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                            CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                            outlineShape.LineColor = Color.Black
 
                             outlineShape.Rotation = 360
-                            CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                            outlineShape.LineWidth = Me.line_width / 5
 
-                            CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                            CType(filledShape, ShapeGraphic).Fill = True
-                            CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                            CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                            CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                            filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                            filledShape.Fill = True
+                            filledShape.LineWidth = Me.line_width / 5
+                            filledShape.LineColor = Color.Black
+                            filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                             outlineShape.endY = -1000
                             filledShape.endY = -500
@@ -480,16 +480,16 @@ Partial Public Class MainWindow
                         mselectedobject.Add(CType(arlBaffleObject(i).bafflerecObject, GraphicObject))
                         Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                         Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                        CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                        outlineShape.LineColor = Color.Black
 
                         outlineShape.Rotation = 360
-                        CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                        outlineShape.LineWidth = Me.line_width / 5
 
-                        CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                        CType(filledShape, ShapeGraphic).Fill = True
-                        CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                        CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                        CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                        filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                        filledShape.Fill = True
+                        filledShape.LineWidth = Me.line_width / 5
+                        filledShape.LineColor = Color.Black
+                        filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                         outlineShape.Name = arlBaffleObject(i).bafflerecObject.Name
                         outlineShape.Type = arlBaffleObject(i).bafflerecObject.Type
@@ -562,16 +562,16 @@ Partial Public Class MainWindow
                             If blockObject(i).type = 0 Then
                                 Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                                 Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                                CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                                outlineShape.LineColor = Color.Black
 
                                 outlineShape.Rotation = 360
-                                CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                outlineShape.LineWidth = Me.line_width / 5
 
-                                CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                CType(filledShape, ShapeGraphic).Fill = True
-                                CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                                CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                                CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                filledShape.Fill = True
+                                filledShape.LineWidth = Me.line_width / 5
+                                filledShape.LineColor = Color.Black
+                                filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                                 outlineShape.Name = blockObject(i).blockgraphicobject.Name
                                 outlineShape.Type = blockObject(i).blockgraphicobject.Type
@@ -600,16 +600,16 @@ Partial Public Class MainWindow
                                     Dim outlineShape As EllipseGraphic = New EllipseGraphic(CInt(rectf3.X), CInt(rectf3.Y), CInt(rectf3.Width), CInt(rectf3.Height))
                                     Dim filledShape As EllipseGraphic = New EllipseGraphic(CInt(rectf3.X), CInt(rectf3.Y), CInt(rectf3.Width), CInt(rectf3.Height))
 
-                                    CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                                    outlineShape.LineColor = Color.Black
 
                                     outlineShape.Rotation = 360
-                                    CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                    outlineShape.LineWidth = Me.line_width / 5
 
-                                    CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                    CType(filledShape, ShapeGraphic).Fill = True
-                                    CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                                    CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                                    CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                    filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                    filledShape.Fill = True
+                                    filledShape.LineWidth = Me.line_width / 5
+                                    filledShape.LineColor = Color.Black
+                                    filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                                     outlineShape.Name = blockObject(i).blockgraphicobject.Name
                                     outlineShape.Type = blockObject(i).blockgraphicobject.Type
@@ -628,16 +628,16 @@ Partial Public Class MainWindow
                                 Else
                                     Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                                     Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
-                                    CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                                    outlineShape.LineColor = Color.Black
 
                                     outlineShape.Rotation = 360
-                                    CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                    outlineShape.LineWidth = Me.line_width / 5
 
-                                    CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                    CType(filledShape, ShapeGraphic).Fill = True
-                                    CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                                    CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                                    CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                    filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                    filledShape.Fill = True
+                                    filledShape.LineWidth = Me.line_width / 5
+                                    filledShape.LineColor = Color.Black
+                                    filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                                     outlineShape.Name = blockObject(i).blockgraphicobject.Name
                                     outlineShape.Type = blockObject(i).blockgraphicobject.Type
@@ -674,16 +674,16 @@ Partial Public Class MainWindow
                                 Dim outlineShape As PolygonGraphic = New PolygonGraphic(System.Drawing.Pens.Black, pt1)
                                 Dim filledShape As PolygonGraphic = New PolygonGraphic(System.Drawing.Pens.Black, pt2)
 
-                                CType(outlineShape, ShapeGraphic).LineColor = Color.Black
+                                outlineShape.LineColor = Color.Black
 
                                 outlineShape.Rotation = 360
-                                CType(outlineShape, ShapeGraphic).LineWidth = Me.line_width / 5
+                                outlineShape.LineWidth = Me.line_width / 5
 
-                                CType(filledShape, ShapeGraphic).LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
-                                CType(filledShape, ShapeGraphic).Fill = True
-                                CType(filledShape, ShapeGraphic).LineWidth = Me.line_width / 5
-                                CType(filledShape, ShapeGraphic).LineColor = Color.Black
-                                CType(filledShape, ShapeGraphic).FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
+                                filledShape.LineColor = Color.FromArgb(255, Color.Black.R, Color.Black.G, Color.Black.B)
+                                filledShape.Fill = True
+                                filledShape.LineWidth = Me.line_width / 5
+                                filledShape.LineColor = Color.Black
+                                filledShape.FillColor = Color.FromArgb(128, Color.LightSeaGreen.R, Color.LightGray.G, Color.LightGray.B)
 
                                 ' The shapes are added to the lists before Name and Type are set.
                                 ' The lists hold references to the same objects, so the later

@@ -143,10 +143,10 @@ Partial Public Class MainWindow
 
                     ' With Fill off only the outline shows, so the fill colour takes effect only
                     ' if Fill is turned on.
-                    CType(vedrect, GraphicObjects.ShapeGraphic).Fill = False
-                    CType(vedrect, GraphicObjects.ShapeGraphic).FillColor = Color.SkyBlue
-                    CType(vedrect, GraphicObjects.ShapeGraphic).LineColor = Color.Blue
-                    CType(vedrect, GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
+                    vedrect.Fill = False
+                    vedrect.FillColor = Color.SkyBlue
+                    vedrect.LineColor = Color.Blue
+                    vedrect.LineWidth = line_width / 5
 
                     DuctGraphicObject = vedrect
                     DuctGraphicObject.Type = "GRID"
@@ -203,10 +203,10 @@ Partial Public Class MainWindow
                     End If
 
                 End If
-                CType(cablerect, GraphicObjects.ShapeGraphic).Fill = True
-                CType(cablerect, GraphicObjects.ShapeGraphic).FillColor = Color.Brown
-                CType(cablerect, GraphicObjects.ShapeGraphic).LineColor = Color.Brown
-                CType(cablerect, GraphicObjects.ShapeGraphic).LineWidth = line_width / 5
+                cablerect.Fill = True
+                cablerect.FillColor = Color.Brown
+                cablerect.LineColor = Color.Brown
+                cablerect.LineWidth = line_width / 5
                 cableGraphicObject = cablerect
                 cableGraphicObject.Type = "GRID"
                 cableGraphicObject.Count = count
