@@ -59,7 +59,7 @@ Partial Public Class MainWindow
             Case 4
                 tempVal = val / 304.8
             Case 5
-                val = val * 1.75 / 12
+                val = val * RackBuilderForm.Usize / 12
                 tempVal = val
         End Select
         Return tempVal
@@ -774,7 +774,7 @@ Partial Public Class MainWindow
 
             Case 5
                 val = val * 12
-                val = Math.Round(val / 1.75, 0)
+                val = Math.Round(val / RackBuilderForm.Usize, 0)
 
         End Select
         Return Math.Round(val, 4)
