@@ -494,7 +494,7 @@ Partial Public Class MainWindow
                     modelObjectfields = FindRackForModelFile(rackObject(k).name)
                     If Not modelObjectfields Is Nothing Then
                         Dim servnum As Integer = 0
-                        Dim temp1 As Double = 0.0
+                        Dim serverTempRise As Double = 0.0
                         Dim rackVP As New RackBuilderVO
                         Dim arlRackServerInfo As New ArrayList
                         For i = 0 To rackObject(k).num - 1
@@ -510,10 +510,10 @@ Partial Public Class MainWindow
                                 ' FlowRate are checked, using DeratedHeatLoad. Zero-flow servers
                                 ' are never reported here, unlike racks.
                                 If servervo.Type.ToLower = "server" And servervo.FlowRate <> 0 Then
-                                    temp1 = returntoWatt(servervo.DeratedHeatLoad, servervo.HeatLoadUnit)
-                                    temp1 = temp1 * 3.4123 / (returntoCFM(servervo.FlowRate, servervo.FlowRateUnit) * 60 * 0.24)
-                                    temp1 = temp1 / den
-                                    If temp1 > 50 Then
+                                    serverTempRise = returntoWatt(servervo.DeratedHeatLoad, servervo.HeatLoadUnit)
+                                    serverTempRise = serverTempRise * 3.4123 / (returntoCFM(servervo.FlowRate, servervo.FlowRateUnit) * 60 * 0.24)
+                                    serverTempRise = serverTempRise / den
+                                    If serverTempRise > 50 Then
                                         MsgBox("Estimated temperature rise across server """ & servervo.Model & """ in rack """ & rackObject(k).name & """ is greater than 50 F." & vbLf & vbCr & "Please change the heat load or the CFM thorugh this server.", MsgBoxStyle.Information, "CoolSim")
                                         Return False
                                     End If

@@ -180,12 +180,12 @@ Partial Public Class MainWindow
         ' 8 characters are cut from the second part and 6 from the first.
         mystring = mystring.Substring(1, mystring.Length - 2)
         Dim arr As String() = mystring.Split(New Char() {","c})
-        Dim array As String = arr(0)
-        array = array.Substring(6, array.Length - 6)
-        Dim array2 As String = arr(1)
-        array2 = array2.Substring(8, array2.Length - 8)
-        resArr(0) = CInt(array)
-        resArr(1) = CInt(array2)
+        Dim widthText As String = arr(0)
+        widthText = widthText.Substring(6, widthText.Length - 6)
+        Dim heightText As String = arr(1)
+        heightText = heightText.Substring(8, heightText.Length - 8)
+        resArr(0) = CInt(widthText)
+        resArr(1) = CInt(heightText)
         Return resArr
     End Function
 

@@ -20,7 +20,7 @@ Partial Public Class MainWindow
         Dim clipdata(crack_count) As Double
         Dim temp As Integer
         temp = postEntityCrac.SelectedIndex
-        Dim temp1 As Double
+        Dim upperBound As Double
         Dim maxcrack As Double
         Dim mincrack As Double
         Dim temppoint As Double
@@ -55,11 +55,11 @@ Partial Public Class MainWindow
         ' hold numbers before this runs.
         mincrack = Math.Round(CDbl(minCrac.Text), 2)
         maxcrack = Math.Round(CDbl(maxCrac.Text), 2)
-        ' temp1 keeps the user's upper bound, and maxcrack becomes the span used as the divisor.
+        ' upperBound keeps the user's upper bound, and maxcrack becomes the span used as the divisor.
         ' For example, a range of 18 to 27 gives a span of 9, so a reading of 22.5 maps to 0.5.
         ' When min equals max the span stays at max, so min = max = 20 divides by 20 rather than
         ' by zero.
-        temp1 = maxcrack
+        upperBound = maxcrack
         If Not mincrack = maxcrack Then
             maxcrack = maxcrack - mincrack
         End If
@@ -72,17 +72,17 @@ Partial Public Class MainWindow
                         ' The reading passes through the tmUnit conversion so it is compared in
                         ' the same unit as the range boxes and the label.
                         temppoint = returntempusingUnit1(returntokelvin1(crackObject(i).rtTemp, 0), tmUnit)
-                        ' The upper test must use temp1, not maxcrack, because maxcrack now holds
+                        ' The upper test must use upperBound, not maxcrack, because maxcrack now holds
                         ' the span. In range gives a fraction from 0 to 1; below gives the
                         ' sentinel -1 and above gives 2.
-                        If temppoint >= mincrack And temppoint <= temp1 Then
+                        If temppoint >= mincrack And temppoint <= upperBound Then
                             clipdata(i) = (temppoint - mincrack) / maxcrack
                         Else
                             If temppoint < mincrack Then
                                 clipdata(i) = -1
                             End If
 
-                            If temppoint > temp1 Then
+                            If temppoint > upperBound Then
                                 clipdata(i) = 2
                             End If
                         End If
@@ -90,13 +90,13 @@ Partial Public Class MainWindow
                         cracLbText.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         temppoint = returntempusingUnit1(returntokelvin1(crackObject(i).spTemp, 0), tmUnit)
-                        If temppoint >= mincrack And temppoint <= temp1 Then
+                        If temppoint >= mincrack And temppoint <= upperBound Then
                             clipdata(i) = (temppoint - mincrack) / maxcrack
                         Else
                             If temppoint < mincrack Then
                                 clipdata(i) = -1
                             End If
-                            If temppoint > temp1 Then
+                            If temppoint > upperBound Then
                                 clipdata(i) = 2
                             End If
                         End If
@@ -108,7 +108,7 @@ Partial Public Class MainWindow
                         ' difference.
                         If crackObject(i).ccSpec = 0 Then
                             temppoint = Math.Round(returnCCapUsingUnit(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit), cpUnit), 2)
-                            If temppoint >= mincrack And temppoint <= temp1 Then
+                            If temppoint >= mincrack And temppoint <= upperBound Then
                                 ' Capacity fractions are rounded to two places; the temperature
                                 ' cases are not.
                                 clipdata(i) = Math.Round((temppoint - mincrack) / maxcrack, 2)
@@ -117,20 +117,20 @@ Partial Public Class MainWindow
                                     clipdata(i) = -1
                                 End If
 
-                                If temppoint > temp1 Then
+                                If temppoint > upperBound Then
                                     clipdata(i) = 2
                                 End If
                             End If
                         Else
                             temppoint = Math.Round(returnCCapUsingUnit(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)), cpUnit), 2)
-                            If temppoint >= mincrack And temppoint <= temp1 Then
+                            If temppoint >= mincrack And temppoint <= upperBound Then
                                 clipdata(i) = Math.Round((temppoint - mincrack) / maxcrack, 2)
                             Else
                                 If temppoint < mincrack Then
                                     clipdata(i) = -1
                                 End If
 
-                                If temppoint > temp1 Then
+                                If temppoint > upperBound Then
                                     clipdata(i) = 2
                                 End If
                             End If
@@ -381,7 +381,7 @@ Partial Public Class MainWindow
             End If
         Next
         ' The legend gets the original min and max, not the span.
-        putthelabel(mincrack, temp1)
+        putthelabel(mincrack, upperBound)
     End Function
 #End Region
 #Region "Post Processing Code for Grill property"
@@ -393,7 +393,7 @@ Partial Public Class MainWindow
         Dim clipdata(gril_count) As Double
         Dim temp As Integer
         temp = postEntityGrill.SelectedIndex
-        Dim temp1 As Double
+        Dim upperBound As Double
         Dim maxgril As Double
         Dim mingril As Double
         Dim tempflow As Double
@@ -403,8 +403,8 @@ Partial Public Class MainWindow
         Dim hp As Double
         mingril = Math.Round(CDbl(minGrill.Text), 2)
         maxgril = Math.Round(CDbl(maxGrill.Text), 2)
-        temp1 = maxgril
-        ' As for CRAC units, temp1 keeps the upper bound and maxgril becomes the span. Equal
+        upperBound = maxgril
+        ' As for CRAC units, upperBound keeps the upper bound and maxgril becomes the span. Equal
         ' bounds leave the divisor at max.
         If Not (mingril = maxgril) Then
             maxgril = maxgril - mingril
@@ -420,14 +420,14 @@ Partial Public Class MainWindow
                     ' to two places before comparison, so a value just past a bound may round into
                     ' range.
                     tempflow = Math.Round(returnFlowUsingUnit(returnFlowtoSi(grilobject(i).flowdata, 0), frUnit), 2)
-                    If tempflow >= mingril And tempflow <= temp1 Then
+                    If tempflow >= mingril And tempflow <= upperBound Then
                         clipdata(i) = (tempflow - mingril) / maxgril
                     Else
                         If tempflow < mingril Then
                             clipdata(i) = -1
                         End If
 
-                        If tempflow > temp1 Then
+                        If tempflow > upperBound Then
                             clipdata(i) = 2
                         End If
 
@@ -462,14 +462,14 @@ Partial Public Class MainWindow
         ' with no digits rounds halves to even, so 12.5 becomes 12.
         If frUnit = 0 Then
             mingril = Math.Round(mingril, 0)
-            temp1 = Math.Round(temp1)
+            upperBound = Math.Round(upperBound)
         Else
 
             mingril = Math.Round(mingril, 2)
-            temp1 = Math.Round(temp1, 2)
+            upperBound = Math.Round(upperBound, 2)
         End If
 
-        puttilelabel(mingril, temp1)
+        puttilelabel(mingril, upperBound)
     End Function
 #End Region
 

@@ -13,7 +13,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function plottilelocdata()
         Dim tdata() As Double
-        Dim temp1, maxtemp, mintemp, width, x1, tempwidth1 As Double
+        Dim upperBound, maxtemp, mintemp, width, x1, tempwidth1 As Double
         Dim deradius, i, j, k As Integer
         mintemp = 10000
         maxtemp = -10000
@@ -23,8 +23,8 @@ Partial Public Class MainWindow
         ' CDbl throws on empty or non-numeric text. The bounds are rounded to two places.
         mintemp = Math.Round(CDbl(Me.mintile.Text), 2)
         maxtemp = Math.Round(CDbl(Me.maxTile.Text), 2)
-        temp1 = maxtemp
-        ' temp1 keeps the upper bound and maxtemp becomes the span. Example: 20 to 50 gives a span
+        upperBound = maxtemp
+        ' upperBound keeps the upper bound and maxtemp becomes the span. Example: 20 to 50 gives a span
         ' of 30, and a flow of 35 maps to (35 - 20) / 30 = 0.5.
         If mintemp = maxtemp Then Else maxtemp = maxtemp - mintemp
 
@@ -54,13 +54,13 @@ Partial Public Class MainWindow
                         ' Stored flow goes through returnFlowtoSi and returnFlowUsingUnit with
                         ' frUnit before it is compared with the typed bounds.
                         Dim flowdata As Double = returnFlowUsingUnit(returnFlowtoSi(tileobject(i).flowdata(k), 0), frUnit)
-                        If flowdata >= mintemp And flowdata <= temp1 Then
+                        If flowdata >= mintemp And flowdata <= upperBound Then
                             tdata(k) = (flowdata - mintemp) / (maxtemp)
                         End If
                         If flowdata < mintemp Then
                             tdata(k) = 0
                         End If
-                        If flowdata > temp1 Then
+                        If flowdata > upperBound Then
                             tdata(k) = 1
                         End If
 
@@ -86,13 +86,13 @@ Partial Public Class MainWindow
         ' numbers when frUnit is 0, otherwise two places.
         If frUnit = 0 Then
             mintemp = Math.Round(mintemp)
-            temp1 = Math.Round(temp1)
+            upperBound = Math.Round(upperBound)
         Else
             mintemp = Math.Round(mintemp, 2)
-            temp1 = Math.Round(temp1, 2)
+            upperBound = Math.Round(upperBound, 2)
 
         End If
-        puttilelabel(mintemp, temp1)
+        puttilelabel(mintemp, upperBound)
     End Function
 
 
@@ -102,7 +102,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function plottileclipdata()
         Dim tdata() As Double
-        Dim temp1, maxtemp, mintemp, width, x1, tempwidth1 As Double
+        Dim upperBound, maxtemp, mintemp, width, x1, tempwidth1 As Double
         Dim deradius, i, j, k As Integer
 
 
@@ -115,7 +115,7 @@ Partial Public Class MainWindow
         ' Non-numeric or empty text throws.
         mintemp = Me.mintile.Text
         maxtemp = Me.maxTile.Text
-        temp1 = maxtemp
+        upperBound = maxtemp
         If mintemp = maxtemp Then Else maxtemp = maxtemp - mintemp
 
         j = postEntityTile.SelectedIndex
@@ -137,7 +137,7 @@ Partial Public Class MainWindow
                 For k = 0 To tileobject(i).num - 1
                     If j = 0 Then
                         Dim flowdata As Double = returnFlowUsingUnit(returnFlowtoSi(tileobject(i).flowdata(k), 0), frUnit)
-                        If flowdata >= mintemp And flowdata <= temp1 Then
+                        If flowdata >= mintemp And flowdata <= upperBound Then
                             tdata(k) = (flowdata - mintemp) / (maxtemp)
                         End If
                         If flowdata < mintemp Then
@@ -145,7 +145,7 @@ Partial Public Class MainWindow
                             ' the -0.5 test below separates the two.
                             tdata(k) = -1
                         End If
-                        If flowdata > temp1 Then
+                        If flowdata > upperBound Then
                             tdata(k) = -1
                         End If
 
@@ -171,13 +171,13 @@ Partial Public Class MainWindow
         Next
         If frUnit = 0 Then
             mintemp = Math.Round(mintemp)
-            temp1 = Math.Round(temp1)
+            upperBound = Math.Round(upperBound)
         Else
             mintemp = Math.Round(mintemp, 2)
-            temp1 = Math.Round(temp1, 2)
+            upperBound = Math.Round(upperBound, 2)
 
         End If
-        puttilelabel(mintemp, temp1)
+        puttilelabel(mintemp, upperBound)
 
     End Function
 
@@ -351,7 +351,7 @@ Partial Public Class MainWindow
 
     Public Function plotGrillglobdata()
         Dim cdata() As Double
-        Dim temp1 As Double, maxtemp As Double, mintemp As Double, width As Double, x1 As Double, tempwidth1 As Double
+        Dim upperBound As Double, maxtemp As Double, mintemp As Double, width As Double, x1 As Double, tempwidth1 As Double
         Dim deradius As Double, i As Integer, j As Integer, x As Double, y As Double, length As Double, breadth As Double, count As Integer = 0 '*****11 Jan 2013
         ReDim cdata(gril_count)
         j = postEntityGrill.SelectedIndex
@@ -380,7 +380,7 @@ Partial Public Class MainWindow
 
             End If
         Next
-        temp1 = maxtemp
+        upperBound = maxtemp
         ' Example: flows from 0.2 to 1.0 give a span of 0.8, and a flow of 0.6 maps to 0.5. When
         ' min equals max, the span is left at the bound.
         If mintemp = maxtemp Then Else maxtemp = maxtemp - mintemp
@@ -408,18 +408,18 @@ Partial Public Class MainWindow
         ' Normalising used the stored flow, so only the legend bounds are converted to frUnit
         ' here.
         mintemp = returnFlowUsingUnit(returnFlowtoSi(mintemp, 0), frUnit)
-        temp1 = returnFlowUsingUnit(returnFlowtoSi(temp1, 0), frUnit)
+        upperBound = returnFlowUsingUnit(returnFlowtoSi(upperBound, 0), frUnit)
         If frUnit = 0 Then
             mintemp = Math.Round(mintemp, 0)
-            temp1 = Math.Round(temp1)
+            upperBound = Math.Round(upperBound)
 
         Else
             mintemp = Math.Round(mintemp, 2)
-            temp1 = Math.Round(temp1, 2)
+            upperBound = Math.Round(upperBound, 2)
 
         End If
 
-        puttilelabel(mintemp, temp1)
+        puttilelabel(mintemp, upperBound)
     End Function
 
     ''' <summary>
@@ -429,7 +429,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function plotCRAClocdata()
         Dim cdata() As Double
-        Dim temp1, maxtemp, mintemp, width, tempwidth1 As Double
+        Dim upperBound, maxtemp, mintemp, width, tempwidth1 As Double
         Dim x, y, length, breadth As Double, deradius, i, j, count As Integer
         count = 0
         ReDim cdata(crack_count)
@@ -462,7 +462,7 @@ Partial Public Class MainWindow
         mintemp = Math.Round(CDbl(minCrac.Text), 2)
         maxtemp = Math.Round(CDbl(Me.maxCrac.Text), 2)
 
-        temp1 = maxtemp
+        upperBound = maxtemp
         If mintemp = maxtemp Then Else maxtemp = maxtemp - mintemp
 
         Dim flowdata, flowdata1 As Double
@@ -475,26 +475,26 @@ Partial Public Class MainWindow
                         legtext.Text = "Average CRAC Return Temperature (" & minCracUnit.Text & ")"
 
                         flowdata = returntempusingUnit1(returntokelvin1(crackObject(i).rtTemp, 0), tmUnit)
-                        If flowdata >= mintemp And flowdata <= temp1 Then
+                        If flowdata >= mintemp And flowdata <= upperBound Then
                             cdata(i) = (flowdata - mintemp) / (maxtemp)
                         End If
                         If flowdata < mintemp Then
                             cdata(i) = 0
                         End If
-                        If flowdata > temp1 Then
+                        If flowdata > upperBound Then
                             cdata(i) = 1
                         End If
                     Case 1
                         cracLbText.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         flowdata1 = returntempusingUnit1(returntokelvin1(crackObject(i).spTemp, 0), tmUnit)
-                        If flowdata1 >= mintemp And flowdata1 <= temp1 Then
+                        If flowdata1 >= mintemp And flowdata1 <= upperBound Then
                             cdata(i) = (flowdata1 - mintemp) / (maxtemp)
                         End If
                         If flowdata1 < mintemp Then
                             cdata(i) = 0
                         End If
-                        If flowdata1 > temp1 Then
+                        If flowdata1 > upperBound Then
                             cdata(i) = 1
                         End If
                     Case 2
@@ -503,26 +503,26 @@ Partial Public Class MainWindow
                         If crackObject(i).ccSpec = 0 Then
                             Dim flowdata2 As Double
                             flowdata2 = returnCCapUsingUnit(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit), cpUnit)
-                            If flowdata2 >= mintemp And flowdata2 <= temp1 Then
+                            If flowdata2 >= mintemp And flowdata2 <= upperBound Then
                                 cdata(i) = (flowdata2 - mintemp) / (maxtemp)
                             End If
                             If flowdata2 < mintemp Then
                                 cdata(i) = 0
                             End If
-                            If flowdata2 > temp1 Then
+                            If flowdata2 > upperBound Then
                                 cdata(i) = 1
                             End If
                         Else
                             Dim flowdata2 As Double
                             flowdata2 = returnCCapUsingUnit((crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0))), cpUnit)
-                            If flowdata2 >= mintemp And flowdata2 <= temp1 Then
+                            If flowdata2 >= mintemp And flowdata2 <= upperBound Then
                                 ' Only this branch rounds the ratio, to two places.
                                 cdata(i) = Math.Round(((flowdata2 - mintemp) / (maxtemp)), 2)
                             Else
                                 If flowdata2 < mintemp Then
                                     cdata(i) = 0
                                 End If
-                                If flowdata2 > temp1 Then
+                                If flowdata2 > upperBound Then
                                     cdata(i) = 1
                                 End If
                             End If
@@ -588,12 +588,12 @@ Partial Public Class MainWindow
                 count += 1
             End If
         Next
-        ' temp1 is the typed upper bound here, not the span.
-        putthelabel(mintemp, temp1)
+        ' upperBound is the typed upper bound here, not the span.
+        putthelabel(mintemp, upperBound)
     End Function
     Public Function plotGrilllocdata()
         Dim tdata() As Double
-        Dim temp1, maxtemp, mintemp, width, x1, tempwidth1 As Double
+        Dim upperBound, maxtemp, mintemp, width, x1, tempwidth1 As Double
         Dim deradius, i, j, k As Integer
         Dim x, y, length, breadth As Double
         mintemp = 10 ^ 10
@@ -617,7 +617,7 @@ Partial Public Class MainWindow
         ' non-numeric text.
         mintemp = Math.Round(CDbl(minGrill.Text), 2)
         maxtemp = Math.Round(CDbl(maxGrill.Text), 2)
-        temp1 = maxtemp
+        upperBound = maxtemp
         If mintemp = maxtemp Then Else maxtemp = maxtemp - mintemp
 
 
@@ -628,13 +628,13 @@ Partial Public Class MainWindow
                     cracLbText.Text = "Average flow rate through Ceiling Plenum Grills (" & minGrillunit.Text & ")"
                     legtext.Text = "Average flow rate through Ceiling Plenum Grills (" & minGrillunit.Text & ")"
                     Dim flowdata As Double = returnFlowUsingUnit(returnFlowtoSi(grilobject(i).flowdata, 0), frUnit)
-                    If flowdata >= mintemp And flowdata <= temp1 Then
+                    If flowdata >= mintemp And flowdata <= upperBound Then
                         tdata(i) = (flowdata - mintemp) / (maxtemp)
                     End If
                     If flowdata < mintemp Then
                         tdata(i) = 0
                     End If
-                    If flowdata > temp1 Then
+                    If flowdata > upperBound Then
                         tdata(i) = 1
                     End If
 
@@ -651,11 +651,11 @@ Partial Public Class MainWindow
         Next
         If frUnit = 0 Then
             mintemp = Math.Round(mintemp, 0)
-            temp1 = Math.Round(temp1)
+            upperBound = Math.Round(upperBound)
         Else
             mintemp = Math.Round(mintemp, 2)
-            temp1 = Math.Round(temp1, 2)
+            upperBound = Math.Round(upperBound, 2)
         End If
-        puttilelabel(mintemp, temp1)
+        puttilelabel(mintemp, upperBound)
     End Function
 End Class

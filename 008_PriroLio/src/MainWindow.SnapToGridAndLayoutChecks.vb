@@ -781,7 +781,7 @@ Partial Public Class MainWindow
     End Function
 
     Function ShowBdialog() As Boolean
-        Dim str1 As String
+        Dim defFilePath As String
         Dim nfi As New System.Globalization.NumberFormatInfo()
         nfi.NumberDecimalSeparator = "."
         With FolderBrowserDialog1
@@ -806,10 +806,10 @@ Partial Public Class MainWindow
                     File.Copy(selectedFolder & "\Room.def", tempdira & "\Room.def")
                     File.Copy(selectedFolder & "\CRAC.def", tempdira & "\CRAC.def")
 
-                    str1 = tempdira & "\Room.def"
-                    If IO.File.Exists(str1) = True Then
+                    defFilePath = tempdira & "\Room.def"
+                    If IO.File.Exists(defFilePath) = True Then
 
-                        Dim objReader As New System.IO.StreamReader(str1)
+                        Dim objReader As New System.IO.StreamReader(defFilePath)
 
                         ' Room.def layout is eight header lines, then name, length, width, height,
                         ' plenum thickness, four unit indices and an ARGB colour as an integer.
@@ -838,10 +838,10 @@ Partial Public Class MainWindow
                         objReader.Close()
 
                     End If
-                    str1 = tempdira & "\CRAC.def"
-                    If IO.File.Exists(str1) = True Then
+                    defFilePath = tempdira & "\CRAC.def"
+                    If IO.File.Exists(defFilePath) = True Then
 
-                        Dim objReader As New System.IO.StreamReader(str1)
+                        Dim objReader As New System.IO.StreamReader(defFilePath)
 
                         objReader.ReadLine()
                         objReader.ReadLine()
