@@ -396,25 +396,25 @@ Partial Public Class MainWindow
     Public Function findthePolygonArea(ByVal pts() As System.Drawing.PointF) As Double
         Dim n As Integer = pts.Length - 1
         Dim xp(n), yp(n) As Double
-        Dim t1, t2, t3, t4, t5, t6 As Double
+        Dim forwardSum, backwardSum As Double
         Dim k As Integer
         For k = 0 To n
             xp(k) = pts(k).X
             yp(k) = pts(k).Y
         Next
-        ' Example: (0,0), (1,0), (1,1), (0,1) gives t1 = 2 and t2 = 0, so the area is 1. The
+        ' Example: (0,0), (1,0), (1,1), (0,1) gives forwardSum = 2 and backwardSum = 0, so the area is 1. The
         ' reverse order gives -1.
-        t1 = 0
+        forwardSum = 0
         For k = 0 To n - 1
-            t1 = t1 + xp(k) * yp(k + 1)
+            forwardSum = forwardSum + xp(k) * yp(k + 1)
         Next
-        t1 = t1 + xp(n) * yp(0)
-        t2 = 0
+        forwardSum = forwardSum + xp(n) * yp(0)
+        backwardSum = 0
         For k = 0 To n - 1
-            t2 = t2 + xp(k + 1) * yp(k)
+            backwardSum = backwardSum + xp(k + 1) * yp(k)
         Next
-        t2 = t2 + xp(0) * yp(n)
-        Return 0.5 * (t1 - t2)
+        backwardSum = backwardSum + xp(0) * yp(n)
+        Return 0.5 * (forwardSum - backwardSum)
     End Function
 
     ''' <summary>

@@ -76,7 +76,7 @@ Partial Public Class MainWindow
         Else
             Dim reader As New IO.StreamReader(file)
             Dim regex2 As New System.Text.RegularExpressions.Regex(" = ")
-            Dim temp2() As String
+            Dim tokens() As String
             Dim droppedList1(SupCool_count) As Double
             Dim rmass1, mgeneration1, fval1, rratio1 As Double
 
@@ -97,16 +97,16 @@ Partial Public Class MainWindow
                                 ' one skipped line), in SupCoolobject order. Only units with flag
                                 ' True and make = 1 consume lines, so the file must hold exactly
                                 ' those blocks in that order.
-                                temp2 = Regex.Split(reader.ReadLine, " = ")
-                                SupCoolobject(i).XDO.rtTemp(j) = Convert.ToDouble(temp2(1), format)
+                                tokens = Regex.Split(reader.ReadLine, " = ")
+                                SupCoolobject(i).XDO.rtTemp(j) = Convert.ToDouble(tokens(1), format)
                                 ' Temperatures pass through returntoFah before they are stored.
                                 ' The mass rate below is stored exactly as read.
                                 SupCoolobject(i).XDO.rtTemp(j) = returntoFah(SupCoolobject(i).XDO.rtTemp(j))
-                                temp2 = Regex.Split(reader.ReadLine, " = ")
-                                SupCoolobject(i).XDO.spTemp(j) = Convert.ToDouble(temp2(1), format)
+                                tokens = Regex.Split(reader.ReadLine, " = ")
+                                SupCoolobject(i).XDO.spTemp(j) = Convert.ToDouble(tokens(1), format)
                                 SupCoolobject(i).XDO.spTemp(j) = returntoFah(SupCoolobject(i).XDO.spTemp(j))
-                                temp2 = Regex.Split(reader.ReadLine, " = ")
-                                SupCoolobject(i).XDO.mass_rate(j) = Convert.ToDouble(temp2(1), format)
+                                tokens = Regex.Split(reader.ReadLine, " = ")
+                                SupCoolobject(i).XDO.mass_rate(j) = Convert.ToDouble(tokens(1), format)
                                 reader.ReadLine()
                             Next
                         End If
@@ -137,14 +137,14 @@ Partial Public Class MainWindow
                                     ReDim SupCoolobject(i).XDO.spTemp(SupCoolobject(i).num)
                                     ReDim SupCoolobject(i).XDO.mass_rate(SupCoolobject(i).num)
                                     For j = 0 To SupCoolobject(i).num - 1
-                                        temp2 = Regex.Split(reader.ReadLine, " = ")
-                                        SupCoolobject(i).XDO.rtTemp(j) = CDbl(temp2(1))
+                                        tokens = Regex.Split(reader.ReadLine, " = ")
+                                        SupCoolobject(i).XDO.rtTemp(j) = CDbl(tokens(1))
                                         SupCoolobject(i).XDO.rtTemp(j) = returntoFah(SupCoolobject(i).XDO.rtTemp(j))
-                                        temp2 = Regex.Split(reader.ReadLine, " = ")
-                                        SupCoolobject(i).XDO.spTemp(j) = CDbl(temp2(1))
+                                        tokens = Regex.Split(reader.ReadLine, " = ")
+                                        SupCoolobject(i).XDO.spTemp(j) = CDbl(tokens(1))
                                         SupCoolobject(i).XDO.spTemp(j) = returntoFah(SupCoolobject(i).XDO.spTemp(j))
-                                        temp2 = Regex.Split(reader.ReadLine, " = ")
-                                        SupCoolobject(i).XDO.mass_rate(j) = CDbl(temp2(1))
+                                        tokens = Regex.Split(reader.ReadLine, " = ")
+                                        SupCoolobject(i).XDO.mass_rate(j) = CDbl(tokens(1))
                                         reader.ReadLine()
                                     Next
                                 End If
@@ -154,9 +154,9 @@ Partial Public Class MainWindow
                             ReDim SupCoolobject(i).XDO.spTemp(SupCoolobject(i).num)
                             ReDim SupCoolobject(i).XDO.mass_rate(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
-                                temp2 = Regex.Split(reader.ReadLine, " = ")
-                                temp2 = Regex.Split(reader.ReadLine, " = ")
-                                temp2 = Regex.Split(reader.ReadLine, " = ")
+                                tokens = Regex.Split(reader.ReadLine, " = ")
+                                tokens = Regex.Split(reader.ReadLine, " = ")
+                                tokens = Regex.Split(reader.ReadLine, " = ")
                                 SupCoolobject(i).XDO.rtTemp(j) = 0.0
                                 SupCoolobject(i).XDO.spTemp(j) = 0.0
                                 SupCoolobject(i).XDO.mass_rate(j) = 0.0
@@ -193,8 +193,8 @@ Partial Public Class MainWindow
                                     ' The flux file has one line per entry, with no skipped lines.
                                     ' It must cover the same units, in the same order, as the
                                     ' temperature file.
-                                    temp2 = Regex.Split(reader.ReadLine, " = ")
-                                    SupCoolobject(i).XDO.flux(j) = Convert.ToDouble(temp2(1), format)
+                                    tokens = Regex.Split(reader.ReadLine, " = ")
+                                    SupCoolobject(i).XDO.flux(j) = Convert.ToDouble(tokens(1), format)
                                     ' Flux is stored as a magnitude scaled down by 1000 and
                                     ' rounded to 2 places. For example, -12345.6 becomes 12.3456
                                     ' and then 12.35. Math.Round rounds exact midpoints to even.
@@ -223,8 +223,8 @@ Partial Public Class MainWindow
                                     If (SupCoolobject(i).make = 1) Then
                                         ReDim SupCoolobject(i).XDO.flux(SupCoolobject(i).num)
                                         For j = 0 To SupCoolobject(i).num - 1
-                                            temp2 = Regex.Split(reader.ReadLine, " = ")
-                                            SupCoolobject(i).XDO.flux(j) = CDbl(temp2(1))
+                                            tokens = Regex.Split(reader.ReadLine, " = ")
+                                            SupCoolobject(i).XDO.flux(j) = CDbl(tokens(1))
                                             SupCoolobject(i).XDO.flux(j) = Math.Abs(SupCoolobject(i).XDO.flux(j) / 1000)
                                             SupCoolobject(i).XDO.flux(j) = Math.Round(SupCoolobject(i).XDO.flux(j), 2)
                                         Next
@@ -233,7 +233,7 @@ Partial Public Class MainWindow
                             Else
                                 ReDim SupCoolobject(i).XDO.flux(SupCoolobject(i).num)
                                 For j = 0 To SupCoolobject(i).num - 1
-                                    temp2 = Regex.Split(reader.ReadLine, " = ")
+                                    tokens = Regex.Split(reader.ReadLine, " = ")
                                     SupCoolobject(i).XDO.flux(j) = 0.0
                                 Next
                             End If
@@ -273,7 +273,7 @@ Partial Public Class MainWindow
         Else
             Dim reader As New IO.StreamReader(file)
             Dim regex2 As New System.Text.RegularExpressions.Regex(" = ")
-            Dim temp2() As String
+            Dim tokens() As String
             Dim droppedList1(SupCool_count) As Double
             Dim rmass1, mgeneration1, fval1, rratio1 As Double
             ' Units are read in SupCoolobject order, and only flagged units with make <> 0 consume
@@ -287,14 +287,14 @@ Partial Public Class MainWindow
                         ' Same four-line layout as the XDO temperature file: return temperature,
                         ' supply temperature, mass rate, then one skipped line.
                         For j = 0 To SupCoolobject(i).num - 1
-                            temp2 = Regex.Split(reader.ReadLine, " = ")
-                            SupCoolobject(i).Diff.rtTemp(j) = Convert.ToDouble(temp2(1), format)
+                            tokens = Regex.Split(reader.ReadLine, " = ")
+                            SupCoolobject(i).Diff.rtTemp(j) = Convert.ToDouble(tokens(1), format)
                             SupCoolobject(i).Diff.rtTemp(j) = returntoFah(SupCoolobject(i).Diff.rtTemp(j))
-                            temp2 = Regex.Split(reader.ReadLine, " = ")
-                            SupCoolobject(i).Diff.spTemp(j) = Convert.ToDouble(temp2(1), format)
+                            tokens = Regex.Split(reader.ReadLine, " = ")
+                            SupCoolobject(i).Diff.spTemp(j) = Convert.ToDouble(tokens(1), format)
                             SupCoolobject(i).Diff.spTemp(j) = returntoFah(SupCoolobject(i).Diff.spTemp(j))
-                            temp2 = Regex.Split(reader.ReadLine, " = ")
-                            SupCoolobject(i).Diff.mass_rate(j) = Convert.ToDouble(temp2(1), format)
+                            tokens = Regex.Split(reader.ReadLine, " = ")
+                            SupCoolobject(i).Diff.mass_rate(j) = Convert.ToDouble(tokens(1), format)
                             reader.ReadLine()
                         Next
                     End If
@@ -324,8 +324,8 @@ Partial Public Class MainWindow
                         If (SupCoolobject(i).make <> 0) Then
                             ReDim SupCoolobject(i).Diff.flux(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
-                                temp2 = Regex.Split(reader.ReadLine, " = ")
-                                SupCoolobject(i).Diff.flux(j) = Convert.ToDouble(temp2(1), format)
+                                tokens = Regex.Split(reader.ReadLine, " = ")
+                                SupCoolobject(i).Diff.flux(j) = Convert.ToDouble(tokens(1), format)
                                 SupCoolobject(i).Diff.flux(j) = Math.Abs(SupCoolobject(i).Diff.flux(j) / 1000)
                                 SupCoolobject(i).Diff.flux(j) = Math.Round(SupCoolobject(i).Diff.flux(j), 2)
                             Next
