@@ -374,8 +374,7 @@ Partial Public Class MainWindow
         Dim t1 As Double = returnToFeet(objRoom.RoomLength, objRoom.RoomLUnit)
         Dim t2 As Double = returnToFeet(objRoom.RoomWidth, objRoom.RoomWUnit)
         Dim xs As Double
-        Dim t3 As Integer = CInt(2 * col)
-        xs = t3 + 0.5 * sdx / convertGraphLength
+        xs = 2 * col + 0.5 * sdx / convertGraphLength
         Return xs
     End Function
     ''' <summary>
@@ -385,8 +384,7 @@ Partial Public Class MainWindow
         Dim t1 As Double = returnToFeet(objRoom.RoomLength, objRoom.RoomLUnit)
         Dim t2 As Double = returnToFeet(objRoom.RoomWidth, objRoom.RoomWUnit)
         Dim zs As Double
-        Dim t3 As Integer = CInt(2 * row)
-        zs = t3 + 0.5 * sdz / convertGraphLength
+        zs = 2 * row + 0.5 * sdz / convertGraphLength
         Return zs
     End Function
     ''' <summary>
