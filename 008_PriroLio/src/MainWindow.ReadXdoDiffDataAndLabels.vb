@@ -75,10 +75,8 @@ Partial Public Class MainWindow
             Return False
         Else
             Dim reader As New IO.StreamReader(file)
-            Dim regex2 As New System.Text.RegularExpressions.Regex(" = ")
             Dim tokens() As String
             Dim droppedList1(SupCool_count) As Double
-            Dim rmass1, mgeneration1, fval1, rratio1 As Double
 
             If ParaSimFlag = 0 Or cmbParaSimForCV.SelectedItem = "Trial0" Then
                 ' Loops run over the first SupCool_count entries, so SupCoolobject must hold at
@@ -272,10 +270,8 @@ Partial Public Class MainWindow
             Return False
         Else
             Dim reader As New IO.StreamReader(file)
-            Dim regex2 As New System.Text.RegularExpressions.Regex(" = ")
             Dim tokens() As String
             Dim droppedList1(SupCool_count) As Double
-            Dim rmass1, mgeneration1, fval1, rratio1 As Double
             ' Units are read in SupCoolobject order, and only flagged units with make <> 0 consume
             ' lines.
             For i = 0 To (SupCool_count - 1)
