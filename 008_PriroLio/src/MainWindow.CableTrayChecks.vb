@@ -32,8 +32,6 @@ Partial Public Class MainWindow
     ''' the Boolean result comes back as Object.
     ''' </summary>
     Public Function checkforrackcabletray(ByVal rack_id As Object, ByVal block_id As Object)
-        Dim xdim As Double
-        Dim zdim As Double
         Dim lenth As Double
         Dim widt As Double
         Dim heigh As Double
@@ -248,21 +246,13 @@ Partial Public Class MainWindow
     ''' Returns the Boolean as Object.
     ''' </summary>
     Public Function checkforcablecabletray(ByVal cable_id As Object, ByVal block_id As Object)
-        Dim xdim As Double
-        Dim zdim As Double
-        Dim lenth As Double
-        Dim widt As Double
-        Dim heigh As Double
         Dim cur_cable As Integer
         cur_cable = CInt(cable_id)
-        Dim n As Integer
         Dim ff As Boolean = False
         Dim ii As Integer
-        Dim xt1, xt2, yt1, yt2 As Double
         ii = 0
         Dim gg As Boolean = True
         Dim svx, svz, evx, evz As Double
-        Dim count As Integer
         ' The opening spans x to x + len and z to z + wid in feet: x 4 with len 2 gives 4 to 6.
         svx = returntofeetindex(cableObject(cur_cable).x, cableObject(cur_cable).xunit)
         svz = returntofeetindex(cableObject(cur_cable).z, cableObject(cur_cable).zunit)
@@ -389,8 +379,6 @@ Partial Public Class MainWindow
     ''' the function name, so it returns Nothing.
     ''' </summary>
     Public Function finalcheckforcabletray()
-        Dim xdim As Double
-        Dim zdim As Double
         Dim lenth As Double
         Dim widt As Double
         Dim heigh As Double
@@ -564,7 +552,6 @@ Partial Public Class MainWindow
         ' Standalone openings use their own x, z, len and wid in feet, with no grid snapping.
         For cur_cable = 0 To cable_count - 1
             Dim svx, svz, evx, evz As Double
-            Dim count As Integer
             If cableObject(cur_cable).flag Then
                 svx = returntofeetindex(cableObject(cur_cable).x, cableObject(cur_cable).xunit)
                 svz = returntofeetindex(cableObject(cur_cable).z, cableObject(cur_cable).zunit)

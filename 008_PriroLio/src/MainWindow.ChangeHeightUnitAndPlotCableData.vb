@@ -473,7 +473,7 @@ Partial Public Class MainWindow
     Public Function plotcableglobdata()
 
         Dim value() As Double
-        Dim i, s, j As Integer
+        Dim i, s As Integer
         Dim minDouble As Double = mincfm_cable
         Dim maxDouble As Double = maxcfm_cable
         Dim max, min, used As Double

@@ -238,7 +238,6 @@ Partial Public Class MainWindow
     Function ChangeCRACName1() As Boolean
         Dim i As Integer
         Dim tmpCrackName As String
-        Dim ua, ub As Double
 
         If editCrackName.Text.Length <> 0 Then
             tmpCrackName = editCrackName.Text

@@ -23,7 +23,6 @@ Partial Public Class MainWindow
         Dim dblEndZ As Double
         Dim dblstartZ As Double
 
-        Dim intret As Integer
         Dim dblroomlen As Double = objRoom.RoomLength
         Dim dblroomwd As Double = objRoom.RoomWidth
         Dim dblrmhtinfeet As Double = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)

@@ -23,7 +23,6 @@ Partial Public Class MainWindow
         ' This local flag hides the field of the same name. It stays -1 until a long name is
         ' found, and a name with exactly 11 characters does not change it.
         Dim flag As Integer = -1
-        Dim strs As String
         Dim lvitem As ListViewItem
         Dim str As String
         str = vbNewLine

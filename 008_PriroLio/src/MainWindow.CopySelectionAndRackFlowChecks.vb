@@ -37,7 +37,7 @@ Partial Public Class MainWindow
             Dim rSelectObj3 As New GraphicObjectCollection
             Dim tdx As Double = 0.0
 
-            Dim i, j, k, h, l As Integer
+            Dim i, j, h, l As Integer
             l = selectobject3.Count - 1
             For i = 0 To l
                 ' Non-polygon items move by their X/Y origin, while polygons move every vertex.
@@ -530,8 +530,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function checkTheRackCableflow() As Boolean
         Dim k As Integer
-        Dim i, j As Integer
-        Dim temp As Double
+        Dim j As Integer
         For k = 0 To rack_count - 1
             If rackObject(k).flag Then
                 For j = 0 To rackObject(k).num - 1

@@ -35,10 +35,9 @@ Partial Public Class MainWindow
         '	clr = color
         '	add = increment level needed?
 
-        Dim x, y, z, [Rem] As Integer
-        Dim tempx, tempy, XstartOff, ZstartOff, FtoGpx As Double
+        Dim x, y, z As Integer
+        Dim tempx, tempy As Double
         Dim gObj1, gObj2, gObj3 As GraphicObjects.GraphicObject
-        Dim G1X, G1Y, G2X, G2Y As Double
         Dim txt As String
 
 
@@ -50,7 +49,6 @@ Partial Public Class MainWindow
         Dim RoomLen As Double = len * convertGraphLength - Start_Offx
         Dim RooWidth As Double = wid * convertGraphLength - Start_Offz
         Dim OrigWidth, OrigLength As Double
-        Dim templen, tempwid As Double
         OrigLength = len
         OrigWidth = wid 'in feet units
         len = len * convertGraphLength ' in pixels convert to graph pixels
@@ -157,7 +155,6 @@ Partial Public Class MainWindow
         End If
         Dim fontText As New Font(FontFamily.GenericMonospace, TextSize, FontStyle.Bold, GraphicsUnit.Pixel)
         Dim gObj4 As GraphicObjects.GraphicObject
-        Dim G1XText As Double
         N_c = x
         Dim L1 As GraphicObjects.LineGraphic
         ' Draws x + 1 lines so both outer edges get a line. Only the x spaces between them, z < x,
@@ -215,7 +212,6 @@ Partial Public Class MainWindow
         Next
 
         Dim gObj5 As GraphicObjects.GraphicObject
-        Dim G1YText As Double
 
         ' Horizontal lines start at Origin_x and run the full room length, not from Start_Offx.
         ' Only their y start is shifted, by Start_Offz.

@@ -49,7 +49,6 @@ Partial Public Class MainWindow
     ''' False and an empty name mark the slot as deleted.
     ''' </summary>
     Sub deletetheBlock()
-        Dim i As Integer
         If Not DesignSurface1.SelectedObject Is Nothing Then
             Me.editsubobjInput.Items.Remove(Me.DesignSurface1.SelectedObject.Name)
             blockObject(Block_id).flag = False
@@ -211,7 +210,7 @@ Partial Public Class MainWindow
     ''' When the last row is deleted, cmbRacksForAdaptive is emptied along with the type entry.
     ''' </summary>
     Sub deletetheRack()
-        Dim i, j, l As Integer
+        Dim i, l As Integer
         Dim MyTmpArr() = Nothing
         Dim Mybvo As RackBuilderVO
         If Not DesignSurface1.SelectedObject Is Nothing Then
@@ -270,7 +269,6 @@ Partial Public Class MainWindow
     ''' unchanged.
     ''' </summary>
     Sub deletetheCRAC()
-        Dim i, j As Integer
         If Not DesignSurface1.SelectedObject Is Nothing Then
             If Me.crackObject(Crac_id).Ductflag = 0 Then
                 Me.editsubobjInput.Items.Remove(Me.DesignSurface1.SelectedObject.Name)

@@ -27,7 +27,6 @@ Partial Public Class MainWindow
         Dim cce As Integer
         Dim zMin As Double = 10000000000.0
         Dim zMax As Double = -10000000000.0
-        Dim zRatio As Double
         Dim countr As Integer = 0 ' For identifying main color-grid for cable cutouts
 
         Dim cableCount As Integer = 0
@@ -59,8 +58,6 @@ Partial Public Class MainWindow
         ' cableCount + 1 slots.
         ReDim xcabcutout(cableCount)
         Dim mincableflo As Double
-        Dim maxcableflo As Double
-        Dim deltaz As Double
         l = 0
 
         cce = postentitycable.SelectedIndex

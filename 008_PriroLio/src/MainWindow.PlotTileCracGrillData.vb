@@ -13,12 +13,12 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function plottilelocdata()
         Dim tdata() As Double
-        Dim upperBound, maxtemp, mintemp, width, x1, tempwidth1 As Double
-        Dim deradius, i, j, k As Integer
+        Dim upperBound, maxtemp, mintemp, width As Double
+        Dim i, j, k As Integer
         mintemp = 10000
         maxtemp = -10000
 
-        Dim x, y, xx, yy, length, breadth As Double '*****11 Jan 2013
+        Dim x, y, length, breadth As Double '*****11 Jan 2013
         Dim count As Integer = 0
         ' CDbl throws on empty or non-numeric text. The bounds are rounded to two places.
         mintemp = Math.Round(CDbl(Me.mintile.Text), 2)
@@ -102,14 +102,14 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function plottileclipdata()
         Dim tdata() As Double
-        Dim upperBound, maxtemp, mintemp, width, x1, tempwidth1 As Double
-        Dim deradius, i, j, k As Integer
+        Dim upperBound, maxtemp, mintemp As Double
+        Dim i, j, k As Integer
 
 
         mintemp = 10000
         maxtemp = -10000
 
-        Dim x, y, xx, yy, length, breadth As Double '*****11 Jan 2013
+        Dim x, y, length, breadth As Double '*****11 Jan 2013
         Dim count As Integer = 0
         ' Assigned straight from the text, without the two-place rounding of plottilelocdata.
         ' Non-numeric or empty text throws.
@@ -183,7 +183,7 @@ Partial Public Class MainWindow
 
     Public Function plotCRACglobdata()
         Dim cdata() As Double
-        Dim temp1 As Double, maxtemp As Double, mintemp As Double, width As Double, x1 As Double, tempwidth1 As Double
+        Dim temp1 As Double, maxtemp As Double, mintemp As Double
         Dim deradius As Double, i As Integer, j As Integer, x As Double, y As Double, length As Double, breadth As Double, count As Integer = 0 '*****11 Jan 2013
         ReDim cdata(crack_count)
         j = postEntityCrac.SelectedIndex
@@ -351,7 +351,7 @@ Partial Public Class MainWindow
 
     Public Function plotGrillglobdata()
         Dim cdata() As Double
-        Dim upperBound As Double, maxtemp As Double, mintemp As Double, width As Double, x1 As Double, tempwidth1 As Double
+        Dim upperBound As Double, maxtemp As Double, mintemp As Double
         Dim deradius As Double, i As Integer, j As Integer, x As Double, y As Double, length As Double, breadth As Double, count As Integer = 0 '*****11 Jan 2013
         ReDim cdata(gril_count)
         j = postEntityGrill.SelectedIndex
@@ -429,8 +429,8 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function plotCRAClocdata()
         Dim cdata() As Double
-        Dim upperBound, maxtemp, mintemp, width, tempwidth1 As Double
-        Dim x, y, length, breadth As Double, deradius, i, j, count As Integer
+        Dim upperBound, maxtemp, mintemp As Double
+        Dim x, y, length, breadth As Double, i, j, count As Integer
         count = 0
         ReDim cdata(crack_count)
         j = postEntityCrac.SelectedIndex
@@ -456,7 +456,6 @@ Partial Public Class MainWindow
         Next
         Array.Sort(cdata)
 
-        Dim x11, y11, xx, yy, length1, breadth1 As Double '*****11 Jan 2013
 
         ' CDbl throws on empty or non-numeric text.
         mintemp = Math.Round(CDbl(minCrac.Text), 2)
@@ -593,8 +592,8 @@ Partial Public Class MainWindow
     End Function
     Public Function plotGrilllocdata()
         Dim tdata() As Double
-        Dim upperBound, maxtemp, mintemp, width, x1, tempwidth1 As Double
-        Dim deradius, i, j, k As Integer
+        Dim upperBound, maxtemp, mintemp As Double
+        Dim i, j As Integer
         Dim x, y, length, breadth As Double
         mintemp = 10 ^ 10
         maxtemp = -1 * mintemp

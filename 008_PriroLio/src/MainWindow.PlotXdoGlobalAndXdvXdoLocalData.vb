@@ -12,9 +12,6 @@ Partial Public Class MainWindow
     Public Function plotxdoglobdata()
 
         Dim supCoolArr() As Double
-        Dim spTempTmp As Double
-        Dim rtTempTmp As Double
-        Dim fluxTmp As Double '上下限
         ' These starting values sit outside the expected readings, so the first matching unit
         ' replaces them. If no unit matches, they reach the legend unchanged.
         Dim minrtTemp As Double = 10000
@@ -323,9 +320,6 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
     Public Function plotXDVlocdata()
 
         Dim supCoolArr() As Double
-        Dim spTempTmp As Double
-        Dim rtTempTmp As Double
-        Dim fluxTmp As Double '上下限
         Dim minrtTemp As Double = 10000
         Dim maxrtTemp As Double = -10000
         Dim minspTemp As Double = 10000
@@ -551,9 +545,6 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
     Public Function plotXDOlocdata()
 
         Dim supCoolArr() As Double
-        Dim spTempTmp As Double
-        Dim rtTempTmp As Double
-        Dim fluxTmp As Double '上下限
         Dim minrtTemp As Double = 10000
         Dim maxrtTemp As Double = -10000
         Dim minspTemp As Double = 10000

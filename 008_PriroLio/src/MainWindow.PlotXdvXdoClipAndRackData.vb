@@ -22,7 +22,6 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
         Dim minvalue As Double
         Dim maxvalue As Double
         Dim minvaluec As Double
-        Dim maxvaluec As Double
         Dim x As Double
         Dim y As Double
         Dim width As Double
@@ -225,7 +224,6 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
         Dim minvalue As Double
         Dim maxvalue As Double
         Dim minvaluec As Double
-        Dim maxvaluec As Double
         Dim x As Double
         Dim y As Double
         Dim width As Double
@@ -377,7 +375,6 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
         Dim minvalue As Double
         Dim maxvalue As Double
         Dim minvaluec As Double
-        Dim maxvaluec As Double
         Dim x As Double
         Dim y As Double
         Dim width As Double
@@ -478,7 +475,6 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
         Dim minvalue As Double
         Dim maxvalue As Double
         Dim minvaluec As Double
-        Dim maxvaluec As Double
         Dim x As Double
         Dim y As Double
         Dim width As Double

@@ -24,14 +24,12 @@ Partial Public Class MainWindow
 
         Dim rack_data_file_path As String
         Dim rackNum As Integer
-        Dim inner_i As Integer
         Dim index_file As StreamReader
         Dim splitRegex As Regex
         Dim nfi As New NumberFormatInfo
         nfi.NumberDecimalSeparator = "."
         Dim tokens() As String
         Dim cri_heat_flux() As Double
-        Dim temp_file_path As String
         Dim parasimvo As ParaSimVO
         Dim findex As Integer
         ' Any exception ends the method. The handler returns nothing, so the caller receives
@@ -358,7 +356,6 @@ Partial Public Class MainWindow
 
         Dim rack_data_file_path, rack_data_file_path2 As String
         Dim rackNum As Integer
-        Dim inner_i As Integer
         Dim index_file, index_file2 As StreamReader
         Dim splitRegex As Regex
         Dim tokens2() As String
@@ -443,7 +440,6 @@ Partial Public Class MainWindow
         Dim casd As New ArrayList
         Dim rack_data_file_path As String
         Dim rackNum As Integer
-        Dim inner_i As Integer
         Dim index_file As StreamReader
         Dim splitRegex As Regex
         Dim tokens2() As String
@@ -453,7 +449,6 @@ Partial Public Class MainWindow
 
         Dim myarrayn As New ArrayList
 
-        Dim i As Integer
         Dim rloop As Integer
 
         If (ArrAllParaSim.Count > 0 And ParaSimFlag = 1) Then
@@ -532,7 +527,6 @@ Partial Public Class MainWindow
         Dim nfi As New NumberFormatInfo
         nfi.NumberDecimalSeparator = "."
         Dim xdvrow_file_path As String
-        Dim rackNum As Integer
         Dim inner_i As Integer
         Dim index_file As StreamReader
         Dim splitRegex As Regex
@@ -663,7 +657,6 @@ Partial Public Class MainWindow
             Next
         End If
         index_file.Close()
-        Dim val As Integer
         If (ArrAllParaSim.Count > 0 And ParaSimFlag = 1) Then
             If cmbParaSimForCV.SelectedIndex <> -1 Then
                 Dim trial_num_str As String = cmbParaSimForCV.SelectedItem.ToString.Substring(5, cmbParaSimForCV.SelectedItem.ToString.Length - 5)

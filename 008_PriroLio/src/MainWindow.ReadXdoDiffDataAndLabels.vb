@@ -50,7 +50,7 @@ Partial Public Class MainWindow
     ''' missing.
     ''' </summary>
     Public Function readxdoData() As Boolean
-        Dim i, j, k As Integer
+        Dim i, j As Integer
         Dim file As String
         Dim format As New System.Globalization.NumberFormatInfo()
         format.NumberDecimalSeparator = "."
@@ -252,7 +252,7 @@ Partial Public Class MainWindow
     Public Function readdiffData() As Boolean
         Dim format As New System.Globalization.NumberFormatInfo()
         format.NumberDecimalSeparator = "."
-        Dim i, j, k As Integer
+        Dim i, j As Integer
         Dim file As String
         If ArrAllParaSim.Count > 0 And ParaSimFlag = 1 Then
             If cmbParaSimForCV.SelectedIndex <> -1 Then
@@ -408,7 +408,6 @@ Partial Public Class MainWindow
     ''' … 102, 106.
     ''' </summary>
     Public Function putthelabel(ByVal min As Double, ByVal max As Double)
-        Dim i As Integer
         ' If max equals min, the step is 0 and all nine labels show min.
         Dim scaleinter As Double = (max - min) / 23
         ' The Double is turned into text with the current culture, so the decimal mark follows the
@@ -437,7 +436,6 @@ Partial Public Class MainWindow
     ''' Same 23-step layout as putthelabel. Only the number of decimal places depends on frUnit.
     ''' </summary>
     Public Function puttilelabel(ByVal min As Double, ByVal max As Double)
-        Dim i As Integer
         Dim scaleinter As Double = (max - min) / 23
         Dim Accuracy As Integer
         ' frUnit = 0 rounds labels to whole numbers; any other value keeps 2 decimals.

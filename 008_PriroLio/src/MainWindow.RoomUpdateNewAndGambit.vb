@@ -18,7 +18,6 @@ Partial Public Class MainWindow
     Public Function roomUpdate_new(ByVal switch As Integer, ByVal showCRAC As Integer, ByVal showRack As Integer, ByVal showTile As Integer, ByVal showBaffle As Integer, ByVal showBlock As Integer, ByVal showCable As Integer, ByVal showGrill As Integer, ByVal showXDV As Integer, ByVal showXDO As Integer, ByVal showDIFF As Integer, ByVal show1Duct As Integer)
         Dim j, d As Integer
         Dim b, a As Integer
-        Dim g As GraphicObject
         Dim i As Integer
         Dim w, x, y, z As Double
         Dim colorIndex As Integer = 0
@@ -559,7 +558,7 @@ Partial Public Class MainWindow
     ''' array.
     ''' </summary>
     Public Function ReturnServerCount(ByVal RackName As String, ByVal ID As Integer) As Integer
-        Dim i, b As Integer
+        Dim i As Integer
         Dim ServerCount As Integer = 0
         For i = 0 To ArrAllRackInfo.Count - 1
             Dim arrRackDetails As Object()

@@ -26,7 +26,6 @@ Partial Public Class MainWindow
         Dim formatprovider As New System.Globalization.NumberFormatInfo()
         formatprovider.NumberDecimalSeparator = "."
         Try
-            Dim count As Integer
             Dim i, j As Integer
             Dim bytes() As Byte
             Dim ASCII As New ASCIIEncoding()

@@ -618,7 +618,6 @@ Partial Public Class MainWindow
 #Region " crack Temp"
     Public Function readCracData() As Boolean
         Dim data_file As String
-        Dim fs As FileStream
         Dim data_file1 As String
 
         Dim regex As New System.Text.RegularExpressions.Regex(" = ")
@@ -627,15 +626,14 @@ Partial Public Class MainWindow
         Dim info() As String
 
         Dim ci As New Globalization.NumberFormatInfo
-        Dim i, j, k, cnt As Integer
+        Dim i, j, k As Integer
         ci.NumberDecimalSeparator = "."
 
         Dim sr1 As StreamReader
-        Dim regex1 As System.Text.RegularExpressions.Regex
         Dim info1() As String
         Dim value As Integer
         Dim crackTemps() As Double
-        Dim x, y, t1, t3, y1, y2 As Double
+        Dim x As Double
 
         If ArrAllParaSim.Count > 0 And ParaSimFlag = 1 Then
             If cmbParaSimForCV.SelectedIndex <> -1 Then
@@ -881,7 +879,6 @@ Partial Public Class MainWindow
         Dim regex As System.Text.RegularExpressions.Regex
 
         Dim info() As String
-        Dim value As Integer
 
         ' Per-trial files are used here only when more than one trial entry exists. Otherwise the
         ' top-level journal is read.
@@ -906,7 +903,6 @@ Partial Public Class MainWindow
 
         Dim blockTemps() As Double
         ReDim blockTemps(block_count)
-        Dim x, y, t1, t3, y1, y2 As Double
 
         For i = 0 To block_count - 1
             If blockObject(i).flag = True Then

@@ -31,25 +31,16 @@ Partial Public Class MainWindow
         Dim i As Integer
         Dim savedGraphLength As Double
         Dim currentGraphLength As Double
-        Dim res
 
-        Dim b As Integer, jg As Integer, ke As Integer
 
         DesignSurface1.DeleteObject(arrowObject1)
         DesignSurface1.DeleteObject(arrowObject2)
         DesignSurface1.DeleteObject(textObject1)
         DesignSurface1.DeleteObject(textObject2)
 
-        Dim tempColObj As GraphicObject
-        Dim tempRowObj As GraphicObject
         Dim tempObj As GraphicObject
-        Dim tempgrid As GraphicObject
-        Dim templist As GraphicObject
-        Dim RackRow As Integer
-        Dim RackCol As Integer
 
         Dim BesidesCrac As Double, BesidesRack As Double
-        Dim tempString As String
         Dim id As Integer
         For i = 0 To (arlRowObject.Count - 2)
             tempObj = CType(arlRowObject(i), GraphicObject)

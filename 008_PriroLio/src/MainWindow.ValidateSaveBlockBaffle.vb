@@ -404,7 +404,6 @@ Partial Public Class MainWindow
 
             Dim sr As New StreamReader(s)
             Dim BaffleObject As New BaffleVO
-            Dim i As Integer
             ' The first line of a baffle record is read and then overwritten, so only the second
             ' line is kept as the name.
             BaffleObject.name = sr.ReadLine
@@ -468,7 +467,6 @@ Partial Public Class MainWindow
             s = New System.IO.MemoryStream(byteTemp)
 
             Dim sr As New StreamReader(s)
-            Dim i As Integer
             Dim NumberFormatInfo As New NumberFormatInfo()
             NumberFormatInfo.NumberDecimalSeparator = "."
 

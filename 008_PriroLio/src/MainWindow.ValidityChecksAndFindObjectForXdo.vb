@@ -84,7 +84,7 @@ line:
     ''' change and Non Raised floor is selected again.
     ''' </summary>
     Public Function ValidityCheckForTFCrack() As Integer
-        Dim i, j, flag As Integer
+        Dim i, flag As Integer
         flag = 0
         If raisedFloor.Checked Then
             For i = 0 To crackObject.Count - 1
@@ -199,7 +199,7 @@ line:
     ''' Finds what lies under the footprint of the current unit's XDO. It returns no value.
     ''' </summary>
     Public Function findTheObjectForXDO()
-        Dim i, j As Integer
+        Dim i As Integer
         Dim x11, y11 As Double
         Dim x22, y22 As Double
         Dim x33, y33 As Double
@@ -296,9 +296,7 @@ line:
     ''' </summary>
     Public Function finalCehck() As Boolean
         Dim i, j As Integer
-        Dim x11, y11, x22, y22, x33, y33, x44, y44, z11, z22 As Double
-        Dim obj1type, obj1name As String
-        Dim obj2type As String
+        Dim x11, y11, x22, y22, x33, y33, z11, z22 As Double
         Dim z33, z44 As Double
         j = 0
         For i = 0 To SupCool_count - 1
@@ -351,7 +349,7 @@ line:
     ''' elevation.
     ''' </summary>
     Public Function findtheObject()
-        Dim i, j As Integer
+        Dim i As Integer
         Dim x11, y11, x22, y22, x33, y33, x44, y44 As Double
         Dim obj1type, obj1name As String
         Dim x333, y333 As Double
