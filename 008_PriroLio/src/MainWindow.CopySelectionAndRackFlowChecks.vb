@@ -373,9 +373,7 @@ Partial Public Class MainWindow
     Public Function findtheXLoc(ByVal col As Integer) As Double
         Dim t1 As Double = returnToFeet(objRoom.RoomLength, objRoom.RoomLUnit)
         Dim t2 As Double = returnToFeet(objRoom.RoomWidth, objRoom.RoomWUnit)
-        Dim xs As Double
-        xs = 2 * col + 0.5 * sdx / convertGraphLength
-        Return xs
+        Return 2 * col + 0.5 * sdx / convertGraphLength
     End Function
     ''' <summary>
     ''' Same mapping for rows, using sdz.
@@ -383,9 +381,7 @@ Partial Public Class MainWindow
     Public Function findtheZLoc(ByVal row As Integer) As Double
         Dim t1 As Double = returnToFeet(objRoom.RoomLength, objRoom.RoomLUnit)
         Dim t2 As Double = returnToFeet(objRoom.RoomWidth, objRoom.RoomWUnit)
-        Dim zs As Double
-        zs = 2 * row + 0.5 * sdz / convertGraphLength
-        Return zs
+        Return 2 * row + 0.5 * sdz / convertGraphLength
     End Function
     ''' <summary>
     ''' Shoelace formula returning the signed area, whose sign follows vertex order. One point gives
