@@ -44,7 +44,6 @@ Partial Public Class MainWindow
         Dim ii As Integer
         Dim xt1, xt2, yt1, yt2 As Double
         ii = 0
-        Dim gg As Boolean = True
         xdist = returntofeetindex(rackObject(cur_rack).xPos, rackObject(cur_rack).xunit)
         zdist = returntofeetindex(rackObject(cur_rack).zPos, rackObject(cur_rack).zunit)
         lenth = returntofeetindex(rackObject(cur_rack).length, rackObject(cur_rack).lunit)
@@ -251,7 +250,6 @@ Partial Public Class MainWindow
         Dim ff As Boolean = False
         Dim ii As Integer
         ii = 0
-        Dim gg As Boolean = True
         Dim svx, svz, evx, evz As Double
         ' The opening spans x to x + len and z to z + wid in feet: x 4 with len 2 gives 4 to 6.
         svx = returntofeetindex(cableObject(cur_cable).x, cableObject(cur_cable).xunit)
@@ -389,7 +387,6 @@ Partial Public Class MainWindow
         Dim ii As Integer
         Dim xt1, xt2, yt1, yt2 As Double
         ii = 0
-        Dim gg As Boolean = True
         xdist = returntofeetindex(rackObject(cur_rack).xPos, rackObject(cur_rack).xunit)
         zdist = returntofeetindex(rackObject(cur_rack).zPos, rackObject(cur_rack).zunit)
         lenth = returntofeetindex(rackObject(cur_rack).length, rackObject(cur_rack).lunit)
@@ -726,7 +723,6 @@ Partial Public Class MainWindow
     ''' caller passes the opening first and the object second.
     ''' </summary>
     Public Function newycheckIntersect(ByVal sx1 As Double, ByVal ex1 As Double, ByVal sx2 As Double, ByVal ex2 As Double) As Boolean 'Determines the pt of intersection
-        Dim dx = 0.001
         sx1 = Math.Round(sx1, 2)
         ex1 = Math.Round(ex1, 2)
         sx2 = Math.Round(sx2, 2)

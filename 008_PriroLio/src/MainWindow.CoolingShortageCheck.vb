@@ -149,7 +149,6 @@ Partial Public Class MainWindow
 
         Dim TotalCrackAir As Integer = 0
         Dim TotalCrackFlow As Double = 0
-        Dim TotalCrackRef As Integer = 0
         Dim HeatTotalWatt As Double = 0
         Dim tempDeltaT As Double = 0
 
@@ -963,7 +962,6 @@ Partial Public Class MainWindow
                             ServerList = RackBuilderObject.ArrServerInfo
                         End If
                         If ServerList.Count <> 0 Then
-                            Dim ServerListItem As Object = 0
                             ' Each server adds its own flow and heat. The rack's thermalCond
                             ' decides the method for all of its servers.
                             For ServerIndex As Integer = 0 To ServerList.Count - 1

@@ -35,7 +35,6 @@ Partial Public Class MainWindow
             Dim removeObject As New GraphicObjectCollection
             Dim rSelectObj2 As New GraphicObjectCollection
             Dim rSelectObj3 As New GraphicObjectCollection
-            Dim tdx As Double = 0.0
 
             Dim i, j, h, l As Integer
             l = selectobject3.Count - 1

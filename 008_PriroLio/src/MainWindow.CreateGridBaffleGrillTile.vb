@@ -341,7 +341,6 @@ Partial Public Class MainWindow
                          ByVal wid As Double, ByVal name As String, ByVal clr As System.Drawing.Color, ByVal align As Integer, ByVal count As Integer, ByVal num As Integer)
         Dim Lenunscaled As Double = len
         Dim Widunscaled As Double = wid
-        Dim m As Object = 0
         Dim vRB As GraphicObjects.RectangleGraphic
         Dim L1 As GraphicObjects.LineGraphic
         Dim gObj1 As GraphicObjects.GraphicObject

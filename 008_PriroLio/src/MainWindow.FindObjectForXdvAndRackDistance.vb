@@ -217,7 +217,6 @@ Partial Public Class MainWindow
 
         Dim i, j As Integer
         Dim p1x, p1z, l, w As Double
-        Dim col As Integer = 0
         ' A sentinel larger than any expected distance, so the first active cell always becomes
         ' the nearest.
         Dim minDistance As Double = 100000000
@@ -338,7 +337,6 @@ Partial Public Class MainWindow
 
         Dim i, j As Integer
         Dim p1x, p1z, l, w As Double
-        Dim col As Integer = 0
         Dim minDistance As Double = 100000000
         Dim minCol As Integer = -1
         Dim minRow As Object = -1
@@ -432,7 +430,6 @@ Partial Public Class MainWindow
 
         Dim i, j As Integer
         Dim p1x, p1z, l, w As Double
-        Dim col As Integer = 0
         Dim minDistance As Double = 100000000
         Dim minCol As Integer = -1
         Dim minRow As Object = -1
@@ -513,7 +510,6 @@ Partial Public Class MainWindow
 
         Dim i, j As Integer
         Dim p1x, p1z, l, w As Double
-        Dim col As Integer = 0
         Dim minDistance As Double = 100000000
         Dim minCol As Integer = -1
         Dim minRow As Object = -1
@@ -561,7 +557,6 @@ Partial Public Class MainWindow
         Else
             Dim RoomHt = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
             If SupCoolobject(SupCool_id).make = 0 Then
-                Dim checkHt As Boolean = True
                 ' The height is taken from the base cooler (minCol), not from the one being
                 ' edited.
                 totHt = returntofeetindex(SupCoolobject(minCol).XDV.sy, SupCoolobject(minCol).XDV.syunit) + 1.16 + 1.16

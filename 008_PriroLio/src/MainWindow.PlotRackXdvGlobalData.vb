@@ -357,7 +357,6 @@ Partial Public Class MainWindow
         For index = 0 To SupCool_count - 1
             If SupCoolobject(index).flag Then
                 If SupCoolobject(index).make = 0 Then
-                    Dim lttemp As Boolean = True
                     ReDim sort_list(SupCoolobject(index).num)
                     For i = 0 To SupCoolobject(index).num - 1
                         sort_list(i) = SupCoolobject(index).XDV.spTemp(i)

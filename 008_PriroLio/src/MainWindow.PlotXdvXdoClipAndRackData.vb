@@ -239,7 +239,6 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag Then
                 If SupCoolobject(i).make = 1 Then
-                    Dim flag As Boolean = True
                     ReDim temp(SupCoolobject(i).num)
                     x = SupCoolobject(i).SupCoolGraphicobject.X
                     y = SupCoolobject(i).SupCoolGraphicobject.Y

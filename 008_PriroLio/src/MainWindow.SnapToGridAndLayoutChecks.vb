@@ -120,7 +120,6 @@ Partial Public Class MainWindow
         Try
             Dim i As Integer = 0
             Dim str() As Object
-            Dim rowcount As Integer = 0
             Dim j As Integer = 0
             Dim arrRack As New ArrayList
             For i = 0 To ArrAllRackInfo.Count - 1

@@ -188,7 +188,6 @@ Partial Public Class MainWindow
         Dim DirOnClient As String = SimUserModule.SimLoc & "\" & SimUserModule.SimName & "\"
         Dim logFileStatusFlag As Boolean = False
 
-        Dim SimStatusLogFile As String = ""
         Dim status As Integer
 
         Dim dic As New SortedList()
@@ -218,7 +217,6 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function ReturnLastCompleteTrialID() As Integer
 
-        Dim count_tr As Integer = 0
         Dim max_tr As Integer
         Dim file_string As String
         Dim arr(100) As String
