@@ -494,16 +494,14 @@ Partial Public Class MainWindow
             End If
 
         End If
-        Dim mRecrtangleGraphic As New PriroLio.GraphicObjects.RectangleGraphic(x, y, len, wid)
-        Dim mGraphicObj As PriroLio.GraphicObjects.GraphicObject
+        Dim rectGraphic As New PriroLio.GraphicObjects.RectangleGraphic(x, y, len, wid)
 
-        mRecrtangleGraphic.Fill = False
-        mRecrtangleGraphic.FillColor = System.Drawing.Color.Blue
+        rectGraphic.Fill = False
+        rectGraphic.FillColor = System.Drawing.Color.Blue
         ' The outline is drawn unfilled, one tenth of line_width thick.
-        mRecrtangleGraphic.LineWidth = line_width / 10
-        mRecrtangleGraphic.LineColor = System.Drawing.Color.Black
-        mGraphicObj = mRecrtangleGraphic
-        Return mGraphicObj
+        rectGraphic.LineWidth = line_width / 10
+        rectGraphic.LineColor = System.Drawing.Color.Black
+        Return rectGraphic
     End Function
     ''' <summary>
     ''' Maps a value in 0..1 onto 24 equal bands running from blue through cyan, green and yellow to
