@@ -30,16 +30,16 @@ Partial Public Class MainWindow
 
                 ' 03-May-2017
 
-                Dim abd, asafes, heightref As Double
+                Dim heightFeet, heightFromPlenumTop, heightref As Double
 
                 If blockObject(Block_id).loc = 1 Then
                     heightref = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                    abd = returntofeetindex(editBlockIrregYNew.Text, editBlockIrregYUnit.SelectedIndex)
+                    heightFeet = returntofeetindex(editBlockIrregYNew.Text, editBlockIrregYUnit.SelectedIndex)
                     ' Only for loc = 1: the height is stored relative to the plenum top. For
                     ' example, 0.5 ft in a 2 ft plenum gives -1.5 ft, written back in the unit
                     ' chosen in the combo.
-                    asafes = abd - heightref
-                    Me.editBlockIrregY.Text = returnUsingUnit(asafes, editBlockIrregYUnit.SelectedIndex)
+                    heightFromPlenumTop = heightFeet - heightref
+                    Me.editBlockIrregY.Text = returnUsingUnit(heightFromPlenumTop, editBlockIrregYUnit.SelectedIndex)
 
                 End If
                 ' Runs whatever loc is, so blocks outside loc 1 are updated from the unconverted
@@ -54,9 +54,9 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
         ' Leaving the field commits the value the same way pressing Enter does.
-        Dim abs__1 As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
+        Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
-        editBlockIrregYNew_KeyDown(sender, abs__1)
+        editBlockIrregYNew_KeyDown(sender, enterKey)
 
 
     End Sub
@@ -80,8 +80,8 @@ Partial Public Class MainWindow
                 ' Everything below reads the radius field, not the diameter.
                 Me.editcylyzplanerinput.Text = 0.5 * (editcylyzplanerinputNew.Text)
 
-                Dim abd, heightref, rad As Double
-                abd = returntofeetindex(editcylyzplaneyinputNew.Text, editcylyzplaneyunit.SelectedIndex)
+                Dim heightFeet, heightref, rad As Double
+                heightFeet = returntofeetindex(editcylyzplaneyinputNew.Text, editcylyzplaneyunit.SelectedIndex)
 
                 rad = returntofeetindex(editcylyzplanerinput.Text, editcylyzplanerunit.SelectedIndex)
 
@@ -127,9 +127,9 @@ Partial Public Class MainWindow
 
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
-        Dim abs__1 As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
+        Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
-        editcylyzplanerinputNew_KeyDown(sender, abs__1)
+        editcylyzplanerinputNew_KeyDown(sender, enterKey)
 
     End Sub
     Private Sub editcylxyplanerinputNew_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles editcylxyplanerinputNew.KeyDown
@@ -147,8 +147,8 @@ Partial Public Class MainWindow
 
                 Me.editcylxyplanerinput.Text = 0.5 * (editcylxyplanerinputNew.Text)
 
-                Dim abd, heightref, rad As Double
-                abd = returntofeetindex(editcylxyplaneyinputNew.Text, editcylxyplaneyunit.SelectedIndex)
+                Dim heightFeet, heightref, rad As Double
+                heightFeet = returntofeetindex(editcylxyplaneyinputNew.Text, editcylxyplaneyunit.SelectedIndex)
                 rad = returntofeetindex(editcylxyplanerinput.Text, editcylxyplanerunit.SelectedIndex)
                 heightref = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
 
@@ -181,9 +181,9 @@ Partial Public Class MainWindow
 
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
-        Dim abs__1 As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
+        Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
-        editcylxyplanerinputNew_KeyDown(sender, abs__1)
+        editcylxyplanerinputNew_KeyDown(sender, enterKey)
 
     End Sub
     Private Sub editcylxyplaneyinputNew_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles editcylxyplaneyinputNew.KeyDown
@@ -194,17 +194,17 @@ Partial Public Class MainWindow
 
                 ' 03-May-2017
 
-                Dim abd, asafes, heightref As Double
+                Dim heightFeet, heightFromPlenumTop, heightref As Double
 
                 If blockObject(Block_id).loc = 1 Then
                     heightref = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                    abd = returntofeetindex(editcylxyplaneyinputNew.Text, editcylxyplaneyunit.SelectedIndex)
+                    heightFeet = returntofeetindex(editcylxyplaneyinputNew.Text, editcylxyplaneyunit.SelectedIndex)
                     ' The entered y plus the radius, minus the plenum height, gives the centre
                     ' height measured from the plenum top. For example, y 0.1 ft, radius 0.95 ft
                     ' and plenum 2 ft give -0.95 ft.
-                    abd = abd + returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
-                    asafes = abd - heightref
-                    Me.editcylxyplaneyinput.Text = returnUsingUnit(asafes, editcylxyplaneyunit.SelectedIndex)
+                    heightFeet = heightFeet + returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
+                    heightFromPlenumTop = heightFeet - heightref
+                    Me.editcylxyplaneyinput.Text = returnUsingUnit(heightFromPlenumTop, editcylxyplaneyunit.SelectedIndex)
 
                 End If
 
@@ -219,9 +219,9 @@ Partial Public Class MainWindow
 
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
-        Dim abs__1 As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
+        Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
-        editcylxyplaneyinputNew_KeyDown(sender, abs__1)
+        editcylxyplaneyinputNew_KeyDown(sender, enterKey)
 
     End Sub
 
@@ -233,14 +233,14 @@ Partial Public Class MainWindow
 
                 ' 03-May-2017
 
-                Dim abd, asafes, heightref As Double
+                Dim heightFeet, heightFromPlenumTop, heightref As Double
 
                 If blockObject(Block_id).loc = 1 Then
                     heightref = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                    abd = returntofeetindex(editcylyzplaneyinputNew.Text, editcylyzplaneyunit.SelectedIndex)
-                    abd = abd + returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
-                    asafes = abd - heightref
-                    Me.editcylyzplaneyinput.Text = returnUsingUnit(asafes, editcylyzplaneyunit.SelectedIndex)
+                    heightFeet = returntofeetindex(editcylyzplaneyinputNew.Text, editcylyzplaneyunit.SelectedIndex)
+                    heightFeet = heightFeet + returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
+                    heightFromPlenumTop = heightFeet - heightref
+                    Me.editcylyzplaneyinput.Text = returnUsingUnit(heightFromPlenumTop, editcylyzplaneyunit.SelectedIndex)
 
                 End If
 
@@ -254,9 +254,9 @@ Partial Public Class MainWindow
 
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
-        Dim abs__1 As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
+        Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
-        editcylyzplaneyinputNew_KeyDown(sender, abs__1)
+        editcylyzplaneyinputNew_KeyDown(sender, enterKey)
 
 
     End Sub
@@ -323,7 +323,7 @@ Partial Public Class MainWindow
 
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
-        Dim ffd As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
+        Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
         tileoffsetxunit.SelectedIndex = tilelayout_xoffsetunit
         tileoffsetx.Text = tilelayout_xoffsetdist
@@ -332,18 +332,18 @@ Partial Public Class MainWindow
 
         If feetchecbox = True Then
 
-            ftTile_Click(Nothing, ffd)
+            ftTile_Click(Nothing, enterKey)
 
         Else
-            mmTile_Click(Nothing, ffd)
+            mmTile_Click(Nothing, enterKey)
         End If
 
 
         If snapcheck = True Then
 
-            onTileSnap_Click(Nothing, ffd)
+            onTileSnap_Click(Nothing, enterKey)
         Else
-            offTileSnap_Click(Nothing, ffd)
+            offTileSnap_Click(Nothing, enterKey)
 
         End If
 
@@ -363,13 +363,13 @@ Partial Public Class MainWindow
 
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
-        Dim tslcti As Integer
-        tslcti = editblocklocnew2.SelectedIndex
+        Dim locationIndex As Integer
+        locationIndex = editblocklocnew2.SelectedIndex
 
 
-        Dim gc As GraphicObject
+        Dim savedSelection As GraphicObject
 
-        gc = DesignSurface1.SelectedObject
+        savedSelection = DesignSurface1.SelectedObject
 
         ' The selection is cleared while editblocklocnew changes index and while dummyblock is
         ' deleted. It is restored afterwards, and the location handler is then called once
@@ -389,7 +389,7 @@ Partial Public Class MainWindow
 
         ' The two location lists are in different orders. The index of editblocklocnew2 is mapped,
         ' not copied. For example, 2 maps to 3 and 6 maps to 2.
-        Select Case tslcti
+        Select Case locationIndex
 
             Case 0 ''pdu backside
 
@@ -426,7 +426,7 @@ Partial Public Class MainWindow
 
         End Select
 
-        DesignSurface1.SelectedObject = gc
+        DesignSurface1.SelectedObject = savedSelection
         Call Me.editblocklocnew_SelectedIndexChanged(sender, e)
 
     End Sub
@@ -448,7 +448,6 @@ Partial Public Class MainWindow
 
         '' 03-May-2017
         Dim i As Integer
-        Dim ss As Integer = 0
 
         delRec()
 
@@ -625,13 +624,13 @@ Partial Public Class MainWindow
                     ' in editblockflowRateUnit is only saved after both checks pass.
                     Dim temprise As Double = computethetemprise(returntoCFM(editblockflowRate.Text, blockObject(Block_id).flowUnit), returntoWatt(blockObject(Block_id).heat, blockObject(Block_id).heatUnit))
                     If temprise >= 85 Then
-                        Dim nlm As String
-                        Dim esc As String = vbNewLine
-                        nlm = "Temperature difference across PDU is more than 80 F"
-                        nlm += esc
-                        nlm += esc
-                        nlm += "Please increase the flow rate or reduce the heat load in PDU"
-                        MsgBox(nlm, , "CoolSim:Warning")
+                        Dim message As String
+                        Dim newLine As String = vbNewLine
+                        message = "Temperature difference across PDU is more than 80 F"
+                        message += newLine
+                        message += newLine
+                        message += "Please increase the flow rate or reduce the heat load in PDU"
+                        MsgBox(message, , "CoolSim:Warning")
                         ' The heat-load warning leaves the stored flow unchanged, just as the zero
                         ' check does.
                         editblockflowRate.Text = blockObject(Block_id).flow
@@ -665,12 +664,12 @@ Partial Public Class MainWindow
 
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
 
-        Dim abs__1 As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
+        Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
         ' Commits only when the text differs from the stored flow rounded to 3 decimals. Tabbing
         ' through an unedited field therefore does not re-run the checks or show their messages.
         If Not editblockflowRate.Text = Round(blockObject(Block_id).flow, 3) Then
-            editblockflowRate_KeyDown(sender, abs__1)
+            editblockflowRate_KeyDown(sender, enterKey)
 
         End If
     End Sub
