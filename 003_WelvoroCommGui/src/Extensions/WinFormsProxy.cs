@@ -1276,10 +1276,10 @@ namespace Welvoro.Comm.Gui.Extensions
 			var parent = this.Parent;
 			if (parent != null)
 			{
-				object val = parent.GetContainerObject();
+				object containerObject = parent.GetContainerObject();
 				// A label is built only when the parent's container is a WinForms control, the
 				// parent accepts labels, and this proxy can have one.
-				if (val is Control)
+				if (containerObject is Control)
 				{
 					Control parentControl = (Control)parent.GetContainerObject();
 					bool parentCanAddLabel = parent.GetCanAddLabelObject();
@@ -1337,45 +1337,45 @@ namespace Welvoro.Comm.Gui.Extensions
 
 				if (control is System.Windows.Forms.Control)
 				{
-					System.Windows.Forms.Control temp = (System.Windows.Forms.Control)control;
+					System.Windows.Forms.Control winControl = (System.Windows.Forms.Control)control;
 					if (this.HasMouseEvents)
 					{
-						temp.MouseDown += new System.Windows.Forms.MouseEventHandler(control_MouseDown);
-						temp.MouseUp += new System.Windows.Forms.MouseEventHandler(control_MouseUp);
-						temp.MouseWheel += new System.Windows.Forms.MouseEventHandler(control_MouseWheel);
-						temp.MouseDoubleClick += new System.Windows.Forms.MouseEventHandler(control_MouseDoubleClick);
+						winControl.MouseDown += new System.Windows.Forms.MouseEventHandler(control_MouseDown);
+						winControl.MouseUp += new System.Windows.Forms.MouseEventHandler(control_MouseUp);
+						winControl.MouseWheel += new System.Windows.Forms.MouseEventHandler(control_MouseWheel);
+						winControl.MouseDoubleClick += new System.Windows.Forms.MouseEventHandler(control_MouseDoubleClick);
 					}
 					if (this.HasMouseMoveEvents)
 					{
-						temp.MouseEnter += new EventHandler(control_MouseEnter);
-						temp.MouseHover += new EventHandler(control_MouseHover);
-						temp.MouseLeave += new EventHandler(control_MouseLeave);
-						temp.MouseMove += new System.Windows.Forms.MouseEventHandler(control_MouseMove);
+						winControl.MouseEnter += new EventHandler(control_MouseEnter);
+						winControl.MouseHover += new EventHandler(control_MouseHover);
+						winControl.MouseLeave += new EventHandler(control_MouseLeave);
+						winControl.MouseMove += new System.Windows.Forms.MouseEventHandler(control_MouseMove);
 					}
 					if (this.HasKeyStrokeEvents)
 					{
-						temp.KeyDown += new System.Windows.Forms.KeyEventHandler(control_KeyDown);
-						temp.KeyUp += new System.Windows.Forms.KeyEventHandler(control_KeyUp);
-						temp.KeyPress += new System.Windows.Forms.KeyPressEventHandler(control_KeyPress);
+						winControl.KeyDown += new System.Windows.Forms.KeyEventHandler(control_KeyDown);
+						winControl.KeyUp += new System.Windows.Forms.KeyEventHandler(control_KeyUp);
+						winControl.KeyPress += new System.Windows.Forms.KeyPressEventHandler(control_KeyPress);
 					}
 					// Drag start is attached to MouseDown alongside the regular mouse handler, so
 					// both run on a press.
 					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
 					{
-						temp.MouseDown += new System.Windows.Forms.MouseEventHandler(control_StartDrag);
+						winControl.MouseDown += new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
 					if (this.CanHandleDragAndDrop && ((IGuiSpec)this.ViewSpec).DropEnabled)
 					{
-						temp.DragDrop += new System.Windows.Forms.DragEventHandler(control_DragDrop);
-						temp.DragOver += new System.Windows.Forms.DragEventHandler(control_DragOver);
+						winControl.DragDrop += new System.Windows.Forms.DragEventHandler(control_DragDrop);
+						winControl.DragOver += new System.Windows.Forms.DragEventHandler(control_DragOver);
 					}
 				}
 				if (control is System.Windows.Forms.ToolStripItem)
 				{
-					System.Windows.Forms.ToolStripItem temp = (System.Windows.Forms.ToolStripItem)control;
+					System.Windows.Forms.ToolStripItem toolStripItem = (System.Windows.Forms.ToolStripItem)control;
 					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
 					{
-						temp.MouseDown += new System.Windows.Forms.MouseEventHandler(control_StartDrag);
+						toolStripItem.MouseDown += new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
 				}
 			}
@@ -1404,43 +1404,43 @@ namespace Welvoro.Comm.Gui.Extensions
 
 				if (control is System.Windows.Forms.Control)
 				{
-					System.Windows.Forms.Control temp = (System.Windows.Forms.Control)control;
+					System.Windows.Forms.Control winControl = (System.Windows.Forms.Control)control;
 					if (this.HasMouseEvents)
 					{
-						temp.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_MouseDown);
-						temp.MouseUp -= new System.Windows.Forms.MouseEventHandler(control_MouseUp);
-						temp.MouseWheel -= new System.Windows.Forms.MouseEventHandler(control_MouseWheel);
-						temp.MouseDoubleClick -= new System.Windows.Forms.MouseEventHandler(control_MouseDoubleClick);
+						winControl.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_MouseDown);
+						winControl.MouseUp -= new System.Windows.Forms.MouseEventHandler(control_MouseUp);
+						winControl.MouseWheel -= new System.Windows.Forms.MouseEventHandler(control_MouseWheel);
+						winControl.MouseDoubleClick -= new System.Windows.Forms.MouseEventHandler(control_MouseDoubleClick);
 					}
 					if (this.HasMouseMoveEvents)
 					{
-						temp.MouseEnter -= new EventHandler(control_MouseEnter);
-						temp.MouseHover -= new EventHandler(control_MouseHover);
-						temp.MouseLeave -= new EventHandler(control_MouseLeave);
-						temp.MouseMove -= new System.Windows.Forms.MouseEventHandler(control_MouseMove);
+						winControl.MouseEnter -= new EventHandler(control_MouseEnter);
+						winControl.MouseHover -= new EventHandler(control_MouseHover);
+						winControl.MouseLeave -= new EventHandler(control_MouseLeave);
+						winControl.MouseMove -= new System.Windows.Forms.MouseEventHandler(control_MouseMove);
 					}
 					if (this.HasKeyStrokeEvents)
 					{
-						temp.KeyDown -= new System.Windows.Forms.KeyEventHandler(control_KeyDown);
-						temp.KeyUp -= new System.Windows.Forms.KeyEventHandler(control_KeyUp);
-						temp.KeyPress -= new System.Windows.Forms.KeyPressEventHandler(control_KeyPress);
+						winControl.KeyDown -= new System.Windows.Forms.KeyEventHandler(control_KeyDown);
+						winControl.KeyUp -= new System.Windows.Forms.KeyEventHandler(control_KeyUp);
+						winControl.KeyPress -= new System.Windows.Forms.KeyPressEventHandler(control_KeyPress);
 					}
 					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
 					{
-						temp.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_StartDrag);
+						winControl.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
 					if (this.CanHandleDragAndDrop && ((IGuiSpec)this.ViewSpec).DropEnabled)
 					{
-						temp.DragDrop -= new System.Windows.Forms.DragEventHandler(control_DragDrop);
-						temp.DragOver -= new System.Windows.Forms.DragEventHandler(control_DragOver);
+						winControl.DragDrop -= new System.Windows.Forms.DragEventHandler(control_DragDrop);
+						winControl.DragOver -= new System.Windows.Forms.DragEventHandler(control_DragOver);
 					}
 				}
 				if (control is System.Windows.Forms.ToolStripItem)
 				{
-					System.Windows.Forms.ToolStripItem temp = (System.Windows.Forms.ToolStripItem)control;
+					System.Windows.Forms.ToolStripItem toolStripItem = (System.Windows.Forms.ToolStripItem)control;
 					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
 					{
-						temp.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_StartDrag);
+						toolStripItem.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
 				}
 			}
@@ -1639,16 +1639,16 @@ namespace Welvoro.Comm.Gui.Extensions
 					{
 						bool isContainer = control == m_container;
 						bool isControl = control == m_control;
-						string text = "<Unknown>";
+						string specName = "<Unknown>";
 						if (ViewSpec != null)
 						{
-							text = ViewSpec.Name;
+							specName = ViewSpec.Name;
 						}
 						string conVal = isContainer ? "m_container" : "";
 						string ctrVal = isControl ? "m_control" : "";
 						((Control)control).Tag = isControl ?
-							 String.Format(" : {2}-{1}-{0}", conVal, ctrVal, text) :
-							 String.Format(" : {2}-{1}-{0}", conVal, ctrVal, text);
+							 String.Format(" : {2}-{1}-{0}", conVal, ctrVal, specName) :
+							 String.Format(" : {2}-{1}-{0}", conVal, ctrVal, specName);
 					}
 					if (m_isLocSuspended == false)
 						((Control) control).Update();
@@ -1660,12 +1660,12 @@ namespace Welvoro.Comm.Gui.Extensions
 					{
 						bool isContainer = control == m_container;
 						bool isControl = control == m_control;
-						string text = "<Unknown>";
+						string specName = "<Unknown>";
 						if (ViewSpec != null)
 						{
-							text = ViewSpec.Name;
+							specName = ViewSpec.Name;
 						}
-						((ToolStripItem)control).Tag = String.Format("{0}, {1}, {2}", isControl, isContainer, text);
+						((ToolStripItem)control).Tag = String.Format("{0}, {1}, {2}", isControl, isContainer, specName);
 					}
 				}
 			}
