@@ -583,11 +583,11 @@ namespace Welvoro.Comm.Gui.Extensions
       IDocumentComm front = (IDocumentComm)virtCopy[0];
 
       //Fixup some stuff in the default object from source
-      foreach (string val in copyPropertiesOver)
+      foreach (string propertyName in copyPropertiesOver)
       {
         // Listed properties are carried from the current front document so the new default keeps
         // them.
-        defaultObject.SetPropertyOrAtomValue(val, front.GetPropertyOrAtomValue(val));
+        defaultObject.SetPropertyOrAtomValue(propertyName, front.GetPropertyOrAtomValue(propertyName));
       }
 
       // The old front document is parked in temporary storage before the new default takes slot 0
@@ -1100,9 +1100,9 @@ namespace Welvoro.Comm.Gui.Extensions
     public virtual List<string> GetKnownDataNames(ICommContext context)
     {
       List<string> retVal = new List<string>();
-      foreach(string str in m_statusCache.Keys)
+      foreach(string dataName in m_statusCache.Keys)
       {
-        retVal.Add(str);
+        retVal.Add(dataName);
       }
 
       return retVal;

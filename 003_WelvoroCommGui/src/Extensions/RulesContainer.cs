@@ -75,10 +75,10 @@ namespace Welvoro.Comm.Gui.Extensions
                 ICommandBase ruleComm = (ICommandBase)this[rule];
                 if (context.HasDataItem("ForObjectType") && ruleComm is ModelCommand && !string.IsNullOrEmpty(((ModelCommand)ruleComm).ForObjectType))
                 {
-                    object tmp = context.GetDataItem("ForObjectType");
-                    if (tmp != null)
+                    object forObjectType = context.GetDataItem("ForObjectType");
+                    if (forObjectType != null)
                     {
-                        string tokenType = (string)tmp;
+                        string tokenType = (string)forObjectType;
                         if (!string.IsNullOrEmpty(tokenType))
                         {
                             string ruleType = ((ModelCommand)ruleComm).ForObjectType;
