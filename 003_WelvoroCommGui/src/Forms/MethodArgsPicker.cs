@@ -273,21 +273,20 @@ namespace Welvoro.Comm.Gui.Forms
         {
             // Throws KeyNotFoundException for any control that was not registered by AddArgument.
             Type type = m_controlTypes[control];
-            Control cntrl = control;
-            string val = cntrl.Text;
+            string enteredText = control.Text;
 
             // This matches both the object-picker panel and the file panel, using their first
             // child to tell them apart.
             if (control.GetType() == typeof (FlowLayoutPanel))
             {
-                var cntrl1 = control.Controls[0];
-                if (cntrl1 is Label)
+                var firstChild = control.Controls[0];
+                if (firstChild is Label)
                 {
-                    return ((Label) cntrl1).Tag;
+                    return ((Label) firstChild).Tag;
                 }
-                if (cntrl1 is TextBox)
+                if (firstChild is TextBox)
                 {
-                    return ((TextBox)cntrl1).Text;
+                    return ((TextBox)firstChild).Text;
                 }
             }
             else
@@ -296,8 +295,8 @@ namespace Welvoro.Comm.Gui.Forms
                 // ICommContext falls through to the generic fallback.
                 if (type == typeof (Context.ICommContext))
                 {
-                    if (ContextMap.ContainsKey(val))
-                        return ContextMap[val];
+                    if (ContextMap.ContainsKey(enteredText))
+                        return ContextMap[enteredText];
                     if (ContextMap.Count > 0)
                         return ContextMap[ContextMap.Keys.First()];
                     return new Context.CommContext();
@@ -311,34 +310,34 @@ namespace Welvoro.Comm.Gui.Forms
                 // For non-string types, empty input becomes null, which keeps the Parse calls
                 // below from throwing on blank fields. Non-empty text that is not a number still
                 // throws FormatException.
-                if (type != typeof(string) && string.IsNullOrEmpty(val))
+                if (type != typeof(string) && string.IsNullOrEmpty(enteredText))
                 {
                     return null;
                 }
                 if (type == typeof (string))
                 {
-                    return val;
+                    return enteredText;
                 }
                 if (type == typeof (Int32))
                 {
                     // NumericUpDown text is parsed with the current culture's format.
-                    return Int32.Parse(val);
+                    return Int32.Parse(enteredText);
                 }
                 if (type == typeof(Int64))
                 {
-                    return Int64.Parse(val);
+                    return Int64.Parse(enteredText);
                 }
                 if (type == typeof(Double))
                 {
-                    return Double.Parse(val);
+                    return Double.Parse(enteredText);
                 }
                 if (type == typeof(float))
                 {
-                    return float.Parse(val);
+                    return float.Parse(enteredText);
                 }
                 if (type == typeof(Boolean))
                 {
-                    return StringUtilities.ParseStringToBool(val);
+                    return StringUtilities.ParseStringToBool(enteredText);
                 }
             }
             // Types with no handling come back as a plain placeholder object, not null.
@@ -478,8 +477,8 @@ namespace Welvoro.Comm.Gui.Forms
 
         void file_button_Click(object sender, EventArgs e)
         {
-            var cntrl = (TextBox)((Button)sender).Tag;
-            var val = cntrl.Text;
+            var fileBox = (TextBox)((Button)sender).Tag;
+            var currentFileName = fileBox.Text;
             var methodText = m_methodArgsGroup.Text.ToLower();
 
             // The choice of dialog is guessed from the method name shown in the group box. Names
@@ -490,26 +489,26 @@ namespace Welvoro.Comm.Gui.Forms
                 var dialog = new SaveFileDialog();
                 dialog.Filter = "Objects (*.xml)|*.xml";
                 // Leaves the placeholder out of the dialog's initial file name.
-                if (val != getFileEmptyDisplayStr())
+                if (currentFileName != getFileEmptyDisplayStr())
                 {
-                    dialog.FileName = val;
+                    dialog.FileName = currentFileName;
                 }
                 if (dialog.ShowDialog() == DialogResult.OK)
                 {
-                    cntrl.Text = dialog.FileName;
+                    fileBox.Text = dialog.FileName;
                 }
             }
             else
             {
                 var dialog = new OpenFileDialog();
                 dialog.Filter = "Objects (*.xml)|*.xml";
-                if (val != getFileEmptyDisplayStr())
+                if (currentFileName != getFileEmptyDisplayStr())
                 {
-                    dialog.FileName = val;
+                    dialog.FileName = currentFileName;
                 }
                 if (dialog.ShowDialog() == DialogResult.OK)
                 {
-                    cntrl.Text = dialog.FileName;
+                    fileBox.Text = dialog.FileName;
                 }
             }
         }
