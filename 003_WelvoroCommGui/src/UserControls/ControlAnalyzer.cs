@@ -532,11 +532,11 @@ namespace Welvoro.Comm.Gui.UserControls
         {
            
             object ret = control;
-            object temp = getNextParent(control);
-            while (temp != null)
+            object parent = getNextParent(control);
+            while (parent != null)
             {
-                ret = temp;
-                temp = getNextParent(temp);
+                ret = parent;
+                parent = getNextParent(parent);
             }
             return ret;
         }

@@ -522,11 +522,11 @@ namespace Welvoro.Comm.Gui.UserControls
 			{
 				GuidPath gp = new GuidPath(comm);
 								
-				string val = string.Empty;
+				string valueText = string.Empty;
 				int count = 0;
 				if(comm is IAtomComm)
 				{
-					val = ((IAtomComm)comm).ValueAsString();
+					valueText = ((IAtomComm)comm).ValueAsString();
 				}
 				else if(comm is IContainerComm)
 				{
@@ -535,8 +535,8 @@ namespace Welvoro.Comm.Gui.UserControls
 
 				// Non-atom results, and atoms whose value string is empty, fall back to ToString
 				// so the value column is never blank.
-				if(string.IsNullOrEmpty(val))
-					val = comm.ToString();
+				if(string.IsNullOrEmpty(valueText))
+					valueText = comm.ToString();
 
 				dataResult.Rows.Add(new object[] { 
 														 gp.GetPathFromLastGuid(), 
@@ -544,7 +544,7 @@ namespace Welvoro.Comm.Gui.UserControls
 														 count, 
 														 "",
 														 comm.Type,
-														 val });
+														 valueText });
 				// Results with the same path overwrite earlier map entries, so the last one found
 				// wins on double-click.
 				m_searchMap[gp.GetPathFromLastGuid()] = comm;

@@ -295,9 +295,9 @@ public class ExpressionViewer : System.Windows.Forms.UserControl
 	{
 		if (this.CurrentExpression is IExpressionValue)
 		{
-			IExpressionValue val = (IExpressionValue)CurrentExpression;
-			val.Identifier = m_identityBox.Text;
-			val.Value = m_valueBox.Text;
+			IExpressionValue expressionValue = (IExpressionValue)CurrentExpression;
+			expressionValue.Identifier = m_identityBox.Text;
+			expressionValue.Value = m_valueBox.Text;
 		}
 
 		// The rebuild runs even when nothing was copied, so the panel is also redrawn for
