@@ -54,9 +54,9 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 
 		private static void styleItems(ToolStripItemCollection items, bool topLevel) {
 			foreach (object item in items) {
-				if (item is ToolStripMenuItem item2) {
-					StyleItem(item2, topLevel);
-					styleItems(item2.DropDownItems, topLevel: false);
+				if (item is ToolStripMenuItem menuItem) {
+					StyleItem(menuItem, topLevel);
+					styleItems(menuItem.DropDownItems, topLevel: false);
 				}
 			}
 		}
