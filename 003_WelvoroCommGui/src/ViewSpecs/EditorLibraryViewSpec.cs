@@ -146,17 +146,17 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
 			// the two to run decides the stored flag.
 			Visible = (context.CurrentApplication.IsRunningInAdminMode(context) || context.CurrentApplication.IsRunningInDebugMode(context));
 			if (GetBuddy(context) is IGuiSetupAid) {
-				IGuiSetupAid temp = GetBuddy(context) as IGuiSetupAid;
+				IGuiSetupAid aid = GetBuddy(context) as IGuiSetupAid;
 				// Copies the buddy identity and where-filters from the editor's cached
 				// "ReferenceId" spec, so the reference picker here filters the same way. Needs
 				// m_refId from buildSpec.
-				IViewSpec refSpec = temp.GetCachedViewSpec("ReferenceId",context);
+				IViewSpec refSpec = aid.GetCachedViewSpec("ReferenceId",context);
 				if (refSpec is LibraryReferenceViewSpec) {
-					LibraryReferenceViewSpec tempReference = refSpec as LibraryReferenceViewSpec;
-					m_refId.BuddyId = temp.GUID;
-					m_refId.WhereFields = tempReference.WhereFields;
-					m_refId.WhereColumnFields = tempReference.WhereColumnFields;
-					m_refId.WhereValueFields = tempReference.WhereValueFields;
+					LibraryReferenceViewSpec referenceSpec = refSpec as LibraryReferenceViewSpec;
+					m_refId.BuddyId = aid.GUID;
+					m_refId.WhereFields = referenceSpec.WhereFields;
+					m_refId.WhereColumnFields = referenceSpec.WhereColumnFields;
+					m_refId.WhereValueFields = referenceSpec.WhereValueFields;
 				}
 			}
 			base.Reset(context, recurse);
@@ -168,16 +168,16 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
 		/// </summary>
 		public override void RefreshValues(ICommContext context, bool recurse) {
 			if (GetBuddy(context) is IGuiSetupAid) {
-				IGuiSetupAid temp = GetBuddy(context) as IGuiSetupAid;
+				IGuiSetupAid aid = GetBuddy(context) as IGuiSetupAid;
 
 				IAtomComm refCopy = null;
 
 				// The copy is skipped unless both values are StringComm.
-				if (temp.GetData(DataPath, context) is StringComm) {
-					refCopy = (IAtomComm)temp.GetData(DataPath, context);
+				if (aid.GetData(DataPath, context) is StringComm) {
+					refCopy = (IAtomComm)aid.GetData(DataPath, context);
 				}
-				if ((refCopy != null) && (temp.GetData("ReferenceId", context) is StringComm)) {
-					string id = (temp.GetData("ReferenceId", context) as StringComm).Value;
+				if ((refCopy != null) && (aid.GetData("ReferenceId", context) is StringComm)) {
+					string id = (aid.GetData("ReferenceId", context) as StringComm).Value;
 					refCopy.ValueFromString(id);
 				}
 			}

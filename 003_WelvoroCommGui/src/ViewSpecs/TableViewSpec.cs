@@ -103,14 +103,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             if (!string.IsNullOrEmpty(WantType))
             {
-                List<ICommBase> temp = new List<ICommBase>();
+                List<ICommBase> wantedChildren = new List<ICommBase>();
                 foreach (ICommBase d in data)
                 {
                     // Every item found on the path is cast to ContainerComm when WantType is set,
                     // so the path must resolve to containers.
-                    temp.AddRange(((ContainerComm)d).GetCommChildrenByType(WantType, true));
+                    wantedChildren.AddRange(((ContainerComm)d).GetCommChildrenByType(WantType, true));
                 }
-                return temp;
+                return wantedChildren;
             }
 
             return data;
