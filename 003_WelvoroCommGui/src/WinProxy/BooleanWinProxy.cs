@@ -111,19 +111,19 @@ namespace Welvoro.Comm.Gui.WinProxy
                     else if ((string)value == "1" || ((string)value).ToLower() == "true" || ((string)value).ToLower() == "yes") Value = true;
                     else
                     {
-                        bool val;
-                        if (bool.TryParse((string)value, out val) == false) Value = false;
-                        else Value = val;
+                        bool parsed;
+                        if (bool.TryParse((string)value, out parsed) == false) Value = false;
+                        else Value = parsed;
                     }
                 }
                 else if (value is bool) Value = (bool)value;
                 else
                 {
-                    bool val;
+                    bool parsed;
                     // Non-string, non-bool values go through ToString, so a null value throws
                     // here.
-                    if (bool.TryParse(value.ToString(), out val) == false) Value = false;
-                    else Value = val;
+                    if (bool.TryParse(value.ToString(), out parsed) == false) Value = false;
+                    else Value = parsed;
                 }
             }
         }
