@@ -1290,7 +1290,7 @@ namespace Welvoro.Comm.Gui.Extensions
               // later routes writes to the front document's property.
               retData = CommFactory.ConvertToComm("");
               retData.Name = path;
-              retData.Tag = (object)"Property";
+              retData.Tag = "Property";
             }
           }
           else if (oproperty is ICommBase)
@@ -1301,7 +1301,7 @@ namespace Welvoro.Comm.Gui.Extensions
           {
             retData = CommFactory.ConvertToComm(oproperty);
             retData.Name = path;
-            retData.Tag = (object)"Property";
+            retData.Tag = "Property";
           }
         }
       }
