@@ -206,12 +206,12 @@ namespace Welvoro.Comm.Gui.Extensions
 		{
 			get
 			{
-				System.Drawing.Color textColord = base.TextColor;
+				System.Drawing.Color textColor = base.TextColor;
 				if (this.HasTextColor && this.GetStylableObject() is System.Windows.Forms.Control)
-					textColord = ((Control)this.GetStylableObject()).ForeColor;
+					textColor = ((Control)this.GetStylableObject()).ForeColor;
 				else if (this.HasTextColor && this.GetStylableObject() is System.Windows.Forms.ToolStripItem)
-					textColord = ((System.Windows.Forms.ToolStripItem)this.GetStylableObject()).ForeColor;
-				return textColord;
+					textColor = ((System.Windows.Forms.ToolStripItem)this.GetStylableObject()).ForeColor;
+				return textColor;
 			}
 			set
 			{
@@ -272,12 +272,12 @@ namespace Welvoro.Comm.Gui.Extensions
 		{
 			get
 			{
-				string textFontd = base.TextFont;
+				string textFont = base.TextFont;
 				if (this.HasTextFont && this.GetStylableObject() is System.Windows.Forms.Control)
-					textFontd = ((Control)this.GetStylableObject()).Font.ToString();
+					textFont = ((Control)this.GetStylableObject()).Font.ToString();
 				else if (this.HasTextFont && this.GetStylableObject() is System.Windows.Forms.ToolStripItem)
-					textFontd = ((System.Windows.Forms.ToolStripItem)this.GetStylableObject()).Font.ToString();
-				return textFontd;
+					textFont = ((System.Windows.Forms.ToolStripItem)this.GetStylableObject()).Font.ToString();
+				return textFont;
 			}
 			set
 			{
