@@ -116,26 +116,26 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 			if (!dropDown.IsHandleCreated) {
 				return;
 			}
-			Corners orCreateValue = m_corners.GetOrCreateValue(dropDown);
-			if (orCreateValue.Handle == dropDown.Handle) {
+			Corners corners = m_corners.GetOrCreateValue(dropDown);
+			if (corners.Handle == dropDown.Handle) {
 				return;
 			}
-			orCreateValue.Handle = dropDown.Handle;
+			corners.Handle = dropDown.Handle;
 			// Reset first so a failed call or missing library leaves the square border in place.
-			orCreateValue.Rounded = false;
+			corners.Rounded = false;
 			try {
 				const int DWMWA_WINDOW_CORNER_PREFERENCE = 33;
 				const int DWMWA_BORDER_COLOR = 34;
 				const int DWMWCP_ROUNDSMALL = 3;
-				int attr = DWMWCP_ROUNDSMALL;
+				int cornerPreference = DWMWCP_ROUNDSMALL;
 				// A nonzero result means the system does not support the corner preference; the
 				// border colour is then not attempted either.
-				if (DwmSetWindowAttribute(dropDown.Handle, DWMWA_WINDOW_CORNER_PREFERENCE, ref attr, 4) == 0) {
-					int attr2 = ColorTranslator.ToWin32(s_border);
-					DwmSetWindowAttribute(dropDown.Handle, DWMWA_BORDER_COLOR, ref attr2, 4);
+				if (DwmSetWindowAttribute(dropDown.Handle, DWMWA_WINDOW_CORNER_PREFERENCE, ref cornerPreference, 4) == 0) {
+					int borderColor = ColorTranslator.ToWin32(s_border);
+					DwmSetWindowAttribute(dropDown.Handle, DWMWA_BORDER_COLOR, ref borderColor, 4);
 					// Rounded is set even if the border colour call fails, since its result is not
 					// checked.
-					orCreateValue.Rounded = true;
+					corners.Rounded = true;
 				}
 			} catch (DllNotFoundException) {
 			} catch (EntryPointNotFoundException) {
