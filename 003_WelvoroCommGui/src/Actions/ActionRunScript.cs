@@ -108,8 +108,8 @@ namespace Welvoro.Comm.Gui.Actions {
             var scripts = this.GetCommChildren<ITemplateComm>(false);
             foreach (var c in scripts) {
                 string result = processScript(c, context);
-                var result1 = new StringComm() { Name = string.Format("Script #{0}:{1}: {2}",scriptcount++, runNum,c.Name), Value=result };
-                currentrun.Add(result1);
+                var scriptResult = new StringComm() { Name = string.Format("Script #{0}:{1}: {2}",scriptcount++, runNum,c.Name), Value=result };
+                currentrun.Add(scriptResult);
                 if(string.IsNullOrEmpty(caller)) {
                     caller = c.Name;
                 }

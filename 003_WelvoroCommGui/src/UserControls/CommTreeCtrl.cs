@@ -700,12 +700,12 @@ namespace Welvoro.Comm.Gui.UserControls
                     if(args.Count>0)
                     {
                         argString = "(";
-                        int counter1 = 0;
+                        int argsWritten = 0;
                         foreach (CBPair<Type, string> argType in args)
                         {
                             argString += argType.First.Name + " " +argType.Second;
-                            counter1++;
-                            if (counter1 != args.Count)
+                            argsWritten++;
+                            if (argsWritten != args.Count)
                                 argString += ", ";
                         }
                         argString += ")";
