@@ -247,7 +247,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
          List<IViewSpec> children = parent.GetCommChildren<IViewSpec>(false); // order may matter
          List<IViewSpec> inputViews = new List<IViewSpec>();
          List<string> inputViewTypes = new List<string>(); // for quick compare
-         int n2 = 1;
+         int displayNameIndex = 1;
          foreach (IViewSpec child in children)
          {
             // Grid cell info children are layout data, not inputs.
@@ -255,7 +255,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // Input labels start at display name index 1, because index 0 is the first table
             // column. For example, with display names "Name,Min,Max", the two inputs get "Min" and
             // "Max".
-            child.Label = m_colFieldsDisplayNames[n2++];
+            child.Label = m_colFieldsDisplayNames[displayNameIndex++];
             inputViews.Add(child);
             inputViewTypes.Add(child.FullType);
          }
@@ -358,33 +358,33 @@ namespace Welvoro.Comm.Gui.ViewSpecs
          vmain.NumRows=2;
          Add(vmain);
 
-			float n1 = (float)(43.0);
-			float n2 = (float)(80.0);
+			float leftColumnSize = (float)(43.0);
+			float buttonsColumnSize = (float)(80.0);
 			// With GridWidth unset, the left column takes the remainder, the button column gets 80
 			// and the description column 35. With GridWidth > 0, the left column becomes a percent
 			// of that size and the description column's size becomes 100.
-			float n3 = (float)(65.0 - 30.0);
+			float descriptionColumnSize = (float)(65.0 - 30.0);
 
 			if (GridWidth > 0)
 			{
-				n1 = GridWidth;
-				n3 = (float)(100.0);
+				leftColumnSize = GridWidth;
+				descriptionColumnSize = (float)(100.0);
 			}
 
          ColumnViewSpec vcol1 = new ColumnViewSpec();
          vcol1.Name="LeftColumn";
          vcol1.ColumnType= (GridWidth > 0 ? ColumnSizeType.Percent : ColumnSizeType.Fill);
-         vcol1.ColumnSize=n1; // percent
+         vcol1.ColumnSize=leftColumnSize; // percent
          vmain.Add(vcol1);
          ColumnViewSpec vcol2 = new ColumnViewSpec();
          vcol2.Name="ButtonsColumn";
          vcol2.ColumnType=ColumnSizeType.Percent;
-         vcol2.ColumnSize=n2; // percent
+         vcol2.ColumnSize=buttonsColumnSize; // percent
          vmain.Add(vcol2);
          ColumnViewSpec vcol3 = new ColumnViewSpec();
          vcol3.Name="DescriptionColumn";
          vcol3.ColumnType= ColumnSizeType.Fill;
-         vcol3.ColumnSize=n3; // percent
+         vcol3.ColumnSize=descriptionColumnSize; // percent
          vmain.Add(vcol3);
 			RowViewSpec vrow1 = new RowViewSpec();
          vrow1.Name="TopRow";
