@@ -354,9 +354,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 Dictionary<string, object> values = new Dictionary<string, object>();
 
-                string params1 = buildTarget("WindowChanged", this.CurrentContext);
+                string target = buildTarget("WindowChanged", this.CurrentContext);
                 CommandEventArgs args = new CommandEventArgs
-                    ("WindowChanged", params1, this.CurrentContext, values);
+                    ("WindowChanged", target, this.CurrentContext, values);
                 FireEvent(args, fireEvent);
             }
         }
@@ -369,9 +369,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             Dictionary<string, object> values = new Dictionary<string, object>();
 
-            string params1 = buildTarget("WindowClosed", this.CurrentContext);
+            string target = buildTarget("WindowClosed", this.CurrentContext);
             CommandEventArgs args = new CommandEventArgs
-                ("WindowClosed", params1, this.CurrentContext, values);
+                ("WindowClosed", target, this.CurrentContext, values);
             FireEvent(args, fireEvent);
         }
 
