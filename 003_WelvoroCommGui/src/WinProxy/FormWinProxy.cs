@@ -603,13 +603,13 @@ namespace Welvoro.Comm.Gui.WinProxy
                 }
                 if (right > 0)
                 {
-                    int left1 = (m_mainForm.Left - screen.ScreenWorkingArea.X.Value);
-                    spec.WindowStartRightPercent = (double)(screen.ScreenWorkingArea.Width.Value - left1 - m_mainForm.Width) / (double)(screen.ScreenWorkingArea.Width.Value) * 100;
+                    int leftOffset = (m_mainForm.Left - screen.ScreenWorkingArea.X.Value);
+                    spec.WindowStartRightPercent = (double)(screen.ScreenWorkingArea.Width.Value - leftOffset - m_mainForm.Width) / (double)(screen.ScreenWorkingArea.Width.Value) * 100;
                 }
                 if(bottom > 0)
                 {
-                    int top1 = (m_mainForm.Top - screen.ScreenWorkingArea.Y.Value);
-                    spec.WindowStartBottomPercent = (double)(screen.ScreenWorkingArea.Height.Value - top1 - m_mainForm.Height) / (double)(screen.ScreenWorkingArea.Height.Value) * 100;
+                    int topOffset = (m_mainForm.Top - screen.ScreenWorkingArea.Y.Value);
+                    spec.WindowStartBottomPercent = (double)(screen.ScreenWorkingArea.Height.Value - topOffset - m_mainForm.Height) / (double)(screen.ScreenWorkingArea.Height.Value) * 100;
                 }
             }
         }
