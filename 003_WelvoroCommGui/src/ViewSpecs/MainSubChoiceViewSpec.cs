@@ -159,21 +159,21 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
             // than the number of rows added to the grid.
             grid.NumRows = nRow;
 
-            var l1 = new LabelViewSpec();
-            l1.Name = "HeadingLabel";
-            l1.Label = this.Label;
-            l1.DataPath = "";
-            l1.BuddyId = this.GUID;
-            m_labels.Add(l1);
+            var headingLabel = new LabelViewSpec();
+            headingLabel.Name = "HeadingLabel";
+            headingLabel.Label = this.Label;
+            headingLabel.DataPath = "";
+            headingLabel.BuddyId = this.GUID;
+            m_labels.Add(headingLabel);
 
             var cell1 = new GridCellViewSpec();
             cell1.Name = "CellInfo";
             cell1.Row = 0;
             cell1.Column = 0;
             cell1.ColumnSpan = 4;
-            l1.Add(cell1);
+            headingLabel.Add(cell1);
 
-            grid.Add(l1);
+            grid.Add(headingLabel);
 
             // m tracks grid rows in step with the row loop above: the main radio goes on row m and
             // its sub layout on row m+1.
@@ -229,27 +229,27 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
 
                 int j = 0;
                 foreach(var item in pair.Second){
-                    var r2 = new RadioButtonViewSpec();
-                    r2.Name = string.Format("Sub_{0}.{1}", k, j);
-                    r2.Label = item;
+                    var subRadio = new RadioButtonViewSpec();
+                    subRadio.Name = string.Format("Sub_{0}.{1}", k, j);
+                    subRadio.Label = item;
                     // Each sub radio's DataPath points at its main radio's GUID, which binds the
                     // sub group to its parent option.
-                    r2.DataPath = radio.GUID;
-                    r2.BuddyId = this.GUID;
+                    subRadio.DataPath = radio.GUID;
+                    subRadio.BuddyId = this.GUID;
                     if (k == 0 && j == 0){
-                        r2.Checked = true;
+                        subRadio.Checked = true;
                     }
                     // The Tag receives j before the increment, so the padding below uses the
                     // already incremented value: the first sub item gets TopPadding 4.
-                    r2.Tag = j++;
-                    r2.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
-                    r2.Alignment = Welvoro.Comm.Specs.AlignmentTypes.LeftMiddle;
-                    r2.TopPadding = 4 * j;
-                    r2.BottomPadding = 4 * ((j+1) % 2);
-                    m_labels.Add(r2);
+                    subRadio.Tag = j++;
+                    subRadio.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
+                    subRadio.Alignment = Welvoro.Comm.Specs.AlignmentTypes.LeftMiddle;
+                    subRadio.TopPadding = 4 * j;
+                    subRadio.BottomPadding = 4 * ((j+1) % 2);
+                    m_labels.Add(subRadio);
 
-                    layout.Add(r2);
-                    m_radios[r2.Name] = r2;
+                    layout.Add(subRadio);
+                    m_radios[subRadio.Name] = subRadio;
                 }
 
                 ++k;
@@ -257,15 +257,15 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
             }
 
             // An empty label fills the row after the last option.
-            var z1 = new LabelViewSpec();
+            var emptyLabel = new LabelViewSpec();
             var cell2 = new GridCellViewSpec();
             cell2.Name = "CellInfo";
             cell2.Row = m++;
             cell2.Column = 2;
             cell2.ColumnSpan = 2;
-            z1.Add(cell2);
+            emptyLabel.Add(cell2);
 
-            grid.Add(z1);
+            grid.Add(emptyLabel);
         }
 
         public override void HandleCommandEvent(ICommBase sender, Welvoro.Comm.Commands.CommandEventArgs args){
