@@ -305,9 +305,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                             l.RefreshValues(context, true);
                         }
                     }
-                    var searchTerm2 = msg.Name;
-                    m_tabIdTabMap[tab].Label = searchTerm2;
-                    m_tabIdTabMap[tab].Name = searchTerm2;
+                    var messageName = msg.Name;
+                    m_tabIdTabMap[tab].Label = messageName;
+                    m_tabIdTabMap[tab].Name = messageName;
                     m_tabs.RefreshValues(context, true);
                     m_tabs.PerformLayout(context, true);
                     // The message just given comes to the front, over those shown before.
