@@ -405,7 +405,7 @@ namespace Welvoro.Comm.Gui.UserControls
             else
             {
                 IContainerComm container = (IContainerComm)comm;
-                foreach (ICommBase com in (IContainerComm)container)
+                foreach (ICommBase com in container)
                 {
                     TreeNode n = getViewSpecTreeNode(com);
                     nodes.Add(n);

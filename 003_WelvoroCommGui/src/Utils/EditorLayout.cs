@@ -339,14 +339,14 @@ namespace Welvoro.Comm.Gui.Utils
                 pending = true;
 
                 if (control.IsHandleCreated)
-                    control.BeginInvoke((Action)relayout);
+                    control.BeginInvoke(relayout);
             };
 
             // A relayout requested before the handle existed runs once it does.
             EventHandler handleCreated = delegate
             {
                 if (pending)
-                    control.BeginInvoke((Action)relayout);
+                    control.BeginInvoke(relayout);
             };
 
             control.SizeChanged += sized;

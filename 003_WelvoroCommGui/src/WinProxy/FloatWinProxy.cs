@@ -262,7 +262,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 // once its contents are final.
                 m_floatCtrl.AutoSize = true;
                 ControlUtilities.MonitoredResumeLayout(
-                    (FloatCtrl)m_floatCtrl, m_suspendId);
+                    m_floatCtrl, m_suspendId);
             }
         }
 
