@@ -343,14 +343,14 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 dict.Add( "OriginalValue", LastRawValue );
                 dict.Add( "ValueChanged", ( (IValue)ControlProxy ).StringValue );
             }
-            var tempGuid = GUID;
+            var senderId = GUID;
            // The sender id carries the buddy as "guid,buddyId", so listeners can tell the pair
            // apart.
            if (!string.IsNullOrEmpty ( this.BuddyId) )
             {
-                tempGuid = GUID + "," + BuddyId;
+                senderId = GUID + "," + BuddyId;
             }
-            var args = new CommandEventArgs( "ValueChanged", tempGuid, CurrentContext, dict );
+            var args = new CommandEventArgs( "ValueChanged", senderId, CurrentContext, dict );
             FireEvent( args , fireEvent);
         }
         #endregion

@@ -165,12 +165,12 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 dict.Add( "Checked", ( (IValue)ControlProxy ).StringValue );
             }
-            var tempGuid = GUID;
+            var senderId = GUID;
            if (!string.IsNullOrEmpty ( this.BuddyId) )
             {
-                tempGuid = GUID + "," + BuddyId;
+                senderId = GUID + "," + BuddyId;
             }
-            var args = new CommandEventArgs( "Pressed", tempGuid,CurrentContext, dict );
+            var args = new CommandEventArgs( "Pressed", senderId,CurrentContext, dict );
             FireEvent( args, fireEvent );
         }
         #endregion
