@@ -157,11 +157,11 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         protected override void constructControls()
         {
-            MainGridLayoutTable tmpControl = new MainGridLayoutTable();
-            this.m_control = this.m_container = tmpControl;
+            MainGridLayoutTable table = new MainGridLayoutTable();
+            this.m_control = this.m_container = table;
             // Layout stays suspended from construction until DoLayout resumes it with the same id,
             // so adding children does not relayout after every insert.
-            m_suspendId = ControlUtilities.MonitoredSuspendLayout(tmpControl);
+            m_suspendId = ControlUtilities.MonitoredSuspendLayout(table);
             base.constructControls();
         }
 
