@@ -497,12 +497,12 @@ namespace Welvoro.Comm.Gui.UserControls
 
                 Dictionary<String, CBPair<string, ISideHierarchy>> sides = new Dictionary<string, CBPair<string, ISideHierarchy>>();
 
-                if (m_showSideTrees && comm is ISideHierarchy sideHierarchy2)
+                if (m_showSideTrees && comm is ISideHierarchy sideHierarchy)
                 {
                     // Side groups are keyed by property name; a repeated name keeps the last pair.
                     // A group is added only when at least one related id resolves to an object, so
                     // a property with no live targets produces no empty branch.
-                    foreach (CBPair<string, ISideHierarchy> pair in SearchManager.Instance.GetSideHierarchies<ISideHierarchy>(sideHierarchy2, false, sideHierarchy2.CurrentContext).Keys)
+                    foreach (CBPair<string, ISideHierarchy> pair in SearchManager.Instance.GetSideHierarchies<ISideHierarchy>(sideHierarchy, false, sideHierarchy.CurrentContext).Keys)
                     {
                         if (this.getSideChildren(pair).Count > 0)
                             sides[pair.First] = pair;
