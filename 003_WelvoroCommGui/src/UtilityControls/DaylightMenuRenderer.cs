@@ -99,9 +99,9 @@ namespace Welvoro.Comm.Gui.UtilityControls {
 					}
 				}
 			} else if (e.ToolStrip is MenuStrip) {
-				using (Pen pen2 = new Pen(s_separator)) {
+				using (Pen pen = new Pen(s_separator)) {
 					// Top menu bars get just a bottom divider line, no full frame.
-					e.Graphics.DrawLine(pen2, 0, bounds.Height - 1, bounds.Width, bounds.Height - 1);
+					e.Graphics.DrawLine(pen, 0, bounds.Height - 1, bounds.Width, bounds.Height - 1);
 				}
 			}
 		}
