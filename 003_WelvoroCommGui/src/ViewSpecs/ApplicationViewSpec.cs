@@ -230,12 +230,12 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         }
         public virtual void SelectObjects(List<string> guids, bool fireEvent)
         {
-            Dictionary<string, object> data2 = new Dictionary<string, object>();
-            data2["SelectedIds"] = guids;
+            Dictionary<string, object> data = new Dictionary<string, object>();
+            data["SelectedIds"] = guids;
             string target = buildTarget("RequestSelectMultipleObject", CurrentContext);
-            CommandEventArgs ce2 = new CommandEventArgs("RequestSelectMultipleObject", target, CurrentContext
-                , data2, "", CommandMode.Targeted);
-            FireEvent(ce2, fireEvent);
+            CommandEventArgs args = new CommandEventArgs("RequestSelectMultipleObject", target, CurrentContext
+                , data, "", CommandMode.Targeted);
+            FireEvent(args, fireEvent);
         }
 
         protected virtual void doSelectObject(string guid, ICommContext context)
@@ -290,9 +290,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     ((IForm)ControlProxy).UseWaitCursorForSelf = true;
 
                     Dictionary<string, object> data = new Dictionary<string, object>();
-                    CommandEventArgs args2 = new CommandEventArgs("StartAllBusy", buildTarget("Application.StartAllBusy", args.Context), args.Context, data
+                    CommandEventArgs startBusyArgs = new CommandEventArgs("StartAllBusy", buildTarget("Application.StartAllBusy", args.Context), args.Context, data
                         );
-                    FireEvent(args2, true);
+                    FireEvent(startBusyArgs, true);
                 }
                 m_busyStack.Push(new CBPair<ICommBase, CommandEventArgs>(sender, args));
 
@@ -325,9 +325,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 
                         Dictionary<string, object> data = new Dictionary<string, object>();
-                        CommandEventArgs args2 = new CommandEventArgs("EndAllBusy", buildTarget("Application.EndAllBusy", args.Context), args.Context, data
+                        CommandEventArgs endBusyArgs = new CommandEventArgs("EndAllBusy", buildTarget("Application.EndAllBusy", args.Context), args.Context, data
                             );
-                        FireEvent(args2, true);
+                        FireEvent(endBusyArgs, true);
 
                         // Play refreshes the title, which was skipped in RefreshValues while the
                         // stack was non-empty.
