@@ -2763,8 +2763,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // any sender.
             CommandMode mode = CommandMode.Isolated;
             string target = buildTarget("MouseAction", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("MouseAction", target, SpecSystem.CurrentContext, args, "", mode);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("MouseAction", target, SpecSystem.CurrentContext, args, "", mode);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireKeyStrokeAction(KeyStrokeActions actionType, Dictionary<string, object> data, bool fireEvent)
@@ -2777,8 +2777,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["Key"] = data["Key"];
             }
             string target = buildTarget("KeyStrokeAction", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("KeyStrokeAction", target, SpecSystem.CurrentContext, args);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("KeyStrokeAction", target, SpecSystem.CurrentContext, args);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireRunRule(string name, string action, bool fireEvent)
@@ -2787,8 +2787,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             args["RuleName"] = name;
             args["RuleAction"] = action;
             string target = buildTarget("RunRule", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RunRule", target, CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("RunRule", target, CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireRunRules(string action, bool fireEvent)
@@ -2796,8 +2796,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             Dictionary<string, object> args = new Dictionary<string, object>();
             args["RuleAction"] = action;
             string target = buildTarget("RunRules", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RunRules", target, CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("RunRules", target, CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
 
         }
         /// <summary>
@@ -2864,8 +2864,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["PressedAtY"] = screenCoords.Y;
             }
             string target = buildTarget("Checked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Checked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("Checked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireSelected(bool fireEvent)
@@ -2883,8 +2883,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("Selected", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Selected", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("Selected", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireDoubleClicked(bool fireEvent)
@@ -2904,8 +2904,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("DoubleClicked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireDoubleClicked(Dictionary<string, object> data, bool fireEvent)
@@ -2924,8 +2924,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
             }
             string target = buildTarget("DoubleClicked", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("DoubleClicked", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireDragStarted(Point screenCoords, bool fireEvent)
@@ -2940,8 +2940,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["DraggedToY"] = screenCoords.Y;
             }
             string target = buildTarget("DragStarted", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DragStarted", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("DragStarted", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireDragEnded(bool fireEvent)
@@ -2952,8 +2952,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["DraggedFrom"] = this.GUID;
             }
             string target = buildTarget("DragEnded", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("DragEnded", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("DragEnded", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public virtual void FireGuidsDropped(List<string> guids, IViewSpec from, Point screenCoords, bool fireEvent)
@@ -2965,8 +2965,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             args["DraggedToX"] = screenCoords.X;
             args["DraggedToY"] = screenCoords.Y;
             string target = buildTarget("GuidsDropped", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("GuidsDropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("GuidsDropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
 
         }
         public virtual void FireDropped(IViewSpec from,  Point screenCoords, bool fireEvent)
@@ -2982,8 +2982,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 args["ReferenceTypeId"] = from.ReferenceTypeId;
             }
             string target = buildTarget("Dropped", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("Dropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("Dropped", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         /// <summary>
@@ -3657,8 +3657,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             newContext.AddDataItem("OriginatingPositionY", coordinates.Second);
             newContext.AddObjectItem("OriginatingViewSpec", from);
             string target = buildTarget("Application.RequestShowTasks", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("RequestShowTasks", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("RequestShowTasks", target, SpecSystem.CurrentContext, args, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         /// <summary>
@@ -3675,8 +3675,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             SpecSystem.CurrentContext.AddObjectItem("OriginatingViewSpec", this);
             string target = buildTarget("Application.WatcherUpdate", SpecSystem.CurrentContext);
-            CommandEventArgs args2 = new CommandEventArgs("WatcherUpdate", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
-            FireEvent(args2, fireEvent);
+            CommandEventArgs eventArgs = new CommandEventArgs("WatcherUpdate", target, SpecSystem.CurrentContext, data, "", CommandMode.Isolated);
+            FireEvent(eventArgs, fireEvent);
         }
 
         public System.IO.Stream GetResourceAsStream()
