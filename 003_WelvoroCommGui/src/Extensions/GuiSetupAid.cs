@@ -1241,8 +1241,8 @@ namespace Welvoro.Comm.Gui.Extensions
     {
       ICommBase retData = null;
       CBPair<GuiSetupDataStatus, ICommBase> retVal = new CBPair<GuiSetupDataStatus, ICommBase>(GuiSetupDataStatus.Invalid, null);
-      IVirtualDataHandlerComm virt0 = GetDataHandler(context);
-      IContainerComm virtCopy = virt0.DataCopy;
+      IVirtualDataHandlerComm dataHandler = GetDataHandler(context);
+      IContainerComm virtCopy = dataHandler.DataCopy;
       // The front document of the working copy becomes the current document so path lookups
       // resolve against it.
       if ((virtCopy != null) && (virtCopy.Count > 0))
@@ -1261,13 +1261,13 @@ namespace Welvoro.Comm.Gui.Extensions
       ICommBase virtTemp = null;
       // Temporary data takes priority over the working copy; a path search in the temporary store
       // is done only when the copy had nothing.
-      if (virt0.Temporary.Contains(path))
+      if (dataHandler.Temporary.Contains(path))
       {
-        virtTemp = virt0.Temporary[path];
+        virtTemp = dataHandler.Temporary[path];
       }
       else if (retData == null)
       {
-        virtTemp = virt0.Temporary.FindObject<ICommBase>(path, context);
+        virtTemp = dataHandler.Temporary.FindObject<ICommBase>(path, context);
       }
       if (virtTemp != null)
       {
