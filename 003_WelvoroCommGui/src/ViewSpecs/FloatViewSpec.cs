@@ -210,16 +210,16 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             List<ICommBase> list = GetData(context);
             if (list.Count > 0 && list[0] is DoubleComm)
             {
-                DoubleComm double1 = (DoubleComm)list[0];
+                DoubleComm doubleComm = (DoubleComm)list[0];
 
-                Quantity = double1.Quantity;
+                Quantity = doubleComm.Quantity;
                 updateAcceptableUnits(context);
-                CalculateWithoutOffset = double1.CalculateWithoutOffset;
+                CalculateWithoutOffset = doubleComm.CalculateWithoutOffset;
 
                 IPreferencesComm prefContainer = (IPreferencesComm)((IContainerComm)context.CurrentMainApplication)["Preferences"];
 
                 List<double> preferredValue = new List<double>();
-                preferredValue.Add(double1.PreferredValue);
+                preferredValue.Add(doubleComm.PreferredValue);
 
                 // A value with no quantity has no units to convert between, so units are cleared.
                 if (string.IsNullOrEmpty(Quantity))
@@ -230,7 +230,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 {
                     // Remembers the stored units so the value can be converted if forced defaults
                     // replace them.
-                    string initialUnits = Units = double1.PreferredUnits;
+                    string initialUnits = Units = doubleComm.PreferredUnits;
                     if (prefContainer != null && prefContainer.HasPreference(
                          "General/Units", "Force Default Units", context) && !m_dontUpdateUnits)
                     {
@@ -259,7 +259,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     }
                 }
 
-                string formatString = double1.FormatString;
+                string formatString = doubleComm.FormatString;
                 // The preference digit setting is used only when the data carries no format of its
                 // own. With uppercase letters and 6 digits, the format becomes "G6".
                 if (prefContainer != null && prefContainer.HasPreference(
@@ -287,7 +287,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
                 // A DoubleComm has one range, given as a single min/max pair.
                 List<CBPair<double, double>> pairs = new List<CBPair<double, double>>();
-                pairs.Add(new CBPair<double, double>(double1.RangeMin, double1.RangeMax));
+                pairs.Add(new CBPair<double, double>(doubleComm.RangeMin, doubleComm.RangeMax));
                 ((IValueRanges<double>)ControlProxy).Ranges = pairs;
             }
             else if (list.Count > 0 && list[0] is TripletComm)
