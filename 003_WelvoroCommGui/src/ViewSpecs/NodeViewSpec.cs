@@ -1153,17 +1153,17 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 if (!string.IsNullOrEmpty(BuddyId))
                 {
-                    IGuidComm aid = SearchManager.Instance.GetGuidById<IGuidComm>(BuddyId, context);
-                    if (aid is IGuiSetupAid)
+                    IGuidComm buddy = SearchManager.Instance.GetGuidById<IGuidComm>(BuddyId, context);
+                    if (buddy is IGuiSetupAid)
                     {
-                        IGuiSetupAid aid1 = (IGuiSetupAid)aid;
+                        IGuiSetupAid aid = (IGuiSetupAid)buddy;
                         if (listOfData.Count == 0)
                         {
-                            listOfData.Add(aid1.GetData(DataPath, context));
+                            listOfData.Add(aid.GetData(DataPath, context));
                         }
                         else
                         {
-                            listOfData[0] = aid1.GetData(DataPath, context);
+                            listOfData[0] = aid.GetData(DataPath, context);
                         }
                     }
                 }
