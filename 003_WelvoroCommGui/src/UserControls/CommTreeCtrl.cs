@@ -689,7 +689,7 @@ namespace Welvoro.Comm.Gui.UserControls
             int ccCounter = 0;
             foreach (String groupName in availmethods.Keys)
             {
-                MenuItem?[] gr = new MenuItem[availmethods[groupName].Count];
+                MenuItem?[] methodItems = new MenuItem[availmethods[groupName].Count];
                 int counter = 0;
                 MenuItem menuItem;
                 foreach (String method in availmethods[groupName])
@@ -711,12 +711,12 @@ namespace Welvoro.Comm.Gui.UserControls
                         argString += ")";
                     }
                     {
-                        MenuItem menuItem1 = new MenuItem(method + argString, new EventHandler(objectMethod_Click));
-                        gr[counter++] = menuItem1;
+                        MenuItem methodItem = new MenuItem(method + argString, new EventHandler(objectMethod_Click));
+                        methodItems[counter++] = methodItem;
                     }
                 }
 
-                menuItem = new MenuItem(groupName.ToString(), gr);
+                menuItem = new MenuItem(groupName.ToString(), methodItems);
                 ccMenu[ccCounter++] = menuItem;
             }
 
