@@ -99,31 +99,30 @@ namespace Welvoro.Comm.Extensions
 
         protected virtual void refreshData(ICommContext context)
         {
-            IDocumentComm obj1 = FindObject<IDocumentComm>(DataPath, context);
-            IDocumentComm obj2 = FindObject<IDocumentComm>(LocalDataPath, context);
+            IDocumentComm dataDocument = FindObject<IDocumentComm>(DataPath, context);
+            IDocumentComm localDocument = FindObject<IDocumentComm>(LocalDataPath, context);
             // An earlier copy is removed first, so the local path holds only the latest duplicate
             // of the data document.
-            if (obj2.Contains(obj1.Name))
+            if (localDocument.Contains(dataDocument.Name))
             {
-                obj2.Remove(obj1.Name);
+                localDocument.Remove(dataDocument.Name);
             }
             // The copy keeps the source name, which applyData relies on to find it again.
-            ICommBase obj1a = obj1.Duplicate(obj1.Name);
-            obj2.Add(obj1a);
+            localDocument.Add(dataDocument.Duplicate(dataDocument.Name));
         }
 
         protected virtual void applyData(ICommContext context)
         {
-            IDocumentComm obj1 = FindObject<IDocumentComm>(DataPath, context);
-            IDocumentComm obj2 = FindObject<IDocumentComm>(LocalDataPath, context);
+            IDocumentComm dataDocument = FindObject<IDocumentComm>(DataPath, context);
+            IDocumentComm localDocument = FindObject<IDocumentComm>(LocalDataPath, context);
             // Nothing is applied when no copy exists yet, so refreshData must run before applyData
             // has any effect.
-            if (obj2.Contains(obj1.Name))
+            if (localDocument.Contains(dataDocument.Name))
             {
-                ICommBase obj2a = obj2[obj1.Name];
+                ICommBase localCopy = localDocument[dataDocument.Name];
                 // Only the state of the copy is written back; the copy itself stays in the local
                 // path.
-                obj1.State = obj2a.State;
+                dataDocument.State = localCopy.State;
              }
         }
 
