@@ -154,17 +154,17 @@ namespace Welvoro.Comm.Utils
         /// Infinity or NaN.
         /// </summary>
         public static double Interpolate(double x1, double min1, double max1, double min2, double max2) {
-            double temp1 = max2 - min2;
-            double temp2 = x1 - min1;
-            double temp3 = max1 - min1;
-            return temp1 * temp2 / temp3 + min2;
+            double targetRange = max2 - min2;
+            double offset = x1 - min1;
+            double sourceRange = max1 - min1;
+            return targetRange * offset / sourceRange + min2;
         }
 
         public static float Interpolate(float x1, float min1, float max1, float min2, float max2) {
-            float temp1 = max2 - min2;
-            float temp2 = x1 - min1;
-            float temp3 = max1 - min1;
-            return (temp1 * temp2 / temp3) + min2;
+            float targetRange = max2 - min2;
+            float offset = x1 - min1;
+            float sourceRange = max1 - min1;
+            return (targetRange * offset / sourceRange) + min2;
         }
 
         /// <summary>
@@ -281,10 +281,10 @@ namespace Welvoro.Comm.Utils
             long intValue = 0;
             int index = value.Length - 1;
             while (index >= 0) {
-                long temp = (value[index] - 'A');
+                long letterValue = (value[index] - 'A');
                 long multiplier = (long)System.Math.Pow(26, digit);
 
-                intValue += temp * multiplier;
+                intValue += letterValue * multiplier;
                 // An overflowing long wraps to a negative value, which is what this test catches.
                 if (intValue < 0)
                     throw new OverflowException();
