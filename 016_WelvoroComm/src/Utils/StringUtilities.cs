@@ -320,8 +320,8 @@ namespace Welvoro.Comm.Utils
             string safestr = "";
             for (int i = 0; i < name.Length; i++)
             {
-                int val = (int)name[i];
-                safestr += ((val > 31 && val < 95) ? name[i].ToString() : "_");
+                int charCode = (int)name[i];
+                safestr += ((charCode > 31 && charCode < 95) ? name[i].ToString() : "_");
             }
             return safestr;
         }
@@ -781,9 +781,9 @@ namespace Welvoro.Comm.Utils
             if (obj is List<Object>)
             {
                 List<String> stringlist = new List<String>();
-                foreach (Object obj1 in (List<Object>)obj)
+                foreach (Object element in (List<Object>)obj)
                 {
-                    stringlist.Add(ConvertObjectToString(obj1, provider));
+                    stringlist.Add(ConvertObjectToString(element, provider));
                 }
                 return stringlist.JoinByComma();
             }
@@ -801,9 +801,9 @@ namespace Welvoro.Comm.Utils
             if (obj is System.Collections.IEnumerable)
             {
                 List<String> stringlist = new List<String>();
-                foreach (Object obj1 in (System.Collections.IEnumerable)obj)
+                foreach (Object element in (System.Collections.IEnumerable)obj)
                 {
-                    stringlist.Add(ConvertObjectToString(obj1, provider));
+                    stringlist.Add(ConvertObjectToString(element, provider));
                 }
                 return ConvertObjectToString(stringlist, provider);
             }
