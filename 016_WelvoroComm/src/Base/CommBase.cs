@@ -347,10 +347,10 @@ namespace Welvoro.Comm.Base {
 
     [LaunchableMethod("Base")]
     virtual public bool IsDescendentOf(IContainerComm obj) {
-      var tmp = this.Parent;
-      while (tmp != null) {
-        if (tmp == obj) return true;
-        else tmp = tmp.Parent;
+      var ancestor = this.Parent;
+      while (ancestor != null) {
+        if (ancestor == obj) return true;
+        else ancestor = ancestor.Parent;
       }
       return false;
     }
@@ -1185,13 +1185,13 @@ namespace Welvoro.Comm.Base {
 
 
     virtual protected void getStateXMLFromDictionary(StateBuilder builder, IReporter reporter, ICommContext context) {
-      Dictionary<string, object> obj = builder.GetStateAsDictionary(context);
+      Dictionary<string, object> state = builder.GetStateAsDictionary(context);
       // A single "Comm" wrapper key is unwrapped so that its entries are written at item level.
-      if (((obj.Count == 1) && (obj.ContainsKey("Comm")))) {
-        obj = (Dictionary<string, object>)obj["Comm"];
+      if (((state.Count == 1) && (state.ContainsKey("Comm")))) {
+        state = (Dictionary<string, object>)state["Comm"];
       }
       builder.DoItemBegin(context);
-      foreach (var pair in obj) {
+      foreach (var pair in state) {
         // "Comms" must hold a List<object> of child maps; any other value type makes the cast
         // throw.
         if (pair.Key == "Comms") {
@@ -1316,10 +1316,10 @@ namespace Welvoro.Comm.Base {
     /// enumeration order.
     /// </summary>
     virtual protected void writeState(StateBuilder builder, IReporter reporter, ICommContext context) {
-      Dictionary<string, object> obj = builder.GetStateAsDictionary(context); 
+      Dictionary<string, object> state = builder.GetStateAsDictionary(context); 
       // Do the sort locally...don't rely on the other systems...
       List<string> keys = new List<string>();
-      foreach (var pair in obj) {
+      foreach (var pair in state) {
         keys.Add(pair.Key);
       }
       keys.Sort();
