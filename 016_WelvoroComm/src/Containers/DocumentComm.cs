@@ -529,7 +529,7 @@ namespace Welvoro.Comm.Containers
         [LaunchableMethod("Document")]
         public virtual void UpdateDisplayName(ICommContext context)
         {
-            string temp = Name;
+            string displayName = Name;
             if (!string.IsNullOrEmpty(this.DisplayNameData) && !string.IsNullOrEmpty(DisplayNameFormat))
             {
                 try
@@ -544,15 +544,15 @@ namespace Welvoro.Comm.Containers
                         refs.Add((string)GetPropertyOrAtomValue(p, true));
                     }
 
-                    temp = string.Format(DisplayNameFormat, refs.ToArray());
+                    displayName = string.Format(DisplayNameFormat, refs.ToArray());
                 }
                 catch (FormatException)
                 {
-                    temp = Name;
+                    displayName = Name;
                 }
                 
             }
-            DisplayName = temp;
+            DisplayName = displayName;
         }
         #endregion
         /// <summary>
@@ -625,16 +625,16 @@ namespace Welvoro.Comm.Containers
         protected virtual List<string> getProperFieldsFromContainer(string path, IContainerComm container)
         {
             List<string> retList = new List<string>();
-            string temp = path + container.Name + "_";
+            string prefix = path + container.Name + "_";
             foreach (ICommBase o in container)
             {
                 if (o is IContainerComm)
                 {
-                    retList.AddRange(getProperFieldsFromContainer(temp, (IContainerComm)o));
+                    retList.AddRange(getProperFieldsFromContainer(prefix, (IContainerComm)o));
                 }
                 else if (o is IAtomComm)
                 {
-                    string pFld = temp + GetProperFieldName(o.Name);
+                    string pFld = prefix + GetProperFieldName(o.Name);
                
                     retList.Add(pFld);
                 }
@@ -954,13 +954,13 @@ namespace Welvoro.Comm.Containers
         /// </summary>
         public virtual string EnvironMatch(Match m)
         {
-            string temp = m.ToString();
+            string token = m.ToString();
 
-            if (temp.Length < 4)
+            if (token.Length < 4)
             {
                 return "";
             }
-            string env = temp.Substring(2, temp.Length - 3);
+            string env = token.Substring(2, token.Length - 3);
             return Config.Instance.GetEnviroment(env);
         }
         #endregion
@@ -1210,7 +1210,7 @@ namespace Welvoro.Comm.Containers
                 List<string> split = StringUtilities.SplitByChar(propPath, '.');
                 List<string> splitDisp = StringUtilities.SplitByChar(propName, '.');
 
-                ICommBase obj = aPair.Third;
+                ICommBase owner = aPair.Third;
 
 
                 IStateApplierContainer currentParent = parent; 
@@ -1220,22 +1220,22 @@ namespace Welvoro.Comm.Containers
                     {
                         if (!currentParent.Contains(split[i]))
                         {
-                            IStateApplierContainer temp = new StateApplierContainer();
-                            temp.Name = split[i];
-                            currentParent.Add(temp);
-                            currentParent = temp;
+                            IStateApplierContainer childGroup = new StateApplierContainer();
+                            childGroup.Name = split[i];
+                            currentParent.Add(childGroup);
+                            currentParent = childGroup;
                             propName = splitDisp[i];
                         }
                     }
                 }
                 // A property node is only added when the owning object is a container. The value
                 // is read back through the owner and cast to string.
-                if(obj is IContainerComm)
+                if(owner is IContainerComm)
                 {
                     IStateApplierProperty newProperty = new StateApplierProperty(); 
                     newProperty.Name = propName;
                     newProperty.PropertyName = propPath;
-                    newProperty.PropertyValue = (string)((IContainerComm)obj).GetPropertyOrAtomValue(propPath, true);
+                    newProperty.PropertyValue = (string)((IContainerComm)owner).GetPropertyOrAtomValue(propPath, true);
                     currentParent.Add(newProperty);
                 }
 
