@@ -286,10 +286,10 @@ namespace Welvoro.Comm.Context {
 					if (changed) {
 						obj.SetProperty(applier.PropertyName, applier.PropertyValue);
 					} else {
-						object tempPrev = obj.GetProperty(applier.PropertyName);
+						object valueBefore = obj.GetProperty(applier.PropertyName);
 						obj.SetProperty(applier.PropertyName, applier.PropertyValue);
-						object tempPost = obj.GetProperty(applier.PropertyName);
-						if (tempPrev != tempPost) {
+						object valueAfter = obj.GetProperty(applier.PropertyName);
+						if (valueBefore != valueAfter) {
 							changed = true;
 						}
 					}
