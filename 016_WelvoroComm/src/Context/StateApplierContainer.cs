@@ -276,7 +276,7 @@ namespace Welvoro.Comm.Context {
 				if (obj is IContainerComm) {
 					// Values are compared as strings, so the value is written and the change
 					// flagged only when the text form differs.
-					if (StringUtilities.ConvertObjectToString(((ICommBase)(IContainerComm)obj).GetPropertyOrAtomValue(applier.PropertyName, true)) != applier.PropertyValue) {
+					if (StringUtilities.ConvertObjectToString(obj.GetPropertyOrAtomValue(applier.PropertyName, true)) != applier.PropertyValue) {
 						((IContainerComm)obj).SetPropertyOrAtomValue(applier.PropertyName, applier.PropertyValue);
 						changed = true;
 					}
