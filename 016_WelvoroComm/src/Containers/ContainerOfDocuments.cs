@@ -219,9 +219,9 @@ namespace Welvoro.Comm.Containers
           m_documentTypes = StringUtilities.SplitByComma(value);
         }
         else {
-          foreach (string xd in StringUtilities.SplitByComma(value)) {
-            if (!m_documentTypes.Contains(xd)) {
-              m_documentTypes.Add(xd);
+          foreach (string documentType in StringUtilities.SplitByComma(value)) {
+            if (!m_documentTypes.Contains(documentType)) {
+              m_documentTypes.Add(documentType);
             }
           }
         }
@@ -258,8 +258,8 @@ namespace Welvoro.Comm.Containers
       if (itemComm is IContainerOfDocuments) {
         return true;
       }
-      foreach (string xs in m_documentTypes) {
-        if (CommFactory.IsOfType(itemComm.GetType(), xs)) {
+      foreach (string documentType in m_documentTypes) {
+        if (CommFactory.IsOfType(itemComm.GetType(), documentType)) {
           return true;
         }
       }
@@ -285,14 +285,14 @@ namespace Welvoro.Comm.Containers
       // The children are first copied into a separate container because this.Add inside the loop
       // changes the set of children. Re-adding each child and then resetting its name gives it a
       // freshly generated name.
-      SimpleContainerComm xsc = new SimpleContainerComm();
-      foreach (T xdc in this.GetCommChildren<T>(false)) {
-        xsc.Add(xdc);
+      SimpleContainerComm snapshot = new SimpleContainerComm();
+      foreach (T document in this.GetCommChildren<T>(false)) {
+        snapshot.Add(document);
       }
-      foreach (ICommBase xc in xsc) {
-        T xdc = (T)xc;
-        this.Add(xdc);
-        xdc.ResetName();
+      foreach (ICommBase child in snapshot) {
+        T document = (T)child;
+        this.Add(document);
+        document.ResetName();
       }
     }
 
@@ -301,23 +301,23 @@ namespace Welvoro.Comm.Containers
     }
 
     public override IStateApplierContainer GetBrowsableTree(ICommContext context) {
-      IStateApplierContainer xdc = new StateApplierContainer();
-      xdc.Name = this.Name;
+      IStateApplierContainer tree = new StateApplierContainer();
+      tree.Name = this.Name;
       // When children share a name, the later one overwrites the earlier in dict. Its subtree is
       // then added once for each occurrence of that name in the sorted list.
       Dictionary<string, IDocumentComm> dict = new Dictionary<string, IDocumentComm>();
       List<string> names = new List<string>();
-      foreach (IDocumentComm xc in this.GetCommChildren<IDocumentComm>(false)) {
-        names.Add(xc.Name);
-        dict[xc.Name] = xc;
+      foreach (IDocumentComm document in this.GetCommChildren<IDocumentComm>(false)) {
+        names.Add(document.Name);
+        dict[document.Name] = document;
       }
       // Sorting by name gives a stable browse order that does not depend on insertion order.
       names.Sort();
-      foreach (string xs in names) {
-        IStateApplierContainer xyz = dict[xs].GetBrowsableTree(context);
-        ((IContainerComm)xdc).Add((ICommBase)xyz);
+      foreach (string childName in names) {
+        IStateApplierContainer childTree = dict[childName].GetBrowsableTree(context);
+        ((IContainerComm)tree).Add((ICommBase)childTree);
       }
-      return xdc;
+      return tree;
     }
 
     public override IStateApplierContainer GetTasksTree(ICommContext context) {
@@ -332,13 +332,13 @@ namespace Welvoro.Comm.Containers
     /// These browser and type settings are excluded from database persistence.
     /// </summary>
     protected override List<string> getNonDatabaseFields() {
-      List<string> xs = base.getNonDatabaseFields();
-      xs.Add("HideFromBrowserTree");
-      xs.Add("BrowserGrouping");
-      xs.Add("BrowserGroupingDisplay");
-      xs.Add("DocumentTypes");
-      xs.Add("GroupBy");
-      return xs;
+      List<string> fields = base.getNonDatabaseFields();
+      fields.Add("HideFromBrowserTree");
+      fields.Add("BrowserGrouping");
+      fields.Add("BrowserGroupingDisplay");
+      fields.Add("DocumentTypes");
+      fields.Add("GroupBy");
+      return fields;
     }
 
     public override void MergeWith(
@@ -349,29 +349,29 @@ namespace Welvoro.Comm.Containers
       IContainerComm recInfo,
       ICommContext context
       ) {
-      int xi = 0;
+      int previousCount = 0;
       if (this.RemoveAllChildrenDuringMerge || mergeType.HasFlag(MergeTypes.RemoveAllChildren) ||
           this.RemoveUnmatchedDuringMerge   || mergeType.HasFlag(MergeTypes.RemoveUnmatched)) {
         // Removing all children clears the target before the base merge runs, so every child is
-        // recreated. Otherwise the target's count before the merge is kept in xi so the leftover
-        // children can be trimmed afterwards.
+        // recreated. Otherwise the target's count before the merge is kept in previousCount so the
+        // leftover children can be trimmed afterwards.
         if (this.RemoveAllChildrenDuringMerge || mergeType.HasFlag(MergeTypes.RemoveAllChildren)) {
           comm.AsContainer.ClearAll();
         }
         else {
-          xi = comm.AsContainer.Count;
+          previousCount = comm.AsContainer.Count;
         }
       }
       base.MergeWith(comm, mergeType, excluded, required, recInfo, context);
       if (this.RemoveUnmatchedDuringMerge || mergeType.HasFlag(MergeTypes.RemoveUnmatched)) {
         // Trimming happens only if the target had children before the merge. Of the children the
         // target had before the merge, those with no matching child in this container are removed.
-        if (xi > 0) {
-          int xj = xi - 1;
-          IContainerComm xyz = comm.AsContainer;
-          for (; xj >= 0; xj--) {
-            if (!hasMatchingChild(xyz[xj], xj, mergeType)) {
-              xyz.Remove(xyz[xj]);
+        if (previousCount > 0) {
+          int index = previousCount - 1;
+          IContainerComm target = comm.AsContainer;
+          for (; index >= 0; index--) {
+            if (!hasMatchingChild(target[index], index, mergeType)) {
+              target.Remove(target[index]);
             }
           }
         }
@@ -382,9 +382,9 @@ namespace Welvoro.Comm.Containers
       if (this.IgnoreNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreChildNames)) {
         return index < this.Count;
       }
-      bool xb = this.IgnoreCaseForNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreCaseForChildNames);
-      foreach (ICommBase xc in this.Children) {
-        if (xb ? xc.Name.ToUpper() == target.Name.ToUpper() : xc.Name == target.Name) {
+      bool ignoreCase = this.IgnoreCaseForNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreCaseForChildNames);
+      foreach (ICommBase child in this.Children) {
+        if (ignoreCase ? child.Name.ToUpper() == target.Name.ToUpper() : child.Name == target.Name) {
           return true;
         }
       }
@@ -405,8 +405,8 @@ namespace Welvoro.Comm.Containers
       ) {
       if (this.IgnoreNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreChildNames) ||
           this.IgnoreCaseForNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreCaseForChildNames)) {
-        ICommBase xc1 = null;
-        ICommBase xc2 = null;
+        ICommBase targetChild = null;
+        ICommBase sourceChild = null;
         // Matching by position takes priority. The case-insensitive search below only fills a side
         // that is still null.
         bool ignoreChildNames = this.IgnoreNamesDuringMerge || mergeType.HasFlag(MergeTypes.IgnoreChildNames);
@@ -415,44 +415,44 @@ namespace Welvoro.Comm.Containers
           // Here the child on this side is looked up by name, and the target child is the one at
           // the same index in comm. That requires comm to have at least as many children as that
           // index.
-          xc2 = this[childName];
-          xc1 = comm.AsContainer[xc2.GetIndexInParent()];
+          sourceChild = this[childName];
+          targetChild = comm.AsContainer[sourceChild.GetIndexInParent()];
         }
         if (ignoreCaseForChildNames) {
           // ToUpper is culture-sensitive, so the comparison follows the current culture's casing
           // rules.
-          string xs = childName.ToUpper();
-          if (xc2 == null || xc1 == null) {
-            if (xc2 == null) {
-              foreach (ICommBase xc in this.Children) {
-                if (xc.Name.ToUpper() == xs) {
-                  xc2 = xc;
+          string upperChildName = childName.ToUpper();
+          if (sourceChild == null || targetChild == null) {
+            if (sourceChild == null) {
+              foreach (ICommBase child in this.Children) {
+                if (child.Name.ToUpper() == upperChildName) {
+                  sourceChild = child;
                   break;
                 }
               }
             }
-            if (xc1 == null) {
-              foreach (ICommBase xc in ((IContainerComm)comm).Children) {
-                if (xc.Name.ToUpper() == xs) {
-                  xc1 = xc;
+            if (targetChild == null) {
+              foreach (ICommBase child in ((IContainerComm)comm).Children) {
+                if (child.Name.ToUpper() == upperChildName) {
+                  targetChild = child;
                   break;
                 }
               }
             }
           }
         }
-        bool xb = false;
-        if (xc1 == null && create) {
+        bool created = false;
+        if (targetChild == null && create) {
           // When no target child is found, a duplicate of the source child is stored in comm under
-          // childName. xb tells PostMergeChild that the child was newly created.
-          xc1 = xc2.Duplicate(context);
-          comm.AsContainer[childName] = xc1;
-          xb = true;
+          // childName. The created flag tells PostMergeChild that the child was newly created.
+          targetChild = sourceChild.Duplicate(context);
+          comm.AsContainer[childName] = targetChild;
+          created = true;
         }
-        if (xc1 != null && update) {
-          xc2.MergeWith(root, xc1, mergeType, excluded, required, recInfo, context);
+        if (targetChild != null && update) {
+          sourceChild.MergeWith(root, targetChild, mergeType, excluded, required, recInfo, context);
         }
-        comm.AsContainer.PostMergeChild(this, childName, xb, context);
+        comm.AsContainer.PostMergeChild(this, childName, created, context);
       }
       else {
         base.mergeWithChild(childName, create, update, root, comm,
@@ -474,23 +474,23 @@ namespace Welvoro.Comm.Containers
 
     [LaunchableMethod("ContainerOfDocuments")]
     public virtual string GetBaseChildName(string name, out int numberPart, ICommContext context) {
-      string xs = name.Trim();
-      Regex xr = new Regex(UseChildrenNamingExpression ? ChildrenNamingExpression : @"^(.+)\s+(\d+)$");
+      string baseName = name.Trim();
+      Regex namePattern = new Regex(UseChildrenNamingExpression ? ChildrenNamingExpression : @"^(.+)\s+(\d+)$");
       numberPart = ChildrenNamingStartAtZero ? 0 : 1;
       // The match and both captures run on the untrimmed name, while the no-match result is the
       // trimmed copy. A custom expression must define at least two groups, and both must take part
       // in the match, or Captures[0] throws.
-      if (xr.IsMatch(name)) {
-        string name1 = xr.Match(name).Groups[1].Captures[0].Value.Trim();
-        string name2 = xr.Match(name).Groups[2].Captures[0].Value.Trim();
+      if (namePattern.IsMatch(name)) {
+        string firstPart = namePattern.Match(name).Groups[1].Captures[0].Value.Trim();
+        string secondPart = namePattern.Match(name).Groups[2].Captures[0].Value.Trim();
         // TryParse writes 0 to numberPart whenever it fails, so if neither group is numeric the
         // start value set above is lost and numberPart ends as 0. Without a match, numberPart
         // keeps the start value and the trimmed input is returned.
-        xs = int.TryParse(name2, out numberPart) ? name1 :
-             int.TryParse(name1, out numberPart) ? name2 :
-             name1;
+        baseName = int.TryParse(secondPart, out numberPart) ? firstPart :
+             int.TryParse(firstPart, out numberPart) ? secondPart :
+             firstPart;
       }
-      return xs;
+      return baseName;
     }
 
     [LaunchableMethod("ContainerOfDocuments")]
@@ -498,22 +498,22 @@ namespace Welvoro.Comm.Containers
       if (!string.IsNullOrEmpty(name) && this.ChildrenNamingUppercase) {
         name = name.ToUpper();
       }
-      bool xb = false;
+      bool nameTaken = false;
       if (!string.IsNullOrEmpty(name)) {
         // if the proposed name doesn't already exist as a substring of an existing name
         if (this.m_allNames.FindAll(x => x.IndexOf(name, System.StringComparison.OrdinalIgnoreCase) >= 0).Count == 0) {
-          xb = false;
+          nameTaken = false;
           if (this.ChildrenNamingUppercase) {
             // In uppercase mode an existing name equal to the uppercased proposal also blocks it.
             // The substring check above already covers this case, ignoring case.
-            foreach (string yzs in this.m_allNames) {
-              if (yzs.ToUpper() == name) {
-                xb = true;
+            foreach (string existingName in this.m_allNames) {
+              if (existingName.ToUpper() == name) {
+                nameTaken = true;
                 break;
               }
             }
           }
-          if (!xb) {
+          if (!nameTaken) {
             return name;
           }
         }
@@ -529,46 +529,47 @@ namespace Welvoro.Comm.Containers
           name = name.ToUpper();
         }
       }
-      int xi = this.ChildrenNamingStartAtZero ? 0 : 1;
-      string xs1 = GetBaseChildName(name, out xi, this.CurrentContext);
+      int number = this.ChildrenNamingStartAtZero ? 0 : 1;
+      string baseName = GetBaseChildName(name, out number, this.CurrentContext);
       if (this.ChildrenNamingUppercase) {
-        xs1 = xs1.ToUpper();
+        baseName = baseName.ToUpper();
       }
-      foreach (string yzs in this.m_allNames) {
-        int yi = xi;
-        string ys = GetBaseChildName(this.ChildrenNamingUppercase ? yzs.ToUpper() : yzs, out yi, this.CurrentContext);
+      foreach (string existingName in this.m_allNames) {
+        int existingNumber = number;
+        string existingBase = GetBaseChildName(this.ChildrenNamingUppercase ? existingName.ToUpper() : existingName, out existingNumber, this.CurrentContext);
         if (this.ChildrenNamingUppercase) {
-          ys = ys.ToUpper();
+          existingBase = existingBase.ToUpper();
         }
-        // Only a larger number moves xi, and it moves to one past that number. With existing "Part
-        // 3" and a proposal "Part 1", xi becomes 4. Names with a different base do not count.
-        if (ys == xs1 && yi > xi) {
-          xi = yi + 1;
+        // Only a larger existing number moves number, and it moves to one past that existing number.
+        // With existing "Part 3" and a proposal "Part 1", number becomes 4. Names with a different
+        // base do not count.
+        if (existingBase == baseName && existingNumber > number) {
+          number = existingNumber + 1;
         }
       }
-      string xs13 = GetFormattedChildName(xs1, xi, this.CurrentContext);
+      string candidate = GetFormattedChildName(baseName, number, this.CurrentContext);
       // Names containing these markers keep their spaces while being probed against m_dataMap. All
       // other names have spaces turned into underscores before each lookup.
-      if (xs13.Contains("AdvPostData")) {
-        while (this.m_dataMap.ContainsKey(xs13)) {
-          xs13 = GetFormattedChildName(xs1, ++xi, this.CurrentContext);
+      if (candidate.Contains("AdvPostData")) {
+        while (this.m_dataMap.ContainsKey(candidate)) {
+          candidate = GetFormattedChildName(baseName, ++number, this.CurrentContext);
         }
-        return xs13;
+        return candidate;
       }
-      else if (xs13.Contains("CFARunContainer")) {
-        while (this.m_dataMap.ContainsKey(xs13)) {
-          xs13 = GetFormattedChildName(xs1, ++xi, this.CurrentContext);
+      else if (candidate.Contains("CFARunContainer")) {
+        while (this.m_dataMap.ContainsKey(candidate)) {
+          candidate = GetFormattedChildName(baseName, ++number, this.CurrentContext);
         }
-        return xs13;
+        return candidate;
       }
-      xs13 = xs13.Replace(" ", "_");
-      // xi is raised once per taken key, so the loop ends at the first formatted name not in
+      candidate = candidate.Replace(" ", "_");
+      // number is raised once per taken key, so the loop ends at the first formatted name not in
       // m_dataMap.
-      while (this.m_dataMap.ContainsKey(xs13)) {
-        xs13 = GetFormattedChildName(xs1, ++xi, this.CurrentContext);
-        xs13 = xs13.Replace(" ", "_");
+      while (this.m_dataMap.ContainsKey(candidate)) {
+        candidate = GetFormattedChildName(baseName, ++number, this.CurrentContext);
+        candidate = candidate.Replace(" ", "_");
       }
-      return xs13.Replace(" ", "_");
+      return candidate.Replace(" ", "_");
     }
 
     [LaunchableMethod("ContainerOfDocuments")]
@@ -576,21 +577,21 @@ namespace Welvoro.Comm.Containers
       if (!string.IsNullOrEmpty(name) && this.ChildrenNamingUppercase) {
         name = name.ToUpper();
       }
-      bool xb = false;
+      bool nameTaken = false;
       
       if (!string.IsNullOrEmpty(name)) {
         // if the proposed name doesn't already exist as a substring of an existing name
         if (this.m_allNames.FindAll(x => x.IndexOf(name, System.StringComparison.OrdinalIgnoreCase) >= 0).Count == 0) {
-          xb = false;
+          nameTaken = false;
           if (this.ChildrenNamingUppercase) {
-            foreach (string yzs in this.m_allNames) {
-              if (yzs.ToUpper() == name) {
-                xb = true;
+            foreach (string existingName in this.m_allNames) {
+              if (existingName.ToUpper() == name) {
+                nameTaken = true;
                 break;
               }
             }
           }
-          if (!xb) {
+          if (!nameTaken) {
             return name;
           }
         }
@@ -604,32 +605,32 @@ namespace Welvoro.Comm.Containers
           name = name.ToUpper();
         }
       }
-      int xi = this.ChildrenNamingStartAtZero ? 0 : 1;
-      string xs1 = GetBaseChildName(name, out xi, this.CurrentContext);
+      int number = this.ChildrenNamingStartAtZero ? 0 : 1;
+      string baseName = GetBaseChildName(name, out number, this.CurrentContext);
       if (this.ChildrenNamingUppercase) {
-        xs1 = xs1.ToUpper();
+        baseName = baseName.ToUpper();
       }
-      foreach (string yzs in this.m_allNames) {
-        int yi = xi;
-        string ys = GetBaseChildName(this.ChildrenNamingUppercase ? yzs.ToUpper() : yzs, out yi, this.CurrentContext);
+      foreach (string existingName in this.m_allNames) {
+        int existingNumber = number;
+        string existingBase = GetBaseChildName(this.ChildrenNamingUppercase ? existingName.ToUpper() : existingName, out existingNumber, this.CurrentContext);
         if (this.ChildrenNamingUppercase) {
-          ys = ys.ToUpper();
+          existingBase = existingBase.ToUpper();
         }
-        if (ys == xs1 && yi > xi) {
-          xi = yi + 1;
+        if (existingBase == baseName && existingNumber > number) {
+          number = existingNumber + 1;
         }
       }
-      string xs13 = GetFormattedChildName(xs1, xi, this.CurrentContext);
-      xs13 = xs13.Replace(" ", "_");
+      string candidate = GetFormattedChildName(baseName, number, this.CurrentContext);
+      candidate = candidate.Replace(" ", "_");
       // This overload always adds "_01", so with the default format, base "Part" and number 4 it
       // probes "Part_4_01", then "Part_5_01", and so on.
-      xs13 += "_01";
-      while (this.m_dataMap.ContainsKey(xs13)) {
-        xs13 = GetFormattedChildName(xs1, ++xi, this.CurrentContext);
-        xs13 = xs13.Replace(" ", "_");
-        xs13 += "_01";
+      candidate += "_01";
+      while (this.m_dataMap.ContainsKey(candidate)) {
+        candidate = GetFormattedChildName(baseName, ++number, this.CurrentContext);
+        candidate = candidate.Replace(" ", "_");
+        candidate += "_01";
       }
-      return xs13.Replace(" ", "_");
+      return candidate.Replace(" ", "_");
     }
 
     #endregion --- Methods -----------------------------------------------------
