@@ -623,11 +623,11 @@ namespace Welvoro.Comm.Base {
       this.getState(builder, reporter, context);
       Dictionary<string, object> map = builder.GetStateAsDictionary(context);
       builder.Retire(context);
-      StateBuilder builder2 = new StateBuilder();
+      StateBuilder freshBuilder = new StateBuilder();
       var instance = CommFactory.GetComm(this.FullType);
       instance.Name = this.Name;
-      instance.SetStateMap(builder2, map, reporter, context);
-      builder2.Retire(context);
+      instance.SetStateMap(freshBuilder, map, reporter, context);
+      freshBuilder.Retire(context);
       if ((parent != null) && (parent.CanAddObject(instance)))
         parent.Add(this.Name, instance);
       else
@@ -790,35 +790,35 @@ namespace Welvoro.Comm.Base {
     [LaunchableMethod("Base")]
     virtual public string GetRelativePath(ICommBase other, ICommContext context) {
       string path = string.Empty;
-      var parents1 = this.GetParents();
-      var parents2 = other.GetParents();
+      var ownParents = this.GetParents();
+      var otherParents = other.GetParents();
       // A container counts itself as a parent, so paths to its own children start with "./".
       if (this is IContainerComm)
-        parents1.Add(this as IContainerComm);
+        ownParents.Add(this as IContainerComm);
 
-      if (parents1.Count > 0 && parents2.Count > 0) {
+      if (ownParents.Count > 0 && otherParents.Count > 0) {
         int i = 0;
         // Without a shared root the result is empty. Example: this at /A/B (a leaf) and other at
         // /A/C/D give "../C/D".
-        if (parents1[i] == parents2[i]) {
+        if (ownParents[i] == otherParents[i]) {
           i++;
-          while ((i < parents1.Count) && (i < parents2.Count) && (parents1[i] == parents2[i]))
+          while ((i < ownParents.Count) && (i < otherParents.Count) && (ownParents[i] == otherParents[i]))
             i++;
           var builder = new StringBuilder();
-          if (i == parents1.Count) builder.Append("./");
+          if (i == ownParents.Count) builder.Append("./");
           else {
-            for (int j = i; j < parents1.Count; j++) {
+            for (int j = i; j < ownParents.Count; j++) {
               builder.Append("../");
             }
           }
-          if (i < parents2.Count) {
-            for (int j = i; j < parents2.Count; j++) {
-              builder.Append(parents2[j].Name);
+          if (i < otherParents.Count) {
+            for (int j = i; j < otherParents.Count; j++) {
+              builder.Append(otherParents[j].Name);
               builder.Append("/");
             }
             builder.Append(other.Name);
           }
-          else if (i == parents2.Count)
+          else if (i == otherParents.Count)
             builder.Append(other.Name);
           path = builder.ToString();
         }
@@ -1282,9 +1282,9 @@ namespace Welvoro.Comm.Base {
         // Other builders are first turned into a dictionary and then applied through a fresh
         // builder, so the caller's builder is only read.
         Dictionary<string, object> map = this.getStateMap(builder, reporter, context); 
-        StateBuilder builder2 = new StateBuilder();
-        builder2.SetCurrentStateFromDictionary(new Dictionary<string, object>(), context);
-        this.setStateMap(builder2, map, reporter, context);
+        StateBuilder freshBuilder = new StateBuilder();
+        freshBuilder.SetCurrentStateFromDictionary(new Dictionary<string, object>(), context);
+        this.setStateMap(freshBuilder, map, reporter, context);
       }
     }
 
