@@ -470,12 +470,12 @@ namespace Welvoro.Comm.Containers
                         // enable logging of events
                         if (m_commandLineArgs[i] == "-logevents")
                         {
-                            string testDir = GetApplicationDirectory(context);
-                            string testDir2 = GetSessionDirectory(context);
-                            if (!Directory.Exists(testDir))
+                            string applicationDir = GetApplicationDirectory(context);
+                            string sessionDir = GetSessionDirectory(context);
+                            if (!Directory.Exists(applicationDir))
                             {
                                 IMessageComm msg = MessageComm.CreateNewMessage(Welvoro.Comm.Extensions.MessageKey.Warning,
-                                        "No Working Directory", "Cannot find working directory:\n " + "\"" + testDir + "\".", 5);
+                                        "No Working Directory", "Cannot find working directory:\n " + "\"" + applicationDir + "\".", 5);
                                 if (Contains("Messages"))
                                 {
                                     MessageLibrary messages = (MessageLibrary)this["Messages"];
@@ -489,7 +489,7 @@ namespace Welvoro.Comm.Containers
                             else
                             {
                                 // construct file name
-                                String filePath = System.IO.Path.Combine(testDir2,
+                                String filePath = System.IO.Path.Combine(sessionDir,
                                     String.Format("{4}_{0}{1}{2}{3}_events.txt",
                                     DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, (int)(DateTime.Now.TimeOfDay.TotalMinutes),GetProductName()));
 
@@ -668,12 +668,12 @@ namespace Welvoro.Comm.Containers
                         // enable logging of events
                         else if (m_commandLineArgs[i] == "-logevents")
                         {
-                            string testDir = GetApplicationDirectory(context);
-                            string testDir2 = GetSessionDirectory(context);
-                            if (!Directory.Exists(testDir))
+                            string applicationDir = GetApplicationDirectory(context);
+                            string sessionDir = GetSessionDirectory(context);
+                            if (!Directory.Exists(applicationDir))
                             {
                                 IMessageComm msg = MessageComm.CreateNewMessage(Welvoro.Comm.Extensions.MessageKey.Warning,
-                                        "No Working Directory", "Cannot find working directory:\n " + "\"" + testDir + "\".", 5);
+                                        "No Working Directory", "Cannot find working directory:\n " + "\"" + applicationDir + "\".", 5);
                                 if (Contains("Messages"))
                                 {
                                     MessageLibrary messages = (MessageLibrary)this["Messages"];
@@ -687,7 +687,7 @@ namespace Welvoro.Comm.Containers
                             else
                             {
                                 // construct file name
-                                String filePath = System.IO.Path.Combine(testDir2,
+                                String filePath = System.IO.Path.Combine(sessionDir,
                                     String.Format("{4}_{0}{1}{2}{3}_events.txt",
                                     DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, (int)(DateTime.Now.TimeOfDay.TotalMinutes), GetProductName()));
 
@@ -705,12 +705,12 @@ namespace Welvoro.Comm.Containers
                         else if (m_commandLineArgs[i].StartsWith("-debug"))
                         {
                             SetIsRunningInDebugMode(true, context);
-                            string testDir = GetApplicationDirectory(context);
-                            string testDir2 = GetSessionDirectory(context);
-                            if (!Directory.Exists(testDir))
+                            string applicationDir = GetApplicationDirectory(context);
+                            string sessionDir = GetSessionDirectory(context);
+                            if (!Directory.Exists(applicationDir))
                             {
                                 IMessageComm msg = MessageComm.CreateNewMessage(Welvoro.Comm.Extensions.MessageKey.Warning,
-                                        "No Working Directory", "Cannot find working directory:\n " + "\"" + testDir + "\".", 5);
+                                        "No Working Directory", "Cannot find working directory:\n " + "\"" + applicationDir + "\".", 5);
                                 if (Contains("Messages"))
                                 {
                                     MessageLibrary messages = (MessageLibrary)this["Messages"];
@@ -729,7 +729,7 @@ namespace Welvoro.Comm.Containers
                                 this.m_debugMode = int.Parse(m_commandLineArgs[i].Substring(6));
 
                                 // construct file name
-                                this.m_debugLogPath = System.IO.Path.Combine(testDir2,
+                                this.m_debugLogPath = System.IO.Path.Combine(sessionDir,
                                     String.Format("{4}_{0}{1}{2}{3}_debug{5}.txt",
                                     DateTime.Now.Year, DateTime.Now.Month, DateTime.Now.Day, (int)(DateTime.Now.TimeOfDay.TotalMinutes), GetProductName(), this.m_debugMode));
 
