@@ -251,22 +251,22 @@ namespace Welvoro.Comm.Utils
         /// </summary>
         public static Base.CBTuple<DoubleTriple> GetCenterAndSizeFromBoundingBox(this Base.CBTuple<DoubleTriple> value) {
             //we need to find [0] = center and [1] = size with value as the box of information
-            Base.CBTuple<DoubleTriple> value2 = new Base.CBTuple<DoubleTriple>();
-            value2.First = new DoubleTriple();
-            value2.Second = new DoubleTriple();
+            Base.CBTuple<DoubleTriple> centerAndSize = new Base.CBTuple<DoubleTriple>();
+            centerAndSize.First = new DoubleTriple();
+            centerAndSize.Second = new DoubleTriple();
 
             // The size is computed first because the center depends on it: X range [2,6] gives
             // size 4 and center 4. An inverted box gives a negative size.
-            value2.Second.X = value.Second.X - value.First.X;
-            value2.First.X = value.First.X + (value2.Second.X * 0.5);
+            centerAndSize.Second.X = value.Second.X - value.First.X;
+            centerAndSize.First.X = value.First.X + (centerAndSize.Second.X * 0.5);
 
-            value2.Second.Y = value.Second.Y - value.First.Y;
-            value2.First.Y = value.First.Y + (value2.Second.Y * 0.5);
+            centerAndSize.Second.Y = value.Second.Y - value.First.Y;
+            centerAndSize.First.Y = value.First.Y + (centerAndSize.Second.Y * 0.5);
 
-            value2.Second.Z = value.Second.Z - value.First.Z;
-            value2.First.Z = value.First.Z + (value2.Second.Z * 0.5);
+            centerAndSize.Second.Z = value.Second.Z - value.First.Z;
+            centerAndSize.First.Z = value.First.Z + (centerAndSize.Second.Z * 0.5);
 
-            return value2;
+            return centerAndSize;
         }
 
         /// <summary>
