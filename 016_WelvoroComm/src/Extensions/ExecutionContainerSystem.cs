@@ -344,21 +344,21 @@ namespace Welvoro.Comm.Extensions
                 container = (StateApplierContainer) container[level];
             }
 
-            StateApplierProperty prop0 = null;
+            StateApplierProperty resultIdProperty = null;
 
             // An existing ResultId is overwritten, so the latest run wins for a key.
             if (container.Contains("ResultId"))
             {
-                prop0 = (StateApplierProperty)container["ResultId"];
+                resultIdProperty = (StateApplierProperty)container["ResultId"];
             }
             else
             {
-                prop0 = new StateApplierProperty();
-                prop0.Name = "ResultId";
-                prop0.PropertyName = "ResultId";
-                container.Add(prop0);
+                resultIdProperty = new StateApplierProperty();
+                resultIdProperty.Name = "ResultId";
+                resultIdProperty.PropertyName = "ResultId";
+                container.Add(resultIdProperty);
             }
-            prop0.PropertyValue = key;
+            resultIdProperty.PropertyValue = key;
 
             foreach (CBPair<String, String> item in props)
             {
