@@ -870,8 +870,7 @@ namespace Welvoro.Comm.Containers
                 {
                     while (iterator.MoveNext())
                     {
-                        System.Xml.XPath.XPathNavigator nav2 = iterator.Current;
-                        ret.Add(nav2.Value);
+                        ret.Add(iterator.Current.Value);
                     }
                 }
                 
