@@ -291,7 +291,7 @@ namespace Welvoro.Comm.Singletons
                                                             m_unitUsers[newDictKey][est][equivalentUnitsAttrib] = new Dictionary<string, UnitUser>();
                                                         }
 
-                                                        var nn = new UnitUser
+                                                        var forwardUser = new UnitUser
                                                         {
                                                             LocalUnits = un,
                                                             Name = unitName,
@@ -299,11 +299,11 @@ namespace Welvoro.Comm.Singletons
                                                             Reversed = false,
                                                             CaseSensitive = caseSensitiveAttrib
                                                         };
-                                                        m_unitUsers[newDictKey][est][un][unitName] = nn;
+                                                        m_unitUsers[newDictKey][est][un][unitName] = forwardUser;
 
                                                         // Reverse entry, so a lookup by the equivalent text
                                                         // finds the local unit text.
-                                                        var nn1 = new UnitUser
+                                                        var reverseUser = new UnitUser
                                                         {
                                                             LocalUnits = equivalentUnitsAttrib,
                                                             Name = unitName,
@@ -311,7 +311,7 @@ namespace Welvoro.Comm.Singletons
                                                             Reversed = true,
                                                             CaseSensitive = caseSensitiveAttrib
                                                         };
-                                                        m_unitUsers[newDictKey][est][equivalentUnitsAttrib][unitName] = nn1;
+                                                        m_unitUsers[newDictKey][est][equivalentUnitsAttrib][unitName] = reverseUser;
 
                                                         m_localUnits[new CBPair<string, string>(newDictKey, equivalentUnitsAttrib)] = un;
                                                         anonCounter++;
@@ -362,7 +362,7 @@ namespace Welvoro.Comm.Singletons
                                                                     m_unitUsers[newDictKey][sst][equivalentUnitsAttrib] = new Dictionary<string, UnitUser>();
                                                                 }
 
-                                                                var nn = new UnitUser
+                                                                var forwardUser = new UnitUser
                                                                 {
                                                                     LocalUnits = un,
                                                                     Name = userName,
@@ -371,9 +371,9 @@ namespace Welvoro.Comm.Singletons
                                                                     Reversed = false
                                                                 };
 
-                                                                m_unitUsers[newDictKey][sst][un][userName] = nn;
+                                                                m_unitUsers[newDictKey][sst][un][userName] = forwardUser;
 
-                                                                var nn1 = new UnitUser
+                                                                var reverseUser = new UnitUser
                                                                 {
                                                                     LocalUnits = equivalentUnitsAttrib,
                                                                     Name = userName,
@@ -382,7 +382,7 @@ namespace Welvoro.Comm.Singletons
                                                                     CaseSensitive = oldCaseSensitiveAttrib
                                                                 };
 
-                                                                m_unitUsers[newDictKey][sst][equivalentUnitsAttrib][userName] = nn1;
+                                                                m_unitUsers[newDictKey][sst][equivalentUnitsAttrib][userName] = reverseUser;
 
                                                                 m_localUnits[new CBPair<string, string>(newDictKey, equivalentUnitsAttrib)] = un;
                                                                 caseSensitiveAttrib = oldCaseSensitiveAttrib;
@@ -611,11 +611,11 @@ namespace Welvoro.Comm.Singletons
 
                     // This runs for every triplet, so an inner unit of an earlier triplet can be
                     // returned before a later triplet whose own system matches.
-                    foreach (var key2 in m_unitFactor[quantity][key].Keys)
+                    foreach (var innerUnit in m_unitFactor[quantity][key].Keys)
                     {
-                        if (m_unitSystem[quantity][key][key2] == system)
+                        if (m_unitSystem[quantity][key][innerUnit] == system)
                         {
-                            return key2;
+                            return innerUnit;
                         }
                     }
                 }
@@ -675,13 +675,13 @@ namespace Welvoro.Comm.Singletons
                         {
                             ret.Add(key.First);
                         }
-                        foreach (string key2 in m_unitFactor[quantity][key].Keys)
+                        foreach (string innerUnit in m_unitFactor[quantity][key].Keys)
                         {
-                            if (!ret.Contains(key2))
+                            if (!ret.Contains(innerUnit))
                             {
-                                if (string.IsNullOrEmpty(category) || category == m_unitCategories[quantity][key][key2])
+                                if (string.IsNullOrEmpty(category) || category == m_unitCategories[quantity][key][innerUnit])
                                 {
-                                    ret.Add(key2);
+                                    ret.Add(innerUnit);
                                 }
                             }
                         }
@@ -731,23 +731,23 @@ namespace Welvoro.Comm.Singletons
                 {
                     foreach (var key in m_unitFactor[quantity].Keys)
                     {
-                        var way1 = false;
-                        var way2 = false;
+                        var toUnitIsBase = false;
+                        var fromUnitIsBase = false;
                         
                         // The else makes the two flags exclusive. A triplet whose unit equals
                         // toUnit is never also treated as the source unit.
                         if (key.First == toUnit)
                         {
-                            way1 = true;
+                            toUnitIsBase = true;
                         }
                         else if (key.First == fromUnit)
                         {
-                            way2 = true;
+                            fromUnitIsBase = true;
                         }
 
-                        if (m_unitFactor[quantity][key].ContainsKey(toUnit) || way1)
+                        if (m_unitFactor[quantity][key].ContainsKey(toUnit) || toUnitIsBase)
                         {
-                            if (way1 && m_unitOffset[quantity][key].ContainsKey(fromUnit))
+                            if (toUnitIsBase && m_unitOffset[quantity][key].ContainsKey(fromUnit))
                             {
                                 // From fromUnit to baseUnit
                                 double fromUnitOffset = 0;
@@ -758,7 +758,7 @@ namespace Welvoro.Comm.Singletons
                                 ret.Second = (value + fromUnitOffset) * m_unitFactor[quantity][key][fromUnit];
                                 ret.First = true;
                             }
-                            else if (way2 && m_unitOffset[quantity][key].ContainsKey(toUnit))
+                            else if (fromUnitIsBase && m_unitOffset[quantity][key].ContainsKey(toUnit))
                             {
                                 // From baseUnit to toUnit
                                 double toUnitOffset = 0;
@@ -806,27 +806,27 @@ namespace Welvoro.Comm.Singletons
                 var toLocalUnit = this.GetLocalUnits(quantity, toUnit);
                 // ret.Second is still the original value here, because it is only changed on
                 // success.
-                var res2 = this.ConvertDoubleAndValidate(ret.Second, quantity, fromUnit, toLocalUnit, noOffset, false);
-                if (res2.First)
+                var toLocalResult = this.ConvertDoubleAndValidate(ret.Second, quantity, fromUnit, toLocalUnit, noOffset, false);
+                if (toLocalResult.First)
                 {
-                    return res2;
+                    return toLocalResult;
                 }
 
                 var fromLocalUnit = this.GetLocalUnits(quantity, fromUnit);
-                var res3 = this.ConvertDoubleAndValidate(ret.Second, quantity, fromLocalUnit, toUnit, noOffset, false);
-                if (res3.First)
+                var fromLocalResult = this.ConvertDoubleAndValidate(ret.Second, quantity, fromLocalUnit, toUnit, noOffset, false);
+                if (fromLocalResult.First)
                 {
-                    return res3;
+                    return fromLocalResult;
                 }
                 
                 // The both-resolved retry runs only when both names had a local mapping. Otherwise
                 // it would repeat one of the attempts above.
                 if (toLocalUnit != toUnit && fromLocalUnit != fromUnit)
                 {
-                    var res4 = this.ConvertDoubleAndValidate(ret.Second, quantity, fromLocalUnit, toLocalUnit, noOffset, false);
-                    if (res4.First)
+                    var bothLocalResult = this.ConvertDoubleAndValidate(ret.Second, quantity, fromLocalUnit, toLocalUnit, noOffset, false);
+                    if (bothLocalResult.First)
                     {
-                        return res4;
+                        return bothLocalResult;
                     }
                 }
             }
