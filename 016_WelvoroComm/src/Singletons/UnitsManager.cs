@@ -786,8 +786,7 @@ namespace Welvoro.Comm.Singletons
                                 // Conversion through the shared base unit. Both units must be
                                 // inner units of the same triplet. Example: value 3, from factor 2
                                 // and offset 1, to factor 4 and offset 0 give (3+1)*2/4 - 0 = 2.
-                                double retValue = ((value + fromUnitOffset) * m_unitFactor[quantity][key][fromUnit]) / m_unitFactor[quantity][key][toUnit] - toUnitOffset;
-                                ret.Second = retValue;
+                                ret.Second = ((value + fromUnitOffset) * m_unitFactor[quantity][key][fromUnit]) / m_unitFactor[quantity][key][toUnit] - toUnitOffset;
                                 ret.First = true;
                             }
                         }
