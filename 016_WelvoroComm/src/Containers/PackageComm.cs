@@ -1117,7 +1117,7 @@ namespace Welvoro.Comm.Containers
           ICommContext context)
         {
             // Files are restored in the folder layout traverseAndZip wrote: grouped files under
-            // "segment\StorageName" or "segment\segment2\StorageName", loose files under
+            // "segment\StorageName" or "segment\subSegment\StorageName", loose files under
             // "ownerGUID\StorageName".
             for (int lcv = 0; lcv < sub.Count; lcv++)
             {
@@ -1146,21 +1146,21 @@ namespace Welvoro.Comm.Containers
 
                     // Only one nested level of groupings is handled here; deeper groupings are not
                     // walked.
-                    foreach (IFileGroupingComm fileGrouper2 in fileGrouper.GetCommChildContainers
+                    foreach (IFileGroupingComm subGrouper in fileGrouper.GetCommChildContainers
                       <IFileGroupingComm>())
                     {
-                        string segment2 = fileGrouper2.GetSegment(context);
-                        string newDir2 = combineWithin(fileGrouper.GetDirectory(context), segment2);
-                        if (!Directory.Exists(newDir2))
+                        string subSegment = subGrouper.GetSegment(context);
+                        string subDir = combineWithin(fileGrouper.GetDirectory(context), subSegment);
+                        if (!Directory.Exists(subDir))
                         {
-                            Directory.CreateDirectory(newDir2).Attributes = 0;
+                            Directory.CreateDirectory(subDir).Attributes = 0;
                         }
 
-                        foreach (FileComm file in fileGrouper2.Atoms)
+                        foreach (FileComm file in subGrouper.Atoms)
                         {
                             string filename = combineWithin(rootDir,
-                              System.IO.Path.Combine(System.IO.Path.Combine(segment, segment2), file.StorageName));
-                            string location = combineWithin(newDir2, file.Value);
+                              System.IO.Path.Combine(System.IO.Path.Combine(segment, subSegment), file.StorageName));
+                            string location = combineWithin(subDir, file.Value);
                             File.Copy(filename, location, true);
                             file.SetFile(location, context);
                         }
@@ -1242,11 +1242,11 @@ namespace Welvoro.Comm.Containers
                         PackageZip.AddStream(zip, System.IO.Path.Combine(segment, file.StorageName),
                             File.OpenRead(file.CurrentTempFile), progress);
 
-                    foreach (IFileGroupingComm fileGrouper2 in fileGrouper.GetCommChildContainers<IFileGroupingComm>())
+                    foreach (IFileGroupingComm subGrouper in fileGrouper.GetCommChildContainers<IFileGroupingComm>())
                     {
-                        string segment2 = fileGrouper2.GetSegment(context);
-                        foreach (FileComm file in fileGrouper2.Atoms)
-                            PackageZip.AddStream(zip, System.IO.Path.Combine(System.IO.Path.Combine(segment, segment2), file.StorageName),
+                        string subSegment = subGrouper.GetSegment(context);
+                        foreach (FileComm file in subGrouper.Atoms)
+                            PackageZip.AddStream(zip, System.IO.Path.Combine(System.IO.Path.Combine(segment, subSegment), file.StorageName),
                                 File.OpenRead(file.CurrentTempFile), progress);
                     }
                 }
