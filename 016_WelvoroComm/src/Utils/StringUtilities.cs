@@ -222,9 +222,9 @@ namespace Welvoro.Comm.Utils
             StringBuilder bldr = new StringBuilder(toexpand[0].ToString());  // Letter firsts do not have preceeding space.  The first letter/number can never be a space.
             for (int i = 1; i < toexpand.Length; i++)
             {
-                String char1 = toexpand[i - 1].ToString();
-                String char2 = toexpand[i].ToString();
-                if (((String)char1.ToLower()).Equals(char1) && ((String)char2.ToUpper()).Equals(char2))
+                String previousChar = toexpand[i - 1].ToString();
+                String currentChar = toexpand[i].ToString();
+                if (((String)previousChar.ToLower()).Equals(previousChar) && ((String)currentChar.ToUpper()).Equals(currentChar))
                 {
                     bldr.Append(" ");
                 }
