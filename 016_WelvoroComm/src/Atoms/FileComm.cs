@@ -302,14 +302,14 @@ namespace Welvoro.Comm.Atoms {
 					}
 
 					// Now set the value of the filename itself, so it can properly be 
-					FileInfo info2 = new FileInfo(this.FullPath);
+					FileInfo fileInfo = new FileInfo(this.FullPath);
 					
 					// Changed rom fullpath to value, since we store the original filename
 					// in the field
-					if (info2.Name != this.Value) {
+					if (fileInfo.Name != this.Value) {
 						// Example: stored as C:\pkg\a_1.txt with Value "a.txt", the file is moved
 						// to C:\pkg\a.txt.
-						string fullname = Path.Combine(info2.DirectoryName, origname);
+						string fullname = Path.Combine(fileInfo.DirectoryName, origname);
 						if (Directory.Exists(fullname)) {
 							try {
 								Directory.Delete(fullname);
@@ -323,11 +323,11 @@ namespace Welvoro.Comm.Atoms {
 						//We need to move the file to the new location
 						//
 						try {
-							File.Move(info2.FullName, fullname);
+							File.Move(fileInfo.FullName, fullname);
 							this.FullPath = fullname;
 						}
 						catch(Exception ex) {
-							context.CurrentApplication.GetMessageLibrary().AddException(ex, "File.Move failed (0x06): " + info2.FullName + " to " + fullname, context);
+							context.CurrentApplication.GetMessageLibrary().AddException(ex, "File.Move failed (0x06): " + fileInfo.FullName + " to " + fullname, context);
 						}
 						
 					}
