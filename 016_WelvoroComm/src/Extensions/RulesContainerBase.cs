@@ -161,9 +161,9 @@ namespace Welvoro.Comm.Extensions
                 else
                 {
                     List<IRulesContainerBase> rules = this.GetCommChildren<IRulesContainerBase>(false);
-                    foreach (IRulesContainerBase rule1 in rules)
+                    foreach (IRulesContainerBase childRule in rules)
                     {
-                        rule1.RunRule(rule, action, context);
+                        childRule.RunRule(rule, action, context);
                     }
                 }
             }
