@@ -100,11 +100,11 @@ namespace Welvoro.Comm.Utils
         {
             // The key is copied into a SerializableList for the ordered list, while the caller's
             // original list becomes the direct-lookup key.
-            var t1 = new CBPair<SerializableList<T>, V>(new SerializableList<T>(key), item);
-            m_originalUnsorted.Add(t1);
+            var entry = new CBPair<SerializableList<T>, V>(new SerializableList<T>(key), item);
+            m_originalUnsorted.Add(entry);
             int pos = m_originalUnsorted.Count - 1;
-            m_originalUnsortedRev[t1.Second] = pos;
-            m_directObject[key] = t1.Second;
+            m_originalUnsortedRev[entry.Second] = pos;
+            m_directObject[key] = entry.Second;
             return pos;
         }
 
