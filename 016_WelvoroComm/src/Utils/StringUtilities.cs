@@ -224,7 +224,7 @@ namespace Welvoro.Comm.Utils
             {
                 String previousChar = toexpand[i - 1].ToString();
                 String currentChar = toexpand[i].ToString();
-                if (((String)previousChar.ToLower()).Equals(previousChar) && ((String)currentChar.ToUpper()).Equals(currentChar))
+                if (previousChar.ToLower().Equals(previousChar) && currentChar.ToUpper().Equals(currentChar))
                 {
                     bldr.Append(" ");
                 }
