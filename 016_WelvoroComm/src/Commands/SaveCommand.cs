@@ -152,7 +152,7 @@ namespace Welvoro.Comm.Commands
 								else
 								{
 									Package.LastKnownUserSetFileLocation = (string)(sender as IContainerComm).GetPropertyOrAtomValue("FileName", true);
-									Package.LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension((string)Package.LastKnownUserSetFileLocation);
+									Package.LastKnownShortFileName = System.IO.Path.GetFileNameWithoutExtension(Package.LastKnownUserSetFileLocation);
 									saveToUserSelectedLocation = true;
 								}
 							}
