@@ -384,19 +384,19 @@ namespace Welvoro.Comm.Guids
         {
             // Channels are set as values from 0.0 to 1.0; (1.0, 1.0, 1.0) gives white, and alpha
             // is left at the ColorComm default.
-            var color1 = new ColorComm() { Name = "BackColor" };
-            color1.R.Value = 1.0;
-            color1.G.Value = 1.0;
-            color1.B.Value = 1.0;
-            Add(color1);
+            var backColor = new ColorComm() { Name = "BackColor" };
+            backColor.R.Value = 1.0;
+            backColor.G.Value = 1.0;
+            backColor.B.Value = 1.0;
+            Add(backColor);
 
             // Dark blue (0, 0, 0.7) with alpha 0.0, so this second color starts fully transparent.
-            var color2 = new ColorComm() { Name = "BackColor2" };
-            color2.R.Value = 0.0;
-            color2.G.Value = 0.0;
-            color2.B.Value = 0.7;
-            color2.A.Value = 0.0;
-            Add(color2);
+            var backColor2 = new ColorComm() { Name = "BackColor2" };
+            backColor2.R.Value = 0.0;
+            backColor2.G.Value = 0.0;
+            backColor2.B.Value = 0.7;
+            backColor2.A.Value = 0.0;
+            Add(backColor2);
         }
 
         /// <summary>

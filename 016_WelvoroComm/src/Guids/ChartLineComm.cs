@@ -185,31 +185,31 @@ namespace Welvoro.Comm.Guids
             m_chartMarkerType = ChartMarkerTypes.None;
 
             //line
-            var color0 = new ColorComm() { Name = "LineColor" };
+            var lineColor = new ColorComm() { Name = "LineColor" };
             // Opaque black (alpha 1.0) line.
-            color0.R.Value = 0.0;
-            color0.G.Value = 0.0;
-            color0.B.Value = 0.0;
-            color0.A.Value = 1.0;
-            Add(color0);
+            lineColor.R.Value = 0.0;
+            lineColor.G.Value = 0.0;
+            lineColor.B.Value = 0.0;
+            lineColor.A.Value = 1.0;
+            Add(lineColor);
 
             //marker
-            var color1 = new ColorComm() { Name = "MarkerColor" };
+            var markerColor = new ColorComm() { Name = "MarkerColor" };
             // Marker and under-curve colors start black with alpha 0.0, so they stay invisible
             // until alpha is raised.
-            color1.R.Value = 0.0;
-            color1.G.Value = 0.0;
-            color1.B.Value = 0.0;
-            color1.A.Value = 0.0;
-            Add(color1);
+            markerColor.R.Value = 0.0;
+            markerColor.G.Value = 0.0;
+            markerColor.B.Value = 0.0;
+            markerColor.A.Value = 0.0;
+            Add(markerColor);
 
             //undercurve
-            var color2 = new ColorComm() { Name = "UnderCurve" };
-            color2.R.Value = 0.0;
-            color2.G.Value = 0.0;
-            color2.B.Value = 0.0;
-            color2.A.Value = 0.0;
-            Add(color2);
+            var underCurveColor = new ColorComm() { Name = "UnderCurve" };
+            underCurveColor.R.Value = 0.0;
+            underCurveColor.G.Value = 0.0;
+            underCurveColor.B.Value = 0.0;
+            underCurveColor.A.Value = 0.0;
+            Add(underCurveColor);
 
             this.Add("Points", new PairCommListComm());
         }
