@@ -216,8 +216,7 @@ namespace Welvoro.Comm.Guids
         {
             get
             {
-                IName obj = this["BackColor"];
-                return ((ColorComm)obj);
+                return (ColorComm)this["BackColor"];
             }
         }
 
@@ -228,8 +227,7 @@ namespace Welvoro.Comm.Guids
         {
             get
             {
-                IName obj = this["BackColor2"];
-                return ((ColorComm)obj);
+                return (ColorComm)this["BackColor2"];
             }
         }
 

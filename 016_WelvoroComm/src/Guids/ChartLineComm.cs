@@ -97,8 +97,7 @@ namespace Welvoro.Comm.Guids
         {
             get
             {
-                IName obj = this["Points"];
-                return ((PairCommListComm)obj);
+                return (PairCommListComm)this["Points"];
             }
         }
 
@@ -136,8 +135,7 @@ namespace Welvoro.Comm.Guids
         {
             get
             {
-                IName obj = this["MarkerColor"];
-                return ((ColorComm)obj);
+                return (ColorComm)this["MarkerColor"];
             }
         }
 
@@ -145,8 +143,7 @@ namespace Welvoro.Comm.Guids
         {
             get
             {
-                IName obj = this["LineColor"];
-                return ((ColorComm)obj);
+                return (ColorComm)this["LineColor"];
             }
         }
 
@@ -154,8 +151,7 @@ namespace Welvoro.Comm.Guids
         {
             get
             {
-                IName obj = this["UnderCurve"];
-                return ((ColorComm)obj);
+                return (ColorComm)this["UnderCurve"];
             }
         }
 

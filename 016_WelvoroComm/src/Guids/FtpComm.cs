@@ -83,8 +83,7 @@ namespace Welvoro.Comm.Guids
         {
             get
             {
-                IName obj = this["LogList"];
-                return ((StringListComm)obj);
+                return (StringListComm)this["LogList"];
             }
         }
 
