@@ -118,10 +118,10 @@ namespace Welvoro.Comm.Utils
                 builder.AppendLine("<table border=1><tr><th>Field Name</th><th>Value</th><th>Display Value</th><th>Field Type</th><th>Quantity</th><th>Proper Name</th></tr>");
                 Dictionary<string, FieldInfoPacket> props = new Dictionary<string, FieldInfoPacket>();
                 List<string> keys = new List<string>();
-                foreach (FieldInfoPacket tempCBPr in ((IContainerComm)obj).GetAllFieldsAndType())
+                foreach (FieldInfoPacket field in ((IContainerComm)obj).GetAllFieldsAndType())
                 {
-                    keys.Add(tempCBPr.FieldName);
-                    props[tempCBPr.FieldName] = tempCBPr;
+                    keys.Add(field.FieldName);
+                    props[field.FieldName] = field;
                 }
                 keys.Sort();
 
@@ -141,15 +141,15 @@ namespace Welvoro.Comm.Utils
                     string quan = "";
                     if (obj is IContainerComm && ((IContainerComm)obj).IsPropertyAnAtom(propKey, context))
                     {
-                        IAtomComm echAtom = ((IContainerComm)obj).GetPropertyAtom(propKey, context);
-                        if (echAtom != null)
+                        IAtomComm atom = ((IContainerComm)obj).GetPropertyAtom(propKey, context);
+                        if (atom != null)
                         {
-                            dispVal = String.Format("<font color=\"#0000FF\">{0}</font>", echAtom.DisplayValue.Replace(" ", "&nbsp;"));
+                            dispVal = String.Format("<font color=\"#0000FF\">{0}</font>", atom.DisplayValue.Replace(" ", "&nbsp;"));
                         }
 
-                        if (echAtom is DoubleComm && !String.IsNullOrEmpty(((DoubleComm)echAtom).Quantity))
+                        if (atom is DoubleComm && !String.IsNullOrEmpty(((DoubleComm)atom).Quantity))
                         {
-                            quan = ((DoubleComm)echAtom).Quantity;
+                            quan = ((DoubleComm)atom).Quantity;
                         }
 
                     }
@@ -194,10 +194,10 @@ namespace Welvoro.Comm.Utils
             builder.AppendLine("<table border=1><tr><th>Field Name</th><th>Field Value</th></tr>");
             Dictionary<string, object> props = new Dictionary<string, object>();
             List<string> keys = new List<string>();
-            foreach (CBPair<string, object> tempCBPr in obj.GetNamesAndValues())
+            foreach (CBPair<string, object> nameAndValue in obj.GetNamesAndValues())
             {
-                keys.Add(tempCBPr.First);
-                props[tempCBPr.First] = tempCBPr.Second;
+                keys.Add(nameAndValue.First);
+                props[nameAndValue.First] = nameAndValue.Second;
             }
             keys.Sort();
 
