@@ -224,8 +224,8 @@ namespace Welvoro.Comm.Atoms
         {
             // A fresh instance carries default flags, so both replacement passes are enabled
             // regardless of any stored template's settings.
-            var clss = new TemplateComm();
-            return clss.PreProcess(str, context);
+            var template = new TemplateComm();
+            return template.PreProcess(str, context);
         }
 
         /// <summary>
@@ -237,14 +237,14 @@ namespace Welvoro.Comm.Atoms
         /// <returns>The updated result.</returns>
         public static string ReplaceLocalVariablesInString(string str, ICommBase comm, ICommContext context)
         {
-            var clss = new TemplateComm();
+            var template = new TemplateComm();
             // The current node is swapped in only for the replacement and then put back, so
             // placeholders resolve against the given node first. If PreProcess throws, the swapped
             // node stays in place because there is no finally.
             var save = context.CurrentNode;
 
             context.CurrentNode = comm;
-            var transformed = clss.PreProcess(str, context);
+            var transformed = template.PreProcess(str, context);
 
             context.CurrentNode = save;
             return transformed;
