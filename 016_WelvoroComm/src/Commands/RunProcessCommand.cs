@@ -118,21 +118,20 @@ namespace Welvoro.Comm.Commands
 			// Sender values override the properties, but only when they are strings.
 			if (sender is IContainerComm)
 			{
-				ICommBase sen = (ICommBase)(sender as IContainerComm);
-				object obj = sen.GetPropertyOrAtomValue("WorkingDir", false);
-				if (obj is string)
-					workingDir = (string)obj;
+				object value = sender.GetPropertyOrAtomValue("WorkingDir", false);
+				if (value is string)
+					workingDir = (string)value;
 
-				obj = sen.GetPropertyOrAtomValue("ProcessFileName", false);
-				if (obj is string)
+				value = sender.GetPropertyOrAtomValue("ProcessFileName", false);
+				if (value is string)
 				{
-					filename = (string)obj;
+					filename = (string)value;
 				}
 
-				obj = sen.GetPropertyOrAtomValue("ProcessArgs", false);
-				if (obj is string)
+				value = sender.GetPropertyOrAtomValue("ProcessArgs", false);
+				if (value is string)
 				{
-					processArgs = (string)obj;
+					processArgs = (string)value;
 				}
 
 
