@@ -58,11 +58,10 @@ namespace Welvoro.Comm.Commands
             // values.
             if (sender is IContainerComm)
             {
-                ICommBase caller = (ICommBase)(IContainerComm)sender;
-                object pathProperty = caller.GetPropertyOrAtomValue("DataPath", false);
+                object pathProperty = sender.GetPropertyOrAtomValue("DataPath", false);
                 if (pathProperty is string)
                     dataPath = (string)pathProperty;
-                object fileProperty = caller.GetPropertyOrAtomValue("FileName", false);
+                object fileProperty = sender.GetPropertyOrAtomValue("FileName", false);
                 if (fileProperty is string)
                     filename = (string)fileProperty;
             }
