@@ -38,23 +38,23 @@ namespace Welvoro.Comm.Extensions
 
             // Settings are read from the data comm; values that are missing or of the wrong type
             // keep the defaults of empty strings and no redirection.
-            object  obj  = ((ICommBase)comm).GetPropertyOrAtomValue("ProcessArgs");
+            object  obj  = comm.GetPropertyOrAtomValue("ProcessArgs");
             if (obj is string)
                 arguments = (string) obj;
 
-            object objFileName = ((ICommBase)comm).GetPropertyOrAtomValue("ProcessFileName");
+            object objFileName = comm.GetPropertyOrAtomValue("ProcessFileName");
             if (objFileName is string)
                 processFileName = (string) objFileName;
 
-            object objWorkDir = ((ICommBase)comm).GetPropertyOrAtomValue("WorkingDir");
+            object objWorkDir = comm.GetPropertyOrAtomValue("WorkingDir");
             if (objWorkDir is string)
                 workingDir = (string) objWorkDir;
 
-            object objInput = ((ICommBase) comm).GetPropertyOrAtomValue("RedirectInput");
+            object objInput = comm.GetPropertyOrAtomValue("RedirectInput");
             if (objInput is bool)
                 m_redirectInput = (bool) objInput;
 
-            object objError = ((ICommBase) comm).GetPropertyOrAtomValue("RedirectError");
+            object objError = comm.GetPropertyOrAtomValue("RedirectError");
             if (objError is bool)
                 m_redirectError = (bool)objError;
 
