@@ -38,9 +38,9 @@ namespace Welvoro.Comm.Extensions
 
             // Settings are read from the data comm; values that are missing or of the wrong type
             // keep the defaults of empty strings and no redirection.
-            object  obj  = comm.GetPropertyOrAtomValue("ProcessArgs");
-            if (obj is string)
-                arguments = (string) obj;
+            object  objArgs  = comm.GetPropertyOrAtomValue("ProcessArgs");
+            if (objArgs is string)
+                arguments = (string) objArgs;
 
             object objFileName = comm.GetPropertyOrAtomValue("ProcessFileName");
             if (objFileName is string)
