@@ -66,10 +66,9 @@ namespace Welvoro.Comm.Utils
 
                 child_ymin += Voffset;
             }
-            // Removes the spacing added after the last child; this uses 10, the same value as
-            // Voffset.
+            // Removes the spacing added after the last child.
             if (Children.Count > 0)
-                child_ymin -= 10;
+                child_ymin -= Voffset;
 
             // See how high the children were.
             float child_height = child_ymin - ymin;
@@ -85,7 +84,7 @@ namespace Welvoro.Comm.Utils
                     // overwritten.
                     float child_xmax = child_xmin;
                     child.Arrange(gr, ref child_xmax, ref child_ymin);
-                    child_ymin += 10;
+                    child_ymin += Voffset;
                 }
 
                 child_height = node_size.Height;
