@@ -87,7 +87,7 @@ namespace Welvoro.Comm.Extensions
                             percent = 0;
                         }
 
-                        progressUpdate(data, (int)(percent * 100000 / 100.0), StringUtilities.JoinByString(output, "\n"), asyncOp);
+                        progressUpdate(data, (int)(percent * Containers.ThreadHandlerComm.c_threadMaxPercentSize / 100.0), StringUtilities.JoinByString(output, "\n"), asyncOp);
                         output.Clear();
                     }
                     else

@@ -118,7 +118,7 @@ namespace Welvoro.Comm.Extensions
                             progressPercent = 0;
 
                         // Scaled so 100% reports 100000; for example "45%" reports 45000.
-                        progressUpdate(data, (int)(progressPercent * 100000 / 100.0),
+                        progressUpdate(data, (int)(progressPercent * ThreadHandlerComm.c_threadMaxPercentSize / 100.0),
                             vagueList.JoinByString("\n"), asyncOp);
 
                         vagueList.Clear();
