@@ -307,19 +307,18 @@ namespace Welvoro.Comm.Containers
         public virtual object GetCellValue(DataTable data, int rowId, string columnName, ICommContext context)
         {
             IDataColumnComm col = GetColumn(columnName, context);
-            object obj = GetCellValue<object>(data, rowId, columnName, context);
+            object value = GetCellValue<object>(data, rowId, columnName, context);
             // Float values with a quantity become display strings in the user's preferred units,
             // which is why such columns are typed as string in GetProcessedTable.
-            if (!string.IsNullOrEmpty(col.Quantity) && obj is float)
+            if (!string.IsNullOrEmpty(col.Quantity) && value is float)
             {
-                float fObj = (float)obj;
-                return context.CurrentMainApplication.GetPreferredDisplayString(fObj, col.Quantity, context);
+                return context.CurrentMainApplication.GetPreferredDisplayString((float)value, col.Quantity, context);
             }
-            else if (rowId == -1 && obj is string)
+            else if (rowId == -1 && value is string)
             {
-                return context.CurrentMainApplication.GetDataSystem(context).GetLocalizationItem((string)obj, true, col.Description, "", "", -1, "", context);
+                return context.CurrentMainApplication.GetDataSystem(context).GetLocalizationItem((string)value, true, col.Description, "", "", -1, "", context);
             }
-            return obj;
+            return value;
         }
         /// <summary>
         /// Returns the first match in group order, so a name in both groups resolves to the
