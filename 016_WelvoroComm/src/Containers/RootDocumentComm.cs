@@ -96,8 +96,7 @@ namespace Welvoro.Comm.Containers
         [LaunchableMethod("RootDocument")]
         public virtual List<ISelectionComm> GetSelections(ICommContext context)
         {
-            List<ISelectionComm> retVal = this.GetCommChildren<ISelectionComm>(false);
-            return retVal;
+            return this.GetCommChildren<ISelectionComm>(false);
         }
 
         [LaunchableMethod("RootDocument")]
@@ -341,8 +340,7 @@ namespace Welvoro.Comm.Containers
         #region IRoot Members
         public virtual IStateApplierContainer GetTree(TreeGroupings groups, TreeInfoTypes infoType, bool polished, Dictionary<string, Object> data, ICommContext context)
         {
-            IStateApplierContainer retVal = new StateApplierContainer();
-            return retVal;
+            return new StateApplierContainer();
         }
 
         public virtual IGuiSpec GetNewBaseNode(Dictionary<string, Object> data, IStateApplierContainer props, ICommContext context)

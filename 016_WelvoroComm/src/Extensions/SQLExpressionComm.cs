@@ -88,8 +88,7 @@ namespace Welvoro.Comm.Extensions
 
         protected override string encodeText(string text)
         {
-            string retVal = text;
-            return retVal;
+            return text;
         }
     }
 }

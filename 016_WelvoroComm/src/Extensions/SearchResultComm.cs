@@ -61,8 +61,7 @@ namespace Welvoro.Comm.Extensions
         public virtual int RemoveSearch(
             string search, float belowRelevance, ICommContext context)
         {
-            int retVal = 0;
-            return retVal;
+            return 0;
         }
 
         public virtual void RemoveItems(List<string> items, ICommContext context)

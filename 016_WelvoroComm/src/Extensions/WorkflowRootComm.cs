@@ -262,8 +262,7 @@ namespace Welvoro.Comm.Extensions
 				args["CurrentId"] = this.CurrentNode.GUID;
 			}
 			string target = buildTarget("WorkflowChange", context);
-			CommandEventArgs cargs = new CommandEventArgs("WorkflowChange", target, context, args, "", CommandMode.Targeted);
-			return cargs;
+			return new CommandEventArgs("WorkflowChange", target, context, args, "", CommandMode.Targeted);
 		}
 
 		protected override bool canRunExpression(ICommBase caller, CommandEventArgs args)

@@ -7,8 +7,7 @@ namespace Welvoro.Comm.Utils {
 
         public static bool IsConnectedToInternet() {
             ConnectionState flags = 0;
-            var intReturn = InternetGetConnectedState(ref flags, 0);
-            return intReturn;
+            return InternetGetConnectedState(ref flags, 0);
         }
     }
 }
