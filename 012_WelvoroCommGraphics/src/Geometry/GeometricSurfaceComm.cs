@@ -215,14 +215,14 @@ namespace Welvoro.Comm.Graphics.Geometry
             {
                 // Example: vertex (1, 1) with Y extrusion and translation (5, 2, 3) becomes (6,
                 // 4).
-                PairComm tmp = new PairComm(v.X.Value + xTranslation, v.Y.Value + yTranslation);
+                PairComm absoluteVertex = new PairComm(v.X.Value + xTranslation, v.Y.Value + yTranslation);
                 // Names restart at "Vertex 1" on each rebuild, so names follow list position
                 // rather than identity.
-                tmp.Name = "Vertex " + (i++).ToString();
-                tmp.X.PreferredUnits = v.X.PreferredUnits;
-                tmp.Y.PreferredUnits = v.Y.PreferredUnits;
+                absoluteVertex.Name = "Vertex " + (i++).ToString();
+                absoluteVertex.X.PreferredUnits = v.X.PreferredUnits;
+                absoluteVertex.Y.PreferredUnits = v.Y.PreferredUnits;
 
-                AbsoluteVertices.Add(tmp);
+                AbsoluteVertices.Add(absoluteVertex);
             } 
             #endregion
         }
@@ -237,11 +237,11 @@ namespace Welvoro.Comm.Graphics.Geometry
             int i = 1;
             foreach (PairComm v in Vertices)
             {
-                PairComm tmp1 = new PairComm(v.X.Value, v.Y.Value);
-                tmp1.Name = "Vertex " + (i++).ToString();
-                tmp1.X.PreferredUnits = v.X.PreferredUnits;
-                tmp1.Y.PreferredUnits = v.Y.PreferredUnits;
-                NormalizedVertices.Add(tmp1);
+                PairComm normalizedVertex = new PairComm(v.X.Value, v.Y.Value);
+                normalizedVertex.Name = "Vertex " + (i++).ToString();
+                normalizedVertex.X.PreferredUnits = v.X.PreferredUnits;
+                normalizedVertex.Y.PreferredUnits = v.Y.PreferredUnits;
+                NormalizedVertices.Add(normalizedVertex);
             }
         }
 
@@ -308,11 +308,11 @@ namespace Welvoro.Comm.Graphics.Geometry
             {
                 // Example: absolute (6, 4) with translation (5, 2, 3) and Y extrusion gives back
                 // (1, 1).
-                PairComm tmp = new PairComm(v.X.Value - xTranslation, v.Y.Value - yTranslation);
-                tmp.Name = "Vertex " + (i++).ToString();
-                tmp.X.PreferredUnits = v.X.PreferredUnits;
-                tmp.Y.PreferredUnits = v.Y.PreferredUnits;
-                Vertices.Add(tmp);
+                PairComm vertex = new PairComm(v.X.Value - xTranslation, v.Y.Value - yTranslation);
+                vertex.Name = "Vertex " + (i++).ToString();
+                vertex.X.PreferredUnits = v.X.PreferredUnits;
+                vertex.Y.PreferredUnits = v.Y.PreferredUnits;
+                Vertices.Add(vertex);
             }
             #endregion
         }
@@ -327,11 +327,11 @@ namespace Welvoro.Comm.Graphics.Geometry
             int i = 1;
             foreach (PairComm v in NormalizedVertices)
             {
-                PairComm tmp = new PairComm(v.X.Value, v.Y.Value);
-                tmp.Name = "Vertex " + (i++).ToString();
-                tmp.X.PreferredUnits = v.X.PreferredUnits;
-                tmp.Y.PreferredUnits = v.Y.PreferredUnits;
-                Vertices.Add(tmp);
+                PairComm vertex = new PairComm(v.X.Value, v.Y.Value);
+                vertex.Name = "Vertex " + (i++).ToString();
+                vertex.X.PreferredUnits = v.X.PreferredUnits;
+                vertex.Y.PreferredUnits = v.Y.PreferredUnits;
+                Vertices.Add(vertex);
             }
         }
 

@@ -533,16 +533,16 @@ namespace Welvoro.Comm.Graphics.Geometry
             bool intersect = false;
             foreach (IGeometryComm geometryComm in geoms)
             {
-            	List<LineSeg> lines2 = geometryComm.GetLineSegments(context);
+            	List<LineSeg> otherLines = geometryComm.GetLineSegments(context);
 
             	// if the geometry has no lines, it is not intersecting by def.
-            	if (lines2.Count == 0)
+            	if (otherLines.Count == 0)
             	    continue;
 
                 // The other geometry's segments are appended to the same list, so each test covers
                 // this shape and all geometries checked so far. The value returned is the result
                 // of the last test.
-                lines.AddRange(lines2);
+                lines.AddRange(otherLines);
 
                 // check for intersections with the calling geometry
                 try
