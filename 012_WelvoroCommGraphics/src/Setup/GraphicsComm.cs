@@ -40,7 +40,7 @@ namespace Welvoro.Comm.Graphics.Setup
         /// This lock is static, so the transform slot and queue are guarded by one lock shared
         /// across every instance of this class.
         /// </summary>
-        private static object m_lock2 = new object();
+        private static object m_transformLock = new object();
         #endregion Members
 
         #region Public Properties
@@ -235,7 +235,7 @@ namespace Welvoro.Comm.Graphics.Setup
                 return;
             }
             bool doProcess = false;
-            lock (m_lock2)
+            lock (m_transformLock)
             {
                 // An empty ids string never claims the slot, so it is processed directly without
                 // holding back other callers.
@@ -260,7 +260,7 @@ namespace Welvoro.Comm.Graphics.Setup
             while (true)
             {
                 string nextId = string.Empty;
-                lock (m_lock2)
+                lock (m_transformLock)
                 {
                     if (m_transformsWaiting.Count > 0)
                     {
@@ -278,7 +278,7 @@ namespace Welvoro.Comm.Graphics.Setup
                 // Empty queue entries are skipped and leave the slot holding the previous ids.
                 if (!string.IsNullOrEmpty(nextId))
                 {
-                    lock (m_lock2)
+                    lock (m_transformLock)
                     {
                         m_handlingTransformIds = nextId;
                     }
@@ -295,9 +295,9 @@ namespace Welvoro.Comm.Graphics.Setup
         {
             if (args.CommandName == "Open" || args.CommandName == "Import")
             {
-                Dictionary<string, object> args2 = args.Data;
+                Dictionary<string, object> openData = args.Data;
 
-                if (m_engine == null || args2 == null || !args2.ContainsKey("Status"))
+                if (m_engine == null || openData == null || !openData.ContainsKey("Status"))
                 {
                     return;
                 }
@@ -306,7 +306,7 @@ namespace Welvoro.Comm.Graphics.Setup
                 // removes and re-adds the handlers, leaving them off during a long operation.
                 // Idle hooks only if nothing has done so already, then clears the selection
                 // and redraws.
-                switch ((OpenStatus)args2["Status"])
+                switch ((OpenStatus)openData["Status"])
                 {
                     case OpenStatus.OpenStart:
                         m_engine.DeselectAll();
@@ -1365,11 +1365,11 @@ namespace Welvoro.Comm.Graphics.Setup
                     {
                         // When there is no property editor, a direct-edit dialog bound to the
                         // object is redrawn instead.
-                        ICommBase container2 = findDirectEditEditor(singeId, context);
+                        ICommBase directEditDialog = findDirectEditEditor(singeId, context);
 
-                        if (container2 != null)
+                        if (directEditDialog != null)
                         {
-                            container2.Invalidate();
+                            directEditDialog.Invalidate();
                         }
                     }
                 }
@@ -1459,10 +1459,10 @@ namespace Welvoro.Comm.Graphics.Setup
         }
         public virtual void FireSelectAddGraphicsObject(string guid)
         {
-            Dictionary<string, object> makeTheArgs2 = new Dictionary<string, object>();
-            makeTheArgs2["SelectedId"] = guid;
+            Dictionary<string, object> selectArgs = new Dictionary<string, object>();
+            selectArgs["SelectedId"] = guid;
             var targ = buildTarget("RequestAddSelectObject", CurrentContext);
-            CommandEventArgs arg = new CommandEventArgs("RequestAddSelectObject", targ, this.CurrentContext, makeTheArgs2, "", CommandMode.Targeted);
+            CommandEventArgs arg = new CommandEventArgs("RequestAddSelectObject", targ, this.CurrentContext, selectArgs, "", CommandMode.Targeted);
             this.RaiseEvent(this, arg);
         }
 
@@ -1624,8 +1624,8 @@ namespace Welvoro.Comm.Graphics.Setup
                     {
                         foreach (IGeometryGroup itemGr in currentGroup.GetAllItems())
                         {
-                            IGeometryComm cadItem2 = doc.FindObject<IGeometryComm>(itemGr.DataPath.Value, context);
-                            idsToSearch.Add(cadItem2);
+                            IGeometryComm groupMember = doc.FindObject<IGeometryComm>(itemGr.DataPath.Value, context);
+                            idsToSearch.Add(groupMember);
                         }
                     }
                 }
@@ -1901,8 +1901,8 @@ namespace Welvoro.Comm.Graphics.Setup
                     {
                         if ((cGeom.Type == "RackRow") || (cGeom.Type == "TileRow"))
                         {
-                            var allGeoChildren2 = cGeom.GetAllGeometryChildren(context);
-                            foreach (IGeometryComm geomC in allGeoChildren2)
+                            var rowChildren = cGeom.GetAllGeometryChildren(context);
+                            foreach (IGeometryComm geomC in rowChildren)
                             {
                                 if ((geomC.Type == "Rack") || (geomC.Type == "Tile"))
                                 {
@@ -1927,8 +1927,8 @@ namespace Welvoro.Comm.Graphics.Setup
                     }
                     else if ((cGeom.Type == "RackRow") || (cGeom.Type == "TileRow"))
                     {
-                        var allGeoChildren2 = cGeom.GetAllGeometryChildren(context);
-                        foreach (IGeometryComm geomC in allGeoChildren2)
+                        var rowChildren = cGeom.GetAllGeometryChildren(context);
+                        foreach (IGeometryComm geomC in rowChildren)
                         {
                             if ((geomC.Type == "Rack") || (geomC.Type == "Tile"))
                             {
