@@ -1638,7 +1638,7 @@ namespace Welvoro.Comm.Graphics.Setup
             {
                 foreach (IDocumentComm item in selections[key])
                 {
-                    IGeometryComm geomC = (IGeometryComm)doc.FindObject<IGeometryComm>(item.GUID, context);
+                    IGeometryComm geomC = doc.FindObject<IGeometryComm>(item.GUID, context);
                     idsSelected.Add(geomC);
                 }
             }
@@ -1962,7 +1962,7 @@ namespace Welvoro.Comm.Graphics.Setup
             var groupChilds = (comm as IGeometryGroup).GetAllItems();
             foreach (IGeometryGroup child in groupChilds)
             {
-                IGeometryComm geomChild = (IGeometryComm)doc.FindObject<IGeometryComm>(child.DataPath.Value, context);
+                IGeometryComm geomChild = doc.FindObject<IGeometryComm>(child.DataPath.Value, context);
                 geomChild.Transform.Translation.X.Value = geomChild.Transform.Translation.X.Value + diffComm.X.Value;
                 geomChild.Transform.Translation.Z.Value = geomChild.Transform.Translation.Z.Value + diffComm.Z.Value;
             }
