@@ -837,9 +837,9 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                     // We need to figure out which one we want
                                     List<string> listGeomGuids = new List<string>();
 
-                                    foreach (var geomGuid1 in returnList)
+                                    foreach (var hitId in returnList)
                                     {
-                                        var geomGuid = geomGuid1.Replace("Child:", "");
+                                        var geomGuid = hitId.Replace("Child:", "");
                                         ICommBase commBase = PathComm.GetFromGUID(geomGuid, args.Context);
                                         if (!(commBase is IGeometryComm))
                                             continue;
@@ -883,8 +883,8 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                             List<IGeometryGroup> groupChildren = geomGrp.GetAllItems();
                                                             foreach (IGeometryGroup child in groupChildren)
                                                             {
-                                                                var child1 = geomDoc.FindObject<IGeometryComm>(child.DataPath.Value, args.Context);
-                                                                if(child1.IsGeometryVisible)
+                                                                var childGeom = geomDoc.FindObject<IGeometryComm>(child.DataPath.Value, args.Context);
+                                                                if(childGeom.IsGeometryVisible)
                                                                 if (!listGeomGuids.Contains(child.DataPath.Value))
                                                                 {
                                                                     aGroupIsHidden = false;
@@ -1092,7 +1092,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                         if (IsLineModeOn && m_isObjectSelected)
                         {
                             m_isObjectSelected = false;
-                            var geometries1 = new Dictionary<string, IGeometryComm>();
+                            var lineGeometries = new Dictionary<string, IGeometryComm>();
                             foreach (KeyValuePair<string, Vec3<double>> KeyValPair in KeyValueList)
                             {
                                 var geomGuid = KeyValPair.Key.Replace("Child:", "");
@@ -1100,7 +1100,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                 if (!(commBase is IGeometryComm))
                                     continue;
 
-                                var geom = geometries1[geomGuid] = (IGeometryComm)commBase;
+                                var geom = lineGeometries[geomGuid] = (IGeometryComm)commBase;
                                 if (isLikelyCandidate(geom) && candidate.First == null)
                                 {
                                     candidate.First = geom;
