@@ -153,15 +153,15 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                 this.m_secondLayout.AppliersRunAt = "PostRebuild,UpdateSpec";
                 // The copy is made from this.FullType so a derived class gets a second window of
                 // its own type.
-                GraphicsWinManViewSpec customWin2 = (GraphicsWinManViewSpec)CommFactory.GetComm(this.FullType);
+                GraphicsWinManViewSpec secondWinMan = (GraphicsWinManViewSpec)CommFactory.GetComm(this.FullType);
 
-                customWin2.Name = "WinMain2";
+                secondWinMan.Name = "WinMain2";
                 // Marked non-primary so its own buildSpec skips the second window and the monitor
                 // and layout buttons.
-                customWin2.IsPrimaryLayout = false;
-                customWin2.Layout = GraphicsWindowLayouts.OneWindow;
+                secondWinMan.IsPrimaryLayout = false;
+                secondWinMan.Layout = GraphicsWindowLayouts.OneWindow;
 
-                this.m_secondLayout.Add(customWin2);
+                this.m_secondLayout.Add(secondWinMan);
                 Add(this.m_secondLayout);
             }
 
@@ -284,15 +284,14 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     }
                 case GraphicsWindowLayouts.TwoWindowsVertical:
                     {
-                        SplitterViewSpec split1 = new SplitterViewSpec();
-                        split1.Name = Layout.ToString();
-                        split1.IsHorizontal = false;
-                        split1.Dock = AlignmentTypes.DockFill;
-                        this.m_viewPanel.Add(split1);
+                        SplitterViewSpec splitter = new SplitterViewSpec();
+                        splitter.Name = Layout.ToString();
+                        splitter.IsHorizontal = false;
+                        splitter.Dock = AlignmentTypes.DockFill;
+                        this.m_viewPanel.Add(splitter);
 
-                        GraphicsMainViewSpec primaryViewport2 = getViewport(StandardView.Perspective, "Primary");
-                        split1.Add(primaryViewport2);
-                        split1.Add(getViewport(StandardView.Front, "Secondary"));
+                        splitter.Add(getViewport(StandardView.Perspective, "Primary"));
+                        splitter.Add(getViewport(StandardView.Front, "Secondary"));
 
                         break;
                     }
@@ -300,9 +299,9 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
             // The new view sits at the same index the old one had, after any
             // StateApplierContainer.
-            IViewSpec child2 = (IViewSpec)this.m_viewPanel[counter];
-            child2.BuildSpec(context, true);
-            child2.InitializeSpec(context, true);
+            IViewSpec newView = (IViewSpec)this.m_viewPanel[counter];
+            newView.BuildSpec(context, true);
+            newView.InitializeSpec(context, true);
 
             // these update the GUI
             this.m_viewPanel.UpdateSpec(context, true);
