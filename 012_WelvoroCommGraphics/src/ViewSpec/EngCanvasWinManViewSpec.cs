@@ -268,8 +268,7 @@ namespace Welvoro.Comm.Graphics.ViewSpec
 				// viewport never matches, so that layout is rebuilt on every update.
 				if (Layout != GraphicsWindowLayouts.OneWindow || m_viewPanel[skip].Name == "Primary")
 				{
-					GraphicsWindowLayouts temp = Layout;
-					if (temp.ToString() == m_viewPanel[skip].Name)
+					if (Layout.ToString() == m_viewPanel[skip].Name)
 					{
 						return;
 					}
