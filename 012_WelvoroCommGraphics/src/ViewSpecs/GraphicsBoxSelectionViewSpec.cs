@@ -214,14 +214,14 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                 Width = -1
             };
 
-            ButtonViewSpec pb2 = new ButtonViewSpec()
+            ButtonViewSpec closeButton = new ButtonViewSpec()
             {
                 Name = "CloseButton",
                 BuddyId = GUID,
                 Label = "Close"                               
             };
 
-            horizLayout.Add(pb2);
+            horizLayout.Add(closeButton);
             lineGroup.Add(horizLayout);
             // Layout runs once after all views are added, then the long-operation indicator
             // started above is ended.
