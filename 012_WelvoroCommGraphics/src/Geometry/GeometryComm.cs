@@ -1562,18 +1562,18 @@ namespace Welvoro.Comm.Graphics.Geometry
         private float parseFloatString(string strfloat, out bool ok)
         {
             NumberFormatInfo nf = Config.Instance.NumberProvider;
-            float val = 0;
+            float parsed = 0;
             ok = false;
             try
             {
-                val = float.Parse(strfloat, nf);
+                parsed = float.Parse(strfloat, nf);
                 ok = true;
             }
             catch (FormatException)
             {
 
             }
-            return val;
+            return parsed;
         }
         /// <summary>
         /// Translate Geometry axis to Graphics axis.
