@@ -375,17 +375,17 @@ namespace Welvoro.Graphics.Web
             // A capsule repeats the equator row, once per half, and the gap between them forms the
             // straight wall. A sphere starts one row later so that the equator is not doubled.
             for (int i = halfLength > 0 ? stacks / 2 : stacks / 2 + 1; i <= stacks; ++i) { Row(Math.PI * i / stacks, -halfLength); }
-            for (int in1 = 0; in1 + 1 < rows.Count; ++in1)
+            for (int rowIndex = 0; rowIndex + 1 < rows.Count; ++rowIndex)
             {
-                int[] p1 = rows[in1], p2 = rows[in1 + 1];
+                int[] p1 = rows[rowIndex], p2 = rows[rowIndex + 1];
                 for (int j = 0; j < n; ++j)
                 {
                     // The last band ends at the bottom pole, where every vertex sits at one point,
                     // so only its other triangle has area.
-                    if (in1 != rows.Count - 2) { b.Tri(p1[j], p2[j], p2[j + 1]); }
+                    if (rowIndex != rows.Count - 2) { b.Tri(p1[j], p2[j], p2[j + 1]); }
                     // The first band starts at the top pole, where this triangle would be
                     // degenerate.
-                    if (in1 != 0) { b.Tri(p1[j], p2[j + 1], p1[j + 1]); }
+                    if (rowIndex != 0) { b.Tri(p1[j], p2[j + 1], p1[j + 1]); }
                 }
             }
             return b.Build(key, false);
