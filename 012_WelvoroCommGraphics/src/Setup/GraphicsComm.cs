@@ -1399,8 +1399,8 @@ namespace Welvoro.Comm.Graphics.Setup
             ((IGraphicsEngine)m_engine).DeselectAll();
             foreach (string key in docSelections.Keys)
             {
-                HashSet<IGeometryGroup> hashGHSt = new HashSet<IGeometryGroup>();
-                HashSet<IDocumentComm> hashSDoc = new HashSet<IDocumentComm>();
+                HashSet<IGeometryGroup> selectedGroups = new HashSet<IGeometryGroup>();
+                HashSet<IDocumentComm> itemsToSelect = new HashSet<IDocumentComm>();
                 foreach (IDocumentComm dComm in docSelections[key])
                 {
                     if (container.Count > 0)
@@ -1410,48 +1410,47 @@ namespace Welvoro.Comm.Graphics.Setup
                         {
                             if (group != null)
                             {
-                                IGeometryGroup grpTemp = group;
-                                if (grpTemp.ContainsItem(dComm.GUID))
+                                if (group.ContainsItem(dComm.GUID))
                                 {
-                                    existGroup = grpTemp;
+                                    existGroup = group;
                                     break;
                                 }
                             }
                         }
                         if (existGroup != null)
                         {
-                            if (hashGHSt.Contains(existGroup))
+                            if (selectedGroups.Contains(existGroup))
                             {
                                 continue;
                             }
                             else
                             {
-                                hashGHSt.Add(existGroup);
+                                selectedGroups.Add(existGroup);
                             }
                         }
                         if (existGroup == null)
                         {
-                            hashSDoc.Add(dComm);
+                            itemsToSelect.Add(dComm);
                         }
                     }
                     else
                     {
-                        hashSDoc.Add(dComm);
+                        itemsToSelect.Add(dComm);
                     }
                 }
-                foreach (IGeometryGroup hasGr in hashGHSt)
+                foreach (IGeometryGroup selectedGroup in selectedGroups)
                 {
-                    var testHs = hasGr.GetAllItems();
-                    foreach (IGeometryGroup res in testHs)
+                    var groupItems = selectedGroup.GetAllItems();
+                    foreach (IGeometryGroup groupItem in groupItems)
                     {
-                        IGeometryComm cadRes = doc.FindObject<IGeometryComm>(res.DataPath.Value, CurrentContext);
-                        if (cadRes != null)
+                        IGeometryComm memberGeom = doc.FindObject<IGeometryComm>(groupItem.DataPath.Value, CurrentContext);
+                        if (memberGeom != null)
                         {
-                            hashSDoc.Add(cadRes);
+                            itemsToSelect.Add(memberGeom);
                         }
                     }
                 }
-                foreach (IDocumentComm id in hashSDoc)
+                foreach (IDocumentComm id in itemsToSelect)
                 {
                     m_engine.Select(id.GUID);
                 }
