@@ -1396,7 +1396,7 @@ namespace Welvoro.Comm.Graphics.Setup
             // brings in every member of that group, each group is expanded once, and ungrouped
             // items are selected as they are.
             var docSelections = currentDoc.GetSelections(SelectionName, context);
-            ((IGraphicsEngine)m_engine).DeselectAll();
+            m_engine.DeselectAll();
             foreach (string key in docSelections.Keys)
             {
                 HashSet<IGeometryGroup> selectedGroups = new HashSet<IGeometryGroup>();
