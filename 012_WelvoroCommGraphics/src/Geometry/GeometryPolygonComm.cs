@@ -474,9 +474,9 @@ namespace Welvoro.Comm.Graphics.Geometry
             // translation.
             List<LineSeg> lines = new List<LineSeg>();
 
-            // define first vertex of shape
-            PairComm firstVertex = new PairComm();
-            bool first = false;
+            // the vertex before the current one
+            PairComm previousVertex = new PairComm();
+            bool hasPrevious = false;
 
             // tally all sequential lines of geometry
             this.UpdateAbsoluteVertices(context);
@@ -489,26 +489,26 @@ namespace Welvoro.Comm.Graphics.Geometry
             // Each vertex after the first adds a segment from the previous vertex. The closing
             // segment below makes n vertices give n segments, and a single vertex gives one
             // zero-length segment.
-            foreach (PairComm tempAbs in this.AbsoluteVertices)
+            foreach (PairComm vertex in this.AbsoluteVertices)
             {
                 // if this isn't the first vertex...
-                if (first)
+                if (hasPrevious)
                 {
                     // add a line segment from the last to the current vtx
-                    lines.Add(new LineSeg(firstVertex.X.Value, firstVertex.Y.Value, tempAbs.X.Value, tempAbs.Y.Value));
+                    lines.Add(new LineSeg(previousVertex.X.Value, previousVertex.Y.Value, vertex.X.Value, vertex.Y.Value));
                 }
 
                 // remember this vertex as the last one
-                firstVertex = new PairComm(tempAbs.X.Value, tempAbs.Y.Value);
+                previousVertex = new PairComm(vertex.X.Value, vertex.Y.Value);
 
-                // remember this was the first vertex of the shape!
-                first = true;
+                // every later vertex now has a previous one
+                hasPrevious = true;
             }
 
             // close the loop of the shape by adding a vertex
             // from the last vertex in order to the first.
             lines.Add(new LineSeg(
-                firstVertex.X.Value, firstVertex.Y.Value,
+                previousVertex.X.Value, previousVertex.Y.Value,
                 ((PairComm)this.AbsoluteVertices[0]).X.Value, 
                 ((PairComm)this.AbsoluteVertices[0]).Y.Value));
 
