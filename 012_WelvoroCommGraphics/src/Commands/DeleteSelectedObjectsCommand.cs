@@ -159,10 +159,10 @@ namespace Welvoro.Comm.Graphics.Commands
                     // A snapshot is taken before the removal so that undo can restore the object
                     // under its parent.
                     args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove(args.Context.CurrentRootDocument, icObj, icObj.GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
-                    ((IGeometryDocument)doc).RemoveObject(((IGeometryComm)icObj), args.Context);
+                    ((IGeometryDocument)doc).RemoveObject(icObj, args.Context);
                     // If we delete just the patch, we need to mark the legacy node as deleted.
                     Dictionary<string, object> docData = new Dictionary<string, object>();
-                    docData["RemovedObjectType"] = ((IGeometryComm)icObj).Type;
+                    docData["RemovedObjectType"] = icObj.Type;
                     docData["RemovedObjectName"] = icObj.Name;
                     docData["RemovedObjectGuid"] = icObj.GUID;
                     String target = buildTarget("ObjectRemoved", this.CurrentContext);
@@ -170,22 +170,22 @@ namespace Welvoro.Comm.Graphics.Commands
                     // update related data.
                     CommandEventArgs commandArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, docData, "", Welvoro.Comm.Commands.CommandMode.Targeted);
                     this.RaiseEvent(this, commandArgs);
-                    ((IGeometryComm)icObj).DetachObject(true, args.Context);
-                    ((IGeometryComm)icObj).CloseOut(args.Context);
+                    icObj.DetachObject(true, args.Context);
+                    icObj.CloseOut(args.Context);
                 }
             // groups need to be removed after we delete the objects contained in them.
             foreach (IGeometryComm icObj in groupComms)
             {
                 args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove(args.Context.CurrentRootDocument, icObj, icObj.GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
                 Dictionary<string, object> docData = new Dictionary<string, object>();
-                docData["RemovedObjectType"] = ((IGeometryComm)icObj).Type;
+                docData["RemovedObjectType"] = icObj.Type;
                 docData["RemovedObjectName"] = icObj.Name;
                 docData["RemovedObjectGuid"] = icObj.GUID;
                 String target = buildTarget("ObjectRemoved", this.CurrentContext);
             CommandEventArgs commandArgs = new CommandEventArgs("ObjectRemoved", target, args.Context, docData, "", Welvoro.Comm.Commands.CommandMode.Targeted);
                 this.RaiseEvent(this, commandArgs);
-                ((IGeometryComm)icObj).DetachObject(true, args.Context);
-                ((IGeometryComm)icObj).CloseOut(args.Context);
+                icObj.DetachObject(true, args.Context);
+                icObj.CloseOut(args.Context);
             }
 
             // Recorded as a comma-joined string of GUIDs, for example "a,b".
