@@ -350,7 +350,7 @@ namespace Welvoro.Comm.Graphics.Setup
                     m_currentDoc = legacyGeomDoc;
                     // The document is taken out of its parent before conversion, and the parent is
                     // kept in m_lastParent.
-                    m_lastParent = legacyGeomDoc.Parent as IContainerComm;
+                    m_lastParent = legacyGeomDoc.Parent;
                     if (m_lastParent != null)
                     {
                         m_lastParent.Remove(m_currentDoc as ICommBase);

@@ -42,7 +42,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
         private Dictionary<string, HashSet<IGeometryComm>> getSelectedObjects()
         {
             IGeometryDocument rootDoc = (IGeometryDocument)CurrentContext.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
-            IRootDocumentComm rootDocument = CurrentContext.CurrentRootDocument as IRootDocumentComm;
+            IRootDocumentComm rootDocument = CurrentContext.CurrentRootDocument;
             var Selections = rootDocument.GetSelections("Graphics", CurrentContext);
             // Assumes the root document has at least one GeometryGroupContainer; indexing [0]
             // throws if none exists.

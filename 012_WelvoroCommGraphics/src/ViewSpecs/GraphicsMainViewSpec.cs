@@ -330,8 +330,8 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             {
                 // The Checked value may arrive either as the string "True" or as a bool, so both
                 // forms are accepted; any other value counts as unchecked.
-                if ((((Dictionary<string, object>)args.Data)["Checked"] is string && (string)((Dictionary<string, object>)args.Data)["Checked"] == "True") ||
-                    (((Dictionary<string, object>)args.Data)["Checked"] is bool && (bool)((Dictionary<string, object>)args.Data)["Checked"]))
+                if ((args.Data["Checked"] is string && (string)args.Data["Checked"] == "True") ||
+                    (args.Data["Checked"] is bool && (bool)args.Data["Checked"]))
                 {
                     FireShowNames(true);
                 }

@@ -539,7 +539,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                 {
                     // Expects args.Data to be a dictionary with a "CurrentTitle" string; the
                     // second window shows that title plus " (Second Window)".
-                    this.m_secondLayout.Title = (string)((Dictionary<string, object>)args.Data)["CurrentTitle"] + " (Second Window)";
+                    this.m_secondLayout.Title = (string)args.Data["CurrentTitle"] + " (Second Window)";
                     this.m_secondLayout.UpdateCurrentTitle(args.Context);
                 }
             }
