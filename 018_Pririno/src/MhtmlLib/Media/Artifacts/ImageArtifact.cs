@@ -64,7 +64,7 @@ namespace Pririno.MhtmlLib.Media.Artifacts
 				if(value == null)
 					throw new ArgumentNullException("value");
 
-				ImageDataInfo didi = (ImageDataInfo)value;
+				ImageDataInfo didi = value;
 				this.BaseStream.Position = 0;
 				this.BaseStream.SetLength(0);
 				didi.Image.Save(this.BaseStream, didi.ImageFormat);

@@ -101,7 +101,7 @@ namespace Pririno.MhtmlLib.Media.Handlers
 
 			foreach(string key in handlers)
 			{
-				MimeHandlerInfo mhi = (MimeHandlerInfo)handlers[key];
+				MimeHandlerInfo mhi = handlers[key];
 
 				if(CanHandleMime(webResponse.ContentType, mhi.ExpressionPattern))
 				{
