@@ -48,7 +48,7 @@ namespace Welvoro.CoolSimUtility
             context.CurrentPackage = package;
             document.InitializeDocument(context);
 
-            // Stand-in until the application makes its own thread handler (see requests.md).
+            // Stand-in until the application makes its own thread handler.
             if (app.ThreadHandler == null)
             {
                 app.ThreadHandler = new ThreadHandlerComm();
