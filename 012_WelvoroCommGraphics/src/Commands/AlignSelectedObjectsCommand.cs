@@ -59,11 +59,11 @@ namespace Welvoro.Comm.Graphics.Commands
             // The engine selection is cleared first so that only members of the group take part in
             // the alignment.
             engine.DeselectAll();
-            ISelectionComm objc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument).GetSelection(groupName,true, args.Context);
+            ISelectionComm groupSelection = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument).GetSelection(groupName,true, args.Context);
             List<string> selectionNames = new List<string>();
-            if (objc != null)
+            if (groupSelection != null)
             {
-                foreach (ISelectionComm selected in objc.GetCommChildren<ISelectionComm>(false))
+                foreach (ISelectionComm selected in groupSelection.GetCommChildren<ISelectionComm>(false))
                 {
                     engine.Select(selected.DataPath);
                 }

@@ -55,10 +55,10 @@ namespace Welvoro.Comm.Graphics.Commands
             // suspended.
             gc.FireSimpleEvent("StartSuspendAllGraphicsViews", "");
             engine.DeselectAll();
-            ISelectionComm objc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument).GetSelection(groupName, true, args.Context);
-            if (objc != null)
+            ISelectionComm groupSelection = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument).GetSelection(groupName, true, args.Context);
+            if (groupSelection != null)
             {
-                foreach (ISelectionComm selected in objc.GetCommChildren<ISelectionComm>(false))
+                foreach (ISelectionComm selected in groupSelection.GetCommChildren<ISelectionComm>(false))
                 {
                     engine.Select(selected.DataPath);
                 }
