@@ -1726,8 +1726,8 @@ namespace Welvoro.Comm.Graphics.Setup
                 }
                 if (existGroup != null)
                 {
-                    var chil = existGroup.GetAllItems();
-                    foreach (IGeometryGroup child in chil)
+                    var groupItems = existGroup.GetAllItems();
+                    foreach (IGeometryGroup child in groupItems)
                     {
                         IGeometryComm cChild = doc.FindObject<IGeometryComm>(child.DataPath.Value, context);
                         if (cChild != null)
@@ -1853,8 +1853,8 @@ namespace Welvoro.Comm.Graphics.Setup
                 }
                 if (existGroup != null)
                 {
-                    var chil = existGroup.GetAllItems();
-                    foreach (IGeometryGroup child in chil)
+                    var groupItems = existGroup.GetAllItems();
+                    foreach (IGeometryGroup child in groupItems)
                     {
                         IGeometryComm cChild = doc.FindObject<IGeometryComm>(child.DataPath.Value, context);
                         geomsToSelect.Add(cChild);

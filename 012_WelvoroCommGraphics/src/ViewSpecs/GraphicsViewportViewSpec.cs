@@ -1846,7 +1846,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             {
                 HashSet<string> racks = new HashSet<string>();
                 HashSet<string> tiles = new HashSet<string>();
-                HashSet<string> gips = new HashSet<string>();
+                HashSet<string> ducts = new HashSet<string>();
                 HashSet<string> other = new HashSet<string>();
 
                 foreach (IGeometryComm sObj in selectedObjects)
@@ -1856,20 +1856,20 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                     else if (sObj.Type == "Tile")
                         tiles.Add(sObj.GeometryParent);
                     else if (sObj.Type == "NewDuct" || sObj.Type == "Diffuser")
-                        gips.Add(sObj.GUID);
+                        ducts.Add(sObj.GUID);
                     else
                         other.Add(sObj.GUID);
                 }
 
-                if (racks.Count == 1 && tiles.Count == 0 && gips.Count == 0 && other.Count == 0)
+                if (racks.Count == 1 && tiles.Count == 0 && ducts.Count == 0 && other.Count == 0)
                     return racks.First();
-                else if (racks.Count == 0 && tiles.Count == 1 && gips.Count == 0 && other.Count == 0)
+                else if (racks.Count == 0 && tiles.Count == 1 && ducts.Count == 0 && other.Count == 0)
                     return tiles.First();
-                else if (racks.Count == 0 && tiles.Count == 0 && gips.Count >= 1 && other.Count == 0)
+                else if (racks.Count == 0 && tiles.Count == 0 && ducts.Count >= 1 && other.Count == 0)
                 {
                     return guid;
                 }
-                else if (racks.Count >= 1 || tiles.Count >= 1 || gips.Count >= 1 ||(other.Count > 1 ))
+                else if (racks.Count >= 1 || tiles.Count >= 1 || ducts.Count >= 1 ||(other.Count > 1 ))
                     return (new MultiselectionComm() { Tag = guid }).GUID;
             }
             else if (selectedGroups.Count > 0 || selectedObjects.Count > 0)
