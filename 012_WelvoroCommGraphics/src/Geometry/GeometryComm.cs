@@ -1443,10 +1443,10 @@ namespace Welvoro.Comm.Graphics.Geometry
         [LaunchableMethod("Geometry")]
         public virtual IGeometryDocument GetCurrentActiveGeometryDocument(ICommContext context)
         {
-            IRootDocumentComm rootd = context.CurrentRootDocument;
-            if(rootd is IGeometryDocument)
+            IRootDocumentComm rootDoc = context.CurrentRootDocument;
+            if(rootDoc is IGeometryDocument)
             {
-                m_rootDocument = (IGeometryDocument)rootd;
+                m_rootDocument = (IGeometryDocument)rootDoc;
                 return m_rootDocument;
             }
             return null;
@@ -2319,8 +2319,8 @@ namespace Welvoro.Comm.Graphics.Geometry
         public override void PostDuplicate(ICommBase from, DuplicationTypes dupType, DuplicationStatus dupStatus, IReporter reporter, ICommContext context)
         {
             base.PostDuplicate(from, dupType, dupStatus, reporter, context);
-            IGeometryComm gfrom=from as IGeometryComm;
-            if (gfrom == null || dupStatus!= DuplicationStatus.Original)
+            IGeometryComm sourceGeom=from as IGeometryComm;
+            if (sourceGeom == null || dupStatus!= DuplicationStatus.Original)
                 return;
         
             if (Parent is IGeometryContainer)
@@ -2338,11 +2338,11 @@ namespace Welvoro.Comm.Graphics.Geometry
                 {
 
                     IGeometryComm geoC = (IGeometryComm)check;
-                    string oldParent = gfrom.GeometryParent;
-                    geoC.RemoveChildGeometry(gfrom.GUID);
+                    string oldParent = sourceGeom.GeometryParent;
+                    geoC.RemoveChildGeometry(sourceGeom.GUID);
                     geoC.AddChildGeometry(GUID);
                     GeometryParent = geoC.GUID;
-                    gfrom.GeometryParent = oldParent;
+                    sourceGeom.GeometryParent = oldParent;
                 }
                 m_invalidateAllLocalGraphicsObjects = false;
                 m_invalidateAllLocalColoringGraphicsObjects = false;

@@ -135,10 +135,10 @@ namespace Welvoro.Comm.Graphics.Geometry
             // The queue is emptied before the refresh, because refreshing the whole root also
             // covers every queued object.
             m_pendingRefresh.Clear();
-            IGeometryComm igm = GetGeometricRoot(context);
-            if (null != igm)
+            IGeometryComm geometricRoot = GetGeometricRoot(context);
+            if (null != geometricRoot)
             {
-                igm.RefreshObject(context);
+                geometricRoot.RefreshObject(context);
                 return true;
             }
             // False means no geometric root was found and nothing was refreshed.
