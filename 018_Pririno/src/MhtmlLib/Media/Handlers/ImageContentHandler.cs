@@ -20,11 +20,11 @@ namespace Pririno.MhtmlLib.Media.Handlers
             if (webResponse == null)
                 throw new ArgumentNullException("webResponse");
 
-            ImageArtifact ama = new ImageArtifact(webResponse.GetResponseStream());
-            ama.Location = webResponse.ResponseUri;
-            ama.ContentType = webResponse.ContentType;
+            ImageArtifact artifact = new ImageArtifact(webResponse.GetResponseStream());
+            artifact.Location = webResponse.ResponseUri;
+            artifact.ContentType = webResponse.ContentType;
 
-            return ama;
+            return artifact;
         }
     }
 }

@@ -21,18 +21,18 @@ namespace Pririno.MhtmlLib.Media.Handlers
             if (webResponse == null)
                 throw new ArgumentNullException("webResponse");
 
-            ScriptArtifact ama = new ScriptArtifact(webResponse.GetResponseStream());
-            ama.Location = webResponse.ResponseUri;
-            ama.ContentType = webResponse.ContentType;
+            ScriptArtifact artifact = new ScriptArtifact(webResponse.GetResponseStream());
+            artifact.Location = webResponse.ResponseUri;
+            artifact.ContentType = webResponse.ContentType;
 
             String htmlEncoding = webResponse.CharacterSet;
             if (htmlEncoding != String.Empty)
-                ama.Encoding = Encoding.GetEncoding(htmlEncoding);
+                artifact.Encoding = Encoding.GetEncoding(htmlEncoding);
 
-            if (ama.ContentType.ToLower().IndexOf("javascript") != -1)
-                ama.ScriptFormat = ScriptFormat.JavaScript;
+            if (artifact.ContentType.ToLower().IndexOf("javascript") != -1)
+                artifact.ScriptFormat = ScriptFormat.JavaScript;
 
-            return ama;
+            return artifact;
         }
     }
 }
