@@ -64,11 +64,10 @@ namespace Pririno.MhtmlLib.Media.Artifacts
 				if(value == null)
 					throw new ArgumentNullException("value");
 
-				ImageDataInfo didi = value;
 				this.BaseStream.Position = 0;
 				this.BaseStream.SetLength(0);
-				didi.Image.Save(this.BaseStream, didi.ImageFormat);
-				m_imgCache = didi;
+				value.Image.Save(this.BaseStream, value.ImageFormat);
+				m_imgCache = value;
 			}
 		}
 	}
