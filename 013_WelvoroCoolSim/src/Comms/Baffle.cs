@@ -1020,47 +1020,47 @@ namespace Welvoro.CoolSim.Comms
         }
 
         /// <summary>
-        /// Picks the edge nearest to the last click and sets the rotation axis along it. d1 and d2
-        /// are the distances from the click to the max and min X faces; d3/d4 and d5/d6 do the same
-        /// for Y and Z. Strict comparisons mean that an exact tie changes nothing.
+        /// Picks the edge nearest to the last click and sets the rotation axis along it. distToMaxX
+        /// and distToMinX are the distances from the click to the max and min X faces;
+        /// distToMaxY/distToMinY and distToMaxZ/distToMinZ do the same for Y and Z. Strict comparisons mean that an exact tie changes nothing.
         /// </summary>
         public void ComputeSelectedEdge()
         {
-            double d1 = this.Transform.Translation.X.Value + (this.Size.X.Value * 0.5) - CurrentClickedPosition.First;
-            double d2 = this.Size.X.Value - d1;
+            double distToMaxX = this.Transform.Translation.X.Value + (this.Size.X.Value * 0.5) - CurrentClickedPosition.First;
+            double distToMinX = this.Size.X.Value - distToMaxX;
 
-            double d3 = this.Transform.Translation.Y.Value + (this.Size.Y.Value * 0.5) - CurrentClickedPosition.Second;
-            double d4 = this.Size.Y.Value - d3;
+            double distToMaxY = this.Transform.Translation.Y.Value + (this.Size.Y.Value * 0.5) - CurrentClickedPosition.Second;
+            double distToMinY = this.Size.Y.Value - distToMaxY;
 
-            double d5 = this.Transform.Translation.Z.Value + (this.Size.Z.Value * 0.5) - CurrentClickedPosition.Third;
-            double d6 = this.Size.Z.Value - d5;
+            double distToMaxZ = this.Transform.Translation.Z.Value + (this.Size.Z.Value * 0.5) - CurrentClickedPosition.Third;
+            double distToMinZ = this.Size.Z.Value - distToMaxZ;
 
             switch (Plane)
             {
                 case BafflePlane.XY:
-                    // The far X face (smallest d1) maps to the X end edge, with rotation about Y.
-                    if (d1 < d2 && d1 < d3 && d1 < d4)
+                    // The far X face (smallest distToMaxX) maps to the X end edge, with rotation about Y.
+                    if (distToMaxX < distToMinX && distToMaxX < distToMaxY && distToMaxX < distToMinY)
                     {
                         RotationEdge = BaffleEdge.X_End_Edge;
                         this.Transform.Axis.X.Value = 0;
                         this.Transform.Axis.Y.Value = 1;
                         this.Transform.Axis.Z.Value = 0;
                     }
-                    else if (d2 < d1 && d2 < d3 && d2 < d4)
+                    else if (distToMinX < distToMaxX && distToMinX < distToMaxY && distToMinX < distToMinY)
                     {
                         RotationEdge = BaffleEdge.X_Start_Edge;
                         this.Transform.Axis.X.Value = 0;
                         this.Transform.Axis.Y.Value = 1;
                         this.Transform.Axis.Z.Value = 0;
                     }
-                    else if (d3 < d1 && d3 < d2 && d3 < d4)
+                    else if (distToMaxY < distToMaxX && distToMaxY < distToMinX && distToMaxY < distToMinY)
                     {
                         RotationEdge = BaffleEdge.Y_End_Edge;
                         this.Transform.Axis.X.Value = 1;
                         this.Transform.Axis.Y.Value = 0;
                         this.Transform.Axis.Z.Value = 0;
                     }
-                    else if (d4 < d1 && d4 < d2 && d4 < d3)
+                    else if (distToMinY < distToMaxX && distToMinY < distToMinX && distToMinY < distToMaxY)
                     {
                         RotationEdge = BaffleEdge.Y_Start_Edge;
                         this.Transform.Axis.X.Value = 1;
@@ -1069,28 +1069,28 @@ namespace Welvoro.CoolSim.Comms
                     }
                     break;
                 case BafflePlane.YZ:
-                    if (d5 < d6 && d5 < d3 && d5 < d4)
+                    if (distToMaxZ < distToMinZ && distToMaxZ < distToMaxY && distToMaxZ < distToMinY)
                     {
                         RotationEdge = BaffleEdge.Z_End_Edge;
                         this.Transform.Axis.X.Value = 0;
                         this.Transform.Axis.Y.Value = 1;
                         this.Transform.Axis.Z.Value = 0;
                     }
-                    else if(d6 < d5 && d6 < d3 && d6 < d4)
+                    else if(distToMinZ < distToMaxZ && distToMinZ < distToMaxY && distToMinZ < distToMinY)
                     {
                         RotationEdge = BaffleEdge.Z_Start_Edge;
                         this.Transform.Axis.X.Value = 0;
                         this.Transform.Axis.Y.Value = 1;
                         this.Transform.Axis.Z.Value = 0;
                     }
-                    else if(d3 < d5 && d3 < d6 && d3 < d4)
+                    else if(distToMaxY < distToMaxZ && distToMaxY < distToMinZ && distToMaxY < distToMinY)
                     {
                         RotationEdge = BaffleEdge.Y_End_Edge;
                         this.Transform.Axis.X.Value = 0;
                         this.Transform.Axis.Y.Value = 0;
                         this.Transform.Axis.Z.Value = 1;
                     }
-                    else if (d4 < d5 && d4 < d6 && d4 < d3)
+                    else if (distToMinY < distToMaxZ && distToMinY < distToMinZ && distToMinY < distToMaxY)
                     {
                         RotationEdge = BaffleEdge.Y_Start_Edge;
                         this.Transform.Axis.X.Value = 0;
@@ -1099,28 +1099,28 @@ namespace Welvoro.CoolSim.Comms
                     }
                     break;
                 case BafflePlane.XZ:
-                    if (d1 < d2 && d1 < d6 && d1 < d5)
+                    if (distToMaxX < distToMinX && distToMaxX < distToMinZ && distToMaxX < distToMaxZ)
                     {
                         RotationEdge = BaffleEdge.X_End_Edge;
                         this.Transform.Axis.X.Value = 0;
                         this.Transform.Axis.Y.Value = 0;
                         this.Transform.Axis.Z.Value = 1;
                     }
-                    else if (d2 < d5 && d2 < d6 && d2 < d1)
+                    else if (distToMinX < distToMaxZ && distToMinX < distToMinZ && distToMinX < distToMaxX)
                     {
                         RotationEdge = BaffleEdge.X_Start_Edge;
                         this.Transform.Axis.X.Value = 0;
                         this.Transform.Axis.Y.Value = 0;
                         this.Transform.Axis.Z.Value = 1;
                     }
-                    else if (d6 < d5 && d6 < d2 && d6 < d1)
+                    else if (distToMinZ < distToMaxZ && distToMinZ < distToMinX && distToMinZ < distToMaxX)
                     {
                         RotationEdge = BaffleEdge.Z_Start_Edge;
                         this.Transform.Axis.X.Value = 1;
                         this.Transform.Axis.Y.Value = 0;
                         this.Transform.Axis.Z.Value = 0;
                     }
-                    else if (d5 < d1 && d5 < d2 && d5 < d6)
+                    else if (distToMaxZ < distToMaxX && distToMaxZ < distToMinX && distToMaxZ < distToMinZ)
                     {
                         RotationEdge = BaffleEdge.Z_End_Edge;
                         this.Transform.Axis.X.Value = 1;
@@ -1573,62 +1573,62 @@ namespace Welvoro.CoolSim.Comms
                         RotationEdge = BaffleEdge.X_Start_Edge;
                     }
                     computeCornerPointsForPlaneXY();
-                    List<TripletComm> rotCornerPoints = rotatePoints(m_cornerPoints);
+                    List<TripletComm> rotCornerPointsXY = rotatePoints(m_cornerPoints);
                     if (RotationEdge == BaffleEdge.X_Start_Edge)
                     {
-                        return rotCornerPoints[0];
+                        return rotCornerPointsXY[0];
                     }
                     else if (RotationEdge == BaffleEdge.X_End_Edge)
                     {
-                        return rotCornerPoints[1];
+                        return rotCornerPointsXY[1];
                     }
                     else if (RotationEdge == BaffleEdge.Y_Start_Edge)
                     {
-                        return rotCornerPoints[0];
+                        return rotCornerPointsXY[0];
                     }
                     else if (RotationEdge == BaffleEdge.Y_End_Edge)
                     {
-                        return rotCornerPoints[3];
+                        return rotCornerPointsXY[3];
                     }
                     break;
                 case BafflePlane.XZ:
                     computeCornerPointsForPlaneXZ();
-                    List<TripletComm> rotCornerPoints1 = rotatePoints(m_cornerPoints);
+                    List<TripletComm> rotCornerPointsXZ = rotatePoints(m_cornerPoints);
                     if (RotationEdge == BaffleEdge.X_Start_Edge)
                     {
-                        return rotCornerPoints1[3];
+                        return rotCornerPointsXZ[3];
                     }
                     else if (RotationEdge == BaffleEdge.X_End_Edge)
                     {
-                        return rotCornerPoints1[2];
+                        return rotCornerPointsXZ[2];
                     }
                     else if (RotationEdge == BaffleEdge.Z_Start_Edge)
                     {
-                        return rotCornerPoints1[3];
+                        return rotCornerPointsXZ[3];
                     }
                     else if (RotationEdge == BaffleEdge.Z_End_Edge)
                     {
-                        return rotCornerPoints1[0];
+                        return rotCornerPointsXZ[0];
                     }
                     break;
                 case BafflePlane.YZ:
                     computeCornerPointsForPlaneYZ();
-                    List<TripletComm> rotCornerPoints2 = rotatePoints(m_cornerPoints);
+                    List<TripletComm> rotCornerPointsYZ = rotatePoints(m_cornerPoints);
                     if (RotationEdge == BaffleEdge.Y_Start_Edge)
                     {
-                        return rotCornerPoints2[1];
+                        return rotCornerPointsYZ[1];
                     }
                     else if (RotationEdge == BaffleEdge.Y_End_Edge)
                     {
-                        return rotCornerPoints2[3];
+                        return rotCornerPointsYZ[3];
                     }
                     else if (RotationEdge == BaffleEdge.Z_Start_Edge)
                     {
-                        return rotCornerPoints2[1];
+                        return rotCornerPointsYZ[1];
                     }
                     else if (RotationEdge == BaffleEdge.Z_End_Edge)
                     {
-                        return rotCornerPoints2[0];
+                        return rotCornerPointsYZ[0];
                     }
                     break;
             }
