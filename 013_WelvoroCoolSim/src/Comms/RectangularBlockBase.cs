@@ -305,38 +305,38 @@ namespace Welvoro.CoolSim.Comms
             double sizeThird = Math.Abs(rotVec.Third);
 
             // With an axis that is not a unit axis, all stay zero and the sizes below become zero.
-            double center1 = 0;
-            double center2 = 0;
-            double width1 = 0;
-            double width2 = 0;
+            double centerFirst = 0;
+            double centerSecond = 0;
+            double widthFirst = 0;
+            double widthSecond = 0;
     
             // view from the top. Rotation over the y-axis.
             if (sizeFirst == 1 && sizeSecond == 0 && sizeThird == 0) {
                 // z.
-                center1 = Transform.Translation.Z.Value;
-                width1 = Size.Z.Value;
+                centerFirst = Transform.Translation.Z.Value;
+                widthFirst = Size.Z.Value;
 
                 // y.
-                center2 = Transform.Translation.Y.Value;
-                width2 = Size.Y.Value;
+                centerSecond = Transform.Translation.Y.Value;
+                widthSecond = Size.Y.Value;
             } // view from the side. Rotation over the x-axis.		
             else if (sizeFirst == 0 && sizeSecond == 1 && sizeThird == 0) { 
                 // x.
-                center1 = Transform.Translation.X.Value;
-                width1 = Size.X.Value;
+                centerFirst = Transform.Translation.X.Value;
+                widthFirst = Size.X.Value;
 
                 // z.
-                center2 = Transform.Translation.Z.Value;
-                width2 = Size.Z.Value;
+                centerSecond = Transform.Translation.Z.Value;
+                widthSecond = Size.Z.Value;
             } // view from the front. Rotation over the z-axis.	
             else if (sizeFirst == 0 && sizeSecond == 0 && sizeThird == 1) { 
                 // x.
-                center1 = Transform.Translation.X.Value;
-                width1 = Size.X.Value;
+                centerFirst = Transform.Translation.X.Value;
+                widthFirst = Size.X.Value;
                 
                 // y.
-                center2 = Transform.Translation.Y.Value;
-                width2 = Size.Y.Value;
+                centerSecond = Transform.Translation.Y.Value;
+                widthSecond = Size.Y.Value;
             }
 
             /*
@@ -363,17 +363,17 @@ namespace Welvoro.CoolSim.Comms
              */
 
             // coordenates of the center referenced to the rotation axys.
-            CBPair<double, double> center = new CBPair<double, double>(center1, center2);
+            CBPair<double, double> center = new CBPair<double, double>(centerFirst, centerSecond);
 
             // Array of CBPair with the coordenates of the corners of the original square i.e. set and axis
             List<CBPair<double, double>> corners = new List<CBPair<double, double>>();
             // Half-extents give the four corners of the face seen along the rotation axis.
-            double dif1 = width1 * 0.5;
-            double dif2 = width2 * 0.5;
-            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(center1 - dif1, center2 - dif2), degrees));
-            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(center1 + dif1, center2 - dif2), degrees));
-            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(center1 + dif1, center2 + dif2), degrees));
-            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(center1 - dif1, center2 + dif2), degrees));
+            double halfWidthFirst = widthFirst * 0.5;
+            double halfWidthSecond = widthSecond * 0.5;
+            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(centerFirst - halfWidthFirst, centerSecond - halfWidthSecond), degrees));
+            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(centerFirst + halfWidthFirst, centerSecond - halfWidthSecond), degrees));
+            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(centerFirst + halfWidthFirst, centerSecond + halfWidthSecond), degrees));
+            corners.Add(NumericUtilities.RotatePair(center, new CBPair<double, double>(centerFirst - halfWidthFirst, centerSecond + halfWidthSecond), degrees));
             // Seeds the box with the first corner so the min and max below start from a real
             // point.
             CBPair<double, double> smallest = new CBPair<double, double>(corners[0].First, corners[0].Second);
