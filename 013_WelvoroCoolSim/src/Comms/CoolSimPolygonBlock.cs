@@ -296,24 +296,24 @@ namespace Welvoro.CoolSim.Comms
 				{
 					case AxisDirection.X:
 					case AxisDirection.NegativeX:
-						DoubleTriple first = new DoubleTriple(Transform.Translation.X.Value - Size.X.Value * 0.5, _xMin, _yMin);
-						DoubleTriple second = new DoubleTriple(first.X + Size.X.Value, _xMax, _yMax);
-						elementBounds.First = first;
-						elementBounds.Second = second;
+						DoubleTriple xAxisMinCorner = new DoubleTriple(Transform.Translation.X.Value - Size.X.Value * 0.5, _xMin, _yMin);
+						DoubleTriple xAxisMaxCorner = new DoubleTriple(xAxisMinCorner.X + Size.X.Value, _xMax, _yMax);
+						elementBounds.First = xAxisMinCorner;
+						elementBounds.Second = xAxisMaxCorner;
 						break;
 					case AxisDirection.Y:
 					case AxisDirection.NegativeY:
-						DoubleTriple first2 = new DoubleTriple(_xMin, Transform.Translation.Y.Value - Size.Y.Value * 0.5, _yMin);
-						DoubleTriple second2 = new DoubleTriple(_xMax, first2.Y + Size.Y.Value, _yMax);
-						elementBounds.First = first2;
-						elementBounds.Second = second2;
+						DoubleTriple yAxisMinCorner = new DoubleTriple(_xMin, Transform.Translation.Y.Value - Size.Y.Value * 0.5, _yMin);
+						DoubleTriple yAxisMaxCorner = new DoubleTriple(_xMax, yAxisMinCorner.Y + Size.Y.Value, _yMax);
+						elementBounds.First = yAxisMinCorner;
+						elementBounds.Second = yAxisMaxCorner;
 						break;
 					case AxisDirection.Z:
 					case AxisDirection.NegativeZ:
-						DoubleTriple first3 = new DoubleTriple(_xMin, _yMin, Transform.Translation.Z.Value - Size.Z.Value * 0.5);
-						DoubleTriple second3 = new DoubleTriple(_xMax, _yMax, first3.Z + Size.Z.Value);
-						elementBounds.First = first3;
-						elementBounds.Second = second3;
+						DoubleTriple zAxisMinCorner = new DoubleTriple(_xMin, _yMin, Transform.Translation.Z.Value - Size.Z.Value * 0.5);
+						DoubleTriple zAxisMaxCorner = new DoubleTriple(_xMax, _yMax, zAxisMinCorner.Z + Size.Z.Value);
+						elementBounds.First = zAxisMinCorner;
+						elementBounds.Second = zAxisMaxCorner;
 						break;
 
 				}
