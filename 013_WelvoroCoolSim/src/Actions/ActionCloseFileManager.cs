@@ -27,14 +27,14 @@ namespace Welvoro.CoolSim.Actions
         protected override void doAction(string objectId, string viewSpecId, ICommBase caller, CommandEventArgs args)
         {
             CoolSimApplication myApp = (CoolSimApplication)args.Context.CurrentApplication;
-            GuiSpecSystem reportSystem1 = (GuiSpecSystem)myApp["FileManager"];
-            TabViewSpec myReportTab1 = (TabViewSpec)((LinkRootViewSpec)reportSystem1.Root["FileManagerLink"])["FileManager Panel"];
-            myReportTab1.Visible = false;
-            myReportTab1.Reset(args.Context, true);
+            GuiSpecSystem fileManagerSystem = (GuiSpecSystem)myApp["FileManager"];
+            TabViewSpec fileManagerTab = (TabViewSpec)((LinkRootViewSpec)fileManagerSystem.Root["FileManagerLink"])["FileManager Panel"];
+            fileManagerTab.Visible = false;
+            fileManagerTab.Reset(args.Context, true);
             CoolSimMenuStripViewSpec mainMenu = (CoolSimMenuStripViewSpec)((ApplicationViewSpec)myApp.AppSpec)["MainMenu"];
-            MenuItemViewSpec myReportEditItem = (MenuItemViewSpec)mainMenu["CloseTabButton1"];
-            myReportEditItem.Visible = false;
-            myReportEditItem.Reset(args.Context, true);
+            MenuItemViewSpec closeTabItem = (MenuItemViewSpec)mainMenu["CloseTabButton1"];
+            closeTabItem.Visible = false;
+            closeTabItem.Reset(args.Context, true);
             
         }
 

@@ -34,12 +34,12 @@ namespace Welvoro.CoolSim.Actions
            
             GuiSpecSystem fileManagerSystem = (GuiSpecSystem)myApp["FileManager"];
 
-            TabViewSpec myFileManagerTab1 = (TabViewSpec)((LinkRootViewSpec)fileManagerSystem.Root["FileManagerLink"])["FileManager Panel"];
-            WebBrowserViewSpec myBrowser = (WebBrowserViewSpec)myFileManagerTab1["FileManager Browser"];
-            myFileManagerTab1.Selected = true;
+            TabViewSpec fileManagerTab = (TabViewSpec)((LinkRootViewSpec)fileManagerSystem.Root["FileManagerLink"])["FileManager Panel"];
+            WebBrowserViewSpec myBrowser = (WebBrowserViewSpec)fileManagerTab["FileManager Browser"];
+            fileManagerTab.Selected = true;
 
             CoolSimMenuStripViewSpec mainMenu = (CoolSimMenuStripViewSpec)((ApplicationViewSpec)myApp.AppSpec)["MainMenu"];
-            MenuItemViewSpec myReportEditItem = (MenuItemViewSpec)mainMenu["CloseTabButton1"];
+            MenuItemViewSpec closeTabItem = (MenuItemViewSpec)mainMenu["CloseTabButton1"];
 
             IPreferencesComm myPrefs = (IPreferencesComm)myApp["Preferences"];
             string key = null;
@@ -59,11 +59,11 @@ namespace Welvoro.CoolSim.Actions
             myBrowser.Address = myUrl;
             if (myBrowser.Address != "about:blank")
             {
-                myFileManagerTab1.Visible = true;
-                myFileManagerTab1.Reset(args.Context, true);
-                myFileManagerTab1.RefreshValues(args.Context, true);
-                myFileManagerTab1.PerformLayout(args.Context, true);
-                myFileManagerTab1.Activate(args.Context, true);
+                fileManagerTab.Visible = true;
+                fileManagerTab.Reset(args.Context, true);
+                fileManagerTab.RefreshValues(args.Context, true);
+                fileManagerTab.PerformLayout(args.Context, true);
+                fileManagerTab.Activate(args.Context, true);
             }
             else
             {
@@ -72,22 +72,22 @@ namespace Welvoro.CoolSim.Actions
                 fileManagerBrowser.Name = "File Manager";
                 fileManagerBrowser.Dock = AlignmentTypes.DockFill;
                 fileManagerBrowser.Address = "about:blank";
-                myFileManagerTab1.Add(fileManagerBrowser);
+                fileManagerTab.Add(fileManagerBrowser);
                 fileManagerBrowser.RedoAll(args.Context, true);
 
-                myFileManagerTab1.RefreshValues(args.Context, true);
-                myFileManagerTab1.PerformLayout(args.Context, true);
+                fileManagerTab.RefreshValues(args.Context, true);
+                fileManagerTab.PerformLayout(args.Context, true);
             }
 
-            if (myReportEditItem.Visible == false)
+            if (closeTabItem.Visible == false)
             {
-                myReportEditItem.Visible = true;
-                myReportEditItem.RebuildControls(args.Context, true);
+                closeTabItem.Visible = true;
+                closeTabItem.RebuildControls(args.Context, true);
             }
 
 
-            myFileManagerTab1.Visible = true;
-            myFileManagerTab1.RebuildControls(args.Context, true);
+            fileManagerTab.Visible = true;
+            fileManagerTab.RebuildControls(args.Context, true);
         }
 
         public static string GenerateHmacSignature(string key, string base64Secret)
