@@ -107,17 +107,17 @@ namespace Welvoro.CoolSim.Actions
             double a = 0, b = 0, c = 0;
             foreach (var pt in midPts)
             {
-                var a1 = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.X).Value - pt.X;
-                var b1 = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Y).Value - pt.Y;
-                var c1 = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Z).Value - pt.Y;
+                var dx = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.X).Value - pt.X;
+                var dy = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Y).Value - pt.Y;
+                var dz = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Z).Value - pt.Y;
 
                 // Each coordinate is set from a midpoint's component only when the difference is
                 // smaller than it, so a later point overwrites an earlier one.
-                if (a1 < pt.X)
+                if (dx < pt.X)
                     a = pt.X;
-                if (b1 < pt.Y)
+                if (dy < pt.Y)
                     b = pt.Y;
-                if (c1 < pt.Z)
+                if (dz < pt.Z)
                     c = pt.Z;
 
                 ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.X).Value = a;
