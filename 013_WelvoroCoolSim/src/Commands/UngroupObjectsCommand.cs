@@ -138,11 +138,11 @@ namespace Welvoro.CoolSim.Commands
                         groupObj.CloseOut(args.Context);
                         // Takes the first VelocityIOContainer in the tree; one must exist, or the
                         // indexer throws.
-                        VelocityIOContainer groupContainer1 = (VelocityIOContainer)((IContainerComm)geometryRoot).GetCommChildrenByType("VelocityIOContainer", true)[0];
+                        VelocityIOContainer velocityIOContainer = (VelocityIOContainer)((IContainerComm)geometryRoot).GetCommChildrenByType("VelocityIOContainer", true)[0];
 
-                        if (groupContainer1.Count > 0)
+                        if (velocityIOContainer.Count > 0)
                         {
-                            foreach (VelocityIO container in groupContainer1)
+                            foreach (VelocityIO container in velocityIOContainer)
                             {
                                 if (deviceNames.Contains(container.Name))
                                 {
