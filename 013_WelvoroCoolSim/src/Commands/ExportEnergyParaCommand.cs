@@ -79,25 +79,25 @@ namespace Welvoro.CoolSim.Commands
 				if (exported)
 				{
 					exportPath = tempPath + System.IO.Path.DirectorySeparatorChar + "EP_para.py";
-					StringComm stringComm = (StringComm)currentFile.Remote["Generate Energy Para Results"];
-					if (stringComm == null)
+					StringComm energyParaResults = (StringComm)currentFile.Remote["Generate Energy Para Results"];
+					if (energyParaResults == null)
 					{
 						exported = false;
 					}
 					else
 					{
-						writeStringToFile(exportPath, stringComm.Value);
+						writeStringToFile(exportPath, energyParaResults.Value);
 					}
 				}
 				if (exported)
 				{
-					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported EP_para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
-					newMessageDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
+					IStandardFormView exportedDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported EP_para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					exportedDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
 					// The message is non-modal, so the user can keep working while it is open.
-					newMessageDialog.IsModal = false;
-					newMessageDialog.Visible = true;
-					applicationViewSpec.OpenDialog(newMessageDialog, args.Context);
-					newMessageDialog.Activate(args.Context, false);
+					exportedDialog.IsModal = false;
+					exportedDialog.Visible = true;
+					applicationViewSpec.OpenDialog(exportedDialog, args.Context);
+					exportedDialog.Activate(args.Context, false);
 				}
 				else
 				{
@@ -114,12 +114,12 @@ namespace Welvoro.CoolSim.Commands
 					{
 						message += "EP_para.py.";
 					}
-					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
-					newMessageDialog2.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
-					newMessageDialog2.IsModal = false;
-					newMessageDialog2.Visible = true;
-					applicationViewSpec.OpenDialog(newMessageDialog2, args.Context);
-					newMessageDialog2.Activate(args.Context, false);
+					IStandardFormView failedDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					failedDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
+					failedDialog.IsModal = false;
+					failedDialog.Visible = true;
+					applicationViewSpec.OpenDialog(failedDialog, args.Context);
+					failedDialog.Activate(args.Context, false);
 				}
 			}
 			base.RaiseEvent(this, args.Context);

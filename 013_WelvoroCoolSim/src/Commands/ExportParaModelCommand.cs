@@ -69,14 +69,14 @@ namespace Welvoro.CoolSim.Commands
 				if (paraExported)
 				{
 					exportPath = tempPath + System.IO.Path.DirectorySeparatorChar + "para.py";
-					StringComm stringComm = (StringComm)currentFile.Remote["Generate Para Results"];
-					if (stringComm == null)
+					StringComm paraResults = (StringComm)currentFile.Remote["Generate Para Results"];
+					if (paraResults == null)
 					{
 						paraExported = false;
 					}
 					else
 					{
-						writeStringToFile(exportPath, stringComm.Value);
+						writeStringToFile(exportPath, paraResults.Value);
 					}
 				}
 				// The model is generated even when para.py failed, so a single run reports both
@@ -86,24 +86,24 @@ namespace Welvoro.CoolSim.Commands
 				{
 					// The model file is written with no extension.
 					exportPath = tempPath + System.IO.Path.DirectorySeparatorChar + "model";
-					StringComm stringComm2 = (StringComm)currentFile.Remote["Generate Model Results"];
-					if (stringComm2 == null)
+					StringComm modelResults = (StringComm)currentFile.Remote["Generate Model Results"];
+					if (modelResults == null)
 					{
 						modelExported = false;
 					}
 					else
 					{
-						writeStringToFile(exportPath, stringComm2.Value);
+						writeStringToFile(exportPath, modelResults.Value);
 					}
 				}
 				if (paraExported && modelExported)
 				{
-					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported the model and para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
-					newMessageDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
-					newMessageDialog.IsModal = false;
-					newMessageDialog.Visible = true;
-					applicationViewSpec.OpenDialog(newMessageDialog, args.Context);
-					newMessageDialog.Activate(args.Context, false);
+					IStandardFormView exportedDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("Exported the model and para.py." + "\nSaved to:\n" + tempPath, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.NoIcon, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					exportedDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
+					exportedDialog.IsModal = false;
+					exportedDialog.Visible = true;
+					applicationViewSpec.OpenDialog(exportedDialog, args.Context);
+					exportedDialog.Activate(args.Context, false);
 				}
 				else
 				{
@@ -116,12 +116,12 @@ namespace Welvoro.CoolSim.Commands
 					{
 						message = message + "\n\n" + currentFile.ParaProblem;
 					}
-					IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
-					newMessageDialog2.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
-					newMessageDialog2.IsModal = false;
-					newMessageDialog2.Visible = true;
-					applicationViewSpec.OpenDialog(newMessageDialog2, args.Context);
-					newMessageDialog2.Activate(args.Context, false);
+					IStandardFormView failedDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog(message, "CoolSim", Welvoro.Comm.Gui.Interfaces.StandardFormType.Alert, Welvoro.Comm.Gui.Interfaces.StandardFormSizeType.Medium, Welvoro.Comm.Gui.Interfaces.StandardFormPositionType.ApplicationCentered, "");
+					failedDialog.FormButtonType = Welvoro.Comm.Gui.Interfaces.StandardFormButtonType.CloseOnly;
+					failedDialog.IsModal = false;
+					failedDialog.Visible = true;
+					applicationViewSpec.OpenDialog(failedDialog, args.Context);
+					failedDialog.Activate(args.Context, false);
 				}
 				// On this path the event is raised twice at the end.
 				RaiseEvent(this, args.Context);

@@ -40,10 +40,10 @@ namespace Welvoro.CoolSim.Commands
 				FileGroupingComm fileGroupingComm = (FileGroupingComm)currentFile.GetChildByName("Report");
 				if (fileGroupingComm == null)
 				{
-					IStandardFormView newMessageDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("There's no report to export.\nRun the simulation and download its report first.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
-					newMessageDialog.FormButtonType = StandardFormButtonType.CloseOnly;
-					applicationViewSpec.OpenDialog(newMessageDialog, args.Context);
-					newMessageDialog.Activate(args.Context, false);
+					IStandardFormView noReportDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("There's no report to export.\nRun the simulation and download its report first.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+					noReportDialog.FormButtonType = StandardFormButtonType.CloseOnly;
+					applicationViewSpec.OpenDialog(noReportDialog, args.Context);
+					noReportDialog.Activate(args.Context, false);
 				}
 				else
 				{
@@ -86,9 +86,9 @@ namespace Welvoro.CoolSim.Commands
 					}
 					else
 					{
-						IStandardFormView newMessageDialog2 = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("The report couldn't be exported.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
-						newMessageDialog2.FormButtonType = StandardFormButtonType.CloseOnly;
-						applicationViewSpec.OpenDialog(newMessageDialog2, args.Context);
+						IStandardFormView failedDialog = Welvoro.Comm.Gui.Singletons.GuiSpecManager.Instance.GetNewMessageDialog("The report couldn't be exported.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
+						failedDialog.FormButtonType = StandardFormButtonType.CloseOnly;
+						applicationViewSpec.OpenDialog(failedDialog, args.Context);
 					}
 				}
 			}
