@@ -561,11 +561,11 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 if (data.ContainsKey("AirFlowdirectionValue") && (data["AirFlowdirectionValue"] is double))
                 {
-                    double updatedValue = 0 - (double)data["AirFlowdirectionValue"];
+                    double flowDirection = 0 - (double)data["AirFlowdirectionValue"];
 
-                    double updatedValue1 = (double)data["NorthOffsetDirectionValue"];
-                    (room.AirFlowDirection as DoubleComm).Value = updatedValue;
-                    (room.NorthDirectionOffset as DoubleComm).Value = updatedValue1;
+                    double northOffset = (double)data["NorthOffsetDirectionValue"];
+                    (room.AirFlowDirection as DoubleComm).Value = flowDirection;
+                    (room.NorthDirectionOffset as DoubleComm).Value = northOffset;
                     (room.SetAirFlowDirection as BoolComm).Value = true;
                     // Refreshes the external flow object once its direction values have been
                     // written, so it redraws with them.
