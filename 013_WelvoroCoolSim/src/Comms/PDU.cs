@@ -1221,13 +1221,13 @@ namespace Welvoro.CoolSim.Comms
 
       foreach (TurningVane vane in this.TurningVanes)
       {
-        var od0 = vane.OutDirection.X.Value;
+        var outDirX = vane.OutDirection.X.Value;
 
-        var od2 = vane.OutDirection.Z.Value;
+        var outDirZ = vane.OutDirection.Z.Value;
 
         // Only the X and Z parts of the vane's out direction are rotated. Its in direction and
         // position are left as they are.
-        var newOD = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), new CBPair<double, double>(od0, od2), angle);
+        var newOD = NumericUtilities.RotatePair(new CBPair<double, double>(0, 0), new CBPair<double, double>(outDirX, outDirZ), angle);
         vane.OutDirection.X.Value = newOD.First;
         vane.OutDirection.Z.Value = newOD.Second;
       }
@@ -2144,20 +2144,20 @@ namespace Welvoro.CoolSim.Comms
         // The fan diameter is clamped to between 20% and 60% of the opening's shorter side. For a
         // 0.5 × 0.8 opening the range is 0.1 to 0.3, so a 0.2 radius (0.4 diameter) becomes a 0.15
         // radius.
-        var d1 = Math.Min(dim[2],dim[3]);
-        var d1m = d1 * 60.0 / 100.0;
-        var d1n = d1 * 20.0 / 100.0;
-        var d = fan.CylinderRadius.Value * 2;
+        var shorterSide = Math.Min(dim[2],dim[3]);
+        var maxDiameter = shorterSide * 60.0 / 100.0;
+        var minDiameter = shorterSide * 20.0 / 100.0;
+        var diameter = fan.CylinderRadius.Value * 2;
 
-        if (d >= d1m)
+        if (diameter >= maxDiameter)
         {
-          d = d1m;
+          diameter = maxDiameter;
         }
-        else if (d <= d1n)
+        else if (diameter <= minDiameter)
         {
-          d = d1n;
+          diameter = minDiameter;
         }
-        fan.CylinderRadius.Value = d / 2;
+        fan.CylinderRadius.Value = diameter / 2;
       }
 
     }
