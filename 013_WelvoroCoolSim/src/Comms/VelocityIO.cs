@@ -586,31 +586,30 @@ namespace Welvoro.CoolSim.Comms
             {
               // A non-normal inlet has its arrow oriented by converting the rotation matrix from
               // the angles in UnitVector into an axis-angle pair.
-              double[,] rot = new double[0,0];
-              rot = GetRotationMatrix();
+              double[,] rot = GetRotationMatrix();
 
               double epsilon = 0.01;
-              double epsilon2 = 0.1;
+              double looseEpsilon = 0.1;
               // A nearly symmetric matrix means the angle is 0 or 180 degrees, where the usual
-              // axis formula divides by almost zero. The looser epsilon2 then separates the
+              // axis formula divides by almost zero. The looseEpsilon then separates the
               // identity, whose trace is close to 3, from a half turn.
               if (Math.Abs(rot[0, 1] - rot[1, 0]) < epsilon
                         && Math.Abs(rot[0, 2] - rot[2, 0]) < epsilon
                         && Math.Abs(rot[1, 2] - rot[2, 1]) < epsilon)
               {
-                if (Math.Abs(rot[0, 1] + rot[1, 0]) < epsilon2
-                        && Math.Abs(rot[0, 2] + rot[2, 0]) < epsilon2
-                        && Math.Abs(rot[1, 2] + rot[2, 1]) < epsilon2
-                        && Math.Abs(rot[0, 0] + rot[1, 1] + rot[2, 2] - 3) < epsilon2)
+                if (Math.Abs(rot[0, 1] + rot[1, 0]) < looseEpsilon
+                        && Math.Abs(rot[0, 2] + rot[2, 0]) < looseEpsilon
+                        && Math.Abs(rot[1, 2] + rot[2, 1]) < looseEpsilon
+                        && Math.Abs(rot[0, 0] + rot[1, 1] + rot[2, 2] - 3) < looseEpsilon)
                 {
                   supflowarrow.Rotation.Set(1, 0, 0, 0);
                 }
                 else
                 {
-                  double rotatation_x;
-                  double rotatation_y;
-                  double rotatation_z2;
-                  double angal = Math.PI;
+                  double rotationX;
+                  double rotationY;
+                  double rotationZ;
+                  double halfTurn = Math.PI;
                   // For a half turn, each diagonal term (r+1)/2 equals the squared axis component.
                   // The largest one is chosen as the divisor to keep the division well
                   // conditioned. The 0.7071 fallbacks cover a component of almost zero.
@@ -624,45 +623,45 @@ namespace Welvoro.CoolSim.Comms
                   {
                     if (r00 < epsilon)
                     {
-                      rotatation_x = 0;
-                      rotatation_y = 0.7071;
-                      rotatation_z2 = 0.7071;
+                      rotationX = 0;
+                      rotationY = 0.7071;
+                      rotationZ = 0.7071;
                     }
                     else
                     {
-                      rotatation_x = Math.Sqrt(r00);
-                      rotatation_y = r01 / rotatation_x;
-                      rotatation_z2 = r02 / rotatation_x;
+                      rotationX = Math.Sqrt(r00);
+                      rotationY = r01 / rotationX;
+                      rotationZ = r02 / rotationX;
                     }
                   }
                   else if (r11 > r22)
                   {
                     if (r11 < epsilon)
                     {
-                      rotatation_x = 0.7071; rotatation_y = 0;
-                      rotatation_z2 = 0.7071;
+                      rotationX = 0.7071; rotationY = 0;
+                      rotationZ = 0.7071;
                     }
                     else
                     {
-                      rotatation_y = Math.Sqrt(r11);
-                      rotatation_x = r01 / rotatation_y;
-                      rotatation_z2 = r12 / rotatation_y;
+                      rotationY = Math.Sqrt(r11);
+                      rotationX = r01 / rotationY;
+                      rotationZ = r12 / rotationY;
                     }
                   }
                   else
                               if (r22 < epsilon)
                     {
-                      rotatation_x = 0.7071;
-                      rotatation_y = 0.7071;
-                      rotatation_z2 = 0;
+                      rotationX = 0.7071;
+                      rotationY = 0.7071;
+                      rotationZ = 0;
                     }
                   else
                   {
-                    rotatation_z2 = Math.Sqrt(r22);
-                    rotatation_x = r02 / rotatation_z2;
-                    rotatation_y = r12 / rotatation_z2;
+                    rotationZ = Math.Sqrt(r22);
+                    rotationX = r02 / rotationZ;
+                    rotationY = r12 / rotationZ;
                   }
-                  supflowarrow.Rotation.Set(rotatation_x, rotatation_y, rotatation_z2, angal);
+                  supflowarrow.Rotation.Set(rotationX, rotationY, rotationZ, halfTurn);
                 }
 
               }
@@ -680,8 +679,8 @@ namespace Welvoro.CoolSim.Comms
                 double myangle = Math.Acos((rot[0, 0] + rot[1, 1] + rot[2, 2] - 1) / 2);
                 double myx = (rot[2, 1] - rot[1, 2]) / S;
                 double myy = (rot[0, 2] - rot[2, 0]) / S;
-                double myz2 = (rot[1, 0] - rot[0, 1]) / S;
-                supflowarrow.Rotation.Set(myx, myy, myz2, myangle);
+                double myz = (rot[1, 0] - rot[0, 1]) / S;
+                supflowarrow.Rotation.Set(myx, myy, myz, myangle);
               }
             }
 
@@ -755,12 +754,12 @@ namespace Welvoro.CoolSim.Comms
     /// </summary>
     private double[,] MatrixMultiplication(double[,] rotMat1, double[,] rotMat2)
     {
-      double[,] temp = new double[3, 3];
+      double[,] product = new double[3, 3];
       for (int row = 0; row < 3; row++)
       {
         for (int col = 0; col < 3; col++)
         {
-          temp[row, col] = 0;
+          product[row, col] = 0;
         }
       }
      
@@ -769,13 +768,13 @@ namespace Welvoro.CoolSim.Comms
       {
         for (int col = 0; col < 3; col++)
         {
-          for (int i2 = 0; i2 < 3; i2++)
+          for (int k = 0; k < 3; k++)
           {
-            temp[row, col] += rotMat1[row, i2] * rotMat2[i2, col];
+            product[row, col] += rotMat1[row, k] * rotMat2[k, col];
           }
         }
       }
-      return temp;
+      return product;
     }
 
   
@@ -863,21 +862,21 @@ namespace Welvoro.CoolSim.Comms
       {
         return 0;
       }
-      double temp;
+      double result;
       if (data > 10)
       {
-        temp = 10;
-        return Math.Round(temp, 4);
+        result = 10;
+        return Math.Round(result, 4);
       }
       if (data < -10)
       {
-        temp = -10;
-        return Math.Round(temp, 4);
+        result = -10;
+        return Math.Round(result, 4);
       }
-      temp = Math.Round(data, 4);
-      if (temp == -0)
-        temp = 0;
-      return (temp);                      
+      result = Math.Round(data, 4);
+      if (result == -0)
+        result = 0;
+      return (result);                      
     }
     /// <summary>
     /// Before the base repair, snaps the opening and clips it to the bounds of the owning room. The
