@@ -105,15 +105,15 @@ namespace Welvoro.CoolSim.Comms {
             // the current normal, until the index exists.
             while (this.Supplies.Count <= supply) {
                 this.Supplies.AddDefaultObject(context);
-                ReturnSupply rs = (ReturnSupply)this.Supplies[this.Supplies.Count - 1];
-                rs.Normal.X.Value = normalXYZ.First;
-                rs.Normal.Y.Value = normalXYZ.Second;
-                rs.Normal.Z.Value = normalXYZ.Third;
+                ReturnSupply addedSupply = (ReturnSupply)this.Supplies[this.Supplies.Count - 1];
+                addedSupply.Normal.X.Value = normalXYZ.First;
+                addedSupply.Normal.Y.Value = normalXYZ.Second;
+                addedSupply.Normal.Z.Value = normalXYZ.Third;
             }
-            ReturnSupply rs1 = (ReturnSupply)this.Supplies[supply];
+            ReturnSupply supplyOpening = (ReturnSupply)this.Supplies[supply];
             // The description records the requested values before any conversion, so a stored
             // opening shows what it was set from.
-            rs1.Description = String.Format("SetSupPos: x={0}, z={1}, sx={2}, sz={3}", x, z, sx, sz);
+            supplyOpening.Description = String.Format("SetSupPos: x={0}, z={1}, sx={2}, sz={3}", x, z, sx, sz);
             double sizeX = this.Size.X.Value;
             double sizeY = this.Size.Y.Value;
             double sizeZ = this.Size.Z.Value;
@@ -134,64 +134,64 @@ namespace Welvoro.CoolSim.Comms {
             bool IsNormalXNeg = NumericUtilities.CompareIsClose(normalX, -1.0);
             bool IsNormalYNeg = NumericUtilities.CompareIsClose(normalY, -1.0);
             bool IsNormalZNeg = NumericUtilities.CompareIsClose(normalZ, -1.0);
-            rs1.Normal.X.Value = normalXYZ.First;
-            rs1.Normal.Y.Value = normalXYZ.Second;
-            rs1.Normal.Z.Value = normalXYZ.Third;
+            supplyOpening.Normal.X.Value = normalXYZ.First;
+            supplyOpening.Normal.Y.Value = normalXYZ.Second;
+            supplyOpening.Normal.Z.Value = normalXYZ.Third;
             // On an X-facing face, x and sx run along Y and z and sz run along Z. The opening's
             // depth along the normal is zero.
             if (IsNormalX) {
-                rs1.Size.X.Value = 0.0;
-                rs1.Size.Y.Value = sx;
-                if (!String.IsNullOrEmpty(usx)) rs1.Size.Y.PreferredUnits = usx;
-                rs1.Size.Z.Value = sz;
-                if (!String.IsNullOrEmpty(usz)) rs1.Size.Z.PreferredUnits = usz;
-                rs1.BoundaryOffset.X.Value = 0.0;
-                rs1.BoundaryOffset.Y.Value = x;
-                if (!String.IsNullOrEmpty(ux)) rs1.BoundaryOffset.Y.PreferredUnits = ux;
-                rs1.BoundaryOffset.Z.Value = z;
-                if (!String.IsNullOrEmpty(uz)) rs1.BoundaryOffset.Z.PreferredUnits = uz;
-                rs1.Transform.Translation.X.Value = IsNormalXNeg ? (0.0 - sizeX) * 0.5 : sizeX * 0.5;
-                rs1.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sx * 0.5 + x;
-                rs1.Transform.Translation.Z.Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
+                supplyOpening.Size.X.Value = 0.0;
+                supplyOpening.Size.Y.Value = sx;
+                if (!String.IsNullOrEmpty(usx)) supplyOpening.Size.Y.PreferredUnits = usx;
+                supplyOpening.Size.Z.Value = sz;
+                if (!String.IsNullOrEmpty(usz)) supplyOpening.Size.Z.PreferredUnits = usz;
+                supplyOpening.BoundaryOffset.X.Value = 0.0;
+                supplyOpening.BoundaryOffset.Y.Value = x;
+                if (!String.IsNullOrEmpty(ux)) supplyOpening.BoundaryOffset.Y.PreferredUnits = ux;
+                supplyOpening.BoundaryOffset.Z.Value = z;
+                if (!String.IsNullOrEmpty(uz)) supplyOpening.BoundaryOffset.Z.PreferredUnits = uz;
+                supplyOpening.Transform.Translation.X.Value = IsNormalXNeg ? (0.0 - sizeX) * 0.5 : sizeX * 0.5;
+                supplyOpening.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sx * 0.5 + x;
+                supplyOpening.Transform.Translation.Z.Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
             } else if (IsNormalY) {
-                rs1.Size.X.Value = sx;
-                if (!String.IsNullOrEmpty(usx)) rs1.Size.X.PreferredUnits = usx;
-                rs1.Size.Y.Value = 0.0;
-                rs1.Size.Z.Value = sz;
-                if (!String.IsNullOrEmpty(usz)) rs1.Size.Z.PreferredUnits = usz;
-                rs1.BoundaryOffset.X.Value = x;
-                if (!String.IsNullOrEmpty(ux)) rs1.BoundaryOffset.X.PreferredUnits = ux;
-                rs1.BoundaryOffset.Y.Value = 0.0;
-                rs1.BoundaryOffset.Z.Value = z;
-                if (!String.IsNullOrEmpty(uz)) rs1.BoundaryOffset.Z.PreferredUnits = uz;
+                supplyOpening.Size.X.Value = sx;
+                if (!String.IsNullOrEmpty(usx)) supplyOpening.Size.X.PreferredUnits = usx;
+                supplyOpening.Size.Y.Value = 0.0;
+                supplyOpening.Size.Z.Value = sz;
+                if (!String.IsNullOrEmpty(usz)) supplyOpening.Size.Z.PreferredUnits = usz;
+                supplyOpening.BoundaryOffset.X.Value = x;
+                if (!String.IsNullOrEmpty(ux)) supplyOpening.BoundaryOffset.X.PreferredUnits = ux;
+                supplyOpening.BoundaryOffset.Y.Value = 0.0;
+                supplyOpening.BoundaryOffset.Z.Value = z;
+                if (!String.IsNullOrEmpty(uz)) supplyOpening.BoundaryOffset.Z.PreferredUnits = uz;
 
-                rs1.Transform.Translation.X.Value = x - sizeX * 0.5 + sx * 0.5;
-                rs1.Transform.Translation.Y.Value = IsNormalYNeg ? (0.0 - sizeY) * 0.5 : sizeY * 0.5;
-                rs1.Transform.Translation.Z.Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
+                supplyOpening.Transform.Translation.X.Value = x - sizeX * 0.5 + sx * 0.5;
+                supplyOpening.Transform.Translation.Y.Value = IsNormalYNeg ? (0.0 - sizeY) * 0.5 : sizeY * 0.5;
+                supplyOpening.Transform.Translation.Z.Value = (0.0 - sizeZ) * 0.5 + sz * 0.5 + z;
             } else if (IsNormalZ) {
-                rs1.Size.X.Value = sx;
-                if (!String.IsNullOrEmpty(usx)) rs1.Size.X.PreferredUnits = usx;
-                rs1.Size.Y.Value = sz;
-                if (!String.IsNullOrEmpty(usz)) rs1.Size.Y.PreferredUnits = usz;
-                rs1.Size.Z.Value = 0.0;
-                rs1.BoundaryOffset.X.Value = x;
-                if (!String.IsNullOrEmpty(ux)) rs1.BoundaryOffset.X.PreferredUnits = ux;
-                rs1.BoundaryOffset.Y.Value = z;
-                if (!String.IsNullOrEmpty(uz)) rs1.BoundaryOffset.Y.PreferredUnits = uz;
-                rs1.BoundaryOffset.Z.Value = 0.0;
+                supplyOpening.Size.X.Value = sx;
+                if (!String.IsNullOrEmpty(usx)) supplyOpening.Size.X.PreferredUnits = usx;
+                supplyOpening.Size.Y.Value = sz;
+                if (!String.IsNullOrEmpty(usz)) supplyOpening.Size.Y.PreferredUnits = usz;
+                supplyOpening.Size.Z.Value = 0.0;
+                supplyOpening.BoundaryOffset.X.Value = x;
+                if (!String.IsNullOrEmpty(ux)) supplyOpening.BoundaryOffset.X.PreferredUnits = ux;
+                supplyOpening.BoundaryOffset.Y.Value = z;
+                if (!String.IsNullOrEmpty(uz)) supplyOpening.BoundaryOffset.Y.PreferredUnits = uz;
+                supplyOpening.BoundaryOffset.Z.Value = 0.0;
                 // The placement along the face depends on the flow type as well as on the normal.
                 if (this.Flow ==  FlowType.Upflow) {
-                    rs1.Transform.Translation.X.Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
-                    rs1.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
-                    rs1.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
+                    supplyOpening.Transform.Translation.X.Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
+                    supplyOpening.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
+                    supplyOpening.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 } else if (this.Flow == FlowType.Frontflow) {
-                    rs1.Transform.Translation.X.Value = IsNormalZNeg ? (0.0 - sizeX) * 0.5 + sx * 0.5 + x : (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
-                    rs1.Transform.Translation.Y.Value = IsNormalZNeg ? (0.0 - sizeY) * 0.5 + sz * 0.5 + z : (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
-                    rs1.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
+                    supplyOpening.Transform.Translation.X.Value = IsNormalZNeg ? (0.0 - sizeX) * 0.5 + sx * 0.5 + x : (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
+                    supplyOpening.Transform.Translation.Y.Value = IsNormalZNeg ? (0.0 - sizeY) * 0.5 + sz * 0.5 + z : (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
+                    supplyOpening.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 } else {
-                    rs1.Transform.Translation.X.Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
-                    rs1.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
-                    rs1.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
+                    supplyOpening.Transform.Translation.X.Value = (0.0 - sizeX) * 0.5 + sx * 0.5 + x;
+                    supplyOpening.Transform.Translation.Y.Value = (0.0 - sizeY) * 0.5 + sz * 0.5 + z;
+                    supplyOpening.Transform.Translation.Z.Value = IsNormalZNeg ? (0.0 - sizeZ) * 0.5 : sizeZ * 0.5;
                 }
             } else {
                 // A normal with no component close to ±1 matches no face. It is reported as an
