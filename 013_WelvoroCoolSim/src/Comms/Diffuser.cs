@@ -254,43 +254,40 @@ namespace Welvoro.CoolSim.Comms
 
                 // Duct corners are centre minus and plus half the size. Example: centre X 2 and
                 // size X 4 give 0..4.
-                TripletComm p1 = new TripletComm();
-                p1.X.Value = duct.Transform.Translation.X.Value - duct.Size.X.Value * 0.5;
-                p1.Y.Value = duct.Transform.Translation.Y.Value - duct.Size.Y.Value * 0.5;
-                p1.Z.Value = duct.Transform.Translation.Z.Value - duct.Size.Z.Value * 0.5;
-                TripletComm p2 = new TripletComm();
-                p2.X.Value = duct.Transform.Translation.X.Value + duct.Size.X.Value * 0.5;
-                p2.Y.Value = duct.Transform.Translation.Y.Value + duct.Size.Y.Value * 0.5;
-                p2.Z.Value = duct.Transform.Translation.Z.Value + duct.Size.Z.Value * 0.5;
+                TripletComm ductMin = new TripletComm();
+                ductMin.X.Value = duct.Transform.Translation.X.Value - duct.Size.X.Value * 0.5;
+                ductMin.Y.Value = duct.Transform.Translation.Y.Value - duct.Size.Y.Value * 0.5;
+                ductMin.Z.Value = duct.Transform.Translation.Z.Value - duct.Size.Z.Value * 0.5;
+                TripletComm ductMax = new TripletComm();
+                ductMax.X.Value = duct.Transform.Translation.X.Value + duct.Size.X.Value * 0.5;
+                ductMax.Y.Value = duct.Transform.Translation.Y.Value + duct.Size.Y.Value * 0.5;
+                ductMax.Z.Value = duct.Transform.Translation.Z.Value + duct.Size.Z.Value * 0.5;
 
-                CBTuple<DoubleTriple> tup;
-                tup = new CBTuple<DoubleTriple>();
-                DoubleTriple bP1;
-                bP1 = new DoubleTriple();
-                bP1.X = p1.X.Value;
-                bP1.Y = p1.Y.Value;
-                bP1.Z = p1.Z.Value;
-                DoubleTriple bP2;
-                bP2 = new DoubleTriple();
-                bP2.X = p2.X.Value;
-                bP2.Y = p2.Y.Value;
-                bP2.Z = p2.Z.Value;
+                CBTuple<DoubleTriple> tup = new CBTuple<DoubleTriple>();
+                DoubleTriple boundsMin = new DoubleTriple();
+                boundsMin.X = ductMin.X.Value;
+                boundsMin.Y = ductMin.Y.Value;
+                boundsMin.Z = ductMin.Z.Value;
+                DoubleTriple boundsMax = new DoubleTriple();
+                boundsMax.X = ductMax.X.Value;
+                boundsMax.Y = ductMax.Y.Value;
+                boundsMax.Z = ductMax.Z.Value;
                 // The bounds are flattened onto the duct's max face along the plate normal; only
                 // the two in-plane axes are clamped afterwards.
                 switch (Plane)
                 {
                     case DiffuserPlane.XY:
-                        bP1.Z = bP2.Z;
+                        boundsMin.Z = boundsMax.Z;
                         break;
                     case DiffuserPlane.XZ:
-                        bP1.Y = bP2.Y;
+                        boundsMin.Y = boundsMax.Y;
                         break;
                     case DiffuserPlane.YZ:
-                        bP1.X = bP2.X;
+                        boundsMin.X = boundsMax.X;
                         break;
                 }
-                tup.First = bP1;
-                tup.Second = bP2;
+                tup.First = boundsMin;
+                tup.Second = boundsMax;
                 clipObject(tup, ClipType.KeepSize, context);
             }
         }
