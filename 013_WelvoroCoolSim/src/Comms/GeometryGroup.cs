@@ -611,27 +611,27 @@ namespace Welvoro.CoolSim.Comms
             var groupBounds = GetBounds(context);
             // The Y offset stays zero, so the group is only pushed back inside the room in X and Z
             // and is never clipped vertically.
-            double x1 = 0, y1 = 0, z1 = 0;
+            double shiftX = 0, shiftY = 0, shiftZ = 0;
             if (groupBounds.First.X < roombounds.First.X)
             {
-                x1 = roombounds.First.X - groupBounds.First.X;
+                shiftX = roombounds.First.X - groupBounds.First.X;
             }
             // When the group is wider than the room on an axis, this second test overrides the
             // first and the group is aligned to the room's upper bound. Example: room X 0..10 and
             // group X -1..12 give an offset of -2, not +1.
             if (groupBounds.Second.X > roombounds.Second.X)
             {
-                x1 = roombounds.Second.X - groupBounds.Second.X;
+                shiftX = roombounds.Second.X - groupBounds.Second.X;
             }
             if (groupBounds.First.Z < roombounds.First.Z)
             {
-                z1 = roombounds.First.Z - groupBounds.First.Z;
+                shiftZ = roombounds.First.Z - groupBounds.First.Z;
             }
             if (groupBounds.Second.Z > roombounds.Second.Z)
             {
-                z1 = roombounds.Second.Z - groupBounds.Second.Z;
+                shiftZ = roombounds.Second.Z - groupBounds.Second.Z;
             }
-            if (x1 != 0 || y1 != 0 || z1 != 0)
+            if (shiftX != 0 || shiftY != 0 || shiftZ != 0)
             {
                 var items = GetAllItems();
                 var list = new List<IGeometryComm>();
@@ -657,9 +657,9 @@ namespace Welvoro.CoolSim.Comms
 
                     translations.Add(member,subtransform);
                 }
-                Transform.Translation.X.Value = Transform.Translation.X.Value + x1;
-                Transform.Translation.Y.Value = Transform.Translation.Y.Value + y1;
-                Transform.Translation.Z.Value = Transform.Translation.Z.Value + z1;
+                Transform.Translation.X.Value = Transform.Translation.X.Value + shiftX;
+                Transform.Translation.Y.Value = Transform.Translation.Y.Value + shiftY;
+                Transform.Translation.Z.Value = Transform.Translation.Z.Value + shiftZ;
                 foreach (var member in list)
                 { 
                     // Repair runs before the member is re-placed, so any position change it makes
