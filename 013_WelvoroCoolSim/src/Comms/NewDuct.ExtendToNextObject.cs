@@ -282,19 +282,19 @@ namespace Welvoro.CoolSim.Comms
                         TripletComm thisDuctEnd = getObjectEnd(this);
                         if (bounds.First.X < thisDuctEnd.X.Value && bounds.Second.X > thisDuctStart.X.Value)
                         {
-                            var p = getStartOverLapPoint(bounds.First.X, thisDuctStart.X.Value);
-                            var q = getStartOverLapPoint(bounds.First.Z, thisDuctStart.Z.Value);
-                            var s = getEndOverLapPoint(bounds.Second.X, thisDuctEnd.X.Value);
-                            var t = getEndOverLapPoint(bounds.Second.Z, thisDuctEnd.Z.Value);
+                            var overlapStartX = getStartOverLapPoint(bounds.First.X, thisDuctStart.X.Value);
+                            var overlapStartZ = getStartOverLapPoint(bounds.First.Z, thisDuctStart.Z.Value);
+                            var overlapEndX = getEndOverLapPoint(bounds.Second.X, thisDuctEnd.X.Value);
+                            var overlapEndZ = getEndOverLapPoint(bounds.Second.Z, thisDuctEnd.Z.Value);
                             // Overlap area in the XZ plane. An X overlap of 2 and a Z overlap of 3
                             // give 6.
-                            var thisLength = (t - q) * (s - p);
-                            var p2 = getStartOverLapPoint(prevGeometryBounds.First.X, thisDuctStart.X.Value);
-                            var q2 = getStartOverLapPoint(prevGeometryBounds.First.Z, thisDuctStart.Z.Value);
-                            var s2 = getEndOverLapPoint(prevGeometryBounds.Second.X, thisDuctEnd.X.Value);
-                            var t2 = getEndOverLapPoint(prevGeometryBounds.Second.Z, thisDuctEnd.Z.Value);
-                            var prevLength = (t2 - q2) * (s2 - p2);
-                            if (thisLength > prevLength)
+                            var thisOverlapArea = (overlapEndZ - overlapStartZ) * (overlapEndX - overlapStartX);
+                            var prevOverlapStartX = getStartOverLapPoint(prevGeometryBounds.First.X, thisDuctStart.X.Value);
+                            var prevOverlapStartZ = getStartOverLapPoint(prevGeometryBounds.First.Z, thisDuctStart.Z.Value);
+                            var prevOverlapEndX = getEndOverLapPoint(prevGeometryBounds.Second.X, thisDuctEnd.X.Value);
+                            var prevOverlapEndZ = getEndOverLapPoint(prevGeometryBounds.Second.Z, thisDuctEnd.Z.Value);
+                            var prevOverlapArea = (prevOverlapEndZ - prevOverlapStartZ) * (prevOverlapEndX - prevOverlapStartX);
+                            if (thisOverlapArea > prevOverlapArea)
                             {
                                 intersectingObj = geometry;
                             }
@@ -406,17 +406,17 @@ namespace Welvoro.CoolSim.Comms
                         TripletComm startComm = getObjectStart(this);
                         TripletComm endComm = getObjectEnd(this);
                         var prevGeometryBounds = intersectingObj.GetBounds(context);
-                        var p = getStartOverLapPoint(bounds.First.X, startComm.X.Value);
-                        var q = getStartOverLapPoint(bounds.First.Y, startComm.Y.Value);
-                        var r = getEndOverLapPoint(bounds.Second.X, endComm.X.Value);
-                        var s = getEndOverLapPoint(bounds.Second.Y, endComm.Y.Value);
-                        var thisLength = (s - q) * (r - p);
-                        var p2 = getStartOverLapPoint(prevGeometryBounds.First.X, startComm.X.Value);
-                        var q2 = getStartOverLapPoint(prevGeometryBounds.First.Y, startComm.Y.Value);
-                        var r2 = getEndOverLapPoint(prevGeometryBounds.Second.X, endComm.X.Value);
-                        var s2 = getEndOverLapPoint(prevGeometryBounds.Second.Y, endComm.Y.Value);
-                        var prevLength = (s2 - q2) * (r2 - p2);
-                        if (thisLength > prevLength)
+                        var overlapStartX = getStartOverLapPoint(bounds.First.X, startComm.X.Value);
+                        var overlapStartY = getStartOverLapPoint(bounds.First.Y, startComm.Y.Value);
+                        var overlapEndX = getEndOverLapPoint(bounds.Second.X, endComm.X.Value);
+                        var overlapEndY = getEndOverLapPoint(bounds.Second.Y, endComm.Y.Value);
+                        var thisOverlapArea = (overlapEndY - overlapStartY) * (overlapEndX - overlapStartX);
+                        var prevOverlapStartX = getStartOverLapPoint(prevGeometryBounds.First.X, startComm.X.Value);
+                        var prevOverlapStartY = getStartOverLapPoint(prevGeometryBounds.First.Y, startComm.Y.Value);
+                        var prevOverlapEndX = getEndOverLapPoint(prevGeometryBounds.Second.X, endComm.X.Value);
+                        var prevOverlapEndY = getEndOverLapPoint(prevGeometryBounds.Second.Y, endComm.Y.Value);
+                        var prevOverlapArea = (prevOverlapEndY - prevOverlapStartY) * (prevOverlapEndX - prevOverlapStartX);
+                        if (thisOverlapArea > prevOverlapArea)
                         {
                             intersectingObj = geometry;
                         }
