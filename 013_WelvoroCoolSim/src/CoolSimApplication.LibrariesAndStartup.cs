@@ -133,27 +133,27 @@ namespace Welvoro.CoolSim
         {
             if (m_dontLoadLibraries) return;
 
-            string bpath = this.GetUserLibraryPath(context);
+            string userLibraryPath = this.GetUserLibraryPath(context);
             // Resetting the attributes to their default value clears any read-only flag on the
             // user library folder before libraries are loaded or created in it.
-            new DirectoryInfo(bpath).Attributes = default(FileAttributes); // clear any readonly attribution 
+            new DirectoryInfo(userLibraryPath).Attributes = default(FileAttributes); // clear any readonly attribution 
 
-            string apath = System.IO.Path.Combine(bpath, "User_Library");
-            string path = System.IO.Path.Combine(apath, "library.xml");
+            string userLibraryFolder = System.IO.Path.Combine(userLibraryPath, "User_Library");
+            string userLibraryFile = System.IO.Path.Combine(userLibraryFolder, "library.xml");
             // A user library already on disk is reused; otherwise a new "User_Library" is created
             // under the user library path.
-            if (System.IO.File.Exists(path))
+            if (System.IO.File.Exists(userLibraryFile))
             {
-                ICommBase comm = CommFactory.LoadCommFromDisk(path, context);
+                ICommBase comm = CommFactory.LoadCommFromDisk(userLibraryFile, context);
                 m_appLibrary = comm as Welvoro.Comm.Containers.LibraryComm;
-                m_appLibrary.LibraryPath = apath;
+                m_appLibrary.LibraryPath = userLibraryFolder;
                 this.AddLibrary(m_appLibrary);
                 m_appLibrary.RefreshConnectionString(context);
                 m_appLibrary.BuildIndexIfMissing(context);
             }
             else
             {
-                m_appLibrary = CreateLibrary("User_Library", bpath, true, context);
+                m_appLibrary = CreateLibrary("User_Library", userLibraryPath, true, context);
             }
 
             // Default catalogs are created only when the user library has no tables at all, so an
@@ -195,40 +195,40 @@ namespace Welvoro.CoolSim
             }
 
             // load the file
-            var apbase = this.GetLibraryPath(context);
-            var apath2 = System.IO.Path.Combine(apbase, "CoolSim_Library");
-            var path2 = System.IO.Path.Combine(apath2, "library.xml");
-            if (System.IO.File.Exists(path2))
+            var libraryPath = this.GetLibraryPath(context);
+            var bundledLibraryFolder = System.IO.Path.Combine(libraryPath, "CoolSim_Library");
+            var bundledLibraryFile = System.IO.Path.Combine(bundledLibraryFolder, "library.xml");
+            if (System.IO.File.Exists(bundledLibraryFile))
             {
-                Welvoro.Comm.Containers.ILibraryComm comm =
-                    CommFactory.LoadCommFromDisk(path2, context) as Welvoro.Comm.Containers.ILibraryComm;
+                Welvoro.Comm.Containers.ILibraryComm bundledLibrary =
+                    CommFactory.LoadCommFromDisk(bundledLibraryFile, context) as Welvoro.Comm.Containers.ILibraryComm;
                 // The bundled library takes its connection from the database provider rather than
                 // from its own file.
-                comm.LibraryPath = apath2;                
+                bundledLibrary.LibraryPath = bundledLibraryFolder;                
 
                 Dictionary<string, string> adic = new Dictionary<string, string>();
-                adic["path"] = apath2;
+                adic["path"] = bundledLibraryFolder;
                 adic["dbName"] = "CoolSim_Library";
                 adic["username"] = "SYSDBA";
                 adic["password"] = "<database-password>";
 
-                comm.ConnectionString = Welvoro.Comm.Singletons.DatabaseManager.Instance.Provider.GetConnectionString(adic);
-                comm.BuildIndexIfMissing(context);
+                bundledLibrary.ConnectionString = Welvoro.Comm.Singletons.DatabaseManager.Instance.Provider.GetConnectionString(adic);
+                bundledLibrary.BuildIndexIfMissing(context);
                 
-                foreach (Welvoro.Comm.Containers.ILibraryTableComm child in comm.GetCommChildren<Welvoro.Comm.Containers.ILibraryTableComm>(false))
+                foreach (Welvoro.Comm.Containers.ILibraryTableComm child in bundledLibrary.GetCommChildren<Welvoro.Comm.Containers.ILibraryTableComm>(false))
                 {
                     // Catalogs of the bundled library are marked so that they cannot be removed.
                     child.CanRemoveCatalog = false; 
                 }
 
-                this.AddLibrary(comm);
+                this.AddLibrary(bundledLibrary);
             }
             else
             {
                 // Something catastrophic happened; issue a message with more information.
                 IMessageComm message = MessageComm.CreateNewMessage
                     (Welvoro.Comm.Extensions.MessageKey.Warning,
-                    "Cannot find library", "Cannot find " + path2 + ".", 5);
+                    "Cannot find library", "Cannot find " + bundledLibraryFile + ".", 5);
 
                 // Messages go to the Messages library when it exists; otherwise they are held in
                 // StartupMessages.
@@ -506,11 +506,11 @@ namespace Welvoro.CoolSim
                                 // nothing.
                                 if (this.GetLibrary(libname) != null)
                                 {
-                                    Welvoro.Comm.Containers.ILibraryComm comm2 = this.GetLibrary(libname);
-                                    if (comm2.GetTable(catname, this.Session.CurrentContext) == null)
+                                    Welvoro.Comm.Containers.ILibraryComm library = this.GetLibrary(libname);
+                                    if (library.GetTable(catname, this.Session.CurrentContext) == null)
                                     {
-                                        comm2.AddTable(catname, this.Session.CurrentContext);
-                                        comm2.Publish(this.Session.CurrentContext);
+                                        library.AddTable(catname, this.Session.CurrentContext);
+                                        library.Publish(this.Session.CurrentContext);
                                     }
                                 }
                             }
@@ -662,10 +662,10 @@ namespace Welvoro.CoolSim
             List<IApplicationAttentionSystem> results = new List<IApplicationAttentionSystem>();
             IApplicationComm app = context.CurrentApplication;
 
-            var system2 = new ApplicationAttentionSystem();
-            system2.ManualSetup = true;
-            system2.Name = "Proxies";
-            app.Add(system2);
+            var proxiesSystem = new ApplicationAttentionSystem();
+            proxiesSystem.ManualSetup = true;
+            proxiesSystem.Name = "Proxies";
+            app.Add(proxiesSystem);
 
             results.Add(new ApplicationAttentionSystem()
             {
