@@ -184,17 +184,17 @@ namespace Welvoro.CoolSim
 
             theApplicationPreferences.AddGroup("CoolSim RSF", true, context);
             string scriptFilePath = "405";
-            StringComm commands1 = new StringComm();
-            commands1.Name = "scriptFile Path";
+            StringComm scriptFilePathOption = new StringComm();
+            scriptFilePathOption.Name = "scriptFile Path";
             theApplicationPreferences.AddPreferenceStringValue("CoolSim RSF", "Script File Path", scriptFilePath, false, context);
 
-            StringComm commands = new StringComm();
-            commands.Name = "CoolSim RSF Options";
+            StringComm rsfOptions = new StringComm();
+            rsfOptions.Name = "CoolSim RSF Options";
             List<string> rsfCommands = new List<string>();
             rsfCommands.Add("GridCoreRSF");
-            commands.AcceptableValues = rsfCommands;
-            commands.Value = rsfCommands[0];
-            theApplicationPreferences.AddPreferenceObject("CoolSim RSF", commands, false, context);
+            rsfOptions.AcceptableValues = rsfCommands;
+            rsfOptions.Value = rsfCommands[0];
+            theApplicationPreferences.AddPreferenceObject("CoolSim RSF", rsfOptions, false, context);
             string modelPath = theApplicationPreferences.GetPreferenceAsString("CoolSim RSF", "CoolSim RSF Options", context);
 
             theApplicationPreferences.AddGroup("Graphics/Default Naming", true, context);
@@ -215,13 +215,13 @@ namespace Welvoro.CoolSim
             // The five startup argument lines are split on spaces and joined into one list; empty
             // pieces from repeated spaces or blank lines are skipped before each is passed to
             // addArg.
-            List<string> arguments3 = new List<string>(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line1", context), ' '));
-            arguments3.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line2", context), ' '));
-            arguments3.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line3", context), ' '));
-            arguments3.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line4", context), ' '));
-            arguments3.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line5", context), ' '));
+            List<string> startupArgs = new List<string>(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line1", context), ' '));
+            startupArgs.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line2", context), ' '));
+            startupArgs.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line3", context), ' '));
+            startupArgs.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line4", context), ' '));
+            startupArgs.AddRange(StringUtilities.SplitByChar(theApplicationPreferences.GetPreferenceAsString("Startup/Args", "Line5", context), ' '));
 
-            foreach (string argument in arguments3)
+            foreach (string argument in startupArgs)
             {
                 if (!String.IsNullOrEmpty(argument))
                 {
@@ -232,10 +232,10 @@ namespace Welvoro.CoolSim
             theApplicationPreferences.AddGroup("Advanced/Session" ,true, context);
             // The recycle period is limited to 1 day up to ten years, 365 × 10 = 3650 days.
             theApplicationPreferences.AddPreferenceIntegerValue("Advanced/Session", "Days To Recycle", 5, 1, 365 * 10, false, context);
-            Comm.Gui.ViewSpecs.ButtonViewSpec session2 = new Comm.Gui.ViewSpecs.ButtonViewSpec();
-            session2.Name = "Location";
-            session2.Width = 100;
-            theApplicationPreferences.AddPreferenceObject("Advanced/Session", session2, false, context);
+            Comm.Gui.ViewSpecs.ButtonViewSpec locationButton = new Comm.Gui.ViewSpecs.ButtonViewSpec();
+            locationButton.Name = "Location";
+            locationButton.Width = 100;
+            theApplicationPreferences.AddPreferenceObject("Advanced/Session", locationButton, false, context);
 
             theApplicationPreferences.AddPreferenceBooleanValue("Advanced/Report in Chinese", "Report in Chinese", false, false, context);
 
