@@ -326,12 +326,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(rackRules);
-            ActionRunRule buildSpec1 = new ActionRunRule
+            ActionRunRule rackBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            rackRules.Add(buildSpec1);
+            rackRules.Add(rackBuildSpec);
             ScriptComm rackEditor = new ScriptComm
             {
 
@@ -340,7 +340,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec1.Add(rackEditor);
+            rackBuildSpec.Add(rackEditor);
             RulesContainer rackRefreshValuesRules = new RulesContainer
             {
 
@@ -439,12 +439,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(blockRules);
-            ActionRunRule buildSpec2 = new ActionRunRule
+            ActionRunRule blockBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            blockRules.Add(buildSpec2);
+            blockRules.Add(blockBuildSpec);
             ScriptComm blockEditor = new ScriptComm
             {
 
@@ -453,7 +453,7 @@ namespace Welvoro.CoolSim
                 , UseScriptEntry = true
                 , ScriptEngineName = "GUI"
             };
-            buildSpec2.Add(blockEditor);
+            blockBuildSpec.Add(blockEditor);
             RulesContainer blockRefreshValuesRules = new RulesContainer
             {
 
@@ -580,12 +580,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(tileRowRules);
-            ActionRunRule buildSpec3 = new ActionRunRule
+            ActionRunRule tileRowBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            tileRowRules.Add(buildSpec3);
+            tileRowRules.Add(tileRowBuildSpec);
             ScriptComm tileRowEditor = new ScriptComm
             {
 
@@ -594,7 +594,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec3.Add(tileRowEditor);
+            tileRowBuildSpec.Add(tileRowEditor);
             RulesContainer tileRowRefreshValuesRules = new RulesContainer
             {
 
@@ -693,12 +693,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(cutoutRules);
-            ActionRunRule buildSpec4 = new ActionRunRule
+            ActionRunRule cutoutBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            cutoutRules.Add(buildSpec4);
+            cutoutRules.Add(cutoutBuildSpec);
             ScriptComm cutoutEditor = new ScriptComm
             {
 
@@ -707,7 +707,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec4.Add(cutoutEditor);
+            cutoutBuildSpec.Add(cutoutEditor);
             RulesContainer cutoutRefreshValuesRules = new RulesContainer
             {
 
@@ -830,12 +830,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(grillRules);
-            ActionRunRule buildSpec5 = new ActionRunRule
+            ActionRunRule grillBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            grillRules.Add(buildSpec5);
+            grillRules.Add(grillBuildSpec);
             ScriptComm grillEditor = new ScriptComm
             {
 
@@ -844,7 +844,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec5.Add(grillEditor);
+            grillBuildSpec.Add(grillEditor);
             RulesContainer grillRefreshValuesRules = new RulesContainer
             {
 
@@ -943,12 +943,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(baffleRules);
-            ActionRunRule buildSpec6 = new ActionRunRule
+            ActionRunRule baffleBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            baffleRules.Add(buildSpec6);
+            baffleRules.Add(baffleBuildSpec);
             ScriptComm baffleEditor = new ScriptComm
             {
 
@@ -957,7 +957,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec6.Add(baffleEditor);
+            baffleBuildSpec.Add(baffleEditor);
             RulesContainer baffleRefreshValuesRules = new RulesContainer
             {
 
@@ -1056,12 +1056,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(pdu1Rules);
-            ActionRunRule buildSpec7 = new ActionRunRule
+            ActionRunRule pdu1BuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            pdu1Rules.Add(buildSpec7);
+            pdu1Rules.Add(pdu1BuildSpec);
             ScriptComm pdu1Editor = new ScriptComm
             {
 
@@ -1070,7 +1070,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec7.Add(pdu1Editor);
+            pdu1BuildSpec.Add(pdu1Editor);
             RulesContainer pdu1RefreshValuesRules = new RulesContainer
             {
 
@@ -1167,12 +1167,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(supplementalCoolerRules);
-            ActionRunRule buildSpec8 = new ActionRunRule
+            ActionRunRule supplementalCoolerBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            supplementalCoolerRules.Add(buildSpec8);
+            supplementalCoolerRules.Add(supplementalCoolerBuildSpec);
             ScriptComm supplementalCoolerEditor = new ScriptComm
             {
 
@@ -1181,7 +1181,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec8.Add(supplementalCoolerEditor);
+            supplementalCoolerBuildSpec.Add(supplementalCoolerEditor);
             // The restriction on this container and the rule inside it are both named
             // "PostRefreshValues". In every other editor's refresh container the restriction
             // and the rule name are the same string.
@@ -1283,12 +1283,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(importRules);
-            ActionRunRule buildSpec9 = new ActionRunRule
+            ActionRunRule importBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            importRules.Add(buildSpec9);
+            importRules.Add(importBuildSpec);
             ScriptComm importEditor = new ScriptComm
             {
 
@@ -1297,7 +1297,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec9.Add(importEditor);
+            importBuildSpec.Add(importEditor);
             RulesContainer importRefreshValuesRules = new RulesContainer
             {
 
@@ -1371,12 +1371,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(energyRules);
-            ActionRunRule buildSpec10 = new ActionRunRule
+            ActionRunRule energyBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            energyRules.Add(buildSpec10);
+            energyRules.Add(energyBuildSpec);
             // The scripts in this section are named "EnergyCalcEditor…", not after the container
             // name "Energy".
             ScriptComm energyCalcEditor = new ScriptComm
@@ -1387,7 +1387,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec10.Add(energyCalcEditor);
+            energyBuildSpec.Add(energyCalcEditor);
             RulesContainer energyRefreshValuesRules = new RulesContainer
             {
 
@@ -1461,12 +1461,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(advancedPostProcessingRules);
-            ActionRunRule buildSpec11 = new ActionRunRule
+            ActionRunRule advancedPostProcessingBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            advancedPostProcessingRules.Add(buildSpec11);
+            advancedPostProcessingRules.Add(advancedPostProcessingBuildSpec);
             ScriptComm advancedPostProcessingEditor = new ScriptComm
             {
 
@@ -1475,7 +1475,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec11.Add(advancedPostProcessingEditor);
+            advancedPostProcessingBuildSpec.Add(advancedPostProcessingEditor);
             RulesContainer advancedPostProcessingRefreshValuesRules = new RulesContainer
             {
 
@@ -1549,12 +1549,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(macroRules);
-            ActionRunRule buildSpec12 = new ActionRunRule
+            ActionRunRule macroBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            macroRules.Add(buildSpec12);
+            macroRules.Add(macroBuildSpec);
             ScriptComm macroEditor = new ScriptComm
             {
 
@@ -1563,7 +1563,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec12.Add(macroEditor);
+            macroBuildSpec.Add(macroEditor);
             RulesContainer macroRefreshValuesRules = new RulesContainer
             {
 
@@ -1637,12 +1637,12 @@ namespace Welvoro.CoolSim
                 , ActionRestriction = "BuildSpec"
             };
             editorsRules.Add(cracFailureAnalysisRules);
-            ActionRunRule buildSpec13 = new ActionRunRule
+            ActionRunRule cracFailureAnalysisBuildSpec = new ActionRunRule
             {
 
                 Name = "BuildSpec"
             };
-            cracFailureAnalysisRules.Add(buildSpec13);
+            cracFailureAnalysisRules.Add(cracFailureAnalysisBuildSpec);
             ScriptComm cracFailureAnalysisEditor = new ScriptComm
             {
 
@@ -1651,7 +1651,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            buildSpec13.Add(cracFailureAnalysisEditor);
+            cracFailureAnalysisBuildSpec.Add(cracFailureAnalysisEditor);
             RulesContainer cracFailureAnalysisRefreshValuesRules = new RulesContainer
             {
 
@@ -1808,7 +1808,7 @@ namespace Welvoro.CoolSim
                 Name = "Activate"
             };
             libraryReferenceRules.Add(activate);
-            ScriptComm libraryCatalogFilter1 = new ScriptComm
+            ScriptComm activateCatalogFilter = new ScriptComm
             {
 
                 Name = "LibraryCatalogFilter"
@@ -1816,14 +1816,14 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            activate.Add(libraryCatalogFilter1);
-            ActionRunRule postRefreshValues1 = new ActionRunRule
+            activate.Add(activateCatalogFilter);
+            ActionRunRule libraryPostRefreshValues = new ActionRunRule
             {
 
                 Name = "PostRefreshValues"
             };
-            libraryReferenceRules.Add(postRefreshValues1);
-            ScriptComm libraryCatalogFilter2 = new ScriptComm
+            libraryReferenceRules.Add(libraryPostRefreshValues);
+            ScriptComm postRefreshCatalogFilter = new ScriptComm
             {
 
                 Name = "LibraryCatalogFilter"
@@ -1831,7 +1831,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            postRefreshValues1.Add(libraryCatalogFilter2);
+            libraryPostRefreshValues.Add(postRefreshCatalogFilter);
             // The RSF branch groups the solver file generators. Each child container is selected
             // by its own key, and each runs its script on "Activate" through the "RSF" script
             // engine, not the GUI engine.
@@ -1848,12 +1848,12 @@ namespace Welvoro.CoolSim
                 , RuleKeys = "GeneratePara"
             };
             rsfRules.Add(paraRules);
-            ActionRunRule activate1 = new ActionRunRule
+            ActionRunRule paraActivate = new ActionRunRule
             {
 
                 Name = "Activate"
             };
-            paraRules.Add(activate1);
+            paraRules.Add(paraActivate);
             ScriptComm generatePara = new ScriptComm
             {
 
@@ -1862,7 +1862,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            activate1.Add(generatePara);
+            paraActivate.Add(generatePara);
             // The key here is "GenerateEnergyPara", while the container name is "EP_Para". Callers
             // select this container by the key, not by the name.
             RulesContainer ep_ParaRules = new RulesContainer
@@ -1872,12 +1872,12 @@ namespace Welvoro.CoolSim
                 , RuleKeys = "GenerateEnergyPara"
             };
             rsfRules.Add(ep_ParaRules);
-            ActionRunRule activate2 = new ActionRunRule
+            ActionRunRule energyParaActivate = new ActionRunRule
             {
 
                 Name = "Activate"
             };
-            ep_ParaRules.Add(activate2);
+            ep_ParaRules.Add(energyParaActivate);
             ScriptComm generateEnergyPara = new ScriptComm
             {
 
@@ -1886,7 +1886,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            activate2.Add(generateEnergyPara);
+            energyParaActivate.Add(generateEnergyPara);
             RulesContainer modelRules = new RulesContainer
             {
 
@@ -1894,12 +1894,12 @@ namespace Welvoro.CoolSim
                 , RuleKeys = "GenerateModel"
             };
             rsfRules.Add(modelRules);
-            ActionRunRule activate3 = new ActionRunRule
+            ActionRunRule modelActivate = new ActionRunRule
             {
 
                 Name = "Activate"
             };
-            modelRules.Add(activate3);
+            modelRules.Add(modelActivate);
             ScriptComm generateModel = new ScriptComm
             {
 
@@ -1908,7 +1908,7 @@ namespace Welvoro.CoolSim
                 , ExecuteImmediately = true
                 , UseScriptEntry = true
             };
-            activate3.Add(generateModel);
+            modelActivate.Add(generateModel);
             RulesContainer groupActionTreeRules = new RulesContainer
             {
 
