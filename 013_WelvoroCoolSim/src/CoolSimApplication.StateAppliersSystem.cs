@@ -268,8 +268,8 @@ namespace Welvoro.CoolSim
                         // The key still uses the loop value ceilingExt, but the stored value is
                         // forced to True when there is a raised floor. For example, a raised floor
                         // with ceilingExt "False" gives the key "False" but the value "True".
-                        string ceilingExt2 = ceilingExt;
-                        if (expectRaisedFloor == bool.TrueString) ceilingExt2 = bool.TrueString;
+                        string storedCeilingExt = ceilingExt;
+                        if (expectRaisedFloor == bool.TrueString) storedCeilingExt = bool.TrueString;
                         props.Clear();
                         propTypes.Clear();
 
@@ -299,7 +299,7 @@ namespace Welvoro.CoolSim
                             props["Color.A"] = "1.0";
                             props["Fan On"] = "False";
                             props["Coil On"] = "True";
-                            props["Ceiling Extension"] = ceilingExt2;
+                            props["Ceiling Extension"] = storedCeilingExt;
                             props["Cooling Method"] = "3";
                             props["Flow Direction.X"] = "0";
                             props["Flow Direction.Y"] = "-1";
@@ -398,9 +398,9 @@ namespace Welvoro.CoolSim
                             props["Fan On"] = "False";
                             props["Coil On"] = "True";
                             // With no raised floor this is always True. With a raised floor
-                            // ceilingExt2 is already True, so this also yields True. Every Upflow
+                            // storedCeilingExt is already True, so this also yields True. Every Upflow
                             // default here therefore has the extension on.
-                            props["Ceiling Extension"] = ceilingExt2 == bool.TrueString || expectRaisedFloor == bool.FalseString ? bool.TrueString : bool.FalseString;
+                            props["Ceiling Extension"] = storedCeilingExt == bool.TrueString || expectRaisedFloor == bool.FalseString ? bool.TrueString : bool.FalseString;
                             props["Cooling Method"] = "3";
                             props["Flow Direction.X"] = "0";
                             props["Flow Direction.Y"] = "1";
