@@ -530,21 +530,21 @@ namespace Welvoro.CoolSim.Forms.Models
                     Name = m_strConstant.Heat_Load_RACK
                 };
                     
-                var number1 = new IntegerComm(rowNumber)
+                var rackRowCount = new IntegerComm(rowNumber)
                 {
                     Name = m_strConstant.Number_of_RACK_rows
                 };
-                var number2 = new IntegerComm(rackNumber)
+                var rackCount = new IntegerComm(rackNumber)
                 {
                     Name = m_strConstant.Total_number_of_RACK
                 };
 
-                createAndStoreProperty(number1, PreSimulationReportProperty.ValueType.SPECIFICATION);
-                createAndStoreProperty(number2, PreSimulationReportProperty.ValueType.SPECIFICATION);
+                createAndStoreProperty(rackRowCount, PreSimulationReportProperty.ValueType.SPECIFICATION);
+                createAndStoreProperty(rackCount, PreSimulationReportProperty.ValueType.SPECIFICATION);
 
                 m_propertyComm.Add(m_strConstant.Heat_Load_RACK, rackLoad);
-                m_propertyComm.Add(m_strConstant.Number_of_RACK_rows, number1);
-                m_propertyComm.Add(m_strConstant.Total_number_of_RACK, number2);
+                m_propertyComm.Add(m_strConstant.Number_of_RACK_rows, rackRowCount);
+                m_propertyComm.Add(m_strConstant.Total_number_of_RACK, rackCount);
                 m_propertyComm.Add(m_strConstant.Demand_air_flow_rate_from_RACK, demandAirflow);
                 
             }
@@ -578,20 +578,20 @@ namespace Welvoro.CoolSim.Forms.Models
                     Name = m_strConstant.Tile_Percentage_Opening
                 };
                 
-                var number1 = new IntegerComm(rowNumber)
+                var tileRowCount = new IntegerComm(rowNumber)
                 {
                     Name = m_strConstant.Number_of_TILE_rows
                 };
-                var number2 = new IntegerComm(tileNumber)
+                var tileCount = new IntegerComm(tileNumber)
                 {
                     Name = m_strConstant.Total_number_of_TILE
                 };
-                createAndStoreProperty(number1, PreSimulationReportProperty.ValueType.SPECIFICATION);
-                createAndStoreProperty(number2, PreSimulationReportProperty.ValueType.SPECIFICATION);
+                createAndStoreProperty(tileRowCount, PreSimulationReportProperty.ValueType.SPECIFICATION);
+                createAndStoreProperty(tileCount, PreSimulationReportProperty.ValueType.SPECIFICATION);
 
                 
-                m_propertyComm.Add(m_strConstant.Number_of_TILE_rows, number1);
-                m_propertyComm.Add(m_strConstant.Total_number_of_TILE, number2);
+                m_propertyComm.Add(m_strConstant.Number_of_TILE_rows, tileRowCount);
+                m_propertyComm.Add(m_strConstant.Total_number_of_TILE, tileCount);
             }
 
             
@@ -754,7 +754,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
                 m_propertyComm.Add(m_strConstant.Number_of_Cables, number);
 
-                var cablePercentage1 = new DoubleComm(cablePercentage, m_strConstant.Cable_Percentage_Opening)
+                var cablePercentageProperty = new DoubleComm(cablePercentage, m_strConstant.Cable_Percentage_Opening)
                 {
                     Name = m_strConstant.Cable_Percentage_Opening
                 };
@@ -911,23 +911,23 @@ namespace Welvoro.CoolSim.Forms.Models
 
             if (m_propertyComm.ContainsKey(m_strConstant.Demand_air_flow_rate_from_RACK))
             {
-                if (!(m_propertyComm[m_strConstant.Demand_air_flow_rate_from_RACK] is DoubleComm demandAirFlow1))
+                if (!(m_propertyComm[m_strConstant.Demand_air_flow_rate_from_RACK] is DoubleComm rackDemandAirFlow))
                 {
                     throw new Exception("Demand Air Flow Rate from RACK is not correct ");
                 }
-                demandAirFlow1.Name = m_strConstant.Demand_air_flow_rate_from_RACK;
-                createAndStoreProperty(demandAirFlow1, PreSimulationReportProperty.ValueType.AIR_FLOW_ASSESMENT);
+                rackDemandAirFlow.Name = m_strConstant.Demand_air_flow_rate_from_RACK;
+                createAndStoreProperty(rackDemandAirFlow, PreSimulationReportProperty.ValueType.AIR_FLOW_ASSESMENT);
 
             }
 
             if (m_propertyComm.ContainsKey(m_strConstant.Demand_air_flow_rate_from_PDU))
             {
-                if (!(m_propertyComm[m_strConstant.Demand_air_flow_rate_from_PDU] is DoubleComm demandAirFlow1))
+                if (!(m_propertyComm[m_strConstant.Demand_air_flow_rate_from_PDU] is DoubleComm pduDemandAirFlow))
                 {
                     throw new Exception("TDemand Air Flow Rate from PDU is not correct ");
                 }
-                demandAirFlow1.Name = m_strConstant.Demand_air_flow_rate_from_PDU;
-                createAndStoreProperty(demandAirFlow1, PreSimulationReportProperty.ValueType.AIR_FLOW_ASSESMENT);
+                pduDemandAirFlow.Name = m_strConstant.Demand_air_flow_rate_from_PDU;
+                createAndStoreProperty(pduDemandAirFlow, PreSimulationReportProperty.ValueType.AIR_FLOW_ASSESMENT);
 
             }
 
@@ -968,11 +968,11 @@ namespace Welvoro.CoolSim.Forms.Models
                         // recirculation, and equal supply and demand is labelled balanced.
                         returnTemperatureIndex = supplyAirFlowRate.Value > demandAirFlow ? returnTemperatureIndex + " % Net Bypass Airflow" : supplyAirFlowRate.Value < demandAirFlow ? returnTemperatureIndex + " % Net RACK Recirculation " : returnTemperatureIndex + " % Balanced ";
 
-                        var returnTemperatureIndex1 = new StringComm(returnTemperatureIndex)
+                        var returnTemperatureIndexProperty = new StringComm(returnTemperatureIndex)
                         {
                             Name = m_strConstant.Return_Temperature_Index_Percentage
                         };
-                        createAndStoreProperty(returnTemperatureIndex1, PreSimulationReportProperty.ValueType.AIR_FLOW_ASSESMENT);
+                        createAndStoreProperty(returnTemperatureIndexProperty, PreSimulationReportProperty.ValueType.AIR_FLOW_ASSESMENT);
                         
                         if (supplyAirFlowRate.Value < demandAirFlow)
                         {
@@ -987,11 +987,11 @@ namespace Welvoro.CoolSim.Forms.Models
                 }
                 else
                 {
-                    var warning2 = new StringComm("No Coolling unit found.")
+                    var noCoolingUnitWarning = new StringComm("No Coolling unit found.")
                     {
                         Name = m_strConstant.WARNING_Return_Temperature_Index
                     };
-                    createAndStoreProperty(warning2,PreSimulationReportProperty.ValueType.WARNING);
+                    createAndStoreProperty(noCoolingUnitWarning,PreSimulationReportProperty.ValueType.WARNING);
                 }
             }
 
@@ -1425,14 +1425,14 @@ namespace Welvoro.CoolSim.Forms.Models
                 createAndStoreProperty(pduHeatLoad, PreSimulationReportProperty.ValueType.THERMAL_ASSESMENT);
             }
 
-            var totalLoad1 = new DoubleComm(totalLoad, m_strConstant.Power)
+            var totalLoadProperty = new DoubleComm(totalLoad, m_strConstant.Power)
             {
                 Name = m_strConstant.Total_IT_cooling_load
             };
            
-            createAndStoreProperty(totalLoad1, PreSimulationReportProperty.ValueType.THERMAL_ASSESMENT);
+            createAndStoreProperty(totalLoadProperty, PreSimulationReportProperty.ValueType.THERMAL_ASSESMENT);
 
-            m_propertyComm.Add(m_strConstant.Total_IT_cooling_load, totalLoad1);
+            m_propertyComm.Add(m_strConstant.Total_IT_cooling_load, totalLoadProperty);
         }
 
 
@@ -1535,15 +1535,15 @@ namespace Welvoro.CoolSim.Forms.Models
             writer.WriteLine("</td>");
 
         }
-        private void writeInHtmlWithTable(StreamWriter writer, string value1, string value2, double size, string font, string color = "#000000")
+        private void writeInHtmlWithTable(StreamWriter writer, string firstCell, string secondCell, double size, string font, string color = "#000000")
         {
             writer.WriteLine("<tr>");
           
-            writeInHtmlWithoutTable(writer, value1, size, font,color);
+            writeInHtmlWithoutTable(writer, firstCell, size, font,color);
             
 
 
-            writeInHtmlWithoutTable(writer, value2, size, font,color);
+            writeInHtmlWithoutTable(writer, secondCell, size, font,color);
 
             writer.WriteLine();
             writer.WriteLine("</tr>");
