@@ -653,20 +653,20 @@ namespace Welvoro.CoolSim.Forms.Models
 
 
       m_tunit = TemperatureUnit.K;
-      var prefUnit1 = CoolSimApplication.GetPreferredUnitsForQuantity("Temperature", this.Context);
-      m_tunit = getTemperatureUnitEnum(prefUnit1);
+      var temperatureUnit = CoolSimApplication.GetPreferredUnitsForQuantity("Temperature", this.Context);
+      m_tunit = getTemperatureUnitEnum(temperatureUnit);
 
       m_funit = FlowRateUnit.M3_S;
-      var prefUnit2 = CoolSimApplication.GetPreferredUnitsForQuantity("VolumeFlowRate", this.Context);
-      m_funit = getFlowRateUnitEnum(prefUnit2);
+      var flowRateUnit = CoolSimApplication.GetPreferredUnitsForQuantity("VolumeFlowRate", this.Context);
+      m_funit = getFlowRateUnitEnum(flowRateUnit);
 
       m_punit = PressureUnit.PA;
-      var prefUnit3 = CoolSimApplication.GetPreferredUnitsForQuantity("Pressure", this.Context);
-      m_punit = getPressureUnitEnum(prefUnit3);
+      var pressureUnit = CoolSimApplication.GetPreferredUnitsForQuantity("Pressure", this.Context);
+      m_punit = getPressureUnitEnum(pressureUnit);
 
       m_vunit = VelocityUnit.M_S;
-      var prefUnit4 = CoolSimApplication.GetPreferredUnitsForQuantity("Velocity", this.Context);
-      m_vunit = getVelocityUnitEnum(prefUnit4);
+      var velocityUnit = CoolSimApplication.GetPreferredUnitsForQuantity("Velocity", this.Context);
+      m_vunit = getVelocityUnitEnum(velocityUnit);
 
 
       // Room sizes in the preferred length unit. The view gets them as "RangeValue".
@@ -688,10 +688,10 @@ namespace Welvoro.CoolSim.Forms.Models
       m_airTempVal = 0;
       m_velocityVal = 0;
 
-      m_pressureVal = GetDisplayStringForUnits(m_io.Pressure.Value, "Pressure", getPressureUnitString(PressureUnit.PA), prefUnit3);
-      m_airFlowRateVal = GetDisplayStringForUnits(m_io.AirFlowRate.Value, "VolumeFlowRate", getFlowRateUnitString(FlowRateUnit.M3_S), prefUnit2);
-      m_airTempVal = GetDisplayStringForUnits(m_io.AirTemperature.Value, "Temperature", getTemperatureUnitString(TemperatureUnit.K), prefUnit1);
-      m_velocityVal = GetDisplayStringForUnits(m_io.AirFlowRate.Value / m_area, "Velocity", getVelocityUnitString(VelocityUnit.M_S), prefUnit4);
+      m_pressureVal = GetDisplayStringForUnits(m_io.Pressure.Value, "Pressure", getPressureUnitString(PressureUnit.PA), pressureUnit);
+      m_airFlowRateVal = GetDisplayStringForUnits(m_io.AirFlowRate.Value, "VolumeFlowRate", getFlowRateUnitString(FlowRateUnit.M3_S), flowRateUnit);
+      m_airTempVal = GetDisplayStringForUnits(m_io.AirTemperature.Value, "Temperature", getTemperatureUnitString(TemperatureUnit.K), temperatureUnit);
+      m_velocityVal = GetDisplayStringForUnits(m_io.AirFlowRate.Value / m_area, "Velocity", getVelocityUnitString(VelocityUnit.M_S), velocityUnit);
 
       m_isInlet = m_io.IsInlet;
       m_isOnRoom = m_io.IsOnRoom;
