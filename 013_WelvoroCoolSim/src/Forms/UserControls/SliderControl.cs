@@ -513,23 +513,23 @@ namespace Welvoro.CoolSim.Forms.UserControls
                     textBoxValue.Text = m_value.ToString();
 
                     //Based on trackBar value, slider is internal
-                    int val2 = (int)(Math.Round((((double)trackBar.Maximum * (m_value - VisibleMinimum)) / (VisibleMaximum - VisibleMinimum)), MidpointRounding.AwayFromZero));
+                    int trackPosition = (int)(Math.Round((((double)trackBar.Maximum * (m_value - VisibleMinimum)) / (VisibleMaximum - VisibleMinimum)), MidpointRounding.AwayFromZero));
 
-                    if (val2 >= 0 && val2 <= trackBar.Maximum)
+                    if (trackPosition >= 0 && trackPosition <= trackBar.Maximum)
                     {
-                        trackBar.Value = val2;
+                        trackBar.Value = trackPosition;
                     }
-                    else if (val2 < 0)
+                    else if (trackPosition < 0)
                     {
                         trackBar.Value = 0;
                     }
-                    else if (val2 > trackBar.Maximum)
+                    else if (trackPosition > trackBar.Maximum)
                     {
                         trackBar.Value = trackBar.Maximum;
                     }
 
-                    double val3 = VisibleMinimum + ((VisibleMaximum - VisibleMinimum) * percentVal / 100.0);
-                    m_value = val3;
+                    double valueFromPercent = VisibleMinimum + ((VisibleMaximum - VisibleMinimum) * percentVal / 100.0);
+                    m_value = valueFromPercent;
                     bResult = true;
                 }
                 else
