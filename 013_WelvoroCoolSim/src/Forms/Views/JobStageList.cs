@@ -211,15 +211,15 @@ namespace Welvoro.CoolSim.Forms.Views
                 {
                     // With no segments, every cell is drawn as pending.
                     StageState state = (row.Segments != null ? row.Segments[i] : StageState.Waiting);
-                    int right2 = edges[2 * i + 1];
+                    int cellRight = edges[2 * i + 1];
                     // A joined row draws cell 1 out to the right edge of cell 2, in cell 2's
                     // state.
                     if (row.Joined && i == 1)
                     {
-                        right2 = edges[5];
+                        cellRight = edges[5];
                         state = (row.Segments != null ? row.Segments[2] : StageState.Waiting);
                     }
-                    drawSegment(graphics, new Rectangle(left + edges[2 * i], y, right2 - edges[2 * i], bar), state, row.Ready);
+                    drawSegment(graphics, new Rectangle(left + edges[2 * i], y, cellRight - edges[2 * i], bar), state, row.Ready);
                     // Skips cell 2, which the joined cell already covers.
                     if (row.Joined && i == 1) i++;
                 }
@@ -235,10 +235,10 @@ namespace Welvoro.CoolSim.Forms.Views
                         backdrop, OneLine | TextFormatFlags.Right);
                 }
 
-                int y2 = top + head + DpiUnits.Px(this, CaptionGap);
+                int captionTop = top + head + DpiUnits.Px(this, CaptionGap);
                 if (!string.IsNullOrEmpty(row.Caption))
                 {
-                    Rectangle word = new Rectangle(left, y2, Width - left, captionHeight(row, Width));
+                    Rectangle word = new Rectangle(left, captionTop, Width - left, captionHeight(row, Width));
                     Color color = row.State == StageState.Failed ? DaylightTheme.Danger : DaylightTheme.InkSecondary;
                     TextRenderer.DrawText(graphics, row.Caption, m_caption, word, color,
                         backdrop, CaptionFlags);

@@ -309,8 +309,8 @@ namespace Welvoro.CoolSim.Forms.Views
                         // Keys are measured first and then drawn from left + span - width, so
                         // every row's caps end at the right edge of the column, whatever the label
                         // width is.
-                        int width2 = drawKeys(null, row.Keys, 0, 0, rowHeight, capPad, capGap);
-                        drawKeys(g, row.Keys, left + span - width2, top, rowHeight, capPad, capGap);
+                        int keysWidth = drawKeys(null, row.Keys, 0, 0, rowHeight, capPad, capGap);
+                        drawKeys(g, row.Keys, left + span - keysWidth, top, rowHeight, capPad, capGap);
                         top += rowHeight;
                     }
                 }
