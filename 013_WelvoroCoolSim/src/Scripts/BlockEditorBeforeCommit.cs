@@ -60,8 +60,8 @@ namespace Welvoro.CoolSim.Scripts {
             var copied = block.Duplicate(block.Name);
             // The start point is read before the edited block is closed out, since the editor
             // fields may no longer be readable afterwards.
-            var val1 = EditorAid.Temp(guiAid, "Start Point X", context).Value;
-            var val2 = EditorAid.Temp(guiAid, "Start Point Z", context).Value;
+            var startX = EditorAid.Temp(guiAid, "Start Point X", context).Value;
+            var startZ = EditorAid.Temp(guiAid, "Start Point Z", context).Value;
             block.CloseOut(context);
             rootDoc.AddGeometryObject(copied, true, false, false, context);
             if (CommFactory.IsOfType(copied.GetType(), "IrregularPolygonBlock")) {
@@ -73,8 +73,8 @@ namespace Welvoro.CoolSim.Scripts {
               } else {
                 copied.UpdateAbsoluteVertices(context);
               }
-              copied.Transform.Translation.X.Value = val1;
-              copied.Transform.Translation.Z.Value = val2;
+              copied.Transform.Translation.X.Value = startX;
+              copied.Transform.Translation.Z.Value = startZ;
             }
             //Explicitly reset the DataPath.
             target.DataPath = copied.GUID;

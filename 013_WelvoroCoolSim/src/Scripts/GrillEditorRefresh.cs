@@ -14,8 +14,8 @@ namespace Welvoro.CoolSim.Scripts
             // result is an inverted flag: true means a check failed and the script must not run;
             // CanRun returns its negation, so all three checks must pass.
             bool result = false;
-            dynamic res1 = context.GetDataItem("RuleAction");
-            if (!(Equals(res1, "PostRefreshValues")))
+            dynamic ruleAction = context.GetDataItem("RuleAction");
+            if (!(Equals(ruleAction, "PostRefreshValues")))
             {
                 result = true;
             }
