@@ -56,9 +56,9 @@ namespace Welvoro.CoolSim.Comms
 
             // Only the six coordinates are set to length; LineWidth is added afterwards so it
             // stays unitless.
-            foreach (DoubleComm v3 in this.GetCommChildren<DoubleComm>(false))
+            foreach (DoubleComm coordinate in this.GetCommChildren<DoubleComm>(false))
             {
-                v3.Quantity = "Length";
+                coordinate.Quantity = "Length";
             }
             this.Add(new DoubleComm { Name = "LineWidth", Value = 1.0 });
         }

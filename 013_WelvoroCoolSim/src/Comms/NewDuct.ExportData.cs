@@ -192,15 +192,15 @@ namespace Welvoro.CoolSim.Comms
             // corner 3 back to corner 0. This assumes exactly four corners are returned.
             for (int i = 0; i < 4; i++)
             {
-                List<TripletComm> segment2 = new List<TripletComm>();
-                segment2.Add(ductCorners[i]);
+                List<TripletComm> ductEdge = new List<TripletComm>();
+                ductEdge.Add(ductCorners[i]);
                 if (i + 1 == 4)
-                    segment2.Add(ductCorners[0]);
+                    ductEdge.Add(ductCorners[0]);
                 else
-                    segment2.Add(ductCorners[i + 1]);
+                    ductEdge.Add(ductCorners[i + 1]);
 
                 TripletComm intersections = new TripletComm();
-                if (isIntersecting(baffleCorners, segment2, axis, out intersections))
+                if (isIntersecting(baffleCorners, ductEdge, axis, out intersections))
                     IntersectionPnts.Add(intersections);
             }
 

@@ -106,9 +106,9 @@ namespace Welvoro.CoolSim.Forms.Models
                 // below still echoes what was typed.
                 if (countryName == "" || stateName == "")
                 {
-                    CommandEventArgs args1 = CreateCommandEventArgs("Invalid",
+                    CommandEventArgs invalidArgs = CreateCommandEventArgs("Invalid",
                                                                    new Dictionary<string, object>());
-                    FireModelPropertyChanged(this, args1);
+                    FireModelPropertyChanged(this, invalidArgs);
                 }
                 else
                 {
