@@ -105,7 +105,7 @@ namespace Welvoro.CoolSim.Scripts
 
             // These flags all start false, which leaves size mode off and no pending refresh,
             // repair or location/plane change when the editor opens.
-            var boolArray = new[]
+            var falseFlags = new[]
             {
                 "Use Size",
                 "RefreshAll",
@@ -113,7 +113,7 @@ namespace Welvoro.CoolSim.Scripts
                 "GrilleLocationHasChanged",
                 "GrillePlaneHasChanged"
             };
-            foreach (var mag in boolArray)
+            foreach (var mag in falseFlags)
             {
                 var var = new BoolComm(false);
                 var.Name = mag;
@@ -121,11 +121,11 @@ namespace Welvoro.CoolSim.Scripts
             }
             // "Use End Points" starts true, so the end point inputs are the active choice on first
             // display rather than the size inputs.
-            var boolArray2 = new[]
+            var trueFlags = new[]
             {
                 "Use End Points",
             };
-            foreach (var mag in boolArray2)
+            foreach (var mag in trueFlags)
             {
                 var var = new BoolComm(true);
                 var.Name = mag;
@@ -174,18 +174,18 @@ namespace Welvoro.CoolSim.Scripts
             aidInfo.UpdateViewSpecForPath("GrillePlane", gridPlanelVs, context);
             
 
-            var gr1 = new LineGroupViewSpec();
-            gr1.Name = "Group2";
-            gr1.Label = "";
-            gr1.ShowBorder = false;
-            myVert.Add(gr1);
+            var startPointGroup = new LineGroupViewSpec();
+            startPointGroup.Name = "Group2";
+            startPointGroup.Label = "";
+            startPointGroup.ShowBorder = false;
+            myVert.Add(startPointGroup);
 
             // Only the X and Z values are shown for start, end and size; no Y inputs are placed in
             // these groups.
-            aidInfo.GetViewSpecForPath("Percent Open Area", gr1, true, context);
+            aidInfo.GetViewSpecForPath("Percent Open Area", startPointGroup, true, context);
 
-            aidInfo.GetViewSpecForPath("Start Point X", gr1, true, context);
-            aidInfo.GetViewSpecForPath("Start Point Z", gr1, true, context);
+            aidInfo.GetViewSpecForPath("Start Point X", startPointGroup, true, context);
+            aidInfo.GetViewSpecForPath("Start Point Z", startPointGroup, true, context);
 
             // A width of -1 with auto-size on lets this row size itself when it is laid out.
             var endPointHorizLayout = new HorizontalLayoutViewSpec();
@@ -233,13 +233,13 @@ namespace Welvoro.CoolSim.Scripts
             aidInfo.GetViewSpecForPath("End Point X", gr1r, true, context);
             aidInfo.GetViewSpecForPath("End Point Z", gr1r, true, context);
 
-            var gr2 = new LineGroupViewSpec();
-            gr2.Name = "ColorGroup";
-            gr2.Label = "";
-            gr2.ShowBorder = false;
-            myVert.Add(gr2);
+            var colorGroup = new LineGroupViewSpec();
+            colorGroup.Name = "ColorGroup";
+            colorGroup.Label = "";
+            colorGroup.ShowBorder = false;
+            myVert.Add(colorGroup);
 
-            aidInfo.GetViewSpecForPath("Color", gr2, true, context);
+            aidInfo.GetViewSpecForPath("Color", colorGroup, true, context);
 
 
             //'show up extra editors if beta
