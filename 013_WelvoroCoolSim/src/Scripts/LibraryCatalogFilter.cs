@@ -61,31 +61,31 @@ namespace Welvoro.CoolSim.Scripts {
 			// The "Any" entry is added only before the first field, so an empty filter leaves the
 			// tree with no entries at all.
 			bool first=true;	
-			foreach (dynamic fld in cat) {
+			foreach (dynamic catalogField in cat) {
 				if (first) {
 					first=false;
 					target.AddChildViewSpec(TreeType, AnyProps);
 				}
 				// Only top-level field entries carry a DataPath, set to the parent's GUID; lookup
 				// and sub-field entries do not.
-				string specs="Name="+Py.Cat(fld.Name)+",Label="+Py.Cat(fld.Name)+",DataPath="+Py.Cat(prnt.GUID);
-				dynamic tvs1=target.AddChildViewSpec(TreeType, specs);				
+				string specs="Name="+Py.Cat(catalogField.Name)+",Label="+Py.Cat(catalogField.Name)+",DataPath="+Py.Cat(prnt.GUID);
+				dynamic fieldNode=target.AddChildViewSpec(TreeType, specs);				
 				bool other=false;
 				// Each lookup level gets its own leading "Any" entry, and only when that field has
 				// at least one lookup.
-				foreach (dynamic lu in fld) {
+				foreach (dynamic lu in catalogField) {
 					if (!other) {
 						other=true;
-						tvs1.AddChildViewSpec(TreeType, AnyProps);
+						fieldNode.AddChildViewSpec(TreeType, AnyProps);
 					}
-					dynamic tvs2=tvs1.AddChildViewSpec(TreeType, "Name="+Py.Cat(lu.Name)+",Label="+Py.Cat(lu.Name));
+					dynamic lookupNode=fieldNode.AddChildViewSpec(TreeType, "Name="+Py.Cat(lu.Name)+",Label="+Py.Cat(lu.Name));
 					bool last=false;
-					foreach (dynamic fld2 in lu) {
+					foreach (dynamic subField in lu) {
 						if (!last) {
 							last=true;
-							tvs2.AddChildViewSpec(TreeType, AnyProps);
+							lookupNode.AddChildViewSpec(TreeType, AnyProps);
 						}
-						tvs2.AddChildViewSpec(TreeType, "Name="+Py.Cat(fld2.Name)+",Label="+Py.Cat(fld2.Name));
+						lookupNode.AddChildViewSpec(TreeType, "Name="+Py.Cat(subField.Name)+",Label="+Py.Cat(subField.Name));
 					}
 				}
 			}
