@@ -142,13 +142,13 @@ namespace Welvoro.CoolSim.Scripts
 
 			aid.UpdateContainerViewSpec( specGeom, context );
 
-			VerticalLayoutViewSpec grp1 = new VerticalLayoutViewSpec()
+			VerticalLayoutViewSpec geometryLayout = new VerticalLayoutViewSpec()
 			{
 				Name = "GeometryVertLayout",
 				Dock = AlignmentTypes.DockFill,
 				RightPadding = 30
 			};
-			specGeom.Add( grp1 );
+			specGeom.Add( geometryLayout );
 
 			LineGroupViewSpec specNumOfTiles = new LineGroupViewSpec()
 			{
@@ -157,7 +157,7 @@ namespace Welvoro.CoolSim.Scripts
 				ShowBorder = false,
 				RightPadding = 45
 			};
-			grp1.Add( specNumOfTiles );
+			geometryLayout.Add( specNumOfTiles );
 
 			aid.UpdateContainerViewSpec( specNumOfTiles, context );
 
@@ -165,11 +165,11 @@ namespace Welvoro.CoolSim.Scripts
 			// the group given as the container argument.
 			aid.GetViewSpecForPath( "NumberOfTiles", specNumOfTiles, true, context ); // nest within group
 
-			var flow1 = new FlowLayoutViewSpec()
+			var swapDirectionsFlow = new FlowLayoutViewSpec()
 			{
 				Name = "Swap Directions"
 			};
-			grp1.Add( flow1 );
+			geometryLayout.Add( swapDirectionsFlow );
 
 
 			var specRotateTileRow = new ButtonViewSpec()
@@ -181,7 +181,7 @@ namespace Welvoro.CoolSim.Scripts
 			// The view spec is updated for its path before being added to the flow. Both Rotate
 			// and Swap Alignment are 110 wide so the buttons line up in one row.
 			aid.UpdateViewSpecForPath( "Rotate TileRow", specRotateTileRow, context );
-			flow1.Add( specRotateTileRow );
+			swapDirectionsFlow.Add( specRotateTileRow );
 
 			var specSwapAlignment = new ButtonViewSpec()
 			{
@@ -191,7 +191,7 @@ namespace Welvoro.CoolSim.Scripts
 				Visible = advancedMode 
 			};
 			aid.UpdateViewSpecForPath( "Swap Alignment", specSwapAlignment, context );
-			flow1.Add( specSwapAlignment );
+			swapDirectionsFlow.Add( specSwapAlignment );
 
 
 			LineGroupViewSpec group = new LineGroupViewSpec()
@@ -201,7 +201,7 @@ namespace Welvoro.CoolSim.Scripts
 				Label = "",
 				ShowBorder = false
 			};
-			grp1.Add( group );
+			geometryLayout.Add( group );
 
 			// Auto alignment, start point and tile size fields are stacked in one line group, in
 			// the order they are listed here.
@@ -218,7 +218,7 @@ namespace Welvoro.CoolSim.Scripts
 				ShowBorder = false,
 				RightPadding = 45
 			};
-			grp1.Add( specTileSize );
+			geometryLayout.Add( specTileSize );
 
 			aid.UpdateContainerViewSpec( specTileSize, context );
 
@@ -229,7 +229,7 @@ namespace Welvoro.CoolSim.Scripts
 				ShowBorder = false,
 				RightPadding = 45,
 			};
-			grp1.Add( specEP );
+			geometryLayout.Add( specEP );
 
 			aid.UpdateContainerViewSpec( specEP, context );
 
@@ -241,15 +241,15 @@ namespace Welvoro.CoolSim.Scripts
 			specEP_X.Enabled = false;
 			specEP_Z.Enabled = false;
 
-			LineGroupViewSpec grp3 = new LineGroupViewSpec()
+			LineGroupViewSpec colorGroup = new LineGroupViewSpec()
 			{
 				Name = "ColorGroup",
 				Label = "",
 				ShowBorder = false,
 			};
-			grp1.Add( grp3 );
+			geometryLayout.Add( colorGroup );
 
-			aid.GetViewSpecForPath( "Local Color", grp3, true, context ); // nest within group
+			aid.GetViewSpecForPath( "Local Color", colorGroup, true, context ); // nest within group
 
 
 			// (+) Specifications
@@ -263,14 +263,14 @@ namespace Welvoro.CoolSim.Scripts
 
 			aid.UpdateContainerViewSpec( specText, context );
 
-			VerticalLayoutViewSpec grp0 = new VerticalLayoutViewSpec()
+			VerticalLayoutViewSpec tilePropertiesLayout = new VerticalLayoutViewSpec()
 			{
 				Dock = AlignmentTypes.DockFill,
 				Name = "TilePropertiesLayout"
 			};
-			specText.Add( grp0 );
+			specText.Add( tilePropertiesLayout );
 
-			LineGroupViewSpec grp7 = new LineGroupViewSpec()
+			LineGroupViewSpec tileGroup = new LineGroupViewSpec()
 			{
 				Name = "TileGroup",
 				Label = "",
@@ -278,11 +278,11 @@ namespace Welvoro.CoolSim.Scripts
 				TopPadding = 0,
 				ShowBorder = false
 			};
-			grp0.Add( grp7 );
+			tilePropertiesLayout.Add( tileGroup );
 
 			// The individual tile controls nest under TileGroup, so the Tile Number selector and
 			// the percent open area, make and model fields share its layout.
-			aid.GetViewSpecForPath( "Individual Tile Specification", grp7, true, context ); // nest within group
+			aid.GetViewSpecForPath( "Individual Tile Specification", tileGroup, true, context ); // nest within group
 
 
 			var choice_TileNumber = new ChoiceViewSpec()
@@ -292,7 +292,7 @@ namespace Welvoro.CoolSim.Scripts
 				ChoiceLabels = "All",
 			};
 			aid.UpdateViewSpecForPath( "Tile Number", choice_TileNumber, context );
-			grp7.Add( choice_TileNumber );
+			tileGroup.Add( choice_TileNumber );
 
 			LineGroupViewSpec grp1text = new LineGroupViewSpec()
 			{
@@ -302,7 +302,7 @@ namespace Welvoro.CoolSim.Scripts
 				TopPadding = 0,
 				ShowBorder = false
 			};
-			grp7.Add( grp1text );
+			tileGroup.Add( grp1text );
 
 			aid.GetViewSpecForPath( "Local Percent Open Area", grp1text, true, context ); // nest within group
 
@@ -325,7 +325,7 @@ namespace Welvoro.CoolSim.Scripts
 			};
 			// Unlike the other line groups, this one leaves ShowBorder at its default, which keeps
 			// the power assist tile section visually separate.
-			grp0.Add( grp3text );
+			tilePropertiesLayout.Add( grp3text );
 
 			aid.GetViewSpecForPath( "Local Adaptive Tile", grp3text, true, context ); // nest within group
 
