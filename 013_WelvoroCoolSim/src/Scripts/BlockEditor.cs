@@ -64,43 +64,43 @@ namespace Welvoro.CoolSim.Scripts
             dynamic RootDocument = CurrentMainApp.Session.CurrentContext.CurrentRootDocument;
             // Common labels
             dynamic Target = context.GetObject("Target");
-            IGuiSetupAid target1 = Target.GetGuiAid();
+            IGuiSetupAid guiAid = Target.GetGuiAid();
             //Only blocks that are not PDUs are edited here
-            dynamic TempTarget = target1.GetFrontCopy(context);
+            dynamic TempTarget = guiAid.GetFrontCopy(context);
             // This repeats the PDU exclusion from CanRun and also requires an IBlock, so nothing
             // is added for other objects. The return comes before any label or temp value is
             // created.
             if (!CommFactory.IsOfType(TempTarget.GetType(), "IBlock") || CommFactory.IsOfType(TempTarget.GetType(), "PDU")) return;
-            target1.AddLabel("Start Point X", "Start (X)");
-            target1.AddLabel("Start Point Z", "Start (Z)");
-            target1.AddLabel("Start Point Y", "Start (Y)");
-            target1.AddLabel("BlockType", "Type");
-            target1.AddLabel("BlockShape", "Shape");
+            guiAid.AddLabel("Start Point X", "Start (X)");
+            guiAid.AddLabel("Start Point Z", "Start (Z)");
+            guiAid.AddLabel("Start Point Y", "Start (Y)");
+            guiAid.AddLabel("BlockType", "Type");
+            guiAid.AddLabel("BlockShape", "Shape");
             // The end point fields are labelled as dimensions and height, so in this editor they
             // hold sizes rather than a second corner position.
-            target1.AddLabel("End Point X", "Dimension (X)");
-            target1.AddLabel("End Point Z", "Dimension (Z)");
-            target1.AddLabel("End Point Y", "Height (Y)");
-            target1.AddLabel("Horizontal", "Horizontal");
-            target1.AddLabel("Vertical", "Vertical");
-            target1.AddLabel("Regular", "Regular");
-            target1.AddLabel("Irregular", "Irregular");
+            guiAid.AddLabel("End Point X", "Dimension (X)");
+            guiAid.AddLabel("End Point Z", "Dimension (Z)");
+            guiAid.AddLabel("End Point Y", "Height (Y)");
+            guiAid.AddLabel("Horizontal", "Horizontal");
+            guiAid.AddLabel("Vertical", "Vertical");
+            guiAid.AddLabel("Regular", "Regular");
+            guiAid.AddLabel("Irregular", "Irregular");
             // Both dynamic floats are shown as "Diameter", and only their own paths tell them
             // apart.
-            target1.AddLabel("DynamicFloat1", "Diameter");
-            target1.AddLabel("DynamicFloat2", "Diameter");
-            target1.AddLabel("Plane", "Plane");
-            target1.AddLabel("Color", "Color");
-            target1.AddLabel("NumberOfVerts", "Number of Sides");
-            target1.AddLabel("RotationAxis", "Around Axis");
-            target1.AddLabel("Absolute Values", "Display Absolute Values");
-            target1.AddLabel("AbsoluteValueChanged", "Absolute Value Changed");
-            target1.AddLabel("DoImmediateRepair", "Do Immediate Repair");
-            target1.AddLabel("DoTranslationApplyOnly", "Do Translation Apply Only");
-            target1.AddLabel("DoTranslationAndSizeApplyOnly", "Do Translation And Size Apply Only");
+            guiAid.AddLabel("DynamicFloat1", "Diameter");
+            guiAid.AddLabel("DynamicFloat2", "Diameter");
+            guiAid.AddLabel("Plane", "Plane");
+            guiAid.AddLabel("Color", "Color");
+            guiAid.AddLabel("NumberOfVerts", "Number of Sides");
+            guiAid.AddLabel("RotationAxis", "Around Axis");
+            guiAid.AddLabel("Absolute Values", "Display Absolute Values");
+            guiAid.AddLabel("AbsoluteValueChanged", "Absolute Value Changed");
+            guiAid.AddLabel("DoImmediateRepair", "Do Immediate Repair");
+            guiAid.AddLabel("DoTranslationApplyOnly", "Do Translation Apply Only");
+            guiAid.AddLabel("DoTranslationAndSizeApplyOnly", "Do Translation And Size Apply Only");
             //Code to adjust display to size of the window
             BoolComm BoolCommWindowSize = new BoolComm { Name = "WindowSizeCheck", Value = true };
-            target1.AddToTemp(BoolCommWindowSize, context);
+            guiAid.AddToTemp(BoolCommWindowSize, context);
             // Initial state: vertical orientation and a regular polygon are selected, and absolute
             // values are displayed. Each radio pair has one name in this true list and the other
             // in the false list below; keep the two lists in step so exactly one button of each
@@ -108,7 +108,7 @@ namespace Welvoro.CoolSim.Scripts
             string[] BoolNamesTrue = {"Absolute Values", "Vertical", "Regular"};
             foreach (string BoolName in BoolNamesTrue)
             {
-                target1.AddToTemp(new BoolComm { Name = BoolName, Value = true }, context);
+                guiAid.AddToTemp(new BoolComm { Name = BoolName, Value = true }, context);
             }
             // The repair and apply-only flags start cleared, so no partial apply or repair mode is
             // active when the editor opens.
@@ -116,7 +116,7 @@ namespace Welvoro.CoolSim.Scripts
                 "DoImmediateRepair", "AbsoluteValueChanged", "DoTranslationApplyOnly", "DoTranslationAndSizeApplyOnly"};
             foreach (string BoolName in BoolNames)
             {
-                target1.AddToTemp(new BoolComm { Name = BoolName, Value = false}, context);
+                guiAid.AddToTemp(new BoolComm { Name = BoolName, Value = false}, context);
             }
 
             //Build Geometry preference GUI
@@ -127,29 +127,29 @@ namespace Welvoro.CoolSim.Scripts
                 "End Point Y", "Start Point X",  "Start Point Z", "Start Point Y" };
             foreach(string PreferredUnit in PreferredUnits)
             {
-                target1.AddToTemp(new DoubleComm {Name = PreferredUnit, Quantity = "Length", 
+                guiAid.AddToTemp(new DoubleComm {Name = PreferredUnit, Quantity = "Length", 
                     PreferredUnits = LengthUnit}, context);
             }
             
             // These comma-separated values also feed the shape choice's Choices and ChoiceLabels
             // below, so editing this list changes both the stored values and the labels shown.
             StringComm BlockShape = new StringComm() { Name = "BlockShape", AcceptableValuesAsString = "Rectangular,Cylindrical,Polygonal" };
-            target1.AddToTemp(BlockShape, context);
+            guiAid.AddToTemp(BlockShape, context);
             StringComm SelectedVertex1 = new StringComm() { Name = "SelectedVertex" };
-            target1.AddToTemp(SelectedVertex1, context);
+            guiAid.AddToTemp(SelectedVertex1, context);
             // A wall plane offers only X-Y and Y-Z, while PolyPlane adds X-Z. The two plane
             // choices are therefore not interchangeable.
             StringComm WallPlane = new StringComm() { Name = "Plane", AcceptableValuesAsString = "X-Y,Y-Z" };
-            target1.AddToTemp(WallPlane, context);
+            guiAid.AddToTemp(WallPlane, context);
             StringComm PolyPlane = new StringComm() { Name = "PolyPlane", AcceptableValuesAsString = "X-Y,Y-Z,X-Z" };
-            target1.AddToTemp(PolyPlane, context);
+            guiAid.AddToTemp(PolyPlane, context);
             // The minimum of 3 stops a polygon from having fewer than three sides.
             IntegerComm NumberOfVerts = new IntegerComm() { Name = "NumberOfVerts", RangeMin = 3 };
-            target1.AddToTemp(NumberOfVerts, context);
+            guiAid.AddToTemp(NumberOfVerts, context);
             // The name must match the PairListManagerViewSpec name and path used in the Advanced
             // tab, which binds the vertex grid to this list.
             PairCommListComm VertexListAdvancedComm = new PairCommListComm() { Name = "Vertex List Advanced",};
-            target1.AddToTemp(VertexListAdvancedComm, context);
+            guiAid.AddToTemp(VertexListAdvancedComm, context);
             EditorGroupViewSpec EditorGroupViewSpec = new EditorGroupViewSpec
             {
                 Name = "General",
@@ -159,7 +159,7 @@ namespace Welvoro.CoolSim.Scripts
             // The group is added to Target before its container spec is updated, and the same
             // add-then-update order is kept for the Advanced tab.
             Target.Add(EditorGroupViewSpec);
-            target1.UpdateContainerViewSpec(EditorGroupViewSpec, context);
+            guiAid.UpdateContainerViewSpec(EditorGroupViewSpec, context);
 
             //Vertical Layout
             VerticalLayoutViewSpec VertLayout = new VerticalLayoutViewSpec
@@ -178,7 +178,7 @@ namespace Welvoro.CoolSim.Scripts
              Dock = AlignmentTypes.DockFill
             };
             EditorGroupViewSpec.Add(VertLayout);
-            target1.UpdateContainerViewSpec(VertLayout, context);
+            guiAid.UpdateContainerViewSpec(VertLayout, context);
             //Line Group 1
             var BlockInfoLineGroup = new LineGroupViewSpec
             {
@@ -195,7 +195,7 @@ namespace Welvoro.CoolSim.Scripts
                 ChoiceLabels = "General,Column,General Beam,Beam Along X-Axis,Beam Along Z-Axis,Cable Tray OH,Cable Tray UF,In Room,Plenum,Ceiling,Not Specified",
                 Choices = "Column,InRoom,Plenum,Ceiling",
             };
-            target1.UpdateViewSpecForPath("BlockType", BlockTypeChoice, context);
+            guiAid.UpdateViewSpecForPath("BlockType", BlockTypeChoice, context);
             BlockInfoLineGroup.Add(BlockTypeChoice);
             //Choice Block Shape
             ChoiceViewSpec BlockShapeChoice = new ChoiceViewSpec()
@@ -204,12 +204,12 @@ namespace Welvoro.CoolSim.Scripts
                 Choices = BlockShape.AcceptableValuesAsString,
                 ChoiceLabels = BlockShape.AcceptableValuesAsString,
             };
-            target1.UpdateViewSpecForPath("BlockShape", BlockShapeChoice, context);
+            guiAid.UpdateViewSpecForPath("BlockShape", BlockShapeChoice, context);
             BlockInfoLineGroup.Add(BlockShapeChoice);
             //Line Group 2
             GroupViewSpec RadioButtonDirection = new GroupViewSpec { Name = "Geometry Preference", Label = "", Visible = false };
             VertLayout.Add(RadioButtonDirection);
-            target1.UpdateContainerViewSpec(RadioButtonDirection, context);
+            guiAid.UpdateContainerViewSpec(RadioButtonDirection, context);
             //Horizontal layout
             GridLayoutViewSpec RadioButtonDirectionHLayout = new GridLayoutViewSpec
             {
@@ -230,11 +230,11 @@ namespace Welvoro.CoolSim.Scripts
             RadioButtonDirectionHLayout.Add(new RowViewSpec() { Name = "Row2", RowType = RowSizeType.Percent, RowSize = 30 });
             RadioButtonViewSpec VerticalRadioButton = new RadioButtonViewSpec { Name = "Vertical" };
             RadioButtonDirectionHLayout.Add(VerticalRadioButton);
-            target1.UpdateViewSpecForPath("Vertical", VerticalRadioButton, context);
+            guiAid.UpdateViewSpecForPath("Vertical", VerticalRadioButton, context);
             VerticalRadioButton.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 1 });
             RadioButtonViewSpec HorizontalRadioButton = new RadioButtonViewSpec { Name = "Horizontal" };
             RadioButtonDirectionHLayout.Add(HorizontalRadioButton);
-            target1.UpdateViewSpecForPath("Horizontal", HorizontalRadioButton, context);
+            guiAid.UpdateViewSpecForPath("Horizontal", HorizontalRadioButton, context);
             HorizontalRadioButton.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 2, ColumnSpan = 2 });
             //Horizontal Plane label
             var RadioButtonPlaneLabel = new LabelViewSpec
@@ -252,7 +252,7 @@ namespace Welvoro.CoolSim.Scripts
                 ChoiceLabels = WallPlane.AcceptableValuesAsString,
             };
             RadioButtonDirectionHLayout.Add(RadioButtonPlaneChoice);
-            target1.UpdateViewSpecForPath("Plane", RadioButtonPlaneChoice, context);
+            guiAid.UpdateViewSpecForPath("Plane", RadioButtonPlaneChoice, context);
                 RadioButtonPlaneChoice.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 1, Column = 3 });
             //Horizontal Spacer label
             var RadioButtonSpacerLabelLayout = new LabelViewSpec
@@ -273,7 +273,7 @@ namespace Welvoro.CoolSim.Scripts
                 Visible = false
             };
             VertLayout.Add(PolygonDisplayLineGroup);
-            target1.UpdateContainerViewSpec(PolygonDisplayLineGroup, context);
+            guiAid.UpdateContainerViewSpec(PolygonDisplayLineGroup, context);
             //Poly Direction Horizontal layout
             GridLayoutViewSpec PolygonDirectionHLayout = new GridLayoutViewSpec
             {
@@ -295,12 +295,12 @@ namespace Welvoro.CoolSim.Scripts
             //Regular Radio Button
             RadioButtonViewSpec RegularRadioButton = new RadioButtonViewSpec { Name = "Regular", Dock = AlignmentTypes.None };
             PolygonDirectionHLayout.Add(RegularRadioButton);
-            target1.UpdateViewSpecForPath("Regular", RegularRadioButton, context);
+            guiAid.UpdateViewSpecForPath("Regular", RegularRadioButton, context);
             RegularRadioButton.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 1 });
             //Irregular Radio Button
             RadioButtonViewSpec IrregularRadioButton = new RadioButtonViewSpec { Name = "Irregular", Dock = AlignmentTypes.None };
             PolygonDirectionHLayout.Add(IrregularRadioButton);
-            target1.UpdateViewSpecForPath("Irregular", IrregularRadioButton, context);
+            guiAid.UpdateViewSpecForPath("Irregular", IrregularRadioButton, context);
             IrregularRadioButton.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 2, ColumnSpan = 2 });
             //Poly Plane label layout
             var PolygonDirectionPlaneLabel = new LabelViewSpec
@@ -318,7 +318,7 @@ namespace Welvoro.CoolSim.Scripts
                 ChoiceLabels = PolyPlane.AcceptableValuesAsString,
             };
             PolygonDirectionHLayout.Add(PolygonDirectionPlaneChoice);
-            target1.UpdateViewSpecForPath("PolyPlane", PolygonDirectionPlaneChoice, context);
+            guiAid.UpdateViewSpecForPath("PolyPlane", PolygonDirectionPlaneChoice, context);
             PolygonDirectionPlaneChoice.Add(new GridCellViewSpec() { Name = "CellInfo_4", Row = 1, Column = 3 });
             //Poly Spacer label layout
             var PolygonDirectionSpacerLabelLayout = new LabelViewSpec
@@ -338,10 +338,10 @@ namespace Welvoro.CoolSim.Scripts
                 Visible = false,
             };
             VertLayout.Add(PolygonNumVertLineGroup);
-            target1.UpdateContainerViewSpec(PolygonNumVertLineGroup, context);
+            guiAid.UpdateContainerViewSpec(PolygonNumVertLineGroup, context);
             // Passing true makes the aid create the NumberOfVerts control inside this group, which
             // inherits the group's hidden state.
-            target1.GetViewSpecForPath("NumberOfVerts", PolygonNumVertLineGroup, true, context);
+            guiAid.GetViewSpecForPath("NumberOfVerts", PolygonNumVertLineGroup, true, context);
             //Line Group 5
             var BlockStartPointLineGroup = new LineGroupViewSpec
             {
@@ -350,10 +350,10 @@ namespace Welvoro.CoolSim.Scripts
                 ShowBorder = false,
             };
             VertLayout.Add(BlockStartPointLineGroup);
-            target1.UpdateContainerViewSpec(BlockStartPointLineGroup, context);
-            target1.GetViewSpecForPath("Start Point X", BlockStartPointLineGroup, true, context);
-            target1.GetViewSpecForPath("Start Point Z", BlockStartPointLineGroup, true, context);
-            target1.GetViewSpecForPath("Start Point Y", BlockStartPointLineGroup, true, context);
+            guiAid.UpdateContainerViewSpec(BlockStartPointLineGroup, context);
+            guiAid.GetViewSpecForPath("Start Point X", BlockStartPointLineGroup, true, context);
+            guiAid.GetViewSpecForPath("Start Point Z", BlockStartPointLineGroup, true, context);
+            guiAid.GetViewSpecForPath("Start Point Y", BlockStartPointLineGroup, true, context);
 
             //Line Group 6
             var BlockEndPointLineGroup = new LineGroupViewSpec
@@ -364,12 +364,12 @@ namespace Welvoro.CoolSim.Scripts
             };
             // Here the container is updated before it is added to VertLayout, the reverse of the
             // order used for the start point group.
-            target1.UpdateContainerViewSpec(BlockEndPointLineGroup, context);
+            guiAid.UpdateContainerViewSpec(BlockEndPointLineGroup, context);
 
             VertLayout.Add(BlockEndPointLineGroup);
-            target1.GetViewSpecForPath("End Point X", BlockEndPointLineGroup, true, context);
-            target1.GetViewSpecForPath("End Point Z", BlockEndPointLineGroup, true, context);
-            target1.GetViewSpecForPath("End Point Y", BlockEndPointLineGroup, true, context);
+            guiAid.GetViewSpecForPath("End Point X", BlockEndPointLineGroup, true, context);
+            guiAid.GetViewSpecForPath("End Point Z", BlockEndPointLineGroup, true, context);
+            guiAid.GetViewSpecForPath("End Point Y", BlockEndPointLineGroup, true, context);
             //Line Group 7
             var BlockDynmicLineGroup = new LineGroupViewSpec
             {
@@ -378,10 +378,10 @@ namespace Welvoro.CoolSim.Scripts
                 ShowBorder = false,
                 Visible = false,
             };
-            target1.UpdateContainerViewSpec(BlockDynmicLineGroup, context);
+            guiAid.UpdateContainerViewSpec(BlockDynmicLineGroup, context);
             VertLayout.Add(BlockDynmicLineGroup);
-            target1.GetViewSpecForPath("DynamicFloat1", BlockDynmicLineGroup, true, context);
-            target1.GetViewSpecForPath("DynamicFloat2", BlockDynmicLineGroup, true, context);
+            guiAid.GetViewSpecForPath("DynamicFloat1", BlockDynmicLineGroup, true, context);
+            guiAid.GetViewSpecForPath("DynamicFloat2", BlockDynmicLineGroup, true, context);
             //Flow Layout for Rotate Buttons
             var RotateFDSButtonLayout = new FlowLayoutViewSpec() { Name = "Rotate Buttons" };
             VertLayout.Add(RotateFDSButtonLayout);
@@ -396,7 +396,7 @@ namespace Welvoro.CoolSim.Scripts
                 Width = 55,
                 Visible = false
             };
-            target1.UpdateViewSpecForPath("RotationAxis", RotateAxis, context);
+            guiAid.UpdateViewSpecForPath("RotationAxis", RotateAxis, context);
             RotateFDSButtonLayout.Add(RotateAxis);
             // The grid cell is attached even though this choice sits in a flow layout rather than
             // a grid.
@@ -409,7 +409,7 @@ namespace Welvoro.CoolSim.Scripts
                 ShowBorder = false,
             };
             VertLayout.Add(BlockColorLineGroup);
-            target1.GetViewSpecForPath("Color", BlockColorLineGroup, true, context);
+            guiAid.GetViewSpecForPath("Color", BlockColorLineGroup, true, context);
             //Advanced Settings
             var liveEditorViewSpec = new EditorGroupViewSpec
             {
@@ -418,7 +418,7 @@ namespace Welvoro.CoolSim.Scripts
                 ScrollType = ScrollTypes.Vertical,
             };
             Target.Add(liveEditorViewSpec);
-            target1.UpdateContainerViewSpec(liveEditorViewSpec, context);
+            guiAid.UpdateContainerViewSpec(liveEditorViewSpec, context);
 
             //Vertical Layout
             var VertLayoutAdvanced = new VerticalLayoutViewSpec
@@ -430,7 +430,7 @@ namespace Welvoro.CoolSim.Scripts
             };
             liveEditorViewSpec.Add(VertLayoutAdvanced);
             VertLayoutAdvanced.LeftPadding = VertLayoutAdvanced.RightPadding = VertLayoutAdvanced.TopPadding = VertLayoutAdvanced.BottomPadding = 5;
-            target1.UpdateContainerViewSpec(VertLayoutAdvanced, context);
+            guiAid.UpdateContainerViewSpec(VertLayoutAdvanced, context);
             //Absolute Values Line  
             var AdvSettingsLineGroup = new LineGroupViewSpec
             {
@@ -439,7 +439,7 @@ namespace Welvoro.CoolSim.Scripts
                 ShowBorder = false,
             };
             VertLayoutAdvanced.Add(AdvSettingsLineGroup);
-            target1.UpdateContainerViewSpec(AdvSettingsLineGroup, context);            
+            guiAid.UpdateContainerViewSpec(AdvSettingsLineGroup, context);            
             var VectorLabel = new LabelViewSpec
             {
                 Name = "Vertex List Label",
@@ -447,10 +447,10 @@ namespace Welvoro.CoolSim.Scripts
                 Visible = false,
             };
             AdvSettingsLineGroup.Add(VectorLabel);
-            target1.UpdateViewSpecForPath("Vertex List Label", VectorLabel, context);
+            guiAid.UpdateViewSpecForPath("Vertex List Label", VectorLabel, context);
             // The call creates the "Absolute Values" checkbox in the header line and returns it,
             // and the checkbox is then hidden. Its temp value still starts as true.
-            dynamic BoolDispVisible = target1.GetViewSpecForPath("Absolute Values", AdvSettingsLineGroup, true, context);
+            dynamic BoolDispVisible = guiAid.GetViewSpecForPath("Absolute Values", AdvSettingsLineGroup, true, context);
             BoolDispVisible.Visible = false;
             //Vertext List
             var VertexListManagerViewSpec = new PairListManagerViewSpec
@@ -473,34 +473,34 @@ namespace Welvoro.CoolSim.Scripts
                 // The chart panel is the description pane beside the vertex grid, with one line
                 // drawing the polygon and one marking the selected vertex.
                 VertexListManagerViewSpec.SetDescriptionViewSpec(DisplayMananderAdvancedPanel, context);
-                target1.UpdateViewSpecForPath("Vertex Display", DisplayMananderAdvancedPanel, context);
+                guiAid.UpdateViewSpecForPath("Vertex Display", DisplayMananderAdvancedPanel, context);
                 var Display1 = new ChartLineViewSpec
                 {
                     Name = "Vertex Chart Line",                    
                 };
                 DisplayMananderAdvancedPanel.Add(Display1);
-                target1.UpdateViewSpecForPath("Vertex Chart Line", Display1, context);
+                guiAid.UpdateViewSpecForPath("Vertex Chart Line", Display1, context);
                 var Display2 = new ChartLineViewSpec
                 {
                     Name = "Vertex Chart Selected Point",                    
                 };
                 DisplayMananderAdvancedPanel.Add(Display2);
-                target1.UpdateViewSpecForPath("Vertex Chart Selected Point", Display2, context);
+                guiAid.UpdateViewSpecForPath("Vertex Chart Selected Point", Display2, context);
             // Binding through "SelectedVertex" ties the grid's current row to that string value,
             // which the selected-point chart line relies on.
-            target1.UpdateViewSpecForPath("Vertex List Advanced", "SelectedVertex", VertexListManagerViewSpec, context);
+            guiAid.UpdateViewSpecForPath("Vertex List Advanced", "SelectedVertex", VertexListManagerViewSpec, context);
             VertLayoutAdvanced.Add(VertexListManagerViewSpec);
             
             // The snap controls are added to the Advanced layout after the vertex list, so they
             // appear below it.
-            EditorSnap.Build(target1, VertLayoutAdvanced,LengthUnit,context);
+            EditorSnap.Build(guiAid, VertLayoutAdvanced,LengthUnit,context);
             EditorLibraryViewSpec LibraryView = new EditorLibraryViewSpec();
             LibraryView.Visible = false;
             //Editor Analyzer
             EditorAnalyzerViewSpec editorAnalyzerViewSpec = new EditorAnalyzerViewSpec();
             // The analyser is initialised against Target itself rather than a layout, and is added
             // after all other controls.
-            target1.InitializeAnalyzer(editorAnalyzerViewSpec, Target, context);
+            guiAid.InitializeAnalyzer(editorAnalyzerViewSpec, Target, context);
         }
     }
 }
