@@ -164,19 +164,19 @@ namespace Welvoro.CoolSim.Scripts
             setterUIAid.UpdateContainerViewSpec(generalEditor, context);
             VerticalLayoutViewSpec vertLayout = new VerticalLayoutViewSpec() { Name = "GeneralVertLayout", Dock = AlignmentTypes.DockFill, RightPadding = 15, LeftPadding = 5, TopPadding = 5, BottomPadding = 5 };
             generalEditor.Add(vertLayout);
-            LineGroupViewSpec group11 = new LineGroupViewSpec() { Name = "Group1", Label = "", ShowBorder = false };
-            vertLayout.Add(group11);
+            LineGroupViewSpec makerModelGroup = new LineGroupViewSpec() { Name = "Group1", Label = "", ShowBorder = false };
+            vertLayout.Add(makerModelGroup);
             // Choices and ChoiceLabels are parallel comma lists. The stored values carry no
             // spaces, the labels do, and both lists must keep the same order and count.
             ChoiceViewSpec choicesView = new ChoiceViewSpec() { Name = "FlowDirectionChoice", Choices = "FrontRear,FrontTop,FrontRearTop", ChoiceLabels = "Front Rear,Front Top,Front Rear Top" };
             setterUIAid.UpdateViewSpecForPath("FlowDirectionChoice", choicesView, context);
-            group11.Add(choicesView);
+            makerModelGroup.Add(choicesView);
             // The library reference view is registered for the path but never added to a group in
             // this method.
             LibraryReferenceViewSpec libraryView = new LibraryReferenceViewSpec() { Name = "ReferenceId" };
             setterUIAid.UpdateViewSpecForPath("ReferenceId", libraryView, context);
-            setterUIAid.GetViewSpecForPath("MakerName", group11, true, context);
-            setterUIAid.GetViewSpecForPath("ModelName", group11, true, context);
+            setterUIAid.GetViewSpecForPath("MakerName", makerModelGroup, true, context);
+            setterUIAid.GetViewSpecForPath("ModelName", makerModelGroup, true, context);
             LineGroupViewSpec colorGroup = new LineGroupViewSpec() { Name = "ColorGroup", Label = "", ShowBorder = false };
             vertLayout.Add(colorGroup);
             setterUIAid.GetViewSpecForPath("Color", colorGroup, true, context);
@@ -300,8 +300,8 @@ namespace Welvoro.CoolSim.Scripts
             LineGroupViewSpec cableCutoutsGroup = new LineGroupViewSpec() { Name = "CableCutoutsGroup", Label = "", TopPadding = 3, LeftPadding = 3, ShowBorder = false };
             cableCutoutsVertLayout.Add(cableCutoutsGroup);
             setterUIAid.UpdateContainerViewSpec(cableCutoutsGroup, context);
-            LabelViewSpec notedata2 = new LabelViewSpec() { Name = "Notedata", Label = "Note : Cable Cutouts are not supported if Rack Builder is used." };
-            cableCutoutsGroup.Add(notedata2);
+            LabelViewSpec cableCutoutNote = new LabelViewSpec() { Name = "Notedata", Label = "Note : Cable Cutouts are not supported if Rack Builder is used." };
+            cableCutoutsGroup.Add(cableCutoutNote);
             setterUIAid.GetViewSpecForPath("Cable Cutouts Individual Rack Specification", cableCutoutsGroup, true, context);
             // NumCols = 5 matches the five header labels. The first column holds the rack number
             // and the other four are bound through the per-row data paths.
