@@ -31,8 +31,8 @@ Partial Public Class MainWindow
    Private Sub editbafflename_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editbaffleName.KeyDown
       Dim startx As Double
       Dim starty As Double
-      'If pressed ENTERKEY (13 - ASCII value), updates name of figure in display
-      If e.KeyValue = 13
+      'If pressed ENTERKEY, updates name of figure in display
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             If (editbaffleName.Text.Length <> 0) Then
 
@@ -76,7 +76,7 @@ Partial Public Class MainWindow
    ''' </summary>
    Private Sub editbafflestartx_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editbafflestartX.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -87,7 +87,7 @@ Partial Public Class MainWindow
 
    Private Sub editbafflestarty_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editbafflestartY.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -99,7 +99,7 @@ Partial Public Class MainWindow
 
    Private Sub editbafflestartz_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editbafflestartZ.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -111,7 +111,7 @@ Partial Public Class MainWindow
 
    Private Sub editbaffleendx_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editbaffleEndX.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -123,7 +123,7 @@ Partial Public Class MainWindow
 
    Private Sub editbaffleendy_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editbaffleEndY.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -135,7 +135,7 @@ Partial Public Class MainWindow
 
    Private Sub editbaffleendz_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editbaffleEndZ.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -149,7 +149,7 @@ Partial Public Class MainWindow
       Dim startx As Double
       Dim starty As Double
       Dim pervaueExist As Double
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
 
             ' The current value is kept so that a rejected entry can be put back.
@@ -191,8 +191,8 @@ Partial Public Class MainWindow
 
    Private Sub editcrackname_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editCrackName.KeyDown
 
-      'If pressed ENTERKEY (13 - ASCII value), updates name of figure in display
-      If e.KeyValue = 13
+      'If pressed ENTERKEY, updates name of figure in display
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             ' With both mode flags 0 the rename happens at once. A nonzero dis_mode2 means the
             ' model has changed, and the user is asked to save first.
@@ -280,8 +280,8 @@ Partial Public Class MainWindow
 
       Dim startx As Double
       Dim starty As Double
-      'If pressed ENTERKEY (13 - ASCII value), updates name of figure in display
-      If e.KeyValue = 13
+      'If pressed ENTERKEY, updates name of figure in display
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             If (editBlockName.Text.Length <> 0) Then
 
@@ -323,7 +323,7 @@ Partial Public Class MainWindow
       Dim starty As Double
       Dim exVal As Double
       Dim exUnit As Double
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             'store existing heat gen value and heat unit
             exVal = blockObject(Block_id).heat
@@ -386,7 +386,7 @@ Partial Public Class MainWindow
    ''' </summary>
    Private Sub editblockleninput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockLenInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -398,7 +398,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockwidinput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockWidInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -411,7 +411,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockhghinput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockHghInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -423,7 +423,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockxdistinput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockXDistInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -435,7 +435,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockzdistinput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockZDistInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -447,7 +447,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockydistinput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockYDistInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             Dim pressureInFt As Double
             ' For blocks with new_loc 7, the height is derived from the Y distance before the
@@ -478,7 +478,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockhgh_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockHgh.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -490,7 +490,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockycent_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockYcent.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -503,7 +503,7 @@ Partial Public Class MainWindow
    Private Sub editblockzcent_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockZcent.KeyDown
 
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -516,7 +516,7 @@ Partial Public Class MainWindow
    Private Sub editblockxcent_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockXcent.KeyDown
 
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -528,7 +528,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockrad_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockRad.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -541,7 +541,7 @@ Partial Public Class MainWindow
    Private Sub editblocknumsides_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlocknumSides.KeyDown
 
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             ' A polygon needs at least 3 sides. A smaller count restores the stored count from
             ' poly.reg.num.
@@ -562,7 +562,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockstartx_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockstartX.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -574,7 +574,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockstarty_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockstartY.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -586,7 +586,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockreghgh_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockReghgh.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -598,7 +598,7 @@ Partial Public Class MainWindow
    Private Sub editblockstartz_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockstartZ.KeyDown
 
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -610,7 +610,7 @@ Partial Public Class MainWindow
 
    Private Sub editblockreglen_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editblockreglen.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -623,7 +623,7 @@ Partial Public Class MainWindow
 
    Private Sub editroomlen_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editroomlen.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             ' Room sizes must be above 0. roomUpdate applies them to objRoom before
             ' updateBttn_Click redraws.
@@ -646,7 +646,7 @@ Partial Public Class MainWindow
 
    Private Sub editroomwid_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editroomWid.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             If CDbl(editroomWid.Text) > 0 Then
                roomUpdate()
@@ -668,7 +668,7 @@ Partial Public Class MainWindow
       ' The selection and its type are checked before the key. Only a selected ROOM is renamed.
       If Not DesignSurface1.SelectedObject Is Nothing Then
          If DesignSurface1.SelectedObject.Type = "ROOM" Then
-            If (e.KeyValue = 13) Then
+            If (e.KeyValue = Keys.Enter) Then
                If ModeModule.dis_mode1 = 0 Then
                   If ModeModule.dis_mode2 = 0 Then
                      changeRoomName()
@@ -736,7 +736,7 @@ Partial Public Class MainWindow
 
    Private Sub editroomhgh_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editroomHgh.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             ' Unlike the length and width handlers, nothing happens here when no object is
             ' selected.
@@ -755,7 +755,7 @@ Partial Public Class MainWindow
 
    Private Sub editroompt_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editroompt.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
 
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
 
@@ -813,7 +813,7 @@ Partial Public Class MainWindow
 
    Private Sub editcrackXInput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editCrackXInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else
@@ -824,7 +824,7 @@ Partial Public Class MainWindow
 
    Private Sub editcrackyInput_Keydown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editCrackYInput.KeyDown
 
-      If e.KeyValue = 13
+      If e.KeyValue = Keys.Enter
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             updateBttn_Click(sender, e)
          Else

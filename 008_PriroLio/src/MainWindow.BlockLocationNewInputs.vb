@@ -377,8 +377,8 @@ Partial Public Class MainWindow
 
 
     Private Sub editBlockYDistInputNew_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockYDistInputNew.KeyDown
-        ' KeyValue 13 is Enter. CDbl throws on text that is not a number.
-        If e.KeyValue = 13 Then
+        ' CDbl throws on text that is not a number.
+        If e.KeyValue = Keys.Enter Then
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
                 ' The typed value is copied first, and later steps may overwrite it.
                 editBlockYDistInput.Text = CStr(CDbl(editBlockYDistInputNew.Text))
@@ -414,7 +414,7 @@ Partial Public Class MainWindow
         End If
     End Sub
     Private Sub editBlockYcentNew_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockYcentNew.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
                 editBlockYcent.Text = CStr(CDbl(editBlockYcentNew.Text))
 
@@ -450,7 +450,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub editBlockRadNew_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockRadNew.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
                 ' The typed value is a diameter and is halved into the radius field, so typing 4
                 ' stores 2.
@@ -469,7 +469,7 @@ Partial Public Class MainWindow
 
     Private Sub editBlockstartYNew_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockstartYNew.KeyDown
 
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
 
 

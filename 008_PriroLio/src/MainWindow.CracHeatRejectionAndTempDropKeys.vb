@@ -26,8 +26,8 @@ Partial Public Class MainWindow
     ''' on ModeModule.dis_mode1 and dis_mode2.
     ''' </summary>
     Private Sub editcrackheatrejecInput_Keydown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles editCrackHeatRejecInput.KeyDown
-        ' 13 is the Enter key; every other key passes through with no effect.
-        If e.KeyValue = 13 Then
+        ' Only Enter acts; every other key passes through with no effect.
+        If e.KeyValue = Keys.Enter Then
             ' With nothing selected the key is ignored, since the position below is read from the
             ' selected object.
             If Not DesignSurface1.SelectedObject Is Nothing Then
@@ -219,7 +219,7 @@ Partial Public Class MainWindow
     ''' where attached with AddHandler; keep both bodies in step when changing either.
     ''' </summary>
     Private Sub editcrackheatrejecInput_Keydown_1(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 'update crac in input
                 Dim storedValue As Double
@@ -377,7 +377,7 @@ Partial Public Class MainWindow
     ''' value checked and restored is tempDrop with tempDropUnit.
     ''' </summary>
     Private Sub editcracktempdropInput_Keydown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles editCrackTempDropInput.KeyDown
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 'update crac in input
                 Dim storedValue As Double
@@ -536,7 +536,7 @@ Partial Public Class MainWindow
     ''' same change in the other.
     ''' </summary>
     Private Sub editcracktempdropInput_Keydown_1(ByVal sender As Object, ByVal e As KeyEventArgs)
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 'update crac in input
                 Dim storedValue As Double

@@ -646,11 +646,11 @@ Partial Public Class MainWindow
         End If
     End Sub
     ''' <summary>
-    ''' KeyValue 13 is Enter. The list index is saved and set back after the update so the same
+    ''' Acts on Enter. The list index is saved and set back after the update so the same
     ''' vertex stays selected.
     ''' </summary>
     Private Sub editblockirregx_Keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockIrregX.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
 
             If ((Not DesignSurface1.SelectedObject Is Nothing)) Then
                 Dim save_index As Integer = irregList.SelectedIndex
@@ -660,7 +660,7 @@ Partial Public Class MainWindow
         End If
     End Sub
     Private Sub editblockirregy_Keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockIrregY.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
 
             If ((Not DesignSurface1.SelectedObject Is Nothing)) Then
                 Dim save_index As Integer = irregList.SelectedIndex
@@ -670,7 +670,7 @@ Partial Public Class MainWindow
         End If
     End Sub
     Private Sub editblockirregz_Keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockIrregZ.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
 
             If ((Not DesignSurface1.SelectedObject Is Nothing)) Then
                 Dim save_index As Integer = irregList.SelectedIndex
@@ -680,7 +680,7 @@ Partial Public Class MainWindow
         End If
     End Sub
     Private Sub editblockirreghgh_Keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockIrregHgh.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
 
 
             If ((Not DesignSurface1.SelectedObject Is Nothing)) Then

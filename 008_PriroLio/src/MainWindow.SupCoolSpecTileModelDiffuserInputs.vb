@@ -227,7 +227,7 @@ Partial Public Class MainWindow
 #Region "RACK TYPE  FUNCTIONS"
 
     Private Sub editRackExpectRise_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editRackExpectRise.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 ' The airflow is re-estimated on Enter only when outputIsThere allows it.
                 ' Otherwise the key is ignored.
@@ -247,9 +247,9 @@ Partial Public Class MainWindow
 #End Region
 #Region "DIFFUSER FUNCTIONS"
     Private Sub editDiffStartX_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffStartX.KeyDown
-        ' Key value 13 is Enter, so values are applied only when Enter is pressed, not on every
+        ' Values are applied only when Enter is pressed, not on every
         ' keystroke.
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 ' Zero is accepted and only negatives are rejected. On rejection editSupCoolUpdate
                 ' is called and the object is not updated.
@@ -265,7 +265,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub editDiffStartZ_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffStartZ.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 If CDbl(editDiffStartZ.Text) < 0 Then
                     MsgBox("The input value for Z Position of a Diffuser can not be negative", MsgBoxStyle.Information)
@@ -278,7 +278,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub editDiffStartY_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffStartY.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 If CDbl(editDiffStartY.Text) < 0 Then
                     MsgBox("The input value for Y Position of a Diffuser can not be negative", MsgBoxStyle.Information)
@@ -305,7 +305,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub editDiffLen_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffLen.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 ' Both dummy drawing objects are removed from the surface before the value is
                 ' checked. They are gone even when the input is rejected.
@@ -336,7 +336,7 @@ Partial Public Class MainWindow
 
     End Sub
     Private Sub editDiffWid_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffWid.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 If Not dummysupcool1 Is Nothing Then
                     DesignSurface1.DeleteObject(dummysupcool1)
@@ -365,7 +365,7 @@ Partial Public Class MainWindow
 
     End Sub
     Private Sub editDiffHgh_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffHgh.KeyDown
-        If (e.KeyValue = 13) Then
+        If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
 
                 If Not dummysupcool1 Is Nothing Then
