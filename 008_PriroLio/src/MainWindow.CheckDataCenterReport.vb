@@ -751,7 +751,7 @@ Partial Public Class MainWindow
             If SupCoolobject(i).flag Then
                 ' make 0 marks an XDV row and make 1 an XDO row. Each object is one row holding
                 ' num units.
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     total_rack = total_rack + 1
                     For j = 0 To SupCoolobject(i).num - 1
                         ' ndo_XDV counts every unit in the row, including units whose fan is off.
@@ -1032,7 +1032,7 @@ Partial Public Class MainWindow
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag Then
                 ' XDO pass: same rules as the XDV pass, for rows with make 1.
-                If SupCoolobject(i).make = 1 Then
+                If SupCoolobject(i).make = SupCoolList.XDO Then
                     total_rack = total_rack + 1
                     For j = 0 To SupCoolobject(i).num - 1
                         ndo_XDO = ndo_XDO + 1
@@ -2435,7 +2435,7 @@ Partial Public Class MainWindow
 
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         If SupCoolobject(i).coolSpec <> 0 Then
                             flag = True
                             Exit For
@@ -2465,7 +2465,7 @@ Partial Public Class MainWindow
         If total_rack_XDO > 0 Then
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 1 Then
+                    If SupCoolobject(i).make = SupCoolList.XDO Then
                         If SupCoolobject(i).coolSpec <> 0 Then
                             flag = True
                             Exit For

@@ -477,13 +477,13 @@ Partial Public Class MainWindow
                     ' make 0 counts as XDV, 1 as XDO, and any other value as DIFF.
                     For i = 0 To SupCool_count
                         If (SupCoolobject(i).flag) Then
-                            If SupCoolobject(i).make = 0 Then
+                            If SupCoolobject(i).make = SupCoolList.XDV Then
                                 ' xdv_count, xdo_count and diff_count are not zeroed in this
                                 ' method. The checks below only need them above zero.
                                 xdv_count = xdv_count + 1
 
                             Else
-                                If SupCoolobject(i).make = 1 Then
+                                If SupCoolobject(i).make = SupCoolList.XDO Then
                                     xdo_count = xdo_count + 1
                                 Else
                                     diff_count = diff_count + 1

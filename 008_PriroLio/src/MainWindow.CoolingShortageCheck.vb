@@ -378,7 +378,7 @@ Partial Public Class MainWindow
         For i = 0 To SupCool_count - 1
 
             If (SupCoolobject(i).flag) Then
-                If (SupCoolobject(i).make = 0) Then
+                If (SupCoolobject(i).make = SupCoolList.XDV) Then
                     supAirFound = True
                     TotalCrackAir = TotalCrackAir + 1
                     ' Each of the num sub-units is counted. With inds True, sub-unit i1 uses its
@@ -646,7 +646,7 @@ Partial Public Class MainWindow
         For i = 0 To SupCool_count - 1
 
             If (SupCoolobject(i).flag) Then
-                If (SupCoolobject(i).make = 1) Then
+                If (SupCoolobject(i).make = SupCoolList.XDO) Then
                     supChillFound = True
                     TotalCrackAir = TotalCrackAir + 1
                     For i1 = 0 To SupCoolobject(i).num - 1
@@ -1210,7 +1210,7 @@ Partial Public Class MainWindow
         If SupCoolNoOfUnitsAir > 0 Then
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         Dim CYesNo1 As Boolean = True
                         If SupCoolobject(i).coolSpec <> 0 Then
                             flag = True
@@ -1224,7 +1224,7 @@ Partial Public Class MainWindow
         If SupCoolNoOfUnitsChill > 0 Then
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 1 Then
+                    If SupCoolobject(i).make = SupCoolList.XDO Then
                         Dim CYesNo1 As Boolean = True
                         If SupCoolobject(i).coolSpec <> 0 Then
                             flag = True

@@ -154,7 +154,7 @@ Partial Public Class MainWindow
             ' were. With inds True, status, fan and coil are read at index i and need at least num
             ' entries. With inds False only index 0 is read, and the first unit's values apply to
             ' all units.
-            If make = 0 Then
+            If make = SupCoolList.XDV Then
                 If model = 0 Or model = 1 Then
                     If inds = True Then
                         If status(i) = True Then
@@ -628,7 +628,7 @@ Partial Public Class MainWindow
 
             'cooling
 
-            If make = 1 Then
+            If make = SupCoolList.XDO Then
                 If model = 0 Or model = 1 Then
                     If inds = True Then
                         If status(i) = True Then
@@ -745,7 +745,7 @@ Partial Public Class MainWindow
 
         ' The make 0 guide line runs the length of the footprint along the stacking axis. It sits
         ' 2.25 times convertGraphLength from the origin edge for flowdir 0, otherwise 1 times.
-        If make = 0 Then
+        If make = SupCoolList.XDV Then
             If model = 0 Or model = 1 Then
                 Dim linecomponent1 As LineGraphic
                 If align = 0 Then
@@ -857,7 +857,7 @@ Partial Public Class MainWindow
         ' make 1 draws four fixed guide lines at 1.25, 2, 4 and 4.75 times convertGraphLength from
         ' the origin edge, each spanning the whole footprint. This make has no arrow or single
         ' guide line, so those slots are cleared at the end.
-        If make = 1 Then
+        If make = SupCoolList.XDO Then
             If model = 0 Or model = 1 Then
                 SupCoolobject(count).XDV.stackobject = Nothing
                 ' ReDim (3) gives four slots, 0 to 3, one for each guide line.
@@ -986,7 +986,7 @@ Partial Public Class MainWindow
                     Dim linecomponent As LineGraphic
 
                     If align = 0 Then
-                        If make = 0 Then
+                        If make = SupCoolList.XDV Then
                             If model = 0 Or model = 1 Then
                                 ' The letter's size is half the unit's cross side for make 0 and a
                                 ' third for make 1. With wid 5 that is 2.5 or about 1.67 pixels.
@@ -998,7 +998,7 @@ Partial Public Class MainWindow
                                 tmpX1 = tmpX1 + tmpX2
                             End If
                         End If
-                        If make = 1 Then
+                        If make = SupCoolList.XDO Then
                             If model = 0 Or model = 1 Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpY2 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                                 statusobject = New TextGraphic(tmpX1 + 0.1 * tmpX2, tmpY1 + 0.3 * tmpY2, "F", f, Color.Red)
@@ -1009,13 +1009,13 @@ Partial Public Class MainWindow
                     Else
                         ' For units stacked along y, the letter is sized by the unit width tmpX2
                         ' instead.
-                        If make = 0 Then
+                        If make = SupCoolList.XDV Then
                             Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX2 / 2), FontStyle.Bold, GraphicsUnit.Pixel)
                             statusobject = New TextGraphic(tmpX1 + 0.25 * tmpX2, tmpY1 + 0.1 * tmpY2, "F", f, Color.Red)
                             linecomponent = New LineGraphic(tmpX1, tmpY1, tmpX1 + tmpX2, tmpY1 + tmpY2, line_width / 5, Color.Red)
                             tmpY1 = tmpY1 + tmpY2
                         End If
-                        If make = 1 Then
+                        If make = SupCoolList.XDO Then
                             Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX2 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                             statusobject = New TextGraphic(tmpX1 + 0.35 * tmpX2, tmpY1, "F", f, Color.Red)
                             linecomponent = New LineGraphic(tmpX1, tmpY1, tmpX1 + tmpX2, tmpY1 + tmpY2, line_width / 5, Color.Red)
@@ -1064,26 +1064,26 @@ Partial Public Class MainWindow
                     Dim linecomponent As LineGraphic
 
                     If align = 0 Then
-                        If make = 0 Then
+                        If make = SupCoolList.XDV Then
                             Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpY2 / 2), FontStyle.Bold, GraphicsUnit.Pixel)
                             statusobject = New TextGraphic(tmpX1 + 0.1 * tmpX2, tmpY1 + 0.2 * tmpY2, "F", f, Color.Red)
                             linecomponent = New LineGraphic(tmpX1, tmpY1, tmpX1 + tmpX2, tmpY1 + tmpY2, line_width / 5, Color.Red)
                             tmpX1 = tmpX1 + tmpX2
                         End If
-                        If make = 1 Then
+                        If make = SupCoolList.XDO Then
                             Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpY2 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                             statusobject = New TextGraphic(tmpX1 + 0.1 * tmpX2, tmpY1 + 0.3 * tmpY2, "F", f, Color.Red)
                             linecomponent = New LineGraphic(tmpX1, tmpY1, tmpX1 + tmpX2, tmpY1 + tmpY2, line_width / 5, Color.Red)
                             tmpX1 = tmpX1 + tmpX2
                         End If
                     Else
-                        If make = 0 Then
+                        If make = SupCoolList.XDV Then
                             Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX2 / 2), FontStyle.Bold, GraphicsUnit.Pixel)
                             statusobject = New TextGraphic(tmpX1 + 0.25 * tmpX2, tmpY1 + 0.1 * tmpY2, "F", f, Color.Red)
                             linecomponent = New LineGraphic(tmpX1, tmpY1, tmpX1 + tmpX2, tmpY1 + tmpY2, line_width / 5, Color.Red)
                             tmpY1 = tmpY1 + tmpY2
                         End If
-                        If make = 1 Then
+                        If make = SupCoolList.XDO Then
                             Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX2 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                             statusobject = New TextGraphic(tmpX1 + 0.35 * tmpX2, tmpY1, "F", f, Color.Red)
                             linecomponent = New LineGraphic(tmpX1, tmpY1, tmpX1 + tmpX2, tmpY1 + tmpY2, line_width / 5, Color.Red)
@@ -1139,26 +1139,26 @@ Partial Public Class MainWindow
                         Dim linecomponent As LineGraphic
 
                         If align = 0 Then
-                            If make = 0 Then
+                            If make = SupCoolList.XDV Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpY6 / 2), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.1 * tmpX6, tmpY5 + 0.2 * tmpY6, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)
                                 tmpX5 = tmpX5 + tmpX6
                             End If
-                            If make = 1 Then
+                            If make = SupCoolList.XDO Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpY6 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.1 * tmpX6, tmpY5 + 0.3 * tmpY6, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)
                                 tmpX5 = tmpX5 + tmpX6
                             End If
                         Else
-                            If make = 0 Then
+                            If make = SupCoolList.XDV Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX6 / 2), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.25 * tmpX6, tmpY5 + 0.1 * tmpY6, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)
                                 tmpY5 = tmpY5 + tmpY6
                             End If
-                            If make = 1 Then
+                            If make = SupCoolList.XDO Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX6 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.35 * tmpX6, tmpY5, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)
@@ -1216,26 +1216,26 @@ Partial Public Class MainWindow
                         Dim linecomponent As LineGraphic
 
                         If align = 0 Then
-                            If make = 0 Then
+                            If make = SupCoolList.XDV Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpY6 / 2), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.1 * tmpX6, tmpY5 + 0.2 * tmpY6, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)
                                 tmpX5 = tmpX5 + tmpX6
                             End If
-                            If make = 1 Then
+                            If make = SupCoolList.XDO Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpY6 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.1 * tmpX6, tmpY5 + 0.3 * tmpY6, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)
                                 tmpX5 = tmpX5 + tmpX6
                             End If
                         Else
-                            If make = 0 Then
+                            If make = SupCoolList.XDV Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX6 / 2), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.25 * tmpX6, tmpY5 + 0.1 * tmpY6, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)
                                 tmpY5 = tmpY5 + tmpY6
                             End If
-                            If make = 1 Then
+                            If make = SupCoolList.XDO Then
                                 Dim f As New Font(FontFamily.GenericMonospace, CSng(tmpX6 / 3), FontStyle.Bold, GraphicsUnit.Pixel)
                                 coilobject1 = New TextGraphic(tmpX5 + 0.35 * tmpX6, tmpY5, "C", f, Color.Red)
                                 linecomponent = New LineGraphic(tmpX5, tmpY5, tmpX5 + tmpX6, tmpY5 + tmpY6, line_width / 5, Color.Red)

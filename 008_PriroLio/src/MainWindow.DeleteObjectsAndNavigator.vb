@@ -192,7 +192,7 @@ Partial Public Class MainWindow
                 End If
             Next
             ' Only make = 1 has XDO line objects to remove.
-            If SupCoolobject(SupCool_id).make = 1 Then
+            If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                 For k = 0 To Me.SupCoolobject(SupCool_id).XDO.lineobject.Length - 1
                     If Not Me.SupCoolobject(SupCool_id).XDO.lineobject(k) Is Nothing Then
                         Me.DesignSurface1.DeleteObject(Me.SupCoolobject(SupCool_id).XDO.lineobject(k))

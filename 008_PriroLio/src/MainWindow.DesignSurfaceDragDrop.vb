@@ -657,11 +657,11 @@ Partial Public Class MainWindow
                             ' make 0 calls findtheObject and make 1 calls findTheObjectForXDO.
                             ' editSupCoolUpdate runs after whichever applies and once more
                             ' unconditionally.
-                            If SupCoolobject(SupCool_count).make = 0 Then
+                            If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
                                 findtheObject()
                                 editSupCoolUpdate()
                             End If
-                            If SupCoolobject(SupCool_count).make = 1 Then
+                            If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
                                 findTheObjectForXDO()
                                 editSupCoolUpdate()
                             End If
@@ -727,7 +727,7 @@ Partial Public Class MainWindow
                                 End If
                             Next
                             ' The XDO line array is deleted only for make 1.
-                            If (SupCoolobject(SupCool_count).make) = 1 Then
+                            If (SupCoolobject(SupCool_count).make) = SupCoolList.XDO Then
                                 For y = 0 To SupCoolobject(SupCool_count).XDO.lineobject.Length - 1
                                     If SupCoolobject(SupCool_count).XDO.lineobject(y) IsNot Nothing Then
                                         DesignSurface1.DeleteObject(SupCoolobject(SupCool_count).XDO.lineobject(y))
@@ -770,11 +770,11 @@ Partial Public Class MainWindow
 
                         createSupName.Text = "Sup_Cool_" & SupCool_count.ToString
                         editSupCoolUpdate()
-                        If SupCoolobject(SupCool_count).make = 0 Then
+                        If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
                             findtheObject()
                             editSupCoolUpdate()
                         End If
-                        If SupCoolobject(SupCool_count).make = 1 Then
+                        If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
                             findTheObjectForXDO()
                             editSupCoolUpdate()
                         End If

@@ -889,10 +889,10 @@ Partial Public Class MainWindow
                     ' holds the stored start point used for the 0.05 ft threshold.
                     Case 8
                         If Control.MouseButtons = System.Windows.Forms.MouseButtons.Left Then
-                            If SupCoolobject(SupCool_id).make = 0 Then
+                            If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                                 supStartX = returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit)
                                 supStartZ = returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit)
-                            ElseIf SupCoolobject(SupCool_id).make = 1 Then
+                            ElseIf SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                                 supStartX = returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit)
                                 supStartZ = returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit)
                             Else

@@ -323,7 +323,7 @@ Partial Public Class MainWindow
                         new_xdvz = ymod
                         ' make selects the sub-record that holds the position: 0 uses XDV, 1 uses
                         ' XDO, and any other value uses Diff.
-                        If SupCoolobject(SupCool_id).make = 0 Then
+                        If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                             If TILE_SIZE < 2 Then
                                 ' Drawing position = snapped length * convertGraphLength + origin
                                 ' - sdx. A snapped 4 with convertGraphLength 10, Origin_x 50 and
@@ -335,7 +335,7 @@ Partial Public Class MainWindow
                                 ymod = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit), 0, 1) * convertGraphLength) + Origin_y - sdz
                             End If
                         Else
-                            If SupCoolobject(SupCool_id).make = 1 Then
+                            If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                                 If TILE_SIZE < 2 Then
                                     xmod = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit), 1, 0) * convertGraphLength) + Origin_x - sdx
                                     ymod = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit), 1, 1) * convertGraphLength) + Origin_y - sdz
@@ -359,7 +359,7 @@ Partial Public Class MainWindow
                         Dim tempSupCoolRectangle As New RectangleGraphic(xmod, ymod, xmodsize, ymodsize)
                         tempSupCoolRectangle.LineColor = Color.Black
                         tempSupCoolRectangle.LineWidth = line_width / 5
-                        If SupCoolobject(SupCool_id).make = 0 Then
+                        If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                             ' Relative change test. The editors refresh only when X or Z moved by
                             ' more than 0.1 % of its previous value; a move from 500 to 500.4 is
                             ' 0.08 % and is skipped. If old_xdvx is zero the quotient is infinite
@@ -372,20 +372,20 @@ Partial Public Class MainWindow
                                 editSupCoolUpdate()
                             End If
                         End If
-                        If SupCoolobject(SupCool_id).make = 1 Then
+                        If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                             If Math.Abs((new_xdvx - old_xdvx) / old_xdvx) > 0.001 Or Math.Abs((new_xdvz - old_xdvz) / old_xdvz) > 0.001 Then
                                 findTheObjectForXDO()
                                 editSupCoolUpdate()
                             End If
                         End If
-                        If SupCoolobject(SupCool_id).make = 0 Then
+                        If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                             ' The fields show the snapped drawing position converted back to
                             ' length units, in each sub-record's own unit rather than the unit
                             ' chosen in a combo box.
                             editXDVStartX.Text = returnUsingUnit((xmod - Origin_x) / convertGraphLength, SupCoolobject(SupCool_id).XDV.sxunit)
                             editXDVStartZ.Text = returnUsingUnit((ymod - Origin_y) / convertGraphLength, SupCoolobject(SupCool_id).XDV.szunit)
                         Else
-                            If (SupCoolobject(SupCool_id).make = 1) Then
+                            If (SupCoolobject(SupCool_id).make = SupCoolList.XDO) Then
                                 editXDOStartX.Text = returnUsingUnit((xmod - Origin_x) / convertGraphLength, SupCoolobject(SupCool_id).XDO.sxunit)
                                 editXDOStartZ.Text = returnUsingUnit((ymod - Origin_y) / convertGraphLength, SupCoolobject(SupCool_id).XDO.szunit)
                             Else
@@ -1314,7 +1314,7 @@ Partial Public Class MainWindow
                                             End If
                                         End If
                                     Next
-                                    If SupCoolobject(SupCool_id).make = 0 Then
+                                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                                         If TILE_SIZE < 2 Then
                                             x2 = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit), 1, 0) + sxmov) * convertGraphLength + Origin_x - sdx
                                             y2 = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit), 1, 1) + symov) * convertGraphLength + Origin_y - sdz
@@ -1323,7 +1323,7 @@ Partial Public Class MainWindow
                                             y2 = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit), 0, 1) + symov) * convertGraphLength + Origin_y - sdz
                                         End If
                                     Else
-                                        If SupCoolobject(SupCool_id).make = 1 Then
+                                        If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                                             If TILE_SIZE < 2 Then
                                                 x2 = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit), 1, 0) + sxmov) * convertGraphLength + Origin_x - sdx
                                                 y2 = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit), 1, 1) + symov) * convertGraphLength + Origin_y - sdz
@@ -1350,11 +1350,11 @@ Partial Public Class MainWindow
                                     Dim tempSupCoolRectangle As New RectangleGraphic(x2, y2, h2, w2)
                                     tempSupCoolRectangle.LineColor = Color.Black
                                     tempSupCoolRectangle.LineWidth = line_width / 5
-                                    If SupCoolobject(SupCool_id).make = 0 Then
+                                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                                         editXDVStartX.Text = returnUsingUnit((x2 - Origin_x) / convertGraphLength, SupCoolobject(SupCool_id).XDV.sxunit)
                                         editXDVStartZ.Text = returnUsingUnit((y2 - Origin_y) / convertGraphLength, SupCoolobject(SupCool_id).XDV.szunit)
                                     Else
-                                        If SupCoolobject(SupCool_id).make = 1 Then
+                                        If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                                             editXDOStartX.Text = returnUsingUnit((x2 - Origin_x) / convertGraphLength, SupCoolobject(SupCool_id).XDO.sxunit)
                                             editXDOStartZ.Text = returnUsingUnit((y2 - Origin_y) / convertGraphLength, SupCoolobject(SupCool_id).XDO.szunit)
                                         Else
@@ -1928,7 +1928,7 @@ Partial Public Class MainWindow
                                             End If
                                         End If
                                     Next
-                                    If SupCoolobject(SupCool_id).make = 0 Then
+                                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                                         If TILE_SIZE < 2 Then
                                             mvmx = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit), 1, 0) + x2) * convertGraphLength + Origin_x - sdx
                                             mvmy = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit), 1, 1) + y2) * convertGraphLength + Origin_y - sdz
@@ -1937,7 +1937,7 @@ Partial Public Class MainWindow
                                             mvmy = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit), 0, 1) + y2) * convertGraphLength + Origin_y - sdz
                                         End If
                                     Else
-                                        If SupCoolobject(SupCool_id).make = 1 Then
+                                        If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                                             If TILE_SIZE < 2 Then
                                                 mvmx = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit), 1, 0) + x2) * convertGraphLength + Origin_x - sdx
                                                 mvmy = (snapToGrid_New(returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit), 1, 1) + y2) * convertGraphLength + Origin_y - sdz
@@ -1963,11 +1963,11 @@ Partial Public Class MainWindow
                                     tempSupCoolRectangle.LineColor = Color.Black
                                     tempSupCoolRectangle.LineWidth = line_width / 5
                                     'editing the place holders
-                                    If SupCoolobject(SupCool_id).make = 0 Then
+                                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                                         editXDVStartX.Text = returnUsingUnit((mvmx - Origin_x) / convertGraphLength, SupCoolobject(SupCool_id).XDV.sxunit)
                                         editXDVStartZ.Text = returnUsingUnit((mvmy - Origin_y) / convertGraphLength, SupCoolobject(SupCool_id).XDV.szunit)
                                     Else
-                                        If SupCoolobject(SupCool_id).make = 1 Then
+                                        If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                                             editXDOStartX.Text = returnUsingUnit((mvmx - Origin_x) / convertGraphLength, SupCoolobject(SupCool_id).XDO.sxunit)
                                             editXDOStartZ.Text = returnUsingUnit((mvmy - Origin_y) / convertGraphLength, SupCoolobject(SupCool_id).XDO.szunit)
                                         Else

@@ -365,10 +365,10 @@ Partial Public Class MainWindow
                     ' Only flagged units are counted. A make of 0 counts as XDV, 1 as XDO, and any
                     ' other value as DIFF.
                     If SupCoolobject(i).flag Then
-                        If SupCoolobject(i).make = 0 Then
+                        If SupCoolobject(i).make = SupCoolList.XDV Then
                             xdv_count = xdv_count + 1
                         Else
-                            If SupCoolobject(i).make = 1 Then
+                            If SupCoolobject(i).make = SupCoolList.XDO Then
                                 xdo_count = xdo_count + 1
                             Else
                                 diff_count = diff_count + 1

@@ -374,7 +374,7 @@ Partial Public Class MainWindow
         Dim totHt As Double
         ' Heights are compared in feet, and the room height is converted first.
         Dim RoomHt = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
-        If SupCoolobject(SupCool_id).make = 0 Then
+        If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
             checkHt = True
             ' A stack is the base height sy plus 1.16 twice. For example, sy 7 gives 9.32. When
             ' make is not 0, totHt stays 0 and the check passes.
@@ -402,7 +402,7 @@ Partial Public Class MainWindow
         Dim isStacked As Boolean
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag = True Then
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     isStacked = True
                     xdvCount = xdvCount + 1
                 End If
@@ -520,7 +520,7 @@ Partial Public Class MainWindow
             If i <> SupCool_id Then
                 If SupCoolobject(i).flag = True Then
                     ' Only make-0 coolers can serve as a stacking base.
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         isStacked = True
                         p1x = SupCoolobject(i).SupCoolGraphicobject.X
                         p1z = SupCoolobject(i).SupCoolGraphicobject.Y
@@ -556,7 +556,7 @@ Partial Public Class MainWindow
             Call editSupCoolUpdate()
         Else
             Dim RoomHt = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
-            If SupCoolobject(SupCool_id).make = 0 Then
+            If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                 ' The height is taken from the base cooler (minCol), not from the one being
                 ' edited.
                 totHt = returntofeetindex(SupCoolobject(minCol).XDV.sy, SupCoolobject(minCol).XDV.syunit) + 1.16 + 1.16

@@ -158,7 +158,7 @@ Partial Public Class MainWindow
                                 ' further down runs.
                                 If Not xdv_plot Then
                                     If (DesignSurface2.SelectedObject IsNot Nothing) Then
-                                        If (SupCoolobject(SupCool_id).make = 0) Then
+                                        If (SupCoolobject(SupCool_id).make = SupCoolList.XDV) Then
                                             Dim flg As Boolean = True
                                             If (SupCoolobject(SupCool_id).align = 0) Then
                                                 X = DesignSurface2.PointToClient(New Point(MousePosition.X, MousePosition.Y)).X
@@ -207,7 +207,7 @@ Partial Public Class MainWindow
                                 End If
                                 If Not xdo_plot Then
                                     If (DesignSurface2.SelectedObject IsNot Nothing) Then
-                                        If (SupCoolobject(SupCool_id).make = 1) Then
+                                        If (SupCoolobject(SupCool_id).make = SupCoolList.XDO) Then
                                             Dim flg As Boolean = True
                                             If (SupCoolobject(SupCool_id).align = 0) Then
                                                 X = DesignSurface2.PointToClient(New Point(MousePosition.X, MousePosition.Y)).X

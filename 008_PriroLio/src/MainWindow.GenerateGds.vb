@@ -289,7 +289,7 @@ Partial Public Class MainWindow
         For s = 0 To count - 1
             If SupCoolobject(s).flag = True Then
                 SupCool_count = s
-                If SupCoolobject(SupCool_count).make = 0 Then
+                If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
                     If SupCoolobject(SupCool_count).model = 0 Or SupCoolobject(SupCool_count).model = 1 Then
                         xst = returntofeetindex(SupCoolobject(SupCool_count).XDV.sx, 0) * convertGraphLength + Origin_x
                         zst = returntofeetindex(SupCoolobject(SupCool_count).XDV.sz, 0) * convertGraphLength + Origin_y
@@ -307,7 +307,7 @@ Partial Public Class MainWindow
                     End If
                 End If
 
-                If SupCoolobject(SupCool_count).make = 1 Then
+                If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
                     If SupCoolobject(SupCool_count).model = 0 Or SupCoolobject(SupCool_count).model = 1 Then
                         xst = returntofeetindex(SupCoolobject(SupCool_count).XDO.sx, 0) * convertGraphLength + Origin_x
                         zst = returntofeetindex(SupCoolobject(SupCool_count).XDO.sz, 0) * convertGraphLength + Origin_y

@@ -465,11 +465,11 @@ Partial Public Class MainWindow
             ' 0.
             If l < 0 And j < 0 And bf < 0 And rc < 0 And tl < 0 And cbc < 0 And grl < 0 Then
                 b_ind = spl
-                If SupCoolobject(b_ind).make = 0 Then
+                If SupCoolobject(b_ind).make = SupCoolList.XDV Then
                     dst = returntofeetindex(SupCoolobject(b_ind).XDV.sy, SupCoolobject(b_ind).XDV.syunit)
                     hgh = 1.16 + dst
                 End If
-                If SupCoolobject(b_ind).make = 1 Then
+                If SupCoolobject(b_ind).make = SupCoolList.XDO Then
                     dst = returntofeetindex(SupCoolobject(b_ind).XDO.sy, SupCoolobject(b_ind).XDO.syunit)
                     hgh = (15.0 / 8.0) + dst
                 End If
@@ -542,11 +542,11 @@ Partial Public Class MainWindow
                                 For cnt = 0 To SupCool_count - 1
                                     If SupCoolobject(cnt).name = g_objct(i).Name Then
 
-                                        If SupCoolobject(cnt).make = 0 Then
+                                        If SupCoolobject(cnt).make = SupCoolList.XDV Then
                                             dst1 = returntofeetindex(SupCoolobject(cnt).XDV.sy, SupCoolobject(cnt).XDV.syunit)
                                             hgh1 = 1.16 + dst1
                                         End If
-                                        If SupCoolobject(cnt).make = 1 Then
+                                        If SupCoolobject(cnt).make = SupCoolList.XDO Then
                                             dst1 = returntofeetindex(SupCoolobject(cnt).XDO.sy, SupCoolobject(cnt).XDO.syunit)
                                             hgh1 = (15.0 / 8.0) + dst1
                                         End If

@@ -580,11 +580,11 @@ Partial Public Class MainWindow
                 Dim sc_i As Integer = spl
                 ' A supplemental cooler is 1.16 ft tall for make 0 and 1.875 ft tall for make 1,
                 ' measured up from its sy. Any other make leaves the range unset.
-                If SupCoolobject(sc_i).make = 0 Then
+                If SupCoolobject(sc_i).make = SupCoolList.XDV Then
                     roomstartY = returntofeetindex(SupCoolobject(sc_i).XDV.sy, SupCoolobject(sc_i).XDV.syunit)
                     roomHgt = 1.16 + roomstartY
                 End If
-                If SupCoolobject(sc_i).make = 1 Then
+                If SupCoolobject(sc_i).make = SupCoolList.XDO Then
                     roomstartY = returntofeetindex(SupCoolobject(sc_i).XDO.sy, SupCoolobject(sc_i).XDO.syunit)
                     roomHgt = 1.875 + roomstartY
                 End If
@@ -696,12 +696,12 @@ Partial Public Class MainWindow
                                     For l_ij = 0 To SupCool_count - 1
                                         If SupCoolobject(l_ij).name = graphic_coll(i).Name Then
 
-                                            If SupCoolobject(l_ij).make = 0 Then
+                                            If SupCoolobject(l_ij).make = SupCoolList.XDV Then
                                                 BlockY = returntofeetindex(SupCoolobject(l_ij).XDV.sy, SupCoolobject(l_ij).XDV.syunit)
 
                                                 BlockHgt = 1.16 + BlockY
                                             End If
-                                            If SupCoolobject(l_ij).make = 1 Then
+                                            If SupCoolobject(l_ij).make = SupCoolList.XDO Then
                                                 BlockY = returntofeetindex(SupCoolobject(l_ij).XDO.sy, SupCoolobject(l_ij).XDO.syunit)
 
                                                 BlockHgt = 1.875 + BlockY

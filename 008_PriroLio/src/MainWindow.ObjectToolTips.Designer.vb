@@ -159,20 +159,20 @@ Partial Public Class MainWindow
                 Dim tipText As String
                 Dim newLine As String = vbCrLf
                 tipText = ""
-                If SupCoolobject(SupCool_id).make = 0 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                     tipText = tipText & "Make: Liebert-XDV" & newLine
                     tipText = tipText & "Model: XDV" & newLine
                     If SupCoolobject(SupCool_id).XDV.stacked Then
                         tipText = tipText & "Stacked" & newLine
                     End If
                 End If
-                If SupCoolobject(SupCool_id).make = 1 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                     tipText = tipText & "Make: Liebert-XDO" & newLine
                     tipText = tipText & "Model: XDO" & newLine
                 End If
                 tipText = tipText & "Name: " & SupCoolobject(SupCool_id).name & newLine
                 tipText = tipText & "SupCool No.: " & (id + 1).ToString() & newLine
-                If SupCoolobject(SupCool_id).make = 0 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                     If SupCoolobject(SupCool_id).align = 0 Then
                         tipText = tipText & "Col: " & findtheColumn(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit)) & ", "
                         tipText = tipText & "Row: " & findtheRow(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit)) & newLine
@@ -181,7 +181,7 @@ Partial Public Class MainWindow
                         tipText = tipText & "Row: " & findtheRow(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit), returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit) + id * 2.0) & newLine
                     End If
                 End If
-                If SupCoolobject(SupCool_id).make = 1 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                     If SupCoolobject(SupCool_id).align = 0 Then
                         tipText = tipText & "Col: " & findtheColumn(returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit)) & ", "
                         tipText = tipText & "Row: " & findtheRow(returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit)) & newLine
@@ -219,7 +219,7 @@ Partial Public Class MainWindow
                 Else
                     tipText = tipText & "CFM: " & Math.Round(returntoCFM(SupCoolobject(SupCool_id).flowRate(0), SupCoolobject(SupCool_id).flowRateUnit(0))).ToString() & newLine
                 End If
-                If SupCoolobject(SupCool_id).make = 0 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                     If checkforResultsFile() Then
                         tipText = tipText & "-----------" & newLine
                         tipText = tipText & "Avg Return Temp(F): " & Math.Round(SupCoolobject(SupCool_id).XDV.rtTemp(id), 2).ToString() & newLine
@@ -227,7 +227,7 @@ Partial Public Class MainWindow
                         tipText = tipText & "Cool Capacity(kW): " & Math.Round(SupCoolobject(SupCool_id).XDV.flux(id), 2).ToString() & newLine
                     End If
                 End If
-                If SupCoolobject(SupCool_id).make = 1 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                     If checkforResultsFile() Then
                         tipText = tipText & "-----------" & newLine
                         tipText = tipText & "Avg Return Temp(F): " & Math.Round(SupCoolobject(SupCool_id).XDO.rtTemp(id), 2).ToString() & newLine
@@ -247,20 +247,20 @@ Partial Public Class MainWindow
                 Dim tipText As String
                 Dim newLine As String = vbCrLf
                 tipText = ""
-                If SupCoolobject(SupCool_id).make = 0 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                     tipText = tipText & "Make: Liebert-XDV" & newLine
                     tipText = tipText & "Model: XDV" & newLine
                     If SupCoolobject(SupCool_id).XDV.stacked Then
                         tipText = tipText & "Stacked" & newLine
                     End If
                 End If
-                If SupCoolobject(SupCool_id).make = 1 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                     tipText = tipText & "Make: Liebert-XDO" & newLine
                     tipText = tipText & "Model: XDO" & newLine
                 End If
                 tipText = tipText & "Name: " & SupCoolobject(SupCool_id).name & newLine
                 tipText = tipText & "SupCool No.: " & (id + 1).ToString() & newLine
-                If SupCoolobject(SupCool_id).make = 0 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                     If SupCoolobject(SupCool_id).align = 0 Then
                         tipText = tipText & "Col: " & findtheColumn(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit)) & ", "
                         tipText = tipText & "Row: " & findtheRow(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit)) & newLine
@@ -269,7 +269,7 @@ Partial Public Class MainWindow
                         tipText = tipText & "Row: " & findtheRow(returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit), returntofeetindex(SupCoolobject(SupCool_id).XDV.sz, SupCoolobject(SupCool_id).XDV.szunit) + id * 2.0) & newLine
                     End If
                 End If
-                If SupCoolobject(SupCool_id).make = 1 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                     If SupCoolobject(SupCool_id).align = 0 Then
                         tipText = tipText & "Col: " & findtheColumn(returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit)) & ", "
                         tipText = tipText & "Row: " & findtheRow(returntofeetindex(SupCoolobject(SupCool_id).XDO.sx, SupCoolobject(SupCool_id).XDO.sxunit) + id * 2.0, returntofeetindex(SupCoolobject(SupCool_id).XDO.sz, SupCoolobject(SupCool_id).XDO.szunit)) & newLine
@@ -307,7 +307,7 @@ Partial Public Class MainWindow
                 Else
                     tipText = tipText & "CFM: " & Math.Round(returntoCFM(SupCoolobject(SupCool_id).flowRate(0), SupCoolobject(SupCool_id).flowRateUnit(0))).ToString() & newLine
                 End If
-                If SupCoolobject(SupCool_id).make = 0 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                     If checkforResultsFile() Then
                         tipText = tipText & "-----------" & newLine
                         tipText = tipText & "Avg Return Temp(F): " & Math.Round(SupCoolobject(SupCool_id).XDV.rtTemp(id), 2).ToString() & newLine
@@ -315,7 +315,7 @@ Partial Public Class MainWindow
                         tipText = tipText & "Cool Capacity(kW): " & Math.Round(SupCoolobject(SupCool_id).XDV.flux(id), 2).ToString() & newLine
                     End If
                 End If
-                If SupCoolobject(SupCool_id).make = 1 Then
+                If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                     If checkforResultsFile() Then
                         tipText = tipText & "-----------" & newLine
                         tipText = tipText & "Avg Return Temp(F): " & Math.Round(SupCoolobject(SupCool_id).XDO.rtTemp(id), 2).ToString() & newLine

@@ -119,7 +119,7 @@ Partial Public Class MainWindow
                 Case 8 ' Supply/Cooling Device
                     Dim updatesupcool As Integer = 0
 
-                    If SupCoolobject(SupCool_id).make = 0 Then
+                    If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                         If (SupCoolobject(SupCool_id).XDV.sx < 0) Then
                             editXDVStartX.Text = 0
                             updatesupcool = 1
@@ -157,7 +157,7 @@ Partial Public Class MainWindow
                             updatesupcool = 1
                         End If
 
-                    ElseIf SupCoolobject(SupCool_id).make = 1 Then
+                    ElseIf SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                         If (SupCoolobject(SupCool_id).XDO.sx < 0) Then
                             editXDOStartX.Text = 0
                             updatesupcool = 1

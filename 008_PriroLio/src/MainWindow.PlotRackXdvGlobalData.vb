@@ -330,7 +330,7 @@ Partial Public Class MainWindow
             If SupCoolobject(index).flag Then
                 ' Units of any other make are skipped in every pass, so they neither widen the
                 ' range nor get redrawn here.
-                If SupCoolobject(index).make = 0 Then
+                If SupCoolobject(index).make = SupCoolList.XDV Then
                     ReDim sort_list(SupCoolobject(index).num)
                     For i = 0 To SupCoolobject(index).num - 1
                         sort_list(i) = SupCoolobject(index).XDV.rtTemp(i)
@@ -356,7 +356,7 @@ Partial Public Class MainWindow
 
         For index = 0 To SupCool_count - 1
             If SupCoolobject(index).flag Then
-                If SupCoolobject(index).make = 0 Then
+                If SupCoolobject(index).make = SupCoolList.XDV Then
                     ReDim sort_list(SupCoolobject(index).num)
                     For i = 0 To SupCoolobject(index).num - 1
                         sort_list(i) = SupCoolobject(index).XDV.spTemp(i)
@@ -382,7 +382,7 @@ Partial Public Class MainWindow
 
         For index = 0 To SupCool_count - 1
             If SupCoolobject(index).flag Then
-                If SupCoolobject(index).make = 0 Then
+                If SupCoolobject(index).make = SupCoolList.XDV Then
                     Dim hltemp As Boolean = True
                     ReDim sort_list(SupCoolobject(index).num)
                     For i = 0 To SupCoolobject(index).num - 1
@@ -438,7 +438,7 @@ Partial Public Class MainWindow
 
         For index = 0 To SupCool_count - 1
             If SupCoolobject(index).flag Then
-                If SupCoolobject(index).make = 0 Then
+                If SupCoolobject(index).make = SupCoolList.XDV Then
                     Dim hltemp As Boolean = True
                     ReDim sort_list(SupCoolobject(index).num)
                     prev_x = SupCoolobject(index).SupCoolGraphicobject.X

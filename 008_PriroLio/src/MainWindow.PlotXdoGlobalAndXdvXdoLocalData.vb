@@ -37,7 +37,7 @@ Partial Public Class MainWindow
         count_entities = SupCool_count - 1
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     num_entities = True
                     ' ReDim sets the upper bound to num, so the array has num + 1 slots. The loop
                     ' fills 0 to num - 1 and the last slot stays 0. After the sort, the search
@@ -67,7 +67,7 @@ skip1:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         '/* find the minimum and maximum of supply temperature */
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     num_entities = True
                     ' ReDim discards the previous unit's values, so each unit is sorted on its
                     ' own.
@@ -93,7 +93,7 @@ skip2:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
 
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     For num = 0 To SupCoolobject(supIdx).num - 1
@@ -144,7 +144,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         End Select
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     gX = SupCoolobject(supIdx).SupCoolGraphicobject.X
@@ -345,7 +345,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
             If SupCoolobject(supIdx).flag = True Then
                 ' Only units with make = 0 are read, through their XDV data. The XDO plots use
                 ' make = 1 instead.
-                If SupCoolobject(supIdx).make = 0 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDV Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     For num = 0 To SupCoolobject(supIdx).num - 1
@@ -367,7 +367,7 @@ skip1:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         '/* find the minimum and maximum of supply temperature */
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 0 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDV Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     For num = 0 To SupCoolobject(supIdx).num - 1
@@ -391,7 +391,7 @@ skip2:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
 
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 0 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDV Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     For num = 0 To SupCoolobject(supIdx).num - 1
@@ -447,7 +447,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
 
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 0 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDV Then
                     ' This local hides the class field flag inside the block.
                     Dim flag As Boolean = True
                     num_entities = True
@@ -568,7 +568,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         count_entities = SupCool_count - 1
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     For num = 0 To SupCoolobject(supIdx).num - 1
@@ -590,7 +590,7 @@ skip1:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         '/* find the minimum and maximum of supply temperature */
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     For num = 0 To SupCoolobject(supIdx).num - 1
@@ -614,7 +614,7 @@ skip2:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
 
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     For num = 0 To SupCoolobject(supIdx).num - 1
@@ -670,7 +670,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
 
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
-                If SupCoolobject(supIdx).make = 1 Then
+                If SupCoolobject(supIdx).make = SupCoolList.XDO Then
                     ' This local hides the class field flag inside the block.
                     Dim flag As Boolean = True
                     num_entities = True

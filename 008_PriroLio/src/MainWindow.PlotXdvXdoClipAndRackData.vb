@@ -46,7 +46,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
             If SupCoolobject(i).flag Then
                 ' Only units with make 0 are drawn here. Units with make 1 are drawn by
                 ' plotXDOclipdata.
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     Dim flag As Boolean = True
                     ' ReDim temp(num) creates num + 1 zeroed elements, indices 0 to num, and only
                     ' 0 to num - 1 are filled.
@@ -238,7 +238,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
         k = postEntityXDO.SelectedIndex
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag Then
-                If SupCoolobject(i).make = 1 Then
+                If SupCoolobject(i).make = SupCoolList.XDO Then
                     ReDim temp(SupCoolobject(i).num)
                     x = SupCoolobject(i).SupCoolGraphicobject.X
                     y = SupCoolobject(i).SupCoolGraphicobject.Y

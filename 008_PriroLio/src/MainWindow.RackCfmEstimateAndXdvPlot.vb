@@ -116,7 +116,7 @@ Partial Public Class MainWindow
                 For i = 0 To SupCool_count - 1
                     ' Units with flag cleared or make other than 0 are left out of the range.
                     If SupCoolobject(i).flag Then
-                        If SupCoolobject(i).make = 0 Then
+                        If SupCoolobject(i).make = SupCoolList.XDV Then
                             ' ReDim with upper bound num creates num + 1 slots. Only 0 to num - 1
                             ' are filled, so the last slot stays at zero and takes part in the
                             ' sort.
@@ -175,7 +175,7 @@ Partial Public Class MainWindow
                 disXDVtempunit(tmUnit)
                 For i = 0 To SupCool_count - 1
                     If SupCoolobject(i).flag Then
-                        If SupCoolobject(i).make = 0 Then
+                        If SupCoolobject(i).make = SupCoolList.XDV Then
                             ReDim tempxy(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
 
@@ -218,7 +218,7 @@ Partial Public Class MainWindow
                 disXDVccapunit(cpUnit)
                 For i = 0 To SupCool_count - 1
                     If SupCoolobject(i).flag Then
-                        If SupCoolobject(i).make = 0 Then
+                        If SupCoolobject(i).make = SupCoolList.XDV Then
                             ReDim tempxy(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
 
@@ -293,7 +293,7 @@ Partial Public Class MainWindow
             ' The first scan covers return temperatures and feeds min1xdv and max1xdv.
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -315,7 +315,7 @@ Partial Public Class MainWindow
             ' The second scan covers supply temperatures and feeds min1xdo and max1xdo.
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -337,7 +337,7 @@ Partial Public Class MainWindow
             ' The third scan covers cooling capacity and feeds min1xdf and max1xdf.
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -406,7 +406,7 @@ Partial Public Class MainWindow
 
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -427,7 +427,7 @@ Partial Public Class MainWindow
             Next
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -448,7 +448,7 @@ Partial Public Class MainWindow
             Next
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -512,7 +512,7 @@ Partial Public Class MainWindow
 
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -533,7 +533,7 @@ Partial Public Class MainWindow
             Next
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
@@ -554,7 +554,7 @@ Partial Public Class MainWindow
             Next
             For i = 0 To SupCool_count - 1
                 If SupCoolobject(i).flag Then
-                    If SupCoolobject(i).make = 0 Then
+                    If SupCoolobject(i).make = SupCoolList.XDV Then
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 

@@ -409,9 +409,9 @@ Partial Public Class MainWindow
                 ' must run before the make test below, because make decides which block of lines
                 ' is read next.
                 If ver_num <= 2.02 Then
-                    If SupCoolobject(z).make = 0 Then
+                    If SupCoolobject(z).make = SupCoolList.XDV Then
                         If SupCoolobject(z).model = 1 Then
-                            SupCoolobject(z).make = 1
+                            SupCoolobject(z).make = SupCoolList.XDO
                             SupCoolobject(z).model = 0
                         End If
                     End If
@@ -423,7 +423,7 @@ Partial Public Class MainWindow
                 ' With num = 0 this gives an empty array, and the loop below reads nothing per
                 ' unit.
                 ReDim SupCoolobject(z).lineobject(SupCoolobject(z).num - 1)
-                If SupCoolobject(z).make = 0 Then
+                If SupCoolobject(z).make = SupCoolList.XDV Then
                     SupCoolobject(z).XDV.sx = Convert.ToDouble(readerp.ReadLine(), nfi)
                     SupCoolobject(z).XDV.sy = Convert.ToDouble(readerp.ReadLine(), nfi)
                     SupCoolobject(z).XDV.sz = Convert.ToDouble(readerp.ReadLine(), nfi)
@@ -433,7 +433,7 @@ Partial Public Class MainWindow
                     SupCoolobject(z).XDV.stacked = CBool(readerp.ReadLine())
 
                 Else
-                    If SupCoolobject(z).make = 1 Then
+                    If SupCoolobject(z).make = SupCoolList.XDO Then
                         ReDim SupCoolobject(z).XDO.lineobject(3)
                         ' Unlike the make 0 block, this block and the next one store z before y,
                         ' for both values and units. The read order must match the file.

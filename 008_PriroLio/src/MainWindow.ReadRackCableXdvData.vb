@@ -562,7 +562,7 @@ Partial Public Class MainWindow
             For supNum = 0 To SupCool_count - 1
                 If SupCoolobject(supNum).flag Then
 
-                    If SupCoolobject(supNum).make = 0 Then
+                    If SupCoolobject(supNum).make = SupCoolList.XDV Then
 
                         ReDim SupCoolobject(supNum).XDV.rtTemp(SupCoolobject(supNum).num)
                         ReDim SupCoolobject(supNum).XDV.spTemp(SupCoolobject(supNum).num)
@@ -609,7 +609,7 @@ Partial Public Class MainWindow
 
                         If SupCoolobject(supNum).flag Then
 
-                            If SupCoolobject(supNum).make = 0 Then
+                            If SupCoolobject(supNum).make = SupCoolList.XDV Then
                                 ReDim SupCoolobject(supNum).XDV.rtTemp(SupCoolobject(supNum).num)
                                 ReDim SupCoolobject(supNum).XDV.spTemp(SupCoolobject(supNum).num)
                                 ReDim SupCoolobject(supNum).XDV.mass_rate(SupCoolobject(supNum).num)
@@ -679,7 +679,7 @@ Partial Public Class MainWindow
         If ParaSimFlag = 0 Or cmbParaSimForCV.SelectedItem = "Trial0" Then 'base line simulation..
             For supNum = 0 To SupCool_count - 1
                 If SupCoolobject(supNum).flag Then
-                    If SupCoolobject(supNum).make = 0 Then
+                    If SupCoolobject(supNum).make = SupCoolList.XDV Then
                         ' xdv-flux.jou holds one line per unit of make 0, in the same unit order
                         ' as pp-xdvrow.jou.
                         ReDim SupCoolobject(supNum).XDV.flux(SupCoolobject(supNum).num)
@@ -715,7 +715,7 @@ Partial Public Class MainWindow
                     If sObj(counter).ToString = SupCoolobject(supNum).name Then
 
                         If SupCoolobject(supNum).flag Then
-                            If SupCoolobject(supNum).make = 0 Then
+                            If SupCoolobject(supNum).make = SupCoolList.XDV Then
                                 ReDim SupCoolobject(supNum).XDV.flux(SupCoolobject(supNum).num)
 
                                 For inner_i = 0 To SupCoolobject(supNum).num - 1

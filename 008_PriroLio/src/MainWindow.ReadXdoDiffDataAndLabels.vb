@@ -83,7 +83,7 @@ Partial Public Class MainWindow
                 ' least that many.
                 For i = 0 To (SupCool_count - 1)
                     If SupCoolobject(i).flag = True Then
-                        If (SupCoolobject(i).make = 1) Then
+                        If (SupCoolobject(i).make = SupCoolList.XDO) Then
                             ' ReDim takes an upper bound, so each array gets num + 1 slots. Only 0
                             ' to num - 1 are filled, and the last slot stays 0.
                             ReDim SupCoolobject(i).XDO.rtTemp(SupCoolobject(i).num)
@@ -130,7 +130,7 @@ Partial Public Class MainWindow
                         ' comparison is exact and case-sensitive.
                         If SupArray(supname).ToString = SupCoolobject(i).name Then
                             If SupCoolobject(i).flag = True Then
-                                If (SupCoolobject(i).make = 1) Then
+                                If (SupCoolobject(i).make = SupCoolList.XDO) Then
                                     ReDim SupCoolobject(i).XDO.rtTemp(SupCoolobject(i).num)
                                     ReDim SupCoolobject(i).XDO.spTemp(SupCoolobject(i).num)
                                     ReDim SupCoolobject(i).XDO.mass_rate(SupCoolobject(i).num)
@@ -185,7 +185,7 @@ Partial Public Class MainWindow
                 If ParaSimFlag = 0 Or cmbParaSimForCV.SelectedItem = "Trial0" Then
                     For i = 0 To (SupCool_count - 1)
                         If SupCoolobject(i).flag = True Then
-                            If (SupCoolobject(i).make = 1) Then
+                            If (SupCoolobject(i).make = SupCoolList.XDO) Then
                                 ReDim SupCoolobject(i).XDO.flux(SupCoolobject(i).num)
                                 For j = 0 To SupCoolobject(i).num - 1
                                     ' The flux file has one line per entry, with no skipped lines.
@@ -218,7 +218,7 @@ Partial Public Class MainWindow
                         For supname = 0 To SupArray.Count - 1
                             If SupArray(supname).ToString = SupCoolobject(i).name Then
                                 If SupCoolobject(i).flag = True Then
-                                    If (SupCoolobject(i).make = 1) Then
+                                    If (SupCoolobject(i).make = SupCoolList.XDO) Then
                                         ReDim SupCoolobject(i).XDO.flux(SupCoolobject(i).num)
                                         For j = 0 To SupCoolobject(i).num - 1
                                             tokens = Regex.Split(reader.ReadLine, " = ")
@@ -276,7 +276,7 @@ Partial Public Class MainWindow
             ' lines.
             For i = 0 To (SupCool_count - 1)
                 If SupCoolobject(i).flag = True Then
-                    If (SupCoolobject(i).make <> 0) Then
+                    If (SupCoolobject(i).make <> SupCoolList.XDV) Then
                         ReDim SupCoolobject(i).Diff.rtTemp(SupCoolobject(i).num)
                         ReDim SupCoolobject(i).Diff.spTemp(SupCoolobject(i).num)
                         ReDim SupCoolobject(i).Diff.mass_rate(SupCoolobject(i).num)
@@ -317,7 +317,7 @@ Partial Public Class MainWindow
                 ' shift onto the wrong units.
                 For i = 0 To (SupCool_count - 1)
                     If SupCoolobject(i).flag = True Then
-                        If (SupCoolobject(i).make <> 0) Then
+                        If (SupCoolobject(i).make <> SupCoolList.XDV) Then
                             ReDim SupCoolobject(i).Diff.flux(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
                                 tokens = Regex.Split(reader.ReadLine, " = ")

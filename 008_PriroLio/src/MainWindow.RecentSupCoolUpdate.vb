@@ -59,7 +59,7 @@ Partial Public Class MainWindow
             ' replaced. The typed values survive only for other make and model combinations. For
             ' make 0 the default depends on both the fan index and the frequency index, and each
             ' index only distinguishes 0 from any other value.
-            If SupCoolobject(SupCool_id).make = 0 Then
+            If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                 If SupCoolobject(SupCool_id).model = 0 Then
                     If SupCoolobject(SupCool_id).fan(ind1) = 0 Then
                         If SupCoolobject(SupCool_id).freq(ind1) = 0 Then
@@ -108,7 +108,7 @@ Partial Public Class MainWindow
             End If
             ' Make 1 does not look at the fan index. Only the frequency index chooses between 2250
             ' (index 0) and 2700 (any other index), and models 0 and 1 get the same pair.
-            If SupCoolobject(SupCool_id).make = 1 Then
+            If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                 If SupCoolobject(SupCool_id).model = 0 Then
                     If SupCoolobject(SupCool_id).freq(ind1) = 0 Then
                         SupCoolobject(SupCool_id).flowRate(ind1) = returnFlowUsingUnit(returnFlowtoSi(2250, 0), frUnit)
@@ -168,7 +168,7 @@ Partial Public Class MainWindow
             SupCoolobject(SupCool_id).flowRateUnit(0) = Me.editSupFlowRateUnit.SelectedIndex
             SupCoolobject(SupCool_id).fan(0) = Me.editsupcoolFanNum.SelectedIndex
             SupCoolobject(SupCool_id).freq(0) = Me.editsupCoolFreq.SelectedIndex
-            If SupCoolobject(SupCool_id).make = 0 Then
+            If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
                 If SupCoolobject(SupCool_id).model = 0 Then
                     If SupCoolobject(SupCool_id).fan(0) = 0 Then
                         If SupCoolobject(SupCool_id).freq(0) = 0 Then
@@ -208,7 +208,7 @@ Partial Public Class MainWindow
                     End If
                 End If
             End If
-            If SupCoolobject(SupCool_id).make = 1 Then
+            If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
                 If SupCoolobject(SupCool_id).model = 0 Then
                     If SupCoolobject(SupCool_id).freq(0) = 0 Then
                         SupCoolobject(SupCool_id).flowRate(0) = returnFlowUsingUnit(returnFlowtoSi(2250, 0), frUnit)
@@ -445,12 +445,12 @@ Partial Public Class MainWindow
         ' This uses the make saved at the start, which is the type as it was last drawn. The stack
         ' object of a former make 0 unit, or the XDO lines of a former make 1 unit, are therefore
         ' removed even when the make has just changed.
-        If make = 0 Then
+        If make = SupCoolList.XDV Then
             If Not SupCoolobject(SupCool_id).XDV.stackobject Is Nothing Then
                 DesignSurface1.DeleteObject(SupCoolobject(SupCool_id).XDV.stackobject)
             End If
         End If
-        If make = 1 Then
+        If make = SupCoolList.XDO Then
             ' Unlike the main lineobject loop, this one covers the whole array and skips empty
             ' slots.
             For i As Integer = 0 To SupCoolobject(SupCool_id).XDO.lineobject.Length - 1
@@ -459,7 +459,7 @@ Partial Public Class MainWindow
                 End If
             Next
         End If
-        If SupCoolobject(SupCool_id).make = 0 Then
+        If SupCoolobject(SupCool_id).make = SupCoolList.XDV Then
             If SupCoolobject(SupCool_id).model = 0 Then
                 ' Whenever a make 0 or make 1 unit with model 0 or 1 is saved, the curve settings
                 ' are reset to these fixed values. Any curve edited earlier for this cooler is
@@ -1396,7 +1396,7 @@ Partial Public Class MainWindow
         End If
         ' Make 1 curves depend only on the frequency index. fan is not read, so both fan choices
         ' get the same curve.
-        If SupCoolobject(SupCool_id).make = 1 Then
+        If SupCoolobject(SupCool_id).make = SupCoolList.XDO Then
             If SupCoolobject(SupCool_id).model = 0 Then
                 SupCoolobject(SupCool_id).pcurve.num = 21
                 SupCoolobject(SupCool_id).pcurve.method = 0

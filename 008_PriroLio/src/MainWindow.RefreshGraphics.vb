@@ -179,10 +179,10 @@ Partial Public Class MainWindow
                 ' make 0 and make 1 add a fixed offset to the mount height sy. Any other make adds
                 ' its own hgh value instead. Example: make 1 with sy converting to 8 gives endY
                 ' 9.875.
-                If (SupCoolobject(ICount).make = 0) Then
+                If (SupCoolobject(ICount).make = SupCoolList.XDV) Then
                     SupCoolobject(ICount).SupCoolGraphicobject.endY = (returntofeetindex(SupCoolobject(ICount).XDV.sy, SupCoolobject(ICount).XDV.syunit) + (1.16))
                 Else
-                    If (SupCoolobject(ICount).make = 1) Then
+                    If (SupCoolobject(ICount).make = SupCoolList.XDO) Then
                         SupCoolobject(ICount).SupCoolGraphicobject.endY = (returntofeetindex(SupCoolobject(ICount).XDO.sy, SupCoolobject(ICount).XDO.syunit) + (1.875))
 
                     Else
@@ -535,11 +535,11 @@ Partial Public Class MainWindow
                                         snapThesupcool()
                                         Dim recent_SupCool_Pos_x As Double
                                         Dim recent_SupCool_Pos_z As Double
-                                        If (SupCoolobject(ICount).make = 0) Then
+                                        If (SupCoolobject(ICount).make = SupCoolList.XDV) Then
                                             recent_SupCool_Pos_x = returntofeetindex(SupCoolobject(ICount).XDV.sx, SupCoolobject(ICount).XDV.sxunit) * convertGraphLength + Origin_x
                                             recent_SupCool_Pos_z = returntofeetindex(SupCoolobject(ICount).XDV.sz, SupCoolobject(ICount).XDV.szunit) * convertGraphLength + Origin_y
                                         Else
-                                            If (SupCoolobject(ICount).make = 1) Then
+                                            If (SupCoolobject(ICount).make = SupCoolList.XDO) Then
                                                 recent_SupCool_Pos_x = returntofeetindex(SupCoolobject(ICount).XDO.sx, SupCoolobject(ICount).XDO.sxunit) * convertGraphLength + Origin_x
                                                 recent_SupCool_Pos_z = returntofeetindex(SupCoolobject(ICount).XDO.sz, SupCoolobject(ICount).XDO.szunit) * convertGraphLength + Origin_y
 

@@ -331,7 +331,7 @@ Partial Public Class MainWindow
                     ' make selects the cooler kind across the three passes: 0 here, 1 in the XDO
                     ' pass and 2 in the diffuser pass. Each flagged cooler is drawn by at most one
                     ' pass.
-                    If SupCoolobject(a).make = 0 Then
+                    If SupCoolobject(a).make = SupCoolList.XDV Then
                         Dim flag As Boolean
                         Dim ii As Integer
                         flag = True
@@ -410,7 +410,7 @@ Partial Public Class MainWindow
 
                 If SupCoolobject(a).flag = True Then
 
-                    If SupCoolobject(a).make = 1 Then
+                    If SupCoolobject(a).make = SupCoolList.XDO Then
                         Dim flag As Boolean
                         Dim ii As Integer
                         flag = True

@@ -549,7 +549,7 @@ Partial Public Class MainWindow
             ' The make value selects which position block is written. 0 writes XDV, 1 writes
             ' XDO, and every other value, including negative ones, writes the diffuser block
             ' Diff. Only one of the three is ever written for a given row.
-            If SupCoolobject(i).make = 0 Then
+            If SupCoolobject(i).make = SupCoolList.XDV Then
                 ConverterUtils.AtStartOfObject()
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV", "out", "object", "XDV Module", SupCoolobject(i).XDV, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV", "")
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV.sx", "out", "assignment", "XDV Start X", SupCoolobject(i).XDV.sx, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV,sx", "")
@@ -561,7 +561,7 @@ Partial Public Class MainWindow
                 ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDV.stacked", "out", "assignment", "XDV Stacked Flag", SupCoolobject(i).XDV.stacked, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDV,stacked", "")
                 ConverterUtils.AtEndOfBlock()
             Else
-                If SupCoolobject(i).make = 1 Then
+                If SupCoolobject(i).make = SupCoolList.XDO Then
                     ConverterUtils.AtStartOfObject()
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO", "out", "object", "XDO Module", SupCoolobject(i).XDO, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO", "")
                     ConverterUtils.ExecConvertLine(m_coolSimCommDoc, "SupCoolobject(i).XDO.sx", "out", "assignment", "XDO Start X", SupCoolobject(i).XDO.sx, "Root,Supplemental Cooling Object Module," & i.ToString() & ",XDO,sx", "")

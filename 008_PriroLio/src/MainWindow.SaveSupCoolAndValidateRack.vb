@@ -55,7 +55,7 @@ Partial Public Class MainWindow
                 ' remap must run before the make branch below, because make decides which field
                 ' block is read next.
                 If ver_num <= 2.02 Then
-                    If SupCoolobject(intobj).make = 0 Then
+                    If SupCoolobject(intobj).make = SupCoolList.XDV Then
                         If SupCoolobject(intobj).model = 1 Then
                             Const m1 As Integer = 1
                             Const m2 As Integer = 0
@@ -72,7 +72,7 @@ Partial Public Class MainWindow
                 ' make picks the block layout: 0 reads XDV (7 lines, x y z order), 1 reads XDO (7
                 ' lines, x z y order), and any other value reads Diff (12 lines). The line order
                 ' must match the file exactly.
-                If SupCoolobject(intobj).make = 0 Then
+                If SupCoolobject(intobj).make = SupCoolList.XDV Then
                     SupCoolobject(intobj).XDV.sx = Convert.ToDouble(mystreamreader.ReadLine(), NumberFormat)
                     SupCoolobject(intobj).XDV.sy = Convert.ToDouble(mystreamreader.ReadLine(), NumberFormat)
                     SupCoolobject(intobj).XDV.sz = Convert.ToDouble(mystreamreader.ReadLine(), NumberFormat)
@@ -81,7 +81,7 @@ Partial Public Class MainWindow
                     SupCoolobject(intobj).XDV.szunit = mystreamreader.ReadLine()
                     SupCoolobject(intobj).XDV.stacked = mystreamreader.ReadLine()
                 Else
-                    If SupCoolobject(intobj).make = 1 Then
+                    If SupCoolobject(intobj).make = SupCoolList.XDO Then
                         ReDim SupCoolobject(intobj).XDO.lineobject(3)
                         SupCoolobject(intobj).XDO.sx = Convert.ToDouble(mystreamreader.ReadLine(), NumberFormat)
                         SupCoolobject(intobj).XDO.sz = Convert.ToDouble(mystreamreader.ReadLine(), NumberFormat)

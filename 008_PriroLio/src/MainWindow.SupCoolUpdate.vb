@@ -111,7 +111,7 @@ Partial Public Class MainWindow
             SupCoolobject(SupCool_count).coilstatus(i) = createsupcoolCoilStatus.Checked
 
             ' for bruder
-            If SupCoolobject(SupCool_count).make = 0 Then
+            If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
                 ' Models 0 and 1 of make 0 use the same flow table. fan picks 417/500 or 833/1000,
                 ' and freq picks the left or right value of each pair. In each pair the freq 1
                 ' value is about 1.2 times the freq 0 value, for example 417 × 1.2 ≈ 500. A fan or
@@ -181,7 +181,7 @@ Partial Public Class MainWindow
             Else
                 ' For make 1 the fan size is not checked. Only freq picks the flow rate, 2250 or
                 ' 2700 (2250 × 1.2 = 2700). Both models share these values.
-                If SupCoolobject(SupCool_count).make = 1 Then
+                If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
 
 
                     If SupCoolobject(SupCool_count).model = 0 Then
@@ -266,7 +266,7 @@ Partial Public Class MainWindow
         Next
 
         ' ---  Bruder
-        If SupCoolobject(SupCool_count).make = 0 Then
+        If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
             If SupCoolobject(SupCool_count).model = 0 Then   ' bruder type N pump
 
                 ' Each built-in curve is a table of rows with data1 to data5 per row. data1 rises
@@ -1126,7 +1126,7 @@ Partial Public Class MainWindow
         Else
             ' For make 1 the curves depend only on model and freq. The fan size picked in the form
             ' is not read here.
-            If SupCoolobject(SupCool_count).make = 1 Then   ' for carrier pump
+            If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then   ' for carrier pump
 
                 If SupCoolobject(SupCool_count).model = 0 Then  ' for carrier model type N
                     SupCoolobject(SupCool_count).pcurve.num = 17
@@ -1574,7 +1574,7 @@ Partial Public Class MainWindow
 
         ' The line list of the XDO part is reset to a single empty slot for make 0 with model 0 or
         ' 1, and for make 2. Make 1 keeps its existing line list.
-        If SupCoolobject(SupCool_count).make = 0 Then
+        If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
 
             If SupCoolobject(SupCool_count).model = 0 Or SupCoolobject(SupCool_count).model = 1 Then
 
@@ -1619,7 +1619,7 @@ Partial Public Class MainWindow
         ' The footprint block for each make has to come after the position of its own part is
         ' written, because it reads sx and sz back. Make 0 uses XDV, make 1 uses XDO and make 2
         ' uses Diff.
-        If SupCoolobject(SupCool_count).make = 0 Then
+        If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
 
 
             If SupCoolobject(SupCool_count).model = 0 Or SupCoolobject(SupCool_count).model = 1 Then
@@ -1649,7 +1649,7 @@ Partial Public Class MainWindow
         SupCoolobject(SupCool_count).XDO.szunit = createXDOStartZunit.SelectedIndex
 
 
-        If SupCoolobject(SupCool_count).make = 1 Then
+        If SupCoolobject(SupCool_count).make = SupCoolList.XDO Then
 
             If SupCoolobject(SupCool_count).model = 0 Or SupCoolobject(SupCool_count).model = 1 Then
                 xs = returntofeetindex(SupCoolobject(SupCool_count).XDO.sx, 0) * convertGraphLength + Origin_x

@@ -568,10 +568,10 @@ Partial Public Class MainWindow
                 editSupCoolUpdate()
                 ' make 0 and make 1 each read their own start fields. Any other make uses the
                 ' diffuser fields.
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     BesidesCrac = returntofeetindex(CDbl(editXDVStartX.Text), editXDVStartXunit.SelectedIndex) * convertGraphLength + Origin_x
                     BesidesRack = returntofeetindex(CDbl(editXDVStartZ.Text), editXDVStartZunit.SelectedIndex) * convertGraphLength + Origin_y
-                ElseIf SupCoolobject(i).make = 1 Then
+                ElseIf SupCoolobject(i).make = SupCoolList.XDO Then
                     BesidesCrac = returntofeetindex(CDbl(editXDOStartX.Text), editXDOStartXunit.SelectedIndex) * convertGraphLength + Origin_x
                     BesidesRack = returntofeetindex(CDbl(editXDOStartZ.Text), editXDOStartZunit.SelectedIndex) * convertGraphLength + Origin_y
                 Else

@@ -301,7 +301,7 @@ line:
         j = 0
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag Then
-                If SupCoolobject(i).make = 0 Then
+                If SupCoolobject(i).make = SupCoolList.XDV Then
                     ' z11 and z22 are the XDV's x and z start, and z44 is its elevation. x11 and
                     ' y11 below are its far corner.
                     z11 = returntofeetindex(SupCoolobject(i).XDV.sx, SupCoolobject(i).XDV.sxunit)

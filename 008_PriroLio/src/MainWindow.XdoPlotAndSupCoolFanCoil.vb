@@ -33,7 +33,7 @@ Partial Public Class MainWindow
                 ' this file uses the same filter.
                 For c = 0 To SupCool_count - 1
                     If SupCoolobject(c).flag = True Then
-                        If SupCoolobject(c).make = 1 Then
+                        If SupCoolobject(c).make = SupCoolList.XDO Then
                             ' ReDim gives num + 1 slots, indices 0 to num, but only 0 to num - 1
                             ' are filled. The spare slot always holds 0.0. After the sort, b(num)
                             ' is the largest element, and zeros are skipped when the minimum is
@@ -100,7 +100,7 @@ Partial Public Class MainWindow
                 Dim c As Integer
                 For c = 0 To SupCool_count - 1
                     If SupCoolobject(c).flag = True Then
-                        If SupCoolobject(c).make = 1 Then
+                        If SupCoolobject(c).make = SupCoolList.XDO Then
                             ReDim b(SupCoolobject(c).num)
 
                             For i = 0 To SupCoolobject(c).num - 1
@@ -156,7 +156,7 @@ Partial Public Class MainWindow
                 Dim c As Integer
                 For c = 0 To SupCool_count - 1
                     If SupCoolobject(c).flag = True Then
-                        If SupCoolobject(c).make = 1 Then
+                        If SupCoolobject(c).make = SupCoolList.XDO Then
                             ReDim b(SupCoolobject(c).num)
 
                             For i = 0 To SupCoolobject(c).num - 1
@@ -236,7 +236,7 @@ Partial Public Class MainWindow
             ' postEntityXDO_SelectedIndexChanged.
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
@@ -266,7 +266,7 @@ Partial Public Class MainWindow
             ' Supply temperature range.
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
@@ -296,7 +296,7 @@ Partial Public Class MainWindow
             ' Cooling capacity range, with flux scaled by 1000 before the unit conversion.
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
 
                         For i = 0 To SupCoolobject(c).num - 1
@@ -370,7 +370,7 @@ Partial Public Class MainWindow
 
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
@@ -399,7 +399,7 @@ Partial Public Class MainWindow
 
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
@@ -428,7 +428,7 @@ Partial Public Class MainWindow
 
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
 
                         For i = 0 To SupCoolobject(c).num - 1
@@ -498,7 +498,7 @@ Partial Public Class MainWindow
 
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
@@ -527,7 +527,7 @@ Partial Public Class MainWindow
 
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
                             b(i) = returntempusingUnit1(returntokelvin1(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
@@ -556,7 +556,7 @@ Partial Public Class MainWindow
 
             For c = 0 To SupCool_count - 1
                 If SupCoolobject(c).flag = True Then
-                    If SupCoolobject(c).make = 1 Then
+                    If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
 
                         For i = 0 To SupCoolobject(c).num - 1
@@ -753,7 +753,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub editsupcoolFanNum_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles editsupcoolFanNum.SelectedIndexChanged
         If DesignSurface1.SelectedObject Is Nothing = False Then
-            If SupCoolobject(Me.SupCool_id).make = 0 Then
+            If SupCoolobject(Me.SupCool_id).make = SupCoolList.XDV Then
 
                 ' For make 0 the preset depends on both frequency and fan count. Frequency index 0
                 ' gives 417 or 500, and index 1 gives 833 or 1000, for fan index 0 or 1. Each
@@ -782,7 +782,7 @@ Partial Public Class MainWindow
 
             Else
                 ' For make 1 the fan count is ignored, and only the frequency picks 2250 or 2700.
-                If SupCoolobject(Me.SupCool_id).make = 1 Then
+                If SupCoolobject(Me.SupCool_id).make = SupCoolList.XDO Then
 
                     Select Case editsupCoolFreq.SelectedIndex
                         Case 0
@@ -847,7 +847,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub editsupCoolFreq_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles editsupCoolFreq.SelectedIndexChanged
         If DesignSurface1.SelectedObject Is Nothing = False Then
-            If Me.SupCoolobject(Me.SupCool_id).make = 0 Then
+            If Me.SupCoolobject(Me.SupCool_id).make = SupCoolList.XDV Then
                 If editsupCoolFreq.SelectedIndex = 0 Then
                     Select Case editsupcoolFanNum.SelectedIndex
                         Case 0
@@ -870,7 +870,7 @@ Partial Public Class MainWindow
                     End Select
                 End If
             Else
-                If Me.SupCoolobject(Me.SupCool_id).make = 1 Then
+                If Me.SupCoolobject(Me.SupCool_id).make = SupCoolList.XDO Then
                     Select Case editsupCoolFreq.SelectedIndex
                         Case 0
                             Me.editSupFlowRate.Text = 2250

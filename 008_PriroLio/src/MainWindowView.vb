@@ -424,10 +424,10 @@ Partial Public Class MainWindow
                         ' hold SupCool_count + 1 elements.
                         For cageID = 0 To SupCool_count
                             If SupCoolobject(cageID).flag = True Then
-                                If SupCoolobject(cageID).make = 0 Then
+                                If SupCoolobject(cageID).make = SupCoolList.XDV Then
                                     xdv_count = xdv_count + 1
                                 Else
-                                    If SupCoolobject(cageID).make = 1 Then
+                                    If SupCoolobject(cageID).make = SupCoolList.XDO Then
                                         xdo_count = xdo_count + 1
                                     Else
                                         diff_count = diff_count + 1
