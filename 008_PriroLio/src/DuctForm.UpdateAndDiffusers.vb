@@ -257,8 +257,7 @@ Partial Public Class DuctForm
                     ElseIf dis_mode2 <> 0 Then
                         Dim vSaveresult As Integer
                         vSaveresult = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        ' MsgBox returns 1 for OK.
-                        If vSaveresult = 1 Then
+                        If vSaveresult = MsgBoxResult.Ok Then
                             dis_mode2 = 2
                             dis_mode1 = 1
                             ' Taken before SimName is cleared, so the name left after the save

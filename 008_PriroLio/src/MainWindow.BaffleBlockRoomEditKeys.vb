@@ -202,10 +202,10 @@ Partial Public Class MainWindow
                   Exit Sub
                Else
                   Dim y As Integer
-                  ' OK returns 1. Cancel leaves the name unchanged, shows the room tab and sets
+                  ' Cancel leaves the name unchanged, shows the room tab and sets
                   ' dis_mode2 to 1.
                   y = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                  If y = 1 Then
+                  If y = MsgBoxResult.Ok Then
                      ChangeCRACName(sender, e)
                      ' The flags are set to 2 and 1 before save-as runs. They stay that way unless
                      ' the save changes fname.
@@ -679,7 +679,7 @@ Partial Public Class MainWindow
                      ' Same flow as the CRAC rename: rename, set the flags to 2 and 1, and
                      ' save-as. The flags are reset only when fname changes. A cancelled prompt
                      ' leaves the room name unchanged.
-                     If y = 1 Then
+                     If y = MsgBoxResult.Ok Then
                         changeRoomName()
                         ModeModule.dis_mode2 = 2
                         ModeModule.dis_mode1 = 1

@@ -809,10 +809,10 @@ Partial Public Class MainWindow
                     Exit Sub
                 Else
                     Dim i As Integer
-                    ' MsgBox returns 1 for OK; Cancel takes the Else branch.
+                    ' Cancel takes the Else branch.
                     i = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
 
-                    If i = 1 Then
+                    If i = MsgBoxResult.Ok Then
                         SaveTheScratch()
                         updatingBlockType()
                         dis_mode2 = 2

@@ -185,10 +185,10 @@ Partial Public Class MainWindow
 
                             Dim mesgboxresult As Integer
                             Dim matchID As String
-                            ' MsgBox returns 1 for OK, so only OK takes the save branch and any
+                            ' Only OK takes the save branch and any
                             ' other answer takes the Else.
                             mesgboxresult = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                            If mesgboxresult = 1 Then
+                            If mesgboxresult = MsgBoxResult.Ok Then
                                 SaveTheScratch()
                                 regCheck()
                                 ModeModule.dis_mode2 = 2
@@ -282,7 +282,7 @@ Partial Public Class MainWindow
                             Dim mesgboxresult As Integer
                             Dim matchID As String
                             mesgboxresult = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                            If mesgboxresult = 1 Then
+                            If mesgboxresult = MsgBoxResult.Ok Then
                                 iregcheck()
                                 ModeModule.dis_mode2 = 2
                                 ModeModule.dis_mode1 = 1

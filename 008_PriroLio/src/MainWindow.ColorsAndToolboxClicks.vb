@@ -359,11 +359,11 @@ Partial Public Class MainWindow
                             editTileNumber_SelectedIndexChanged(sender, e)
                             Exit Sub
                         Else
-                            ' Style 1 is OK/Cancel, and a result of 1 is OK. OK applies the change
+                            ' OK applies the change
                             ' and then opens Save As. Cancel leaves the tile unchanged, returns to
                             ' the room view and sets dis_mode2 to 1.
-                            Result = MsgBox("The model is modified, do you want to save the new model?", 1, "CoolSim")
-                            If Result = 1 Then
+                            Result = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
+                            If Result = MsgBoxResult.Ok Then
                                 DesignSurface1.SelectedObject = tileobject(Tile_id).tileGraphicobject
                                 SelectObject = DesignSurface1.SelectedObject
                                 DesignSurface1.SelectedObject = Nothing
@@ -476,8 +476,8 @@ Partial Public Class MainWindow
                         Exit Sub
                     Else
                         Dim Result As Integer
-                        Result = MsgBox("The model is modified, do you want to save the new model?", 1, "CoolSim")
-                        If Result = 1 Then
+                        Result = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
+                        If Result = MsgBoxResult.Ok Then
                             Label133.Enabled = False
                             grbAdaptiveTile.Enabled = False
                             editTileNumber.Enabled = False

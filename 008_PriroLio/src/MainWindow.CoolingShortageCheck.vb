@@ -1348,7 +1348,7 @@ Partial Public Class MainWindow
 
         ' The test is strictly greater, so leakage equal to the limit passes.
         If volumtericFlowrate > density1 Then
-            MsgBox("Leakage Flow rate can not be greater than 10% of total Flow rate", 16 + 0, "CoolSim")
+            MsgBox("Leakage Flow rate can not be greater than 10% of total Flow rate", MsgBoxStyle.Critical, "CoolSim")
             retValue = 1
         Else
             retValue = 0

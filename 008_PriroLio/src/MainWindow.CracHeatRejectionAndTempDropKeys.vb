@@ -58,7 +58,7 @@ Partial Public Class MainWindow
                         ' comparison; an empty or non-numeric field makes the conversion throw, so
                         ' neither the message nor the restore runs.
                         If editCrackHeatRejecInput.Text <= 0 Then
-                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackHeatRejecInput.Text = CStr(storedValue)
                             ' The unit combo is restored by index, so heatRejecUnit must be a
                             ' valid index into the items of editCrackHeatRejecUnit.
@@ -70,7 +70,7 @@ Partial Public Class MainWindow
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editthermotemp.Text = CStr(storedTstat)
                             editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
@@ -98,16 +98,16 @@ Partial Public Class MainWindow
                         'seek user for his permission for changes he made
                         Dim msg As MsgBoxResult
                         msg = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        ' 1 is MsgBoxResult.Ok; Cancel, or closing the box, returns 2 and takes
+                        ' Cancel, or closing the box, returns MsgBoxResult.Cancel and takes
                         ' the Else branch.
-                        If msg = 1 Then
+                        If msg = MsgBoxResult.Ok Then
                             SaveTheScratch()
                             storedValue = crackObject(Crac_id).heatRejec
                             storedUnit = crackObject(Crac_id).heatRejecUnit
                             ' The checks run before the save; a rejected value exits with both
                             ' modes unchanged, so the save prompt appears again on the next Enter.
                             If editCrackHeatRejecInput.Text <= 0 Then
-                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackHeatRejecInput.Text = CStr(storedValue)
                                 editCrackHeatRejecUnit.SelectedIndex = storedUnit
                                 Exit Sub
@@ -115,7 +115,7 @@ Partial Public Class MainWindow
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editthermotemp.Text = CStr(storedTstat)
                                 editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
@@ -181,7 +181,7 @@ Partial Public Class MainWindow
                     storedValue = crackObject(Crac_id).heatRejec
                     storedUnit = crackObject(Crac_id).heatRejecUnit
                     If editCrackHeatRejecInput.Text <= 0 Then
-                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackHeatRejecInput.Text = CStr(storedValue)
                         editCrackHeatRejecUnit.SelectedIndex = storedUnit
                         Exit Sub
@@ -189,7 +189,7 @@ Partial Public Class MainWindow
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editthermotemp.Text = CStr(storedTstat)
                         editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub
@@ -239,7 +239,7 @@ Partial Public Class MainWindow
                         ' Text is converted to Double for the comparison; empty or non-numeric
                         ' text throws.
                         If editCrackHeatRejecInput.Text <= 0 Then
-                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackHeatRejecInput.Text = CStr(storedValue)
                             editCrackHeatRejecUnit.SelectedIndex = storedUnit
                             Exit Sub
@@ -247,7 +247,7 @@ Partial Public Class MainWindow
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editthermotemp.Text = CStr(storedTstat)
                             editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
@@ -270,14 +270,14 @@ Partial Public Class MainWindow
                         'seek user for his permission for changes he made
                         Dim msg As MsgBoxResult
                         msg = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        ' 1 is MsgBoxResult.Ok; anything else takes the Else branch and applies
+                        ' Anything other than OK takes the Else branch and applies
                         ' nothing.
-                        If msg = 1 Then
+                        If msg = MsgBoxResult.Ok Then
                             SaveTheScratch()
                             storedValue = crackObject(Crac_id).heatRejec
                             storedUnit = crackObject(Crac_id).heatRejecUnit
                             If editCrackHeatRejecInput.Text <= 0 Then
-                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackHeatRejecInput.Text = CStr(storedValue)
                                 editCrackHeatRejecUnit.SelectedIndex = storedUnit
                                 Exit Sub
@@ -285,7 +285,7 @@ Partial Public Class MainWindow
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editthermotemp.Text = CStr(storedTstat)
                                 editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
@@ -339,7 +339,7 @@ Partial Public Class MainWindow
                     storedValue = crackObject(Crac_id).heatRejec
                     storedUnit = crackObject(Crac_id).heatRejecUnit
                     If editCrackHeatRejecInput.Text <= 0 Then
-                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackHeatRejecInput.Text = CStr(storedValue)
                         editCrackHeatRejecUnit.SelectedIndex = storedUnit
                         Exit Sub
@@ -347,7 +347,7 @@ Partial Public Class MainWindow
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editthermotemp.Text = CStr(storedTstat)
                         editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub
@@ -399,7 +399,7 @@ Partial Public Class MainWindow
                         ' The same Double conversion as for capacity applies; zero or below is
                         ' rejected, and text that does not convert throws.
                         If editCrackTempDropInput.Text <= 0 Then
-                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackTempDropInput.Text = CStr(storedValue)
                             editCrackTempDropUnit.SelectedIndex = storedUnit
                             Exit Sub
@@ -409,7 +409,7 @@ Partial Public Class MainWindow
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editthermotemp.Text = CStr(storedTstat)
                             editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
@@ -432,14 +432,14 @@ Partial Public Class MainWindow
                         'seek user for his permission for changes he made
                         Dim msg As MsgBoxResult
                         msg = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        ' 1 is MsgBoxResult.Ok; Cancel returns to the room editor without applying
+                        ' Cancel returns to the room editor without applying
                         ' the drop.
-                        If msg = 1 Then
+                        If msg = MsgBoxResult.Ok Then
                             SaveTheScratch()
                             storedValue = crackObject(Crac_id).tempDrop
                             storedUnit = crackObject(Crac_id).tempDropUnit
                             If editCrackTempDropInput.Text <= 0 Then
-                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackTempDropInput.Text = CStr(storedValue)
                                 editCrackTempDropUnit.SelectedIndex = storedUnit
                                 Exit Sub
@@ -447,7 +447,7 @@ Partial Public Class MainWindow
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editthermotemp.Text = CStr(storedTstat)
                                 editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
@@ -498,7 +498,7 @@ Partial Public Class MainWindow
                     storedValue = crackObject(Crac_id).tempDrop
                     storedUnit = crackObject(Crac_id).tempDropUnit
                     If editCrackTempDropInput.Text <= 0 Then
-                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackTempDropInput.Text = CStr(storedValue)
                         editCrackTempDropUnit.SelectedIndex = storedUnit
                         Exit Sub
@@ -506,7 +506,7 @@ Partial Public Class MainWindow
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editthermotemp.Text = CStr(storedTstat)
                         editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub
@@ -554,7 +554,7 @@ Partial Public Class MainWindow
                         storedValue = crackObject(Crac_id).tempDrop
                         storedUnit = crackObject(Crac_id).tempDropUnit
                         If editCrackTempDropInput.Text <= 0 Then
-                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackTempDropInput.Text = CStr(storedValue)
                             editCrackTempDropUnit.SelectedIndex = storedUnit
                             Exit Sub
@@ -562,7 +562,7 @@ Partial Public Class MainWindow
                         If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                            MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editthermotemp.Text = CStr(storedTstat)
                             editthermotempUnit.SelectedIndex = storedTstatUnit
                             Exit Sub
@@ -585,14 +585,14 @@ Partial Public Class MainWindow
                         'seek user for his permission for changes he made
                         Dim msg As MsgBoxResult
                         msg = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        ' 1 is MsgBoxResult.Ok; Cancel discards the edit and shows the room
+                        ' Cancel discards the edit and shows the room
                         ' editor.
-                        If msg = 1 Then
+                        If msg = MsgBoxResult.Ok Then
                             SaveTheScratch()
                             storedValue = crackObject(Crac_id).tempDrop
                             storedUnit = crackObject(Crac_id).tempDropUnit
                             If editCrackTempDropInput.Text <= 0 Then
-                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackTempDropInput.Text = CStr(storedValue)
                                 editCrackTempDropUnit.SelectedIndex = storedUnit
                                 Exit Sub
@@ -600,7 +600,7 @@ Partial Public Class MainWindow
                             If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                                MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editthermotemp.Text = CStr(storedTstat)
                                 editthermotempUnit.SelectedIndex = storedTstatUnit
                                 Exit Sub
@@ -653,7 +653,7 @@ Partial Public Class MainWindow
                     storedValue = crackObject(Crac_id).tempDrop
                     storedUnit = crackObject(Crac_id).tempDropUnit
                     If editCrackTempDropInput.Text <= 0 Then
-                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackTempDropInput.Text = CStr(storedValue)
                         editCrackTempDropUnit.SelectedIndex = storedUnit
                         Exit Sub
@@ -661,7 +661,7 @@ Partial Public Class MainWindow
                     If checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
-                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", 64, "CoolSim")
+                        MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editthermotemp.Text = CStr(storedTstat)
                         editthermotempUnit.SelectedIndex = storedTstatUnit
                         Exit Sub

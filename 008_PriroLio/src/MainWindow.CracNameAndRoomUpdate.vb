@@ -154,8 +154,7 @@ Partial Public Class MainWindow
 
                 Dim res As Integer = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
 
-                ' MsgBox returns 1 (MsgBoxResult.Ok) for OK and 2 for Cancel.
-                If (res = 1) Then
+                If (res = MsgBoxResult.Ok) Then
 
                     updating_room_graphics()
                     editroomupdate()

@@ -81,9 +81,8 @@ Partial Public Class MainWindow
                         recentCrackUpdate(x, y)
                         Exit Sub
                     Else
-                        ' With OkCancel, MsgBox returns 1 for OK and 2 for Cancel.
                         answer = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        If answer = 1 Then
+                        If answer = MsgBoxResult.Ok Then
                             SaveTheScratch()
 
                             Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
@@ -268,7 +267,7 @@ Partial Public Class MainWindow
                         Exit Sub
                     Else
                         answer = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        If answer = 1 Then
+                        If answer = MsgBoxResult.Ok Then
                             SaveTheScratch()
 
                             Dim storedSupTemp As Double = crackObject(Crac_id).supTemp

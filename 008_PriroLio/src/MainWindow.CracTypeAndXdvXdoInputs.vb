@@ -28,9 +28,9 @@ Partial Public Class MainWindow
 
 
 
-                    ' MsgBox returns 1 for OK. Any other result takes the path that discards the
+                    ' Any result other than OK takes the path that discards the
                     ' change.
-                    If val = 1 Then   '''OK
+                    If val = MsgBoxResult.Ok Then   '''OK
                         dis_mode2 = &H2     ''in edit mode
                         dis_mode1 = &H1     ''in saving the file
 

@@ -25,12 +25,12 @@ Partial Public Class MainWindow
         If dis_mode1 = 0 Then
 
             If dis_mode2 <> 0 Then
-                ' MsgBox with vbOKCancel returns 1 for OK and 2 for Cancel, so only OK enters the
+                ' Only OK enters the
                 ' save-as path.
                 Dim result As Integer = MsgBox("The model will be modified, do you want to save it as a new model?", vbOKCancel, "CoolSim")
 
 
-                If result = 1 Then
+                If result = MsgBoxResult.Ok Then
                     ' The modes are set before saveAsMenu_Click is called, so the save-as handler
                     ' runs with the new values.
                     dis_mode2 = 2

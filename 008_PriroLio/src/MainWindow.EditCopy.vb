@@ -52,11 +52,11 @@ Partial Public Class MainWindow
             If dis_mode1 = 0 Then
                 If dis_mode2 <> 0 Then
                     i = MsgBox("The model will be modified, do you want to save it as a new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                    ' MsgBox returns 1 for OK. After save-as, the two mode fields return to 0 only
+                    ' After save-as, the two mode fields return to 0 only
                     ' when fname changed, meaning a different file name came back from
                     ' saveAsMenu_Click. With the same name they stay at 2 and 1. In both cases the
                     ' method goes on to the copy.
-                    If i = 1 Then
+                    If i = MsgBoxResult.Ok Then
                         dis_mode2 = 2
                         dis_mode1 = 1
                         name1 = fname

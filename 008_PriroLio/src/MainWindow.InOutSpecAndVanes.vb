@@ -117,10 +117,10 @@ Partial Public Class MainWindow
                         Else
                             If checkinoutdiff() Then
                                 Dim myResponse As Integer
-                                ' With vbOKCancel, MsgBox returns 1 for OK. Any other result,
+                                ' Any result other than OK,
                                 ' including closing the box, takes the cancel branch.
                                 myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                If myResponse = 1 Then  'click OK, Save the current model
+                                If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                     ' specinout runs before saveAsMenu_Click so the saved model
                                     ' holds the new openings. The mode flags, the cleared
                                     ' selection and the blank SimName and SimLoc are all in place
@@ -200,7 +200,7 @@ Partial Public Class MainWindow
                                 If checkinoutdiff() Then
                                     Dim myResponse As Integer
                                     myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                    If myResponse = 1 Then  'click OK, Save the current model
+                                    If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                         specinout()
                                         dis_mode2 = 2
                                         dis_mode1 = 1
@@ -260,7 +260,7 @@ Partial Public Class MainWindow
                                 If checkinoutdiff() Then
                                     Dim myResponse As Integer
                                     myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                    If myResponse = 1 Then  'click OK, Save the current model
+                                    If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                         specinout()
                                         dis_mode2 = 2
                                         dis_mode1 = 1
@@ -332,7 +332,7 @@ Partial Public Class MainWindow
                                     Dim myResponse As Integer
 
                                     myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                    If myResponse = 1 Then  'click OK, Save the current model
+                                    If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                         specinout()
                                         dis_mode2 = 2
                                         dis_mode1 = 1
@@ -392,7 +392,7 @@ Partial Public Class MainWindow
                                 If checkinoutdiff() Then
                                     Dim myResponse As Integer
                                     myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                    If myResponse = 1 Then  'click OK, Save the current model
+                                    If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                         specinout()
                                         dis_mode2 = 2
                                         dis_mode1 = 1
@@ -519,7 +519,7 @@ Partial Public Class MainWindow
                                 ' dis_mode2 is nonzero, without a checkinoutdiff test.
                                 Dim myResponse As Integer
                                 myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                If myResponse = 1 Then  'click OK, Save the current model
+                                If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                     If crackObject(Crac_id).loc = 1 Then
                                         editVaneCurveFlow.SelectedIndex = 0
                                     Else
@@ -593,7 +593,7 @@ Partial Public Class MainWindow
                             Else
                                 Dim myResponse As Integer
                                 myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                If myResponse = 1 Then  'click OK, Save the current model
+                                If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                     If crackObject(Crac_id).loc = 1 Then
                                         editVaneCurveFlow.SelectedIndex = 0
                                     Else
@@ -668,7 +668,7 @@ Partial Public Class MainWindow
                             Else
                                 Dim myResponse As Integer
                                 myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                                If myResponse = 1 Then  'click OK, Save the current model
+                                If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                     If crackObject(Crac_id).loc = 1 Then
                                         editVaneCurveFlow.SelectedIndex = 0
                                     Else
@@ -732,7 +732,7 @@ Partial Public Class MainWindow
                         Else
                             Dim myResponse As Integer
                             myResponse = MsgBox("The model is modified, do you want to save the new model?", vbOKCancel, "CoolSim")
-                            If myResponse = 1 Then  'click OK, Save the current model
+                            If myResponse = MsgBoxResult.Ok Then  'click OK, Save the current model
                                 updating_obj()
                                 dis_mode2 = 2
                                 dis_mode1 = 1

@@ -75,9 +75,9 @@ Partial Public Class MainWindow
                         Dim modemsg1 As New MsgBoxResult
                         modemsg1 = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
 
-                        ' 1 is MsgBoxResult.Ok, and Cancel or closing the box takes the other
+                        ' Cancel or closing the box takes the other
                         ' path.
-                        If modemsg1 = 1 Then 'for ok
+                        If modemsg1 = MsgBoxResult.Ok Then 'for ok
 
                             If editindividualRack.Checked Then
                                 DesignSurface1.SelectedObject = rackObject(Rack_id).rackGraphicobject
@@ -223,7 +223,7 @@ Partial Public Class MainWindow
                     Else
                         Dim modemsg1 As New MsgBoxResult
                         modemsg1 = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        If modemsg1 = 1 Then 'for ok
+                        If modemsg1 = MsgBoxResult.Ok Then 'for ok
 
                             Label168.Enabled = False
                             editRackNumber.Enabled = False
@@ -480,7 +480,7 @@ Partial Public Class MainWindow
                 Else
                     Dim modemsg1 As New MsgBoxResult
                     modemsg1 = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                    If modemsg1 = 1 Then 'for ok
+                    If modemsg1 = MsgBoxResult.Ok Then 'for ok
 
 
                         ModeModule.dis_mode2 = 2

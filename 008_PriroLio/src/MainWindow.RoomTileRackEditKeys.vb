@@ -28,10 +28,10 @@ Partial Public Class MainWindow
                 Else
                     Dim opn As Integer
                     opn = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                    ' MsgBox returns MsgBoxResult.Ok, value 1, when OK is chosen. Any other answer
+                    ' MsgBox returns MsgBoxResult.Ok when OK is chosen. Any other answer
                     ' takes the Else branch, which applies nothing and only returns to the room
                     ' view.
-                    If opn = 1 Then
+                    If opn = MsgBoxResult.Ok Then
                         SaveTheScratch()
 
                         ' Both modes change before updating_obj and the save-as run. They go back

@@ -730,8 +730,7 @@ Partial Public Class MainWindow
 
                     msg = MsgBox("You are attempting to modify a model that has already been run. Do you want to save a new model?",
                                      MsgBoxStyle.OkCancel, "CoolSim")
-                    ' MsgBox returns 1 for OK.
-                    If msg = 1 Then
+                    If msg = MsgBoxResult.Ok Then
                         ModeModule.dis_mode2 = 2
 
                         Dim tempfname As String = fname

@@ -905,9 +905,9 @@ Partial Public Class MainWindow
                 Else
                     Dim res As Integer
                     res = MsgBox("The specified path is not correct. Do you want to specify the path again", MsgBoxStyle.OkCancel, "Load Defaults")
-                    ' 1 is MsgBoxResult.Ok, so OK reopens the dialog. The function returns True
+                    ' OK reopens the dialog. The function returns True
                     ' only on Cancel here; every other path ends with the default False.
-                    If (res = 1) Then
+                    If (res = MsgBoxResult.Ok) Then
                         ShowBdialog()
                     Else
                         Return True

@@ -467,10 +467,10 @@ Public Class ParametricSimForm
                     Dim msg As Integer
                     msg = (MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim"))
 
-                    ' 1 is MsgBoxResult.Ok. Cancel skips the save and, apart from the zero-trial
+                    ' Cancel skips the save and, apart from the zero-trial
                     ' reset above, sends neither the flag nor the trials, but still switches the
                     ' main window to the room editor.
-                    If msg = 1 Then
+                    If msg = MsgBoxResult.Ok Then
                     dis_mode2 = 2
                         dis_mode1 = 1
                         If rbtParaOn.Checked Then

@@ -581,9 +581,8 @@ Partial Public Class RackBuilderForm
                         Exit Sub
                     Else
                         Dim Answer As Integer
-                        ' A return value of 1 means OK.
                         Answer = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
-                        If Answer = 1 Then ' To avoid duplication which is caused on clicking of open button immediately after saving the model and without closing it. ( Re-saving of the model opens a new simualtion by creating another instance of it) .
+                        If Answer = MsgBoxResult.Ok Then ' To avoid duplication which is caused on clicking of open button immediately after saving the model and without closing it. ( Re-saving of the model opens a new simualtion by creating another instance of it) .
                             dis_mode2 = 2
                             dis_mode1 = 1
                             Dim nameBeforeSave As String

@@ -643,9 +643,9 @@ Partial Public Class RackBuilderForm
                     If TotSize(RackIndex) <> MaxRackSize Then
                         If RackUnitName <> "" Then
                             Dim vl As Integer = MsgBox("Any remaining space at the top of the racks containing servers will be blanked ", MsgBoxStyle.OkCancel, "CoolSim")
-                            ' MsgBox returns 1 for OK, so OK gives 0 and lets the caller go on,
+                            ' OK gives 0 and lets the caller go on,
                             ' while Cancel gives 1.
-                            If vl = 1 Then
+                            If vl = MsgBoxResult.Ok Then
                                 flag = 0
                             Else
                                 flag = 1
