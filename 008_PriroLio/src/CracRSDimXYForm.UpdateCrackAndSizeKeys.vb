@@ -354,20 +354,20 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub inletLen_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_len As Double
+            Dim old_unit As Integer
 
             ' The last accepted value and unit are snapshotted first, so every rejection path can
             ' put the box and combo back to a consistent pair.
-            temp = inlet_len
-            temp_index = inlet_lunit
+            old_len = inlet_len
+            old_unit = inlet_lunit
 
             ' Zero is rejected along with negatives, because a length of zero gives no opening.
             ' The offsets below accept zero.
             If inletLen.Text <= 0 Then
                 MsgBox("Invalid Input")
-                inletLen.Text = temp
-                inletLenunit.SelectedIndex = temp_index
+                inletLen.Text = old_len
+                inletLenunit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim temp_return As Double
@@ -380,8 +380,8 @@ Partial Public Class CracRSDimXYForm
                 'if the return is going out, intersects with other
                 If temp_return > max_inlet_len + 0.000001 Then
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletLen.Text = temp
-                    inletLenunit.SelectedIndex = temp_index
+                    inletLen.Text = old_len
+                    inletLenunit.SelectedIndex = old_unit
                     update_crack = False
                     Exit Sub
                 End If
@@ -400,16 +400,16 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub inletwid_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_wid As Double
+            Dim old_unit As Integer
 
-            temp = inlet_wid
-            temp_index = inlet_wunit
+            old_wid = inlet_wid
+            old_unit = inlet_wunit
 
             If inletWid.Text <= 0 Then
                 MsgBox("Invalid Input")
-                inletWid.Text = temp
-                inletwidUnit.SelectedIndex = temp_index
+                inletWid.Text = old_wid
+                inletwidUnit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim temp_return As Double
@@ -421,8 +421,8 @@ Partial Public Class CracRSDimXYForm
                 'if the return is going out, intersects with other
                 If temp_return > max_inlet_wid + 0.000001 Then
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletWid.Text = temp
-                    inletwidUnit.SelectedIndex = temp_index
+                    inletWid.Text = old_wid
+                    inletwidUnit.SelectedIndex = old_unit
                     update_crack = False
                     Exit Sub
                 End If
@@ -442,16 +442,16 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub outletLen_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_len As Double
+            Dim old_unit As Integer
 
-            temp = outlet_len
-            temp_index = outlet_lunit
+            old_len = outlet_len
+            old_unit = outlet_lunit
 
             If outletLen.Text <= 0 Then
                 MsgBox("Invalid Input")
-                outletLen.Text = temp
-                outletLenUnit.SelectedIndex = temp_index
+                outletLen.Text = old_len
+                outletLenUnit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim temp_supply As Double
@@ -463,8 +463,8 @@ Partial Public Class CracRSDimXYForm
                 'if the supply is going out, intersects with other
                 If temp_supply > max_outlet_len + 0.000001 Then
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    outletLen.Text = temp
-                    outletLenUnit.SelectedIndex = temp_index
+                    outletLen.Text = old_len
+                    outletLenUnit.SelectedIndex = old_unit
                     update_crack = False
                     Exit Sub
                 End If
@@ -482,17 +482,17 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub outletwid_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_wid As Double
+            Dim old_unit As Integer
 
-            temp = outlet_wid
-            temp_index = outlet_wunit
+            old_wid = outlet_wid
+            old_unit = outlet_wunit
 
             ' Like the length check, this rejects zero as well as negatives.
             If outletWid.Text <= 0 Then
                 MsgBox("Invalid Input")
-                outletWid.Text = temp
-                outletWidUnit.SelectedIndex = temp_index
+                outletWid.Text = old_wid
+                outletWidUnit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim temp_supply As Double
@@ -502,8 +502,8 @@ Partial Public Class CracRSDimXYForm
                 'if the supply is going out, intersects with other
                 If temp_supply > max_outlet_wid + 0.000001 Then
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    outletWid.Text = temp
-                    outletWidUnit.SelectedIndex = temp_index
+                    outletWid.Text = old_wid
+                    outletWidUnit.SelectedIndex = old_unit
                     update_crack = False
                     Exit Sub
                 End If
@@ -520,18 +520,18 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub outletoffx1_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_xoff As Double
+            Dim old_unit As Integer
 
-            temp = outlet_offx(0)
-            temp_index = outlet_offxu(0)
+            old_xoff = outlet_offx(0)
+            old_unit = outlet_offxu(0)
 
             ' Only negative offsets are rejected. Zero is allowed, so an opening can start at the
             ' reference edge.
             If outletOffX1.Text < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX1.Text = temp
-                outletOffX1unit.SelectedIndex = temp_index
+                outletOffX1.Text = old_xoff
+                outletOffX1unit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 ' The candidate rectangle combines the new x from the box with the stored z,
@@ -554,8 +554,8 @@ Partial Public Class CracRSDimXYForm
                     update_crack = True
                 Else
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    outletOffX1.Text = temp
-                    outletOffX1unit.SelectedIndex = temp_index
+                    outletOffX1.Text = old_xoff
+                    outletOffX1unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
             End If
@@ -567,16 +567,16 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub outletoffx2_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_xoff As Double
+            Dim old_unit As Integer
 
-            temp = outlet_offx(1)
-            temp_index = outlet_offxu(1)
+            old_xoff = outlet_offx(1)
+            old_unit = outlet_offxu(1)
 
             If outletOffX2.Text < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX2.Text = temp
-                outletOffX2unit.SelectedIndex = temp_index
+                outletOffX2.Text = old_xoff
+                outletOffX2unit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim temp_path As New Drawing2D.GraphicsPath
@@ -592,8 +592,8 @@ Partial Public Class CracRSDimXYForm
                     update_crack = True
                 Else
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    outletOffX2.Text = temp
-                    outletOffX2unit.SelectedIndex = temp_index
+                    outletOffX2.Text = old_xoff
+                    outletOffX2unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
             End If
@@ -605,16 +605,16 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub outletoffx3_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_xoff As Double
+            Dim old_unit As Integer
 
-            temp = outlet_offx(2)
-            temp_index = outlet_offxu(2)
+            old_xoff = outlet_offx(2)
+            old_unit = outlet_offxu(2)
 
             If outletOffX3.Text < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX3.Text = temp
-                outletOffX3unit.SelectedIndex = temp_index
+                outletOffX3.Text = old_xoff
+                outletOffX3unit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim temp_path As New Drawing2D.GraphicsPath
@@ -628,8 +628,8 @@ Partial Public Class CracRSDimXYForm
                     update_crack = True
                 Else
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    outletOffX3.Text = temp
-                    outletOffX3unit.SelectedIndex = temp_index
+                    outletOffX3.Text = old_xoff
+                    outletOffX3unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
             End If
@@ -641,16 +641,16 @@ Partial Public Class CracRSDimXYForm
     ''' </summary>
     Private Sub outletoffx4_keydown(sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double
-            Dim temp_index As Integer
+            Dim old_xoff As Double
+            Dim old_unit As Integer
 
-            temp = outlet_offx(3)
-            temp_index = outlet_offxu(3)
+            old_xoff = outlet_offx(3)
+            old_unit = outlet_offxu(3)
 
             If outletOffX4.Text < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX4.Text = temp
-                outletOffX4unit.SelectedIndex = temp_index
+                outletOffX4.Text = old_xoff
+                outletOffX4unit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim temp_path As New Drawing2D.GraphicsPath
@@ -664,8 +664,8 @@ Partial Public Class CracRSDimXYForm
                     update_crack = True
                 Else
                     MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    outletOffX4.Text = temp
-                    outletOffX4unit.SelectedIndex = temp_index
+                    outletOffX4.Text = old_xoff
+                    outletOffX4unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
             End If

@@ -8,14 +8,14 @@ Partial Public Class Form10
         If e.KeyValue = Keys.Enter Then
             ' The accepted value and unit are saved first so either rejection below can put them
             ' back in the field.
-            Dim temp As Double = inlet_offx(5)
-            Dim tempunit As Integer = inlet_offxu(5)
+            Dim old_x As Double = inlet_offx(5)
+            Dim old_xu As Integer = inlet_offxu(5)
             ' Negative offsets are refused before any geometry is built, and the previous value
             ' and unit are restored.
             If CDbl(inletOffX6.Text) < 0 Then
                 MsgBox("Invalid Input")
-                inletOffX6.Text = CStr(temp)
-                inletOffX6unit.SelectedIndex = tempunit
+                inletOffX6.Text = CStr(old_x)
+                inletOffX6unit.SelectedIndex = old_xu
                 update_crack = False
                 Exit Sub
             End If
@@ -35,8 +35,8 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletOffX6.Text = CStr(temp)
-                inletOffX6unit.SelectedIndex = tempunit
+                inletOffX6.Text = CStr(old_x)
+                inletOffX6unit.SelectedIndex = old_xu
                 update_crack = False
             End If
         Else
@@ -46,12 +46,12 @@ Partial Public Class Form10
     End Sub
     Private Sub inletoffz1_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double = inlet_offz(0)
-            Dim tempunit As Integer = inlet_offzu(0)
+            Dim old_z As Double = inlet_offz(0)
+            Dim old_zu As Integer = inlet_offzu(0)
             If CDbl(inletOffZ1.Text) < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ1.Text = CStr(temp)
-                inletOffZ1unit.SelectedIndex = tempunit
+                inletOffZ1.Text = CStr(old_z)
+                inletOffZ1unit.SelectedIndex = old_zu
                 update_crack = False
                 Exit Sub
             End If
@@ -68,8 +68,8 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletOffZ1.Text = CStr(temp)
-                inletOffZ1unit.SelectedIndex = tempunit
+                inletOffZ1.Text = CStr(old_z)
+                inletOffZ1unit.SelectedIndex = old_zu
                 update_crack = False
             End If
         Else
@@ -79,12 +79,12 @@ Partial Public Class Form10
     End Sub
     Private Sub inletoffz2_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double = inlet_offz(1)
-            Dim tempunit As Integer = inlet_offzu(1)
+            Dim old_z As Double = inlet_offz(1)
+            Dim old_zu As Integer = inlet_offzu(1)
             If CDbl(inletOffZ2.Text) < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ2.Text = CStr(temp)
-                inletOffZ2unit.SelectedIndex = tempunit
+                inletOffZ2.Text = CStr(old_z)
+                inletOffZ2unit.SelectedIndex = old_zu
                 update_crack = False
                 Exit Sub
             End If
@@ -99,8 +99,8 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletOffZ2.Text = CStr(temp)
-                inletOffZ2unit.SelectedIndex = tempunit
+                inletOffZ2.Text = CStr(old_z)
+                inletOffZ2unit.SelectedIndex = old_zu
                 update_crack = False
             End If
         Else
@@ -110,12 +110,12 @@ Partial Public Class Form10
     End Sub
     Private Sub inletoffz3_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double = inlet_offz(2)
-            Dim tempunit As Integer = inlet_offzu(2)
+            Dim old_z As Double = inlet_offz(2)
+            Dim old_zu As Integer = inlet_offzu(2)
             If CDbl(inletOffz3.Text) < 0 Then
                 MsgBox("Invalid Input")
-                inletOffz3.Text = CStr(temp)
-                inletOffz3unit.SelectedIndex = tempunit
+                inletOffz3.Text = CStr(old_z)
+                inletOffz3unit.SelectedIndex = old_zu
                 update_crack = False
                 Exit Sub
             End If
@@ -130,8 +130,8 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletOffz3.Text = CStr(temp)
-                inletOffz3unit.SelectedIndex = tempunit
+                inletOffz3.Text = CStr(old_z)
+                inletOffz3unit.SelectedIndex = old_zu
                 update_crack = False
             End If
         Else
@@ -141,12 +141,12 @@ Partial Public Class Form10
     End Sub
     Private Sub inletoffz4_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double = inlet_offz(3)
-            Dim tempunit As Integer = inlet_offzu(3)
+            Dim old_z As Double = inlet_offz(3)
+            Dim old_zu As Integer = inlet_offzu(3)
             If CDbl(inletOffZ4.Text) < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ4.Text = CStr(temp)
-                inletOffZ4unit.SelectedIndex = tempunit
+                inletOffZ4.Text = CStr(old_z)
+                inletOffZ4unit.SelectedIndex = old_zu
                 update_crack = False
                 Exit Sub
             End If
@@ -160,8 +160,8 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletOffZ4.Text = CStr(temp)
-                inletOffZ4unit.SelectedIndex = tempunit
+                inletOffZ4.Text = CStr(old_z)
+                inletOffZ4unit.SelectedIndex = old_zu
                 update_crack = False
             End If
         Else
@@ -171,12 +171,12 @@ Partial Public Class Form10
     End Sub
     Private Sub inletoffz5_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double = inlet_offz(4)
-            Dim tempunit As Integer = inlet_offzu(4)
+            Dim old_z As Double = inlet_offz(4)
+            Dim old_zu As Integer = inlet_offzu(4)
             If CDbl(inletOffZ5.Text) < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ5.Text = CStr(temp)
-                inletOffZ5unit.SelectedIndex = tempunit
+                inletOffZ5.Text = CStr(old_z)
+                inletOffZ5unit.SelectedIndex = old_zu
                 update_crack = False
                 Exit Sub
             End If
@@ -190,8 +190,8 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletOffZ5.Text = CStr(temp)
-                inletOffZ5unit.SelectedIndex = tempunit
+                inletOffZ5.Text = CStr(old_z)
+                inletOffZ5unit.SelectedIndex = old_zu
                 update_crack = False
             End If
         Else
@@ -201,12 +201,12 @@ Partial Public Class Form10
     End Sub
     Private Sub inletoffz6_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim temp As Double = inlet_offz(5)
-            Dim tempunit As Integer = inlet_offzu(5)
+            Dim old_z As Double = inlet_offz(5)
+            Dim old_zu As Integer = inlet_offzu(5)
             If CDbl(inletOffZ6.Text) < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ6.Text = CStr(temp)
-                inletOffZ6unit.SelectedIndex = tempunit
+                inletOffZ6.Text = CStr(old_z)
+                inletOffZ6unit.SelectedIndex = old_zu
                 update_crack = False
                 Exit Sub
             End If
@@ -220,8 +220,8 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletOffZ6.Text = CStr(temp)
-                inletOffZ6unit.SelectedIndex = tempunit
+                inletOffZ6.Text = CStr(old_z)
+                inletOffZ6unit.SelectedIndex = old_zu
                 update_crack = False
             End If
         Else

@@ -550,18 +550,18 @@ Partial Public Class Form10
 
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_len As Double
             Dim tempu As Integer   '   for the units
             Dim tempval As Double   '   for the value
             ' The last committed value and unit are saved first, so every rejection path can put
             ' both back.
-            temp = inlet_len
+            old_len = inlet_len
             tempu = inlet_lunit
             ' Zero is rejected as well as negatives, since a length must be strictly positive.
             ' Text that is not a number makes this conversion throw before any check runs.
             If CType(inletLen.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
-                inletLen.Text = CType(temp, String)
+                inletLen.Text = CType(old_len, String)
                 inletLenunit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -573,7 +573,7 @@ Partial Public Class Form10
             ' converted 24.0000005 is accepted and 24.00001 is rejected.
             If tempval > max_inlet_len + 0.000001 Then
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletLen.Text = CType(temp, String)
+                inletLen.Text = CType(old_len, String)
                 inletLenunit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -593,14 +593,14 @@ Partial Public Class Form10
 
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_wid As Double
             Dim tempu As Integer   '   for the units
             Dim tempval As Double   '   for the value
-            temp = inlet_wid
+            old_wid = inlet_wid
             tempu = inlet_wunit
             If CType(inletWid.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
-                inletWid.Text = CType(temp, String)
+                inletWid.Text = CType(old_wid, String)
                 inletwidUnit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -609,7 +609,7 @@ Partial Public Class Form10
             tempval = returntoInch(tempval, inletwidUnit.SelectedIndex)
             If tempval > max_inlet_wid + 0.000001 Then
                 MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                inletWid.Text = CType(temp, String)
+                inletWid.Text = CType(old_wid, String)
                 inletwidUnit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -630,14 +630,14 @@ Partial Public Class Form10
 
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_len As Double
             Dim tempu As Integer
             Dim tempval As Double
-            temp = outlet_len
+            old_len = outlet_len
             tempu = outlet_lunit
             If CType(outletLen.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
-                outletLen.Text = CType(temp, String)
+                outletLen.Text = CType(old_len, String)
                 outletLenUnit.SelectedIndex = tempu
                 Exit Sub
             End If
@@ -645,7 +645,7 @@ Partial Public Class Form10
             tempval = returntoInch(tempval, outletLenUnit.SelectedIndex)
             If tempval > max_outlet_len + 0.000001 Then
                 MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                outletLen.Text = CType(temp, String)
+                outletLen.Text = CType(old_len, String)
                 outletLenUnit.SelectedIndex = tempu
                 Exit Sub
             End If
@@ -662,14 +662,14 @@ Partial Public Class Form10
 
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_wid As Double
             Dim tempu As Integer
             Dim tempval As Double
-            temp = outlet_wid
+            old_wid = outlet_wid
             tempu = outlet_wunit
             If CType(outletWid.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
-                outletWid.Text = CType(temp, String)
+                outletWid.Text = CType(old_wid, String)
                 outletWidUnit.SelectedIndex = tempu
                 Exit Sub
             End If
@@ -677,7 +677,7 @@ Partial Public Class Form10
             tempval = returntoInch(tempval, outletWidUnit.SelectedIndex)
             If tempval > max_outlet_wid + 0.000001 Then
                 MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                outletWid.Text = CType(temp, String)
+                outletWid.Text = CType(old_wid, String)
                 outletWidUnit.SelectedIndex = tempu
                 Exit Sub
             End If
@@ -695,15 +695,15 @@ Partial Public Class Form10
     Private Sub outletoffx1_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_xoff As Double
             Dim tempu As Integer   '   for the units
             Dim gp_outlet As New Drawing2D.GraphicsPath
-            temp = outlet_offx(0)
+            old_xoff = outlet_offx(0)
             tempu = outlet_offxu(0)
             ' Only negatives are rejected here, so an offset of 0 is accepted, unlike sizes.
             If CType(outletOffX1.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX1.Text = CType(temp, String)
+                outletOffX1.Text = CType(old_xoff, String)
                 outletOffX1unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -724,7 +724,7 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                outletOffX1.Text = CType(temp, String)
+                outletOffX1.Text = CType(old_xoff, String)
                 outletOffX1unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -737,14 +737,14 @@ Partial Public Class Form10
     Private Sub outletoffx2_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_xoff As Double
             Dim tempu As Integer   '   for the units
             Dim gp_outlet As New Drawing2D.GraphicsPath
-            temp = outlet_offx(1)
+            old_xoff = outlet_offx(1)
             tempu = outlet_offxu(1)
             If CType(outletOffX2.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX2.Text = CType(temp, String)
+                outletOffX2.Text = CType(old_xoff, String)
                 outletOffX2unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -758,7 +758,7 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                outletOffX2.Text = CType(temp, String)
+                outletOffX2.Text = CType(old_xoff, String)
                 outletOffX2unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -772,14 +772,14 @@ Partial Public Class Form10
     Private Sub outletoffx3_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_xoff As Double
             Dim tempu As Integer   '   for the units
             Dim gp_outlet As New Drawing2D.GraphicsPath
-            temp = outlet_offx(2)
+            old_xoff = outlet_offx(2)
             tempu = outlet_offxu(2)
             If CType(outletOffX3.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX3.Text = CType(temp, String)
+                outletOffX3.Text = CType(old_xoff, String)
                 outletOffX3unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -793,7 +793,7 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                outletOffX3.Text = CType(temp, String)
+                outletOffX3.Text = CType(old_xoff, String)
                 outletOffX3unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -807,14 +807,14 @@ Partial Public Class Form10
     Private Sub outletoffx4_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
 
-            Dim temp As Double
+            Dim old_xoff As Double
             Dim tempu As Integer   '   for the units
             Dim gp_outlet As New Drawing2D.GraphicsPath
-            temp = outlet_offx(3)
+            old_xoff = outlet_offx(3)
             tempu = outlet_offxu(3)
             If CType(outletOffX4.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
-                outletOffX4.Text = CType(temp, String)
+                outletOffX4.Text = CType(old_xoff, String)
                 outletOffX4unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
@@ -828,7 +828,7 @@ Partial Public Class Form10
                 update_crack = True
             Else
                 MsgBox("Supply intersects with other supplies or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                outletOffX4.Text = CType(temp, String)
+                outletOffX4.Text = CType(old_xoff, String)
                 outletOffX4unit.SelectedIndex = tempu
                 update_crack = False
                 Exit Sub
