@@ -15,15 +15,15 @@ Partial Public Class TFCrackRSDimForm
             ' The previous text and unit are captured before any check so both can be put back
             ' together on rejection; restoring only the text would leave it read in the newly
             ' chosen unit.
-            Dim templen = inlet_len
-            Dim templenunit = inlet_lunit
+            Dim old_len = inlet_len
+            Dim old_unit = inlet_lunit
             ' Visual Basic converts the Text to Double for this comparison, so text that is not a
             ' number raises an InvalidCastException here instead of reaching the message box. Zero
             ' is refused along with negatives, so a zero-size opening is never stored.
             If inletLen.Text <= 0 Then
                 MsgBox("Invalid Input")
-                inletLen.Text = templen
-                inletLenunit.SelectedIndex = templenunit
+                inletLen.Text = old_len
+                inletLenunit.SelectedIndex = old_unit
                 ' Every rejection clears update_crack, so the flag reflects only the most recent
                 ' Enter in any field, even if an earlier edit had set it True.
                 update_crack = False
@@ -38,8 +38,8 @@ Partial Public Class TFCrackRSDimForm
                 ' this limit here, not against the other returns' regions.
                 If nlen > ((max_inlet_len) + 0.000001) Then
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletLen.Text = templen
-                    inletLenunit.SelectedIndex = templenunit
+                    inletLen.Text = old_len
+                    inletLenunit.SelectedIndex = old_unit
                     update_crack = False
                 Else
                     ' The text as typed is stored, not nlen, so the unit index must be saved with
@@ -60,22 +60,22 @@ Partial Public Class TFCrackRSDimForm
     ''' </summary>
     Private Sub inletwid_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
-            Dim tempwid = inlet_wid
-            Dim tempwidunit = inlet_wunit
+            Dim old_wid = inlet_wid
+            Dim old_unit = inlet_wunit
             ' As for length, zero and negatives are refused, and non-numeric text fails in the
             ' conversion.
             If inletWid.Text <= 0 Then
                 MsgBox("Invalid Input")
-                inletWid.Text = tempwid
-                inletwidUnit.SelectedIndex = tempwidunit
+                inletWid.Text = old_wid
+                inletwidUnit.SelectedIndex = old_unit
                 update_crack = False
             Else
                 Dim nwid = 0.0
                 nwid = returntoInch(inletWid.Text, inletwidUnit.SelectedIndex)
                 If nwid > ((max_inlet_wid) + 0.000001) Then
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletWid.Text = tempwid
-                    inletwidUnit.SelectedIndex = tempwidunit
+                    inletWid.Text = old_wid
+                    inletwidUnit.SelectedIndex = old_unit
                     update_crack = False
                 Else
                     inlet_wid = inletWid.Text
@@ -95,13 +95,13 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffx1_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 0
-            Dim tempoffx1 = inlet_offx(i)
-            Dim tempoffx1unit = inlet_offxu(i)
+            Dim old_x = inlet_offx(i)
+            Dim old_xu = inlet_offxu(i)
             ' Only negatives are refused at this step; the overlap and bounds test follows.
             If inletOffX1.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffX1.Text = tempoffx1
-                inletOffX1unit.SelectedIndex = tempoffx1unit
+                inletOffX1.Text = old_x
+                inletOffX1unit.SelectedIndex = old_xu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -118,8 +118,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffX1.Text = tempoffx1
-                    inletOffX1unit.SelectedIndex = tempoffx1unit
+                    inletOffX1.Text = old_x
+                    inletOffX1unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
             End If
@@ -133,12 +133,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffx2_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 1
-            Dim tempoffx2 = inlet_offx(i)
-            Dim tempoffx2unit = inlet_offxu(i)
+            Dim old_x = inlet_offx(i)
+            Dim old_xu = inlet_offxu(i)
             If inletOffX2.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffX2.Text = tempoffx2
-                inletOffX2unit.SelectedIndex = tempoffx2unit
+                inletOffX2.Text = old_x
+                inletOffX2unit.SelectedIndex = old_xu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -163,8 +163,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffX2.Text = tempoffx2
-                    inletOffX2unit.SelectedIndex = tempoffx2unit
+                    inletOffX2.Text = old_x
+                    inletOffX2unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
             End If
@@ -177,12 +177,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffx3_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 2
-            Dim tempoffx3 = inlet_offx(i)
-            Dim tempoffx3unit = inlet_offxu(i)
+            Dim old_x = inlet_offx(i)
+            Dim old_xu = inlet_offxu(i)
             If inletOffX3.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffX3.Text = tempoffx3
-                inletOffX3unit.SelectedIndex = tempoffx3unit
+                inletOffX3.Text = old_x
+                inletOffX3unit.SelectedIndex = old_xu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -197,8 +197,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffX3.Text = tempoffx3
-                    inletOffX3unit.SelectedIndex = tempoffx3unit
+                    inletOffX3.Text = old_x
+                    inletOffX3unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
             End If
@@ -211,12 +211,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffx4_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 3
-            Dim tempoffx4 = inlet_offx(i)
-            Dim tempoffx4unit = inlet_offxu(i)
+            Dim old_x = inlet_offx(i)
+            Dim old_xu = inlet_offxu(i)
             If inletOffX4.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffX4.Text = tempoffx4
-                inletOffX4unit.SelectedIndex = tempoffx4unit
+                inletOffX4.Text = old_x
+                inletOffX4unit.SelectedIndex = old_xu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -232,8 +232,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffX4.Text = tempoffx4
-                    inletOffX4unit.SelectedIndex = tempoffx4unit
+                    inletOffX4.Text = old_x
+                    inletOffX4unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
             End If
@@ -246,12 +246,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffx5_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 4
-            Dim tempoffx5 = inlet_offx(i)
-            Dim tempoffx5unit = inlet_offxu(i)
+            Dim old_x = inlet_offx(i)
+            Dim old_xu = inlet_offxu(i)
             If inletOffX5.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffX5.Text = tempoffx5
-                inletOffX5unit.SelectedIndex = tempoffx5unit
+                inletOffX5.Text = old_x
+                inletOffX5unit.SelectedIndex = old_xu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -266,8 +266,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffX5.Text = tempoffx5
-                    inletOffX5unit.SelectedIndex = tempoffx5unit
+                    inletOffX5.Text = old_x
+                    inletOffX5unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
             End If
@@ -280,12 +280,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffx6_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 5
-            Dim tempoffx6 = inlet_offx(i)
-            Dim tempoffx6unit = inlet_offxu(i)
+            Dim old_x = inlet_offx(i)
+            Dim old_xu = inlet_offxu(i)
             If inletOffX6.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffX6.Text = tempoffx6
-                inletOffX6unit.SelectedIndex = tempoffx6unit
+                inletOffX6.Text = old_x
+                inletOffX6unit.SelectedIndex = old_xu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -300,8 +300,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffX6.Text = tempoffx6
-                    inletOffX6unit.SelectedIndex = tempoffx6unit
+                    inletOffX6.Text = old_x
+                    inletOffX6unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
             End If
@@ -315,12 +315,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffz1_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 0
-            Dim tempoffz1 = inlet_offz(i)
-            Dim tempoffz1unit = inlet_offzu(i)
+            Dim old_z = inlet_offz(i)
+            Dim old_zu = inlet_offzu(i)
             If inletOffZ1.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ1.Text = tempoffz1
-                inletOffZ1unit.SelectedIndex = tempoffz1unit
+                inletOffZ1.Text = old_z
+                inletOffZ1unit.SelectedIndex = old_zu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -336,8 +336,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffZ1.Text = tempoffz1
-                    inletOffZ1unit.SelectedIndex = tempoffz1unit
+                    inletOffZ1.Text = old_z
+                    inletOffZ1unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
             End If
@@ -351,12 +351,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffz2_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 1
-            Dim tempoffz2 = inlet_offz(i)
-            Dim tempoffz2unit = inlet_offzu(i)
+            Dim old_z = inlet_offz(i)
+            Dim old_zu = inlet_offzu(i)
             If inletOffZ2.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ2.Text = tempoffz2
-                inletOffZ2unit.SelectedIndex = tempoffz2unit
+                inletOffZ2.Text = old_z
+                inletOffZ2unit.SelectedIndex = old_zu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -377,8 +377,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffZ2.Text = tempoffz2
-                    inletOffZ2unit.SelectedIndex = tempoffz2unit
+                    inletOffZ2.Text = old_z
+                    inletOffZ2unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
             End If
@@ -391,12 +391,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffz3_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 2
-            Dim tempoffz3 = inlet_offz(i)
-            Dim tempoffz3unit = inlet_offzu(i)
+            Dim old_z = inlet_offz(i)
+            Dim old_zu = inlet_offzu(i)
             If inletOffZ3.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ3.Text = tempoffz3
-                inletOffZ3unit.SelectedIndex = tempoffz3unit
+                inletOffZ3.Text = old_z
+                inletOffZ3unit.SelectedIndex = old_zu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -411,8 +411,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffZ3.Text = tempoffz3
-                    inletOffZ3unit.SelectedIndex = tempoffz3unit
+                    inletOffZ3.Text = old_z
+                    inletOffZ3unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
             End If
@@ -425,12 +425,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffz4_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 3
-            Dim tempoffz4 = inlet_offz(i)
-            Dim tempoffz4unit = inlet_offzu(i)
+            Dim old_z = inlet_offz(i)
+            Dim old_zu = inlet_offzu(i)
             If inletOffZ4.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ4.Text = tempoffz4
-                inletOffZ4unit.SelectedIndex = tempoffz4unit
+                inletOffZ4.Text = old_z
+                inletOffZ4unit.SelectedIndex = old_zu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -445,8 +445,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffZ4.Text = tempoffz4
-                    inletOffZ4unit.SelectedIndex = tempoffz4unit
+                    inletOffZ4.Text = old_z
+                    inletOffZ4unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
             End If
@@ -459,12 +459,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffz5_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 4
-            Dim tempoffz5 = inlet_offz(i)
-            Dim tempoffz5unit = inlet_offzu(i)
+            Dim old_z = inlet_offz(i)
+            Dim old_zu = inlet_offzu(i)
             If inletOffZ5.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ5.Text = tempoffz5
-                inletOffZ5unit.SelectedIndex = tempoffz5unit
+                inletOffZ5.Text = old_z
+                inletOffZ5unit.SelectedIndex = old_zu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -480,8 +480,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffZ5.Text = tempoffz5
-                    inletOffZ5unit.SelectedIndex = tempoffz5unit
+                    inletOffZ5.Text = old_z
+                    inletOffZ5unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
             End If
@@ -494,12 +494,12 @@ Partial Public Class TFCrackRSDimForm
     Private Sub inletoffz6_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyValue = Keys.Enter Then
             Dim i = 5
-            Dim tempoffz6 = inlet_offz(i)
-            Dim tempoffz6unit = inlet_offzu(i)
+            Dim old_z = inlet_offz(i)
+            Dim old_zu = inlet_offzu(i)
             If inletOffZ6.Text < 0 Then
                 MsgBox("Invalid Input")
-                inletOffZ6.Text = tempoffz6
-                inletOffZ6unit.SelectedIndex = tempoffz6unit
+                inletOffZ6.Text = old_z
+                inletOffZ6unit.SelectedIndex = old_zu
                 update_crack = False
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
@@ -513,8 +513,8 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = True
                 Else
                     MsgBox("Return intersects with other returns or is going out of CRAC.", MsgBoxStyle.Information, "CoolSim")
-                    inletOffZ6.Text = tempoffz6
-                    inletOffZ6unit.SelectedIndex = tempoffz6unit
+                    inletOffZ6.Text = old_z
+                    inletOffZ6unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
             End If
