@@ -116,10 +116,10 @@ Public Class Form11
         ' checkSimname works on SimUserModule.SimName as already stored; the SimName text box is
         ' not read here.
         checkSimname()
-        ' s2 is the run folder that runModel fills. For example, SimLoc job-1 and SimName
+        ' simRunFolder is the run folder that runModel fills. For example, SimLoc job-1 and SimName
         ' simulation-1 give job-1\simulation-1. SimLoc is relative, so it resolves against the
         ' current directory.
-        s2 = SimUserModule.SimLoc & "\" & SimUserModule.SimName
+        simRunFolder = SimUserModule.SimLoc & "\" & SimUserModule.SimName
         Dim directoryname As String = System.IO.Directory.GetCurrentDirectory
         Dim d As String = directoryname
 
@@ -131,7 +131,7 @@ Public Class Form11
         Dim dirCreated As Boolean
         dirCreated = createDir(dire)
         d = dire & "\CoolSim_Files\CoolSim_Def"
-        s3 = dire & "\CoolSim_Files\CoolSim_Set"
+        coolSimSetFolder = dire & "\CoolSim_Files\CoolSim_Set"
         Dim simfilesflag As Boolean
         ' Three branches follow: run folder with the mesh file, run folder without it, and no run
         ' folder. Each branch signs in and checks the name against the project list before any
@@ -229,7 +229,7 @@ Public Class Form11
                             ' simflag stays True and the upload uses what is already in the
                             ' folder.
                             If newSimName(arrayProjectList) Then
-                                s2 = SimUserModule.SimLoc & "\" & SimUserModule.SimName
+                                simRunFolder = SimUserModule.SimLoc & "\" & SimUserModule.SimName
                                 simfilesflag = runModel()
                                 If simfilesflag Then
                                     simflag = True
@@ -314,7 +314,7 @@ Public Class Form11
                             frmw = New SimProgressForm
                             MsgBox("Another Simulation with this name exists, please provide a different Simulation Name")
                             If newSimName(arrayProjectList) Then
-                                s2 = SimUserModule.SimLoc & "\" & SimUserModule.SimName
+                                simRunFolder = SimUserModule.SimLoc & "\" & SimUserModule.SimName
                                 simflag = True
                                 Exit For
                             Else
@@ -408,7 +408,7 @@ Public Class Form11
                         frmw = New SimProgressForm
                         MsgBox("Another Simulation with this name exists, please provide a different Simulation Name")
                         If newSimName(arrayProjectList) Then
-                            s2 = SimUserModule.SimLoc & "\" & SimUserModule.SimName
+                            simRunFolder = SimUserModule.SimLoc & "\" & SimUserModule.SimName
                             simflag = True
                             Exit For
                         Else
@@ -551,7 +551,7 @@ Public Class Form11
         myProcessStartInfo.FileName = AppDir & "\new_gambit.bat"
         myProcessStartInfo.WindowStyle = ProcessWindowStyle.Hidden
         Dim d2 As String
-        d2 = s2
+        d2 = simRunFolder
         Dim dir_file As String
         dir_file = d2
         If System.IO.File.Exists(d2 & "\para.py") = True Then

@@ -458,8 +458,8 @@ Partial Public Class MainWindow
                 tpstr = tpstr.Remove(0, tmpInt + 1)
                 SimUserModule.astr = astr
                 SimUserModule.tpstr = tpstr
-                SimUserModule.s2 = s2
-                SimUserModule.s3 = s3
+                SimUserModule.simRunFolder = s2
+                SimUserModule.coolSimSetFolder = s3
                 ' Three working files sit beside the model: the base path plus "_model", "_py" and
                 ' "_problem".
                 SimUserModule.fname1 = fname.Remove(fname.Length - 4, 4) & "_model"
@@ -580,8 +580,8 @@ Partial Public Class MainWindow
                     tpstr = tpstr.Remove(0, tmpInt + 1)
                     SimUserModule.astr = astr
                     SimUserModule.tpstr = tpstr
-                    SimUserModule.s2 = s2
-                    SimUserModule.s3 = s3
+                    SimUserModule.simRunFolder = s2
+                    SimUserModule.coolSimSetFolder = s3
                     SimUserModule.fname1 = fname.Remove(fname.Length - 4, 4) & "_model"
                     SimUserModule.fname2 = fname.Remove(fname.Length - 4, 4) & "_py"
                     SimUserModule.fname3 = fname.Remove(fname.Length - 4, 4) & "_problem"

@@ -4,8 +4,8 @@ Module SimUserModule
     Public SimName As String
     Public SimLoc As String
     Public astr As String
-    Public s2 As String
-    Public s3 As String
+    Public simRunFolder As String
+    Public coolSimSetFolder As String
     Public tpstr As String
     Public fname1 As String
     Public fname2 As String
