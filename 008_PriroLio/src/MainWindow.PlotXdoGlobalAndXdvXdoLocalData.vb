@@ -448,8 +448,6 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
                 If SupCoolobject(supIdx).make = SupCoolList.XDV Then
-                    ' This local hides the class field flag inside the block.
-                    Dim flag As Boolean = True
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     gX = SupCoolobject(supIdx).SupCoolGraphicobject.X
@@ -671,8 +669,6 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         For supIdx = 0 To count_entities
             If SupCoolobject(supIdx).flag = True Then
                 If SupCoolobject(supIdx).make = SupCoolList.XDO Then
-                    ' This local hides the class field flag inside the block.
-                    Dim flag As Boolean = True
                     num_entities = True
                     ReDim supCoolArr(SupCoolobject(supIdx).num)
                     gX = SupCoolobject(supIdx).SupCoolGraphicobject.X

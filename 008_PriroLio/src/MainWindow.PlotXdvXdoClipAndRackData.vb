@@ -47,7 +47,6 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                 ' Only units with make 0 are drawn here. Units with make 1 are drawn by
                 ' plotXDOclipdata.
                 If SupCoolobject(i).make = SupCoolList.XDV Then
-                    Dim flag As Boolean = True
                     ' ReDim temp(num) creates num + 1 zeroed elements, indices 0 to num, and only
                     ' 0 to num - 1 are filled.
                     ReDim temp(SupCoolobject(i).num)

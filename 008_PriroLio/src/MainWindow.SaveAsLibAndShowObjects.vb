@@ -373,7 +373,6 @@ Partial Public Class MainWindow
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag = True Then
                 If SupCoolobject(i).make = SupCoolList.XDV Then
-                    Dim flag As Boolean = True
                     If SupCoolobject(i).visibility = False Then
                         Dim j As Integer
                         Dim k As Integer
@@ -408,7 +407,6 @@ Partial Public Class MainWindow
                             If SupCoolobject(i).fan3object(j) IsNot Nothing Then designsurface1.drawingObjects.Add(SupCoolobject(i).fan3object(j))
                         Next
                         If SupCoolobject(i).make = SupCoolList.XDO Then
-                            Dim flag1 As Boolean = True
                             For index = 0 To SupCoolobject(i).XDO.lineobject.Length - 1
                                 If SupCoolobject(i).XDO.lineobject(index) IsNot Nothing Then designsurface1.drawingObjects.Add(SupCoolobject(i).XDO.lineobject(index))
                             Next index
@@ -427,7 +425,6 @@ Partial Public Class MainWindow
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag = True Then
                 If SupCoolobject(i).make = SupCoolList.XDO Then
-                    Dim flag As Boolean = True
                     If SupCoolobject(i).visibility = False Then
                         Dim j As Integer
                         Dim k As Integer
@@ -461,7 +458,6 @@ Partial Public Class MainWindow
                             If SupCoolobject(i).fan3object(j) IsNot Nothing Then designsurface1.drawingObjects.Add(SupCoolobject(i).fan3object(j))
                         Next
                         If SupCoolobject(i).make = SupCoolList.XDO Then
-                            Dim flag1 As Boolean = True
                             For index = 0 To SupCoolobject(i).XDO.lineobject.Length - 1
                                 If SupCoolobject(i).XDO.lineobject(index) IsNot Nothing Then designsurface1.drawingObjects.Add(SupCoolobject(i).XDO.lineobject(index))
                             Next index
@@ -480,7 +476,6 @@ Partial Public Class MainWindow
         For i = 0 To SupCool_count - 1
             If SupCoolobject(i).flag = True Then
                 If SupCoolobject(i).make = SupCoolList.XDV Then
-                    Dim flag As Boolean = True
                     If SupCoolobject(i).visibility = True Then
                         Dim j As Integer
                         Dim k As Integer
@@ -511,7 +506,6 @@ Partial Public Class MainWindow
                             If SupCoolobject(i).fan3object(j) IsNot Nothing Then designsurface1.DeleteObject(SupCoolobject(i).fan3object(j))
                         Next
                         If SupCoolobject(i).make = SupCoolList.XDO Then
-                            Dim flag1 As Boolean = True
                             For index = 0 To SupCoolobject(i).XDO.lineobject.Length - 1
                                 If SupCoolobject(i).XDO.lineobject(index) IsNot Nothing Then designsurface1.DeleteObject(SupCoolobject(i).XDO.lineobject(index))
                             Next index
