@@ -111,10 +111,10 @@ namespace Welvoro.CoolSim.Scripts
                 }
 
                 //Unit Quantities
-                string lengthy = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Length", context);
-                string tempy = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Temperature", context);
-                string poweryy = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Power", context);
-                string flowyy = context.CurrentMainApplication.GetPreferredUnitsForQuantity("VolumeFlowRate", context);
+                string lengthUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Length", context);
+                string temperatureUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Temperature", context);
+                string powerUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Power", context);
+                string flowUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("VolumeFlowRate", context);
 
                 //Cycle Buttons    
                 dynamic rotBut = new BoolComm(false) { Name = "RotateXDO", Value = false };
@@ -143,7 +143,7 @@ namespace Welvoro.CoolSim.Scripts
                     dynamic gen = new DoubleComm { 
                         Name = name, 
                         Quantity = "Length", 
-                        PreferredUnits = lengthy 
+                        PreferredUnits = lengthUnits 
                     };                    
                     ga.AddToTemp(gen, context);
                 }
@@ -151,7 +151,7 @@ namespace Welvoro.CoolSim.Scripts
                 dynamic thermSetFld = new DoubleComm { 
                     Name = "ThermostatSetting", 
                     Quantity = "Temperature", 
-                    PreferredUnits = tempy 
+                    PreferredUnits = temperatureUnits 
                 };
                 ga.AddToTemp(thermSetFld, context);
 
@@ -160,28 +160,28 @@ namespace Welvoro.CoolSim.Scripts
                 dynamic tempDropFld = new DoubleComm { 
                     Name = "Temperature Drop", 
                     Quantity = "RelativeTemperature", 
-                    PreferredUnits = tempy 
+                    PreferredUnits = temperatureUnits 
                 };
                 ga.AddToTemp(tempDropFld, context);
                 
                 dynamic supplyTempFld = new DoubleComm { 
                     Name = "Supply Temperature", 
                     Quantity = "Temperature", 
-                    PreferredUnits = tempy 
+                    PreferredUnits = temperatureUnits 
                 };
                 ga.AddToTemp(supplyTempFld, context);
 
                 dynamic coolingCapFld = new DoubleComm { 
                     Name = "Cooling Capacity", 
                     Quantity = "CoolingCapacity", 
-                    PreferredUnits = poweryy 
+                    PreferredUnits = powerUnits 
                 };
                 ga.AddToTemp(coolingCapFld, context);
 
                 dynamic perfFlowFld = new DoubleComm { 
                     Name = "PerformanceFlow", 
                     Quantity = "VolumeFlowRate", 
-                    PreferredUnits = flowyy 
+                    PreferredUnits = flowUnits 
                 };
                 ga.AddToTemp(perfFlowFld, context);
                 
@@ -213,14 +213,14 @@ namespace Welvoro.CoolSim.Scripts
                     dynamic returnTempFld = new DoubleComm { 
                         Name = "PerformanceReturnTemperature_" + cnter, 
                         Quantity = "Temperature", 
-                        PreferredUnits = tempy 
+                        PreferredUnits = temperatureUnits 
                     };
                     ga.AddToTemp(returnTempFld, context);
 
                     dynamic perfVal = new DoubleComm { 
                         Name = "PerformanceData_" + cnter, 
                         Quantity = "CoolingCapacity", 
-                        PreferredUnits = poweryy 
+                        PreferredUnits = powerUnits 
                     };
                     ga.AddToTemp(perfVal, context);
 
@@ -238,16 +238,16 @@ namespace Welvoro.CoolSim.Scripts
                 //~~~
                 //GENERAL PAGE
                 //~~~
-                EditorGroupViewSpec beg = new EditorGroupViewSpec();
-                beg.Name = "General";
-                beg.Label = "General";
-                beg.ScrollType = ScrollTypes.Both;
+                EditorGroupViewSpec generalPage = new EditorGroupViewSpec();
+                generalPage.Name = "General";
+                generalPage.Label = "General";
+                generalPage.ScrollType = ScrollTypes.Both;
                 
 
                 // Each page is added to the target before its container spec is updated, so the
                 // aid sees it as part of the editor.
-                data.Add(beg);
-                ga.UpdateContainerViewSpec(beg, context);
+                data.Add(generalPage);
+                ga.UpdateContainerViewSpec(generalPage, context);
                 VerticalLayoutViewSpec vlGM = new VerticalLayoutViewSpec();
                 vlGM.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
                 vlGM.Name = "GeneralVertLayout";
@@ -255,7 +255,7 @@ namespace Welvoro.CoolSim.Scripts
                 vlGM.RightPadding = 15;
                 vlGM.TopPadding = 0;
                 vlGM.BottomPadding = 0;
-                beg.Add(vlGM);
+                generalPage.Add(vlGM);
 
                 LineGroupViewSpec lineGM = new LineGroupViewSpec();
                 lineGM.Name = "Group1";
@@ -267,13 +267,13 @@ namespace Welvoro.CoolSim.Scripts
                 // The make and model choices are fixed lists. Choices and ChoiceLabels must keep
                 // the same order and count, because the stored value is the entry that sits at the
                 // same position as the shown label.
-                ChoiceViewSpec mfGen1 = new ChoiceViewSpec { Name = "MakerName", Choices = "Liebert-XDV,Liebert-XDO", ChoiceLabels = "Liebert-XDV,Liebert-XDO" };
-                ga.UpdateViewSpecForPath("MakerName", mfGen1, context);
-                lineGM.Add(mfGen1);
+                ChoiceViewSpec makerChoice = new ChoiceViewSpec { Name = "MakerName", Choices = "Liebert-XDV,Liebert-XDO", ChoiceLabels = "Liebert-XDV,Liebert-XDO" };
+                ga.UpdateViewSpecForPath("MakerName", makerChoice, context);
+                lineGM.Add(makerChoice);
                 
-                ChoiceViewSpec mmf1 = new ChoiceViewSpec { Name = "ModelName", Choices = "XDV8,XDV10", ChoiceLabels = "XDV8,XDV10" };
-                ga.UpdateViewSpecForPath("ModelName", mmf1, context);
-                lineGM.Add(mmf1);                  
+                ChoiceViewSpec modelChoice = new ChoiceViewSpec { Name = "ModelName", Choices = "XDV8,XDV10", ChoiceLabels = "XDV8,XDV10" };
+                ga.UpdateViewSpecForPath("ModelName", modelChoice, context);
+                lineGM.Add(modelChoice);                  
 
                 //Color Group
                 LineGroupViewSpec colGrp = new LineGroupViewSpec {
@@ -291,12 +291,12 @@ namespace Welvoro.CoolSim.Scripts
                 //~~~
                 //GEOMETRY PAGE
                 //~~~
-                EditorGroupViewSpec beg2 = new EditorGroupViewSpec();
-                beg2.Name = "Geometry";
-                beg2.Label = "Geometry";
-                beg2.ScrollType = ScrollTypes.Both;
-                data.Add(beg2);
-                ga.UpdateContainerViewSpec(beg2, context);
+                EditorGroupViewSpec geometryPage = new EditorGroupViewSpec();
+                geometryPage.Name = "Geometry";
+                geometryPage.Label = "Geometry";
+                geometryPage.ScrollType = ScrollTypes.Both;
+                data.Add(geometryPage);
+                ga.UpdateContainerViewSpec(geometryPage, context);
                 
                 VerticalLayoutViewSpec vlGeo = new VerticalLayoutViewSpec();
                 vlGeo.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
@@ -308,7 +308,7 @@ namespace Welvoro.CoolSim.Scripts
                 vlGeo.RightPadding = 15;
                 vlGeo.RightMargin = 20;
                 ga.UpdateContainerViewSpec(vlGeo, context);
-                beg2.Add(vlGeo);
+                geometryPage.Add(vlGeo);
 
                 FlowLayoutViewSpec flRota = new FlowLayoutViewSpec { Name = "Rotate Buttons" };
                 vlGeo.Add(flRota);
@@ -335,12 +335,12 @@ namespace Welvoro.CoolSim.Scripts
                 //~~~
                 //THERMAL PROPERTIES PAGE
                 //~~~
-                EditorGroupViewSpec beg3 = new EditorGroupViewSpec();
-                beg3.Name = "Thermal Properties";
-                beg3.Label = "Specifications";
-                beg3.ScrollType = ScrollTypes.Both;
-                data.Add(beg3);
-                ga.UpdateContainerViewSpec(beg3, context);
+                EditorGroupViewSpec thermalPropertiesPage = new EditorGroupViewSpec();
+                thermalPropertiesPage.Name = "Thermal Properties";
+                thermalPropertiesPage.Label = "Specifications";
+                thermalPropertiesPage.ScrollType = ScrollTypes.Both;
+                data.Add(thermalPropertiesPage);
+                ga.UpdateContainerViewSpec(thermalPropertiesPage, context);
                 
                 VerticalLayoutViewSpec vlTPC = new VerticalLayoutViewSpec();
                 vlTPC.Name = "ThermalPropertiesLayout";
@@ -348,7 +348,7 @@ namespace Welvoro.CoolSim.Scripts
                 vlTPC.TopMargin = vlTPC.BottomMargin = vlTPC.LeftMargin = vlTPC.RightMargin = 5;
                 vlTPC.TopPadding = vlTPC.BottomPadding = vlTPC.LeftPadding = 5;
                 vlTPC.RightPadding = 20; 
-                beg3.Add(vlTPC);
+                thermalPropertiesPage.Add(vlTPC);
                 
                 LineGroupViewSpec lineTPC = new LineGroupViewSpec();
                 lineTPC.Name = "ThermalGroup";
@@ -360,13 +360,13 @@ namespace Welvoro.CoolSim.Scripts
 
                 // The stored method is one of these four strings. Any code that reads this value
                 // compares against the text, so renaming an entry changes the stored value.
-                ChoiceViewSpec cmc1 = new ChoiceViewSpec { 
+                ChoiceViewSpec coolingMethodChoice = new ChoiceViewSpec { 
                     Name = "Cooling Method Choice", 
                     Choices = "Cooling Capacity,Temperature Drop,Performance Data,Supply Temperature", 
                     ChoiceLabels = "Cooling Capacity,Temperature Drop,Performance Data,Supply Temperature" 
                 };
-                ga.UpdateViewSpecForPath("Cooling Method Choice", cmc1, context);
-                lineTPC.Add(cmc1);
+                ga.UpdateViewSpecForPath("Cooling Method Choice", coolingMethodChoice, context);
+                lineTPC.Add(coolingMethodChoice);
                 
                 ga.GetViewSpecForPath("Supply Temperature", lineTPC, true, context);
                 ga.GetViewSpecForPath("Temperature Drop", lineTPC, true, context);
@@ -386,88 +386,88 @@ namespace Welvoro.CoolSim.Scripts
                 ga.UpdateViewSpecForPath("Performance Button", pbwd, context);
                 flPerfLayout.Add(pbwd);
 
-                LineGroupViewSpec lineTPC2 = new LineGroupViewSpec();
-                lineTPC2.Name = "SupCoolStatus";
-                lineTPC2.Label = "SupCool Status";
-                lineTPC2.ShowBorder = true;
-                lineTPC2.MaximumLabelWidth = 150;
+                LineGroupViewSpec statusGroup = new LineGroupViewSpec();
+                statusGroup.Name = "SupCoolStatus";
+                statusGroup.Label = "SupCool Status";
+                statusGroup.ShowBorder = true;
+                statusGroup.MaximumLabelWidth = 150;
                 
-                vlTPC.Add(lineTPC2);
+                vlTPC.Add(statusGroup);
                 // One row and three columns, one per status radio button. The column widths below,
                 // 35, 35 and 30 pixels, follow the same order.
-                GridLayoutViewSpec gridperfStat = new GridLayoutViewSpec();
-                gridperfStat.Name = "SupCoolStatus1";
-                gridperfStat.Label = "SupCool Status";
-                gridperfStat.Height = -1;
-                gridperfStat.NumRows = 1;
-                gridperfStat.NumCols = 3;
-                lineTPC2.Add(gridperfStat);
+                GridLayoutViewSpec statusGrid = new GridLayoutViewSpec();
+                statusGrid.Name = "SupCoolStatus1";
+                statusGrid.Label = "SupCool Status";
+                statusGrid.Height = -1;
+                statusGrid.NumRows = 1;
+                statusGrid.NumCols = 3;
+                statusGroup.Add(statusGrid);
                 
                 ColumnViewSpec colCoilOn = new ColumnViewSpec { Name = "CoilOnColumn", ColumnType = ColumnSizeType.Absolute, ColumnSize = 35 };
-                gridperfStat.Add(colCoilOn);
+                statusGrid.Add(colCoilOn);
                 ColumnViewSpec colCoilOff = new ColumnViewSpec { Name = "CoilOffColumn", ColumnType = ColumnSizeType.Absolute, ColumnSize = 35 };
-                gridperfStat.Add(colCoilOff);
+                statusGrid.Add(colCoilOff);
                 ColumnViewSpec colFanOn = new ColumnViewSpec { Name = "FanOnColumn", ColumnType = ColumnSizeType.Absolute, ColumnSize = 30 };
-                gridperfStat.Add(colFanOn);
+                statusGrid.Add(colFanOn);
 
                 // The three radio buttons share the status group. The grid cells place them left
                 // to right as coil on, coil off and fan only.
-                RadioButtonViewSpec c1 = new RadioButtonViewSpec();
-                c1.Name = "Local Coil On";                
-                c1.TopPadding = 0;                
-                gridperfStat.Add(c1);
-                ga.UpdateViewSpecForPath("Local Coil On", c1, context);
+                RadioButtonViewSpec coilOnButton = new RadioButtonViewSpec();
+                coilOnButton.Name = "Local Coil On";                
+                coilOnButton.TopPadding = 0;                
+                statusGrid.Add(coilOnButton);
+                ga.UpdateViewSpecForPath("Local Coil On", coilOnButton, context);
 
                 // Row 1 with column 0 is the first slot of the one-row grid.
-                GridCellViewSpec c1cell = new GridCellViewSpec { Name = "CellInfo", Row = 1, Column = 0 };
-                c1.Add(c1cell);
+                GridCellViewSpec coilOnCell = new GridCellViewSpec { Name = "CellInfo", Row = 1, Column = 0 };
+                coilOnButton.Add(coilOnCell);
 
-                RadioButtonViewSpec c3 = new RadioButtonViewSpec();
-                c3.Name = "Local Coil Off";
+                RadioButtonViewSpec coilOffButton = new RadioButtonViewSpec();
+                coilOffButton.Name = "Local Coil Off";
                 
-                c3.TopPadding = 0;
+                coilOffButton.TopPadding = 0;
                 
-                gridperfStat.Add(c3);
-                ga.UpdateViewSpecForPath("Local Coil Off", c3, context);
+                statusGrid.Add(coilOffButton);
+                ga.UpdateViewSpecForPath("Local Coil Off", coilOffButton, context);
 
-                GridCellViewSpec c3cell = new GridCellViewSpec { Name = "CellInfo", Row = 1, Column = 1 };
-                c3.Add(c3cell);
+                GridCellViewSpec coilOffCell = new GridCellViewSpec { Name = "CellInfo", Row = 1, Column = 1 };
+                coilOffButton.Add(coilOffCell);
 
-                RadioButtonViewSpec c2 = new RadioButtonViewSpec();
-                c2.Name = "Local Fan On";                
-                c2.TopPadding = 0;               
-                gridperfStat.Add(c2);
-                ga.UpdateViewSpecForPath("Local Fan On", c2, context);
+                RadioButtonViewSpec fanOnButton = new RadioButtonViewSpec();
+                fanOnButton.Name = "Local Fan On";                
+                fanOnButton.TopPadding = 0;               
+                statusGrid.Add(fanOnButton);
+                ga.UpdateViewSpecForPath("Local Fan On", fanOnButton, context);
 
-                GridCellViewSpec c2cell = new GridCellViewSpec { Name = "CellInfo", Row = 1, Column = 2 };
-                c2.Add(c2cell);
+                GridCellViewSpec fanOnCell = new GridCellViewSpec { Name = "CellInfo", Row = 1, Column = 2 };
+                fanOnButton.Add(fanOnCell);
 
                 // The returned spec is narrowed to 50 because the value is at most 2.
                 dynamic nFd = ga.GetViewSpecForPath("NumberOfFans", lineTPC, true, context);
                 nFd.MaximumWidth = 50;
 
                 // The frequency is stored as the label text, such as "60 Hz", not as a number.
-                ChoiceViewSpec cmf11 = new ChoiceViewSpec { Name = "RatedFrequency", Choices = "50 Hz,60 Hz", ChoiceLabels = "50 Hz,60 Hz"};
-                cmf11.Height = 30;
-                ga.UpdateViewSpecForPath("RatedFrequency", cmf11, context);
-                lineTPC.Add(cmf11);
+                ChoiceViewSpec frequencyChoice = new ChoiceViewSpec { Name = "RatedFrequency", Choices = "50 Hz,60 Hz", ChoiceLabels = "50 Hz,60 Hz"};
+                frequencyChoice.Height = 30;
+                ga.UpdateViewSpecForPath("RatedFrequency", frequencyChoice, context);
+                lineTPC.Add(frequencyChoice);
 
                 ga.GetViewSpecForPath("Flow Rate", lineTPC, true, context);               
 
                 //Table
                 //-----
-                EditorGroupViewSpec beg4 = new EditorGroupViewSpec();
-                beg4.Name = "Performance";
-                beg4.Label = "Performance";
-                beg4.ScrollType = ScrollTypes.Both;
-                data.Add(beg4);
-                ga.UpdateContainerViewSpec(beg4, context);
+                EditorGroupViewSpec performancePage = new EditorGroupViewSpec();
+                performancePage.Name = "Performance";
+                performancePage.Label = "Performance";
+                performancePage.ScrollType = ScrollTypes.Both;
+                data.Add(performancePage);
+                ga.UpdateContainerViewSpec(performancePage, context);
 
                 VerticalLayoutViewSpec vlPerf = new VerticalLayoutViewSpec();
                 vlPerf.Name = "PerformanceVertLayout";
                 vlPerf.IgnoreLabels = true;
                 vlPerf.ScrollType = ScrollTypes.Both;
-                beg4.Add(vlPerf);
+                performancePage.Add(vlPerf);
 
                 LineGroupViewSpec linePerf = new LineGroupViewSpec();
                 linePerf.Name = "PerformanceGroup";
@@ -483,20 +483,20 @@ namespace Welvoro.CoolSim.Scripts
                 ga.GetViewSpecForPath("ThermostatSetting", linePerf, true, context);
                 ga.GetViewSpecForPath("PerformanceFlow", linePerf, true, context);
 
-                TableInputListViewSpec ilr = new TableInputListViewSpec();
-                ilr.Name = "PerformanceTable";
+                TableInputListViewSpec performanceTable = new TableInputListViewSpec();
+                performanceTable.Name = "PerformanceTable";
                 // The table is bound to this aid's GUID, so its rows resolve against the same
                 // temporary store the performance fields were added to.
-                ilr.DataPath = ga.GUID;
-                ilr.HasHeader = true;
-                ilr.NumCols = 3;
-                ilr.Height = 475;
+                performanceTable.DataPath = ga.GUID;
+                performanceTable.HasHeader = true;
+                performanceTable.NumCols = 3;
+                performanceTable.Height = 475;
                 // Only two rows are visible at a time; the rest of the 20 rows are reached by
                 // scrolling inside the 475-pixel table.
-                ilr.MaximumVisibleRows = 2;
-                ga.UpdateContainerViewSpec(ilr, context);
-                List<string> hdrr2 = new List<string> { "#", "Return Temperature","Cooling Measure" };
-                ilr.AddHeaderLabels(hdrr2);
+                performanceTable.MaximumVisibleRows = 2;
+                ga.UpdateContainerViewSpec(performanceTable, context);
+                List<string> headerLabels = new List<string> { "#", "Return Temperature","Cooling Measure" };
+                performanceTable.AddHeaderLabels(headerLabels);
                 cnt = 0;
                 // One row per stored point, shown as rows 1 to 20 for indices 0 to 19. Each row
                 // pairs a return temperature with a cooling value. Changing RangeMax changes both
@@ -509,31 +509,31 @@ namespace Welvoro.CoolSim.Scripts
                     string pdrQ = "PerformanceData_" + cnter;
 
                     List<string> hdr = new List<string> { pdrP, pdrQ };                    
-                    ilr.AddRowData((cnt + 1).ToString(),hdr,context); 
+                    performanceTable.AddRowData((cnt + 1).ToString(),hdr,context); 
 
                     cnt++;
                 }            
-                vlPerf.Add(ilr);
+                vlPerf.Add(performanceTable);
 
                 //Advanced Mode Page
                 bool Beta = ((IPreferencesComm)app["Preferences"]).GetPreferenceAsBool("Advanced", "Beta Mode", context);
-                EditorGroupViewSpec egv14 = new EditorGroupViewSpec();
-                egv14.Name = "Advanced";
-                egv14.Label = "Advanced";
-                egv14.ScrollType = ScrollTypes.Both;
+                EditorGroupViewSpec advancedPage = new EditorGroupViewSpec();
+                advancedPage.Name = "Advanced";
+                advancedPage.Label = "Advanced";
+                advancedPage.ScrollType = ScrollTypes.Both;
                 
                 // The Advanced page is always built but is only added to the editor in beta mode.
                 if (Beta == true)
                 {
-                    data.Add(egv14);                    
+                    data.Add(advancedPage);                    
                 }                
 
                 //Update Viewspecs
-                ga.UpdateContainerViewSpec(egv14, context);
+                ga.UpdateContainerViewSpec(advancedPage, context);
                 VerticalLayoutViewSpec vlShh = new VerticalLayoutViewSpec();
                 vlShh.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
                 vlShh.Name = "AdvancedVertLayout";
-                egv14.Add(vlShh);
+                advancedPage.Add(vlShh);
                 
                 ga.UpdateContainerViewSpec(vlShh, context);
                 // The analyzer is set up only when the application runs in debug mode, whether or
