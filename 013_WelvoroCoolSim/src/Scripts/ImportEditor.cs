@@ -23,18 +23,18 @@ namespace Welvoro.CoolSim.Scripts
 		public override bool CanRun(ICommContext context)
 		{
 			bool result = false;
-			dynamic tempArg0 = context.GetDataItem("RuleAction");
+			dynamic ruleAction = context.GetDataItem("RuleAction");
 			// check rule action
-			if (!Equals(tempArg0, "BuildSpec"))
+			if (!Equals(ruleAction, "BuildSpec"))
 			{
 				result = true;
 			}
 
 			// check target
-			dynamic tempArg1 = context.GetObject("Target");
+			dynamic target = context.GetObject("Target");
 
 			// target must be an editor view spec
-			if (!result && !CommFactory.IsOfType(tempArg1.GetType(), "EditorViewSpec"))
+			if (!result && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
 			{
 				result = true;
 			}
@@ -96,69 +96,69 @@ namespace Welvoro.CoolSim.Scripts
 			guiLibrarySetupAid.AddToTemp(xmlPlacement, context);
 			// No view spec below is bound to "LastInputType". It is only placed in the temporary
 			// container.
-			StringComm InputType = new StringComm (); 
-			InputType.Name = "LastInputType"; 
-			guiLibrarySetupAid.AddToTemp(InputType, context); 
+			StringComm lastInputType = new StringComm (); 
+			lastInputType.Name = "LastInputType"; 
+			guiLibrarySetupAid.AddToTemp(lastInputType, context); 
 
 			//
 			//    Create your top level ViewSpec which drives editor group
 			//
-			EditorGroupViewSpec advancedGroup = new EditorGroupViewSpec();
-			advancedGroup.Name = "Import";
-			advancedGroup.Label = "Import Objects";
-			advancedGroup.ScrollType = ScrollTypes.Both;
+			EditorGroupViewSpec importGroup = new EditorGroupViewSpec();
+			importGroup.Name = "Import";
+			importGroup.Label = "Import Objects";
+			importGroup.ScrollType = ScrollTypes.Both;
 			// The group is added to the target before UpdateContainerViewSpec is called, and the
 			// "Advanced" group later follows the same order.
-			target.Add(advancedGroup);
-			guiLibrarySetupAid.UpdateContainerViewSpec(advancedGroup, context);
+			target.Add(importGroup);
+			guiLibrarySetupAid.UpdateContainerViewSpec(importGroup, context);
 			//
 			//    Description of CSV type of inputs
 			//
 			VerticalLayoutViewSpec completeLayout = new VerticalLayoutViewSpec();
 			completeLayout.Name = "ImportLayout";
-			advancedGroup.Add(completeLayout);
-			LineGroupViewSpec csvGroup = new LineGroupViewSpec();
-			csvGroup.Name = "Input Group";
-			csvGroup.Label = "Input";
-			csvGroup.ShowBorder = true;
-			completeLayout.Add(csvGroup);
-			GridLayoutViewSpec grid2 = new GridLayoutViewSpec();
-			grid2.Name = "InputFileTypeChoiceLayout";
+			importGroup.Add(completeLayout);
+			LineGroupViewSpec inputGroup = new LineGroupViewSpec();
+			inputGroup.Name = "Input Group";
+			inputGroup.Label = "Input";
+			inputGroup.ShowBorder = true;
+			completeLayout.Add(inputGroup);
+			GridLayoutViewSpec inputTypeGrid = new GridLayoutViewSpec();
+			inputTypeGrid.Name = "InputFileTypeChoiceLayout";
 			// Height -1 is passed as given. The two 50 percent columns split the row evenly, one
 			// radio button per column.
-			grid2.Height = -1;
-			grid2.NumRows = 1;
-			grid2.NumCols = 2;
-			csvGroup.Add(grid2);
+			inputTypeGrid.Height = -1;
+			inputTypeGrid.NumRows = 1;
+			inputTypeGrid.NumCols = 2;
+			inputGroup.Add(inputTypeGrid);
 			// make columns
-			grid2.Add(new ColumnViewSpec { Name = "CSVColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
-			grid2.Add(new ColumnViewSpec { Name = "XMLColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
+			inputTypeGrid.Add(new ColumnViewSpec { Name = "CSVColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
+			inputTypeGrid.Add(new ColumnViewSpec { Name = "XMLColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
 		
 			//
 			//    Setting up input type radio group with 2 radio buttons.
 			//
-			RadioButtonViewSpec tempSpec01 = new RadioButtonViewSpec();
-			tempSpec01.Name = "CSV";
-			tempSpec01.TopPadding = 0;
-			grid2.Add(tempSpec01);
-			guiLibrarySetupAid.UpdateViewSpecForPath("CSV", tempSpec01, context);
+			RadioButtonViewSpec csvButton = new RadioButtonViewSpec();
+			csvButton.Name = "CSV";
+			csvButton.TopPadding = 0;
+			inputTypeGrid.Add(csvButton);
+			guiLibrarySetupAid.UpdateViewSpecForPath("CSV", csvButton, context);
 			// This places the CSV button in row 0, column 0 of the 1 x 2 grid. The XML button uses
 			// column 1. Both must stay inside NumRows by NumCols.
-			tempSpec01.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 0 });
-			RadioButtonViewSpec tempSpec02 = new RadioButtonViewSpec();
-			tempSpec02.Name = "XML";
-            tempSpec02.TopPadding = 0;
-			grid2.Add(tempSpec02);
-			guiLibrarySetupAid.UpdateViewSpecForPath("XML", tempSpec02, context);
-			tempSpec02.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 1 });
-			FileViewSpec tempSpec0 = new FileViewSpec();
-			tempSpec0.Name = "Input File";
-			tempSpec0.Label = "...";
-			tempSpec0.FileViewType = FileViewSpecType.OpenFile;
-			csvGroup.Add(tempSpec0);
+			csvButton.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 0 });
+			RadioButtonViewSpec xmlButton = new RadioButtonViewSpec();
+			xmlButton.Name = "XML";
+            xmlButton.TopPadding = 0;
+			inputTypeGrid.Add(xmlButton);
+			guiLibrarySetupAid.UpdateViewSpecForPath("XML", xmlButton, context);
+			xmlButton.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 1 });
+			FileViewSpec inputFileSpec = new FileViewSpec();
+			inputFileSpec.Name = "Input File";
+			inputFileSpec.Label = "...";
+			inputFileSpec.FileViewType = FileViewSpecType.OpenFile;
+			inputGroup.Add(inputFileSpec);
 
 			// Input file settings
-			guiLibrarySetupAid.UpdateViewSpecForPath("Input File", tempSpec0, context);
+			guiLibrarySetupAid.UpdateViewSpecForPath("Input File", inputFileSpec, context);
 
 			// CSV
 			LineGroupViewSpec csvFileGroup = new LineGroupViewSpec();
@@ -169,13 +169,13 @@ namespace Welvoro.CoolSim.Scripts
 			//
 			//    Setting up placement path
 			//
-			PathViewSpec tempSpec1 = new PathViewSpec();
-			tempSpec1.Name = "Placement";
-			tempSpec1.Label = "...";
-			csvFileGroup.Add(tempSpec1);
-			guiLibrarySetupAid.UpdateViewSpecForPath("Placement", tempSpec1, context);
+			PathViewSpec placementPath = new PathViewSpec();
+			placementPath.Name = "Placement";
+			placementPath.Label = "...";
+			csvFileGroup.Add(placementPath);
+			guiLibrarySetupAid.UpdateViewSpecForPath("Placement", placementPath, context);
 			// The CSV placement browses libraries only.
-			InitializePathBrowser(context, tempSpec1, true, false);
+			InitializePathBrowser(context, placementPath, true, false);
 
 			// XML
 			LineGroupViewSpec xmlFileGroup = new LineGroupViewSpec();
@@ -183,66 +183,66 @@ namespace Welvoro.CoolSim.Scripts
 			xmlFileGroup.Label = "Native XML Input";
 			xmlFileGroup.ShowBorder = true;
 			completeLayout.Add(xmlFileGroup);
-			PathViewSpec tempSpec2 = new PathViewSpec();
-			tempSpec2.Name = "XMLPlacement";
-			tempSpec2.Label = "...";
-			xmlFileGroup.Add(tempSpec2);
-			guiLibrarySetupAid.UpdateViewSpecForPath("XMLPlacement", tempSpec2, context);
+			PathViewSpec xmlPlacementPath = new PathViewSpec();
+			xmlPlacementPath.Name = "XMLPlacement";
+			xmlPlacementPath.Label = "...";
+			xmlFileGroup.Add(xmlPlacementPath);
+			guiLibrarySetupAid.UpdateViewSpecForPath("XMLPlacement", xmlPlacementPath, context);
 			// The XML placement browses packages only.
-			InitializePathBrowser(context, tempSpec2, false, true);
+			InitializePathBrowser(context, xmlPlacementPath, false, true);
 			// Ignore root option
 			guiLibrarySetupAid.GetViewSpecForPath("IgnoreRootInXML", xmlFileGroup, true, context);
 
 			//
 			//    Description of Advanced features
 			//
-			EditorGroupViewSpec advFileSpec2 = new EditorGroupViewSpec();
-			advFileSpec2.Name = "Advanced";
-			advFileSpec2.Label = "Advanced";
-			advFileSpec2.ScrollType = ScrollTypes.Both;
-			target.Add(advFileSpec2);
-			guiLibrarySetupAid.UpdateContainerViewSpec(advFileSpec2, context);
+			EditorGroupViewSpec advancedGroup = new EditorGroupViewSpec();
+			advancedGroup.Name = "Advanced";
+			advancedGroup.Label = "Advanced";
+			advancedGroup.ScrollType = ScrollTypes.Both;
+			target.Add(advancedGroup);
+			guiLibrarySetupAid.UpdateContainerViewSpec(advancedGroup, context);
 			VerticalLayoutViewSpec completeAdvance = new VerticalLayoutViewSpec();
 			completeAdvance.Name = "AdvancedLayout";
-			advFileSpec2.Add(completeAdvance);
-			LineGroupViewSpec csvTransformation = new LineGroupViewSpec();
-			csvTransformation.Name = "Transformation Group";
-			csvTransformation.Label = "Transformation";
-			csvTransformation.ShowBorder = true;
-			completeAdvance.Add(csvTransformation);
-			GridLayoutViewSpec grid1 = new GridLayoutViewSpec();
-			grid1.Name = "TransformationChoiceLayout";
-			grid1.Height = -1;
-			grid1.NumRows = 1;
-			grid1.NumCols = 2;
-			csvTransformation.Add(grid1);
+			advancedGroup.Add(completeAdvance);
+			LineGroupViewSpec transformationGroup = new LineGroupViewSpec();
+			transformationGroup.Name = "Transformation Group";
+			transformationGroup.Label = "Transformation";
+			transformationGroup.ShowBorder = true;
+			completeAdvance.Add(transformationGroup);
+			GridLayoutViewSpec transformationGrid = new GridLayoutViewSpec();
+			transformationGrid.Name = "TransformationChoiceLayout";
+			transformationGrid.Height = -1;
+			transformationGrid.NumRows = 1;
+			transformationGrid.NumCols = 2;
+			transformationGroup.Add(transformationGrid);
 			// COLUMNS
-			grid1.Add(new ColumnViewSpec { Name = "DirectColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
-			grid1.Add(new ColumnViewSpec { Name = "XSLColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
+			transformationGrid.Add(new ColumnViewSpec { Name = "DirectColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
+			transformationGrid.Add(new ColumnViewSpec { Name = "XSLColumn", ColumnType = ColumnSizeType.Percent, ColumnSize = 50f });
 			//
 			//    Setting up transformation radio group with 2 radio buttons.
 			//
-			RadioButtonViewSpec tempSpec11 = new RadioButtonViewSpec();
+			RadioButtonViewSpec directButton = new RadioButtonViewSpec();
 			// Direct and XSL use the same grid layout as CSV and XML: row 0, columns 0 and 1.
-			tempSpec11.Name = "Direct";
-            tempSpec11.TopPadding = 0;
-			grid1.Add(tempSpec11);
-			guiLibrarySetupAid.UpdateViewSpecForPath("Direct", tempSpec11, context);
-			tempSpec11.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 0 });
-			RadioButtonViewSpec tempSpec12 = new RadioButtonViewSpec();
-			tempSpec12.Name = "XSL";
-            tempSpec12.TopPadding = 0;
-			grid1.Add(tempSpec12);
-			guiLibrarySetupAid.UpdateViewSpecForPath("XSL", tempSpec12, context);
-			tempSpec12.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 1 });
-			FileViewSpec tempSpec10 = new FileViewSpec();
-			tempSpec10.Name = "Transform File";
-			tempSpec10.Label = "...";
-			tempSpec10.FileViewType = FileViewSpecType.OpenFile;
-			csvTransformation.Add(tempSpec10);
+			directButton.Name = "Direct";
+            directButton.TopPadding = 0;
+			transformationGrid.Add(directButton);
+			guiLibrarySetupAid.UpdateViewSpecForPath("Direct", directButton, context);
+			directButton.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 0 });
+			RadioButtonViewSpec xslButton = new RadioButtonViewSpec();
+			xslButton.Name = "XSL";
+            xslButton.TopPadding = 0;
+			transformationGrid.Add(xslButton);
+			guiLibrarySetupAid.UpdateViewSpecForPath("XSL", xslButton, context);
+			xslButton.Add(new GridCellViewSpec { Name = "CellInfo", Row = 0, Column = 1 });
+			FileViewSpec transformFileSpec = new FileViewSpec();
+			transformFileSpec.Name = "Transform File";
+			transformFileSpec.Label = "...";
+			transformFileSpec.FileViewType = FileViewSpecType.OpenFile;
+			transformationGroup.Add(transformFileSpec);
 
 			// Transform file settings
-			guiLibrarySetupAid.UpdateViewSpecForPath("Transform File", tempSpec10, context);
+			guiLibrarySetupAid.UpdateViewSpecForPath("Transform File", transformFileSpec, context);
 
 			// Analyzer
 			EditorAnalyzerViewSpec analyzer = new EditorAnalyzerViewSpec();
@@ -325,16 +325,16 @@ namespace Welvoro.CoolSim.Scripts
 			context.CurrentMainApplication.GetChildDocuments(ref packages, false);
 			foreach (IPackageComm package in packages)
 			{
-				NullProxyViewSpec p = new NullProxyViewSpec();
-				p.Name = package.Name;
-				p.Description = package.Description;
-				p.Label = package.Name;
-				p.SelectedIndex = 1;
-				p.DataPath = package.GUID;
-				p.Selected = false;
-				parent.Add(p);
+				NullProxyViewSpec packageView = new NullProxyViewSpec();
+				packageView.Name = package.Name;
+				packageView.Description = package.Description;
+				packageView.Label = package.Name;
+				packageView.SelectedIndex = 1;
+				packageView.DataPath = package.GUID;
+				packageView.Selected = false;
+				parent.Add(packageView);
 				// Each package is added to the tree before its children are filled in below it.
-				AddChildrenToPath(context, package, p);
+				AddChildrenToPath(context, package, packageView);
 			}
 		}
 
@@ -348,17 +348,17 @@ namespace Welvoro.CoolSim.Scripts
 			obj.GetChildDocuments(ref subDocuments, false);
 			foreach (var doc in subDocuments)
 			{
-				NullProxyViewSpec c = new NullProxyViewSpec();
-				c.Name = doc.Name;
-				c.Description = doc.Description;
-				c.Label = doc.Name;
-				c.SelectedIndex = 2;
-				c.DataPath = doc.GUID;
-				c.Selected = true;
-				parent.Add(c);
+				NullProxyViewSpec childView = new NullProxyViewSpec();
+				childView.Name = doc.Name;
+				childView.Description = doc.Description;
+				childView.Label = doc.Name;
+				childView.SelectedIndex = 2;
+				childView.DataPath = doc.GUID;
+				childView.Selected = true;
+				parent.Add(childView);
 				// This recurses into the child's own sub-documents, so the nodes mirror the tree
 				// from this document downward.
-				AddChildrenToPath(context, doc, c);
+				AddChildrenToPath(context, doc, childView);
 			}
 		}
 	}
