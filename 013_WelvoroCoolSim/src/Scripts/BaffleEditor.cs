@@ -91,38 +91,38 @@ namespace Welvoro.CoolSim.Scripts
             
             // The Geometry tab is added to the target before its contents are built, which makes
             // it the first tab.
-            var grp1ViewSpec = new EditorGroupViewSpec() { Name = "Geometry", Label = "Geometry", ScrollType = ScrollTypes.Both };
-            targetDyn.Add(grp1ViewSpec);
-            guiAid.UpdateContainerViewSpec(grp1ViewSpec, context);
+            var geometryTab = new EditorGroupViewSpec() { Name = "Geometry", Label = "Geometry", ScrollType = ScrollTypes.Both };
+            targetDyn.Add(geometryTab);
+            guiAid.UpdateContainerViewSpec(geometryTab, context);
 
             var masterviewspec = new VerticalLayoutViewSpec() { Name = "GeneralVertLayout", Dock = AlignmentTypes.DockTop, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 5 };
-            grp1ViewSpec.Add(masterviewspec);
-            var g1 = new LineGroupViewSpec() { Name = "Group1", Label = "", ShowBorder = false };
+            geometryTab.Add(masterviewspec);
+            var locationPlaneGroup = new LineGroupViewSpec() { Name = "Group1", Label = "", ShowBorder = false };
     
-            masterviewspec.Add(g1);
+            masterviewspec.Add(locationPlaneGroup);
 
             // The stored choice values and the labels shown to the user are separate lists; the
             // two lists match by position, so "Custom" appears as "General".
             var locationVS = new ChoiceViewSpec() { Name = "Location", AvailableChoices = "Custom,InRoom,InPlenum,InCeiling,", ChoiceLabels = "General,In Room,In Plenum,In Ceiling,", Choices = "Custom,InRoom,InPlenum,InCeiling,"};
             guiAid.UpdateViewSpecForPath("Location", locationVS, context);
-            g1.Add(locationVS);
+            locationPlaneGroup.Add(locationVS);
 
             var planeVS = new ChoiceViewSpec() { Name = "Plane", Choices = "XY,YZ,XZ", ChoiceLabels = "X-Y,Y-Z,X-Z", AvailableChoices = "XY,YZ,XZ"};
             guiAid.UpdateViewSpecForPath("Plane", planeVS, context);
-            g1.Add(planeVS);
+            locationPlaneGroup.Add(planeVS);
 
-            var g2 = new LineGroupViewSpec() { Name = "Group2", Label = "", ShowBorder = false };
-            masterviewspec.Add(g2);
+            var startPointGroup = new LineGroupViewSpec() { Name = "Group2", Label = "", ShowBorder = false };
+            masterviewspec.Add(startPointGroup);
     
-            // The start point fields always appear; the end point fields in g4 follow the "Use End
-            // Points" / "Use Size" choice made in g3.
-            guiAid.GetViewSpecForPath("Start Point X", g2, true, context);
-            guiAid.GetViewSpecForPath("Start Point Z", g2, true, context);
-            guiAid.GetViewSpecForPath("Start Point Y", g2, true, context);
-            GroupViewSpec g3 = new GroupViewSpec() { Name = "Geometry Preference", Label = "Geometry Preference" };
-            masterviewspec.Add(g3);
+            // The start point fields always appear; the end point fields in endPointGroup follow
+            // the "Use End Points" / "Use Size" choice made in geometryPreferenceGroup.
+            guiAid.GetViewSpecForPath("Start Point X", startPointGroup, true, context);
+            guiAid.GetViewSpecForPath("Start Point Z", startPointGroup, true, context);
+            guiAid.GetViewSpecForPath("Start Point Y", startPointGroup, true, context);
+            GroupViewSpec geometryPreferenceGroup = new GroupViewSpec() { Name = "Geometry Preference", Label = "Geometry Preference" };
+            masterviewspec.Add(geometryPreferenceGroup);
             HorizontalLayoutViewSpec endPoint = new HorizontalLayoutViewSpec() { Name = "EndPointHorizLayout", Width = -1, NumCols = 4, SetAutoSizeAtLayout = true };
-            g3.Add(endPoint);
+            geometryPreferenceGroup.Add(endPoint);
             var endPt = new RadioButtonViewSpec() { Name = "Use End Points" };
             endPoint.Add(endPt);
             guiAid.UpdateViewSpecForPath("Use End Points", endPt, context);
@@ -130,24 +130,24 @@ namespace Welvoro.CoolSim.Scripts
             endPoint.Add(size);
             guiAid.UpdateViewSpecForPath("Use Size", size, context);
 
-            var g4 = new LineGroupViewSpec() { Name = "End Point Group", Label = "", ShowBorder = false };
-            guiAid.UpdateContainerViewSpec(g4, context);
-            masterviewspec.Add(g4);
-            guiAid.GetViewSpecForPath("End Point X", g4, true, context);
-            guiAid.GetViewSpecForPath("End Point Z", g4, true, context);
-            guiAid.GetViewSpecForPath("End Point Y", g4, true, context);
+            var endPointGroup = new LineGroupViewSpec() { Name = "End Point Group", Label = "", ShowBorder = false };
+            guiAid.UpdateContainerViewSpec(endPointGroup, context);
+            masterviewspec.Add(endPointGroup);
+            guiAid.GetViewSpecForPath("End Point X", endPointGroup, true, context);
+            guiAid.GetViewSpecForPath("End Point Z", endPointGroup, true, context);
+            guiAid.GetViewSpecForPath("End Point Y", endPointGroup, true, context);
             // This group is filled with its radio buttons, axis choice, angle field and Rotate
             // button, but it is never added to masterviewspec or any other container shown here.
             var rotationGroupNumber = new LineGroupViewSpec() { Name = "RotationAngleGroupNumber", Label = "Rotation Inputs", ShowBorder = true, MaximumLabelWidth = 150, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 10 };
 
 
-            var editors3 = new RadioButtonViewSpec() { Name = "Choose Start Points"};
-            rotationGroupNumber.Add(editors3);
-            guiAid.UpdateViewSpecForPath("Choose Start Points", editors3, context);
+            var chooseStartPoints = new RadioButtonViewSpec() { Name = "Choose Start Points"};
+            rotationGroupNumber.Add(chooseStartPoints);
+            guiAid.UpdateViewSpecForPath("Choose Start Points", chooseStartPoints, context);
 
-            var editors4 = new RadioButtonViewSpec() { Name = "Choose End Points" };
-            rotationGroupNumber.Add(editors4);
-            guiAid.UpdateViewSpecForPath("Choose End Points", editors4, context);
+            var chooseEndPoints = new RadioButtonViewSpec() { Name = "Choose End Points" };
+            rotationGroupNumber.Add(chooseEndPoints);
+            guiAid.UpdateViewSpecForPath("Choose End Points", chooseEndPoints, context);
 
             var choiceSelectAxis= new ChoiceViewSpec() { Name = "Select Axis", Choices = "X-Axis,Y-Axis,Z-Axis", ChoiceLabels = "X-Axis, Y-Axis,Z-Axis", AvailableChoices = "Edge1,Edge2,Edge3,Edge4" };
             guiAid.UpdateViewSpecForPath("Select Axis", choiceSelectAxis, context);
@@ -159,37 +159,37 @@ namespace Welvoro.CoolSim.Scripts
 
             // The rotation angle is a temporary item that starts at zero on every build, so an
             // angle typed earlier is not carried over when the panels are built again.
-            var g5 = new DoubleComm(0.0) { Name = "Rotation Angle2" };
-            g5.Value = 0.0;
-            guiAid.AddToTemp(g5, context);
+            var rotationAngle = new DoubleComm(0.0) { Name = "Rotation Angle2" };
+            rotationAngle.Value = 0.0;
+            guiAid.AddToTemp(rotationAngle, context);
             guiAid.GetViewSpecForPath("Rotation Angle2",rotationGroupNumber, true, context);
             var button = new ButtonViewSpec() { Name = "Rotate Angle Button", Label = "Rotate", Width = 100, Enabled = true };
             guiAid.UpdateViewSpecForPath("Rotate Angle Button", button, context);
             rotationGroupNumber.Add(button);
-            HorizontalLayoutViewSpec g6 = new HorizontalLayoutViewSpec() { Name = "Rotate Buttons" };
-            masterviewspec.Add(g6);
+            HorizontalLayoutViewSpec rotateButtons = new HorizontalLayoutViewSpec() { Name = "Rotate Buttons" };
+            masterviewspec.Add(rotateButtons);
             //building spec for rotation angle
-            var button1 = new ButtonViewSpec() { Name = "Rotate", Label = "Rotate 90", Width = 110 };
-            guiAid.UpdateViewSpecForPath("Rotate", button1, context);
-            g6.Add(button1);
+            var rotate90Button = new ButtonViewSpec() { Name = "Rotate", Label = "Rotate 90", Width = 110 };
+            guiAid.UpdateViewSpecForPath("Rotate", rotate90Button, context);
+            rotateButtons.Add(rotate90Button);
             // The "Rotate 90" button is built and bound but hidden, so the control exists in the
             // layout without being offered to the user.
-            button1.Visible = false;
-            var advanced0 = new EditorGroupViewSpec() { Name = "Air Flow", Label = "Air Flow", ScrollType = ScrollTypes.Both };
-            targetDyn.Add(advanced0);
-            guiAid.UpdateContainerViewSpec(advanced0, context);
-            var advVertLayout0 = new VerticalLayoutViewSpec() { Name = "GeometryVertLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding=20};
-            guiAid.UpdateContainerViewSpec(advVertLayout0, context);
-            advanced0.Add(advVertLayout0);
-            var adv0 = new LineGroupViewSpec() { Name = "AirFlowLayout", Label = "", ShowBorder = false, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding=10};
-            advVertLayout0.Add(adv0);
-            guiAid.GetViewSpecForPath("Allow Flow", adv0, true, context);
-            guiAid.GetViewSpecForPath("Percent Open Area", adv0, true, context);
+            rotate90Button.Visible = false;
+            var airFlowTab = new EditorGroupViewSpec() { Name = "Air Flow", Label = "Air Flow", ScrollType = ScrollTypes.Both };
+            targetDyn.Add(airFlowTab);
+            guiAid.UpdateContainerViewSpec(airFlowTab, context);
+            var airFlowVertLayout = new VerticalLayoutViewSpec() { Name = "GeometryVertLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding=20};
+            guiAid.UpdateContainerViewSpec(airFlowVertLayout, context);
+            airFlowTab.Add(airFlowVertLayout);
+            var airFlowGroup = new LineGroupViewSpec() { Name = "AirFlowLayout", Label = "", ShowBorder = false, LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding=10};
+            airFlowVertLayout.Add(airFlowGroup);
+            guiAid.GetViewSpecForPath("Allow Flow", airFlowGroup, true, context);
+            guiAid.GetViewSpecForPath("Percent Open Area", airFlowGroup, true, context);
             // The colour group sits on the Geometry tab, since it is added to masterviewspec, even
             // though it is built after the Air Flow tab.
-            var grp = new LineGroupViewSpec() { Name = "ColorGroup", Label = "", ShowBorder = false };
-            masterviewspec.Add(grp);
-            guiAid.GetViewSpecForPath("Color", grp, true, context);
+            var colorGroup = new LineGroupViewSpec() { Name = "ColorGroup", Label = "", ShowBorder = false };
+            masterviewspec.Add(colorGroup);
+            guiAid.GetViewSpecForPath("Color", colorGroup, true, context);
             bool isBetaMode = ((IPreferencesComm)context.CurrentApplication["Preferences"]).GetPreferenceAsBool("Advanced/Beta", "Beta Mode", context);
             var advanced = new EditorGroupViewSpec() { Name = "Advanced", Label = "Advanced", ScrollType = ScrollTypes.Both };
             // The Advanced tab is attached to the target only in beta mode, but the tab and its
