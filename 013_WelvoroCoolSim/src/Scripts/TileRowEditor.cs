@@ -253,22 +253,22 @@ namespace Welvoro.CoolSim.Scripts
 
 
 			// (+) Specifications
-			var specText = new EditorGroupViewSpec()
+			var specTileProperties = new EditorGroupViewSpec()
 			{
 				Name = "Tile Properties",
 				Label = "Specifications",
 				ScrollType = ScrollTypes.Vertical
 			};
-			target.Add( specText );
+			target.Add( specTileProperties );
 
-			aid.UpdateContainerViewSpec( specText, context );
+			aid.UpdateContainerViewSpec( specTileProperties, context );
 
 			VerticalLayoutViewSpec tilePropertiesLayout = new VerticalLayoutViewSpec()
 			{
 				Dock = AlignmentTypes.DockFill,
 				Name = "TilePropertiesLayout"
 			};
-			specText.Add( tilePropertiesLayout );
+			specTileProperties.Add( tilePropertiesLayout );
 
 			LineGroupViewSpec tileGroup = new LineGroupViewSpec()
 			{
@@ -294,7 +294,7 @@ namespace Welvoro.CoolSim.Scripts
 			aid.UpdateViewSpecForPath( "Tile Number", choice_TileNumber, context );
 			tileGroup.Add( choice_TileNumber );
 
-			LineGroupViewSpec grp1text = new LineGroupViewSpec()
+			LineGroupViewSpec tileDetailsGroup = new LineGroupViewSpec()
 			{
 				Name = "Group1",
 				Label = "",
@@ -302,9 +302,9 @@ namespace Welvoro.CoolSim.Scripts
 				TopPadding = 0,
 				ShowBorder = false
 			};
-			tileGroup.Add( grp1text );
+			tileGroup.Add( tileDetailsGroup );
 
-			aid.GetViewSpecForPath( "Local Percent Open Area", grp1text, true, context ); // nest within group
+			aid.GetViewSpecForPath( "Local Percent Open Area", tileDetailsGroup, true, context ); // nest within group
 
 			// This spec is bound to the ReferenceId data item, not to Local ReferenceId, even
 			// though both carry the label "Library Reference".
@@ -313,10 +313,10 @@ namespace Welvoro.CoolSim.Scripts
 				Name = "ReferenceId"
 			};
 			aid.UpdateViewSpecForPath( "ReferenceId", choice_ReferenceId, context );
-			aid.GetViewSpecForPath( "Local Make", grp1text, true, context );
-			aid.GetViewSpecForPath( "Local Model", grp1text, true, context );
+			aid.GetViewSpecForPath( "Local Make", tileDetailsGroup, true, context );
+			aid.GetViewSpecForPath( "Local Model", tileDetailsGroup, true, context );
 
-			LineGroupViewSpec grp3text = new LineGroupViewSpec()
+			LineGroupViewSpec adaptiveTileGroup = new LineGroupViewSpec()
 			{
 				Name = "AdaptiveTileGroup",
 				Label = "",
@@ -325,9 +325,9 @@ namespace Welvoro.CoolSim.Scripts
 			};
 			// Unlike the other line groups, this one leaves ShowBorder at its default, which keeps
 			// the power assist tile section visually separate.
-			tilePropertiesLayout.Add( grp3text );
+			tilePropertiesLayout.Add( adaptiveTileGroup );
 
-			aid.GetViewSpecForPath( "Local Adaptive Tile", grp3text, true, context ); // nest within group
+			aid.GetViewSpecForPath( "Local Adaptive Tile", adaptiveTileGroup, true, context ); // nest within group
 
 			var choice_RackRow = new ChoiceViewSpec()
 			{
@@ -337,7 +337,7 @@ namespace Welvoro.CoolSim.Scripts
 				TopPadding = 0
 			};
 			aid.UpdateViewSpecForPath( "Local RackRow", choice_RackRow, context );
-			grp3text.Add( choice_RackRow );
+			adaptiveTileGroup.Add( choice_RackRow );
 
 			var choice_RackNo = new ChoiceViewSpec()
 			{
@@ -347,7 +347,7 @@ namespace Welvoro.CoolSim.Scripts
 				TopPadding = 0
 			};
 			aid.UpdateViewSpecForPath( "Local Rack", choice_RackNo, context );
-			grp3text.Add( choice_RackNo );
+			adaptiveTileGroup.Add( choice_RackNo );
 
 			// Choices and ChoiceLabels are comma-separated lists that must stay the same length
 			// and in the same order.
@@ -359,7 +359,7 @@ namespace Welvoro.CoolSim.Scripts
 				TopPadding = 0
 			};
 			aid.UpdateViewSpecForPath( "Local Sensor Height", choice_SensorHeight, context );
-			grp3text.Add( choice_SensorHeight );
+			adaptiveTileGroup.Add( choice_SensorHeight );
 
 			// Advanced
 			bool beta = ( (IPreferencesComm)( (IContainerComm)context.CurrentApplication )["Preferences"] ).GetPreferenceAsBool( "Advanced/Beta", "Beta Mode", context );
@@ -378,17 +378,17 @@ namespace Welvoro.CoolSim.Scripts
 
 			aid.UpdateContainerViewSpec( specAdvanced, context );
 
-			VerticalLayoutViewSpec grp2adv = new VerticalLayoutViewSpec()
+			VerticalLayoutViewSpec advancedVertLayout = new VerticalLayoutViewSpec()
 			{
 				Name = "AdvancedVertLayout",
 				Dock = AlignmentTypes.DockFill,
 			};
-			specAdvanced.Add( grp2adv );
+			specAdvanced.Add( advancedVertLayout );
 
-			aid.UpdateContainerViewSpec( grp2adv, context );
+			aid.UpdateContainerViewSpec( advancedVertLayout, context );
 
 			// Snapping fields are given the same preferred length unit as the geometry fields.
-			EditorSnap.Build( aid, grp2adv, sPreferredLength, context );
+			EditorSnap.Build( aid, advancedVertLayout, sPreferredLength, context );
 
 			var specLib = new EditorLibraryViewSpec()
 			{
