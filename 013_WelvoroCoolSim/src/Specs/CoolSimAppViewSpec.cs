@@ -265,30 +265,30 @@ namespace Welvoro.CoolSim.Specs
             tabsRightUpper.Dock = AlignmentTypes.DockFill;
             spec.Add(tabsRightUpper);
 
-            LinkerViewSpec linker = new LinkerViewSpec();
-            linker.Name = "DesignLink";
-            linker.LinkPath = "$(CurrentApplication)/Graphics/[0]/MainGraphicsLink";
-            tabsRightUpper.Add(linker);
+            LinkerViewSpec designLinker = new LinkerViewSpec();
+            designLinker.Name = "DesignLink";
+            designLinker.LinkPath = "$(CurrentApplication)/Graphics/[0]/MainGraphicsLink";
+            tabsRightUpper.Add(designLinker);
 
-            LinkerViewSpec report1 = new LinkerViewSpec();
-            report1.Name = "ReportLink";
-            report1.LinkPath = "$(CurrentApplication)/Reports/[0]/ReportsLink";
-            tabsRightUpper.Add(report1);
+            LinkerViewSpec reportLinker = new LinkerViewSpec();
+            reportLinker.Name = "ReportLink";
+            reportLinker.LinkPath = "$(CurrentApplication)/Reports/[0]/ReportsLink";
+            tabsRightUpper.Add(reportLinker);
 
             if (context.CurrentApplication.IsRunningInBetaMode(context))
             {
-                LinkerViewSpec report3 = new LinkerViewSpec();
+                LinkerViewSpec canvasLinker = new LinkerViewSpec();
                 {
-                    report3.Name = "CanvasLink";
-                    report3.LinkPath = "$(CurrentApplication)/Canvas/[0]/CanvasLink";
+                    canvasLinker.Name = "CanvasLink";
+                    canvasLinker.LinkPath = "$(CurrentApplication)/Canvas/[0]/CanvasLink";
                 };
-                tabsRightUpper.Add(report3);
+                tabsRightUpper.Add(canvasLinker);
             }
 
-            LinkerViewSpec linker2 = new LinkerViewSpec();
-            linker2.Name = "BrowserLinker";
-            linker2.LinkPath = "$(CurrentApplication)/Browser/[0]/BrowserLink";
-            rightSplit.Add(linker2);
+            LinkerViewSpec browserLinker = new LinkerViewSpec();
+            browserLinker.Name = "BrowserLinker";
+            browserLinker.LinkPath = "$(CurrentApplication)/Browser/[0]/BrowserLink";
+            rightSplit.Add(browserLinker);
 
             SplitterViewSpec innerSpec = new SplitterViewSpec();
             innerSpec.Name = "Split3";
@@ -309,15 +309,15 @@ namespace Welvoro.CoolSim.Specs
             m_split2 = rightSplit;
             m_split3 = innerSpec;
 
-            LinkerViewSpec messageLinker = new LinkerViewSpec();
-            messageLinker.Name = "TasksLinker";
-            messageLinker.LinkPath = "$(CurrentApplication)/Tasks/[0]/TasksLink";
-            innerSpec.Add(messageLinker);
+            LinkerViewSpec tasksLinker = new LinkerViewSpec();
+            tasksLinker.Name = "TasksLinker";
+            tasksLinker.LinkPath = "$(CurrentApplication)/Tasks/[0]/TasksLink";
+            innerSpec.Add(tasksLinker);
 
-            LinkerViewSpec linker3 = new LinkerViewSpec();
-            linker3.Name = "MessagesTableLinker";
-            linker3.LinkPath = "$(CurrentApplication)/MessageView/[0]/MessagesLink";
-            innerSpec.Add(linker3);
+            LinkerViewSpec messagesLinker = new LinkerViewSpec();
+            messagesLinker.Name = "MessagesTableLinker";
+            messagesLinker.LinkPath = "$(CurrentApplication)/MessageView/[0]/MessagesLink";
+            innerSpec.Add(messagesLinker);
 
             base.buildSpec(context);
         }
@@ -333,10 +333,10 @@ namespace Welvoro.CoolSim.Specs
         /// <param name="args">Command event argument, usually named 'e' after .NET convention.</param>
         public override void HandleCommandEvent(ICommBase sender, CommandEventArgs args)
         {
-            ICommBase canvas1 = args.Context.CurrentApplication.GetChildByName("Canvas");
-            if (canvas1 is IGuiSpecSystem)
+            ICommBase canvasSystem = args.Context.CurrentApplication.GetChildByName("Canvas");
+            if (canvasSystem is IGuiSpecSystem)
             {
-                ICommBase commCanvas = ((IGuiSpecSystem)canvas1).GetChildByName("RootSpec");
+                ICommBase commCanvas = ((IGuiSpecSystem)canvasSystem).GetChildByName("RootSpec");
 
 
                 ///////////////////////////////////////////////////////////////////
@@ -583,8 +583,8 @@ namespace Welvoro.CoolSim.Specs
                                 ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent List", (string)((Dictionary<string, object>)args.Data)["FileName"], args.Context);
                             // switch to the report browser and load the new dynamic report if needed
 
-                            TabViewSpec gui12 = (TabViewSpec)((Welvoro.Comm.Gui.ViewSpecs.LinkRootViewSpec)((ContainerComm)((IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Reports"]).Root)["ReportsLink"])["Reports Panel"];
-                            WebBrowserViewSpec webBrowserO = (WebBrowserViewSpec)(((Welvoro.Comm.Gui.ViewSpecs.TabViewSpec)gui12)["Reports Browser"]);
+                            TabViewSpec reportsPanel = (TabViewSpec)((Welvoro.Comm.Gui.ViewSpecs.LinkRootViewSpec)((ContainerComm)((IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Reports"]).Root)["ReportsLink"])["Reports Panel"];
+                            WebBrowserViewSpec reportsBrowser = (WebBrowserViewSpec)reportsPanel["Reports Browser"];
 
                             string address = "about:blank";
 
@@ -637,28 +637,28 @@ namespace Welvoro.CoolSim.Specs
                             }
 
 
-                            webBrowserO.Address = address;
+                            reportsBrowser.Address = address;
                             // A real report address makes the reports panel visible and rebuilds
                             // it so the browser loads the address.
-                            if (webBrowserO.Address != "about:blank")
+                            if (reportsBrowser.Address != "about:blank")
                             {
-                                gui12.Visible = true;
-                                gui12.Reset(args.Context, true);
-                                gui12.RefreshValues(args.Context, true);
-                                gui12.PerformLayout(args.Context, true);
-                                gui12.Activate(args.Context, true);
-                                gui12.RebuildControls(args.Context, true);
-                                gui12.Activate(args.Context, true);
+                                reportsPanel.Visible = true;
+                                reportsPanel.Reset(args.Context, true);
+                                reportsPanel.RefreshValues(args.Context, true);
+                                reportsPanel.PerformLayout(args.Context, true);
+                                reportsPanel.Activate(args.Context, true);
+                                reportsPanel.RebuildControls(args.Context, true);
+                                reportsPanel.Activate(args.Context, true);
                             }
                             else
                             {
                                 // With no report, the old browser is closed and a new blank one is
                                 // added, so a previous project's report does not stay on screen.
-                                webBrowserO.CloseOut(args.Context);
+                                reportsBrowser.CloseOut(args.Context);
                                 WebBrowserViewSpec browser = CoolSimApplication.NewReportsBrowser();
-                                gui12.Add(browser);
+                                reportsPanel.Add(browser);
                                 browser.RedoAll(args.Context, true);
-                                gui12.RebuildControls(args.Context, false);
+                                reportsPanel.RebuildControls(args.Context, false);
                             }
 
                             ((IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Graphics"]).ApplyState(args.Context);
@@ -756,9 +756,9 @@ namespace Welvoro.CoolSim.Specs
             bool showingTasks = this.IsTasksPanelVisible(context);
             bool showingTree = this.IsOverviewPanelVisible(context);
             bool quit = false;
-            bool refreshLevel3 = false;
-            bool refreshLevel2 = false;
-            bool refreshLevel1 = false;
+            bool resetSplit3 = false;
+            bool resetSplit2 = false;
+            bool resetSplit1 = false;
             switch (toggleName)
             {
                 case "ToggleMessageView":
@@ -772,7 +772,7 @@ namespace Welvoro.CoolSim.Specs
                             // Showing a panel opens every level on its path at once, since any one
                             // of them being collapsed would keep it hidden.
                             m_split1.Panel1Collapsed = m_split2.Panel2Collapsed = m_split3.Panel2Collapsed = false;
-                            refreshLevel3 = refreshLevel2 = refreshLevel1 = true;
+                            resetSplit3 = resetSplit2 = resetSplit1 = true;
                         }
                         else
                         {
@@ -783,14 +783,14 @@ namespace Welvoro.CoolSim.Specs
                             if (!showingTasks)
                             {
                                 m_split2.Panel2Collapsed = true;
-                                refreshLevel2 = true;
+                                resetSplit2 = true;
                                 if (!showingTree)
                                 {
-                                    refreshLevel1 = true;
+                                    resetSplit1 = true;
                                     m_split1.Panel1Collapsed = true;
                                 }
                             }
-                            refreshLevel3 = true;   // since we changed something there
+                            resetSplit3 = true;   // since we changed something there
                         }
                     }
                     IsMsgVisible = pushed;
@@ -803,7 +803,7 @@ namespace Welvoro.CoolSim.Specs
                         if (pushed)   // we are turning view back on, so no more adding or subtracting
                         {
                             m_split1.Panel1Collapsed = m_split2.Panel2Collapsed = m_split3.Panel1Collapsed = false;
-                            refreshLevel3 = refreshLevel2 = refreshLevel1 = true;
+                            resetSplit3 = resetSplit2 = resetSplit1 = true;
                         }
                         else
                         {
@@ -811,38 +811,38 @@ namespace Welvoro.CoolSim.Specs
                             if (!showingMessages)
                             {
                                 m_split2.Panel2Collapsed = true;
-                                refreshLevel2 = true;
+                                resetSplit2 = true;
                                 if (!showingTree)
                                 {
-                                    refreshLevel1 = true;
+                                    resetSplit1 = true;
                                     m_split1.Panel1Collapsed = true;
                                 }
                             }
-                            refreshLevel3 = true;   // since we changed something there
+                            resetSplit3 = true;   // since we changed something there
                         }
                     }
                     IsTasksVisible = pushed;
                     break;
                 case "ToggleTreeView":
                     // The tree sits in Split2's left panel, so Split3 is never touched here and
-                    // only levels 1 and 2 are refreshed.
+                    // only Split1 and Split2 are reset.
                     if (pushed != showingTree) // we are actually changing something
                     {
                         if (pushed)   // we are turning view back on, so no more adding or subtracting
                         {
                             m_split1.Panel1Collapsed = m_split2.Panel1Collapsed = false;
-                            refreshLevel1 = refreshLevel2 = true;
+                            resetSplit1 = resetSplit2 = true;
                         }
                         else
                         {
                             m_split2.Panel1Collapsed = true;
-                            refreshLevel2 = true;
+                            resetSplit2 = true;
                             // Split1's left panel holds both the tree and the message/task stack,
                             // so it collapses only when neither messages nor tasks are showing.
                             if (!showingMessages && !showingTasks)
                             {
                                 m_split1.Panel1Collapsed = true;
-                                refreshLevel1 = true;
+                                resetSplit1 = true;
                             }
                         }
                     }
@@ -858,17 +858,17 @@ namespace Welvoro.CoolSim.Specs
             // Only the outermost changed splitter is reset, on the assumption that resetting a
             // splitter also rebuilds the splitters nested inside it, so one reset covers every
             // change made above.
-            if (refreshLevel1)
+            if (resetSplit1)
             {
                 m_split1.Reset(context, true);
                 m_split1.RefreshValues(context, true);
             }
-            else if (refreshLevel2)
+            else if (resetSplit2)
             {
                 m_split2.Reset(context, true);
                 m_split2.RefreshValues(context, true);
             }
-            else if (refreshLevel3)
+            else if (resetSplit3)
             {
                 m_split3.Reset(context, true);
                 m_split3.RefreshValues(context, true);
