@@ -275,13 +275,10 @@ namespace Welvoro.CoolSim.Specs
 				// gives a top edge of 2.0, so 1.0 m is added.
 				if (roomParent != null && roomParent.CeilingReturn && crac.CeilingExtension.Value)
 				{
-					//intRP_Room_Y1 : valores de y1
-					//intcrac_transY: traslacion de y1
-					//intcrac_scaleSizeY: escala de y2
-					var intRP_Room_Y1 = roomParent.Size.Y.Value;
-					var intcrac_transY = crac.Transform.Translation.Y.Value;
-					var intcrac_scaleSizeY = crac.Size.Y.Value;
-					boundsEX.Second.Y = boundsEX.Second.Y + intRP_Room_Y1 - (intcrac_transY + 0.5 * intcrac_scaleSizeY);
+					var roomHeight = roomParent.Size.Y.Value;
+					var cracCentreY = crac.Transform.Translation.Y.Value;
+					var cracHeight = crac.Size.Y.Value;
+					boundsEX.Second.Y = boundsEX.Second.Y + roomHeight - (cracCentreY + 0.5 * cracHeight);
 				}
 			}
 			///Crac  >
