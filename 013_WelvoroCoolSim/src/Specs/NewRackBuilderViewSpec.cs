@@ -96,12 +96,12 @@ namespace Welvoro.CoolSim.Specs
             Add(outerlayout);
 
 
-            LineGroupViewSpec line0 = new LineGroupViewSpec();
-            line0.Name = "ServeEditDialog";
-            line0.ShowBorder = true;
-            line0.Label = "Server Edit Box";
-            line0.Height = 120;
-            outerlayout.Add(line0);
+            LineGroupViewSpec serverEditGroup = new LineGroupViewSpec();
+            serverEditGroup.Name = "ServeEditDialog";
+            serverEditGroup.ShowBorder = true;
+            serverEditGroup.Label = "Server Edit Box";
+            serverEditGroup.Height = 120;
+            outerlayout.Add(serverEditGroup);
 
             serverName = new StringComm();
             // The name atom is both named and valued after the server, so renaming through the
@@ -129,13 +129,13 @@ namespace Welvoro.CoolSim.Specs
                 serNameVS.Label = "Server Name";
                 serNameVS.Enabled = true;
                 serNameVS.DataPath = DataPath + package.Name + "/" + serverName.Name;
-                line0.Add(serNameVS);
+                serverEditGroup.Add(serNameVS);
 
                 StringViewSpec serSizeVS = new StringViewSpec();
                 serSizeVS.Name = "Server Size";
                 serSizeVS.Label = "Server Size";
                 serSizeVS.DataPath = DataPath + package.Name + "/" + serverSize.Name;
-                line0.Add(serSizeVS);
+                serverEditGroup.Add(serSizeVS);
             }
             else
             {
@@ -177,7 +177,7 @@ namespace Welvoro.CoolSim.Specs
                 serNameVS.Name = "Server Name";
                 serNameVS.Label = "Server Name";
                 serNameVS.DataPath = DataPath + package.Name + "/" + serverName.Name;
-                line0.Add(serNameVS);
+                serverEditGroup.Add(serNameVS);
 
                 StringViewSpec serSizeVS = new StringViewSpec();
                 serSizeVS.Name = "Server Size";
@@ -186,7 +186,7 @@ namespace Welvoro.CoolSim.Specs
                 // Size stays read-only for servers so an edit here cannot feed back into the
                 // height it was derived from.
                 serSizeVS.Enabled = false; //To avoid cyclical data dependancies.
-                line0.Add(serSizeVS);
+                serverEditGroup.Add(serSizeVS);
 
                 FloatViewSpec heatLoadVS = new FloatViewSpec();
                 heatLoadVS.Name = "Server Heat Load";
@@ -194,7 +194,7 @@ namespace Welvoro.CoolSim.Specs
                 heatLoadVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(heatLoadRB.Quantity, context));
                 heatLoadVS.DataPath = DataPath + package.Name + "/heatLoadRB"+serverName.Name;
                 heatLoadVS.Alignment = AlignmentTypes.LeftTop;
-                line0.Add(heatLoadVS);
+                serverEditGroup.Add(heatLoadVS);
 
                 FloatViewSpec tempRiseVS = new FloatViewSpec();
                 tempRiseVS.Name = "ExpctdTempRise";
@@ -202,7 +202,7 @@ namespace Welvoro.CoolSim.Specs
                 tempRiseVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(expctdTempRiseRB.Quantity, context));
                 tempRiseVS.DataPath = DataPath + package.Name + "/expctdTempRiseRB"+serverName.Name;
                 tempRiseVS.Alignment = AlignmentTypes.LeftTop;
-                line0.Add(tempRiseVS);
+                serverEditGroup.Add(tempRiseVS);
 
                 FloatViewSpec flowRateVS = new FloatViewSpec();
                 flowRateVS.Name = "Flow Rate";
@@ -210,7 +210,7 @@ namespace Welvoro.CoolSim.Specs
                 flowRateVS.AcceptableUnits = StringUtilities.JoinByComma(context.CurrentMainApplication.GetAllAvailableUnitsForQuanitity(flowRateRB.Quantity, context));
                 flowRateVS.DataPath = DataPath + package.Name + "/flowRateRB"+serverName.Name;
                 flowRateVS.Alignment = AlignmentTypes.LeftTop;
-                line0.Add(flowRateVS);
+                serverEditGroup.Add(flowRateVS);
 
             }
         }
