@@ -222,40 +222,40 @@ namespace Welvoro.CoolSim.Scripts
             myReverseFlow.Add(myRotate);
 
 
-            LineGroupViewSpec myLineGroup2 = new LineGroupViewSpec();
-            myLineGroup2.Name = "StartPointGroup";
+            LineGroupViewSpec myStartPointGroup = new LineGroupViewSpec();
+            myStartPointGroup.Name = "StartPointGroup";
             // Fixed heights, 115 for start and 120 for end, keep each group of three coordinate
             // fields together in one block.
-            myLineGroup2.Height = 115;
-            myLineGroup2.Label = "";
-            myLineGroup2.ShowBorder = false;
-            myGeomVert.Add(myLineGroup2);
+            myStartPointGroup.Height = 115;
+            myStartPointGroup.Label = "";
+            myStartPointGroup.ShowBorder = false;
+            myGeomVert.Add(myStartPointGroup);
 
-            myAid.GetViewSpecForPath("Start Point X", myLineGroup2, true, context);
-            myAid.GetViewSpecForPath("Start Point Z", myLineGroup2, true, context);
-            myAid.GetViewSpecForPath("Start Point Y", myLineGroup2, true, context);
+            myAid.GetViewSpecForPath("Start Point X", myStartPointGroup, true, context);
+            myAid.GetViewSpecForPath("Start Point Z", myStartPointGroup, true, context);
+            myAid.GetViewSpecForPath("Start Point Y", myStartPointGroup, true, context);
 
-            LineGroupViewSpec myLineGroup3 = new LineGroupViewSpec();
-            myLineGroup3.Name = "EndPointGroup";
-            myLineGroup3.Label = "";
-            myLineGroup3.ShowBorder = false;
-            myLineGroup3.Height = 120;
-            myGeomVert.Add(myLineGroup3);
+            LineGroupViewSpec myEndPointGroup = new LineGroupViewSpec();
+            myEndPointGroup.Name = "EndPointGroup";
+            myEndPointGroup.Label = "";
+            myEndPointGroup.ShowBorder = false;
+            myEndPointGroup.Height = 120;
+            myGeomVert.Add(myEndPointGroup);
 
-            myAid.UpdateContainerViewSpec(myLineGroup3, context);
+            myAid.UpdateContainerViewSpec(myEndPointGroup, context);
 
-            myAid.GetViewSpecForPath("End Point X", myLineGroup3, true, context);
-            myAid.GetViewSpecForPath("End Point Z", myLineGroup3, true, context);
-            myAid.GetViewSpecForPath("End Point Y", myLineGroup3, true, context);
+            myAid.GetViewSpecForPath("End Point X", myEndPointGroup, true, context);
+            myAid.GetViewSpecForPath("End Point Z", myEndPointGroup, true, context);
+            myAid.GetViewSpecForPath("End Point Y", myEndPointGroup, true, context);
 
-            LineGroupViewSpec myLineGroup1 = new LineGroupViewSpec();
-            myLineGroup1.Name = "SupplyInputs";
-            myLineGroup1.Width = 110;
-            myLineGroup1.Label = "Supply Inputs";
-            myLineGroup1.ShowBorder = true;
-            myGeomVert.Add(myLineGroup1);
+            LineGroupViewSpec mySupplyInputsGroup = new LineGroupViewSpec();
+            mySupplyInputsGroup.Name = "SupplyInputs";
+            mySupplyInputsGroup.Width = 110;
+            mySupplyInputsGroup.Label = "Supply Inputs";
+            mySupplyInputsGroup.ShowBorder = true;
+            myGeomVert.Add(mySupplyInputsGroup);
 
-            myAid.UpdateContainerViewSpec(myLineGroup1, context);
+            myAid.UpdateContainerViewSpec(mySupplyInputsGroup, context);
 
             // Each entry gets a temp BoolComm so the radio buttons below can bind to it. "Turning
             // Vane New" gets a flag but no radio button in this layout.
@@ -276,54 +276,54 @@ namespace Welvoro.CoolSim.Scripts
             // creates "Standard" without a value.
             dynamic standardBool = myAid.GetData("Standard", context);
             standardBool.Value = true;
-            myLineGroup1.Add(myStandard);
+            mySupplyInputsGroup.Add(myStandard);
 
             myAid.UpdateViewSpecForPath("Standard", myStandard, context);
 
             RadioButtonViewSpec myTurningVane = new RadioButtonViewSpec();
             myTurningVane.Name = "Turning Vane";
             myTurningVane.Label = "Turning Vane";
-            myLineGroup1.Add(myTurningVane);
+            mySupplyInputsGroup.Add(myTurningVane);
 
             myAid.UpdateViewSpecForPath("Turning Vane", myTurningVane, context);
 
             ((dynamic)myAid.GetData("Turning Vane Height", context)).Value = 0.4572;
-            myAid.GetViewSpecForPath("Turning Vane Height", myLineGroup1, true, context);
+            myAid.GetViewSpecForPath("Turning Vane Height", mySupplyInputsGroup, true, context);
 
             RadioButtonViewSpec myPlugFan = new RadioButtonViewSpec();
             myPlugFan.Name = "Plug Fan";
             myPlugFan.Label = "Plug Fan";
-            myLineGroup1.Add(myPlugFan);
+            mySupplyInputsGroup.Add(myPlugFan);
 
             myAid.UpdateViewSpecForPath("Plug Fan", myPlugFan, context);
 
             ((dynamic)myAid.GetData("Plug Fan Diameter", context)).Value = 0.25;
             ((dynamic)myAid.GetData("Plug Fan Height", context)).Value = 0.25;
-            myAid.GetViewSpecForPath("Plug Fan Diameter", myLineGroup1, true, context);
-            myAid.GetViewSpecForPath("Plug Fan Height", myLineGroup1, true, context);
-            myAid.GetViewSpecForPath("NumberOfIo", myLineGroup1, true, context);
+            myAid.GetViewSpecForPath("Plug Fan Diameter", mySupplyInputsGroup, true, context);
+            myAid.GetViewSpecForPath("Plug Fan Height", mySupplyInputsGroup, true, context);
+            myAid.GetViewSpecForPath("NumberOfIo", mySupplyInputsGroup, true, context);
 
             ButtonViewSpec myButtonSupply = new ButtonViewSpec();
             myButtonSupply.Name = "ModifiedSupplyButton";
             myButtonSupply.Label = "Modify Supply";
             myButtonSupply.Width = 120;
             myButtonSupply.Enabled = true;
-            myLineGroup1.Add(myButtonSupply);
+            mySupplyInputsGroup.Add(myButtonSupply);
             myAid.UpdateViewSpecForPath("ModifiedSupplyButton", myButtonSupply, context);
 
 
-            LineGroupViewSpec myLineGroup4 = new LineGroupViewSpec();
+            LineGroupViewSpec myReturnInputsGroup = new LineGroupViewSpec();
             // The return group holds its button inside a horizontal layout, while the supply group
             // adds controls directly.
             HorizontalLayoutViewSpec myReturnButtonLayout = new HorizontalLayoutViewSpec();
-            myLineGroup4.Add(myReturnButtonLayout);
-            myLineGroup4.Name = "SupplyReturnInputs";
-            myLineGroup4.Width = 110;
-            myLineGroup4.Label = "Return Inputs";
-            myLineGroup4.ShowBorder = true;
-            myGeomVert.Add(myLineGroup4);
+            myReturnInputsGroup.Add(myReturnButtonLayout);
+            myReturnInputsGroup.Name = "SupplyReturnInputs";
+            myReturnInputsGroup.Width = 110;
+            myReturnInputsGroup.Label = "Return Inputs";
+            myReturnInputsGroup.ShowBorder = true;
+            myGeomVert.Add(myReturnInputsGroup);
 
-            myAid.UpdateContainerViewSpec(myLineGroup4, context);
+            myAid.UpdateContainerViewSpec(myReturnInputsGroup, context);
 
             ButtonViewSpec myButtonReturn = new ButtonViewSpec();
             myButtonReturn.Name = "ModifiedReturnButton";
@@ -381,24 +381,24 @@ namespace Welvoro.CoolSim.Scripts
             // that is never shown.
             bool showAdvanced = ((IPreferencesComm)((IContainerComm)context.CurrentApplication)["Preferences"]).GetPreferenceAsBool("Advanced/Beta", "Beta Mode", context);
 
-            EditorGroupViewSpec mySpecGroup = new EditorGroupViewSpec();
+            EditorGroupViewSpec myAdvancedGroup = new EditorGroupViewSpec();
 
-            mySpecGroup.Name = "Advanced";
-            mySpecGroup.Label = "Advanced";
+            myAdvancedGroup.Name = "Advanced";
+            myAdvancedGroup.Label = "Advanced";
 
             if (showAdvanced)
             {
-                item.Add(mySpecGroup);
+                item.Add(myAdvancedGroup);
             }
 
-            myAid.UpdateContainerViewSpec(mySpecGroup, context);
+            myAid.UpdateContainerViewSpec(myAdvancedGroup, context);
 
             VerticalLayoutViewSpec myAdvancedLayout = new VerticalLayoutViewSpec();
             myAdvancedLayout.AutoScroll = true;
             myAdvancedLayout.Name = "AdvancedVertLayout";
             myAdvancedLayout.Height = -1;
 
-            mySpecGroup.Add(myAdvancedLayout);
+            myAdvancedGroup.Add(myAdvancedLayout);
 
             myAid.UpdateContainerViewSpec(myAdvancedLayout, context);
 
