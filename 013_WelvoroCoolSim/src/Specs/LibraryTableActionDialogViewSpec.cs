@@ -187,38 +187,38 @@ namespace Welvoro.CoolSim.Specs
 
                         break;
                     case 2:
-                        String fName2 = null;
-                        FileViewSpec fileViewSpec2 = (FileViewSpec)m_choices["ImportCatalogDef"];
+                        String importDefFileName = null;
+                        FileViewSpec importDefSpec = (FileViewSpec)m_choices["ImportCatalogDef"];
                         // The file path is taken only when the first child is a FileComm;
-                        // otherwise fName2 stays null and is passed as it is.
-                        if (fileViewSpec2[0] is FileComm)
+                        // otherwise importDefFileName stays null and is passed as it is.
+                        if (importDefSpec[0] is FileComm)
                         {
-                            fName2 = ((FileComm)fileViewSpec2[0]).DisplayValue;
+                            importDefFileName = ((FileComm)importDefSpec[0]).DisplayValue;
                         }
 
-                        cLibrary.LoadComm(fName2);
+                        cLibrary.LoadComm(importDefFileName);
                         cLibrary.Publish(args.Context);                        
                         break;
                     case 3:
-                        String fName = null;
-                        FileViewSpec fileViewSpec = (FileViewSpec)m_choices["ExportCatalogDef"];
-                        if (fileViewSpec[0] is FileComm)
+                        String exportDefFileName = null;
+                        FileViewSpec exportDefSpec = (FileViewSpec)m_choices["ExportCatalogDef"];
+                        if (exportDefSpec[0] is FileComm)
                         {
-                            fName = ((FileComm)fileViewSpec[0]).DisplayValue;
+                            exportDefFileName = ((FileComm)exportDefSpec[0]).DisplayValue;
                         }
 
-                        cLibrary.GetTable(CurrentCatalogName, args.Context).SaveComm(fName);
+                        cLibrary.GetTable(CurrentCatalogName, args.Context).SaveComm(exportDefFileName);
                         break;
                     case 4:
-                        FileViewSpec fileViewSpec3 = (FileViewSpec)m_choices["ExportCatalogData"];
+                        FileViewSpec exportDataSpec = (FileViewSpec)m_choices["ExportCatalogData"];
                         // Unlike cases 2 and 3, this path comes from the spec's data value rather
                         // than its FileComm child.
-                        string fName3 = fileViewSpec3.GetDataValue(args.Context);
+                        string exportDataFileName = exportDataSpec.GetDataValue(args.Context);
                         // The export runs as a temporary command named "TempCmdExpCurCat", driven
                         // by this dialog's own event.
                         ExportCatalogCommand fCommand = new ExportCatalogCommand();
                         fCommand.Name = "TempCmdExpCurCat";
-                        fCommand.Filename = fName3;
+                        fCommand.Filename = exportDataFileName;
                         fCommand.CatalogName = CurrentCatalogName;
                         fCommand.Run(this, args);
                         break;
