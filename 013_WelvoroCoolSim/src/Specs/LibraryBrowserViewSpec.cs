@@ -310,10 +310,10 @@ namespace Welvoro.CoolSim.Specs {
             Add(m_libMenu);
 
             //Export File Menu
-            MenuItemViewSpec libMenuItem1 = new MenuItemViewSpec();
-            libMenuItem1.Name = "ExportFileMenu";
-            libMenuItem1.Label = "Export";
-            m_libMenu.Add(libMenuItem1);
+            MenuItemViewSpec exportFileMenu = new MenuItemViewSpec();
+            exportFileMenu.Name = "ExportFileMenu";
+            exportFileMenu.Label = "Export";
+            m_libMenu.Add(exportFileMenu);
 
             //Export File
             MenuItemViewSpec exportItem = new MenuItemViewSpec();
@@ -321,7 +321,7 @@ namespace Welvoro.CoolSim.Specs {
             exportItem.Label = Tr("Export Current Library", context);
             // Starts disabled. Nothing shown here enables it later.
             exportItem.Enabled = false;
-            libMenuItem1.Add(exportItem);
+            exportFileMenu.Add(exportItem);
             // Run the export command when the item is triggered
             Comm.Gui.Actions.ActionRunCommand checkActCmd = new Comm.Gui.Actions.ActionRunCommand();
             checkActCmd.TargetPaths = "$(CurrentApplication)/Commands/[0]/AdvancedCommands/CmdExpCurLib";
@@ -335,7 +335,7 @@ namespace Welvoro.CoolSim.Specs {
             MenuItemViewSpec exportCatItem = new MenuItemViewSpec();
             exportCatItem.Name = "ExportCurrentCatalog";
             exportCatItem.Label = Tr("Export Current Catalog", context);
-            libMenuItem1.Add(exportCatItem);
+            exportFileMenu.Add(exportCatItem);
             // Run the export command when the item is triggered
             checkActCmd = new Comm.Gui.Actions.ActionRunCommand();
             checkActCmd.TargetPaths = "$(CurrentApplication)/Commands/[0]/AdvancedCommands/CmdExpCurCat";
@@ -347,7 +347,7 @@ namespace Welvoro.CoolSim.Specs {
             MenuItemViewSpec exportCatRawItem = new MenuItemViewSpec();
             exportCatRawItem.Name = "ExportCurrentCatalogRaw";
             exportCatRawItem.Label = Tr("Export Current Catalog Unformatted", context);
-            libMenuItem1.Add(exportCatRawItem);
+            exportFileMenu.Add(exportCatRawItem);
             // Run the export command when the item is triggered
             checkActCmd = new Comm.Gui.Actions.ActionRunCommand();
             checkActCmd.TargetPaths = "$(CurrentApplication)/Commands/[0]/AdvancedCommands/CmdExpCurCatRaw";
