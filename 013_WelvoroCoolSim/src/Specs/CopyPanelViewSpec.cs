@@ -204,11 +204,11 @@ namespace Welvoro.CoolSim.Specs
             horizontalLayout.Add(cancelButton);
             buttonsGroup.Add(horizontalLayout);
 
-            LabelViewSpec labelViewSpec2 = new LabelViewSpec();
+            LabelViewSpec waitNoteLabel = new LabelViewSpec();
             // This tells the user that values typed into the controls reach their bound comms only
             // after a short delay. An Apply pressed immediately may read the previous value.
-            labelViewSpec2.Label = "Kindly wait a second after inserting a value to update!";
-            verticalLayout.Add(labelViewSpec2);
+            waitNoteLabel.Label = "Kindly wait a second after inserting a value to update!";
+            verticalLayout.Add(waitNoteLabel);
 
             PerformLayout(context, true);
             fireEndLongOperationEvent(context);
