@@ -33,109 +33,109 @@ namespace Welvoro.CoolSim.Scripts
         public override void DoWork(ICommContext context)
         {
             dynamic target = context.GetObject("Target");
-            IGuiSetupAid sa = ((IGuiSetupAid)target.GetGuiAid());
+            IGuiSetupAid aid = ((IGuiSetupAid)target.GetGuiAid());
 
-            dynamic fs = sa.GetFrontCopy(context);
+            dynamic frontCopy = aid.GetFrontCopy(context);
 
             // Only energy results get this editor. Any other front copy returns before the label
             // or any group is added.
-            if (!(CommFactory.IsOfType(fs.GetType(), "EnergyResultsComm"))) 
+            if (!(CommFactory.IsOfType(frontCopy.GetType(), "EnergyResultsComm"))) 
             { 
-                // no changes made to fs at all.
+                // no changes made to frontCopy at all.
                 return;
             }
 
             target.Label = "Energy Calculation";
 
-            List<CultureInfoForEnergy> cultures = fs.GetCultureInformation(context);
+            List<CultureInfoForEnergy> cultures = frontCopy.GetCultureInformation(context);
 
-            sa.AddLabel("Measured Cooling Power", "Measured cooling power");
-            sa.AddLabel("Measured Fan Power", "Measured fan power");
+            aid.AddLabel("Measured Cooling Power", "Measured cooling power");
+            aid.AddLabel("Measured Fan Power", "Measured fan power");
             // Other power has two separate paths with the same label, one in each group, so it
             // shows in whichever group is visible.
-            sa.AddLabel("Yes Measured Other Power", "Other power in the room");
-            sa.AddLabel("No Measured Other Power", "Other power in the room");
-            sa.AddLabel("Cooling Type", "COP");
-            sa.AddLabel("Total Fan Power", "Fan power");
-            sa.AddLabel("CultureName", "Format like");
-            sa.AddLabel("Currency Symbol", "Symbol");
-            sa.AddLabel("Currency Decimal Separator", "Decimal separator");
-            sa.AddLabel("Currency Group Separator", "Thousands separator");
-            sa.AddLabel("Cost Of Electricity", "Electricity price");
-            sa.AddLabel("YesRadio", "Use measured power");
-            sa.AddLabel("NoRadio", "Estimate from a COP");
+            aid.AddLabel("Yes Measured Other Power", "Other power in the room");
+            aid.AddLabel("No Measured Other Power", "Other power in the room");
+            aid.AddLabel("Cooling Type", "COP");
+            aid.AddLabel("Total Fan Power", "Fan power");
+            aid.AddLabel("CultureName", "Format like");
+            aid.AddLabel("Currency Symbol", "Symbol");
+            aid.AddLabel("Currency Decimal Separator", "Decimal separator");
+            aid.AddLabel("Currency Group Separator", "Thousands separator");
+            aid.AddLabel("Cost Of Electricity", "Electricity price");
+            aid.AddLabel("YesRadio", "Use measured power");
+            aid.AddLabel("NoRadio", "Estimate from a COP");
             // The two radio flags live only in the temporary store, not on the results item. They
             // start with "Use measured power" selected.
             BoolComm yesRadio = new BoolComm(true);
             yesRadio.Name = "YesRadio";
-            sa.AddToTemp(yesRadio, context);
+            aid.AddToTemp(yesRadio, context);
             BoolComm noRadio = new BoolComm(false);
             noRadio.Name = "NoRadio";
-            sa.AddToTemp(noRadio, context);
+            aid.AddToTemp(noRadio, context);
 
-            EditorGroupViewSpec gv = new EditorGroupViewSpec()
+            EditorGroupViewSpec generalPage = new EditorGroupViewSpec()
             {
                 Name = "General", Label = "General", ScrollType = ScrollTypes.Both
             };
             
-            target.Add(gv);
+            target.Add(generalPage);
 
-            VerticalLayoutViewSpec vl = new VerticalLayoutViewSpec { Name = "EnergyGeneralLayout" };
-            gv.Add(vl);
-            vl.Add(new NoteViewSpec
+            VerticalLayoutViewSpec generalLayout = new VerticalLayoutViewSpec { Name = "EnergyGeneralLayout" };
+            generalPage.Add(generalLayout);
+            generalLayout.Add(new NoteViewSpec
             {
                 Name = "EnergyNote",
                 Kind = "Info",
                 Heading = "Used in the report's energy section",
                 Label = "The report works out COP, PUE, DCIE, facility power and a yearly electricity cost from the simulated heat load and these values. A COP of 0 leaves COP, PUE and DCIE as N/A."
             });
-            LineGroupViewSpec ums = new LineGroupViewSpec { Name = "UseMeasuredValues", Label = "Cooling power", ShowBorder = true};
-            vl.Add(ums);
-            GridLayoutViewSpec gl = new GridLayoutViewSpec(){Name="Energy Type", Height = -1, NumRows = 1, NumCols = 2};
-            ums.Add(gl);
-            gl.Add(new ColumnViewSpec() { Name = "Column 1", ColumnType = Comm.Base.ColumnSizeType.Percent, ColumnSize = 50 });
-            gl.Add(new ColumnViewSpec() { Name = "Column 2", ColumnType = Comm.Base.ColumnSizeType.Percent, ColumnSize = 50 });
-            RadioButtonViewSpec nrv = new RadioButtonViewSpec() { Name = "NoRadio", TopPadding = 0 };
-            gl.Add(nrv);
-            nrv.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 0});
+            LineGroupViewSpec useMeasuredGroup = new LineGroupViewSpec { Name = "UseMeasuredValues", Label = "Cooling power", ShowBorder = true};
+            generalLayout.Add(useMeasuredGroup);
+            GridLayoutViewSpec energyTypeGrid = new GridLayoutViewSpec(){Name="Energy Type", Height = -1, NumRows = 1, NumCols = 2};
+            useMeasuredGroup.Add(energyTypeGrid);
+            energyTypeGrid.Add(new ColumnViewSpec() { Name = "Column 1", ColumnType = Comm.Base.ColumnSizeType.Percent, ColumnSize = 50 });
+            energyTypeGrid.Add(new ColumnViewSpec() { Name = "Column 2", ColumnType = Comm.Base.ColumnSizeType.Percent, ColumnSize = 50 });
+            RadioButtonViewSpec noRadioButton = new RadioButtonViewSpec() { Name = "NoRadio", TopPadding = 0 };
+            energyTypeGrid.Add(noRadioButton);
+            noRadioButton.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 0});
             // Each radio is bound through its path name, which must match the BoolComm names and
             // labels added above.
-            sa.UpdateViewSpecForPath("NoRadio", nrv, context);
-            RadioButtonViewSpec yrv = new RadioButtonViewSpec() { Name = "YesRadio", TopPadding = 0};
-            gl.Add(yrv);
-            yrv.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 1 });
-            sa.UpdateViewSpecForPath("YesRadio", yrv, context);
+            aid.UpdateViewSpecForPath("NoRadio", noRadioButton, context);
+            RadioButtonViewSpec yesRadioButton = new RadioButtonViewSpec() { Name = "YesRadio", TopPadding = 0};
+            energyTypeGrid.Add(yesRadioButton);
+            yesRadioButton.Add(new GridCellViewSpec() { Name = "CellInfo", Row = 0, Column = 1 });
+            aid.UpdateViewSpecForPath("YesRadio", yesRadioButton, context);
 
             // Fields for the COP estimate. Their group name is prefixed "No", like the "NoRadio"
             // flag.
-            LineGroupViewSpec onum = new LineGroupViewSpec { Name = "NoOnUseMeasured", Label = "", ShowBorder = false};
-            ums.Add(onum);
-            sa.UpdateContainerViewSpec(onum, context);
-            sa.GetViewSpecForPath("Cooling Type", onum, true, context);
-            sa.GetViewSpecForPath("Total Fan Power", onum, true, context);
-            sa.GetViewSpecForPath("No Measured Other Power", onum, true, context);
+            LineGroupViewSpec copEstimateGroup = new LineGroupViewSpec { Name = "NoOnUseMeasured", Label = "", ShowBorder = false};
+            useMeasuredGroup.Add(copEstimateGroup);
+            aid.UpdateContainerViewSpec(copEstimateGroup, context);
+            aid.GetViewSpecForPath("Cooling Type", copEstimateGroup, true, context);
+            aid.GetViewSpecForPath("Total Fan Power", copEstimateGroup, true, context);
+            aid.GetViewSpecForPath("No Measured Other Power", copEstimateGroup, true, context);
 
             // Fields for measured power, prefixed "Yes" to match "YesRadio".
-            LineGroupViewSpec oum = new LineGroupViewSpec { Name = "YesOnUseMeasured", Label = "", ShowBorder = false};
-            ums.Add(oum);
-            sa.UpdateContainerViewSpec(oum, context);
-            sa.GetViewSpecForPath("Measured Cooling Power", oum, true, context);
-            sa.GetViewSpecForPath("Measured Fan Power", oum, true, context);
-            sa.GetViewSpecForPath("Yes Measured Other Power", oum, true, context);
+            LineGroupViewSpec measuredPowerGroup = new LineGroupViewSpec { Name = "YesOnUseMeasured", Label = "", ShowBorder = false};
+            useMeasuredGroup.Add(measuredPowerGroup);
+            aid.UpdateContainerViewSpec(measuredPowerGroup, context);
+            aid.GetViewSpecForPath("Measured Cooling Power", measuredPowerGroup, true, context);
+            aid.GetViewSpecForPath("Measured Fan Power", measuredPowerGroup, true, context);
+            aid.GetViewSpecForPath("Yes Measured Other Power", measuredPowerGroup, true, context);
 
-            LineGroupViewSpec cost = new LineGroupViewSpec { Name = "CostGroup", Label = "Cost", ShowBorder = true};
-            vl.Add(cost);
-            sa.GetViewSpecForPath("Cost Of Electricity", cost, true, context);
+            LineGroupViewSpec costGroup = new LineGroupViewSpec { Name = "CostGroup", Label = "Cost", ShowBorder = true};
+            generalLayout.Add(costGroup);
+            aid.GetViewSpecForPath("Cost Of Electricity", costGroup, true, context);
 
-            EditorGroupViewSpec cv = new EditorGroupViewSpec()
+            EditorGroupViewSpec currencyPage = new EditorGroupViewSpec()
             {
                 Name = "Culture", Label = "Currency", ScrollType = ScrollTypes.Both
             };
-            target.Add(cv);
-            VerticalLayoutViewSpec cvl = new VerticalLayoutViewSpec(){Name="GeneralVertLayout"};
-            cv.Add(cvl);
-            LineGroupViewSpec env = new LineGroupViewSpec { Name = "Currency", Label = "How the report writes costs", ShowBorder = true };
-            cvl.Add(env);
+            target.Add(currencyPage);
+            VerticalLayoutViewSpec currencyLayout = new VerticalLayoutViewSpec(){Name="GeneralVertLayout"};
+            currencyPage.Add(currencyLayout);
+            LineGroupViewSpec currencyGroup = new LineGroupViewSpec { Name = "Currency", Label = "How the report writes costs", ShowBorder = true };
+            currencyLayout.Add(currencyGroup);
 
             // Each culture becomes a pair of name and display text, so sorting by label keeps
             // every value with its own label.
@@ -144,16 +144,16 @@ namespace Welvoro.CoolSim.Scripts
             {
                 // GetCultureInfo throws CultureNotFoundException for a name the runtime does not
                 // know, so one bad entry from GetCultureInformation stops the whole editor build.
-                CultureInfo ic = CultureInfo.GetCultureInfo(c.Name);
+                CultureInfo cultureInfo = CultureInfo.GetCultureInfo(c.Name);
                 // Where the display and native names match, the name is shown once rather than as
                 // "X — X".
-                string disp = (ic.DisplayName == ic.NativeName) ? ic.DisplayName : ic.DisplayName + " — " + ic.NativeName;
+                string displayName = (cultureInfo.DisplayName == cultureInfo.NativeName) ? cultureInfo.DisplayName : cultureInfo.DisplayName + " — " + cultureInfo.NativeName;
                 // Display names are joined with commas into the choice lists below, so any comma
                 // inside a name would split one entry into two. Each one is swapped for a
                 // look-alike low quotation mark so values and labels stay the same length and in
                 // step.
-                disp = disp.Replace(',', '‚');
-                cultureChoices.Add(new KeyValuePair<string, string>(c.Name, disp));
+                displayName = displayName.Replace(',', '‚');
+                cultureChoices.Add(new KeyValuePair<string, string>(c.Name, displayName));
             }
             cultureChoices.Sort(delegate(KeyValuePair<string, string> a, KeyValuePair<string, string> b)
             {
@@ -165,26 +165,26 @@ namespace Welvoro.CoolSim.Scripts
             // refers to the same culture.
             List<string> choiceValues = new List<string>();
             List<string> choiceLabels = new List<string>();
-            foreach (KeyValuePair<string, string> en in cultureChoices)
+            foreach (KeyValuePair<string, string> entry in cultureChoices)
             {
-                choiceValues.Add(en.Key);
-                choiceLabels.Add(en.Value);
+                choiceValues.Add(entry.Key);
+                choiceLabels.Add(entry.Value);
             }
 
             // Every known culture is both the full choice set and the available set, so none is
             // hidden or greyed out.
-            ChoiceViewSpec cvs = new ChoiceViewSpec{ Name = "CultureName", Choices = choiceValues.JoinByComma(), AvailableChoices = choiceValues.JoinByComma(), ChoiceLabels = choiceLabels.JoinByComma()};
-            sa.UpdateViewSpecForPath("CultureName", cvs, context);
-            env.Add(cvs);
-            sa.GetViewSpecForPath("Currency Symbol", env, true, context);
-            sa.GetViewSpecForPath("Currency Decimal Separator", env, true, context);
-            sa.GetViewSpecForPath("Currency Group Separator", env, true, context);
+            ChoiceViewSpec cultureNameChoice = new ChoiceViewSpec{ Name = "CultureName", Choices = choiceValues.JoinByComma(), AvailableChoices = choiceValues.JoinByComma(), ChoiceLabels = choiceLabels.JoinByComma()};
+            aid.UpdateViewSpecForPath("CultureName", cultureNameChoice, context);
+            currencyGroup.Add(cultureNameChoice);
+            aid.GetViewSpecForPath("Currency Symbol", currencyGroup, true, context);
+            aid.GetViewSpecForPath("Currency Decimal Separator", currencyGroup, true, context);
+            aid.GetViewSpecForPath("Currency Group Separator", currencyGroup, true, context);
 
-            EditorAnalyzerViewSpec ea = new EditorAnalyzerViewSpec();
+            EditorAnalyzerViewSpec analyzer = new EditorAnalyzerViewSpec();
             // The analyzer and synchronisation are set up last, after every group and field has
             // been added to the target.
-            sa.InitializeAnalyzer(ea, target, context);
-            sa.KeepSynchronized(true, context);
+            aid.InitializeAnalyzer(analyzer, target, context);
+            aid.KeepSynchronized(true, context);
         }
     }
 }
