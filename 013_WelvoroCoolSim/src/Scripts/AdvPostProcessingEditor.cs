@@ -21,21 +21,21 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         public override bool CanRun(ICommContext context)
         {
-            bool CanRunFalse = false;
+            bool cannotRun = false;
             // Only runs while building a spec
             dynamic ruleAction = context.GetDataItem("RuleAction");
             if (!Equals(ruleAction, "BuildSpec"))
             {
-                CanRunFalse = true;
+                cannotRun = true;
             }
 
             // Only runs when the target is an editor view spec
             dynamic target = context.GetObject("Target");
-            if ((false == CanRunFalse) && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
+            if ((false == cannotRun) && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
             {
-                CanRunFalse = true;
+                cannotRun = true;
             }
-            return (CanRunFalse == false);
+            return (cannotRun == false);
         }
 
         public override void DoWork(ICommContext context)
@@ -85,9 +85,9 @@ namespace Welvoro.CoolSim.Scripts
             aid.AddLabel("Pathlines", "Number of pathlines");
 
 			string lengthUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Length", context);
-            string TempUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Temperature", context);
-            string PressUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Pressure", context);
-            string VelUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Velocity", context);
+            string temperatureUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Temperature", context);
+            string pressureUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Pressure", context);
+            string velocityUnits = context.CurrentMainApplication.GetPreferredUnitsForQuantity("Velocity", context);
 
             // The count is limited to 1..10. The loop below always builds all ten slice entries,
             // whatever count is chosen, so every table row has backing values.
@@ -97,13 +97,13 @@ namespace Welvoro.CoolSim.Scripts
             // user turns it off.
             BoolComm tempTempAutoScale = new BoolComm(true) { Name = "TemperatureAutoScale" };
             aid.AddToTemp(tempTempAutoScale, context);
-            DoubleComm tempMinTemp = new DoubleComm() { Name = "MinTemperature", Quantity = "Temperature", PreferredUnits = TempUnits, Value = 0.0 };
+            DoubleComm tempMinTemp = new DoubleComm() { Name = "MinTemperature", Quantity = "Temperature", PreferredUnits = temperatureUnits, Value = 0.0 };
             aid.AddToTemp(tempMinTemp, context);
-            DoubleComm tempMaxTemp = new DoubleComm() { Name = "MaxTemperature", Quantity = "Temperature", PreferredUnits = TempUnits, Value = 0.0 };
+            DoubleComm tempMaxTemp = new DoubleComm() { Name = "MaxTemperature", Quantity = "Temperature", PreferredUnits = temperatureUnits, Value = 0.0 };
             aid.AddToTemp(tempMaxTemp, context);
-            DoubleComm tempMinPress = new DoubleComm() { Name = "MinPressure", Quantity = "Pressure", PreferredUnits = PressUnits, Value = 0.0 };
+            DoubleComm tempMinPress = new DoubleComm() { Name = "MinPressure", Quantity = "Pressure", PreferredUnits = pressureUnits, Value = 0.0 };
             aid.AddToTemp(tempMinPress, context);
-            DoubleComm tempMaxPress = new DoubleComm() { Name = "MaxPressure", Quantity = "Pressure", PreferredUnits = PressUnits, Value = 0.0 };
+            DoubleComm tempMaxPress = new DoubleComm() { Name = "MaxPressure", Quantity = "Pressure", PreferredUnits = pressureUnits, Value = 0.0 };
             aid.AddToTemp(tempMaxPress, context);
             BoolComm tempPressAutoScale = new BoolComm(true) { Name = "PressureAutoScale" };
             aid.AddToTemp(tempPressAutoScale, context);
@@ -179,9 +179,9 @@ namespace Welvoro.CoolSim.Scripts
                 aid.AddToTemp(tempNumberOfAirVelocityContour, context);
                 BoolComm tempVelocityAutoScale = new BoolComm(true) { Name = "AirVelocityAutoScale" };
                 aid.AddToTemp(tempVelocityAutoScale, context);
-                DoubleComm tempMinVelocity = new DoubleComm() { Name = "MinVelocity", Quantity = "Velocity", PreferredUnits = VelUnits, Value = 0.0 };
+                DoubleComm tempMinVelocity = new DoubleComm() { Name = "MinVelocity", Quantity = "Velocity", PreferredUnits = velocityUnits, Value = 0.0 };
                 aid.AddToTemp(tempMinVelocity, context);
-                DoubleComm tempMaxVelocity = new DoubleComm() { Name = "MaxVelocity", Quantity = "Velocity", PreferredUnits = VelUnits, Value = 0.0 };
+                DoubleComm tempMaxVelocity = new DoubleComm() { Name = "MaxVelocity", Quantity = "Velocity", PreferredUnits = velocityUnits, Value = 0.0 };
                 aid.AddToTemp(tempMaxVelocity, context);
 
                 for (int j = 0; j < tempNumberOfAirVelocityContour.RangeMax; j++)
@@ -220,7 +220,7 @@ namespace Welvoro.CoolSim.Scripts
 
             groupGeneral.Add(vThermalPropertiesLayout);
 
-            var w = new LineGroupViewSpec
+            var useAdvancedGroup = new LineGroupViewSpec
             {
                 Name = "UseAdvancePostProcessingGr",
                 Label = "",
@@ -228,11 +228,9 @@ namespace Welvoro.CoolSim.Scripts
             };
             // The container must be registered before the UseAdvancePostProcessing field is placed
             // into it.
-            vThermalPropertiesLayout.Add(w);
-            aid.UpdateContainerViewSpec(w, context);
-            aid.GetViewSpecForPath("UseAdvancePostProcessing", w, true, context);
-
-            var l = vThermalPropertiesLayout;
+            vThermalPropertiesLayout.Add(useAdvancedGroup);
+            aid.UpdateContainerViewSpec(useAdvancedGroup, context);
+            aid.GetViewSpecForPath("UseAdvancePostProcessing", useAdvancedGroup, true, context);
 
             var standardPlotsExplainerViewSpec = new NoteViewSpec
             {
@@ -242,7 +240,7 @@ namespace Welvoro.CoolSim.Scripts
                 Label = "Left off, the results get three temperature slices across the room each way, two through its height, and pressure slices in any plenums. Turned on, you set the slices on the tabs that appear, and can add temperature clouds and animations."
             };
 
-            l.Add(standardPlotsExplainerViewSpec);
+            vThermalPropertiesLayout.Add(standardPlotsExplainerViewSpec);
 
             var tempCloud = new LineGroupViewSpec
             {
