@@ -290,15 +290,15 @@ namespace Welvoro.CoolSim.Scripts
 
             generalPropertiesVertLayout.Add(group);
 
-            ChoiceViewSpec vType = new ChoiceViewSpec();
-            vType.Name = "Flow";
+            ChoiceViewSpec flowChoice = new ChoiceViewSpec();
+            flowChoice.Name = "Flow";
             // Choices and ChoiceLabels are matched by position, so both lists must keep the same
             // order and length.
-            vType.Choices = "Downflow,Frontflow,Upflow";
-            vType.ChoiceLabels = "Down Flow,Front Flow,Up Flow";
+            flowChoice.Choices = "Downflow,Frontflow,Upflow";
+            flowChoice.ChoiceLabels = "Down Flow,Front Flow,Up Flow";
 
-            guiAid.UpdateViewSpecForPath("Flow", vType, context);
-            group.Add(vType);
+            guiAid.UpdateViewSpecForPath("Flow", flowChoice, context);
+            group.Add(flowChoice);
 
             FlowLayoutViewSpec layoutFlow = new FlowLayoutViewSpec();
             layoutFlow.Name = "Swap Flows";
@@ -336,28 +336,28 @@ namespace Welvoro.CoolSim.Scripts
 
             layoutFlow.Add(moveFlowsButton);
 
-            LibraryReferenceViewSpec vId = new LibraryReferenceViewSpec();
-            vId.Name = "ReferenceId";
-            vId.Height = 25;
+            LibraryReferenceViewSpec libraryReference = new LibraryReferenceViewSpec();
+            libraryReference.Name = "ReferenceId";
+            libraryReference.Height = 25;
 
-            guiAid.UpdateViewSpecForPath("ReferenceId", vId, context);
+            guiAid.UpdateViewSpecForPath("ReferenceId", libraryReference, context);
 
             // The cached spec for ReferenceId is read straight after it is updated.
-            var vIdFromCache = guiAid.GetCachedViewSpec("ReferenceId", context);
+            var cachedLibraryReference = guiAid.GetCachedViewSpec("ReferenceId", context);
 
             guiAid.GetViewSpecForPath("MakerName", group, true, context);
             guiAid.GetViewSpecForPath("ModelName", group, true, context);
 
             guiAid.GetViewSpecForPath("Cooling Capacity Copy", group, true, context);
 
-            LineGroupViewSpec lineGroup = new LineGroupViewSpec();
-            lineGroup.Name = "ColorGroup";
-            lineGroup.Label = "";
-            lineGroup.ShowBorder = false;
+            LineGroupViewSpec colorGroup = new LineGroupViewSpec();
+            colorGroup.Name = "ColorGroup";
+            colorGroup.Label = "";
+            colorGroup.ShowBorder = false;
 
-            generalPropertiesVertLayout.Add(lineGroup);
+            generalPropertiesVertLayout.Add(colorGroup);
 
-            guiAid.GetViewSpecForPath("Color", lineGroup, true, context);
+            guiAid.GetViewSpecForPath("Color", colorGroup, true, context);
 
             EditorGroupViewSpec geometryGroup = new EditorGroupViewSpec();
             geometryGroup.Name = "Geometry";
@@ -497,20 +497,20 @@ namespace Welvoro.CoolSim.Scripts
 
             #region Modified Supply
             //Modified Supply button
-            ButtonViewSpec modSupply = new ButtonViewSpec();
-            modSupply.Name = "ModifiedSupplyButton";
-            modSupply.Label = "Modify Supply";
-            modSupply.Width = 120;
-            modSupply.Enabled = true;
-            supplyGroup.Add(modSupply);
-            guiAid.UpdateViewSpecForPath("ModifiedSupplyButton", modSupply, context);
+            ButtonViewSpec modifySupplyButton = new ButtonViewSpec();
+            modifySupplyButton.Name = "ModifiedSupplyButton";
+            modifySupplyButton.Label = "Modify Supply";
+            modifySupplyButton.Width = 120;
+            modifySupplyButton.Enabled = true;
+            supplyGroup.Add(modifySupplyButton);
+            guiAid.UpdateViewSpecForPath("ModifiedSupplyButton", modifySupplyButton, context);
             #endregion
 
             LineGroupViewSpec returnGroup = new LineGroupViewSpec();            
             // The return button sits in a horizontal layout inside the group, unlike the supply
             // button, which is added to the group directly.
-            GridLayoutViewSpec horzLineGroup = new HorizontalLayoutViewSpec();
-            returnGroup.Add(horzLineGroup);
+            GridLayoutViewSpec returnButtonLayout = new HorizontalLayoutViewSpec();
+            returnGroup.Add(returnButtonLayout);
             returnGroup.Name = "SupplyReturnInputs";
             returnGroup.Width = 110;
             returnGroup.Label = "Return Inputs";
@@ -521,13 +521,13 @@ namespace Welvoro.CoolSim.Scripts
 
             #region Modified Return
             //Modified Return button
-            ButtonViewSpec modReturn = new ButtonViewSpec();
-            modReturn.Name = "ModifiedReturnButton";
-            modReturn.Label = "Modify Return";
-            modReturn.Width = 120;
-            modReturn.Enabled = true;
-            horzLineGroup.Add(modReturn);
-            guiAid.UpdateViewSpecForPath("ModifiedReturnButton", modReturn, context);
+            ButtonViewSpec modifyReturnButton = new ButtonViewSpec();
+            modifyReturnButton.Name = "ModifiedReturnButton";
+            modifyReturnButton.Label = "Modify Return";
+            modifyReturnButton.Width = 120;
+            modifyReturnButton.Enabled = true;
+            returnButtonLayout.Add(modifyReturnButton);
+            guiAid.UpdateViewSpecForPath("ModifiedReturnButton", modifyReturnButton, context);
             #endregion
 
             #region Swap Turning Vane Flow
@@ -570,14 +570,14 @@ namespace Welvoro.CoolSim.Scripts
 
             thermalGroup.Add(thermalPropertiesVertLayout);
 
-            LineGroupViewSpec tGroup = new LineGroupViewSpec();
-            tGroup.Name = "ThermalGroup";
-            tGroup.Label = "";
-            tGroup.Height = -1;
-            tGroup.ShowBorder = false;
-            tGroup.MaximumLabelWidth = 175;
+            LineGroupViewSpec thermalLineGroup = new LineGroupViewSpec();
+            thermalLineGroup.Name = "ThermalGroup";
+            thermalLineGroup.Label = "";
+            thermalLineGroup.Height = -1;
+            thermalLineGroup.ShowBorder = false;
+            thermalLineGroup.MaximumLabelWidth = 175;
 
-            thermalPropertiesVertLayout.Add(tGroup);
+            thermalPropertiesVertLayout.Add(thermalLineGroup);
 
             ChoiceViewSpec airFlowSpec = new ChoiceViewSpec();
             airFlowSpec.Name = "Air Flow Specification";
@@ -602,7 +602,7 @@ namespace Welvoro.CoolSim.Scripts
             // choice lists, so it is always valid.
             EditorAid.Temp(guiAid, "Air Flow Specification", context).Value = "Constant";
 
-            tGroup.Add(airFlowSpec);
+            thermalLineGroup.Add(airFlowSpec);
 
             //Fan data point button
             ButtonViewSpec fanCurveButton = new ButtonViewSpec();
@@ -612,7 +612,7 @@ namespace Welvoro.CoolSim.Scripts
             fanCurveButton.Enabled = false;
             fanCurveButton.Width = 140;
             guiAid.UpdateViewSpecForPath("FanCurve Button", fanCurveButton, context);
-            tGroup.Add(fanCurveButton);
+            thermalLineGroup.Add(fanCurveButton);
 
             //VFD button
             ButtonViewSpec vfdButton = new ButtonViewSpec();
@@ -621,28 +621,28 @@ namespace Welvoro.CoolSim.Scripts
             vfdButton.Enabled = false;
             vfdButton.Width = 140;
             guiAid.UpdateViewSpecForPath("VFD Button", vfdButton, context);
-            tGroup.Add(vfdButton);
+            thermalLineGroup.Add(vfdButton);
 
-            guiAid.GetViewSpecForPath("Flow Rate", tGroup, true, context);
+            guiAid.GetViewSpecForPath("Flow Rate", thermalLineGroup, true, context);
 
             ChoiceViewSpec flowSpec = new ChoiceViewSpec();
             flowSpec.Name = "Cooling Method Choice";
             flowSpec.Choices = flowSpec.ChoiceLabels = string.Join(",", CracEditorRefresh.CoolingMethods);
             guiAid.UpdateViewSpecForPath("Cooling Method Choice", flowSpec, context);
 
-            tGroup.Add(flowSpec);
+            thermalLineGroup.Add(flowSpec);
 
-            guiAid.GetViewSpecForPath("Supply Temperature", tGroup, true, context);
+            guiAid.GetViewSpecForPath("Supply Temperature", thermalLineGroup, true, context);
 
 
-            guiAid.GetViewSpecForPath("Temperature Drop", tGroup, true, context);
-            guiAid.GetViewSpecForPath("Cooling Capacity", tGroup, true, context);
-            guiAid.GetViewSpecForPath("Thermostat Temperature", tGroup, true, context);
+            guiAid.GetViewSpecForPath("Temperature Drop", thermalLineGroup, true, context);
+            guiAid.GetViewSpecForPath("Cooling Capacity", thermalLineGroup, true, context);
+            guiAid.GetViewSpecForPath("Thermostat Temperature", thermalLineGroup, true, context);
 
             FlowLayoutViewSpec warnLayout = new FlowLayoutViewSpec();
             warnLayout.Name = "Perf Buttons";
 
-            tGroup.Add(warnLayout);
+            thermalLineGroup.Add(warnLayout);
 
             // The CPV warning is built in every case but added only when failure analysis is on in
             // the package's CPV settings.
@@ -945,12 +945,12 @@ namespace Welvoro.CoolSim.Scripts
 
             advancedLayout.Add(repairButton);
 
-            EditorLibraryViewSpec state = new EditorLibraryViewSpec();
+            EditorLibraryViewSpec libraryView = new EditorLibraryViewSpec();
             // The library page is always added, but only visible in beta or admin mode.
-            state.Visible = context.CurrentApplication.IsRunningInBetaMode(context) || context.CurrentApplication.IsRunningInAdminMode(context);
-            target.Add(state);
+            libraryView.Visible = context.CurrentApplication.IsRunningInBetaMode(context) || context.CurrentApplication.IsRunningInAdminMode(context);
+            target.Add(libraryView);
 
-            guiAid.UpdateContainerViewSpec(state, context);
+            guiAid.UpdateContainerViewSpec(libraryView, context);
 
             // The analyzer is only made in debug mode; it is passed the target directly and not
             // added here.
