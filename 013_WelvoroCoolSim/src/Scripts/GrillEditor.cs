@@ -27,16 +27,16 @@ namespace Welvoro.CoolSim.Scripts
 
             //Editor must be from a context menu
             // it will not work from the toolbar
-            var objEventObject = context.GetDataItem("RuleAction");
-            if (!Equals(objEventObject, "BuildSpec"))
+            var ruleAction = context.GetDataItem("RuleAction");
+            if (!Equals(ruleAction, "BuildSpec"))
             {
                 blnIsDisabled = true;
             }
 
             // The target is fetched even when the action test has already failed; the type check
             // is skipped in that case.
-            var tCommBase = context.GetObject("Target");
-            if (!blnIsDisabled && !CommFactory.IsOfType(tCommBase.GetType(), "EditorViewSpec"))
+            var target = context.GetObject("Target");
+            if (!blnIsDisabled && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
             {
                 blnIsDisabled = true;
             }
@@ -47,16 +47,16 @@ namespace Welvoro.CoolSim.Scripts
         public override void DoWork(ICommContext context)
         {
             dynamic app = context.CurrentApplication;
-            dynamic tCommBase = context.GetObject("Target");
+            dynamic target = context.GetObject("Target");
 
-            IGuiSetupAid aidInfo = (IGuiSetupAid)tCommBase.GetGuiAid();
-            var commBase = aidInfo.GetFrontCopy(context);
+            IGuiSetupAid aidInfo = (IGuiSetupAid)target.GetGuiAid();
+            var frontCopy = aidInfo.GetFrontCopy(context);
 
             // Only grills get these controls; for any other front copy the editor is left
             // untouched.
-            if (!CommFactory.IsOfType(commBase.GetType(), "Grill")) { return; }
+            if (!CommFactory.IsOfType(frontCopy.GetType(), "Grill")) { return; }
 
-            bool disableGeom = app.IsRunningInAdminMode(context);
+            bool isAdminMode = app.IsRunningInAdminMode(context);
 
             aidInfo.AddLabel("Start Point X", "Start (X)");
             aidInfo.AddLabel("Start Point Y", "Start (Y)");
@@ -82,7 +82,7 @@ namespace Welvoro.CoolSim.Scripts
             // display in the same length units as the size inputs.
             string preferredUnits = EditorAid.Data(aidInfo, "Size.X", context).PreferredUnits;
 
-            var magArray = new[] {
+            var pointFields = new[] {
                     "Start Point X",
                     "Start Point Y",
                     "Start Point Z",
@@ -94,13 +94,13 @@ namespace Welvoro.CoolSim.Scripts
                                 };
             // Scratch length values for the six point fields, added through AddToTemp, with the
             // quantity fixed as "Length".
-            foreach(var mag in magArray)
+            foreach(var fieldName in pointFields)
             {
-                var var = new DoubleComm();
-                var.Name = mag;
-                var.Quantity = "Length";
-                var.PreferredUnits = preferredUnits;
-                aidInfo.AddToTemp(var, context);
+                var field = new DoubleComm();
+                field.Name = fieldName;
+                field.Quantity = "Length";
+                field.PreferredUnits = preferredUnits;
+                aidInfo.AddToTemp(field, context);
             }
 
             // These flags all start false, which leaves size mode off and no pending refresh,
@@ -113,11 +113,11 @@ namespace Welvoro.CoolSim.Scripts
                 "GrilleLocationHasChanged",
                 "GrillePlaneHasChanged"
             };
-            foreach (var mag in falseFlags)
+            foreach (var flagName in falseFlags)
             {
-                var var = new BoolComm(false);
-                var.Name = mag;
-                aidInfo.AddToTemp(var, context);
+                var flag = new BoolComm(false);
+                flag.Name = flagName;
+                aidInfo.AddToTemp(flag, context);
             }
             // "Use End Points" starts true, so the end point inputs are the active choice on first
             // display rather than the size inputs.
@@ -125,53 +125,52 @@ namespace Welvoro.CoolSim.Scripts
             {
                 "Use End Points",
             };
-            foreach (var mag in trueFlags)
+            foreach (var flagName in trueFlags)
             {
-                var var = new BoolComm(true);
-                var.Name = mag;
-                aidInfo.AddToTemp(var, context);
+                var flag = new BoolComm(true);
+                flag.Name = flagName;
+                aidInfo.AddToTemp(flag, context);
             }
    
             // Make more of editor scrollable
-            EditorGroupViewSpec myGroup = new EditorGroupViewSpec();
+            EditorGroupViewSpec geometryGroup = new EditorGroupViewSpec();
             // This group holds the whole geometry section and scrolls vertically, so long content
             // stays reachable.
-            myGroup.Name = "Geometry";
-            myGroup.Label = "Geometry";
-            myGroup.ScrollType = ScrollTypes.Vertical;
+            geometryGroup.Name = "Geometry";
+            geometryGroup.Label = "Geometry";
+            geometryGroup.ScrollType = ScrollTypes.Vertical;
             // The group is added to the target before UpdateContainerViewSpec, which then writes
             // its contents into the editor.
-            tCommBase.Add(myGroup);
+            target.Add(geometryGroup);
 
             // set it up, then tell it to write the conents into the commBase
-            aidInfo.UpdateContainerViewSpec(myGroup, context);
+            aidInfo.UpdateContainerViewSpec(geometryGroup, context);
 
             VerticalLayoutViewSpec myVert = new VerticalLayoutViewSpec();
 
             myVert.Dock = AlignmentTypes.DockFill;
             myVert.Name = "GeneralVertLayout";
-            myGroup.Add(myVert);
+            geometryGroup.Add(myVert);
 
             //Grille location and Plane choice view
-            var checkDisable = disableGeom;
-            ChoiceViewSpec gridLocVs = new ChoiceViewSpec();
-            gridLocVs.Name = "Grille Location";
+            ChoiceViewSpec grilleLocationChoice = new ChoiceViewSpec();
+            grilleLocationChoice.Name = "Grille Location";
             // Choices and ChoiceLabels are matched by position; both lists hold six entries and
             // must keep the same order.
-            gridLocVs.Choices = "Ceiling,PosXWall,PosZWall,NegXWall,NegZWall,Custom";
-            gridLocVs.ChoiceLabels = "Ceiling,East Wall (+X),South Wall (+Z),West Wall (-X),North Wall (-Z),Custom";
+            grilleLocationChoice.Choices = "Ceiling,PosXWall,PosZWall,NegXWall,NegZWall,Custom";
+            grilleLocationChoice.ChoiceLabels = "Ceiling,East Wall (+X),South Wall (+Z),West Wall (-X),North Wall (-Z),Custom";
             // The location choice is enabled only while the application runs in admin mode.
-            gridLocVs.Enabled = checkDisable;
-            aidInfo.UpdateViewSpecForPath("GrilleLocation", gridLocVs, context);
+            grilleLocationChoice.Enabled = isAdminMode;
+            aidInfo.UpdateViewSpecForPath("GrilleLocation", grilleLocationChoice, context);
 
-            ChoiceViewSpec gridPlanelVs = new ChoiceViewSpec();
-            gridPlanelVs.Name = "Grille Plane";
+            ChoiceViewSpec grillePlaneChoice = new ChoiceViewSpec();
+            grillePlaneChoice.Name = "Grille Plane";
             // Choices, labels and available choices all list the same three planes in the same
             // order.
-            gridPlanelVs.Choices = "XY,XZ,YZ";
-            gridPlanelVs.ChoiceLabels = "X-Y,X-Z,Y-Z";
-            gridPlanelVs.AvailableChoices = "XY,XZ,YZ";
-            aidInfo.UpdateViewSpecForPath("GrillePlane", gridPlanelVs, context);
+            grillePlaneChoice.Choices = "XY,XZ,YZ";
+            grillePlaneChoice.ChoiceLabels = "X-Y,X-Z,Y-Z";
+            grillePlaneChoice.AvailableChoices = "XY,XZ,YZ";
+            aidInfo.UpdateViewSpecForPath("GrillePlane", grillePlaneChoice, context);
             
 
             var startPointGroup = new LineGroupViewSpec();
@@ -210,28 +209,28 @@ namespace Welvoro.CoolSim.Scripts
 
 
             //Use Size Inputs
-            var gr1l = new LineGroupViewSpec();
-            gr1l.Name = "Use Size Input";
-            gr1l.Label = "";
-            gr1l.ShowBorder = false;
-            myVert.Add(gr1l);
+            var useSizeGroup = new LineGroupViewSpec();
+            useSizeGroup.Name = "Use Size Input";
+            useSizeGroup.Label = "";
+            useSizeGroup.ShowBorder = false;
+            myVert.Add(useSizeGroup);
             // The size and end point groups are registered as containers before their fields are
             // added.
-            aidInfo.UpdateContainerViewSpec(gr1l, context);
+            aidInfo.UpdateContainerViewSpec(useSizeGroup, context);
 
-            aidInfo.GetViewSpecForPath("Size.X", gr1l, true, context);
-            aidInfo.GetViewSpecForPath("Size.Z", gr1l, true, context);
+            aidInfo.GetViewSpecForPath("Size.X", useSizeGroup, true, context);
+            aidInfo.GetViewSpecForPath("Size.Z", useSizeGroup, true, context);
 
             //Use End Inputs
-            var gr1r = new LineGroupViewSpec();
-            gr1r.Name = "Use End Input";
-            gr1r.Label = "";
-            gr1r.ShowBorder = false;
-            myVert.Add(gr1r);
-            aidInfo.UpdateContainerViewSpec(gr1r, context);
+            var useEndGroup = new LineGroupViewSpec();
+            useEndGroup.Name = "Use End Input";
+            useEndGroup.Label = "";
+            useEndGroup.ShowBorder = false;
+            myVert.Add(useEndGroup);
+            aidInfo.UpdateContainerViewSpec(useEndGroup, context);
 
-            aidInfo.GetViewSpecForPath("End Point X", gr1r, true, context);
-            aidInfo.GetViewSpecForPath("End Point Z", gr1r, true, context);
+            aidInfo.GetViewSpecForPath("End Point X", useEndGroup, true, context);
+            aidInfo.GetViewSpecForPath("End Point Z", useEndGroup, true, context);
 
             var colorGroup = new LineGroupViewSpec();
             colorGroup.Name = "ColorGroup";
@@ -254,7 +253,7 @@ namespace Welvoro.CoolSim.Scripts
 
             // The advanced group is always built, but it is attached to the target only in beta
             // mode.
-            if (blnIsBetaMode) { tCommBase.Add(advancedGroup); }
+            if (blnIsBetaMode) { target.Add(advancedGroup); }
             // set it up, then tell it to write the conents into the commBase
             aidInfo.UpdateContainerViewSpec(advancedGroup, context);
 
@@ -274,7 +273,7 @@ namespace Welvoro.CoolSim.Scripts
             EditorAnalyzerViewSpec analyzerVS = new EditorAnalyzerViewSpec();
 
             // The analyzer is set up last, once every group is in place.
-            aidInfo.InitializeAnalyzer(analyzerVS, tCommBase, context);
+            aidInfo.InitializeAnalyzer(analyzerVS, target, context);
         }
     }
 }
