@@ -22,30 +22,30 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         public override bool CanRun(ICommContext context)
         {
-            bool canRun = false;
+            bool ruledOut = false;
             dynamic ruleAction = context.GetDataItem("RuleAction");
-            // canRun is used inverted here: it is set to true when a condition fails, and the
-            // method returns its negation.
+            // ruledOut is set to true when a condition fails, and the method returns its
+            // negation.
             if (!Equals(ruleAction, "BuildSpec"))
             {
-                canRun = true;
+                ruledOut = true;
             }
-            dynamic Target = context.GetObject("Target");
+            dynamic target = context.GetObject("Target");
             // This is checked only when the rule action was BuildSpec, so for any other action
-            // Target's type is never inspected.
-            if (!(canRun) && !CommFactory.IsOfType(Target.GetType(), "EditorViewSpec"))
+            // target's type is never inspected.
+            if (!(ruledOut) && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
             {
-                canRun = true;
+                ruledOut = true;
             }
-            // The result is the negation of canRun: true only when both checks passed without
+            // The result is the negation of ruledOut: true only when both checks passed without
             // setting it.
-            return !(canRun);
+            return !(ruledOut);
         }
         public override void DoWork(ICommContext context)
         {
-            dynamic Target = context.GetObject("Target");
-            IGuiSetupAid setterUIAid = Target.GetGuiAid();
-            // The type test uses the front copy, not Target itself. Any object that is not a
+            dynamic target = context.GetObject("Target");
+            IGuiSetupAid setterUIAid = target.GetGuiAid();
+            // The type test uses the front copy, not target itself. Any object that is not a
             // RackRow leaves the editor untouched, with no tabs or hidden values added.
             dynamic aCopyOfTarget = setterUIAid.GetFrontCopy(context);
             if (!CommFactory.IsOfType(aCopyOfTarget.GetType(), "RackRow"))
@@ -158,8 +158,8 @@ namespace Welvoro.CoolSim.Scripts
             // shows only five rows whatever this value is.
             setterUIAid.AddToTemp(new IntegerComm() { Name = "NumberOfRacks", RangeMax = 200, RangeMin = 1, Value = 1 }, context);
             EditorGroupViewSpec generalEditor = new EditorGroupViewSpec() { Name = "General", Label = "General", ScrollType = ScrollTypes.Both };
-            Target.Add(generalEditor);
-            // UpdateContainerViewSpec is called after the tab is attached to Target, as it is for
+            target.Add(generalEditor);
+            // UpdateContainerViewSpec is called after the tab is attached to target, as it is for
             // the other tabs.
             setterUIAid.UpdateContainerViewSpec(generalEditor, context);
             VerticalLayoutViewSpec vertLayout = new VerticalLayoutViewSpec() { Name = "GeneralVertLayout", Dock = AlignmentTypes.DockFill, RightPadding = 15, LeftPadding = 5, TopPadding = 5, BottomPadding = 5 };
@@ -196,7 +196,7 @@ namespace Welvoro.CoolSim.Scripts
             tipRatioView.MaximumWidth = 200;
             setterUIAid.GetViewSpecForPath("Top Arrow Restrain Length", arrowGroup, true, context);
             EditorGroupViewSpec geometryEditor = new EditorGroupViewSpec() { Name = "Geometry", Label = "Geometry", ScrollType = ScrollTypes.Both };
-            Target.Add(geometryEditor);
+            target.Add(geometryEditor);
             setterUIAid.UpdateContainerViewSpec(geometryEditor, context);
             VerticalLayoutViewSpec geometryVertLayout = new VerticalLayoutViewSpec() { Name = "GeometryVertLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightMargin = 10, RightPadding = 10, Dock = AlignmentTypes.DockFill };
             geometryEditor.Add(geometryVertLayout);
@@ -240,7 +240,7 @@ namespace Welvoro.CoolSim.Scripts
             setterUIAid.GetViewSpecForPath("Vertical Exhaust Duct", vertExhaustDuctGroup, true, context);
             setterUIAid.GetViewSpecForPath("Vertical Exhaust Duct Height", vertExhaustDuctGroup, true, context);
             EditorGroupViewSpec thermalPropertiesEditor = new EditorGroupViewSpec() { Name = "Thermal Properties", Label = "Specifications", ScrollType = ScrollTypes.Both };
-            Target.Add(thermalPropertiesEditor);
+            target.Add(thermalPropertiesEditor);
             setterUIAid.UpdateContainerViewSpec(thermalPropertiesEditor, context);
             VerticalLayoutViewSpec thermalPropertiesVertLayout = new VerticalLayoutViewSpec() { Name = "ThermalPropertiesLayout", LeftMargin = 5, BottomMargin = 5, TopMargin = 5, RightMargin = 5, LeftPadding = 5, TopPadding = 5, BottomPadding = 5, RightPadding = 20 };
             // This sets the General layout's dock again, not the thermal layout's. The thermal
@@ -288,11 +288,11 @@ namespace Welvoro.CoolSim.Scripts
                 bottomGroup.Add(cutoutNote);
             }
             // The Cable Cutouts tab is always built but only attached outside beta mode is
-            // skipped: it goes onto Target only in beta mode.
+            // skipped: it goes onto target only in beta mode.
             EditorGroupViewSpec cableCutoutsEditor = new EditorGroupViewSpec() { Name = "Cable Cutouts", Label = "Cable Cutouts", ScrollType = ScrollTypes.Both };
             if (showBeta)
             {
-                Target.Add(cableCutoutsEditor);
+                target.Add(cableCutoutsEditor);
             }
             setterUIAid.UpdateContainerViewSpec(cableCutoutsEditor, context);
             VerticalLayoutViewSpec cableCutoutsVertLayout = new VerticalLayoutViewSpec() { Name = "CableCutoutsLayout", RightPadding = 20 };
@@ -321,18 +321,18 @@ namespace Welvoro.CoolSim.Scripts
             // Advanced tab and the repair button follow the preference rather than the
             // application's beta mode.
             showBeta = ((IPreferencesComm)context.CurrentApplication["Preferences"]).GetPreferenceAsBool("Advanced/Beta", "Beta Mode", context);
-            EditorGroupViewSpec AdvancedEditor = new EditorGroupViewSpec() { Name = "Advanced", Label = "Advanced", Visible = true, ScrollType = ScrollTypes.Both };
+            EditorGroupViewSpec advancedEditor = new EditorGroupViewSpec() { Name = "Advanced", Label = "Advanced", Visible = true, ScrollType = ScrollTypes.Both };
             if (showBeta)
             {
-                Target.Add(AdvancedEditor);
+                target.Add(advancedEditor);
             }
-            setterUIAid.UpdateContainerViewSpec(AdvancedEditor, context);
-            VerticalLayoutViewSpec AdvancedVertLayout = new VerticalLayoutViewSpec() { AutoScroll = true, Name = "AdvancedVertLayout", Height = -1 };
-            AdvancedEditor.Add(AdvancedVertLayout);
-            setterUIAid.UpdateContainerViewSpec(AdvancedVertLayout, context);
+            setterUIAid.UpdateContainerViewSpec(advancedEditor, context);
+            VerticalLayoutViewSpec advancedVertLayout = new VerticalLayoutViewSpec() { AutoScroll = true, Name = "AdvancedVertLayout", Height = -1 };
+            advancedEditor.Add(advancedVertLayout);
+            setterUIAid.UpdateContainerViewSpec(advancedVertLayout, context);
             // Group for bottom row buttons.
             FlowLayoutViewSpec bottomRowFlowLayout = new FlowLayoutViewSpec() { Name = "Extra Buttons" };
-            AdvancedVertLayout.Add(bottomRowFlowLayout);
+            advancedVertLayout.Add(bottomRowFlowLayout);
             ButtonViewSpec swapAlignmentBtn = new ButtonViewSpec() { Name = "Swap Alignment", Label = "Swap Alignment", Width = 120 };
             setterUIAid.UpdateViewSpecForPath("Swap Alignment", swapAlignmentBtn, context);
             bottomRowFlowLayout.Add(swapAlignmentBtn);
@@ -346,15 +346,15 @@ namespace Welvoro.CoolSim.Scripts
             setterUIAid.UpdateViewSpecForPath("Rotate 180", rotateHalfTurnBtn, context);
             bottomRowFlowLayout.Add(rotateHalfTurnBtn);
             // Editor snap
-            EditorSnap.Build(setterUIAid, AdvancedVertLayout, lengthUnits, context);
+            EditorSnap.Build(setterUIAid, advancedVertLayout, lengthUnits, context);
             // The direction strings are shown only in admin mode. The group itself is built in
             // every mode.
             LineGroupViewSpec directionInfoGroup = new LineGroupViewSpec() { Name = "Direction Info", Visible = showAdmin, ShowBorder = true, MaximumWidth = 350, RightPadding = 15, Label = "Flow Short String" };
-            AdvancedVertLayout.Add(directionInfoGroup);
+            advancedVertLayout.Add(directionInfoGroup);
             setterUIAid.GetViewSpecForPath("Flow Direction Short", directionInfoGroup, true, context);
             setterUIAid.GetViewSpecForPath("Rack Direction Short", directionInfoGroup, true, context);
             LineGroupViewSpec miscGroup = new LineGroupViewSpec() { Name = "Misc Group", Label = "", MaximumWidth = 350, RightPadding = 15, Visible = showAdmin, ShowBorder = true };
-            AdvancedVertLayout.Add(miscGroup);
+            advancedVertLayout.Add(miscGroup);
             // Force regenerate and reconfigure all data if botched.
             ButtonViewSpec repairButton = new ButtonViewSpec() { Name = "RepairBtn", Label = "Force Repair", Width = 140, Enabled = true, Visible = showDebug || showAdmin || showBeta };
             setterUIAid.UpdateViewSpecForPath("RepairBtn", repairButton, context);
@@ -362,11 +362,11 @@ namespace Welvoro.CoolSim.Scripts
             EditorLibraryViewSpec editorLibraryView = new EditorLibraryViewSpec();
             // The library view is always added last among the tabs, after Advanced when that tab
             // is present.
-            Target.Add(editorLibraryView);
+            target.Add(editorLibraryView);
             setterUIAid.UpdateContainerViewSpec(editorLibraryView, context);
             EditorAnalyzerViewSpec analyzerView = new EditorAnalyzerViewSpec();
-            // The analyzer is set up on Target last, once every tab has been added.
-            setterUIAid.InitializeAnalyzer(analyzerView, Target, context);
+            // The analyzer is set up on target last, once every tab has been added.
+            setterUIAid.InitializeAnalyzer(analyzerView, target, context);
         }
     }
 }
