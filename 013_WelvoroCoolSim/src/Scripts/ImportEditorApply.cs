@@ -28,15 +28,15 @@ namespace Welvoro.CoolSim.Scripts
 				returnValue=true;
 			}
 			
-			dynamic pamTarget=context.GetObject("Target");
-			if (!returnValue && (!Welvoro.Comm.Base.CommFactory.IsOfType(pamTarget.GetType(), "EditorViewSpec")))
+			dynamic target=context.GetObject("Target");
+			if (!returnValue && (!Welvoro.Comm.Base.CommFactory.IsOfType(target.GetType(), "EditorViewSpec")))
 			{
 				returnValue=true;
 			}
 			
 			if (!returnValue)
 			{
-				dynamic frontCopy = ((IGuiSetupAid)pamTarget.GetGuiAid()).GetFrontCopy(context);
+				dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
 				if ((!Welvoro.Comm.Base.CommFactory.IsOfType(frontCopy.GetType(), "ImportComm")))
 				{
 					returnValue=true;
@@ -52,13 +52,13 @@ namespace Welvoro.CoolSim.Scripts
 		/// </summary>
 		public override void DoWork(ICommContext context)
 		{
-			dynamic pamTarget = context.GetObject("Target");
-			dynamic obj = context.CurrentApplication;
+			dynamic target = context.GetObject("Target");
+			dynamic currentApp = context.CurrentApplication;
 			var app = context.CurrentMainApplication;
 			
-			dynamic rootDocument=obj.Session.CurrentContext.CurrentRootDocument;
+			dynamic rootDocument=currentApp.Session.CurrentContext.CurrentRootDocument;
 			
-			IGuiSetupAid guiAid = (IGuiSetupAid)pamTarget.GetGuiAid();
+			IGuiSetupAid guiAid = (IGuiSetupAid)target.GetGuiAid();
 			dynamic frontCopy = guiAid.GetFrontCopy(context);
 			
 			// Repeats the CanRun type check so DoWork makes no changes when called on another
