@@ -612,17 +612,17 @@ Partial Public Class MainWindow
                 ' SaveTheScratch runs before validation, so it also runs when the new value is
                 ' then rejected.
                 SaveTheScratch()
-                If editblockflowRate.Text <= 0 Then
+                If editblockflowRate.Text.Length <> 0 AndAlso editblockflowRate.Text <= 0 Then
                     MsgBox("Air flow rate through PDU should be more than zero", , "CoolSim")
                     ' A rejected value is replaced by the stored flow, so the block keeps its last
                     ' accepted rate.
                     editblockflowRate.Text = blockObject(Block_id).flow
                     Exit Sub
-                Else
+                ElseIf editblockflowRate.Text.Length <> 0 Then
 
-                    ' The new flow is converted with the block's stored flowUnit. The unit chosen
-                    ' in editblockflowRateUnit is only saved after both checks pass.
-                    Dim temprise As Double = computethetemprise(returntoCFM(editblockflowRate.Text, blockObject(Block_id).flowUnit), returntoWatt(blockObject(Block_id).heat, blockObject(Block_id).heatUnit))
+                    ' The new flow is converted with the unit chosen in editblockflowRateUnit. The
+                    ' unit chosen in editblockflowRateUnit is only saved after both checks pass.
+                    Dim temprise As Double = computethetemprise(returntoCFM(editblockflowRate.Text, editblockflowRateUnit.SelectedIndex), returntoWatt(blockObject(Block_id).heat, blockObject(Block_id).heatUnit))
                     If temprise >= 85 Then
                         Dim message As String
                         Dim newLine As String = vbNewLine
@@ -666,9 +666,9 @@ Partial Public Class MainWindow
 
         Dim enterKey As New KeyEventArgs(System.Windows.Forms.Keys.Enter)
 
-        ' Commits only when the text differs from the stored flow rounded to 3 decimals. Tabbing
+        ' Commits only when the text is empty or differs from the stored flow rounded to 3 decimals. Tabbing
         ' through an unedited field therefore does not re-run the checks or show their messages.
-        If Not editblockflowRate.Text = Round(blockObject(Block_id).flow, 3) Then
+        If editblockflowRate.Text.Length = 0 OrElse Not editblockflowRate.Text = Round(blockObject(Block_id).flow, 3) Then
             editblockflowRate_KeyDown(sender, enterKey)
 
         End If
