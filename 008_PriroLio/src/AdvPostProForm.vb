@@ -172,20 +172,20 @@ Public Class AdvPostProForm
                 MaxPressure = Me.txtMaxPressure.Text
             End If
             Pathlines = Me.cmbPathLines.SelectedItem
+            ' Close runs only when the checks passed and the values are stored.
+            Me.Close()
         End If
-        ' Close runs whether or not the checks passed, and after a failed check nothing is stored.
-        Me.Close()
     End Sub
 
     ''' <summary>
-    ''' Returns 0 when every manual range has both entries, otherwise 1 after the first failing
-    ''' check; only empty entries are rejected.
+    ''' Returns 0 when every manual range has both entries as numbers, otherwise 1 after the first
+    ''' failing check; empty or non-numeric entries are rejected.
     ''' </summary>
     Public Function ValidateAll() As Integer
         ValidateAll = 0
         If chkTemprature.Checked <> True Then
 
-            If txtMaxTemprature.Text = "" Or txtMinTemprature.Text = "" Then
+            If txtMaxTemprature.Text = "" Or txtMinTemprature.Text = "" Or Not IsNumeric(txtMaxTemprature.Text) Or Not IsNumeric(txtMinTemprature.Text) Then
                 MsgBox("Please Enter the  Minimun and Maximum Tempratures")
                 txtMinTemprature.Focus()
                 ValidateAll = 1
@@ -193,7 +193,7 @@ Public Class AdvPostProForm
             End If
         End If
         If chkPressure.Checked <> True Then
-            If txtMaxPressure.Text = "" Or txtMinPressure.Text = "" Then
+            If txtMaxPressure.Text = "" Or txtMinPressure.Text = "" Or Not IsNumeric(txtMaxPressure.Text) Or Not IsNumeric(txtMinPressure.Text) Then
                 MsgBox("Please Enter the Minimun and Maximum Pressures")
                 txtMinPressure.Focus()
                 ValidateAll = 1
