@@ -242,7 +242,7 @@ Partial Public Class MainWindow
                 rackObject(Rack_id).cable.wofcab(num) = d(num)
             Next num
             For num = j To rackObject(Rack_id).cable.num - 1
-                rackObject(Rack_id).cable.cable(num) = False
+                rackObject(Rack_id).cable.cable(num) = b(j - 1)
                 rackObject(Rack_id).cable.perflow(num) = 20
                 rackObject(Rack_id).cable.lofcab(num) = returnUsingUnit(0.5, rackObject(Rack_id).cable.lcu)
                 rackObject(Rack_id).cable.wofcab(num) = returnUsingUnit(0.5, rackObject(Rack_id).cable.wcu)
