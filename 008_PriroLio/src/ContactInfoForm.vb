@@ -9,7 +9,7 @@ Public Class ContactInfoForm
     End Sub
 
     Private Sub Label2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label2.Click
-        ShellDoc("mailto:info@helpdesk.example")
+        ShellDoc("mailto:" & Label2.Text)
     End Sub
 
     'Opens a document or address through the desktop's opener.
