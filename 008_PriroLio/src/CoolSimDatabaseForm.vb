@@ -233,18 +233,18 @@ Public Class CoolSimDatabaseForm
 
                         For i = 0 To namesManuf.Length - 1
                             namesManuf(i) = namesManuf(i).Remove(0, namesManuf(i).LastIndexOf("\") + 1)
-                            ' Removes exactly four characters from the last dot, which assumes a
-                            ' three-letter extension, e.g. "Unit-A.abc" becomes "Unit-A". A file
-                            ' name with no dot or a shorter extension throws. A longer extension
-                            ' leaves characters behind.
-                            namesManuf(i) = namesManuf(i).Remove(namesManuf(i).LastIndexOf("."), 4)
+                            ' Drops the extension after the last dot, e.g. "Unit-A.abc" becomes
+                            ' "Unit-A". A file name with no dot is kept as it is.
+                            namesManuf(i) = Path.GetFileNameWithoutExtension(namesManuf(i))
                             copyCRACFrom.Items.Add(namesManuf(i))
 
                         Next
+                    Else
+                        copyCRACFrom.Items.Clear()
                     End If
-                    ' If the folder is missing, the list is not cleared and still holds the
-                    ' previous entries. If the list is empty, setting index 0 throws.
-                    copyCRACFrom.SelectedIndex = 0
+                    ' If the folder is missing, the list is cleared. Index 0 is set only when
+                    ' the list holds entries.
+                    If copyCRACFrom.Items.Count > 0 Then copyCRACFrom.SelectedIndex = 0
 
 
 
@@ -267,12 +267,14 @@ Public Class CoolSimDatabaseForm
 
                         For i = 0 To namesManuf.Length - 1
                             namesManuf(i) = namesManuf(i).Remove(0, namesManuf(i).LastIndexOf("\") + 1)
-                            namesManuf(i) = namesManuf(i).Remove(namesManuf(i).LastIndexOf("."), 4)
+                            namesManuf(i) = Path.GetFileNameWithoutExtension(namesManuf(i))
                             copyCRACFrom.Items.Add(namesManuf(i))
 
                         Next
+                    Else
+                        copyCRACFrom.Items.Clear()
                     End If
-                    copyCRACFrom.SelectedIndex = 0
+                    If copyCRACFrom.Items.Count > 0 Then copyCRACFrom.SelectedIndex = 0
 
                 Case "User Defined"
                     Dim CracManufer As String
@@ -292,7 +294,7 @@ Public Class CoolSimDatabaseForm
 
                         For i = 0 To namesManuf.Length - 1
                             namesManuf(i) = namesManuf(i).Remove(0, namesManuf(i).LastIndexOf("\") + 1)
-                            namesManuf(i) = namesManuf(i).Remove(namesManuf(i).LastIndexOf("."), 4)
+                            namesManuf(i) = Path.GetFileNameWithoutExtension(namesManuf(i))
                             ' The "New-Lib" file is never offered as a model to copy from.
                             If namesManuf(i) <> "New-Lib" Then
                                 copyCRACFrom.Items.Add(namesManuf(i))
@@ -309,6 +311,9 @@ Public Class CoolSimDatabaseForm
                             cracmanf.SelectedIndex = 0
 
                         End If
+                    Else
+                        MsgBox("There are no User Components available in the Database.", MsgBoxStyle.Information, "CoolSim - Database")
+                        cracmanf.SelectedIndex = 0
                     End If
 
             End Select
@@ -337,12 +342,14 @@ Public Class CoolSimDatabaseForm
 
                         For i = 0 To namesManuf.Length - 1
                             namesManuf(i) = namesManuf(i).Remove(0, namesManuf(i).LastIndexOf("\") + 1)
-                            namesManuf(i) = namesManuf(i).Remove(namesManuf(i).LastIndexOf("."), 4)
+                            namesManuf(i) = Path.GetFileNameWithoutExtension(namesManuf(i))
                             copyCRACFrom.Items.Add(namesManuf(i))
 
                         Next
+                    Else
+                        copyCRACFrom.Items.Clear()
                     End If
-                    copyCRACFrom.SelectedIndex = 0
+                    If copyCRACFrom.Items.Count > 0 Then copyCRACFrom.SelectedIndex = 0
 
 
                 Case "User Defined"
@@ -364,7 +371,7 @@ Public Class CoolSimDatabaseForm
 
                         For i = 0 To namesManuf.Length - 1
                             namesManuf(i) = namesManuf(i).Remove(0, namesManuf(i).LastIndexOf("\") + 1)
-                            namesManuf(i) = namesManuf(i).Remove(namesManuf(i).LastIndexOf("."), 4)
+                            namesManuf(i) = Path.GetFileNameWithoutExtension(namesManuf(i))
                             If namesManuf(i) <> "New-Lib" Then
                                 copyCRACFrom.Items.Add(namesManuf(i))
                             End If
@@ -377,6 +384,9 @@ Public Class CoolSimDatabaseForm
                             cracmanf.SelectedIndex = 0
 
                         End If
+                    Else
+                        MsgBox("There are no User Components available in the Database.", MsgBoxStyle.Information, "CoolSim - Database")
+                        cracmanf.SelectedIndex = 0
                     End If
 
             End Select
@@ -404,13 +414,15 @@ Public Class CoolSimDatabaseForm
                         copyCRACFrom.Items.Clear()
                         For i = 0 To namesManuf.Length - 1
                             namesManuf(i) = namesManuf(i).Remove(0, namesManuf(i).LastIndexOf("\") + 1)
-                            namesManuf(i) = namesManuf(i).Remove(namesManuf(i).LastIndexOf("."), 4)
+                            namesManuf(i) = Path.GetFileNameWithoutExtension(namesManuf(i))
                             copyCRACFrom.Items.Add(namesManuf(i))
 
 
                         Next
+                    Else
+                        copyCRACFrom.Items.Clear()
                     End If
-                    copyCRACFrom.SelectedIndex = 0
+                    If copyCRACFrom.Items.Count > 0 Then copyCRACFrom.SelectedIndex = 0
 
                 Case "User Defined"
                     Dim CracManufer As String
@@ -430,7 +442,7 @@ Public Class CoolSimDatabaseForm
 
                         For i = 0 To namesManuf.Length - 1
                             namesManuf(i) = namesManuf(i).Remove(0, namesManuf(i).LastIndexOf("\") + 1)
-                            namesManuf(i) = namesManuf(i).Remove(namesManuf(i).LastIndexOf("."), 4)
+                            namesManuf(i) = Path.GetFileNameWithoutExtension(namesManuf(i))
                             If namesManuf(i) <> "New-Lib" Then
                                 copyCRACFrom.Items.Add(namesManuf(i))
                             End If
@@ -444,6 +456,9 @@ Public Class CoolSimDatabaseForm
                             cracmanf.SelectedIndex = 0
 
                         End If
+                    Else
+                        MsgBox("There are no User Components available in the Database.", MsgBoxStyle.Information, "CoolSim - Database")
+                        cracmanf.SelectedIndex = 0
                     End If
             End Select
         End If
