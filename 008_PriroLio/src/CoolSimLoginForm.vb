@@ -117,6 +117,7 @@ Public Class CoolSimLoginForm
             If Me.chkRemaimberMe.Checked = True Then
                 defFile = dirTemp + "\RememberMe.def"
 
+                If Not File.Exists(defFile) Then File.Create(defFile).Close()
                 If File.Exists(defFile) Then
                     File.SetAccessControl(defFile, CurrentUserOnlySecurity())
                     fs = New FileStream(defFile, FileMode.Create)
