@@ -15,9 +15,9 @@ Partial Public Class CracRSDimXYForm
             Dim off_x5 As Double = CracInletSpeciModule.outlet_offx(4)
             Dim off_x5u As Integer = CracInletSpeciModule.outlet_offxu(4)
             ' CDbl parses with the current culture and raises an exception on empty or non-numeric
-            ' text. Nothing here catches it, so such text reaches neither the stored arrays nor
-            ' the restore branch.
-            If CDbl(Me.outletOffX5.Text()) < 0 Then
+            ' text. IsNumeric screens such text first, so it is refused like a negative value and
+            ' never reaches the stored arrays.
+            If Not IsNumeric(Me.outletOffX5.Text()) OrElse CDbl(Me.outletOffX5.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX5.Text() = CStr(off_x5)
                 outletOffX5unit.SelectedIndex() = off_x5u
@@ -33,9 +33,12 @@ Partial Public Class CracRSDimXYForm
                 ' in is what gets stored.
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX5.Text), outletOffX5unit.SelectedIndex)), CSng(returntoInch(outlet_offz(4), outlet_offzu(4))), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
+                add_m20.Dispose()
                 ' The slot number passed here must be the same one written below, so the test and
                 ' the store refer to the same opening.
-                If intersect_outlet(add_m20_region, 4) = False Then
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 4)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     ' The text is stored as typed, in its chosen unit, not as the converted
                     ' length. The unit index is stored beside it so later conversions use the
                     ' right unit.
@@ -64,7 +67,7 @@ Partial Public Class CracRSDimXYForm
         If e.KeyValue = Keys.Enter Then
             Dim off_x6 As Double = CracInletSpeciModule.outlet_offx(5)
             Dim off_x6u As Integer = CracInletSpeciModule.outlet_offxu(5)
-            If CDbl(Me.outletOffX6.Text()) < 0 Then
+            If Not IsNumeric(Me.outletOffX6.Text()) OrElse CDbl(Me.outletOffX6.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX6.Text() = CStr(off_x6)
                 outletOffX6unit.SelectedIndex() = off_x6u
@@ -75,7 +78,10 @@ Partial Public Class CracRSDimXYForm
                 add_m20.Reset()
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX6.Text), outletOffX6unit.SelectedIndex)), CSng(returntoInch(outlet_offz(5), outlet_offzu(5))), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_outlet(add_m20_region, 5) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 5)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.outlet_offx(5) = CDbl(Me.outletOffX6.Text())
                     CracInletSpeciModule.outlet_offxu(5) = outletOffX6unit.SelectedIndex()
                     update_crack = True
@@ -100,7 +106,7 @@ Partial Public Class CracRSDimXYForm
         If e.KeyValue = Keys.Enter Then
             Dim off_z1 As Double = CracInletSpeciModule.outlet_offz(0)
             Dim off_z1u As Integer = CracInletSpeciModule.outlet_offzu(0)
-            If CDbl(Me.outletOffZ1.Text()) < 0 Then
+            If Not IsNumeric(Me.outletOffZ1.Text()) OrElse CDbl(Me.outletOffZ1.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffZ1.Text() = CStr(off_z1)
                 outletOffZ1unit.SelectedIndex() = off_z1u
@@ -112,8 +118,11 @@ Partial Public Class CracRSDimXYForm
                 ' plan, the supply length runs along X and its width along Z.
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(0), CracInletSpeciModule.outlet_offxu(0))), CSng(returntoInch(CDbl(outletOffZ1.Text), outletOffZ1unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
+                add_m20.Dispose()
                 ' Slot 0 here must match the slot written below.
-                If intersect_outlet(add_m20_region, 0) = False Then
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 0)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.outlet_offz(0) = CDbl(Me.outletOffZ1.Text())
                     CracInletSpeciModule.outlet_offzu(0) = outletOffZ1unit.SelectedIndex()
                     update_crack = True
@@ -139,7 +148,7 @@ Partial Public Class CracRSDimXYForm
             Dim off_z2 As Double = CracInletSpeciModule.outlet_offz(1)
             Dim off_z2u As Integer = CracInletSpeciModule.outlet_offzu(1)
 
-            If CDbl(Me.outletOffZ2.Text()) < 0 Then
+            If Not IsNumeric(Me.outletOffZ2.Text()) OrElse CDbl(Me.outletOffZ2.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffZ2.Text() = CStr(off_z2)
                 outletOffZ2unit.SelectedIndex() = off_z2u
@@ -149,7 +158,10 @@ Partial Public Class CracRSDimXYForm
                 Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(1), CracInletSpeciModule.outlet_offxu(1))), CSng(returntoInch(CDbl(outletOffZ2.Text), outletOffZ2unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_outlet(add_m20_region, 1) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 1)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.outlet_offz(1) = CDbl(Me.outletOffZ2.Text())
                     CracInletSpeciModule.outlet_offzu(1) = outletOffZ2unit.SelectedIndex()
                     update_crack = True
@@ -173,7 +185,7 @@ Partial Public Class CracRSDimXYForm
             Dim off_z3 As Double = CracInletSpeciModule.outlet_offz(2)
             Dim off_z3u As Integer = CracInletSpeciModule.outlet_offzu(2)
 
-            If CDbl(Me.outletOffZ3.Text()) < 0 Then
+            If Not IsNumeric(Me.outletOffZ3.Text()) OrElse CDbl(Me.outletOffZ3.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffZ3.Text() = CStr(off_z3)
                 outletOffZ3unit.SelectedIndex() = off_z3u
@@ -183,7 +195,10 @@ Partial Public Class CracRSDimXYForm
                 Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(2), CracInletSpeciModule.outlet_offxu(2))), CSng(returntoInch(CDbl(outletOffZ3.Text), outletOffZ3unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_outlet(add_m20_region, 2) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 2)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.outlet_offz(2) = CDbl(Me.outletOffZ3.Text())
                     CracInletSpeciModule.outlet_offzu(2) = outletOffZ3unit.SelectedIndex()
                     update_crack = True
@@ -209,7 +224,7 @@ Partial Public Class CracRSDimXYForm
             Dim off_z4 As Double = CracInletSpeciModule.outlet_offz(3)
             Dim off_z4u As Integer = CracInletSpeciModule.outlet_offzu(3)
 
-            If CDbl(Me.outletOffZ4.Text()) < 0 Then
+            If Not IsNumeric(Me.outletOffZ4.Text()) OrElse CDbl(Me.outletOffZ4.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffZ4.Text() = CStr(off_z4)
                 outletOffZ4unit.SelectedIndex() = off_z4u
@@ -219,7 +234,10 @@ Partial Public Class CracRSDimXYForm
                 Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(3), CracInletSpeciModule.outlet_offxu(3))), CSng(returntoInch(CDbl(outletOffZ4.Text), outletOffZ4unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_outlet(add_m20_region, 3) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 3)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
 
 
                     CracInletSpeciModule.outlet_offz(3) = CDbl(Me.outletOffZ4.Text())
@@ -247,7 +265,7 @@ Partial Public Class CracRSDimXYForm
             Dim off_z5 As Double = CracInletSpeciModule.outlet_offz(4)
             Dim off_z5u As Integer = CracInletSpeciModule.outlet_offzu(4)
 
-            If CDbl(Me.outletOffZ5.Text()) < 0 Then
+            If Not IsNumeric(Me.outletOffZ5.Text()) OrElse CDbl(Me.outletOffZ5.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffZ5.Text() = CStr(off_z5)
                 outletOffZ5unit.SelectedIndex() = off_z5u
@@ -258,7 +276,10 @@ Partial Public Class CracRSDimXYForm
                 Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(4), CracInletSpeciModule.outlet_offxu(4))), CSng(returntoInch(CDbl(outletOffZ5.Text), outletOffZ5unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_outlet(add_m20_region, 4) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 4)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.outlet_offz(4) = CDbl(Me.outletOffZ5.Text())
                     CracInletSpeciModule.outlet_offzu(4) = outletOffZ5unit.SelectedIndex()
                     update_crack = True
@@ -282,7 +303,7 @@ Partial Public Class CracRSDimXYForm
             Dim off_z6 As Double = CracInletSpeciModule.outlet_offz(5)
             Dim off_z6u As Integer = CracInletSpeciModule.outlet_offzu(5)
 
-            If CDbl(Me.outletOffZ6.Text()) < 0 Then
+            If Not IsNumeric(Me.outletOffZ6.Text()) OrElse CDbl(Me.outletOffZ6.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffZ6.Text() = CStr(off_z6)
                 outletOffZ6unit.SelectedIndex() = off_z6u
@@ -293,7 +314,10 @@ Partial Public Class CracRSDimXYForm
                 Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(5), CracInletSpeciModule.outlet_offxu(5))), CSng(returntoInch(CDbl(outletOffZ6.Text), outletOffZ6unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_outlet(add_m20_region, 5) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 5)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.outlet_offz(5) = CDbl(Me.outletOffZ6.Text())
                     CracInletSpeciModule.outlet_offzu(5) = outletOffZ6unit.SelectedIndex()
                     update_crack = True
@@ -316,7 +340,7 @@ Partial Public Class CracRSDimXYForm
         If e.KeyValue = Keys.Enter Then
             Dim off_x1 As Double = CracInletSpeciModule.inlet_offx(0)
             Dim off_x1u As Integer = CracInletSpeciModule.inlet_offxu(0)
-            If CDbl(Me.inletOffX1.Text()) < 0 Then
+            If Not IsNumeric(Me.inletOffX1.Text()) OrElse CDbl(Me.inletOffX1.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX1.Text() = CStr(off_x1)
                 inletOffX1unit.SelectedIndex() = off_x1u
@@ -329,8 +353,11 @@ Partial Public Class CracRSDimXYForm
                 ' inlet Z of this slot, each with its own unit index.
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX1.Text), inletOffX1unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(0), CracInletSpeciModule.inlet_offzu(0))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
+                add_m20.Dispose()
                 ' The slot passed to intersect_inlet must match the inlet slot written below.
-                If intersect_inlet(add_m20_region, 0) = False Then
+                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 0)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.inlet_offx(0) = CDbl(Me.inletOffX1.Text())
                     CracInletSpeciModule.inlet_offxu(0) = inletOffX1unit.SelectedIndex()
                     update_crack = True
@@ -354,7 +381,7 @@ Partial Public Class CracRSDimXYForm
         If e.KeyValue = Keys.Enter Then
             Dim off_x2 As Double = CracInletSpeciModule.inlet_offx(1)
             Dim off_x2u As Integer = CracInletSpeciModule.inlet_offxu(1)
-            If CDbl(Me.inletOffX2.Text()) < 0 Then
+            If Not IsNumeric(Me.inletOffX2.Text()) OrElse CDbl(Me.inletOffX2.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX2.Text() = CStr(off_x2)
                 inletOffX2unit.SelectedIndex() = off_x2u
@@ -364,7 +391,10 @@ Partial Public Class CracRSDimXYForm
                 Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX2.Text), inletOffX2unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(1), CracInletSpeciModule.inlet_offzu(1))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_inlet(add_m20_region, 1) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 1)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.inlet_offx(1) = CDbl(Me.inletOffX2.Text())
                     CracInletSpeciModule.inlet_offxu(1) = inletOffX2unit.SelectedIndex()
                     update_crack = True
@@ -387,7 +417,7 @@ Partial Public Class CracRSDimXYForm
         If e.KeyValue = Keys.Enter Then
             Dim off_x3 As Double = CracInletSpeciModule.inlet_offx(2)
             Dim off_x3u As Integer = CracInletSpeciModule.inlet_offxu(2)
-            If CDbl(Me.inletOffX3.Text()) < 0 Then
+            If Not IsNumeric(Me.inletOffX3.Text()) OrElse CDbl(Me.inletOffX3.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX3.Text() = CStr(off_x3)
                 inletOffX3unit.SelectedIndex() = off_x3u
@@ -398,7 +428,10 @@ Partial Public Class CracRSDimXYForm
                 add_m20.Reset()
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX3.Text), inletOffX3unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(2), CracInletSpeciModule.inlet_offzu(2))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_inlet(add_m20_region, 2) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 2)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.inlet_offx(2) = CDbl(Me.inletOffX3.Text())
                     CracInletSpeciModule.inlet_offxu(2) = inletOffX3unit.SelectedIndex()
                     update_crack = True
@@ -420,7 +453,7 @@ Partial Public Class CracRSDimXYForm
         If e.KeyValue = Keys.Enter Then
             Dim off_x4 As Double = CracInletSpeciModule.inlet_offx(3)
             Dim off_x4u As Integer = CracInletSpeciModule.inlet_offxu(3)
-            If CDbl(Me.inletOffX4.Text()) < 0 Then
+            If Not IsNumeric(Me.inletOffX4.Text()) OrElse CDbl(Me.inletOffX4.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX4.Text() = CStr(off_x4)
                 inletOffX4unit.SelectedIndex() = off_x4u
@@ -431,7 +464,10 @@ Partial Public Class CracRSDimXYForm
                 add_m20.Reset()
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX4.Text), inletOffX4unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(3), CracInletSpeciModule.inlet_offzu(3))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_inlet(add_m20_region, 3) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 3)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.inlet_offx(3) = CDbl(Me.inletOffX4.Text())
                     CracInletSpeciModule.inlet_offxu(3) = inletOffX4unit.SelectedIndex()
                     update_crack = True
@@ -453,7 +489,7 @@ Partial Public Class CracRSDimXYForm
         If e.KeyValue = Keys.Enter Then
             Dim off_x5 As Double = CracInletSpeciModule.inlet_offx(4)
             Dim off_x5u As Integer = CracInletSpeciModule.inlet_offxu(4)
-            If CDbl(Me.inletOffX5.Text()) < 0 Then
+            If Not IsNumeric(Me.inletOffX5.Text()) OrElse CDbl(Me.inletOffX5.Text()) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX5.Text() = CStr(off_x5)
                 inletOffX5unit.SelectedIndex() = off_x5u
@@ -464,7 +500,10 @@ Partial Public Class CracRSDimXYForm
                 add_m20.Reset()
                 add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX5.Text), inletOffX5unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(4), CracInletSpeciModule.inlet_offzu(4))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
                 Dim add_m20_region As Region = New Region(add_m20)
-                If intersect_inlet(add_m20_region, 4) = False Then
+                add_m20.Dispose()
+                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 4)
+                add_m20_region.Dispose()
+                If add_m20_hit = False Then
                     CracInletSpeciModule.inlet_offx(4) = CDbl(Me.inletOffX5.Text())
                     CracInletSpeciModule.inlet_offxu(4) = inletOffX5unit.SelectedIndex()
                     update_crack = True
