@@ -17,7 +17,7 @@ Partial Public Class CracRSDimXYForm
 
             ' A negative offset is refused at once, and the boxes go back to the stored offset and
             ' unit.
-            If inletOffX6.Text < 0 Then
+            If Not IsNumeric(inletOffX6.Text) OrElse CDbl(inletOffX6.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX6.Text = inlet_offx(5)
                 inletOffX6unit.SelectedIndex = inlet_offxu(5)
@@ -35,6 +35,7 @@ Partial Public Class CracRSDimXYForm
                 newreg.AddRectangle(New RectangleF(returntoInch(CDbl(inletOffX6.Text), inletOffX6unit.SelectedIndex), returntoInch(inlet_offz(5), inlet_offzu(5)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
 
                 tempreg = New Region(newreg)
+                newreg.Dispose()
 
                 ' Index 5 is passed so this return is not tested against its own stored position.
                 If intersect_inlet(tempreg, 5) = False Then
@@ -50,6 +51,7 @@ Partial Public Class CracRSDimXYForm
                     inletOffX6unit.SelectedIndex = unit_init
                     update_crack = False
                 End If
+                tempreg.Dispose()
             End If
 
 
@@ -70,7 +72,7 @@ Partial Public Class CracRSDimXYForm
             user_inp = inlet_offz(0)
             unit_init = inlet_offzu(0)
 
-            If (inletOffZ1.Text < 0) Then
+            If Not IsNumeric(inletOffZ1.Text) OrElse CDbl(inletOffZ1.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ1.Text = inlet_offz(0)
                 inletOffZ1unit.SelectedIndex = inlet_offzu(0)
@@ -83,6 +85,7 @@ Partial Public Class CracRSDimXYForm
                 newreg.AddRectangle(New RectangleF(returntoInch(inlet_offx(0), inlet_offxu(0)), returntoInch(CDbl(inletOffZ1.Text), inletOffZ1unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
 
                 tempreg = New Region(newreg)
+                newreg.Dispose()
 
                 ' Index 0 keeps this return out of its own overlap test.
                 If intersect_inlet(tempreg, 0) = False Then
@@ -95,6 +98,7 @@ Partial Public Class CracRSDimXYForm
                     inletOffZ1unit.SelectedIndex = unit_init
                     update_crack = False
                 End If
+                tempreg.Dispose()
             End If
 
         Else
@@ -115,7 +119,7 @@ Partial Public Class CracRSDimXYForm
             user_inp = inlet_offz(1)
             unit_init = inlet_offzu(1)
 
-            If (inletOffZ2.Text < 0) Then
+            If Not IsNumeric(inletOffZ2.Text) OrElse CDbl(inletOffZ2.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ2.Text = inlet_offz(1)
                 inletOffZ2unit.SelectedIndex = inlet_offzu(1)
@@ -128,6 +132,7 @@ Partial Public Class CracRSDimXYForm
                 newreg.AddRectangle(New RectangleF(returntoInch(inlet_offx(1), inlet_offxu(1)), returntoInch(CDbl(inletOffZ2.Text), inletOffZ2unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
 
                 tempreg = New Region(newreg)
+                newreg.Dispose()
 
                 If intersect_inlet(tempreg, 1) = False Then
                     inlet_offz(1) = CDbl(inletOffZ2.Text)
@@ -139,6 +144,7 @@ Partial Public Class CracRSDimXYForm
                     inletOffZ2unit.SelectedIndex = unit_init
                     update_crack = False
                 End If
+                tempreg.Dispose()
             End If
         Else
             'Do nothing
@@ -159,7 +165,7 @@ Partial Public Class CracRSDimXYForm
             user_inp = inlet_offz(2)
             unit_init = inlet_offzu(2)
 
-            If inletOffZ3.Text < 0 Then
+            If Not IsNumeric(inletOffZ3.Text) OrElse CDbl(inletOffZ3.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ3.Text = inlet_offz(2)
                 inletOffZ3unit.SelectedIndex = inlet_offzu(2)
@@ -172,6 +178,7 @@ Partial Public Class CracRSDimXYForm
                 newreg.AddRectangle(New RectangleF(returntoInch(inlet_offx(2), inlet_offxu(2)), returntoInch(CDbl(inletOffZ3.Text), inletOffZ3unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
 
                 tempreg = New Region(newreg)
+                newreg.Dispose()
 
                 If intersect_inlet(tempreg, 2) = False Then
                     inlet_offz(2) = CDbl(inletOffZ3.Text)
@@ -183,6 +190,7 @@ Partial Public Class CracRSDimXYForm
                     inletOffZ3unit.SelectedIndex = unit_init
                     update_crack = False
                 End If
+                tempreg.Dispose()
             End If
 
         Else
@@ -202,7 +210,7 @@ Partial Public Class CracRSDimXYForm
             user_inp = inlet_offz(3)
             unit_init = inlet_offzu(3)
 
-            If inletOffZ4.Text < 0 Then
+            If Not IsNumeric(inletOffZ4.Text) OrElse CDbl(inletOffZ4.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ4.Text = inlet_offz(3)
                 inletOffZ4unit.SelectedIndex = inlet_offzu(3)
@@ -215,6 +223,7 @@ Partial Public Class CracRSDimXYForm
                 newreg.AddRectangle(New RectangleF(returntoInch(inlet_offx(3), inlet_offxu(3)), returntoInch(CDbl(inletOffZ4.Text), inletOffZ4unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
 
                 tempreg = New Region(newreg)
+                newreg.Dispose()
 
                 If intersect_inlet(tempreg, 3) = False Then
                     inlet_offz(3) = CDbl(inletOffZ4.Text)
@@ -226,6 +235,7 @@ Partial Public Class CracRSDimXYForm
                     inletOffZ4unit.SelectedIndex = unit_init
                     update_crack = False
                 End If
+                tempreg.Dispose()
             End If
 
         Else
@@ -245,7 +255,7 @@ Partial Public Class CracRSDimXYForm
             user_inp = inlet_offz(4)
             unit_init = inlet_offzu(4)
 
-            If inletOffZ5.Text < 0 Then
+            If Not IsNumeric(inletOffZ5.Text) OrElse CDbl(inletOffZ5.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ5.Text = inlet_offz(4)
                 inletOffZ5unit.SelectedIndex = inlet_offzu(4)
@@ -258,6 +268,7 @@ Partial Public Class CracRSDimXYForm
                 newreg.AddRectangle(New RectangleF(returntoInch(inlet_offx(4), inlet_offxu(4)), returntoInch(CDbl(inletOffZ5.Text), inletOffZ5unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
 
                 tempreg = New Region(newreg)
+                newreg.Dispose()
 
                 If intersect_inlet(tempreg, 4) = False Then
                     inlet_offz(4) = CDbl(inletOffZ5.Text)
@@ -269,6 +280,7 @@ Partial Public Class CracRSDimXYForm
                     inletOffZ5unit.SelectedIndex = unit_init
                     update_crack = False
                 End If
+                tempreg.Dispose()
             End If
         Else
             'Do nothing
@@ -285,7 +297,7 @@ Partial Public Class CracRSDimXYForm
             Dim unit_init As Integer
             user_inp = inlet_offz(5)
             unit_init = inlet_offzu(5)
-            If inletOffZ6.Text < 0 Then
+            If Not IsNumeric(inletOffZ6.Text) OrElse CDbl(inletOffZ6.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ6.Text = inlet_offz(5)
                 inletOffZ6unit.SelectedIndex = inlet_offzu(5)
@@ -299,6 +311,7 @@ Partial Public Class CracRSDimXYForm
                 newreg.AddRectangle(New RectangleF(returntoInch(inlet_offx(5), inlet_offxu(5)), returntoInch(CDbl(inletOffZ6.Text), inletOffZ6unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
 
                 tempreg = New Region(newreg)
+                newreg.Dispose()
 
                 If intersect_inlet(tempreg, 5) = False Then
                     inlet_offz(5) = CDbl(inletOffZ6.Text)
@@ -310,6 +323,7 @@ Partial Public Class CracRSDimXYForm
                     inletOffZ6unit.SelectedIndex = unit_init
                     update_crack = False
                 End If
+                tempreg.Dispose()
             End If
         Else
             'Do nothing
@@ -332,6 +346,7 @@ Partial Public Class CracRSDimXYForm
         Dim hit As Boolean = False
         ' IsEmpty needs a Graphics to evaluate a region.
         gr = Me.CreateGraphics()
+        Try
 
         path.Reset()
         ' Each strip is the size of the unit and lies on its negative Z, positive X, positive Z
@@ -350,6 +365,15 @@ Partial Public Class CracRSDimXYForm
         path.Reset()
         path.AddRectangle(New RectangleF(-crlen, 0, crlen, crwid))
         regs(3) = New Region(path)
+
+        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
+        Dim outside As Region = reg1.Clone()
+        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
+        If Not outside.IsEmpty(gr) Then
+            outside.Dispose()
+            Return True
+        End If
+        outside.Dispose()
 
         Dim first As Integer = 4
         Dim i As Integer
@@ -382,6 +406,13 @@ Partial Public Class CracRSDimXYForm
             End If
         Next
         Return hit
+        Finally
+            gr.Dispose()
+            For Each r As Region In regs
+                If r IsNot Nothing Then r.Dispose()
+            Next
+            path.Dispose()
+        End Try
     End Function
 
     ''' <summary>
@@ -395,6 +426,7 @@ Partial Public Class CracRSDimXYForm
         Dim path As New GraphicsPath
         Dim hit As Boolean = False
         gr = Me.CreateGraphics()
+        Try
 
         path.Reset()
         path.AddRectangle(New RectangleF(0, -crwid, crlen, crwid))
@@ -408,6 +440,15 @@ Partial Public Class CracRSDimXYForm
         path.Reset()
         path.AddRectangle(New RectangleF(-crlen, 0, crlen, crwid))
         regs(3) = New Region(path)
+
+        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
+        Dim outside As Region = reg1.Clone()
+        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
+        If Not outside.IsEmpty(gr) Then
+            outside.Dispose()
+            Return True
+        End If
+        outside.Dispose()
 
         Dim first As Integer = 4
         Dim i As Integer
@@ -432,6 +473,9 @@ Partial Public Class CracRSDimXYForm
             End If
         Next
         Return hit
+        Finally
+            gr.Dispose()
+        End Try
     End Function
 
     ''' <summary>
