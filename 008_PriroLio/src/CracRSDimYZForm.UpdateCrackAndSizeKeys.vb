@@ -374,7 +374,7 @@ Partial Public Class CracRSDimYZForm
 
             ' Zero is rejected along with negatives, because an opening of zero length has no
             ' area.
-            If CDbl(inletLen.Text) <= 0 Then
+            If Not IsNumeric(inletLen.Text) OrElse CDbl(inletLen.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 ' The Double is turned back into text here, so the field may not read exactly as
                 ' it did when the user typed it.
@@ -417,7 +417,7 @@ Partial Public Class CracRSDimYZForm
             Dim old_wid As Double = CracInletSpeciModule.inlet_wid
             Dim old_unit As Integer = CracInletSpeciModule.inlet_wunit
 
-            If CDbl(inletWid.Text) <= 0 Then
+            If Not IsNumeric(inletWid.Text) OrElse CDbl(inletWid.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 inletWid.Text = old_wid
                 inletwidUnit.SelectedIndex = old_unit
@@ -450,7 +450,7 @@ Partial Public Class CracRSDimYZForm
             Dim old_len As Double = CracInletSpeciModule.outlet_len
             Dim old_unit As Integer = CracInletSpeciModule.outlet_lunit
 
-            If CDbl(outletLen.Text) <= 0 Then
+            If Not IsNumeric(outletLen.Text) OrElse CDbl(outletLen.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 outletLen.Text = old_len
                 outletLenUnit.SelectedIndex = old_unit
@@ -484,7 +484,7 @@ Partial Public Class CracRSDimYZForm
             Dim old_wid As Double = CracInletSpeciModule.outlet_wid
             Dim old_unit As Integer = CracInletSpeciModule.outlet_wunit
 
-            If CDbl(outletWid.Text) <= 0 Then
+            If Not IsNumeric(outletWid.Text) OrElse CDbl(outletWid.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 outletWid.Text = old_wid
                 outletWidUnit.SelectedIndex = old_unit
@@ -521,7 +521,7 @@ Partial Public Class CracRSDimYZForm
 
             ' Unlike the sizes, zero is allowed here, so an opening can sit on the origin edge.
             ' Only negative offsets are rejected.
-            If CDbl(outletOffX1.Text) < 0 Then
+            If Not IsNumeric(outletOffX1.Text) OrElse CDbl(outletOffX1.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX1.Text = old_xoff
                 outletOffX1unit.SelectedIndex = old_unit
@@ -537,6 +537,7 @@ Partial Public Class CracRSDimYZForm
                 path.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX1.Text), outletOffX1unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.outlet_offz(0), CracInletSpeciModule.outlet_offzu(0))), CSng(returntoInch(CracInletSpeciModule.outlet_len, CracInletSpeciModule.outlet_lunit)), CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim reg1 As New Region(path)
+                path.Dispose()
                 ' Index 0 is the slot being edited. Each handler passes its own slot, 0 to 3, and
                 ' a True result is treated as a rejection.
                 If intersect_outlet(reg1, 0) = False Then
@@ -552,6 +553,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffX1unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                reg1.Dispose()
 
             End If
         Else
@@ -570,7 +572,7 @@ Partial Public Class CracRSDimYZForm
             Dim old_xoff As Double = CracInletSpeciModule.outlet_offx(1)
             Dim old_unit As Integer = CracInletSpeciModule.outlet_offxu(1)
 
-            If CDbl(outletOffX2.Text) < 0 Then
+            If Not IsNumeric(outletOffX2.Text) OrElse CDbl(outletOffX2.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX2.Text = old_xoff
                 outletOffX2unit.SelectedIndex = old_unit
@@ -582,6 +584,7 @@ Partial Public Class CracRSDimYZForm
                 path.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX2.Text), outletOffX2unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.outlet_offz(1), CracInletSpeciModule.outlet_offzu(1))), CSng(returntoInch(CracInletSpeciModule.outlet_len, CracInletSpeciModule.outlet_lunit)), CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim reg1 As New Region(path)
+                path.Dispose()
                 If intersect_outlet(reg1, 1) = False Then
                     CracInletSpeciModule.outlet_offx(1) = outletOffX2.Text
                     CracInletSpeciModule.outlet_offxu(1) = outletOffX2unit.SelectedIndex
@@ -592,6 +595,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffX2unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                reg1.Dispose()
 
             End If
         Else
@@ -609,7 +613,7 @@ Partial Public Class CracRSDimYZForm
             Dim old_xoff As Double = CracInletSpeciModule.outlet_offx(2)
             Dim old_unit As Integer = CracInletSpeciModule.outlet_offxu(2)
 
-            If CDbl(outletOffX3.Text) < 0 Then
+            If Not IsNumeric(outletOffX3.Text) OrElse CDbl(outletOffX3.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX3.Text = old_xoff
                 outletOffX3unit.SelectedIndex = old_unit
@@ -621,6 +625,7 @@ Partial Public Class CracRSDimYZForm
                 path.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX3.Text), outletOffX3unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.outlet_offz(2), CracInletSpeciModule.outlet_offzu(2))), CSng(returntoInch(CracInletSpeciModule.outlet_len, CracInletSpeciModule.outlet_lunit)), CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim reg1 As New Region(path)
+                path.Dispose()
                 If intersect_outlet(reg1, 2) = False Then
                     CracInletSpeciModule.outlet_offx(2) = outletOffX3.Text
                     CracInletSpeciModule.outlet_offxu(2) = outletOffX3unit.SelectedIndex
@@ -631,6 +636,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffX3unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                reg1.Dispose()
 
             End If
         Else
@@ -649,7 +655,7 @@ Partial Public Class CracRSDimYZForm
             Dim old_xoff As Double = CracInletSpeciModule.outlet_offx(3)
             Dim old_unit As Integer = CracInletSpeciModule.outlet_offxu(3)
 
-            If CDbl(outletOffX4.Text) < 0 Then
+            If Not IsNumeric(outletOffX4.Text) OrElse CDbl(outletOffX4.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX4.Text = old_xoff
                 outletOffX4unit.SelectedIndex = old_unit
@@ -661,6 +667,7 @@ Partial Public Class CracRSDimYZForm
                 path.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX4.Text), outletOffX4unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.outlet_offz(3), CracInletSpeciModule.outlet_offzu(3))), CSng(returntoInch(CracInletSpeciModule.outlet_len, CracInletSpeciModule.outlet_lunit)), CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim reg1 As New Region(path)
+                path.Dispose()
                 If intersect_outlet(reg1, 3) = False Then
                     CracInletSpeciModule.outlet_offx(3) = outletOffX4.Text
                     CracInletSpeciModule.outlet_offxu(3) = outletOffX4unit.SelectedIndex
@@ -671,6 +678,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffX4unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                reg1.Dispose()
 
             End If
         Else
