@@ -15,9 +15,9 @@ Partial Public Class CracRSDimYZForm
             ' and its unit as a pair.
             Dim oldValue As Double = outlet_offx(4)
             Dim un As Integer = outlet_offxu(4)
-            ' The Text is converted to a number for this comparison, so it must parse as a number.
-            ' Zero passes; only values below zero are rejected here.
-            If (outletOffX5.Text < 0) Then
+            ' Text that is not a number is rejected here, and so are values below zero; zero
+            ' passes.
+            If (Not IsNumeric(outletOffX5.Text)) OrElse (CDbl(outletOffX5.Text) < 0) Then
                 MsgBox("Invalid Input")
                 ' Assigning the Double back to Text formats it with the current culture, the same
                 ' culture CDbl parses with.
@@ -37,6 +37,7 @@ Partial Public Class CracRSDimYZForm
                 ' are narrowed here.
                 gpath1.AddRectangle(New RectangleF(returntoInch(CDbl(outletOffX5.Text), outletOffX5unit.SelectedIndex), returntoInch(outlet_offz(4), outlet_offzu(4)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 ' The slot passed to the check must match the slot written below. A mismatch would
                 ' test one opening and store another.
                 If (intersect_outlet(region, 4) = False) Then
@@ -53,6 +54,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffX5unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -68,7 +70,7 @@ Partial Public Class CracRSDimYZForm
         If (e.KeyValue = Keys.Enter) Then
             Dim oldValue As Double = outlet_offx(5)
             Dim un As Integer = outlet_offxu(5)
-            If (outletOffX6.Text < 0) Then
+            If (Not IsNumeric(outletOffX6.Text)) OrElse (CDbl(outletOffX6.Text) < 0) Then
                 MsgBox("Invalid Input")
                 outletOffX6.Text = oldValue
                 outletOffX6unit.SelectedIndex = un
@@ -79,6 +81,7 @@ Partial Public Class CracRSDimYZForm
                 gpath1.Reset()
                 gpath1.AddRectangle(New RectangleF(returntoInch(CDbl(outletOffX6.Text), outletOffX6unit.SelectedIndex), returntoInch(outlet_offz(5), outlet_offzu(5)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_outlet(region, 5) = False) Then
                     outlet_offx(5) = CDbl(outletOffX6.Text)
                     outlet_offxu(5) = outletOffX6unit.SelectedIndex
@@ -89,6 +92,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffX6unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -105,7 +109,7 @@ Partial Public Class CracRSDimYZForm
         If (e.KeyValue = Keys.Enter) Then
             Dim oldValue As Double = outlet_offz(0)
             Dim un As Integer = outlet_offzu(0)
-            If (outletOffZ1.Text < 0) Then
+            If (Not IsNumeric(outletOffZ1.Text)) OrElse (CDbl(outletOffZ1.Text) < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ1.Text = oldValue
                 outletOffZ1unit.SelectedIndex = un
@@ -117,6 +121,7 @@ Partial Public Class CracRSDimYZForm
                 ' handler, so both test the same shape.
                 gpath1.AddRectangle(New RectangleF(returntoInch(outlet_offx(0), outlet_offxu(0)), returntoInch(CDbl(outletOffZ1.Text), outletOffZ1unit.SelectedIndex), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_outlet(region, 0) = False) Then
                     outlet_offz(0) = CDbl(outletOffZ1.Text)
                     outlet_offzu(0) = outletOffZ1unit.SelectedIndex
@@ -127,6 +132,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffZ1unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -142,7 +148,7 @@ Partial Public Class CracRSDimYZForm
         If (e.KeyValue = Keys.Enter) Then
             Dim oldValue As Double = outlet_offz(1)
             Dim un As Integer = outlet_offzu(1)
-            If (outletOffZ2.Text < 0) Then
+            If (Not IsNumeric(outletOffZ2.Text)) OrElse (CDbl(outletOffZ2.Text) < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ2.Text = oldValue
                 outletOffZ2unit.SelectedIndex = un
@@ -151,6 +157,7 @@ Partial Public Class CracRSDimYZForm
                 Dim gpath1 As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath
                 gpath1.AddRectangle(New RectangleF(returntoInch(outlet_offx(1), outlet_offxu(1)), returntoInch(CDbl(outletOffZ2.Text), outletOffZ2unit.SelectedIndex), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_outlet(region, 1) = False) Then
                     outlet_offz(1) = CDbl(outletOffZ2.Text)
                     outlet_offzu(1) = outletOffZ2unit.SelectedIndex
@@ -161,6 +168,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffZ2unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -176,7 +184,7 @@ Partial Public Class CracRSDimYZForm
         If (e.KeyValue = Keys.Enter) Then
             Dim oldValue As Double = outlet_offz(2)
             Dim un As Integer = outlet_offzu(2)
-            If (outletOffZ3.Text < 0) Then
+            If (Not IsNumeric(outletOffZ3.Text)) OrElse (CDbl(outletOffZ3.Text) < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ3.Text = oldValue
                 outletOffZ3unit.SelectedIndex = un
@@ -185,6 +193,7 @@ Partial Public Class CracRSDimYZForm
                 Dim gpath1 As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath
                 gpath1.AddRectangle(New RectangleF(returntoInch(outlet_offx(2), outlet_offxu(2)), returntoInch(CDbl(outletOffZ3.Text), outletOffZ3unit.SelectedIndex), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_outlet(region, 2) = False) Then
                     outlet_offz(2) = CDbl(outletOffZ3.Text)
                     outlet_offzu(2) = outletOffZ3unit.SelectedIndex
@@ -195,6 +204,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffZ3unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -210,7 +220,7 @@ Partial Public Class CracRSDimYZForm
         If (e.KeyValue = Keys.Enter) Then
             Dim oldValue As Double = outlet_offz(3)
             Dim un As Integer = outlet_offzu(3)
-            If (outletOffZ4.Text < 0) Then
+            If (Not IsNumeric(outletOffZ4.Text)) OrElse (CDbl(outletOffZ4.Text) < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ4.Text = oldValue
                 outletOffZ4unit.SelectedIndex = un
@@ -219,6 +229,7 @@ Partial Public Class CracRSDimYZForm
                 Dim gpath1 As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath
                 gpath1.AddRectangle(New RectangleF(returntoInch(outlet_offx(3), outlet_offxu(3)), returntoInch(CDbl(outletOffZ4.Text), outletOffZ4unit.SelectedIndex), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_outlet(region, 3) = False) Then
                     outlet_offz(3) = CDbl(outletOffZ4.Text)
                     outlet_offzu(3) = outletOffZ4unit.SelectedIndex
@@ -229,6 +240,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffZ4unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -245,7 +257,7 @@ Partial Public Class CracRSDimYZForm
         If (e.KeyValue = Keys.Enter) Then
             Dim oldValue As Double = outlet_offz(4)
             Dim un As Integer = outlet_offzu(4)
-            If (outletOffZ5.Text < 0) Then
+            If (Not IsNumeric(outletOffZ5.Text)) OrElse (CDbl(outletOffZ5.Text) < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ5.Text = oldValue
                 outletOffZ5unit.SelectedIndex = un
@@ -256,6 +268,7 @@ Partial Public Class CracRSDimYZForm
                 ' the X5 box is not part of this test.
                 gpath1.AddRectangle(New RectangleF(returntoInch(outlet_offx(4), outlet_offxu(4)), returntoInch(CDbl(outletOffZ5.Text), outletOffZ5unit.SelectedIndex), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_outlet(region, 4) = False) Then
                     outlet_offz(4) = CDbl(outletOffZ5.Text)
                     outlet_offzu(4) = outletOffZ5unit.SelectedIndex
@@ -266,6 +279,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffZ5unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -282,7 +296,7 @@ Partial Public Class CracRSDimYZForm
         If (e.KeyValue = Keys.Enter) Then
             Dim oldValue As Double = outlet_offz(5)
             Dim un As Integer = outlet_offzu(5)
-            If (outletOffZ6.Text < 0) Then
+            If (Not IsNumeric(outletOffZ6.Text)) OrElse (CDbl(outletOffZ6.Text) < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ6.Text = oldValue
                 outletOffZ6unit.SelectedIndex = un
@@ -291,6 +305,7 @@ Partial Public Class CracRSDimYZForm
                 Dim gpath1 As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath
                 gpath1.AddRectangle(New RectangleF(returntoInch(outlet_offx(5), outlet_offxu(5)), returntoInch(CDbl(outletOffZ6.Text), outletOffZ6unit.SelectedIndex), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_outlet(region, 5) = False) Then
                     outlet_offz(5) = CDbl(outletOffZ6.Text)
                     outlet_offzu(5) = outletOffZ6unit.SelectedIndex
@@ -301,6 +316,7 @@ Partial Public Class CracRSDimYZForm
                     outletOffZ6unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -320,7 +336,7 @@ Partial Public Class CracRSDimYZForm
             Dim un As Integer = inlet_offxu(0)
 
             ' The same numeric precondition as the supply boxes applies here; zero is accepted.
-            If (inletOffX1.Text < 0) Then
+            If (Not IsNumeric(inletOffX1.Text)) OrElse (CDbl(inletOffX1.Text) < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX1.Text = oldValue
                 inletOffX1unit.SelectedIndex = un
@@ -333,6 +349,7 @@ Partial Public Class CracRSDimYZForm
                 ' by inlet_len along X and inlet_wid along Z.
                 gpath1.AddRectangle(New RectangleF(returntoInch(CDbl(inletOffX1.Text), inletOffX1unit.SelectedIndex), returntoInch(inlet_offz(0), inlet_offzu(0)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 ' Slot 0 here must match the slot written on success below.
                 If (intersect_inlet(region, 0) = False) Then
                     ' Nothing is written to the inlet arrays unless the check passes.
@@ -346,6 +363,7 @@ Partial Public Class CracRSDimYZForm
                     inletOffX1unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -362,7 +380,7 @@ Partial Public Class CracRSDimYZForm
             Dim oldValue As Double = inlet_offx(1)
             Dim un As Integer = inlet_offxu(1)
 
-            If (inletOffX2.Text < 0) Then
+            If (Not IsNumeric(inletOffX2.Text)) OrElse (CDbl(inletOffX2.Text) < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX2.Text = oldValue
                 inletOffX2unit.SelectedIndex = un
@@ -372,6 +390,7 @@ Partial Public Class CracRSDimYZForm
                 gpath1 = New System.Drawing.Drawing2D.GraphicsPath
                 gpath1.AddRectangle(New RectangleF(returntoInch(CDbl(inletOffX2.Text), inletOffX2unit.SelectedIndex), returntoInch(inlet_offz(1), inlet_offzu(1)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_inlet(region, 1) = False) Then
                     inlet_offx(1) = CDbl(inletOffX2.Text)
                     inlet_offxu(1) = inletOffX2unit.SelectedIndex
@@ -382,6 +401,7 @@ Partial Public Class CracRSDimYZForm
                     inletOffX2unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -398,7 +418,7 @@ Partial Public Class CracRSDimYZForm
             Dim oldValue As Double = inlet_offx(2)
             Dim un As Integer = inlet_offxu(2)
 
-            If (inletOffX3.Text < 0) Then
+            If (Not IsNumeric(inletOffX3.Text)) OrElse (CDbl(inletOffX3.Text) < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX3.Text = oldValue
                 inletOffX3unit.SelectedIndex = un
@@ -409,6 +429,7 @@ Partial Public Class CracRSDimYZForm
                 gpath1.Reset()
                 gpath1.AddRectangle(New RectangleF(returntoInch(CDbl(inletOffX3.Text), inletOffX3unit.SelectedIndex), returntoInch(inlet_offz(2), inlet_offzu(2)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_inlet(region, 2) = False) Then
                     inlet_offx(2) = CDbl(inletOffX3.Text)
                     inlet_offxu(2) = inletOffX3unit.SelectedIndex
@@ -419,6 +440,7 @@ Partial Public Class CracRSDimYZForm
                     inletOffX3unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -435,7 +457,7 @@ Partial Public Class CracRSDimYZForm
             Dim oldValue As Double = inlet_offx(3)
             Dim un As Integer = inlet_offxu(3)
 
-            If (inletOffX4.Text < 0) Then
+            If (Not IsNumeric(inletOffX4.Text)) OrElse (CDbl(inletOffX4.Text) < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX4.Text = oldValue
                 inletOffX4unit.SelectedIndex = un
@@ -446,6 +468,7 @@ Partial Public Class CracRSDimYZForm
                 gpath1.Reset()
                 gpath1.AddRectangle(New RectangleF(returntoInch(CDbl(inletOffX4.Text), inletOffX4unit.SelectedIndex), returntoInch(inlet_offz(3), inlet_offzu(3)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_inlet(region, 3) = False) Then
                     inlet_offx(3) = CDbl(inletOffX4.Text)
                     inlet_offxu(3) = inletOffX4unit.SelectedIndex
@@ -456,6 +479,7 @@ Partial Public Class CracRSDimYZForm
                     inletOffX4unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
@@ -472,7 +496,7 @@ Partial Public Class CracRSDimYZForm
             Dim oldValue As Double = inlet_offx(4)
             Dim un As Integer = inlet_offxu(4)
 
-            If (inletOffX5.Text < 0) Then
+            If (Not IsNumeric(inletOffX5.Text)) OrElse (CDbl(inletOffX5.Text) < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX5.Text = oldValue
                 inletOffX5unit.SelectedIndex = un
@@ -483,6 +507,7 @@ Partial Public Class CracRSDimYZForm
                 gpath1.Reset()
                 gpath1.AddRectangle(New RectangleF(returntoInch(CDbl(inletOffX5.Text), inletOffX5unit.SelectedIndex), returntoInch(inlet_offz(4), inlet_offzu(4)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim region As Region = New Region(gpath1)
+                gpath1.Dispose()
                 If (intersect_inlet(region, 4) = False) Then
                     inlet_offx(4) = CDbl(inletOffX5.Text)
                     inlet_offxu(4) = inletOffX5unit.SelectedIndex
@@ -493,6 +518,7 @@ Partial Public Class CracRSDimYZForm
                     inletOffX5unit.SelectedIndex = un
                     update_crack = False
                 End If
+                region.Dispose()
             End If
         Else
 
