@@ -17,9 +17,9 @@ Partial Public Class CracRSDimYZForm
         If e.KeyValue = Keys.Enter Then
             Dim old_x As Double = inlet_offx(5)
             Dim old_xu As Integer = inlet_offxu(5)
-            ' Negative offsets are rejected before any geometry is built. Text that CDbl
-            ' cannot convert raises an exception here, before any stored value changes.
-            If CDbl(inletOffX6.Text) < 0 Then
+            ' Negative offsets and text that is not a number are rejected before any
+            ' geometry is built and before any stored value changes.
+            If Not IsNumeric(inletOffX6.Text) OrElse CDbl(inletOffX6.Text) < 0 Then
                 MsgBox("Invalid Input")
                 ' Both the text and the unit are restored, so the box again shows the stored
                 ' value and unit pair.
@@ -37,6 +37,7 @@ Partial Public Class CracRSDimYZForm
             ' narrowed to Single for the region.
             gPath1.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(Me.inletOffX6.Text), Me.inletOffX6unit.SelectedIndex)), CSng(returntoInch(inlet_offz(5), inlet_offzu(5))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
             gReg1 = New Region(gPath1)
+            gPath1.Dispose()
             ' On success the value and its unit index are stored together and update_crack
             ' becomes True. Every rejection path sets update_crack to False.
             If Not intersect_inlet(gReg1, 5) Then
@@ -49,6 +50,7 @@ Partial Public Class CracRSDimYZForm
                 inletOffX6unit.SelectedIndex = old_xu
                 update_crack = False
             End If
+            gReg1.Dispose()
         Else
         End If
     End Sub
@@ -61,7 +63,7 @@ Partial Public Class CracRSDimYZForm
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(0)
             Dim old_zu As Integer = inlet_offzu(0)
-            If CDbl(inletOffZ1.Text) < 0 Then
+            If Not IsNumeric(inletOffZ1.Text) OrElse CDbl(inletOffZ1.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ1.Text = CStr(old_z)
                 inletOffZ1unit.SelectedIndex = old_zu
@@ -74,6 +76,7 @@ Partial Public Class CracRSDimYZForm
             ' The stored x offset is combined with the typed z offset.
             gPath1.AddRectangle(New RectangleF(CSng(returntoInch(inlet_offx(0), inlet_offxu(0))), CSng(returntoInch(CDbl(Me.inletOffZ1.Text), Me.inletOffZ1unit.SelectedIndex)), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
             gReg1 = New Region(gPath1)
+            gPath1.Dispose()
             If Not intersect_inlet(gReg1, 0) Then
                 inlet_offz(0) = CDbl(inletOffZ1.Text)
                 inlet_offzu(0) = inletOffZ1unit.SelectedIndex
@@ -84,6 +87,7 @@ Partial Public Class CracRSDimYZForm
                 inletOffZ1unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            gReg1.Dispose()
         Else
         End If
     End Sub
@@ -96,7 +100,7 @@ Partial Public Class CracRSDimYZForm
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(1)
             Dim old_zu As Integer = inlet_offzu(1)
-            If CDbl(inletOffZ2.Text) < 0 Then
+            If Not IsNumeric(inletOffZ2.Text) OrElse CDbl(inletOffZ2.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ2.Text = CStr(old_z)
                 inletOffZ2unit.SelectedIndex = old_zu
@@ -109,6 +113,7 @@ Partial Public Class CracRSDimYZForm
 
             gPath1.AddRectangle(New RectangleF(CSng(returntoInch(inlet_offx(1), inlet_offxu(1))), CSng(returntoInch(CDbl(Me.inletOffZ2.Text), Me.inletOffZ2unit.SelectedIndex)), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
             gReg1 = New Region(gPath1)
+            gPath1.Dispose()
             If Not intersect_inlet(gReg1, 1) Then
                 inlet_offz(1) = CDbl(inletOffZ2.Text)
                 inlet_offzu(1) = inletOffZ2unit.SelectedIndex
@@ -119,6 +124,7 @@ Partial Public Class CracRSDimYZForm
                 inletOffZ2unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            gReg1.Dispose()
         Else
         End If
     End Sub
@@ -128,7 +134,7 @@ Partial Public Class CracRSDimYZForm
 
             Dim old_z As Double = inlet_offz(2)
             Dim old_zu As Integer = inlet_offzu(2)
-            If CDbl(inletOffZ3.Text) < 0 Then
+            If Not IsNumeric(inletOffZ3.Text) OrElse CDbl(inletOffZ3.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ3.Text = CStr(old_z)
                 inletOffZ3unit.SelectedIndex = old_zu
@@ -141,6 +147,7 @@ Partial Public Class CracRSDimYZForm
 
             gPath1.AddRectangle(New RectangleF(CSng(returntoInch(inlet_offx(2), inlet_offxu(2))), CSng(returntoInch(CDbl(Me.inletOffZ3.Text), Me.inletOffZ3unit.SelectedIndex)), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
             gReg1 = New Region(gPath1)
+            gPath1.Dispose()
             If Not intersect_inlet(gReg1, 2) Then
                 inlet_offz(2) = CDbl(inletOffZ3.Text)
                 inlet_offzu(2) = inletOffZ3unit.SelectedIndex
@@ -151,6 +158,7 @@ Partial Public Class CracRSDimYZForm
                 inletOffZ3unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            gReg1.Dispose()
         Else
         End If
     End Sub
@@ -160,7 +168,7 @@ Partial Public Class CracRSDimYZForm
 
             Dim old_z As Double = inlet_offz(3)
             Dim old_zu As Integer = inlet_offzu(3)
-            If CDbl(inletOffZ4.Text) < 0 Then
+            If Not IsNumeric(inletOffZ4.Text) OrElse CDbl(inletOffZ4.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ4.Text = CStr(old_z)
                 inletOffZ4unit.SelectedIndex = old_zu
@@ -173,6 +181,7 @@ Partial Public Class CracRSDimYZForm
 
             gPath1.AddRectangle(New RectangleF(CSng(returntoInch(inlet_offx(3), inlet_offxu(3))), CSng(returntoInch(CDbl(Me.inletOffZ4.Text), Me.inletOffZ4unit.SelectedIndex)), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
             gReg1 = New Region(gPath1)
+            gPath1.Dispose()
             If Not intersect_inlet(gReg1, 3) Then
                 inlet_offz(3) = CDbl(inletOffZ4.Text)
                 inlet_offzu(3) = inletOffZ4unit.SelectedIndex
@@ -183,6 +192,7 @@ Partial Public Class CracRSDimYZForm
                 inletOffZ4unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            gReg1.Dispose()
         Else
         End If
     End Sub
@@ -192,7 +202,7 @@ Partial Public Class CracRSDimYZForm
 
             Dim old_z As Double = inlet_offz(4)
             Dim old_zu As Integer = inlet_offzu(4)
-            If CDbl(inletOffZ5.Text) < 0 Then
+            If Not IsNumeric(inletOffZ5.Text) OrElse CDbl(inletOffZ5.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ5.Text = CStr(old_z)
                 inletOffZ5unit.SelectedIndex = old_zu
@@ -205,6 +215,7 @@ Partial Public Class CracRSDimYZForm
 
             gPath1.AddRectangle(New RectangleF(CSng(returntoInch(inlet_offx(4), inlet_offxu(4))), CSng(returntoInch(CDbl(Me.inletOffZ5.Text), Me.inletOffZ5unit.SelectedIndex)), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
             gReg1 = New Region(gPath1)
+            gPath1.Dispose()
             If Not intersect_inlet(gReg1, 4) Then
                 inlet_offz(4) = CDbl(inletOffZ5.Text)
                 inlet_offzu(4) = inletOffZ5unit.SelectedIndex
@@ -215,6 +226,7 @@ Partial Public Class CracRSDimYZForm
                 inletOffZ5unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            gReg1.Dispose()
         Else
         End If
     End Sub
@@ -224,7 +236,7 @@ Partial Public Class CracRSDimYZForm
 
             Dim old_z As Double = inlet_offz(5)
             Dim old_zu As Integer = inlet_offzu(5)
-            If CDbl(inletOffZ6.Text) < 0 Then
+            If Not IsNumeric(inletOffZ6.Text) OrElse CDbl(inletOffZ6.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ6.Text = CStr(old_z)
                 inletOffZ6unit.SelectedIndex = old_zu
@@ -236,6 +248,7 @@ Partial Public Class CracRSDimYZForm
 
             gPath1.AddRectangle(New RectangleF(CSng(returntoInch(inlet_offx(5), inlet_offxu(5))), CSng(returntoInch(CDbl(Me.inletOffZ6.Text), Me.inletOffZ6unit.SelectedIndex)), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
             gReg1 = New Region(gPath1)
+            gPath1.Dispose()
             If Not intersect_inlet(gReg1, 5) Then
                 inlet_offz(5) = CDbl(inletOffZ6.Text)
                 inlet_offzu(5) = inletOffZ6unit.SelectedIndex
@@ -246,6 +259,7 @@ Partial Public Class CracRSDimYZForm
                 inletOffZ6unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            gReg1.Dispose()
         Else
         End If
     End Sub
@@ -314,6 +328,15 @@ Partial Public Class CracRSDimYZForm
                 ir1(ind1 + i) = Nothing
             End If
         Next i
+        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
+        Dim outside As Region = reg1.Clone()
+        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
+        If Not outside.IsEmpty(reg_test) Then
+            outside.Dispose()
+            release_regions(reg_test, gpth1, ir1)
+            Return True
+        End If
+        outside.Dispose()
         ' Stopping at Length - 2 skips the last slot, which is never filled. Slot 4 + s is
         ' Nothing and is skipped as well.
         For i = 0 To ir1.Length - 2
@@ -326,10 +349,12 @@ Partial Public Class CracRSDimYZForm
                 Else
                     ' The search ends at the first overlap, and the caller is not told whether
                     ' a band or another return caused it.
+                    release_regions(reg_test, gpth1, ir1)
                     Return True
                 End If
             End If
         Next
+        release_regions(reg_test, gpth1, ir1)
         Return has_inter
     End Function
 
@@ -382,18 +407,37 @@ Partial Public Class CracRSDimYZForm
                 ir1(ind1 + i) = Nothing
             End If
         Next i
+        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
+        Dim outside As Region = reg1.Clone()
+        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
+        If Not outside.IsEmpty(reg_test) Then
+            outside.Dispose()
+            release_regions(reg_test, gpth1, ir1)
+            Return True
+        End If
+        outside.Dispose()
         For i = 0 To ir1.Length - 2
             If Not (ir1(i) Is Nothing) Then
                 ir1(i).Intersect(reg1)
                 If ir1(i).IsEmpty(reg_test) Then
                     has_inter = False
                 Else
+                    release_regions(reg_test, gpth1, ir1)
                     Return True
                 End If
             End If
         Next
+        release_regions(reg_test, gpth1, ir1)
         Return has_inter
     End Function
+
+    Private Sub release_regions(ByVal g As Graphics, ByVal p As Drawing2D.GraphicsPath, ByVal regs() As Region)
+        g.Dispose()
+        p.Dispose()
+        For Each r As Region In regs
+            If r IsNot Nothing Then r.Dispose()
+        Next
+    End Sub
 
     ''' <summary>
     ''' Unit index 0 is feet, 1 inches, 2 metres, 3 centimetres and 4 millimetres, and metric
