@@ -99,7 +99,7 @@ Public Class DefaultUnitsForm
                     Case 4
                         TextBox1.Clear()
                         TextBox2.Clear()
-                        TextBox1.Text = 0.0032
+                        TextBox1.Text = 0.00328
                         TextBox2.Text = 0
                     Case 0
                         TextBox1.Text = 1
