@@ -397,8 +397,8 @@ Partial Public Class DuctForm
                                 Next
 
                             End If
-                            ' Across the duct, the limit is the duct width in X and the duct
-                            ' length in Z, matching the swapped axes used above.
+                            ' Across the duct, the limit is the duct width in X. In Z the diffuser
+                            ' end b1 + b3 must not pass the duct end, matching the swapped axes used above.
                             If TempObjMain.Direction = "X" Then
                                 If b3 > MWid Then
                                     MsgBox("Diffuser width greater than the MainDuct is not allowed", MsgBoxStyle.Information, "CoolSim")
@@ -407,7 +407,7 @@ Partial Public Class DuctForm
                                 End If
                             End If
                             If TempObjMain.Direction = "Z" Then
-                                If b3 > MLen Then
+                                If b1 + b3 > Math.Round(b4 + MLen, 3) Then
                                     MsgBox("Diffuser width greater than the MainDuct is not allowed", MsgBoxStyle.Information, "CoolSim")
                                     rtnFlag = False
                                     Return rtnFlag
