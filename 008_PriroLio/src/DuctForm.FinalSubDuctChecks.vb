@@ -84,9 +84,9 @@ Partial Public Class DuctForm
                             End If
                         End If
                         Dim StartX1, EndX1 As Double
-                        ' The main duct end is rounded to whole feet, while the branch values keep
-                        ' 3 places. With main StartX 10.4 and length 20.6, EndX1 is 10 + 21 = 31.
-                        EndX1 = Math.Round(returntofeetindex(TempObjMain.MainDuctLen, TempObjMain.LenUnit), 0) + Math.Round(returntofeetindex(TempObjMain.StartX, TempObjMain.StartXUnit), 0)
+                        ' The main duct start is rounded to whole feet, while its length and the
+                        ' branch values keep 3 places. With main StartX 10.4 and length 20.6, EndX1 is 10 + 20.6 = 30.6.
+                        EndX1 = Math.Round(returntofeetindex(TempObjMain.MainDuctLen, TempObjMain.LenUnit), 3) + Math.Round(returntofeetindex(TempObjMain.StartX, TempObjMain.StartXUnit), 0)
                         ' The branch StartX is taken relative to the main duct start. With start
                         ' 10, branch StartX 5 and width 3, the branch ends at 18.
                         StartX1 = Math.Round(returntofeetindex(TempObjMain.StartX, TempObjMain.StartXUnit), 0) + (SubDuctStartX + SubDuctWidth)
@@ -150,7 +150,7 @@ Partial Public Class DuctForm
                                     ' A branch at 2 with width 3 covers 2 to 5. A branch starting
                                     ' at 4 overlaps it, but one starting at 5 only touches and is
                                     ' allowed.
-                                    If Start1 <= Start2 And ((End1 + Start1) > Start2) Then
+                                    If (Start1 <= Start2 And ((End1 + Start1) > Start2)) Or (Start2 < Start1 And ((End2 + Start2) > Start1)) Then
                                         MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                                         ' Focus goes back to the start X box so the user can edit
                                         ' the value.
@@ -160,7 +160,7 @@ Partial Public Class DuctForm
                                     End If
                                 End If
                                 If tmpSubDuct1.Direction = "-Z" And tmpSubDuct2.Direction = "-Z" Then
-                                    If Start1 <= Start2 And (End1 > Start2) Then
+                                    If (Start1 <= Start2 And ((End1 + Start1) > Start2)) Or (Start2 < Start1 And ((End2 + Start2) > Start1)) Then
                                         MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                                         txtStartXOfSubDuct.Focus()
                                         FinalSubDuctCheck = False
@@ -170,7 +170,7 @@ Partial Public Class DuctForm
                             End If
                             If TempObjMain.Direction = "Z" Then
                                 If tmpSubDuct1.Direction = "+X" And tmpSubDuct2.Direction = "+X" Then
-                                    If Start1 <= Start2 And ((End1 + Start1) > Start2) Then
+                                    If (Start1 <= Start2 And ((End1 + Start1) > Start2)) Or (Start2 < Start1 And ((End2 + Start2) > Start1)) Then
                                         MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                                         txtStartXOfSubDuct.Focus()
                                         FinalSubDuctCheck = False
@@ -178,7 +178,7 @@ Partial Public Class DuctForm
                                     End If
                                 End If
                                 If tmpSubDuct1.Direction = "-X" And tmpSubDuct2.Direction = "-X" Then
-                                    If Start1 <= Start2 And (End1 > Start2) Then
+                                    If (Start1 <= Start2 And ((End1 + Start1) > Start2)) Or (Start2 < Start1 And ((End2 + Start2) > Start1)) Then
                                         MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                                         txtStartXOfSubDuct.Focus()
                                         FinalSubDuctCheck = False
@@ -238,7 +238,7 @@ Partial Public Class DuctForm
                                 End If
                             End If
                             If TmpSubDuct.Direction = "-Z" Then
-                                If ((Xdir + ind1) - DiffWid) < (Xdir - DsubWid) Then
+                                If ((Xdir - ind1) - DiffWid) < (Xdir - DsubWid) Then
                                     MsgBox("Diffuser outside subduct is not allowed", MsgBoxStyle.Information, "CoolSim")
                                     FinalDiffOnSubCheck = False
                                     Exit Function
@@ -264,7 +264,7 @@ Partial Public Class DuctForm
                                 End If
                             End If
                             If TmpSubDuct.Direction = "-X" Then
-                                If (Xdir - (ind1 - DiffLen)) < (Xdir - DsubWid) Then
+                                If (Xdir - (ind1 + DiffLen)) < (Xdir - DsubWid) Then
                                     MsgBox("Diffuser outside subduct is not allowed", MsgBoxStyle.Information, "CoolSim")
                                     FinalDiffOnSubCheck = False
                                     Exit Function
@@ -298,9 +298,8 @@ Partial Public Class DuctForm
                             CnetrSubX2 = Math.Round(returntofeetindex(TempDiffuserVO2.Width, TempDiffuserVO2.WidUnit), 3)
                             DiffWid2 = Math.Round(returntofeetindex(TempDiffuserVO2.Width, TempDiffuserVO2.WidUnit), 3)
                             ' ind1 is rebuilt from the diffuser on every pass, so YACo is never
-                            ' added twice. Here it is rounded to whole feet, while ind22 keeps 3
-                            ' places.
-                            ind1 = Math.Round(returntofeetindex(TempDiffuserVO.StartX, TempDiffuserVO.XUnit), 0)
+                            ' added twice. Here it is rounded to 3 places, like ind22.
+                            ind1 = Math.Round(returntofeetindex(TempDiffuserVO.StartX, TempDiffuserVO.XUnit), 3)
                             ind1 = ind1 + YACo
                             If cmbSubDuctDir.SelectedItem = "+Z" Or cmbSubDuctDir.SelectedItem = "-Z" Then
                                 If DiffIntersect(ind1, ind1 + DiffWid, ind22, ind22 + CnetrSubX2) Then
@@ -310,7 +309,7 @@ Partial Public Class DuctForm
                                 End If
                             End If
                             If cmbSubDuctDir.SelectedItem = "+X" Or cmbSubDuctDir.SelectedItem = "-X" Then
-                                If DiffIntersect(ind1, ind1 + DiffLen, ind22, ind22 + DiffWid2) Then
+                                If DiffIntersect(ind1, ind1 + DiffLen, ind22, ind22 + Math.Round(returntofeetindex(TempDiffuserVO2.Length, TempDiffuserVO2.LenUnit), 3)) Then
                                     MsgBox("Diffuser overlapping", MsgBoxStyle.Information, "CoolSim")
                                     FinalDiffOnSubCheck = False
                                     Exit Function
