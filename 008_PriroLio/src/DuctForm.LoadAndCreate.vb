@@ -129,7 +129,7 @@ Partial Public Class DuctForm
 
     End Sub
     Private Sub ShowDuctNames()
-        lstCrack.Items.Clear()
+        lstDuct.Items.Clear()
         If DuctInfo.Count > 0 Then
             Dim i As Integer
             For i = 0 To DuctInfo.Count - 1
