@@ -318,21 +318,23 @@ Partial Public Class DuctForm
                 subDuctItem = objDuct.ArrSubDuct(i)
                 Dim SD_SXX As Double = Math.Round(returntofeetindex(subDuctItem.StartX, subDuctItem.StartXUnit), 0)
                 Dim SD_ED As Double = SD_SXX + Math.Round(returntofeetindex(subDuctItem.Width, subDuctItem.WidUnit), 0)
+                If i = cmbSubDuct.SelectedIndex Then Continue For
+                Dim SD_NewEnd As Double = SD_SX + Math.Round(returntofeetindex(txtSubDuctWid.Text, cmbUnit.SelectedIndex), 0)
                 ' An X main duct carries branches toward +Z or -Z, and a Z main duct carries
                 ' branches toward +X or -X, so the sides tested depend on the main direction.
                 If cmbMainDir.SelectedItem = "X" Then
-                    If subDuctItem.Direction = "+Z" And (cmbSubDuct.SelectedItem = "+Z") Then
-                        ' Overlap is strict on both sides: an existing subduct at 10 with width 4
-                        ' spans 10 to 14, so a new start of 12 is rejected but 10 or 14 is
+                    If subDuctItem.Direction = "+Z" And (cmbSubDuctDir.SelectedItem = "+Z") Then
+                        ' Spans sharing any length overlap: an existing subduct at 10 with width 4
+                        ' spans 10 to 14, so a new start of 10 or 12 is rejected but 14 is
                         ' accepted. Only subducts on the same side of the main duct are compared.
-                        If SD_SXX < Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) And SD_ED > Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) Then
+                        If SD_SXX < SD_NewEnd And SD_ED > SD_SX Then
                             MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                             txtStartXOfSubDuct.Focus()
                             Exit Sub
                         End If
                     End If
-                    If subDuctItem.Direction = "-Z" And (cmbSubDuct.SelectedItem = "-Z") Then
-                        If SD_SXX < Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) And SD_ED > Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) Then
+                    If subDuctItem.Direction = "-Z" And (cmbSubDuctDir.SelectedItem = "-Z") Then
+                        If SD_SXX < SD_NewEnd And SD_ED > SD_SX Then
                             MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                             txtStartXOfSubDuct.Focus()
                             Exit Sub
@@ -340,15 +342,15 @@ Partial Public Class DuctForm
                     End If
                 End If
                 If cmbMainDir.SelectedItem = "Z" Then
-                    If subDuctItem.Direction = "+X" And (cmbSubDuct.SelectedItem = "+X") Then
-                        If SD_SXX < Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) And SD_ED > Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) Then
+                    If subDuctItem.Direction = "+X" And (cmbSubDuctDir.SelectedItem = "+X") Then
+                        If SD_SXX < SD_NewEnd And SD_ED > SD_SX Then
                             MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                             txtStartXOfSubDuct.Focus()
                             Exit Sub
                         End If
                     End If
-                    If subDuctItem.Direction = "-X" And (cmbSubDuct.SelectedItem = "-X") Then
-                        If SD_SXX < Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) And SD_ED > Math.Round(returntofeetindex(txtStartXOfSubDuct.Text, cmbUnit.SelectedIndex), 0) Then
+                    If subDuctItem.Direction = "-X" And (cmbSubDuctDir.SelectedItem = "-X") Then
+                        If SD_SXX < SD_NewEnd And SD_ED > SD_SX Then
                             MsgBox("Subduct overlaps", MsgBoxStyle.Information, "CoolSim")
                             txtStartXOfSubDuct.Focus()
                             Exit Sub
@@ -416,15 +418,16 @@ Partial Public Class DuctForm
                 If Not objDuct Is Nothing Then
                     If Not objDuct.ArrSubDuct Is Nothing Then
                         txtSubDUctCount.Text = CStr(objDuct.ArrSubDuct.Count)
-                        ' Item(0) requires at least one subduct. With an empty list the lookup
-                        ' throws, and the Catch then skips the CRAC loading and leaves the delete
-                        ' button as it was.
-                        objSubDuct = CType(objDuct.ArrSubDuct.Item(0), SubDuctVO)
-                        ' Loadflag is 1 only while stored data is being written into the controls,
-                        ' and is reset to 0 after each fill.
-                        Loadflag = 1
-                        DisplaySubDuct(objSubDuct)
-                        Loadflag = 0
+                        ' Item(0) is read only when at least one subduct exists, so an empty list
+                        ' still goes on to the CRAC loading and the delete button.
+                        If objDuct.ArrSubDuct.Count > 0 Then
+                            objSubDuct = CType(objDuct.ArrSubDuct.Item(0), SubDuctVO)
+                            ' Loadflag is 1 only while stored data is being written into the controls,
+                            ' and is reset to 0 after each fill.
+                            Loadflag = 1
+                            DisplaySubDuct(objSubDuct)
+                            Loadflag = 0
+                        End If
                     End If
                 End If
                 Loadflag = 1
