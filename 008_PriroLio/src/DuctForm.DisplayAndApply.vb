@@ -256,7 +256,7 @@ Partial Public Class DuctForm
             End If
             If cmbMainDir.SelectedItem = "Z" Then
                 lenthval = CDbl(SubDuctlen)
-                If lenthval > firstCRACInfpVO.RoomWid - returntofeetindex(FirstCRAC.StartX, FirstCRAC.UnitX) Then
+                If lenthval > firstCRACInfpVO.RoomLen - returntofeetindex(FirstCRAC.StartX, FirstCRAC.UnitX) Then
                     MsgBox("SubDuct outside the room is not allowed", MsgBoxStyle.Information, "CoolSim")
                     OutofRoomCheckFlag = False
                     Return OutofRoomCheckFlag
@@ -280,8 +280,13 @@ Partial Public Class DuctForm
         SelCRACinfoX = ArrAllTFCrackInfo(0)
 
 
-        MinVal = returntofeetindex(SelCRACinfoX.StartX, SelCRACinfoX.UnitX)
-        MaxVal = returntofeetindex(SelCRACinfoX.StartX, SelCRACinfoX.UnitX)
+        If cmbMainDir.SelectedItem = "X" Then
+            MinVal = returntofeetindex(SelCRACinfoX.StartX, SelCRACinfoX.UnitX)
+            MaxVal = returntofeetindex(SelCRACinfoX.StartX, SelCRACinfoX.UnitX)
+        Else
+            MinVal = returntofeetindex(SelCRACinfoX.StartZ, SelCRACinfoX.UnitZ)
+            MaxVal = returntofeetindex(SelCRACinfoX.StartZ, SelCRACinfoX.UnitZ)
+        End If
 
         For k = 0 To lstCrack.Items.Count - 1
             If lstCrack.Items(k).Checked = True Then
@@ -295,7 +300,7 @@ Partial Public Class DuctForm
                             If MinVal >= returntofeetindex(InlineCrackAllInfo.StartX, InlineCrackAllInfo.UnitX) Then
                                 MinVal = returntofeetindex(InlineCrackAllInfo.StartX, InlineCrackAllInfo.UnitX)
                                 FirstCRAC = InlineCrackAllInfo
-                            Else
+                            ElseIf MaxVal <= returntofeetindex(InlineCrackAllInfo.StartX, InlineCrackAllInfo.UnitX) Then
                                 MaxVal = returntofeetindex(InlineCrackAllInfo.StartX, InlineCrackAllInfo.UnitX)
                                 LastCRAC = InlineCrackAllInfo
                             End If
@@ -303,7 +308,7 @@ Partial Public Class DuctForm
                             If MinVal >= returntofeetindex(InlineCrackAllInfo.StartZ, InlineCrackAllInfo.UnitZ) Then
                                 MinVal = returntofeetindex(InlineCrackAllInfo.StartZ, InlineCrackAllInfo.UnitZ)
                                 FirstCRAC = InlineCrackAllInfo
-                            Else
+                            ElseIf MaxVal <= returntofeetindex(InlineCrackAllInfo.StartZ, InlineCrackAllInfo.UnitZ) Then
                                 MaxVal = returntofeetindex(InlineCrackAllInfo.StartZ, InlineCrackAllInfo.UnitZ)
                                 LastCRAC = InlineCrackAllInfo
                             End If
