@@ -260,11 +260,11 @@ Partial Public Class DuctForm
                         For Each Row As DataGridViewRow In DGVMainDuct.Rows
                             Dim objTemp As New DiffuserVO
                             objTemp.Name = "MainDiff " & Row.Cells(0).Value.ToString()
-                            objTemp.StartX = CDbl(Row.Cells(1).Value)
+                            objTemp.StartX = CellToDouble(Row.Cells(1).Value)
                             objTemp.XUnit = OldUnit
-                            objTemp.Length = CDbl(Row.Cells(2).Value)
+                            objTemp.Length = CellToDouble(Row.Cells(2).Value)
                             objTemp.LenUnit = OldUnit
-                            objTemp.Width = CDbl(Row.Cells(3).Value)
+                            objTemp.Width = CellToDouble(Row.Cells(3).Value)
                             objTemp.WidUnit = OldUnit
 
                             arrTemp.Add(objTemp)
@@ -384,10 +384,12 @@ Partial Public Class DuctForm
                             txtSubDUctCount.Text = objDuct.ArrSubDuct.Count
                             ' After a unit change the sub duct panel always shows the first sub
                             ' duct, whatever was selected before.
-                            objSubDuct = CType(objDuct.ArrSubDuct.Item(0), SubDuctVO)
-                            ChangeUnitFlag = 1
-                            DisplaySubDuct(objSubDuct)
-                            ChangeUnitFlag = 0
+                            If objDuct.ArrSubDuct.Count > 0 Then
+                                objSubDuct = CType(objDuct.ArrSubDuct.Item(0), SubDuctVO)
+                                ChangeUnitFlag = 1
+                                DisplaySubDuct(objSubDuct)
+                                ChangeUnitFlag = 0
+                            End If
                         End If
                     End If
                     ChangeUnitFlag = 0
@@ -397,11 +399,15 @@ Partial Public Class DuctForm
             Next
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "CoolSim")
         End Try
 
 
     End Sub
+    Private Function CellToDouble(ByVal value As Object) As Double
+        If IsNumeric(value) Then Return CDbl(value)
+        Return 0
+    End Function
     ''' <summary>
     ''' Enables exactly the controls DisableSubDuctInput disables. Keep the two lists matched.
     ''' </summary>
