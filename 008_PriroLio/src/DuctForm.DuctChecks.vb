@@ -453,10 +453,10 @@ Partial Public Class DuctForm
             End If
 
             ' After the size test, the diffusers already on the duct are compared pairwise using
-            ' their Width spans along the duct.
+            ' their spans along the duct: Length for an X duct and Width for a Z duct.
             If objDuct IsNot Nothing Then
                 If objDuct.ArrInlineCrackInfo IsNot Nothing Then
-                    tempinline = objDuct.ArrInlineCrackInfo(k)
+                    If objDuct.ArrInlineCrackInfo.Count > 0 Then tempinline = objDuct.ArrInlineCrackInfo(k)
                     If objDuct.ArrDiffOnMain IsNot Nothing Then
                         Dim tempDiff As New DiffuserVO
                         For j = 0 To objDuct.ArrDiffOnMain.Count - 1
@@ -478,12 +478,14 @@ Partial Public Class DuctForm
                             DifMX = Math.Round(returntofeetindex(tempDiff.StartX, tempDiff.XUnit) + returntofeetindex(objDuct.StartX, objDuct.StartXUnit), 3)
                             DifMLEN = Math.Round(returntofeetindex(tempDiff.Length, tempDiff.LenUnit), 3)
                             DifMWIDTH = Math.Round(returntofeetindex(tempDiff.Width, tempDiff.WidUnit), 3)
+                            If cmbMainDir.SelectedItem = "X" Then DifMWIDTH = DifMLEN
                             '## Diffuser Overlapping
                             For i As Integer = j + 1 To objDuct.ArrDiffOnMain.Count - 1
                                 Dim td As New DiffuserVO
                                 td = objDuct.ArrDiffOnMain(i)
                                 Dim DiffX As Double = Math.Round(returntofeetindex(td.StartX, td.XUnit) + returntofeetindex(objDuct.StartX, objDuct.StartXUnit), 3)
                                 Dim DiffW As Double = Math.Round(returntofeetindex(td.Width, td.WidUnit), 3)
+                                If cmbMainDir.SelectedItem = "X" Then DiffW = Math.Round(returntofeetindex(td.Length, td.LenUnit), 3)
 
                                 If (DiffIntersect(DifMX, DifMX + DifMWIDTH, DiffX, DiffX + DiffW)) Then
                                     MsgBox("Diffuser overlapping", MsgBoxStyle.Information, "CoolSim")
