@@ -102,7 +102,7 @@ Partial Public Class DuctForm
 
                             End If
                             If SubDuctItem.Direction = "-Z" Then
-                                If StartMainX + DiffstartX - DiffWidth < StartMainX - Subductwidth Then
+                                If StartMainX - DiffstartX - DiffWidth < StartMainX - Subductwidth Then
                                     MsgBox("Diffuser outside subduct is not allowed", MsgBoxStyle.Information, "CoolSim")
                                     CheckForSubDuctDiffuser = False
                                     Exit Function
@@ -203,7 +203,7 @@ Partial Public Class DuctForm
 
                                     With Me.objDuct.FirstCRAC
                                         DiffVoonSub2 = SubDuctItem.ArrDiffOnSub.Item(Cnt2)
-                                        DiffstartXonSub = Math.Round(returntofeetindex(DiffVoonSub2.StartX, DiffVoonSub2.XUnit) + returntofeetindex(objDuct.StartX, objDuct.StartXUnit), 3)
+                                        DiffstartXonSub = Math.Round(returntofeetindex(DiffVoonSub2.StartX, DiffVoonSub2.XUnit), 3)
                                         DiffLenonSub = Math.Round(returntofeetindex(DiffVoonSub2.Length, DiffVoonSub2.LenUnit), 3)
                                     End With
 
@@ -297,7 +297,7 @@ Partial Public Class DuctForm
                         End With
                         DiffstartYonSub = Math.Round(returntofeetindex(DiffVoonSub2.StartX, DiffVoonSub2.XUnit) + DiffConStartZ, 3)
                         DiffWidonSub = Math.Round(returntofeetindex(DiffVoonSub2.Width, DiffVoonSub2.WidUnit), 3)
-                        DiffLenonSub = Math.Round(returntofeetindex(DiffVoonSub2.Width, DiffVoonSub2.WidUnit), 3)
+                        DiffLenonSub = Math.Round(returntofeetindex(DiffVoonSub2.Length, DiffVoonSub2.LenUnit), 3)
 
                         DiffstartX = Math.Round(returntofeetindex(DiffVoOnSubSelected.StartX, DiffVoOnSubSelected.XUnit), 3)
                         DiffstartX = DiffstartX + DiffConStartZ
@@ -421,7 +421,7 @@ Partial Public Class DuctForm
             If Me.cmbMainDir.SelectedItem = "X" Or Me.cmbMainDir.SelectedItem = "Z" Then
                 If RoomVO.RoomHgh < returntofeetindex(CDbl(txtSubDuctHgh.Text), cmbUnit.SelectedIndex) + returntofeetindex(CDbl(txtStartYOfSubDuct.Text), cmbUnit.SelectedIndex) Then
                     MsgBox("Subduct cannot be outside the Room", MsgBoxStyle.Information, "CoolSim")
-                    txtStartYforMain.Focus()
+                    txtStartYOfSubDuct.Focus()
                     Exit Sub
                 End If
             End If
@@ -594,12 +594,12 @@ Partial Public Class DuctForm
                     End If
 
                 Next
-                If objDuct.FirstCRAC.CrackName = CracName Then
+                If MainDuctCrac = CracName Then
                     Dim Temp As Double
                     ' Remaining subducts are moved back by the distance the main duct start moved,
                     ' so each keeps its absolute position. Example, all in feet: old start 5, new
                     ' start 9 gives Temp 4; a subduct at 12 becomes 8, which is still 17 absolute.
-                    Temp = objDuct.StartX - MainDctStartX
+                    Temp = objDuct.StartX - returnUsingUnit(MainDctStartX, objDuct.StartXUnit)
                     For Cnt1 = 0 To objDuct.ArrSubDuct.Count - 1
                         Dim SubDuctVO As New SubDuctVO
                         SubDuctVO = objDuct.ArrSubDuct.Item(Cnt1)
@@ -633,9 +633,9 @@ Partial Public Class DuctForm
 
                 Next
 
-                If objDuct.FirstCRAC.CrackName = CracName Then
+                If MainDuctCrac = CracName Then
                     Dim Temp As Double
-                    Temp = objDuct.StartX - MainDctStartX
+                    Temp = objDuct.StartX - returnUsingUnit(MainDctStartX, objDuct.StartXUnit)
                     For Cnt1 = 0 To objDuct.ArrDiffOnMain.Count - 1
                         Dim DiffItem As New DiffuserVO
                         DiffItem = objDuct.ArrDiffOnMain.Item(Cnt1)
@@ -657,7 +657,7 @@ Partial Public Class DuctForm
             Next
             ' SpecialFlag is set only when the removed CRAC was the first one and no main
             ' diffusers remain after the crop.
-            If MainDuctCrac = CracName And objDuct.ArrDiffOnMain.Count = 0 Then
+            If MainDuctCrac = CracName And (objDuct.ArrDiffOnMain Is Nothing OrElse objDuct.ArrDiffOnMain.Count = 0) Then
                 SpecialFlag = 1
             End If
             ' The selection is cleared first so that setting the same duct again counts as a
