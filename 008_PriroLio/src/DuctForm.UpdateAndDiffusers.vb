@@ -344,6 +344,8 @@ Partial Public Class DuctForm
 
     End Sub
 
+    Private PrevSubDuctDir As Object
+
     Private Sub cmbSubDuctDir_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSubDuctDir.SelectedIndexChanged
         ' Length and width are checked only when not loading. The width check runs only if the
         ' length check passed.
@@ -352,17 +354,7 @@ Partial Public Class DuctForm
             CheckFlag = CheckForSubDuct(Me.txtSubDuctLen.Text, 1)
 
             If CheckFlag = False Then
-                If cmbSubDuctDir.SelectedItem = "+X" Then
-                    cmbSubDuctDir.SelectedItem = "-X"
-                Else
-                    cmbSubDuctDir.SelectedItem = "+X"
-                End If
-
-                If cmbSubDuctDir.SelectedItem = "+Z" Then
-                    cmbSubDuctDir.SelectedItem = "-Z"
-                Else
-                    cmbSubDuctDir.SelectedItem = "+Z"
-                End If
+                cmbSubDuctDir.SelectedItem = PrevSubDuctDir
 
                 cmbSubDuctDir.Focus()
                 Exit Sub
@@ -371,17 +363,7 @@ Partial Public Class DuctForm
             CheckFlag = CheckForSubDuct(Me.txtSubDuctWid.Text, 2)
 
             If CheckFlag = False Then
-                If cmbSubDuctDir.SelectedItem = "+X" Then
-                    cmbSubDuctDir.SelectedItem = "-X"
-                Else
-                    cmbSubDuctDir.SelectedItem = "+X"
-                End If
-
-                If cmbSubDuctDir.SelectedItem = "+Z" Then
-                    cmbSubDuctDir.SelectedItem = "-Z"
-                Else
-                    cmbSubDuctDir.SelectedItem = "+Z"
-                End If
+                cmbSubDuctDir.SelectedItem = PrevSubDuctDir
                 cmbSubDuctDir.Focus()
 
                 Exit Sub
@@ -389,6 +371,7 @@ Partial Public Class DuctForm
             End If
         Else
         End If
+        PrevSubDuctDir = cmbSubDuctDir.SelectedItem
 
     End Sub
 
@@ -421,12 +404,12 @@ Partial Public Class DuctForm
 
                     Dim j As Integer
 
-                    For j = OldDiffCount To objDuct.ArrDiffOnMain.Count
+                    For j = objDuct.ArrDiffOnMain.Count - 1 To CInt(txtDiffOnMainDuct.Text) Step -1
                         objDuct.ArrDiffOnMain.RemoveAt(j)
                     Next
 
                     arrDiff = objDuct.ArrDiffOnMain
-                    objDuct.ArrDiffOnMain = BindGrid(OldDiffCount, arrDiff, DGVMainDuct)
+                    objDuct.ArrDiffOnMain = BindGrid(txtDiffOnMainDuct.Text, arrDiff, DGVMainDuct)
 
                 End If
 
@@ -479,12 +462,12 @@ Partial Public Class DuctForm
 
                             Dim j As Integer
 
-                            For j = OldDiffCount To SelSubDuct.ArrDiffOnSub.Count
+                            For j = SelSubDuct.ArrDiffOnSub.Count - 1 To CInt(txtDiffOnSub.Text) Step -1
                                 SelSubDuct.ArrDiffOnSub.RemoveAt(j)
                             Next
 
                             arrDiff = SelSubDuct.ArrDiffOnSub
-                            SelSubDuct.ArrDiffOnSub = BindGrid(OldDiffCount, arrDiff, DGVSubDuct)
+                            SelSubDuct.ArrDiffOnSub = BindGrid(txtDiffOnSub.Text, arrDiff, DGVSubDuct)
                         End If
 
                     Else
