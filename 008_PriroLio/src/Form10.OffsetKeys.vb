@@ -30,9 +30,9 @@ Partial Public Class Form10
             ' Enter.
             Dim oldtext As Double = outlet_offx(4)
             Dim oldindex As Integer = outlet_offxu(4)
-            ' The text is converted to a number for this comparison. Only negative values fail
-            ' here; zero passes on to the geometry check.
-            If (outletOffX5.Text < 0) Then
+            ' Text that is not a number and negative values fail here; zero passes on to the
+            ' geometry check.
+            If (Not IsNumeric(outletOffX5.Text) OrElse outletOffX5.Text < 0) Then
                 MsgBox("Invalid Input")
                 outletOffX5.Text = oldtext
                 outletOffX5unit.SelectedIndex = oldindex
@@ -54,7 +54,10 @@ Partial Public Class Form10
             Dim reg As New Region(ingps)
             ' The index passed here tells intersect_outlet which supply is being moved. It must
             ' match the array slot written below.
-            If (intersect_outlet(reg, 4) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 4)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 ' Value and unit are stored together. If only one were stored, returntoInch would
                 ' later convert the offset with the wrong unit.
                 outlet_offx(4) = outletOffX5.Text
@@ -78,7 +81,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = outlet_offx(5)
             Dim oldindex As Integer = outlet_offxu(5)
-            If (outletOffX6.Text < 0) Then
+            If (Not IsNumeric(outletOffX6.Text) OrElse outletOffX6.Text < 0) Then
                 MsgBox("Invalid Input")
                 outletOffX6.Text = oldtext
                 outletOffX6unit.SelectedIndex = oldindex
@@ -94,7 +97,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(outlet_wid, outlet_wunit))))
             Dim reg As New Region(ingps)
             ' Slot 5 here must match the outlet_offx(5) and outlet_offxu(5) written on success.
-            If (intersect_outlet(reg, 5) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 5)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 outlet_offx(5) = outletOffX6.Text
                 outlet_offxu(5) = outletOffX6unit.SelectedIndex
                 update_crack = True
@@ -115,7 +121,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = outlet_offz(0)
             Dim oldindex As Integer = outlet_offzu(0)
-            If (outletOffZ1.Text < 0) Then
+            If (Not IsNumeric(outletOffZ1.Text) OrElse outletOffZ1.Text < 0) Then
                 MsgBox("Invalid Input")
                 ' Text is restored from the saved number, so the box shows it in the current
                 ' culture's number format rather than as the user typed it.
@@ -134,7 +140,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(outlet_wid, outlet_wunit))))
             Dim reg As New Region(ingps)
             ' On success only the Z pair for slot 0 changes; the saved X offset is left as it was.
-            If (intersect_outlet(reg, 0) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 0)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 outlet_offz(0) = outletOffZ1.Text
                 outlet_offzu(0) = outletOffZ1unit.SelectedIndex
                 update_crack = True
@@ -154,7 +163,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = outlet_offz(1)
             Dim oldindex As Integer = outlet_offzu(1)
-            If (outletOffZ2.Text < 0) Then
+            If (Not IsNumeric(outletOffZ2.Text) OrElse outletOffZ2.Text < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ2.Text = oldtext
                 outletOffZ2unit.SelectedIndex = oldindex
@@ -168,7 +177,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(outletOffZ2.Text, outletOffZ2unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), _
                                               CSng(returntoInch(outlet_wid, outlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_outlet(reg, 1) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 1)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 outlet_offz(1) = outletOffZ2.Text
                 outlet_offzu(1) = outletOffZ2unit.SelectedIndex
                 update_crack = True
@@ -188,7 +200,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = outlet_offz(2)
             Dim oldindex As Integer = outlet_offzu(2)
-            If (outletOffZ3.Text < 0) Then
+            If (Not IsNumeric(outletOffZ3.Text) OrElse outletOffZ3.Text < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ3.Text = oldtext
                 outletOffZ3unit.SelectedIndex = oldindex
@@ -202,7 +214,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(outletOffZ3.Text, outletOffZ3unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), _
                                               CSng(returntoInch(outlet_wid, outlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_outlet(reg, 2) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 2)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 outlet_offz(2) = outletOffZ3.Text
                 outlet_offzu(2) = outletOffZ3unit.SelectedIndex
                 update_crack = True
@@ -222,7 +237,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = outlet_offz(3)
             Dim oldindex As Integer = outlet_offzu(3)
-            If (outletOffZ4.Text < 0) Then
+            If (Not IsNumeric(outletOffZ4.Text) OrElse outletOffZ4.Text < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ4.Text = oldtext
                 outletOffZ4unit.SelectedIndex = oldindex
@@ -236,7 +251,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(outletOffZ4.Text, outletOffZ4unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), _
                                               CSng(returntoInch(outlet_wid, outlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_outlet(reg, 3) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 3)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 outlet_offz(3) = outletOffZ4.Text
                 outlet_offzu(3) = outletOffZ4unit.SelectedIndex
                 update_crack = True
@@ -257,7 +275,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = outlet_offz(4)
             Dim oldindex As Integer = outlet_offzu(4)
-            If (outletOffZ5.Text < 0) Then
+            If (Not IsNumeric(outletOffZ5.Text) OrElse outletOffZ5.Text < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ5.Text = oldtext
                 outletOffZ5unit.SelectedIndex = oldindex
@@ -271,7 +289,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(outletOffZ5.Text, outletOffZ5unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), _
                                               CSng(returntoInch(outlet_wid, outlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_outlet(reg, 4) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 4)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 outlet_offz(4) = outletOffZ5.Text
                 outlet_offzu(4) = outletOffZ5unit.SelectedIndex
                 update_crack = True
@@ -291,7 +312,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = outlet_offz(5)
             Dim oldindex As Integer = outlet_offzu(5)
-            If (outletOffZ6.Text < 0) Then
+            If (Not IsNumeric(outletOffZ6.Text) OrElse outletOffZ6.Text < 0) Then
                 MsgBox("Invalid Input")
                 outletOffZ6.Text = oldtext
                 outletOffZ6unit.SelectedIndex = oldindex
@@ -305,7 +326,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(outletOffZ6.Text, outletOffZ6unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), _
                                               CSng(returntoInch(outlet_wid, outlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_outlet(reg, 5) = False) Then
+            Dim hit As Boolean = intersect_outlet(reg, 5)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 outlet_offz(5) = outletOffZ6.Text
                 outlet_offzu(5) = outletOffZ6unit.SelectedIndex
                 update_crack = True
@@ -328,7 +352,7 @@ Partial Public Class Form10
             ' The saved inlet values are the rollback target for both failure paths below.
             Dim oldtext As Double = inlet_offx(0)
             Dim oldindex As Integer = inlet_offxu(0)
-            If (inletOffX1.Text < 0) Then
+            If (Not IsNumeric(inletOffX1.Text) OrElse inletOffX1.Text < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX1.Text = oldtext
                 inletOffX1unit.SelectedIndex = oldindex
@@ -345,7 +369,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(inlet_wid, inlet_wunit))))
             Dim reg As New Region(ingps)
             ' The index passed must be the same slot that is written on success.
-            If (intersect_inlet(reg, 0) = False) Then
+            Dim hit As Boolean = intersect_inlet(reg, 0)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 inlet_offx(0) = inletOffX1.Text
                 inlet_offxu(0) = inletOffX1unit.SelectedIndex
                 update_crack = True
@@ -366,7 +393,7 @@ Partial Public Class Form10
         If (e.KeyValue = Keys.Return) Then
             Dim oldtext As Double = inlet_offx(1)
             Dim oldindex As Integer = inlet_offxu(1)
-            If (inletOffX2.Text < 0) Then
+            If (Not IsNumeric(inletOffX2.Text) OrElse inletOffX2.Text < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX2.Text = oldtext
                 inletOffX2unit.SelectedIndex = oldindex
@@ -380,7 +407,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(inlet_offz(1), inlet_offzu(1))), CSng(returntoInch(inlet_len, inlet_lunit)), _
                                               CSng(returntoInch(inlet_wid, inlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_inlet(reg, 1) = False) Then
+            Dim hit As Boolean = intersect_inlet(reg, 1)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 inlet_offx(1) = inletOffX2.Text
                 inlet_offxu(1) = inletOffX2unit.SelectedIndex
                 update_crack = True
@@ -401,7 +431,7 @@ Partial Public Class Form10
 
             Dim oldtext As Double = inlet_offx(2)
             Dim oldindex As Integer = inlet_offxu(2)
-            If (inletOffX3.Text < 0) Then
+            If (Not IsNumeric(inletOffX3.Text) OrElse inletOffX3.Text < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX3.Text = oldtext
                 inletOffX3unit.SelectedIndex = oldindex
@@ -415,7 +445,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(inlet_offz(2), inlet_offzu(2))), CSng(returntoInch(inlet_len, inlet_lunit)), _
                                               CSng(returntoInch(inlet_wid, inlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_inlet(reg, 2) = False) Then
+            Dim hit As Boolean = intersect_inlet(reg, 2)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 inlet_offx(2) = inletOffX3.Text
                 inlet_offxu(2) = inletOffX3unit.SelectedIndex
                 update_crack = True
@@ -436,7 +469,7 @@ Partial Public Class Form10
 
             Dim oldtext As Double = inlet_offx(3)
             Dim oldindex As Integer = inlet_offxu(3)
-            If (inletOffX4.Text < 0) Then
+            If (Not IsNumeric(inletOffX4.Text) OrElse inletOffX4.Text < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX4.Text = oldtext
                 inletOffX4unit.SelectedIndex = oldindex
@@ -450,7 +483,10 @@ Partial Public Class Form10
                                               CSng(returntoInch(inlet_offz(3), inlet_offzu(3))), CSng(returntoInch(inlet_len, inlet_lunit)), _
                                               CSng(returntoInch(inlet_wid, inlet_wunit))))
             Dim reg As New Region(ingps)
-            If (intersect_inlet(reg, 3) = False) Then
+            Dim hit As Boolean = intersect_inlet(reg, 3)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 inlet_offx(3) = inletOffX4.Text
                 inlet_offxu(3) = inletOffX4unit.SelectedIndex
                 update_crack = True
@@ -471,7 +507,7 @@ Partial Public Class Form10
 
             Dim oldtext As Double = inlet_offx(4)
             Dim oldindex As Integer = inlet_offxu(4)
-            If (inletOffX5.Text < 0) Then
+            If (Not IsNumeric(inletOffX5.Text) OrElse inletOffX5.Text < 0) Then
                 MsgBox("Invalid Input")
                 inletOffX5.Text = oldtext
                 inletOffX5unit.SelectedIndex = oldindex
@@ -487,7 +523,10 @@ Partial Public Class Form10
             Dim reg As New Region(ingps)
             ' On failure the box and its unit combo are both reset, so what is shown stays
             ' consistent with inlet_offx(4) and inlet_offxu(4).
-            If (intersect_inlet(reg, 4) = False) Then
+            Dim hit As Boolean = intersect_inlet(reg, 4)
+            reg.Dispose()
+            ingps.Dispose()
+            If (hit = False) Then
                 inlet_offx(4) = inletOffX5.Text
                 inlet_offxu(4) = inletOffX5unit.SelectedIndex
                 update_crack = True
