@@ -12,7 +12,7 @@ Partial Public Class Form10
             Dim old_xu As Integer = inlet_offxu(5)
             ' Negative offsets are refused before any geometry is built, and the previous value
             ' and unit are restored.
-            If CDbl(inletOffX6.Text) < 0 Then
+            If Not IsNumeric(inletOffX6.Text) OrElse CDbl(inletOffX6.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX6.Text = CStr(old_x)
                 inletOffX6unit.SelectedIndex = old_xu
@@ -27,6 +27,7 @@ Partial Public Class Form10
             ' entered in different units be compared.
             segPath.AddRectangle(New RectangleF(Me.returntoInch(CDbl(inletOffX6.Text), inletOffX6unit.SelectedIndex), Me.returntoInch(inlet_offz(5), inlet_offzu(5)), Me.returntoInch(inlet_len, inlet_lunit), Me.returntoInch(inlet_wid, inlet_wunit)))
             Dim segReg As New Region(segPath)
+            segPath.Dispose()
             ' Only a position that clears every other return and the unit outline is stored.
             ' update_crack records whether this edit was accepted.
             If intersect_inlet(segReg, 5) = False Then
@@ -39,6 +40,7 @@ Partial Public Class Form10
                 inletOffX6unit.SelectedIndex = old_xu
                 update_crack = False
             End If
+            segReg.Dispose()
         Else
             Exit Sub
         End If
@@ -48,7 +50,7 @@ Partial Public Class Form10
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(0)
             Dim old_zu As Integer = inlet_offzu(0)
-            If CDbl(inletOffZ1.Text) < 0 Then
+            If Not IsNumeric(inletOffZ1.Text) OrElse CDbl(inletOffZ1.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ1.Text = CStr(old_z)
                 inletOffZ1unit.SelectedIndex = old_zu
@@ -62,6 +64,7 @@ Partial Public Class Form10
             ' return.
             segPath.AddRectangle(New RectangleF(Me.returntoInch(inlet_offx(0), inlet_offxu(0)), Me.returntoInch(CDbl(inletOffZ1.Text), inletOffZ1unit.SelectedIndex), Me.returntoInch(inlet_len, inlet_lunit), Me.returntoInch(inlet_wid, inlet_wunit)))
             Dim segReg As New Region(segPath)
+            segPath.Dispose()
             If intersect_inlet(segReg, 0) = False Then
                 inlet_offz(0) = CDbl(inletOffZ1.Text)
                 inlet_offzu(0) = inletOffZ1unit.SelectedIndex
@@ -72,6 +75,7 @@ Partial Public Class Form10
                 inletOffZ1unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            segReg.Dispose()
         Else
             Exit Sub
         End If
@@ -81,7 +85,7 @@ Partial Public Class Form10
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(1)
             Dim old_zu As Integer = inlet_offzu(1)
-            If CDbl(inletOffZ2.Text) < 0 Then
+            If Not IsNumeric(inletOffZ2.Text) OrElse CDbl(inletOffZ2.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ2.Text = CStr(old_z)
                 inletOffZ2unit.SelectedIndex = old_zu
@@ -93,6 +97,7 @@ Partial Public Class Form10
 
             segPath.AddRectangle(New RectangleF(Me.returntoInch(inlet_offx(1), inlet_offxu(1)), Me.returntoInch(CDbl(inletOffZ2.Text), inletOffZ2unit.SelectedIndex), Me.returntoInch(inlet_len, inlet_lunit), Me.returntoInch(inlet_wid, inlet_wunit)))
             Dim segReg As New Region(segPath)
+            segPath.Dispose()
             If intersect_inlet(segReg, 1) = False Then
                 inlet_offz(1) = CDbl(inletOffZ2.Text)
                 inlet_offzu(1) = inletOffZ2unit.SelectedIndex
@@ -103,6 +108,7 @@ Partial Public Class Form10
                 inletOffZ2unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            segReg.Dispose()
         Else
             Exit Sub
         End If
@@ -112,7 +118,7 @@ Partial Public Class Form10
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(2)
             Dim old_zu As Integer = inlet_offzu(2)
-            If CDbl(inletOffz3.Text) < 0 Then
+            If Not IsNumeric(inletOffz3.Text) OrElse CDbl(inletOffz3.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffz3.Text = CStr(old_z)
                 inletOffz3unit.SelectedIndex = old_zu
@@ -124,6 +130,7 @@ Partial Public Class Form10
 
             segPath.AddRectangle(New RectangleF(Me.returntoInch(inlet_offx(2), inlet_offxu(2)), Me.returntoInch(CDbl(inletOffz3.Text), inletOffz3unit.SelectedIndex), Me.returntoInch(inlet_len, inlet_lunit), Me.returntoInch(inlet_wid, inlet_wunit)))
             Dim segReg As New Region(segPath)
+            segPath.Dispose()
             If intersect_inlet(segReg, 2) = False Then
                 inlet_offz(2) = CDbl(inletOffz3.Text)
                 inlet_offzu(2) = inletOffz3unit.SelectedIndex
@@ -134,6 +141,7 @@ Partial Public Class Form10
                 inletOffz3unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            segReg.Dispose()
         Else
             Exit Sub
         End If
@@ -143,7 +151,7 @@ Partial Public Class Form10
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(3)
             Dim old_zu As Integer = inlet_offzu(3)
-            If CDbl(inletOffZ4.Text) < 0 Then
+            If Not IsNumeric(inletOffZ4.Text) OrElse CDbl(inletOffZ4.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ4.Text = CStr(old_z)
                 inletOffZ4unit.SelectedIndex = old_zu
@@ -154,6 +162,7 @@ Partial Public Class Form10
 
             segPath.AddRectangle(New RectangleF(Me.returntoInch(inlet_offx(3), inlet_offxu(3)), Me.returntoInch(CDbl(inletOffZ4.Text), inletOffZ4unit.SelectedIndex), Me.returntoInch(inlet_len, inlet_lunit), Me.returntoInch(inlet_wid, inlet_wunit)))
             Dim segReg As New Region(segPath)
+            segPath.Dispose()
             If intersect_inlet(segReg, 3) = False Then
                 inlet_offz(3) = CDbl(inletOffZ4.Text)
                 inlet_offzu(3) = inletOffZ4unit.SelectedIndex
@@ -164,6 +173,7 @@ Partial Public Class Form10
                 inletOffZ4unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            segReg.Dispose()
         Else
             Exit Sub
         End If
@@ -173,7 +183,7 @@ Partial Public Class Form10
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(4)
             Dim old_zu As Integer = inlet_offzu(4)
-            If CDbl(inletOffZ5.Text) < 0 Then
+            If Not IsNumeric(inletOffZ5.Text) OrElse CDbl(inletOffZ5.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ5.Text = CStr(old_z)
                 inletOffZ5unit.SelectedIndex = old_zu
@@ -184,6 +194,7 @@ Partial Public Class Form10
 
             segPath.AddRectangle(New RectangleF(Me.returntoInch(inlet_offx(4), inlet_offxu(4)), Me.returntoInch(CDbl(inletOffZ5.Text), inletOffZ5unit.SelectedIndex), Me.returntoInch(inlet_len, inlet_lunit), Me.returntoInch(inlet_wid, inlet_wunit)))
             Dim segReg As New Region(segPath)
+            segPath.Dispose()
             If intersect_inlet(segReg, 4) = False Then
                 inlet_offz(4) = CDbl(inletOffZ5.Text)
                 inlet_offzu(4) = inletOffZ5unit.SelectedIndex
@@ -194,6 +205,7 @@ Partial Public Class Form10
                 inletOffZ5unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            segReg.Dispose()
         Else
             Exit Sub
         End If
@@ -203,7 +215,7 @@ Partial Public Class Form10
         If e.KeyValue = Keys.Enter Then
             Dim old_z As Double = inlet_offz(5)
             Dim old_zu As Integer = inlet_offzu(5)
-            If CDbl(inletOffZ6.Text) < 0 Then
+            If Not IsNumeric(inletOffZ6.Text) OrElse CDbl(inletOffZ6.Text) < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ6.Text = CStr(old_z)
                 inletOffZ6unit.SelectedIndex = old_zu
@@ -214,6 +226,7 @@ Partial Public Class Form10
 
             segPath.AddRectangle(New RectangleF(Me.returntoInch(inlet_offx(5), inlet_offxu(5)), Me.returntoInch(CDbl(inletOffZ6.Text), inletOffZ6unit.SelectedIndex), Me.returntoInch(inlet_len, inlet_lunit), Me.returntoInch(inlet_wid, inlet_wunit)))
             Dim segReg As New Region(segPath)
+            segPath.Dispose()
             If intersect_inlet(segReg, 5) = False Then
                 inlet_offz(5) = CDbl(inletOffZ6.Text)
                 inlet_offzu(5) = inletOffZ6unit.SelectedIndex
@@ -224,6 +237,7 @@ Partial Public Class Form10
                 inletOffZ6unit.SelectedIndex = old_zu
                 update_crack = False
             End If
+            segReg.Dispose()
         Else
             Exit Sub
         End If
@@ -276,6 +290,15 @@ Partial Public Class Form10
                 crac(newstart + i) = Nothing
             End If
         Next i
+        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
+        Dim outside As Region = reg1.Clone()
+        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
+        If Not outside.IsEmpty(gr) Then
+            outside.Dispose()
+            gr.Dispose()
+            Return True
+        End If
+        outside.Dispose()
 
 
         ' crac was declared with upper bound totalreg, so it has 5 + num slots and the last one is
@@ -293,6 +316,7 @@ Partial Public Class Form10
                 If crac(i).IsEmpty(gr) = True Then
                     intersect_inlet = False
                 Else
+                    gr.Dispose()
                     Return True
                 End If
             End If
@@ -300,6 +324,7 @@ Partial Public Class Form10
 
 
 
+        gr.Dispose()
         Return intersect_inlet
     End Function
     ''' <summary>
@@ -339,6 +364,15 @@ Partial Public Class Form10
                 crac(newstart + i) = Nothing
             End If
         Next i
+        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
+        Dim outside As Region = reg1.Clone()
+        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
+        If Not outside.IsEmpty(gr) Then
+            outside.Dispose()
+            gr.Dispose()
+            Return True
+        End If
+        outside.Dispose()
 
 
         For i = 0 To crac.Length - 2
@@ -348,11 +382,13 @@ Partial Public Class Form10
                 If crac(i).IsEmpty(gr) = True Then
                     intersect_outlet = False
                 Else
+                    gr.Dispose()
                     Return True
                 End If
             End If
         Next
 
+        gr.Dispose()
         Return intersect_outlet
     End Function
     ''' <summary>
