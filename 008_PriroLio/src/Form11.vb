@@ -113,8 +113,8 @@ Public Class Form11
         Cursor = Cursors.WaitCursor
         SimUserModule.userName = userName.Text
         SimUserModule.userPasswd = userPasswd.Text
-        ' checkSimname works on SimUserModule.SimName as already stored; the SimName text box is
-        ' not read here.
+        SimUserModule.SimName = SimName.Text
+        ' checkSimname works on the name read from the SimName text box.
         checkSimname()
         ' simRunFolder is the run folder that runModel fills. For example, SimLoc job-1 and SimName
         ' simulation-1 give job-1\simulation-1. SimLoc is relative, so it resolves against the
@@ -161,6 +161,7 @@ Public Class Form11
                         SimUserModule.userName = ""
                         SimUserModule.userPasswd = ""
                     End If
+                    restoreApplyState()
                     Return
                 End If
                 If response = "loginerror" Then
@@ -170,6 +171,7 @@ Public Class Form11
                         SimUserModule.userName = ""
                         SimUserModule.userPasswd = ""
                     End If
+                    restoreApplyState()
                     Return
                 End If
                 If response Is Nothing Then
@@ -179,6 +181,7 @@ Public Class Form11
                         SimUserModule.userName = ""
                         SimUserModule.userPasswd = ""
                     End If
+                    restoreApplyState()
                     Return
                 End If
 
@@ -238,6 +241,7 @@ Public Class Form11
                                 simflag = False
                                 Exit For
                             Else
+                                aaplyBttn.Enabled = True
                                 Return
                             End If
                         End If
@@ -258,6 +262,7 @@ Public Class Form11
                         SimUserModule.userName = ""
                         SimUserModule.userPasswd = ""
                     End If
+                    restoreApplyState()
                     Return
                 End If
                 If response = "loginerror" Then
@@ -267,6 +272,7 @@ Public Class Form11
                         SimUserModule.userName = ""
                         SimUserModule.userPasswd = ""
                     End If
+                    restoreApplyState()
                     Return
                 End If
                 If response Is Nothing Then
@@ -276,6 +282,7 @@ Public Class Form11
                         SimUserModule.userName = ""
                         SimUserModule.userPasswd = ""
                     End If
+                    restoreApplyState()
                     Return
                 End If
 
@@ -318,6 +325,7 @@ Public Class Form11
                                 simflag = True
                                 Exit For
                             Else
+                                aaplyBttn.Enabled = True
                                 Return
                             End If
                         End If
@@ -351,6 +359,7 @@ Public Class Form11
                     SimUserModule.userName = ""
                     SimUserModule.userPasswd = ""
                 End If
+                restoreApplyState()
                 Return
             End If
             If response = "loginerror" Then
@@ -360,6 +369,7 @@ Public Class Form11
                     SimUserModule.userName = ""
                     SimUserModule.userPasswd = ""
                 End If
+                restoreApplyState()
                 Return
             End If
             If response Is Nothing Then
@@ -369,6 +379,7 @@ Public Class Form11
                     SimUserModule.userName = ""
                     SimUserModule.userPasswd = ""
                 End If
+                restoreApplyState()
                 Return
             End If
 
@@ -412,6 +423,7 @@ Public Class Form11
                             simflag = True
                             Exit For
                         Else
+                            aaplyBttn.Enabled = True
                             Return
                         End If
                     Else
@@ -439,9 +451,11 @@ Public Class Form11
             frmw.BringToFront()
             frmw.Refresh()
             Cursor = Cursors.WaitCursor
+            System.IO.Directory.SetCurrentDirectory(directoryname)
             ' temprun returns False only after a failed login, and True once the start request has
             ' been sent.
             If temprun() Then
+                System.IO.Directory.SetCurrentDirectory(directoryname)
                 frmw.Close()
                 frmw = New SimProgressForm
 
@@ -539,6 +553,12 @@ Public Class Form11
         End If
     End Function
 
+    Private Sub restoreApplyState()
+        frmw = New SimProgressForm
+        aaplyBttn.Enabled = True
+        Cursor = Cursors.Default
+    End Sub
+
     Private Sub cancelBttn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cancelBttn.Click
         DialogResult = DialogResult.Cancel
 
@@ -560,10 +580,9 @@ Public Class Form11
         If System.IO.Directory.Exists(d2) = False Then
             System.IO.Directory.CreateDirectory(d2)
         End If
-        ' With ParaSimFlag 1 and ParaSimCount 0 nothing is moved and the current directory is left
-        ' unchanged.
+        ' With ParaSimFlag 1 and ParaSimCount 0 only the index-0 pair is moved.
         If ParaSimFlag = 1 Then
-            If ParaSimCount > 0 Then
+            If ParaSimCount >= 0 Then
                 Dim f As Integer
                 ' The range is inclusive: ParaSimCount 2 moves three pairs, model0 to model2 and
                 ' para0.py to para2.py. File.Move throws if a source is missing or a target
@@ -578,7 +597,7 @@ Public Class Form11
             System.IO.File.Move(fname1, d2 & "\model")
             System.IO.File.Move(fname2, d2 & "\para.py")
             ' SimLoc is a relative path, so after this change later relative paths resolve inside
-            ' the run folder until temprun steps back to the parent.
+            ' the run folder until the apply handler restores its starting directory.
             System.IO.Directory.SetCurrentDirectory(d2)
         End If
         Return True
@@ -614,7 +633,7 @@ Public Class Form11
         temp_arg_values = templocation & "/"
         temp_path = SimUserModule.SimLoc & "\" & SimUserModule.SimName & "\"
 
-        If ParaSimFlag = 1 And ParaSimCount <> 0 Then
+        If ParaSimFlag = 1 And ParaSimCount >= 0 Then
             Dim p As Integer
             Dim jrf_count As Integer
             jrf_count = 3
@@ -707,7 +726,8 @@ Public Class Form11
         If System.IO.File.Exists(temp_path & "\problem") = True Then
             System.IO.File.Delete(temp_path & "\problem")
         End If
-        ' Steps to the parent of the current directory, which runModel set to the run folder.
+        ' Steps to the parent of the current directory; the apply handler then restores its
+        ' starting directory.
         System.IO.Directory.SetCurrentDirectory(System.IO.Directory.GetParent(System.IO.Directory.GetCurrentDirectory.ToString).ToString)
         Return True
     End Function
