@@ -211,10 +211,11 @@ Public Class Form26
         If openDtDlg.ShowDialog() = DialogResult.OK Then
 
             Dim fileName As String = openDtDlg.FileName
-            ' FileMode.Create overwrites an existing file of the same name. There is no Try in
-            ' this handler, so an I/O error here propagates out of the click.
+            ' FileMode.Create overwrites an existing file of the same name. Opening is outside the
+            ' Try below, so an I/O error here propagates out of the click.
             Dim resultFile As New System.IO.FileStream(fileName, System.IO.FileMode.Create)
             Dim resultWriter As New System.IO.StreamWriter(resultFile)
+            Try
 
             resultWriter.WriteLine(" <!DOCTYPE HTML PUBLIC ""-//W3C//DTD HTML 4.0//EN"">")
             resultWriter.WriteLine("<html>")
@@ -295,7 +296,11 @@ Public Class Form26
             resultWriter.WriteLine("</table>")
 
             resultWriter.WriteLine("<hr width=""100%"">")
-            resultWriter.Close()
+            Catch ex As Exception
+                MessageBox.Show(ex.Message)
+            Finally
+                resultWriter.Close()
+            End Try
         End If
     End Sub
     Private Sub Form26_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -526,6 +531,7 @@ Public Class Form26
                         ' ShowDialog blocks this handler and this window until the detail window
                         ' is closed.
                         dtlForm.ShowDialog()
+                        dtlForm.Dispose()
                     End If
                     Exit For
                 End If
