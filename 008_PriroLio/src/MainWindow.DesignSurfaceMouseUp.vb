@@ -1534,7 +1534,7 @@ Partial Public Class MainWindow
                                                 Else
                                                     If TILE_SIZE < 2 Then
                                                         x2 = (snapToGrid_New((DesignSurface1.SelectedObject.X - Origin_x) / convertGraphLength, 1, 0) + sxmov) * convertGraphLength + Origin_x - sdx
-                                                        y2 = (snapToGrid_New((DesignSurface1.SelectedObject.Y + (DesignSurface1.SelectedObject.Height / 2) - Origin_y) / convertGraphLength, 1, 0) + symov) * convertGraphLength + Origin_y - sdz
+                                                        y2 = (snapToGrid_New((DesignSurface1.SelectedObject.Y + (DesignSurface1.SelectedObject.Height / 2) - Origin_y) / convertGraphLength, 1, 1) + symov) * convertGraphLength + Origin_y - sdz
                                                     Else
                                                         x2 = (snapToGrid_New((DesignSurface1.SelectedObject.X - Origin_x) / convertGraphLength, 0, 0) + sxmov) * convertGraphLength + Origin_x - sdx
                                                         y2 = (snapToGrid_New((DesignSurface1.SelectedObject.Y + (DesignSurface1.SelectedObject.Height / 2) - Origin_y) / convertGraphLength, 0, 1) + symov) * convertGraphLength + Origin_y - sdz
@@ -2128,8 +2128,8 @@ Partial Public Class MainWindow
 
                                                 Else
                                                     If TILE_SIZE < 2 Then
-                                                        mvmx = (snapToGrid_New((DesignSurface1.SelectedObject.X - Origin_x) / convertGraphLength, 0, 0) + x2) * convertGraphLength + Origin_x - sdx
-                                                        mvmy = (snapToGrid_New((DesignSurface1.SelectedObject.Y + (DesignSurface1.SelectedObject.Height / 2) - Origin_y) / convertGraphLength, 0, 1) + y2) * convertGraphLength + Origin_y - sdz
+                                                        mvmx = (snapToGrid_New((DesignSurface1.SelectedObject.X - Origin_x) / convertGraphLength, 1, 0) + x2) * convertGraphLength + Origin_x - sdx
+                                                        mvmy = (snapToGrid_New((DesignSurface1.SelectedObject.Y + (DesignSurface1.SelectedObject.Height / 2) - Origin_y) / convertGraphLength, 1, 1) + y2) * convertGraphLength + Origin_y - sdz
                                                     Else
                                                         mvmx = (snapToGrid_New((DesignSurface1.SelectedObject.X - Origin_x) / convertGraphLength, 0, 0) + x2) * convertGraphLength + Origin_x - sdx
                                                         mvmy = (snapToGrid_New((DesignSurface1.SelectedObject.Y + (DesignSurface1.SelectedObject.Height / 2) - Origin_y) / convertGraphLength, 0, 1) + y2) * convertGraphLength + Origin_y - sdz
