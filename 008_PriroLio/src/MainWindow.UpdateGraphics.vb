@@ -145,6 +145,7 @@ Partial Public Class MainWindow
         ' The selection is cleared before the object loops, and each loop then selects the
         ' object it is working on.
         DesignSurface1.SelectedObject = Nothing
+        currentGraphLength = convertGraphLength
 
         If raisedFloor.Checked Then
             For i = 0 To crack_count - 1
@@ -196,6 +197,8 @@ Partial Public Class MainWindow
 
                             recentCrackUpdate(BesidesCrac, BesidesRack)
                         Catch ex As Exception
+                            convertGraphLength = currentGraphLength
+                            MsgBox(ex.Message)
                         End Try
                     End If
                 End If
@@ -336,6 +339,7 @@ Partial Public Class MainWindow
                     editRoomTabControl.Visible = False
                     DesignSurface1.SelectedObject = rackObject(i).rackGraphicobject
                     editobjTypeInput.SelectedItem = "ROW OF RACK"
+                    Rack_id = i
                     editrackUpdate()
 
                     BesidesCrac = returntofeetindex(CDbl(editRackXDistInput.Text), editRackXDistUnit.SelectedIndex) * convertGraphLength + Origin_x
@@ -584,10 +588,10 @@ Partial Public Class MainWindow
             End If
         Next
 
-        Try
-            ' The whole block loop sits in one Try, so an exception ends processing for every
-            ' block after the failing one.
-            For i = 0 To block_count - 1
+        For i = 0 To block_count - 1
+            ' Each block sits in its own Try, so an exception for one block does not stop
+            ' the blocks after it.
+            Try
                 If blockObject(i).flag Then
                     If Not blockObject(i).blockgraphicobject Is Nothing Then
                         editPanel.Visible = True
@@ -695,10 +699,11 @@ Partial Public Class MainWindow
                     End If
                 End If
 
-            Next
-        Catch ex As Exception
-
-        End Try
+            Catch ex As Exception
+                convertGraphLength = currentGraphLength
+                MsgBox(ex.Message)
+            End Try
+        Next
         ' The temporary block is removed and the reference dropped, so the delete is not
         ' repeated on the next call.
         If Not dummyblock Is Nothing Then
@@ -715,6 +720,8 @@ Partial Public Class MainWindow
         editbaffleTabControl.Visible = False
         editblockTabControl.Visible = False
         editCableTabcontrol.Visible = False
+        editGrilTabcontrol.Visible = False
+        editSupCoolTabControl.Visible = False
 
         'Edit subobject
         editsubobjInput.Items.Clear()
