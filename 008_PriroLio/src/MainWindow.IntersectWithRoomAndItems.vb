@@ -56,6 +56,7 @@ Partial Public Class MainWindow
             ' This Graphics is used only as the reference surface for Region.IsEmpty and
             ' Region.GetBounds.
             gTest = Me.DesignSurface1.CreateGraphics()
+            Try
             rect.Reset()
             ' Each band is cut to the bounds of reg1 before the regions meet. The overlap is the same,
             ' and the region stays small enough for the graphics library to combine.
@@ -126,6 +127,9 @@ Partial Public Class MainWindow
             ' here.
             out_room = ans
             Return ans
+            Finally
+                gTest.Dispose()
+            End Try
         Else
             ' The upper bound 4 + counts gives one slot per item, four room-band slots and one
             ' spare last slot that stays Nothing. Layout: CRACs at 0 to crack_count-1, bands at
@@ -140,6 +144,7 @@ Partial Public Class MainWindow
 
             Dim gTest2 As Graphics
             gTest2 = Me.DesignSurface1.CreateGraphics()
+            Try
 
 
             For i = 0 To Me.crack_count - 1
@@ -485,7 +490,7 @@ Partial Public Class MainWindow
                     End If
                 End If
                 If blockObject(l_ij).type = 2 Then
-                    If blockObject(Block_id).poly.type = 0 Then
+                    If blockObject(l_ij).poly.type = 0 Then
                         roomstartY = blockObject(l_ij).poly.reg.StartY
                         roomstartY = returntofeetindex(roomstartY, blockObject(l_ij).poly.reg.sYUnit)
 
@@ -493,7 +498,7 @@ Partial Public Class MainWindow
                         roomHgt = returntofeetindex(roomHgt, blockObject(l_ij).poly.reg.hUnit) + roomstartY
 
                     End If
-                    If blockObject(Block_id).poly.type = 1 Then
+                    If blockObject(l_ij).poly.type = 1 Then
 
                         ' An irregular polygon takes its base from the y of its first vertex.
                         roomstartY = blockObject(l_ij).poly.irreg.vert(0).y
@@ -851,6 +856,9 @@ Partial Public Class MainWindow
             ' In this branch intersect is only ever assigned False, so reaching here always
             ' returns False.
             Return intersect
+            Finally
+                gTest2.Dispose()
+            End Try
         End If
     End Function
 
