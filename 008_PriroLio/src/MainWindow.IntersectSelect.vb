@@ -42,6 +42,7 @@ Partial Public Class MainWindow
         gp.AddRectangle(clipToBox(New Rectangle(CInt(x), CInt(y), CInt(50 * roomGraphicobject.Width), CInt(5 * roomGraphicobject.Height)), box))
         reg(3) = New Region(gp)
         ' reg has five slots (0 to 4); the loop stops at 3 because reg(4) is never assigned.
+        Try
         For i = 0 To reg.Length - 2
             reg(i).Intersect(reg1)
             If reg(i).IsEmpty(grfx) Then
@@ -54,6 +55,13 @@ Partial Public Class MainWindow
         ' This is reached only when no zone overlaps, so out_room is always set to False.
         out_room = in_room
         Return in_room
+        Finally
+            grfx.Dispose()
+            gp.Dispose()
+            For i = 0 To reg.Length - 2
+                reg(i).Dispose()
+            Next
+        End Try
     End Function
 
 End Class
