@@ -65,9 +65,14 @@ Partial Public Class MainWindow
                 If g_r(ind).IsEmpty(graphs) = True Then
                     over_lap = False
                 Else
-                    over_lap = False
+                    over_lap = True
                 End If
             Next
+            For ind = 0 To g_r.Length - 2
+                g_r(ind).Dispose()
+            Next
+            rect.Dispose()
+            graphs.Dispose()
             ' The outcome is kept in out_room as well as being returned.
             out_room = over_lap
             Return over_lap
@@ -81,6 +86,7 @@ Partial Public Class MainWindow
             ReDim g_objct(4 + crack_count + block_count + baffle_count + rack_count + tile_count + cable_count + gril_count + SupCool_count)
             rect = New GraphicsPath()
             graphs = DesignSurface1.CreateGraphics()
+            Try
 
             For i = 0 To crack_count - 1
 
@@ -391,13 +397,13 @@ Partial Public Class MainWindow
                 ' A regular polygon starts at StartY, and an irregular one starts at the y of its
                 ' first vertex. Both add their height on top.
                 If (blockObject(b_ind).type = 2) Then
-                    If (blockObject(Block_id).poly.type = 0) Then
+                    If (blockObject(b_ind).poly.type = 0) Then
                         dst = blockObject(b_ind).poly.reg.StartY
                         dst = returntofeetindex(dst, blockObject(b_ind).poly.reg.sYUnit)
                         hgh = blockObject(b_ind).poly.reg.height
                         hgh = returntofeetindex(hgh, blockObject(b_ind).poly.reg.hUnit) + dst
                     End If
-                    If (blockObject(Block_id).poly.type = 1) Then
+                    If (blockObject(b_ind).poly.type = 1) Then
                         dst = blockObject(b_ind).poly.irreg.vert(0).y
                         dst = returntofeetindex(dst, blockObject(b_ind).poly.irreg.vert(0).yunit)
                         hgh = blockObject(b_ind).poly.irreg.height
@@ -664,6 +670,16 @@ Partial Public Class MainWindow
             ' Reached when no entry overlapped both on plan and in height. found is only ever set
             ' to False, so this returns False.
             Return found
+
+            Finally
+                For i = 0 To ref_reg.Length - 1
+                    If ref_reg(i) IsNot Nothing Then
+                        ref_reg(i).Dispose()
+                    End If
+                Next
+                rect.Dispose()
+                graphs.Dispose()
+            End Try
 
         End If
 
