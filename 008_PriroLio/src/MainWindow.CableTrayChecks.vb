@@ -195,9 +195,9 @@ Partial Public Class MainWindow
                     End If
                 End If
             End If
-            ' This polygon test sits outside the block's flag check and only runs for new_loc = 1
-            ' and regular polygons.
-            If blockObject(i).poly.type = ptype.reg Then
+            ' This polygon test sits outside the cube and cylinder checks and only runs for active
+            ' blocks with new_loc = 1 and regular polygons.
+            If blockObject(i).poly.type = ptype.reg And blockObject(i).flag = True Then
                 If blockObject(i).new_loc = 1 Then
                     If blockObject(i).type = [CType].poly Then
                         Dim fg As Double
@@ -290,15 +290,14 @@ Partial Public Class MainWindow
                     If blockObject(i).cyl.vert = False Then
                         Dim dd As Double
                         Dim xStart, zStart, xlength, yWidth As Double
-                        ' This compares Abs(Ycent - 2*Rad) minus PlenumHeight against 0.000001, so
-                        ' any value below PlenumHeight also passes. With Ycent 3, Rad 1 and
-                        ' PlenumHeight 2 the test gives -1, which passes.
-                        If Math.Abs(returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) - 2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)) - objRoom.PlenumHeight < 0.000001 Then
-                            ' In this method the direction of a horizontal cylinder comes from
-                            ' whether Ycent + Rad is exactly 0, not from cyl.plane. When it is 0
-                            ' the footprint runs along x from Xcent for height; otherwise it runs
-                            ' along z from zcent.
-                            If returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit) = 0 Then
+                        ' This compares Abs(Ycent - 2*Rad - PlenumHeight) against 0.000001, so only
+                        ' a value within that tolerance of PlenumHeight passes. With Ycent 4, Rad 1
+                        ' and PlenumHeight 2 the test gives 0, which passes.
+                        If Math.Abs(returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) - 2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit) - objRoom.PlenumHeight) < 0.000001 Then
+                            ' The direction of a horizontal cylinder comes from cyl.plane. When it
+                            ' is 1 the footprint runs along x from Xcent for height; otherwise it
+                            ' runs along z from zcent.
+                            If (blockObject(i).cyl.plane = 1) Then
                                 xStart = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit)
                                 zStart = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) - returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                 xlength = xStart + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
@@ -339,9 +338,9 @@ Partial Public Class MainWindow
                 End If
             End If
         End If
-        ' This polygon test sits outside the block's flag check, so it runs for inactive blocks
-        ' too.
-        If blockObject(i).new_loc = 1 Then
+        ' This polygon test sits outside the block's flag check above, so it checks the flag
+        ' itself.
+        If blockObject(i).new_loc = 1 And blockObject(i).flag = True Then
             If blockObject(i).type = [CType].poly Then
                 If blockObject(i).poly.type = ptype.reg Then
                     Dim fg As Double
@@ -411,6 +410,14 @@ Partial Public Class MainWindow
         zStartRack = zdist
         For cur_rack = 0 To rack_count - 1
             If rackObject(cur_rack).flag Then
+                xdist = returntofeetindex(rackObject(cur_rack).xPos, rackObject(cur_rack).xunit)
+                zdist = returntofeetindex(rackObject(cur_rack).zPos, rackObject(cur_rack).zunit)
+                lenth = returntofeetindex(rackObject(cur_rack).length, rackObject(cur_rack).lunit)
+                widt = returntofeetindex(rackObject(cur_rack).width, rackObject(cur_rack).wunit)
+                xStartrack = Math.Round(snapToGrid(xdist, Direction.vX) - (sdx / convertGraphLength), 3)
+                zStartRack = Math.Round(snapToGrid(zdist, Direction.vZ) - (sdz / convertGraphLength), 3)
+                xlengthrack = Math.Round(snapToGrid(lenth, Direction.vX) - (sdx / convertGraphLength), 3)
+                YWidthRack = Math.Round(snapToGrid(widt, Direction.vZ) - (sdz / convertGraphLength), 3)
                 ' Resets this rack's flags before all blocks are tested against it.
                 ReDim rackObject(cur_rack).cable.ctray(rackObject(cur_rack).cable.num)
                 For ii = 0 To rackObject(cur_rack).cable.num - 1
@@ -462,11 +469,9 @@ Partial Public Class MainWindow
                                         xlength = xStart + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
                                         yWidth = zStart + returntofeetindex(blockObject(i).cub.width, blockObject(i).cub.wUnit)
                                     End If
-                                    If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
+                                    If fg = 0 And (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                         rackObject(cur_rack).cable.ctray(ii) = True
                                         ff = True
-                                    Else
-                                        rackObject(cur_rack).cable.ctray(ii) = False
                                     End If
                                 End If
                             End If
@@ -491,8 +496,6 @@ Partial Public Class MainWindow
                                             If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                                 rackObject(cur_rack).cable.ctray(ii) = True
                                                 ff = True
-                                            Else
-                                                rackObject(cur_rack).cable.ctray(ii) = False
                                             End If
                                         End If
                                     Else
@@ -508,15 +511,13 @@ Partial Public Class MainWindow
                                             If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                                 rackObject(cur_rack).cable.ctray(ii) = True
                                                 ff = True
-                                            Else
-                                                rackObject(cur_rack).cable.ctray(ii) = False
                                             End If
                                         End If
                                     End If
                                 End If
                             End If
                         End If
-                        If blockObject(i).new_loc = 1 Then
+                        If blockObject(i).new_loc = 1 And blockObject(i).flag = True Then
                             If blockObject(i).type = [CType].poly Then
                                 If blockObject(i).poly.type = ptype.reg Then
                                     Dim fg As Double
@@ -530,8 +531,6 @@ Partial Public Class MainWindow
                                         If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, zEnd)) Then
                                             rackObject(cur_rack).cable.ctray(ii) = True
                                             ff = True
-                                        Else
-                                            rackObject(cur_rack).cable.ctray(ii) = False
                                         End If
                                     End If
                                 End If
@@ -555,6 +554,7 @@ Partial Public Class MainWindow
                 evx = svx + returntofeetindex(cableObject(cur_cable).len, cableObject(cur_cable).lenunit)
                 evz = svz + returntofeetindex(cableObject(cur_cable).wid, cableObject(cur_cable).widunit)
                 Dim i As Integer
+                cableObject(cur_cable).ctray = False
                 For i = 0 To block_count - 1
                     If blockObject(i).flag = True Then
                         If (blockObject(i).new_loc = location.floor) Or (blockObject(i).new_loc = location.both) Then
@@ -571,11 +571,9 @@ Partial Public Class MainWindow
                                     xlength = xStart + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
                                     yWidth = zStart + returntofeetindex(blockObject(i).cub.width, blockObject(i).cub.wUnit)
                                 End If
-                                If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
+                                If fg = 0 And (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                     cableObject(cur_cable).ctray = True
                                     ff = True
-                                Else
-                                    cableObject(cur_cable).ctray = False
                                 End If
                             End If
                         End If
@@ -600,8 +598,6 @@ Partial Public Class MainWindow
                                         If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                             cableObject(cur_cable).ctray = True
                                             ff = True
-                                        Else
-                                            cableObject(cur_cable).ctray = False
                                         End If
                                     End If
 
@@ -618,8 +614,6 @@ Partial Public Class MainWindow
                                         If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                             cableObject(cur_cable).ctray = True
                                             ff = True
-                                        Else
-                                            cableObject(cur_cable).ctray = False
                                         End If
                                     End If
 
@@ -627,7 +621,7 @@ Partial Public Class MainWindow
                             End If
                         End If
                     End If
-                    If blockObject(i).new_loc = 1 Then
+                    If blockObject(i).new_loc = 1 And blockObject(i).flag = True Then
                         If blockObject(i).type = [CType].poly Then
                             If blockObject(i).poly.type = ptype.reg Then
                                 Dim fg As Double
@@ -641,8 +635,6 @@ Partial Public Class MainWindow
                                     If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, zEnd)) Then
                                         cableObject(cur_cable).ctray = True
                                         ff = True
-                                    Else
-                                        cableObject(cur_cable).ctray = False
                                     End If
                                 End If
                             End If
