@@ -32,8 +32,7 @@ Partial Public Class MainWindow
         Dim cri_heat_flux() As Double
         Dim parasimvo As ParaSimVO
         Dim findex As Integer
-        ' Any exception ends the method. The handler returns nothing, so the caller receives
-        ' False.
+        ' Any exception ends the method. The handler shows the error and returns False.
         Try
             ' If a trial run is active but no trial is selected, the path stays Nothing.
             ' File.Exists then returns False and the method stops with the message.
@@ -115,8 +114,8 @@ Partial Public Class MainWindow
                     Else
                         'rack builder Object
                         Try
-                            ' If any exception is raised inside this rack it is caught here. The
-                            ' loop then goes on to the next rack from wherever the reader stopped.
+                            ' If any exception is raised inside this rack it is passed on to the
+                            ' outer handler, which ends the method.
                             Dim iloop As Integer = 0
                             Dim min_temp(), max_temp(), ave_temp(), servin_temp() As Double
                             EditBlockModule.Count = ReturnRackBuildrCount(rackObject(rackNum).name)
@@ -167,7 +166,7 @@ Partial Public Class MainWindow
                                 rackObject(rackNum).outlet_temp(findex) = ReturnValForRack(servin_temp, 3, EditBlockModule.Count)
                             Next
                         Catch ex As Exception
-
+                            Throw
                         End Try
 
                     End If
@@ -293,7 +292,9 @@ Partial Public Class MainWindow
             index_file.Close()
             Return True
         Catch ex As Exception
-
+            If index_file IsNot Nothing Then index_file.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "CoolSim")
+            Return False
         End Try
     End Function
     ''' <summary>
@@ -552,6 +553,7 @@ Partial Public Class MainWindow
 
         End If
 
+        Try
         index_file = New StreamReader(xdvrow_file_path)
         splitRegex = New Regex(" = ")
 
@@ -617,22 +619,23 @@ Partial Public Class MainWindow
 
                                     'Return temp
                                     tokens = Regex.Split(index_file.ReadLine, " = ")
-                                    SupCoolobject(supNum).XDV.rtTemp(inner_i) = tokens(1)
+                                    SupCoolobject(supNum).XDV.rtTemp(inner_i) = Convert.ToDouble(tokens(1), nfi)
                                     SupCoolobject(supNum).XDV.rtTemp(inner_i) = returntoFah(SupCoolobject(supNum).XDV.rtTemp(inner_i))
 
                                     'supply temp
                                     tokens = Regex.Split(index_file.ReadLine, " = ")
-                                    SupCoolobject(supNum).XDV.spTemp(inner_i) = tokens(1)
+                                    SupCoolobject(supNum).XDV.spTemp(inner_i) = Convert.ToDouble(tokens(1), nfi)
                                     SupCoolobject(supNum).XDV.spTemp(inner_i) = returntoFah(SupCoolobject(supNum).XDV.spTemp(inner_i))
                                     index_file.ReadLine()
                                     tokens = Regex.Split(index_file.ReadLine, " = ")
-                                    SupCoolobject(supNum).XDV.mass_rate(inner_i) = tokens(1)
+                                    SupCoolobject(supNum).XDV.mass_rate(inner_i) = Convert.ToDouble(tokens(1), nfi)
 
                                 Next
 
                             End If
                         End If
-                    Else
+                        Exit For
+                    ElseIf counter = sObj.Count - 1 Then
 
                         ReDim SupCoolobject(supNum).XDV.rtTemp(SupCoolobject(supNum).num)
                         ReDim SupCoolobject(supNum).XDV.spTemp(SupCoolobject(supNum).num)
@@ -722,13 +725,14 @@ Partial Public Class MainWindow
 
                                     'heatflux
                                     tokens = Regex.Split(index_file.ReadLine, " = ")
-                                    SupCoolobject(supNum).XDV.flux(inner_i) = tokens(1)
+                                    SupCoolobject(supNum).XDV.flux(inner_i) = Convert.ToDouble(tokens(1), nfi)
                                     SupCoolobject(supNum).XDV.flux(inner_i) = Math.Abs(SupCoolobject(supNum).XDV.flux(inner_i) / 1000)
                                     SupCoolobject(supNum).XDV.flux(inner_i) = Round(SupCoolobject(supNum).XDV.flux(inner_i), 2)
                                 Next
                             End If
                         End If
-                    Else
+                        Exit For
+                    ElseIf counter = sObj.Count - 1 Then
                         ReDim SupCoolobject(supNum).XDV.flux(SupCoolobject(supNum).num)
 
                         For inner_i = 0 To SupCoolobject(supNum).num - 1
@@ -743,6 +747,12 @@ Partial Public Class MainWindow
         End If
         index_file.Close()
         Return True
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "CoolSim")
+            Return False
+        Finally
+            If index_file IsNot Nothing Then index_file.Close()
+        End Try
     End Function
 
 End Class 'MainWindow
