@@ -571,6 +571,7 @@ Partial Public Class MainWindow
                                             DesignSurface2.Invalidate()
                                         End If
                                     End If
+                                    Exit For
                                 Else
                                     drawRec(prev_x, prev_y, prev_w, prev_h, Color.Black, col, True, Color.Black, 2, "supcool", SupCoolobject(index).name)
                                 End If
