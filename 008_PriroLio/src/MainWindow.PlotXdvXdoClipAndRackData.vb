@@ -93,9 +93,9 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                             Case 2
                                 DisXDVccapunit(cpUnit) 'Cooling Capacity
                                 ' The flux is multiplied by 1000 before conversion, and the bounds
-                                ' apply to the converted result. Unlike plotXDOclipdata the result
-                                ' is not rounded, so 12.004 falls outside a maximum of 12.
-                                Dim iccap As Double = returnCCapUsingUnit(SupCoolobject(i).XDV.flux(j) * 1000, cpUnit)
+                                ' apply to the converted result. As in plotXDOclipdata the result
+                                ' is rounded to two decimals, so 12.004 stays within a maximum of 12.
+                                Dim iccap As Double = Math.Round(returnCCapUsingUnit(SupCoolobject(i).XDV.flux(j) * 1000, cpUnit), 2)
                                 If iccap >= minvalue And iccap <= minvaluec Then temp(j) = (iccap - minvalue) / maxvalue 'Value within Range
                                 If iccap < minvalue Then temp(j) = -1 'Value lesser than minimum
                                 If iccap > minvaluec Then temp(j) = -1 'Value greater than maximum
@@ -531,8 +531,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                             cracLbText.Text = "Rack Exit Temperature" + " (" + minRackUnit.Text + ")"
                             legtext.Text = "Rack Exit Temperature" + " (" + minRackUnit.Text + ")"
                         Case 4
-                            minRackUnit.Text = "kW"
-                            maxRackUnit.Text = "kW"
+                            DisRackpowerUnit(pwUnit)
                             Dim iccap As Double = returnCCapUsingUnit(rackObject(i).heat_flux(j) * 1000, pwUnit)
                             If iccap >= minvalue And iccap <= minvaluec Then temp(j) = (iccap - minvalue) / maxvalue 'Value within Range
                             If iccap < minvalue Then temp(j) = -1 'Value lesser than minimum
