@@ -382,8 +382,9 @@ Partial Public Class MainWindow
         Next
         upperBound = maxtemp
         ' Example: flows from 0.2 to 1.0 give a span of 0.8, and a flow of 0.6 maps to 0.5. When
-        ' min equals max, the span is left at the bound.
+        ' min equals max, the span is left at the bound, or 1 when the bound is zero.
         If mintemp = maxtemp Then Else maxtemp = maxtemp - mintemp
+        If maxtemp = 0 Then maxtemp = 1
 
         For i = 0 To gril_count - 1 '*****11 Jan 2013
             If grilobject(i).flag = True Then
