@@ -54,7 +54,7 @@ Partial Public Class MainWindow
             If Not (ArrAllDuctInfo Is Nothing) Then
                 ' Old DUCT objects are removed from the canvas before GenrateDuctForCoolView draws
                 ' each duct again.
-                For j = 0 To DesignSurface2.drawingObjects.Count - 1
+                For j = DesignSurface2.drawingObjects.Count - 1 To 0 Step -1
                     gObject = DesignSurface2.drawingObjects.Item(j)
                     If Not gObject Is Nothing Then
                         If gObject.Type = "DUCT" Then
@@ -394,7 +394,7 @@ Partial Public Class MainWindow
                         Next
                         For i = 0 To SupCoolobject(a).num - 1
 
-                            If Not (SupCoolobject(a).fan3object(i) Is Nothing) Then
+                            If Not (SupCoolobject(a).fan3object(i) Is Nothing) AndAlso Not DesignSurface2.drawingObjects.Contains(SupCoolobject(a).fan3object(i)) Then
                                 DesignSurface2.drawingObjects.Add(SupCoolobject(a).fan3object(i))
                             End If
                         Next
