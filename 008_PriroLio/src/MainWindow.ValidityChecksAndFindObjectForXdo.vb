@@ -74,8 +74,8 @@ Partial Public Class MainWindow
                 End If
             Next
         End If
-        Return flag
 line:
+        Return flag
     End Function
 
 
@@ -96,8 +96,8 @@ line:
                 End If
             Next
         End If
-        Return flag
 line:
+        Return flag
     End Function
     ''' <summary>
     ''' Returns 1 when a named grille exists and Room Return was chosen. It is skipped while
@@ -365,9 +365,24 @@ line:
             x22 = x11 + 3.25
             y22 = y11 + 2 * SupCoolobject(SupCool_id).num
         End If
-        ' CRACs, then racks, then other XDVs are searched in that order. Each loop stops at its
-        ' first hit, but a later list overwrites obj1type, so an XDV match wins over a rack and a
-        ' rack over a CRAC.
+        ' Blocks, CRACs, then racks, then other XDVs are searched in that order. Each loop stops at
+        ' its first hit, but a later list overwrites obj1type, so an XDV match wins over a rack, a
+        ' rack over a CRAC and a CRAC over a block.
+        For i = 0 To block_count - 1
+            If blockObject(i).flag Then
+                If blockObject(i).type = 0 Then
+                    x33 = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit)
+                    y33 = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit)
+                    x44 = x33 + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
+                    y44 = y33 + returntofeetindex(blockObject(i).cub.width, blockObject(i).cub.wUnit)
+                    If ycheckIntersect(x11, x22, x33, x44) And ycheckIntersect(y11, y22, y33, y44) Then
+                        obj1type = "Block"
+                        obj1name = blockObject(i).name
+                        Exit For
+                    End If
+                End If
+            End If
+        Next
         For i = 0 To crack_count - 1
             If crackObject(i).flag Then
                 x33 = returntofeetindex(crackObject(i).XPos, crackObject(i).Xunit)
