@@ -51,21 +51,21 @@ Partial Public Class MainWindow
         Next
         For i = 0 To block_count - 1
             If blockObject(i).flag = True Then
-                ' Only loc 0 blocks of type 0 update x2 and ty2 before the overlap test.
+                ' Only loc 0 blocks of type 0 update x2 and ty2 and take the overlap test.
                 If blockObject(i).loc = 0 Then
                     If blockObject(i).type = 0 Then
                         x2 = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit)
                         y2 = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit)
                         tx2 = x2 + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
                         ty2 = y2 + returntofeetindex(blockObject(i).cub.width, blockObject(i).cub.wUnit)
+                        ' The block pass runs even after a rack hit, so a floor block that
+                        ' overlaps the footprint replaces the rack as the snap target.
+                        If (ycheckIntersect(x1, tx1, x2, tx2) And ycheckIntersect(y1, ty1, y2, ty2)) Then
+                            tp = "Block"
+                            tpName = blockObject(i).name
+                            Exit For
+                        End If
                     End If
-                End If
-                ' The block pass runs even after a rack hit, so a block that overlaps the
-                ' footprint replaces the rack as the snap target.
-                If (ycheckIntersect(x1, tx1, x2, tx2) And ycheckIntersect(y1, ty1, y2, ty2)) Then
-                    tp = "Block"
-                    tpName = blockObject(i).name
-                    Exit For
                 End If
             End If
         Next
@@ -240,11 +240,11 @@ Partial Public Class MainWindow
                 If rackObject(i).rackAlign = 0 Then
                     ' The centre point of the first cell. The loop below steps it one cell at a
                     ' time.
-                    p1x = rackObject(i).rackGraphicobject.X + (i + 1) * l / 2
+                    p1x = rackObject(i).rackGraphicobject.X + l / 2
                     p1z = rackObject(i).rackGraphicobject.Y + (w) / 2
                 Else
                     p1x = rackObject(i).rackGraphicobject.X + (l) / 2
-                    p1z = rackObject(i).rackGraphicobject.Y + (i + 1) * w / 2
+                    p1z = rackObject(i).rackGraphicobject.Y + w / 2
 
                 End If
 
@@ -263,8 +263,6 @@ Partial Public Class MainWindow
 
                     End If
                 Next
-            Else
-                minCol = -1
             End If
 
         Next
@@ -477,6 +475,10 @@ Partial Public Class MainWindow
                 tempy = rackObject(minCol).rackGraphicobject.Y + rackObject(minCol).rackGraphicobject.Height - 2.25 * convertGraphLength
 
             End If
+            tempx = snapToGrid((tempx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
+            tempy = snapToGrid((tempy - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
+            Call recentsupcoolupdate(tempx, tempy)
+            Call editSupCoolUpdate()
         Else
             editSupAlign.SelectedIndex = 1
             editSupFlowDir.Items().Clear()
@@ -497,6 +499,10 @@ Partial Public Class MainWindow
                 tempx = rackObject(minCol).rackGraphicobject.X + rackObject(minCol).rackGraphicobject.Width - 2.25 * convertGraphLength
 
             End If
+            tempx = snapToGrid((tempx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
+            tempy = snapToGrid((tempy - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
+            Call recentsupcoolupdate(tempx, tempy)
+            Call editSupCoolUpdate()
         End If
 
 
@@ -606,8 +612,8 @@ Partial Public Class MainWindow
                     End If
 
                 End If
-                ' The start height shown is the base's sy in the edited cooler's unit, plus 1.16.
-                editXDVStartY.Text = returnUsingUnit(returntofeetindex(SupCoolobject(minCol).XDV.sy, SupCoolobject(minCol).XDV.syunit), SupCoolobject(SupCool_id).XDV.syunit) + 1.16
+                ' The start height shown is the base's sy plus 1.16 feet, in the edited cooler's unit.
+                editXDVStartY.Text = returnUsingUnit(returntofeetindex(SupCoolobject(minCol).XDV.sy, SupCoolobject(minCol).XDV.syunit) + 1.16, SupCoolobject(SupCool_id).XDV.syunit)
                 tempx = snapToGrid((tempx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
                 tempy = snapToGrid((tempy - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
                 Call recentsupcoolupdate(tempx, tempy)
@@ -661,14 +667,10 @@ Partial Public Class MainWindow
         ' Both supdata arrays and both pcurve arrays must hold at least supdatanum entries.
         For i = 0 To SupCoolSpeciModule.supdatanum - 1
             If Math.Abs(SupCoolSpeciModule.supdata1(i) - SupCoolobject(SupCool_id).pcurve.data1(i)) > 0.00001 Then
-                If i = SupCoolSpeciModule.supdatanum - 1 Then
-                    Return True
-                End If
+                Return True
             End If
             If Math.Abs(SupCoolSpeciModule.supdata2(i) - SupCoolobject(SupCool_id).pcurve.data2(i)) > 0.00001 Then
-                If i = SupCoolSpeciModule.supdatanum - 1 Then
-                    Return True
-                End If
+                Return True
             End If
         Next
         ' False means the edit buffers in SupCoolSpeciModule match the stored curve of the cooler
