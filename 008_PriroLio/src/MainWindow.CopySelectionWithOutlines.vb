@@ -44,7 +44,9 @@ Partial Public Class MainWindow
         region = New Region(Pat)
         ' A True result from intersect_select means refusal. Only SBox has been changed at this
         ' point, which is why restoring it alone is enough.
-        If intersect_select(region) = False Then
+        Dim refused As Boolean = intersect_select(region)
+        region.Dispose()
+        If refused = False Then
             Dim i As Integer
             Dim n As Integer
             Dim selectedcollection_copy As GraphicObjectCollection
