@@ -28,7 +28,9 @@ Partial Public Class MainWindow
             Pat.AddRectangle(New Rectangle(CInt(.X), CInt(.Y), CInt(.Width), CInt(.Height)))
         End With
         Dim R As New Region(Pat)
-        If intersect_select(R) = True Then
+        Dim outsideRoom As Boolean = intersect_select(R)
+        R.Dispose()
+        If outsideRoom = True Then
             MsgBox("The group of objects will go outside the Room. Hence not creating the copy of the group.", MsgBoxStyle.Information, "CoolSim")
             Return False
         Else
