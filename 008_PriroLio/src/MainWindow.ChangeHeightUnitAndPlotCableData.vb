@@ -215,9 +215,9 @@ Partial Public Class MainWindow
             ' Nothing.
             If Char.IsDigit(obname.Chars(0)) Then
 
-                ' Replace swaps every occurrence of that digit, not only the first character. For
-                ' example, "1A1" becomes "CAC".
-                obname = obname.Replace(obname.Chars(0), "C")
+                ' Only the first character is swapped, so later copies of that digit stay. For
+                ' example, "1A1" becomes "CA1".
+                obname = "C" & obname.Substring(1)
 
             End If
 
@@ -448,9 +448,6 @@ Partial Public Class MainWindow
 
             End If
         Next
-
-        minDouble = returnFlowUsingUnit(minDouble, frUnit)
-        max = returnFlowUsingUnit(max, frUnit)
 
         ' Flow unit 0 shows whole numbers on the legend, and the other units show 2 decimals.
         If frUnit = 0 Then
