@@ -185,10 +185,10 @@ Partial Public Class MainWindow
                                 End If
                             End If
 
-                            countr = countr + 1
-                            l = l + 1
-
                         End If
+
+                        countr = countr + 1
+                        l = l + 1
 
                     Else
 
@@ -211,8 +211,6 @@ Partial Public Class MainWindow
 
         Next
 
-        zMin = returnFlowUsingUnit(zMin, UnitModule.frUnit)
-        mincableflo = returnFlowUsingUnit(mincableflo, UnitModule.frUnit)
         ' Legend bounds are shown as whole numbers when frUnit is 0 and to two decimals otherwise.
         ' The upper bound is passed here, not the span.
         If UnitModule.frUnit = 0 Then
