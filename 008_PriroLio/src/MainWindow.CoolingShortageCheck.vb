@@ -795,7 +795,7 @@ Partial Public Class MainWindow
                                                 End If
                                             Next i6
                                             MaxpHeatCap /= 3517
-                                            HeatTotalWatt = Math.Round(HeatTotalWatt + MaxpHeatCap, 3)
+                                            HeatTotalWatt = Math.Round(HeatTotalWatt + 16.019 * DenValue / 1.225 * MaxpHeatCap, 3)
                                         End If
 
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
@@ -1190,7 +1190,7 @@ Partial Public Class MainWindow
 
         Dim CablecountNoofCables As Integer
 
-        For i = 0 To cable_count
+        For i = 0 To cable_count - 1
             If cableObject(i).flag Then
                 CablecountNoofCables += 1
             End If
@@ -1354,6 +1354,7 @@ Partial Public Class MainWindow
             retValue = 0
         End If
 
+        fltCracCount.Dispose()
         Return retValue
     End Function
 
