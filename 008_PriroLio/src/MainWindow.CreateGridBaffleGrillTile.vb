@@ -509,10 +509,10 @@ Partial Public Class MainWindow
         'movements of x and y
         x = x1
         y = y1
-        ' Both spacings are a third of the tile width. Along x, the thirds match the tile edges
-        ' only when len equals wid.
+        ' Spacings are a third of the tile width along y and a third of the tile length along x,
+        ' so the thirds match the tile edges.
         Dim dely = actwid / 3
-        Dim delx = actwid / 3
+        Dim delx = actlen / 3
         y = y + dely
         ' Drawing  horizontal line only in the direction of the movements
         If (align = 0) Then
