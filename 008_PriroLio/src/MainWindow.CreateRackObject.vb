@@ -243,7 +243,7 @@ Partial Public Class MainWindow
                     ' positive, so oldLen and oldWid must be above zero.
                     Dim TextFont As New Font(System.Drawing.FontFamily.GenericMonospace, oldLen / 2, FontStyle.Bold, GraphicsUnit.Pixel)
                     textx = textx - oldLen / 2 - 1
-                    texty = texty + len / 4
+                    texty = texty + wid / 4
                     ' Point takes integers, so the Double coordinates are rounded, with halves
                     ' going to the even number.
                     textObject = New GraphicObjects.TextGraphic(New Point(textx, texty), "B-T", TextFont, Color.Brown)
