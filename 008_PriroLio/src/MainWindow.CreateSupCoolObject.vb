@@ -969,11 +969,12 @@ Partial Public Class MainWindow
         End If
 
         ' Failure markers. Each unit whose status is False gets a red "F" and a red diagonal
-        ' across its box. Units in service only have their slots cleared. statObject and
-        ' cross_statobject are indexed up to num - 1 without being resized here.
+        ' across its box when its make and model draw them. Other units only have their slots
+        ' cleared. statObject and cross_statobject are indexed up to num - 1 without being
+        ' resized here.
         For i = 0 To num - 1
             If inds = True Then
-                If status(i) = True Then
+                If status(i) = True Or (make <> 0 And make <> 1) Or (align = 0 And model <> 0 And model <> 1) Then
                     SupCoolobject(count).statObject(i) = Nothing
                     SupCoolobject(count).cross_statobject(i) = Nothing
                     If align = 0 Then
@@ -1051,7 +1052,7 @@ Partial Public Class MainWindow
 
                 ' With inds False, status(0) decides for every unit, so either all units carry F
                 ' markers or none do.
-                If status(0) = True Then
+                If status(0) = True Or (make <> 0 And make <> 1) Then
                     SupCoolobject(count).statObject(i) = Nothing
                     SupCoolobject(count).cross_statobject(i) = Nothing
                     If align = 0 Then
@@ -1126,7 +1127,7 @@ Partial Public Class MainWindow
 
             If inds = True Then
                 If status(i) = True Then
-                    If coil(i) = True Then
+                    If coil(i) = True Or (make <> 0 And make <> 1) Then
                         SupCoolobject(count).coilObject(i) = Nothing
                         SupCoolobject(count).cross_coilobject(i) = Nothing
                         If align = 0 Then
@@ -1203,7 +1204,7 @@ Partial Public Class MainWindow
                 ' With inds False, status(0) and coil(0) decide the C marker for every unit at
                 ' once.
                 If status(0) = True Then
-                    If coil(0) = True Then
+                    If coil(0) = True Or (make <> 0 And make <> 1) Then
                         SupCoolobject(count).coilObject(i) = Nothing
                         SupCoolobject(count).cross_coilobject(i) = Nothing
                         If align = 0 Then
