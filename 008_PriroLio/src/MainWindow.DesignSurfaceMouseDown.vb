@@ -62,10 +62,10 @@ Try
         zoom_on_z = (DesignSurface1.PointToClient(MousePosition).Y - DesignSurface1.AutoScrollPosition.Y) / DesignSurface1.Zoom
         If pan = False And windowZoom = False Then
             ' Shift alone: ModifierKeys must equal Keys.Shift exactly, so Shift held with Ctrl or
-            ' Alt does not take this path. A shift press on the box frame (SELECT2) is handled by
-            ' the shift branch further down instead.
+            ' Alt does not take this path. A shift press on no object goes on as a plain press, and
+            ' one on the box frame (SELECT2) is handled by the shift branch further down instead.
             If System.Windows.Forms.Control.ModifierKeys = Windows.Forms.Keys.Shift Then
-                If Not DesignSurface1.SelectedObject.Type = "SELECT2" Then
+                If DesignSurface1.SelectedObject IsNot Nothing AndAlso Not DesignSurface1.SelectedObject.Type = "SELECT2" Then
                     If mselectedobject.Count > 0 Then
 
                         ' Starting or extending a shift selection discards the box selection: its
@@ -1513,6 +1513,7 @@ Try
                                         End If
                                     End If
                                 Next fg
+                                d1.Dispose()
                                 d1 = DesignSurface1.CreateGraphics
                                 For fg = 0 To rack_count - 1
                                     If rackObject(fg).flag = True Then
@@ -1557,6 +1558,7 @@ Try
                                         End If
                                     End If
                                 Next fg
+                                d1.Dispose()
                                 d1 = DesignSurface1.CreateGraphics
                                 For fg = 0 To tile_count - 1
                                     If tileobject(fg).flag = True Then
@@ -1600,6 +1602,7 @@ Try
                                         End If
                                     End If
                                 Next fg
+                                d1.Dispose()
                                 d1 = DesignSurface1.CreateGraphics
                                 For fg = 0 To gril_count - 1
                                     If grilobject(fg).flag = True Then
@@ -1644,6 +1647,7 @@ Try
                                         End If
                                     End If
                                 Next fg
+                                d1.Dispose()
                                 d1 = DesignSurface1.CreateGraphics
                                 For fg = 0 To cable_count - 1
                                     If cableObject(fg).flag = True Then
@@ -1687,6 +1691,7 @@ Try
                                         End If
                                     End If
                                 Next fg
+                                d1.Dispose()
                                 d1 = DesignSurface1.CreateGraphics
                                 For fg = 0 To SupCool_count - 1
                                     If SupCoolobject(fg).flag = True Then
@@ -1731,6 +1736,7 @@ Try
                                         End If
                                     End If
                                 Next fg
+                                d1.Dispose()
                                 d1 = DesignSurface1.CreateGraphics
                                 For fg = 0 To arlBaffleObject.Count - 1
                                     If arlBaffleObject.Item(fg).flag Then
@@ -1775,6 +1781,7 @@ Try
                                     End If
                                 Next fg
 
+                                d1.Dispose()
                                 d1 = DesignSurface1.CreateGraphics
                                 For fg = 0 To block_count - 1
 
@@ -1917,6 +1924,7 @@ Try
                                         End If
                                     End If
                                 Next fg
+                                d1.Dispose()
                             Else
                                 ' A box selection already exists: its overlays come off the
                                 ' surface, are moved to their items' current positions and are
