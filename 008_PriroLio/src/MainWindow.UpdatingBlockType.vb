@@ -324,9 +324,9 @@ Partial Public Class MainWindow
                         End If
                         If blockObject(Block_id).type = 1 Then 'for updating spanel
                             x = snapToGrid((DesignSurface1.SelectedObject.X - Origin_x - sdx) / convertGraphLength, 0) * convertGraphLength + Origin_x
-                            ' Coming from a cylinder, y is measured from the shape's Y minus half
-                            ' its height.
-                            y = snapToGrid((DesignSurface1.SelectedObject.Y - DesignSurface1.SelectedObject.Height / 2.0 - sdz - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y
+                            ' Coming from a cylinder, y is measured from the shape's Y, as x is
+                            ' from its X.
+                            y = snapToGrid((DesignSurface1.SelectedObject.Y - sdz - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y
                             editBlockName.Text = blockObject(Block_id).name
                             editBlockLocation.SelectedIndex = blockObject(Block_id).loc
                             editblockXDistUnit.SelectedIndex = 0
@@ -357,6 +357,7 @@ Partial Public Class MainWindow
                                 MsgBox("Newly Cretaed object is either out of room or intersects with other objects, hence deleting the newly created object and retaining the old configuration", MsgBoxStyle.Information)
                                 editBlockType.SelectedIndex = prev
                             End If
+                            reg.Dispose()
                             editblockupdate()
                         End If
                         If blockObject(Block_id).type = 2 Then 'updating panel based on last saved values
@@ -378,6 +379,7 @@ Partial Public Class MainWindow
                                 MsgBox("Newly Cretaed object is either out of room or intersects with other objects, hence deleting the newly created object and retaining the old configuration", MsgBoxStyle.Information)
                                 editBlockType.SelectedIndex = prev
                             End If
+                            reg.Dispose()
 
                             recentBlockupdate(x, y)
                             blockObject(Block_id).cub.Xdist = returnUsingUnit(returntofeetindex(blockObject(Block_id).cub.Xdist, blockObject(Block_id).cub.xUnit), ldUnit)
@@ -443,6 +445,7 @@ Partial Public Class MainWindow
                             MsgBox("Newly Created object is either out of room or intersects with other objects, hence deleting the newly created object and retaining the old configuration", MsgBoxStyle.Information)
                             editBlockType.SelectedIndex = prev
                         End If
+                        reg.Dispose()
 
                         recentBlockupdate(x, y)
                         ' Centre and radius are converted to ldUnit before their units are
@@ -505,6 +508,7 @@ Partial Public Class MainWindow
                             MsgBox("Newly Created object is either out of room or intersects with other objects, hence deleting the newly created object and retaining the old configuration", MsgBoxStyle.Information)
                             editBlockType.SelectedIndex = prev
                         End If
+                        reg.Dispose()
                         editblockupdate()
                     End If
 
