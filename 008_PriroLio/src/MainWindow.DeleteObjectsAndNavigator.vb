@@ -220,12 +220,12 @@ Partial Public Class MainWindow
             ' element is a RackBuilderVO. The entry whose RackUnitName equals this row's name is
             ' dropped.
             If Me.rackObject(Rack_id).RackBuilderFlag = 1 Then
-                For l = 0 To ArrAllRackInfo.Count - 1
+                For l = ArrAllRackInfo.Count - 1 To 0 Step -1
                     MyTmpArr = ArrAllRackInfo.Item(l)
                     Mybvo = New RackBuilderVO
                     Mybvo = MyTmpArr(0)
                     If Mybvo.RackUnitName = rackObject(Rack_id).name Then
-                        ArrAllRackInfo.Remove(l)
+                        ArrAllRackInfo.RemoveAt(l)
                     End If
                 Next
             End If
@@ -430,6 +430,9 @@ Partial Public Class MainWindow
 
             ' Rectangle takes Integer values, so the Double coordinates are rounded here.
             gx.DrawRectangle(outER, New Rectangle(cx, cy, cw, ch))
+            outER.Dispose()
+            roomCol.Dispose()
+            gx.Dispose()
         Catch ex As Exception
             ' Wrapping gives callers a single exception type, with the drawing error kept as
             ' InnerException.
