@@ -154,7 +154,7 @@ Partial Public Class MainWindow
                 ' In temp-rise mode no load was entered, so the simulated load is listed from the
                 ' results.
                 If rackObject(Rack_id).thermalCond <> 0 Then
-                    drackinfo += "Heat Load(kW): " + Round(returntoTon(rackObject(Rack_id).heat_flux(id)) / 1000, 2).ToString() + vbCrLf
+                    drackinfo += "Heat Load(kW): " + Round(rackObject(Rack_id).heat_flux(id), 2).ToString() + vbCrLf
                 End If
                 'add cable % cutout area
                 If (id > 0) Then
