@@ -986,6 +986,7 @@ Partial Public Class MainWindow
                         ' The panel is refreshed whether or not the openings were rebuilt.
                         editCrackUpdate()
                     End If
+                    reg.Dispose()
 
                 End If
 
@@ -1405,6 +1406,7 @@ Partial Public Class MainWindow
                         editrackUpdate()
                         editRackNumber.SelectedIndex = index
                     End If
+                    reg.Dispose()
 
                 End If
 
@@ -1693,6 +1695,7 @@ Partial Public Class MainWindow
                     ' recentsupcoolupdate.
                     ip = SupCoolobject(SupCool_id).status(indsarr)
                     Dim ifan As Boolean
+                    ifan = SupCoolobject(SupCool_id).fanstatus(indsarr)
                     Dim ir As Integer
                     ir = SupCoolobject(SupCool_id).fan(indsarr)
                     Dim ib As Boolean
@@ -2010,20 +2013,19 @@ Partial Public Class MainWindow
                             ' coordinates for the restore.
                             spnewx = returntofeetindex(xdvosxsave, xdvosxunitsave) * convertGraphLength + Origin_x
                             spnewy = returntofeetindex(xdvoszsave, xdvoszunitsave) * convertGraphLength + Origin_y
-                            ' Which fields are written back is chosen from the saved make and
-                            ' model.
-                            If msavw = 0 Then
-                                If msavel = 0 Then
+                            ' Which fields are written back is chosen from the saved make.
+                            If msavw = 0 Or msavw = 1 Then
+                                If msavw = 0 Then
                                     editXDVStartXunit.SelectedIndex = xdvosxunitsave
                                     editXDVStartZunit.SelectedIndex = xdvoszunitsave
-                                    editXDVStartZunit.SelectedIndex = xdoosyunitsave
+                                    editXDVStartYunit.SelectedIndex = xdoosyunitsave
                                     editXDVStartX.Text = xdvosxsave
                                     editXDVStartZ.Text = xdvoszsave
                                     editXDVStartY.Text = xdoosysave
                                 Else
                                     editXDOStartXunit.SelectedIndex = xdvosxunitsave
                                     editXDOStartZunit.SelectedIndex = xdvoszunitsave
-                                    editXDOStartZunit.SelectedIndex = xdoosyunitsave
+                                    editXDOStartYunit.SelectedIndex = xdoosyunitsave
                                     editXDOStartX.Text = xdvosxsave
                                     editXDOStartZ.Text = xdvoszsave
                                     editXDOStartY.Text = xdoosysave
@@ -2031,7 +2033,7 @@ Partial Public Class MainWindow
                             Else
                                 editDiffStartXunit.SelectedIndex = xdvosxunitsave
                                 editDiffStartZunit.SelectedIndex = xdvoszunitsave
-                                editDiffStartZunit.SelectedIndex = xdoosyunitsave
+                                editDiffStartYunit.SelectedIndex = xdoosyunitsave
                                 editDiffLenunit.SelectedIndex = difflunitsave
                                 editDiffWidunit.SelectedIndex = diffwunitsav
                                 editDiffHghunit.SelectedIndex = diffhunitsave
@@ -2115,6 +2117,7 @@ Partial Public Class MainWindow
                         editSupindNum.SelectedIndex = indsarr
 
                     End If
+                    reg.Dispose()
                 End If
 
             ' A floor tile snaps to the tile grid, then checks overlap and room bounds without
@@ -2177,7 +2180,7 @@ Partial Public Class MainWindow
                         editTileUpdate()
                         Exit Sub
                     End If
-                    If CDbl(editTileNum.Text) < 0 Then
+                    If CDbl(editTileNum.Text) <= 0 Then
                         MsgBox("Number of Tiles can not be less than or equal to 0", MsgBoxStyle.Information)
                         editTileUpdate()
                         Exit Sub
@@ -2443,6 +2446,7 @@ Partial Public Class MainWindow
                         End If
 
                     End If
+                    reg.Dispose()
                     ' This refresh runs on every path, including after a rejection, and leaves
                     ' the tile index box on newNum.
                     editTileUpdate()
@@ -2580,6 +2584,7 @@ Partial Public Class MainWindow
 
                         End If
                     End If
+                    reg.Dispose()
                     ' This refresh runs on every path, including after a rejection.
                     editGrilUpdate()
 
@@ -2693,6 +2698,7 @@ Partial Public Class MainWindow
 
                         End If
                     End If
+                    reg.Dispose()
                     ' The panel is refreshed on every path.
                     editcableUpdate()
                 End If
@@ -2857,6 +2863,7 @@ Partial Public Class MainWindow
                             recentBlockupdate(sx, sz)
                             editblockupdate()
                         End If
+                        reg.Dispose()
                     End If
 
                     ' A cylinder saves radius, height, centre and units. A vertical cylinder
@@ -2971,7 +2978,7 @@ Partial Public Class MainWindow
                                     ' If the restored height is greater than the room height
                                     ' read from the room panel, it is replaced by 2 in unit
                                     ' index 0.
-                                    If Val(returntofeetindex(CDbl(editBlockHgh.Text), editblockHghUnit.SelectedIndex)) > _
+                                    If Val(returntofeetindex(CDbl(editBlockHgh.Text), editBlockHghCylUnit.SelectedIndex)) > _
                                     Val(returnToFeet(CDbl(roomHeight.Text), roomhghUnit.SelectedIndex)) Then
 
                                         editBlockHghCylUnit.SelectedIndex = 0
@@ -2994,6 +3001,7 @@ Partial Public Class MainWindow
                                 recentBlockupdate(sx, sz)
                                 editblockupdate()
                             End If
+                            reg.Dispose()
                         Else
 
                             ' Plane index 0 selects the first horizontal layout. Any other
@@ -3109,6 +3117,7 @@ Partial Public Class MainWindow
                                     recentBlockupdate(sx, sz)
                                     editblockupdate()
                                 End If
+                                reg.Dispose()
                             Else
 
                                 ' The second horizontal layout uses its own fields but the
@@ -3210,6 +3219,7 @@ Partial Public Class MainWindow
                                     recentBlockupdate(sx, sz)
                                     editblockupdate()
                                 End If
+                                reg.Dispose()
                             End If
                         End If
                     End If
@@ -3365,6 +3375,7 @@ Partial Public Class MainWindow
                                     recentBlockupdate(sx, sz)
                                     editblockupdate()
                                 End If
+                                reg.Dispose()
                             Else
                                 ' The side count goes back to the saved value, and nothing
                                 ' else is changed.
@@ -3405,6 +3416,7 @@ Partial Public Class MainWindow
                                 ' them inside the loop gives the same result on each pass.
                                 blockhghsaveirreg = blockObject(Block_id).poly.irreg.height
                                 blockhghunitsaveirreg = blockObject(Block_id).poly.irreg.hunit
+                                blockYsaveirreg = blockObject(Block_id).poly.irreg.vert(i).y
                             Next
 
                             ' When checkforIrRegPolyBlock fails, the vertex fields are
@@ -3550,6 +3562,7 @@ Partial Public Class MainWindow
                                 recentBlockupdate(sx, sz)
                                 editblockupdate()
                             End If
+                            reg.Dispose()
 
                         End If
 
@@ -3695,6 +3708,7 @@ Partial Public Class MainWindow
                         recentBaffleUpdate(sx1, sz1)
                         editBaffleupdate()
                     End If
+                    reg.Dispose()
                 Else
                     ' Only the message is shown. No field is reset and the baffle is not
                     ' moved.
