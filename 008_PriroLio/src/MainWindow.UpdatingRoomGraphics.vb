@@ -167,6 +167,8 @@ Partial Public Class MainWindow
                     editroomlenUnit.SelectedItem = tmpLunit
                     editroomWid.Text = tmpW
                     editroomWidUnit.SelectedItem = tmpWunit
+                    editroomHgh.Text = tmpH
+                    editroomHghUnit.SelectedItem = tmpHunit
                     Return
                 ElseIf Math.Round(ztemp, 3) - Math.Round(ry, 3) > 0.01 Then
                     MsgBox("Cable will go outside Room, which is not allowed", MsgBoxStyle.Information)
@@ -174,6 +176,8 @@ Partial Public Class MainWindow
                     editroomlenUnit.SelectedItem = tmpLunit
                     editroomWid.Text = tmpW
                     editroomWidUnit.SelectedItem = tmpWunit
+                    editroomHgh.Text = tmpH
+                    editroomHghUnit.SelectedItem = tmpHunit
                     Return
                 End If
             End If
@@ -204,6 +208,8 @@ Partial Public Class MainWindow
                     editroomlenUnit.SelectedItem = tmpLunit
                     editroomWid.Text = tmpW
                     editroomWidUnit.SelectedItem = tmpWunit
+                    editroomHgh.Text = tmpH
+                    editroomHghUnit.SelectedItem = tmpHunit
                     Return
                 ElseIf Math.Round(ztemp, 3) - Math.Round(ry, 3) > 0.01 Then
                     MsgBox("Grill will go outside Room, which is not allowed", MsgBoxStyle.Information)
@@ -211,6 +217,8 @@ Partial Public Class MainWindow
                     editroomlenUnit.SelectedItem = tmpLunit
                     editroomWid.Text = tmpW
                     editroomWidUnit.SelectedItem = tmpWunit
+                    editroomHgh.Text = tmpH
+                    editroomHghUnit.SelectedItem = tmpHunit
                     Return
                 End If
             End If
@@ -241,8 +249,8 @@ Partial Public Class MainWindow
                             xtemp = returntofeetindex(SupCoolobject(i).XDO.sx, SupCoolobject(i).XDO.sxunit) + SupCoolobject(i).num * 2
                             ztemp = returntofeetindex(SupCoolobject(i).XDO.sz, SupCoolobject(i).XDO.szunit) + 6
                         Else
-                            xtemp = returntofeetindex(SupCoolobject(i).XDO.sx, SupCoolobject(i).XDO.sxunit) + SupCoolobject(i).num * returntofeetindex(SupCoolobject(i).Diff.len, SupCoolobject(i).Diff.lenunit)
-                            ztemp = returntofeetindex(SupCoolobject(i).XDO.sz, SupCoolobject(i).XDO.szunit) + returntofeetindex(SupCoolobject(i).Diff.wid, SupCoolobject(i).Diff.widunit)
+                            xtemp = returntofeetindex(SupCoolobject(i).Diff.sx, SupCoolobject(i).Diff.sxunit) + SupCoolobject(i).num * returntofeetindex(SupCoolobject(i).Diff.len, SupCoolobject(i).Diff.lenunit)
+                            ztemp = returntofeetindex(SupCoolobject(i).Diff.sz, SupCoolobject(i).Diff.szunit) + returntofeetindex(SupCoolobject(i).Diff.wid, SupCoolobject(i).Diff.widunit)
                         End If
                     End If
                 Else
@@ -279,6 +287,8 @@ Partial Public Class MainWindow
                 Else
                     If SupCoolobject(i).make = SupCoolList.XDO Then
                         rh = returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex)
+                    Else
+                        rh = returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex)
                     End If
                 End If
                 If Math.Round(xtemp, 3) - Math.Round(rx, 3) > 0.01 Then
@@ -342,6 +352,8 @@ Partial Public Class MainWindow
                     editroomlenUnit.SelectedItem = tmpLunit
                     editroomWid.Text = tmpW
                     editroomWidUnit.SelectedItem = tmpWunit
+                    editroomHgh.Text = tmpH
+                    editroomHghUnit.SelectedItem = tmpHunit
                     Return
                 ElseIf Math.Round(ztemp, 3) - Math.Round(ry, 3) > 0.01 Then
                     MsgBox("TILE will go outside Room, which is not allowed", MsgBoxStyle.Information)
@@ -349,6 +361,8 @@ Partial Public Class MainWindow
                     editroomlenUnit.SelectedItem = tmpLunit
                     editroomWid.Text = tmpW
                     editroomWidUnit.SelectedItem = tmpWunit
+                    editroomHgh.Text = tmpH
+                    editroomHghUnit.SelectedItem = tmpHunit
                     Return
                 End If
             End If
@@ -368,7 +382,7 @@ Partial Public Class MainWindow
         Dim hm As Double     'height block
         ' Height pass for obstructions. It runs only after every equipment check above has passed,
         ' and before the block fit check below, so that check sees the trimmed heights.
-        For b = 0 To block_count
+        For b = 0 To block_count - 1
             If (blockObject(b).flag = True) Then
                 ' A new_loc 7 block that would reach above the top is collapsed to a slab of
                 ' height 1 hanging from the top. When celReturn is checked, the top includes the
@@ -618,7 +632,7 @@ Partial Public Class MainWindow
                         hx = returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit)
                         If hx > htmp Then
                             blockObject(i).cub.Ydist = -CDbl(editroompt.Text)
-                            blockObject(i).cub.yunit = -editroomptUnit.SelectedIndex
+                            blockObject(i).cub.yunit = editroomptUnit.SelectedIndex
                             blockObject(i).cub.height = CDbl(editroompt.Text)
                             blockObject(i).cub.hUnit = editroomptUnit.SelectedIndex
                         End If
@@ -629,29 +643,29 @@ Partial Public Class MainWindow
                             hx = returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
                             If hx > htmp Then
                                 blockObject(i).cyl.Ycent = -CDbl(editroompt.Text)
-                                blockObject(i).cyl.yUnit = -editroomptUnit.SelectedIndex
+                                blockObject(i).cyl.yUnit = editroomptUnit.SelectedIndex
                                 blockObject(i).cyl.height = CDbl(editroompt.Text)
                                 blockObject(i).cyl.hUnit = editroomptUnit.SelectedIndex
                             End If
                         Else
                             If blockObject(i).cyl.plane = 0 Then
-                                ' A horizontal cylinder in plane 0 stands 2 * Rad tall; in plane 1
-                                ' its height field is used instead.
+                                ' A horizontal cylinder stands 2 * Rad tall in either plane; its
+                                ' height field is its length.
                                 hx = 2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                 If hx > htmp Then
-                                    blockObject(i).cub.Ydist = -CDbl(editroompt.Text)
-                                    blockObject(i).cub.yunit = -editroomptUnit.SelectedIndex
-                                    blockObject(i).cub.height = CDbl(editroompt.Text)
-                                    blockObject(i).cub.hUnit = editroomptUnit.SelectedIndex
+                                    blockObject(i).cyl.Ycent = -CDbl(editroompt.Text) / 2
+                                    blockObject(i).cyl.yUnit = editroomptUnit.SelectedIndex
+                                    blockObject(i).cyl.Rad = CDbl(editroompt.Text) / 2
+                                    blockObject(i).cyl.rUnit = editroomptUnit.SelectedIndex
                                 End If
                             End If
                             If blockObject(i).cyl.plane = 1 Then
-                                hx = returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
+                                hx = 2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                 If hx > htmp Then
-                                    blockObject(i).cub.Ydist = -CDbl(editroompt.Text)
-                                    blockObject(i).cub.yunit = -editroomptUnit.SelectedIndex
-                                    blockObject(i).cub.height = CDbl(editroompt.Text)
-                                    blockObject(i).cub.hUnit = editroomptUnit.SelectedIndex
+                                    blockObject(i).cyl.Ycent = -CDbl(editroompt.Text) / 2
+                                    blockObject(i).cyl.yUnit = editroomptUnit.SelectedIndex
+                                    blockObject(i).cyl.Rad = CDbl(editroompt.Text) / 2
+                                    blockObject(i).cyl.rUnit = editroomptUnit.SelectedIndex
                                 End If
                             End If
                         End If
@@ -663,7 +677,7 @@ Partial Public Class MainWindow
                         hx = returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit)
                         If hx > hbl_y_max Then
                             blockObject(i).cub.Ydist = -CDbl(editroompt.Text)
-                            blockObject(i).cub.yunit = -editroomptUnit.SelectedIndex
+                            blockObject(i).cub.yunit = editroomptUnit.SelectedIndex
                             blockObject(i).cub.height = CDbl(editroompt.Text)
                             blockObject(i).cub.hUnit = editroomptUnit.SelectedIndex
                         End If
@@ -672,7 +686,7 @@ Partial Public Class MainWindow
                         hx = returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit)
                         If hx > hbl_y_max Then
                             blockObject(i).cub.Ydist = -CDbl(editroompt.Text)
-                            blockObject(i).cub.yunit = -editroomptUnit.SelectedIndex
+                            blockObject(i).cub.yunit = editroomptUnit.SelectedIndex
                             blockObject(i).cub.height = CDbl(editroompt.Text)
                             blockObject(i).cub.hUnit = editroomptUnit.SelectedIndex
                         End If
