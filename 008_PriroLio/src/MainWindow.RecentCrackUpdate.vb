@@ -103,15 +103,15 @@ Partial Public Class MainWindow
         If crackObject(Crac_id).FlowType = 0 Then
             ' Len and Wid still hold the typed values here. The layout tests below read these
             ' crlen and crwid, and both are recomputed from graph-unit sizes after the layout.
-            crlen = crackObject(Crac_id).Len * 12 / convertGraphLength
-            crwid = crackObject(Crac_id).Wid * 12 / convertGraphLength
+            crlen = returntofeetindex(crackObject(Crac_id).Len, crackObject(Crac_id).lenUnit) * 12
+            crwid = returntofeetindex(crackObject(Crac_id).Wid, crackObject(Crac_id).widUnit) * 12
         ElseIf crackObject(Crac_id).FlowType = 1 Then
             If crackObject(Crac_id).Frontflowdir = "+X" Or _
                crackObject(Crac_id).Frontflowdir = "-X" Then
                 crlen = returntofeetindex(crackObject(Crac_id).Hgh, crackObject(Crac_id).hghUnit) * 12
-                crwid = crackObject(Crac_id).Wid * 12 / convertGraphLength
+                crwid = returntofeetindex(crackObject(Crac_id).Wid, crackObject(Crac_id).widUnit) * 12
             Else
-                crlen = crackObject(Crac_id).Len * 12 / convertGraphLength
+                crlen = returntofeetindex(crackObject(Crac_id).Len, crackObject(Crac_id).lenUnit) * 12
                 crwid = returntofeetindex(crackObject(Crac_id).Hgh, crackObject(Crac_id).hghUnit) * 12
             End If
         End If
