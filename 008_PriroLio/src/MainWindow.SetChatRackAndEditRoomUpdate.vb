@@ -238,15 +238,6 @@ Partial Public Class MainWindow
 
         gridLayout.SelectedIndex = objRoom.RoomLayout
         returnPlenhtunit.SelectedIndex = objRoom.RetPlenumhtunit
-        ' Total height is room height plus plenum height plus return plenum height, each passed
-        ' through returnToFeet or returntofeetindex (the first two take a unit item, the last a
-        ' unit index), with the sum passed to returnUsingUnit with the room height unit index. It
-        ' reads returnPlenht.Text as the box holds it now, and CType throws unless that text
-        ' converts to a Double.
-        totalht.Text = returnUsingUnit(returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit) + returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit) + returntofeetindex(CType(returnPlenht.Text, Double), returnPlenhtunit.SelectedIndex), editroomHghUnit.SelectedIndex)
-        ' The total is shown in the room height unit because that index was passed to
-        ' returnUsingUnit just above.
-        totalhtunit.SelectedIndex = editroomHghUnit.SelectedIndex
         ' The selection is cleared while the fields are filled and put back at the end, so
         ' anything that works on DesignSurface1.SelectedObject during these updates sees none.
         Dim saveselect As GraphicObjects.GraphicObject = DesignSurface1.SelectedObject
@@ -273,6 +264,7 @@ Partial Public Class MainWindow
                 If createGril.Visible = False Then
                     createGril.Visible = True
                 End If
+                raisedFloor.Checked = True
                 celReturn.Checked = True
                 Label220.Enabled = True
                 returnPlenht.Enabled = True
@@ -293,6 +285,16 @@ Partial Public Class MainWindow
             End If
 
         End If
+
+        ' Total height is room height plus plenum height plus return plenum height, each passed
+        ' through returnToFeet or returntofeetindex (the first two take a unit item, the last a
+        ' unit index), with the sum passed to returnUsingUnit with the room height unit index. It
+        ' reads returnPlenht.Text as the box holds it now, and CType throws unless that text
+        ' converts to a Double.
+        totalht.Text = returnUsingUnit(returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit) + returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit) + returntofeetindex(CType(returnPlenht.Text, Double), returnPlenhtunit.SelectedIndex), editroomHghUnit.SelectedIndex)
+        ' The total is shown in the room height unit because that index was passed to
+        ' returnUsingUnit just above.
+        totalhtunit.SelectedIndex = editroomHghUnit.SelectedIndex
 
         ' Length and width pass through returnUsingUnit with their unit index, while height and
         ' plenum height are shown as stored.
