@@ -470,7 +470,7 @@ Partial Public Class MainWindow
             editBlockType.Enabled = False
         Else
 
-            If blockObject(Block_id).new_loc <> 2 Or blockObject(Block_id).new_loc <> 4 And blockObject(Block_id).new_loc <> 6 Then
+            If blockObject(Block_id).new_loc <> 2 And blockObject(Block_id).new_loc <> 4 And blockObject(Block_id).new_loc <> 6 Then
                 editBlockLocation.Enabled = True
                 editBlockType.Enabled = True
             End If
