@@ -19,6 +19,7 @@ Partial Public Class MainWindow
         findColumnArea()
         f = New IO.FileStream(fnm, IO.FileMode.Create)
         Dim sw As New IO.StreamWriter(f)
+        Try
         sw.WriteLine("#************************************************************************")
         sw.WriteLine("# " + getAppName() + " " + getVersionString() + " " + getCompany())
         sw.WriteLine("# Copyright: Sample Software Corp. 1988-2005, http://www.vendor.example ")
@@ -192,7 +193,7 @@ Partial Public Class MainWindow
                 LeakVolFlowRate = CRACflowrate * (objTileLeakage.Flowrate / 100)
             End If
 
-            leakdens = Math.Round(returnTheDensity(density.density), 3)
+            leakdens = Math.Round(roomdens, 3)
             LeakVolFlowRate1 = leakdens * LeakVolFlowRate
             If objTileLeakage.VolumetricFlowrateFlag = 1 Then
                 crac_volflowrate = returnFlowtoSi(objTileLeakage.VolumetricFlowrate, objTileLeakage.VolumetricFlowrateUnit)
@@ -337,7 +338,7 @@ Partial Public Class MainWindow
                         temp2 = snapToGrid(temp2, 2) - sdz / convertGraphLength
                         herate = snapToGrid(herate, 1) - sdy / convertGraphLength
                         inlt = snapToGrid(inlt, 0) - sdx / convertGraphLength
-                        massflow = snapToGrid(massflow, 2) - sdz / convertGraphLength
+                        outt = snapToGrid(outt, 2) - sdz / convertGraphLength
                         airflow = Math.Round(airflow, 3)
                         temp2 = Math.Round(temp2, 3)
                         herate = Math.Round(herate, 3)
@@ -588,7 +589,7 @@ Partial Public Class MainWindow
                     temp2 = snapToGrid(temp2, 2) - sdz / convertGraphLength
                     herate = snapToGrid(herate, 1) - sdy / convertGraphLength
                     inlt = snapToGrid(inlt, 0) - sdx / convertGraphLength
-                    massflow = snapToGrid(massflow, 2) - sdz / convertGraphLength
+                    outt = snapToGrid(outt, 2) - sdz / convertGraphLength
                     airflow = Math.Round(airflow, 3)
                     temp2 = Math.Round(temp2, 3)
                     herate = Math.Round(herate, 3)
@@ -893,8 +894,8 @@ Partial Public Class MainWindow
                                     End If
                                 Next
                             Next
-                            resvolflow = resvolflow / totalCrackFlow
-                            totalCrackFlow = totalCrackFlow / N1
+                            If totalCrackFlow <> 0 Then resvolflow = resvolflow / totalCrackFlow
+                            If N1 <> 0 Then totalCrackFlow = totalCrackFlow / N1
                             volflow1 = totalCrackFlow / 1.2185
                             'First value will be total and then the value will be for each diffuser
                             sw.WriteLine("CS_diffuser_count[" & ductNum & "] = " & N1)
@@ -1810,7 +1811,7 @@ Partial Public Class MainWindow
 
                         sw.WriteLine("CS_supcoolrow_grp_indv_count" & "[" & n & "] = " & SupCoolobject(ijk).num)
                         sw.WriteLine("CS_supcoolrow_align_spec[" & n & "] = " & """" & alignspec & """") 'x or z
-                        sw.WriteLine("CS_supcoolrow_flow_dirn[" & n & "] = " & """" & flowdir & """")  'should always be F-R
+                        sw.WriteLine("CS_supcoolrow_flow_dirn[" & n & "] = " & """" & "F-R" & """")  'should always be F-R
                         sw.WriteLine("CS_supcoolrow_make[" & n & "] = " & SupCoolobject(ijk).make)
                         sw.WriteLine("CS_supcoolrow_model[" & n & "] = " & SupCoolobject(ijk).model)
                         sw.WriteLine("CS_supcoolrow_flow_dirn_sign[" & n & "] = " & """" & flowdirsign & """") 'always +
@@ -2080,7 +2081,7 @@ Partial Public Class MainWindow
 
                     sw.WriteLine("CS_supcoolrow_grp_indv_count" & "[" & n & "] = " & SupCoolobject(ijk).num)
                     sw.WriteLine("CS_supcoolrow_align_spec[" & n & "] = " & """" & alignspec & """") 'x or z
-                    sw.WriteLine("CS_supcoolrow_flow_dirn[" & n & "] = " & """" & flowdir & """")  'should always be F-R
+                    sw.WriteLine("CS_supcoolrow_flow_dirn[" & n & "] = " & """" & "F-R" & """")  'should always be F-R
                     sw.WriteLine("CS_supcoolrow_make[" & n & "] = " & SupCoolobject(ijk).make)
                     sw.WriteLine("CS_supcoolrow_model[" & n & "] = " & SupCoolobject(ijk).model)
                     sw.WriteLine("CS_supcoolrow_flow_dirn_sign[" & n & "] = " & """" & flowdirsign & """") 'always +
@@ -2845,8 +2846,10 @@ Partial Public Class MainWindow
         'Low->3; Medium->6;High->9;
 
         sw.WriteLine("CS_pathlines=" & val_temp)
+        Finally
         sw.Close()
         f.Close()
+        End Try
 
 
     End Sub
