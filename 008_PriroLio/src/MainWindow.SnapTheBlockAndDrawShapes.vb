@@ -275,12 +275,14 @@ Partial Public Class MainWindow
                         editBlockIrregHgh.Text = H
 
                         ' Refreshes the vertex text boxes from the row selected in irregList. That
-                        ' index goes straight into vert, so a row must be selected.
+                        ' index goes straight into vert, so this is skipped when no row is selected.
                         Dim id As Integer = irregList.SelectedIndex
 
-                        editBlockIrregX.Text = blockObject(Block_id).poly.irreg.vert(id).x
-                        editBlockIrregY.Text = blockObject(Block_id).poly.irreg.vert(id).y
-                        editBlockIrregZ.Text = blockObject(Block_id).poly.irreg.vert(id).z
+                        If id >= 0 Then
+                            editBlockIrregX.Text = blockObject(Block_id).poly.irreg.vert(id).x
+                            editBlockIrregY.Text = blockObject(Block_id).poly.irreg.vert(id).y
+                            editBlockIrregZ.Text = blockObject(Block_id).poly.irreg.vert(id).z
+                        End If
                     End If
                 End If
             End If
