@@ -407,12 +407,12 @@ Partial Public Class MainWindow
                                     Dim y1 As Double
                                     Dim area As Double
                                     Dim areax As Double
-                                    ' align 0 splits the grille along X, otherwise along Y. Here
-                                    ' the position comes straight from PointToClient, with no
-                                    ' AutoScrollPosition or Zoom adjustment before it is compared
+                                    ' align 0 splits the grille along X, otherwise along Y. As in
+                                    ' the other cases, the position is adjusted for
+                                    ' AutoScrollPosition and Zoom before it is compared
                                     ' with SelectedObject.X.
                                     If grilobject(Gril_id).align = 0 Then
-                                        points = DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).X
+                                        points = (DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).X - DesignSurface1.AutoScrollPosition.X) / DesignSurface1.Zoom
                                         points = points - DesignSurface1.SelectedObject.X
                                         points = points / convertGraphLength
                                         Dim len As Double = DesignSurface1.SelectedObject.Width / convertGraphLength / grilobject(Gril_id).num
@@ -426,7 +426,7 @@ Partial Public Class MainWindow
                                         area = DesignSurface1.SelectedObject.Height
                                         areax = len * convertGraphLength
                                     Else
-                                        y1 = DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).Y
+                                        y1 = (DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).Y - DesignSurface1.AutoScrollPosition.Y) / DesignSurface1.Zoom
                                         y1 = y1 - DesignSurface1.SelectedObject.Y
                                         y1 = y1 / convertGraphLength
                                         Dim len As Double = DesignSurface1.SelectedObject.Height / convertGraphLength / grilobject(Gril_id).num
@@ -453,7 +453,7 @@ Partial Public Class MainWindow
                                         Dim area As Double
                                         Dim areax As Double
                                         If grilobject(Gril_id).align = 0 Then
-                                            points = DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).X
+                                            points = (DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).X - DesignSurface1.AutoScrollPosition.X) / DesignSurface1.Zoom
                                             points = points - DesignSurface1.SelectedObject.X
                                             points = points / convertGraphLength
                                             Dim len As Double = DesignSurface1.SelectedObject.Width / convertGraphLength / grilobject(Gril_id).num
@@ -467,7 +467,7 @@ Partial Public Class MainWindow
                                             area = DesignSurface1.SelectedObject.Height
                                             areax = len * convertGraphLength
                                         Else
-                                            y1 = DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).Y
+                                            y1 = (DesignSurface1.PointToClient(New Point(MousePosition.X, MousePosition.Y)).Y - DesignSurface1.AutoScrollPosition.Y) / DesignSurface1.Zoom
                                             y1 = y1 - DesignSurface1.SelectedObject.Y
                                             y1 = y1 / convertGraphLength
                                             Dim len As Double = DesignSurface1.SelectedObject.Height / convertGraphLength / grilobject(Gril_id).num
