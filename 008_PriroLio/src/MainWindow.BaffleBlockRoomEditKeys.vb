@@ -40,7 +40,7 @@ Partial Public Class MainWindow
                For i = 0 To arlBaffleObject.Count - 1 Step 1
                   ' Every baffle is compared, the selected one included, so retyping the current
                   ' name counts as a duplicate and the old name is restored.
-                  If (editbaffleName.Text = arlBaffleObject(i).name) Then
+                  If (editbaffleName.Text.Replace(" ", "_") = arlBaffleObject(i).name) Then
                      MsgBox("This name is already associated with other Baffle object", MsgBoxStyle.Information)
                      ' Baffle_id must index the selected baffle, since its name is the one
                      ' restored.
@@ -50,7 +50,7 @@ Partial Public Class MainWindow
                   End If
                Next
                ' Spaces become underscores only after the duplicate check, so the check compares
-               ' the text as typed.
+               ' the text with its spaces read as underscores.
                editbaffleName.Text = editbaffleName.Text.Replace(" ", "_")
                ' The old entry in the sub-object list is swapped for the new name and reselected,
                ' so the list agrees with the field before the update applies it.
@@ -156,6 +156,11 @@ Partial Public Class MainWindow
             pervaueExist = arlBaffleObject(Baffle_id).percentOpenArea
 
             ' CDbl throws on text that is not a number. The accepted range is 0 to 100 inclusive.
+            If Not IsNumeric(editBafflePerOpenAreaInput.Text) Then
+               MsgBox("Percent Open area for Baffle object must be a number", MsgBoxStyle.Information)
+               editBafflePerOpenAreaInput.Text = pervaueExist
+               Exit Sub
+            End If
             If (CDbl(editBafflePerOpenAreaInput.Text) > 100.0) Then
                MsgBox("Percent Open area for Baffle object can not be greater than 100", MsgBoxStyle.Information)
                editBafflePerOpenAreaInput.Text = pervaueExist
@@ -291,7 +296,7 @@ Partial Public Class MainWindow
                For i = 0 To block_count - 1 Step 1
                   ' The selected block's own entry is included, so its unchanged name is treated
                   ' as a duplicate.
-                  If (editBlockName.Text = blockObject(i).name) Then
+                  If (editBlockName.Text.Replace(" ", "_") = blockObject(i).name) Then
                      MsgBox("This name is already associated with other Block object", MsgBoxStyle.Information)
                      editBlockName.Text = blockObject(Block_id).name
                      Exit Sub
@@ -334,7 +339,7 @@ Partial Public Class MainWindow
             SaveTheScratch()
             'compare the heat gen value with the minimum of 10 watt
 
-            If returntoWatt(CDbl(editblockheatgenInput.Text), editBlockHeatGenUnit.SelectedIndex) < 10 Then
+            If editblockheatgenInput.Text.Length <> 0 AndAlso returntoWatt(CDbl(editblockheatgenInput.Text), editBlockHeatGenUnit.SelectedIndex) < 10 Then
                Select Case editBlockHeatGenUnit.SelectedIndex
                   Case 0
                      MsgBox("Heat load in PDU should be atleast 0.01 KW", MsgBoxStyle.OkOnly, "CoolSim:Warning")
@@ -627,7 +632,7 @@ Partial Public Class MainWindow
          If (Not DesignSurface1.SelectedObject Is Nothing) Then
             ' Room sizes must be above 0. roomUpdate applies them to objRoom before
             ' updateBttn_Click redraws.
-            If CDbl(editroomlen.Text) > 0 Then
+            If IsNumeric(editroomlen.Text) AndAlso CDbl(editroomlen.Text) > 0 Then
                roomUpdate()
                updateBttn_Click(sender, e)
             Else
@@ -772,10 +777,10 @@ Partial Public Class MainWindow
                      ' must not exceed the length of crackObject.
                      If crackObject(i).turningVane Then
                         If crackObject(i).FlowType = 0 Then
-                           ' The typed plenum number is compared directly with the vane height.
+                           ' The typed plenum and the vane height are compared in feet.
                            ' When the vane is clamped, it takes the plenum's unit index, so the
                            ' value and unit stay paired. A vane of 3 with a plenum of 2 becomes 2.
-                           If crackObject(i).TurningVaneHgh > CDbl(editroompt.Text) Then
+                           If returntofeetindex(crackObject(i).TurningVaneHgh, crackObject(i).TurninhVaneHghUnit) > returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex) Then
                               crackObject(i).TurningVaneHgh = CDbl(editroompt.Text)
                               crackObject(i).TurninhVaneHghUnit = editroomptUnit.SelectedIndex
 
@@ -797,7 +802,7 @@ Partial Public Class MainWindow
                For i = 0 To crack_count - 1 Step 1
                   If crackObject(i).turningVane Then
                      If crackObject(i).FlowType = 0 Then
-                        If crackObject(i).TurningVaneHgh > CDbl(editroompt.Text) Then
+                        If returntofeetindex(crackObject(i).TurningVaneHgh, crackObject(i).TurninhVaneHghUnit) > returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex) Then
                            crackObject(i).TurningVaneHgh = CDbl(editroompt.Text)
                            crackObject(i).TurninhVaneHghUnit = editroomptUnit.SelectedIndex
 
