@@ -71,6 +71,7 @@ Partial Public Class MainWindow
 
         objStreamReader = New StreamReader(tilefilename)
         objStreamReader2 = New StreamReader(tileadaptivefilename)
+        Try
         RegexToDoLineFeed = New Regex(" = ")
         RegexToDoLineFeed1 = New Regex(" = ")
         count = 0
@@ -111,8 +112,10 @@ Partial Public Class MainWindow
                 Next
             End If
         Next
-        objStreamReader.Close()
-        objStreamReader2.Close()
+        Finally
+            objStreamReader.Close()
+            objStreamReader2.Close()
+        End Try
 
     End Sub
 
@@ -139,6 +142,7 @@ Partial Public Class MainWindow
         End If
 
         objStreamReader = New StreamReader(grillfilename)
+        Try
         RegexToDoLineFeed = New Regex(" = ")
         count = 0
         For i = 0 To gril_count - 1 Step 1
@@ -155,7 +159,9 @@ Partial Public Class MainWindow
                 objStreamReader.ReadLine()
             End If
         Next
-        objStreamReader.Close()
+        Finally
+            objStreamReader.Close()
+        End Try
 
     End Sub
 
