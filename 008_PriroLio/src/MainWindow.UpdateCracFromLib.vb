@@ -77,7 +77,7 @@ Partial Public Class MainWindow
             Dim ccName As String = ccDir & "\" & name & ".def"
             If File.Exists(ccName) Then
 
-                Dim textRead As StreamReader = New StreamReader(ccName)
+                Using textRead As StreamReader = New StreamReader(ccName)
 
                 ' The first eight lines are a header not used here; the version is the ninth line.
                 textRead.ReadLine()
@@ -99,7 +99,7 @@ Partial Public Class MainWindow
                     ' Both newer formats carry one extra line after the version, which this loader
                     ' skips.
                     If cVersion <> "1.006" Then
-                        newVersion = 1.1
+                        newVersion = If(cVersion = "1.1", 1.1, 1.0052)
                         textRead.ReadLine()
                     Else
                         newVersion = 1.006
@@ -530,8 +530,8 @@ Partial Public Class MainWindow
                 ' The colour line is a signed ARGB integer.
                 editCrackColor.BackColor = Color.FromArgb(CInt(textRead.ReadLine()))
 
-                ' Stored flags are read only for 1.006 files. Because a "1.0052" file is loaded as
-                ' 1.1, it takes the Else branch and gets flags derived from the capacity control.
+                ' Stored flags are read only for 1.0052 and 1.006 files. Other files take the Else
+                ' branch and get flags derived from the capacity control.
                 If (newVersion = 1.0052 Or newVersion = 1.006) Then
 
                     crackObject(Crac_id).libcool = CBool(textRead.ReadLine())
@@ -593,6 +593,7 @@ Partial Public Class MainWindow
 
 
                 textRead.Close()
+                End Using
 
             Else
 
