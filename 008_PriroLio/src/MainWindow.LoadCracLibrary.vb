@@ -119,6 +119,7 @@ Partial Public Class MainWindow
                 crackObject.Name = "Legacy"
                 newobject.Add(crackObject)
                 Dim Reader As New IO.StreamReader(Filex)
+                Try
                 Dim legacyLib As Welvoro.CoolSim.Legacy.InputStreamIntercept = Welvoro.CoolSim.Legacy.ConverterUtils.KickoffReader(Reader)
 
                 ' The file is purely positional, with no keys, so every ReadLine below must stay
@@ -133,15 +134,15 @@ Partial Public Class MainWindow
                 CracLegLine = legacyLib.ReadLine ' load
                 CracLegLine = legacyLib.ReadLine ' not used
                 tempstring = legacyLib.ReadLine ' version
-                ' This yields 1.006 for "1.006", and 1.1 for both "1.0052" and "1.1", each of
-                ' which has one extra line to skip. Any other text, including "1.005", yields
+                ' This yields 1.006, 1.0052 or 1.1 for the same text, each of which has one
+                ' extra line to skip. Any other text, including "1.005", yields
                 ' 1.005 with no extra line. Later branches test these stored values, not the raw
                 ' string.
                 If tempstring <> "1.006" And tempstring <> "1.0052" And tempstring <> "1.1" Then
                     libLegFormatVersion = 1.005
                 Else
                     If tempstring <> "1.006" Then
-                        libLegFormatVersion = 1.1
+                        libLegFormatVersion = If(tempstring = "1.1", 1.1, 1.0052)
                         CracLegLine = legacyLib.ReadLine ' not used
                     Else
                         libLegFormatVersion = 1.006
@@ -225,7 +226,7 @@ Partial Public Class MainWindow
 
                 Dim tempCracVaneOnIf As Welvoro.Comm.Atoms.BoolComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).turningVane", crackObject), Welvoro.Comm.Atoms.BoolComm)
 
-                tempCracVaneOnIf.Value = (legacyLib.ReadLine().ToLower Is "false")
+                tempCracVaneOnIf.Value = CBool(legacyLib.ReadLine())
                 Dim tempCracVaneOptions As New Welvoro.Comm.Atoms.StringComm
                 tempCracVaneOptions.Name = "CRAC Vane Options"
                 crackObject.Add(tempCracVaneOptions)
@@ -304,8 +305,8 @@ Partial Public Class MainWindow
                 For i = 0 To CracSpeciModule.num - 1
                     data1(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
                     data2(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
-                    ' The extra three columns are read only for files stored as 1.006 or 1.1,
-                    ' which include "1.0052" files. For 1.005 files data3 to data5 are not read
+                    ' The extra three columns are read only for files stored as 1.0052, 1.006 or
+                    ' 1.1. For 1.005 files data3 to data5 are not read
                     ' from the file, yet they are still written to each Data entry below.
                     If libLegFormatVersion = 1.0052 Or libLegFormatVersion = 1.006 Or libLegFormatVersion = 1.1 Then
                         CracSpeciModule.data3(i) = Convert.ToDouble(legacyLib.ReadLine, numsep)
@@ -344,9 +345,9 @@ Partial Public Class MainWindow
                     ' The file's unit is set before the value is assigned, and only afterwards is
                     ' PreferredUnits switched. Reordering these lines would assign the value under
                     ' the wrong unit. The same pattern repeats for data2 to data5.
-                    tempPerfData1.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tmUnit)
-                    tempPerfData1.PreferredValue = data1(i)
                     tempPerfData1.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tempu)
+                    tempPerfData1.PreferredValue = data1(i)
+                    tempPerfData1.PreferredUnits = Welvoro.CoolSim.Legacy.ConverterUtils.m_quantityToUnits(Welvoro.CoolSim.Legacy.ConverterUtils.Quantities.Temperature)(tmUnit)
                     Dim tempPerfData2 As Welvoro.Comm.Atoms.DoubleComm = CType(Welvoro.CoolSim.Legacy.ConverterUtils.GetCommFromVar("crackObject(i).pCurve.data2(dts)", tempPerfData), Welvoro.Comm.Atoms.DoubleComm)
                     ' The method decides what data2 holds: 0 is cooling capacity in heat units, 1
                     ' is an absolute temperature and 2 is a temperature difference. Any other
@@ -595,8 +596,8 @@ Partial Public Class MainWindow
                     ptempdropObj.Value = False
                     psuptempObj.Value = False
                 End If
-                ' This is reached only when every read succeeded. An exception above leaves the
-                ' reader open.
+                ' This is reached only when every read succeeded. An exception above still closes
+                ' the reader in the Finally block below.
                 legacyLib.Close()
 
                 newobject.RefreshFromLegacy(library.CurrentContext)
@@ -608,6 +609,9 @@ Partial Public Class MainWindow
                 ' library, using the same context.
                 library.InsertInLibrary("CRAC_Catalog", newobject, library.CurrentContext)
                 library.CurrentContext.CurrentApplication.GetRecycleLibrary().RecycleObject(newobject, library.CurrentContext)
+                Finally
+                    Reader.Close()
+                End Try
             End If
         Next
 
