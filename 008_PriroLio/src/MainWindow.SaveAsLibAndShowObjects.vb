@@ -28,6 +28,7 @@ Partial Public Class MainWindow
 
         Dim fs As New FileStream(str, FileMode.Create)
         Dim h_file As New StreamWriter(fs)
+        Try
 
         h_file.WriteLine("************************************************************************")
         h_file.WriteLine("********************CoolSim Version 1.1.0*******************************")
@@ -266,8 +267,10 @@ Partial Public Class MainWindow
             h_file.WriteLine("False")
         End If
 
-        h_file.Close()
-        fs.Close()
+        Finally
+            h_file.Close()
+            fs.Close()
+        End Try
 
         MsgBox("""" & crackObject(Crac_id).name & """ has been added to the Database as """ & userDefName & """ .", MsgBoxStyle.Information, "CoolSim - Database")
 
@@ -492,6 +495,9 @@ Partial Public Class MainWindow
                         Next
                         For j = 0 To SupCoolobject(i).num - 1
                             If SupCoolobject(i).fan1object(j) IsNot Nothing Then designsurface1.DeleteObject(SupCoolobject(i).fan1object(j))
+                        Next
+                        For j = 0 To SupCoolobject(i).num - 1
+                            If SupCoolobject(i).coilObject(j) IsNot Nothing Then designsurface1.DeleteObject(SupCoolobject(i).coilObject(j))
                         Next
                         For j = 0 To SupCoolobject(i).num - 1
                             If SupCoolobject(i).cross_statobject(j) IsNot Nothing Then designsurface2.DeleteObject(SupCoolobject(i).cross_statobject(j))
