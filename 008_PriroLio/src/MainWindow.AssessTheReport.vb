@@ -790,7 +790,7 @@ Partial Public Class MainWindow
                                 ' Without servers, the rack-level figures count only when
                                 ' IndividualFlag is 1. Any other value adds nothing for this
                                 ' segment.
-                                If (obj_rack.IndividualFlag = 1) Then
+                                If (obj_rack IsNot Nothing AndAlso obj_rack.IndividualFlag = 1) Then
                                     cfm_sup_crac = cfm_sup_crac + Math.Round(returntoCFM(obj_rack.FlowRate, obj_rack.FlowRateUnit), 0)
                                     If (rackObject(checkIntFun).thermalCond = 0) Then
                                         cool_crac1 = Math.Round(cool_crac1 + ((suppdensity * 16.019 / 1.225) * (returntoWatt(obj_rack.HeatLoad, obj_rack.HeatLoadUnit)) / 1000), 2)
