@@ -349,9 +349,9 @@ Partial Public Class MainWindow
         'check for enter key code
         If e.KeyValue = Keys.Enter Then
             If DesignSurface1.SelectedObject IsNot Nothing Then
-                ' Unlike the length and width handlers, this one does not rebuild the inl and out
-                ' sizes or offsets, although they depend on Hgh for FlowType 1 and 2.
-                updateBttn_Click(sender, e)
+                ' The length handler updates the opening and rebuilds the inl and out sizes and
+                ' offsets, which depend on Hgh for FlowType 1 and 2.
+                editcracklenInput_Keydown(sender, e)
             End If
         End If
     End Sub
