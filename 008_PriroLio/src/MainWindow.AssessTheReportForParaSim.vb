@@ -793,7 +793,7 @@ Partial Public Class MainWindow
                             ' When there is no server list, rack-level values are used only if
                             ' IndividualFlag is 1; otherwise this unit adds nothing.
                             If arrServerInfo.Count = 0 Then
-                                If objRackBuilderVO.IndividualFlag = 1 Then
+                                If Not objRackBuilderVO Is Nothing AndAlso objRackBuilderVO.IndividualFlag = 1 Then
                                     halon_sup_cfm = halon_sup_cfm + Math.Round(returntoCFM(objRackBuilderVO.FlowRate, objRackBuilderVO.FlowRateUnit), 0)
                                     If (rackObject(i).thermalCond = 0) Then
                                         halon_sup_cool = Math.Round(halon_sup_cool + ((dens * 16.019) / 1.225) * returntoWatt(objRackBuilderVO.HeatLoad, objRackBuilderVO.HeatLoadUnit) / 1000, 2)
