@@ -170,11 +170,12 @@ Partial Public Class MainWindow
                         End If
                         If SupCoolobject(i).coolSpec = 0 Then
                             If SupCoolobject(i).inds Then
-                                ' coolSpec 0 adds the capacity divided by 1000. The other specs
-                                ' add the ton results of the formulas used in the CRAC loop.
-                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(j), SupCoolobject(i).coolCapUnit(j)) / 1000.0), 2)
+                                ' coolSpec 0 adds the capacity converted to tons at 3517 W per ton.
+                                ' The other specs add the ton results of the formulas used in the
+                                ' CRAC loop.
+                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(j), SupCoolobject(i).coolCapUnit(j)) / 3517.0), 2)
                             Else
-                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(0), SupCoolobject(i).coolCapUnit(0)) / 1000.0), 2)
+                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(0), SupCoolobject(i).coolCapUnit(0)) / 3517.0), 2)
                             End If
                         End If
                         If SupCoolobject(i).coolSpec = 1 Then
@@ -281,9 +282,9 @@ Partial Public Class MainWindow
                         End If
                         If SupCoolobject(i).coolSpec = 0 Then
                             If SupCoolobject(i).inds Then
-                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(j), SupCoolobject(i).coolCapUnit(j)) / 1000.0), 2)
+                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(j), SupCoolobject(i).coolCapUnit(j)) / 3517.0), 2)
                             Else
-                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(0), SupCoolobject(i).coolCapUnit(0)) / 1000.0), 2)
+                                crackloadwatt = Math.Round(crackloadwatt + (returntoWatt(SupCoolobject(i).coolCap(0), SupCoolobject(i).coolCapUnit(0)) / 3517.0), 2)
                             End If
                         End If
                         If SupCoolobject(i).coolSpec = 1 Then
@@ -397,7 +398,7 @@ Partial Public Class MainWindow
                         Else
                             slop = returntoFah1(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
                         End If
-                        krate = returntoCFM(rackObject(i).flowRate(j), rackObject(i).flowRateUnit(j)) * 60.0 * 0.24 * slop
+                        krate = returntoCFM(rackObject(i).flowRate(If(rackObject(i).inds, j, 0)), rackObject(i).flowRateUnit(If(rackObject(i).inds, j, 0))) * 60.0 * 0.24 * slop
                         ' The Btu/h figure is multiplied by the same 39.758/(°F + 460) density and
                         ' divided by 3412.3 Btu/h per kW. Example at 500 CFM and a 20 °F rise: 500
                         ' × 60 × 0.24 × 20 = 144000, then × 39.758/540 ≈ 10602 Btu/h, which is
@@ -446,6 +447,7 @@ Partial Public Class MainWindow
             End If
         Next
         blockcount = crackcount
+        bldgheatgen = crackloadwatt
 
         crackcount = 0
         flowpercrack = 0
