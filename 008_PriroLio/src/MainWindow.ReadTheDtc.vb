@@ -29,7 +29,7 @@ Partial Public Class MainWindow
         Dim openp As String
 
         openp = path + openText
-        Dim myfile As New StreamReader(openp)
+        Using myfile As New StreamReader(openp)
 
         dummyblock = Nothing
         dummytile1 = Nothing
@@ -1289,6 +1289,7 @@ Partial Public Class MainWindow
 
         End Try
         myfile.Close()
+        End Using
 
 
         Dim crackcheckflag As Integer = 0
