@@ -898,14 +898,14 @@ Partial Public Class MainWindow
 
         ' For Tile Leakage 
         Try
-            ' Tile leakage values are written through WriteLine directly, without Info.
+            ' Tile leakage flags and unit are written through WriteLine directly; flow rates use Info.
             sr_dtc.WriteLine()
             sr_dtc.WriteLine("Tile Leakage Parameters")
             sr_dtc.WriteLine(objTileLeakage.LeakageFlag)
             sr_dtc.WriteLine(objTileLeakage.FlowrateFlag)
             sr_dtc.WriteLine(objTileLeakage.VolumetricFlowrateFlag)
-            sr_dtc.WriteLine(objTileLeakage.Flowrate)
-            sr_dtc.WriteLine(objTileLeakage.VolumetricFlowrate)
+            sr_dtc.WriteLine(System.Convert.ToString(objTileLeakage.Flowrate, Info))
+            sr_dtc.WriteLine(System.Convert.ToString(objTileLeakage.VolumetricFlowrate, Info))
             sr_dtc.WriteLine(objTileLeakage.VolumetricFlowrateUnit)
         Catch ex As Exception
         End Try
