@@ -80,11 +80,14 @@ Partial Public Class MainWindow
             x_unit = x_unit + dx
             z_unit = z_unit + dz
             Dim h, g, k As Integer
+            k = crack_count + 1
             For h = 0 To crack_count - 1
-                ' One pass over the names. A clash is replaced by CRAC_ plus crack_count + 1; the
-                ' new name is not checked again.
+                ' A clash is replaced by CRAC_ plus k, starting at crack_count + 1; k then grows
+                ' and the names are checked again from the start.
                 If (crackName.Text = crackObject(h).name) Then
-                    crackName.Text = "CRAC_" + (crack_count + 1).ToString
+                    crackName.Text = "CRAC_" + k.ToString
+                    k += 1
+                    h = -1
                 End If
             Next
             Dim crac_start_ox, crac_start_oy, crac_end_ox, crac_end_oy, ctls, ctrs As Double
@@ -372,8 +375,8 @@ Partial Public Class MainWindow
 
             ' Reverses the mapping at 242 to get feet on the grid. The result is then stored in
             ' the source unit's own X and Y units.
-            crackObject(crack_count).XPos = snapToGrid(((ox) - (Origin_x) - sdx) / convertGraphLength, 0)
-            crackObject(crack_count).YPos = snapToGrid(((oy) - (Origin_y) - sdz) / convertGraphLength, 2)
+            crackObject(crack_count).XPos = snapToGrid(((ox) - (Origin_x)) / convertGraphLength, 0)
+            crackObject(crack_count).YPos = snapToGrid(((oy) - (Origin_y)) / convertGraphLength, 2)
 
 
             crackObject(crack_count).XPos = returnUsingUnit(crackObject(crack_count).XPos, crackObject(crack_count).Xunit)
