@@ -194,7 +194,6 @@ Partial Public Class MainWindow
                 rackObject(rack_count).expectrise(i) = rackObject(Rack_id).expectrise(i)
                 rackObject(rack_count).expectriseunit(i) = rackObject(Rack_id).expectriseunit(i)
             Next
-            rackObject(rack_count).flowRate = rackObject(Rack_id).flowRate
             rackObject(rack_count).flowunit = rackObject(Rack_id).flowunit
             rackObject(rack_count).thermalCond = rackObject(Rack_id).thermalCond
             rackObject(rack_count).color = rackObject(Rack_id).color
@@ -255,6 +254,7 @@ Partial Public Class MainWindow
             ' 0.00005, which passes. A height of 0 makes c / b1 infinite, so the height test never
             ' fails in that case.
             If (intersect(reg, -1, -1, -1, rack_count, -1, -1, -1, -1, copy_intersect) = True) Or ((1 - (c / b1)) > 0.0001) Then
+                reg.Dispose()
                 MsgBox("Newly created object is going out of Room", MsgBoxStyle.Information)
                 For i = 0 To rackObject(rack_count).num - 2
                     Me.DesignSurface1.DeleteObject(rackObject(rack_count).lineObject(i))
@@ -284,6 +284,7 @@ Partial Public Class MainWindow
                 editPanel.Visible = False
                 Exit For
             Else
+                reg.Dispose()
                 rack_count = rack_count + 1
                 rackname.Text = "RackRow_" & rack_count.ToString
                 ' The new copy becomes the selection before the next pass reads editRackHgh and
@@ -460,7 +461,7 @@ Partial Public Class MainWindow
             Dim graphic As New PriroLio.GraphicObjects.RectangleGraphic(x1, y1, temp1, temp)
             graphic.LineWidth = Me.line_width / 5
             graphic.LineColor = Color.Black
-            Dim reg As New System.Drawing.Region
+            Dim reg As System.Drawing.Region
             Dim newGraphicobject As PriroLio.GraphicObjects.GraphicObject = graphic
 
             Pat.Reset()
@@ -470,6 +471,7 @@ Partial Public Class MainWindow
             ' A single test covers both leaving the room and overlapping other objects. tile_count
             ' is passed as the new tile's index.
             If intersect(reg, -1, -1, -1, -1, tile_count, -1, -1, -1, copy_intersect) = True Then
+                reg.Dispose()
                 MsgBox("Newly created object is either out of Room or intersecting with other objects", MsgBoxStyle.Information)
                 For i = 0 To tileobject(tile_count).lineobject2.Length - 2
                     Me.DesignSurface1.DeleteObject(tileobject(tile_count).lineobject2(i))
@@ -487,6 +489,7 @@ Partial Public Class MainWindow
                 editPanel.Visible = False
                 Exit For
             Else
+                reg.Dispose()
                 tile_count = tile_count + 1
                 tileName.Text = "TileRow_" & tile_count.ToString
                 ' The new copy becomes the selection, so the edit panel is loaded from it before
