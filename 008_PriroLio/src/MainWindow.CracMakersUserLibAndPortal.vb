@@ -30,11 +30,10 @@ Partial Public Class MainWindow
                         Array.Sort(CrackLibFiles)
                         cracType.Items.Clear()
                         For j = 0 To CrackLibFiles.Length - 1
-                            ' This strips the folder, then removes the last dot plus three
-                            ' characters. It expects every file to have a three-letter extension,
+                            ' This strips the folder, then the extension after the last dot,
                             ' e.g. "...\Apc\Unit5.jou" becomes "Unit5".
                             CrackLibFiles(j) = CrackLibFiles(j).Remove(0, CrackLibFiles(j).LastIndexOf("\") + 1)
-                            CrackLibFiles(j) = CrackLibFiles(j).Remove(CrackLibFiles(j).LastIndexOf("."), 4)
+                            CrackLibFiles(j) = System.IO.Path.GetFileNameWithoutExtension(CrackLibFiles(j))
                             cracType.Items.Add(CrackLibFiles(j))
 
                         Next
@@ -65,7 +64,7 @@ Partial Public Class MainWindow
                         For j = 0 To CrackLibFiles.Length - 1
                             fileType = ParseUserLib(CrackLibFiles(j), crackObject(Crac_id).FlowType)
                             CrackLibFiles(j) = CrackLibFiles(j).Remove(0, CrackLibFiles(j).LastIndexOf("\") + 1)
-                            CrackLibFiles(j) = CrackLibFiles(j).Remove(CrackLibFiles(j).LastIndexOf("."), 4)
+                            CrackLibFiles(j) = System.IO.Path.GetFileNameWithoutExtension(CrackLibFiles(j))
 
                             ' New-Lib is left out by name, because ParseUserLib returns 0 for it
                             ' without reading it. Only files whose flow type matches the unit's
@@ -127,7 +126,7 @@ Partial Public Class MainWindow
                             cracType.Items.Clear()
                             For j = 0 To CrackLibFiles.Length - 1
                                 CrackLibFiles(j) = CrackLibFiles(j).Remove(0, CrackLibFiles(j).LastIndexOf("\") + 1)
-                                CrackLibFiles(j) = CrackLibFiles(j).Remove(CrackLibFiles(j).LastIndexOf("."), 4)
+                                CrackLibFiles(j) = System.IO.Path.GetFileNameWithoutExtension(CrackLibFiles(j))
                                 cracType.Items.Add(CrackLibFiles(j))
                             Next
                         End If
@@ -160,7 +159,7 @@ Partial Public Class MainWindow
 
                                 fileType = ParseUserLib(CrackLibFiles(j), crackObject(Crac_id).FlowType)
                                 CrackLibFiles(j) = CrackLibFiles(j).Remove(0, CrackLibFiles(j).LastIndexOf("\") + 1)
-                                CrackLibFiles(j) = CrackLibFiles(j).Remove(CrackLibFiles(j).LastIndexOf("."), 4)
+                                CrackLibFiles(j) = System.IO.Path.GetFileNameWithoutExtension(CrackLibFiles(j))
                                 If (CrackLibFiles(j) <> "New-Lib") And fileType = crackObject(Crac_id).FlowType Then
                                     cracType.Items.Add(CrackLibFiles(j))
                                 End If
