@@ -489,15 +489,11 @@ Partial Public Class MainWindow
 
                                     For index = 0 To files.Length - 1
 
-                                        ' For "...\CRAC_Lib\Unit A.txt" the first Remove leaves
-                                        ' "Unit A.txt", and the second removes four characters
-                                        ' from the last dot, giving "Unit A". Each file name needs
-                                        ' a dot followed by exactly three characters. With no dot
-                                        ' or a shorter extension, Remove throws
-                                        ' ArgumentOutOfRangeException. A longer extension leaves
-                                        ' its last characters on the name.
+                                        ' For "...\CRAC_Lib\Unit A.txt" the Remove leaves
+                                        ' "Unit A.txt", and the extension after the last dot is
+                                        ' then dropped, giving "Unit A". A name with no dot is kept.
                                         files(index) = files(index).Remove(0, files(index).LastIndexOf("\") + 1)
-                                        files(index) = files(index).Remove(files(index).LastIndexOf("."), 4)
+                                        files(index) = System.IO.Path.GetFileNameWithoutExtension(files(index))
 
                                         ' Files named New-Lib are left out of the list.
                                         If files(index) <> "New-Lib" Then
