@@ -153,11 +153,9 @@ Partial Public Class MainWindow
                             cracType.Items.Clear()
                             For i = 0 To myfiles.Length - 1
                                 myfiles(i) = myfiles(i).Remove(0, myfiles(i).LastIndexOf("\") + 1)
-                                ' Cutting 4 characters from the last dot assumes a three-letter
-                                ' extension, e.g. "<dir>\Model1.xml" becomes "Model1.xml" and then
-                                ' "Model1". A file name without a dot makes Remove throw, so every
-                                ' file in the folder needs a dot and a three-letter extension.
-                                myfiles(i) = myfiles(i).Remove(myfiles(i).LastIndexOf("."), 4)
+                                ' The extension after the last dot is dropped, e.g. "<dir>\Model1.xml"
+                                ' becomes "Model1.xml" and then "Model1". A name with no dot is kept.
+                                myfiles(i) = System.IO.Path.GetFileNameWithoutExtension(myfiles(i))
                                 cracType.Items.Add(myfiles(i))
                             Next i
                         End If
@@ -179,7 +177,7 @@ Partial Public Class MainWindow
                             cracType.Items.Clear()
                             For i = 0 To myfiles.Length - 1
                                 myfiles(i) = myfiles(i).Remove(0, myfiles(i).LastIndexOf("\") + 1)
-                                myfiles(i) = myfiles(i).Remove(myfiles(i).LastIndexOf("."), 4)
+                                myfiles(i) = System.IO.Path.GetFileNameWithoutExtension(myfiles(i))
                                 cracType.Items.Add(myfiles(i))
                             Next i
 
@@ -211,7 +209,7 @@ Partial Public Class MainWindow
                                 filetype = ParseUserLib(myfiles(i), crackObject(Crac_id).FlowType)
 
                                 myfiles(i) = myfiles(i).Remove(0, myfiles(i).LastIndexOf("\") + 1)
-                                myfiles(i) = myfiles(i).Remove(myfiles(i).LastIndexOf("."), 4)
+                                myfiles(i) = System.IO.Path.GetFileNameWithoutExtension(myfiles(i))
                                 If (myfiles(i) <> "New-Lib") And (filetype = crackObject(Crac_id).FlowType) Then
                                     cracType.Items.Add(myfiles(i))
                                 End If
@@ -291,7 +289,7 @@ Partial Public Class MainWindow
                             For i = 0 To myfiles.Length - 1
 
                                 myfiles(i) = myfiles(i).Remove(0, myfiles(i).LastIndexOf("\") + 1)
-                                myfiles(i) = myfiles(i).Remove(myfiles(i).LastIndexOf("."), 4)
+                                myfiles(i) = System.IO.Path.GetFileNameWithoutExtension(myfiles(i))
                                 cracType.Items.Add(myfiles(i))
                             Next i
 
@@ -317,7 +315,7 @@ Partial Public Class MainWindow
                                 filetype = ParseUserLib(myfiles(i), crackObject(Crac_id).FlowType)
 
                                 myfiles(i) = myfiles(i).Remove(0, myfiles(i).LastIndexOf("\") + 1)
-                                myfiles(i) = myfiles(i).Remove(myfiles(i).LastIndexOf("."), 4)
+                                myfiles(i) = System.IO.Path.GetFileNameWithoutExtension(myfiles(i))
                                 If (myfiles(i) <> "New-Lib") And (filetype = crackObject(Crac_id).FlowType) Then
                                     cracType.Items.Add(myfiles(i))
                                 End If
@@ -374,7 +372,7 @@ Partial Public Class MainWindow
                             cracType.Items.Clear()
                             For i = 0 To myfiles.Length - 1
                                 myfiles(i) = myfiles(i).Remove(0, myfiles(i).LastIndexOf("\") + 1)
-                                myfiles(i) = myfiles(i).Remove(myfiles(i).LastIndexOf("."), 4)
+                                myfiles(i) = System.IO.Path.GetFileNameWithoutExtension(myfiles(i))
                                 cracType.Items.Add(myfiles(i))
                             Next i
                         End If
@@ -399,7 +397,7 @@ Partial Public Class MainWindow
                                 filetype = ParseUserLib(myfiles(i), crackObject(Crac_id).FlowType)
 
                                 myfiles(i) = myfiles(i).Remove(0, myfiles(i).LastIndexOf("\") + 1)
-                                myfiles(i) = myfiles(i).Remove(myfiles(i).LastIndexOf("."), 4)
+                                myfiles(i) = System.IO.Path.GetFileNameWithoutExtension(myfiles(i))
                                 If (myfiles(i) <> "New-Lib") And (filetype = crackObject(Crac_id).FlowType) Then
                                     cracType.Items.Add(myfiles(i))
                                 End If
