@@ -206,10 +206,7 @@ Partial Public Class MainWindow
                         ' Reduces each entry to its bare file name, e.g.
                         ' "...\CRAC_Lib\APC\ABC.txt" becomes "ABC".
                         entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                        ' Removes four characters from the last dot, so library file names need a
-                        ' dot and a three-letter extension. A name without a dot makes Remove
-                        ' throw.
-                        entropyString(i_string) = entropyString(i_string).Remove(entropyString(i_string).LastIndexOf("."), 4)
+                        entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
                         ' A saved name of "New" stops the search with _file still False, so the
                         ' unit is read as a new user-defined one without a message.
                         If cracname <> "New" Then
@@ -230,7 +227,7 @@ Partial Public Class MainWindow
                     liblen = entropyString.Length - 1
                     For i_string = 0 To liblen
                         entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                        entropyString(i_string) = entropyString(i_string).Remove(entropyString(i_string).LastIndexOf("."), 4)
+                        entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
                         If cracname <> "New" Then
                             If entropyString(i_string) <> cracname Then
                                 _file = False
@@ -249,7 +246,7 @@ Partial Public Class MainWindow
                     liblen = entropyString.Length - 1
                     For i_string = 0 To liblen
                         entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                        entropyString(i_string) = entropyString(i_string).Remove(entropyString(i_string).LastIndexOf("."), 4)
+                        entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
                         If cracname <> "New" Then
                             If entropyString(i_string) <> cracname Then
                                 _file = False
@@ -271,7 +268,7 @@ Partial Public Class MainWindow
                         liblen = entropyString.Length - 1
                         For i_string = 0 To liblen
                             entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                            entropyString(i_string) = entropyString(i_string).Remove(entropyString(i_string).LastIndexOf("."), 4)
+                            entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
                             If cracname <> "New" Then
                                 If entropyString(i_string) <> cracname Then
                                     _file = False
