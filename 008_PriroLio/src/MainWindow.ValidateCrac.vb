@@ -221,11 +221,10 @@ Partial Public Class MainWindow
 
                 If cracLtyp = "Liebert" Then
                     For m = 0 To straFiles.Length - 1  'Remove CRAC file name from path
-                        ' Strips the folder, then removes four characters from the last dot, which
-                        ' assumes a three-letter extension: "Unit.txt" gives "Unit". A file name
-                        ' with no dot makes Remove throw.
+                        ' Strips the folder, then the extension after the last dot: "Unit.txt"
+                        ' gives "Unit". A file name with no dot is kept.
                         straFiles(m) = straFiles(m).Remove(0, straFiles(m).LastIndexOf("\") + 1)
-                        straFiles(m) = straFiles(m).Remove(straFiles(m).LastIndexOf("."), 4)
+                        straFiles(m) = System.IO.Path.GetFileNameWithoutExtension(straFiles(m))
                         ' A name of "New" stops the search with udef1 still False.
                         If cracLnam <> "New" Then
                             If straFiles(m) <> cracLnam Then
@@ -246,7 +245,7 @@ Partial Public Class MainWindow
                     straFiles = Directory.GetFiles(straDir)
                     For m = 0 To straFiles.Length - 1
                         straFiles(m) = straFiles(m).Remove(0, straFiles(m).LastIndexOf("\") + 1)
-                        straFiles(m) = straFiles(m).Remove(straFiles(m).LastIndexOf("."), 4)
+                        straFiles(m) = System.IO.Path.GetFileNameWithoutExtension(straFiles(m))
                         If cracLnam <> "New" Then
                             If straFiles(m) <> cracLnam Then
                                 udef1 = False
@@ -267,7 +266,7 @@ Partial Public Class MainWindow
                     straFiles = Directory.GetFiles(straDir)
                     For m = 0 To straFiles.Length - 1
                         straFiles(m) = straFiles(m).Remove(0, straFiles(m).LastIndexOf("\") + 1)
-                        straFiles(m) = straFiles(m).Remove(straFiles(m).LastIndexOf("."), 4)
+                        straFiles(m) = System.IO.Path.GetFileNameWithoutExtension(straFiles(m))
                         If cracLnam <> "New" Then
                             If straFiles(m) <> cracLnam Then
                                 udef1 = False
@@ -291,7 +290,7 @@ Partial Public Class MainWindow
                         straFiles = Directory.GetFiles(straDir)
                         For m = 0 To straFiles.Length - 1
                             straFiles(m) = straFiles(m).Remove(0, straFiles(m).LastIndexOf("\") + 1)
-                            straFiles(m) = straFiles(m).Remove(straFiles(m).LastIndexOf("."), 4)
+                            straFiles(m) = System.IO.Path.GetFileNameWithoutExtension(straFiles(m))
                             ' Here "New" neither matches nor stops the loop, so udef1 ends False.
                             If cracLnam <> "New" Then
                                 If straFiles(m) <> cracLnam Then
