@@ -1801,10 +1801,8 @@ Partial Public Class MainWindow
 
             For i As Integer = 0 To libName2.Length - 1
                 libName2(i) = libName2(i).Remove(0, libName2(i).LastIndexOf("\") + 1)
-                ' Remove takes exactly four characters from the last dot. Example: "Foo.lib"
-                ' becomes "Foo". A name whose last dot has fewer than three characters after it
-                ' makes Remove throw.
-                libName2(i) = libName2(i).Remove(libName2(i).LastIndexOf("."), 4)
+                ' The extension after the last dot is dropped. Example: "Foo.lib" becomes "Foo".
+                libName2(i) = System.IO.Path.GetFileNameWithoutExtension(libName2(i))
                 If libName2(i) <> "New-Lib" Then
                     strmwrt.WriteLine(libName2(i))
                 End If
