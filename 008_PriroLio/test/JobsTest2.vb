@@ -153,6 +153,14 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub AnEmptiedPduFlowRateIsStoredAsNoFlow()
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        m.editblockflowRate.Text = ""
+        Run(m, "editblockflowRate_Leave", m.editblockflowRate, EventArgs.Empty)
+        Assert.AreEqual(0.0, CDbl(CType(Field(m, "blockObject"), Array).GetValue(0).flow))
+    End Sub
+
+    <TestMethod>
     Public Sub ExportToAirpakWritesTheModelScriptInTheChosenFolder()
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
         m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "export.jou"))
