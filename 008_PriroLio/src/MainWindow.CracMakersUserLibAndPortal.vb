@@ -214,7 +214,7 @@ Partial Public Class MainWindow
                 ' line fewer before the flow type and always report type 0.
                 If Libversion <> "1.006" And Libversion <> "1.0052" And Libversion <> "1.1" Then
                     version = 1.005
-                ElseIf Libversion <> "1.006" Then
+                ElseIf Libversion = "1.1" Then
                     version = 1.1
                     vReadText = StreamReader.ReadLine
                 Else
