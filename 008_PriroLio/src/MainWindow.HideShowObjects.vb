@@ -65,6 +65,11 @@ Partial Public Class MainWindow
                             End If
                         Next
                         For j = 0 To SupCoolobject(i).num - 1
+                            If SupCoolobject(i).coilObject(j) IsNot Nothing Then
+                                DesignSurface1.DeleteObject(SupCoolobject(i).coilObject(j))
+                            End If
+                        Next
+                        For j = 0 To SupCoolobject(i).num - 1
                             If SupCoolobject(i).fan2object(j) IsNot Nothing Then
                                 DesignSurface1.DeleteObject(SupCoolobject(i).fan2object(j))
                             End If
