@@ -164,10 +164,10 @@ Partial Public Class MainWindow
                 ' handles non-empty text.
                 If editTileName.Text.Length <> Nothing Then
                     ' The loop includes the tile being edited, so pressing Enter on its unchanged
-                    ' name reports a duplicate and restores it. The match uses the text as typed,
-                    ' before spaces become underscores.
+                    ' name reports a duplicate and restores it. The match reads the text's spaces
+                    ' as the underscores they become.
                     For i = 0 To tile_count - 1
-                        If editTileName.Text = tileobject(i).name Then
+                        If editTileName.Text.Replace(" ", "_") = tileobject(i).name Then
                             MsgBox("This name is already associated with other Tile object", MsgBoxStyle.OkOnly + MsgBoxStyle.Information)
                             editTileName.Text = tileobject(Tile_id).name
                             Return
@@ -285,10 +285,10 @@ Partial Public Class MainWindow
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 Dim i As Integer
                 ' Same rules as for tile names: non-empty text, the loop covers the rack being
-                ' edited, and the match is made before spaces become underscores.
+                ' edited, and the match reads spaces as the underscores they become.
                 If editRackName.Text.Length <> Nothing Then
                     For i = 0 To rack_count - 1
-                        If editRackName.Text = rackObject(i).name Then
+                        If editRackName.Text.Replace(" ", "_") = rackObject(i).name Then
                             MsgBox("This name is already associated with other Rack object", MsgBoxStyle.OkOnly + MsgBoxStyle.Information)
                             editRackName.Text = rackObject(Rack_id).name
                             Return
