@@ -282,10 +282,10 @@ Partial Public Class MainWindow
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 If editCableName.Text.Length <> 0 Then
                     ' Every cable is compared, including the one being edited, so re-entering its
-                    ' current name is rejected as a duplicate. The check uses the text before
-                    ' spaces become underscores.
+                    ' current name is rejected as a duplicate. The check reads spaces as the
+                    ' underscores they become.
                     For i = 0 To cable_count - 1
-                        If editCableName.Text = cableObject(i).name Then
+                        If editCableName.Text.Replace(" ", "_") = cableObject(i).name Then
                             MsgBox("This name is already associated with other Cable Cutout object", MsgBoxStyle.Information)
                             editCableName.Text = cableObject(Cable_id).name
 
