@@ -578,15 +578,15 @@ Partial Public Class MainWindow
                 ' The loop also covers the unit being edited, so re-entering its own current name
                 ' shows the duplicate message too.
                 For llop = 0 To SupCool_count - 1
-                    If editSupName.Text = SupCoolobject(llop).name Then
+                    If editSupName.Text.Replace(" ", "_") = SupCoolobject(llop).name Then
                         MsgBox("This name is already associated with other object", MsgBoxStyle.Information)
                         editSupName.Text = SupCoolobject(SupCool_id).name
                         Exit Sub
                     End If
                 Next
 
-                ' Spaces become underscores only after the duplicate check, so the check sees the
-                ' name with its spaces.
+                ' Spaces become underscores only after the duplicate check, so the check reads
+                ' them as underscores.
                 editSupName.Text = editSupName.Text.Replace(" ", "_")
 
                 ' The selected list entry is replaced by the new name, which is added at the end
