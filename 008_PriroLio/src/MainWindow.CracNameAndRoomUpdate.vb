@@ -41,7 +41,7 @@ Partial Public Class MainWindow
             ' skipped so keeping its own name is not a duplicate.
             For i As Integer = 0 To (crack_count - 1) Step 1
                 If (i = Crac_id) Then
-                ElseIf (editCrackName.Text = crackObject(i).name) Then
+                ElseIf (editCrackName.Text.Replace(" ", "_") = crackObject(i).name) Then
                     MsgBox("This name is already associated with other CRAC object", MsgBoxStyle.Information)
                     editCrackName.Text = crackObject(Crac_id).name
                     ' On a duplicate the stored name is restored and SaveTheScratch is not called.
