@@ -133,6 +133,15 @@ Public Class JobsTest
         Assert.AreEqual("ROOM", m.editobjTypeInput.SelectedItem)
     End Sub
 
+    <TestMethod>
+    Public Sub AClearedHeatLoadOfABlockIsTakenAsNone()
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        Edit("BLOCK")
+        m.editblockheatgenInput.Text = ""
+        Run(m, "editblockheatgeninput_Keydown", m.editblockheatgenInput, New KeyEventArgs(Keys.Enter))
+        Assert.AreEqual(0.0, CDbl(CType(Field(m, "blockObject"), Array).GetValue(0).heat))
+    End Sub
+
     Private Function RackKept() As Boolean
         Dim row As Object = CType(Field(m, "rackObject"), Array).GetValue(0)
         Return CBool(row.GetType().GetField("flag").GetValue(row))
