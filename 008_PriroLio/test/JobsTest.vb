@@ -142,6 +142,14 @@ Public Class JobsTest
         Assert.AreEqual(0.0, CDbl(CType(Field(m, "blockObject"), Array).GetValue(0).heat))
     End Sub
 
+    <TestMethod>
+    Public Sub ARoomLengthThatIsNoNumberIsRefusedWithAMessage()
+        Edit("ROOM")
+        m.editroomlen.Text = "abc"
+        Run(m, "editroomlen_Keydown", m.editroomlen, New KeyEventArgs(Keys.Enter))
+        CollectionAssert.Contains(Messages, "Length of Room can not be less than or equal to 0.", String.Join(" | ", Messages))
+    End Sub
+
     Private Function RackKept() As Boolean
         Dim row As Object = CType(Field(m, "rackObject"), Array).GetValue(0)
         Return CBool(row.GetType().GetField("flag").GetValue(row))
