@@ -364,7 +364,7 @@ Partial Public Class CracRSDimXYForm
 
             ' Zero is rejected along with negatives, because a length of zero gives no opening.
             ' The offsets below accept zero.
-            If inletLen.Text <= 0 Then
+            If Not IsNumeric(inletLen.Text) OrElse CDbl(inletLen.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 inletLen.Text = old_len
                 inletLenunit.SelectedIndex = old_unit
@@ -406,7 +406,7 @@ Partial Public Class CracRSDimXYForm
             old_wid = inlet_wid
             old_unit = inlet_wunit
 
-            If inletWid.Text <= 0 Then
+            If Not IsNumeric(inletWid.Text) OrElse CDbl(inletWid.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 inletWid.Text = old_wid
                 inletwidUnit.SelectedIndex = old_unit
@@ -448,7 +448,7 @@ Partial Public Class CracRSDimXYForm
             old_len = outlet_len
             old_unit = outlet_lunit
 
-            If outletLen.Text <= 0 Then
+            If Not IsNumeric(outletLen.Text) OrElse CDbl(outletLen.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 outletLen.Text = old_len
                 outletLenUnit.SelectedIndex = old_unit
@@ -489,7 +489,7 @@ Partial Public Class CracRSDimXYForm
             old_unit = outlet_wunit
 
             ' Like the length check, this rejects zero as well as negatives.
-            If outletWid.Text <= 0 Then
+            If Not IsNumeric(outletWid.Text) OrElse CDbl(outletWid.Text) <= 0 Then
                 MsgBox("Invalid Input")
                 outletWid.Text = old_wid
                 outletWidUnit.SelectedIndex = old_unit
@@ -528,7 +528,7 @@ Partial Public Class CracRSDimXYForm
 
             ' Only negative offsets are rejected. Zero is allowed, so an opening can start at the
             ' reference edge.
-            If outletOffX1.Text < 0 Then
+            If Not IsNumeric(outletOffX1.Text) OrElse CDbl(outletOffX1.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX1.Text = old_xoff
                 outletOffX1unit.SelectedIndex = old_unit
@@ -543,6 +543,7 @@ Partial Public Class CracRSDimXYForm
                 ' coordinate, the length becomes the width and the width becomes the height.
                 temp_path.AddRectangle(New RectangleF(returntoInch(CDbl(outletOffX1.Text), outletOffX1unit.SelectedIndex), returntoInch(outlet_offz(0), outlet_offzu(0)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim temp_region As New Region(temp_path)
+                temp_path.Dispose()
 
                 ' Slot 0 is passed along with the region, so intersect_outlet knows which supply
                 ' the candidate belongs to.
@@ -558,6 +559,7 @@ Partial Public Class CracRSDimXYForm
                     outletOffX1unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                temp_region.Dispose()
             End If
         End If
     End Sub
@@ -573,7 +575,7 @@ Partial Public Class CracRSDimXYForm
             old_xoff = outlet_offx(1)
             old_unit = outlet_offxu(1)
 
-            If outletOffX2.Text < 0 Then
+            If Not IsNumeric(outletOffX2.Text) OrElse CDbl(outletOffX2.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX2.Text = old_xoff
                 outletOffX2unit.SelectedIndex = old_unit
@@ -585,6 +587,7 @@ Partial Public Class CracRSDimXYForm
                 ' same footprint, and only its offsets differ.
                 temp_path.AddRectangle(New RectangleF(returntoInch(CDbl(outletOffX2.Text), outletOffX2unit.SelectedIndex), returntoInch(outlet_offz(1), outlet_offzu(1)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim temp_region As New Region(temp_path)
+                temp_path.Dispose()
 
                 If intersect_outlet(temp_region, 1) = False Then
                     outlet_offx(1) = CDbl(outletOffX2.Text)
@@ -596,6 +599,7 @@ Partial Public Class CracRSDimXYForm
                     outletOffX2unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                temp_region.Dispose()
             End If
         End If
     End Sub
@@ -611,7 +615,7 @@ Partial Public Class CracRSDimXYForm
             old_xoff = outlet_offx(2)
             old_unit = outlet_offxu(2)
 
-            If outletOffX3.Text < 0 Then
+            If Not IsNumeric(outletOffX3.Text) OrElse CDbl(outletOffX3.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX3.Text = old_xoff
                 outletOffX3unit.SelectedIndex = old_unit
@@ -621,6 +625,7 @@ Partial Public Class CracRSDimXYForm
                 temp_path.Reset()
                 temp_path.AddRectangle(New RectangleF(returntoInch(CDbl(outletOffX3.Text), outletOffX3unit.SelectedIndex), returntoInch(outlet_offz(2), outlet_offzu(2)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim temp_region As New Region(temp_path)
+                temp_path.Dispose()
 
                 If intersect_outlet(temp_region, 2) = False Then
                     outlet_offx(2) = CDbl(outletOffX3.Text)
@@ -632,6 +637,7 @@ Partial Public Class CracRSDimXYForm
                     outletOffX3unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                temp_region.Dispose()
             End If
         End If
     End Sub
@@ -647,7 +653,7 @@ Partial Public Class CracRSDimXYForm
             old_xoff = outlet_offx(3)
             old_unit = outlet_offxu(3)
 
-            If outletOffX4.Text < 0 Then
+            If Not IsNumeric(outletOffX4.Text) OrElse CDbl(outletOffX4.Text) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX4.Text = old_xoff
                 outletOffX4unit.SelectedIndex = old_unit
@@ -657,6 +663,7 @@ Partial Public Class CracRSDimXYForm
                 temp_path.Reset()
                 temp_path.AddRectangle(New RectangleF(returntoInch(CDbl(outletOffX4.Text), outletOffX4unit.SelectedIndex), returntoInch(outlet_offz(3), outlet_offzu(3)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
                 Dim temp_region As New Region(temp_path)
+                temp_path.Dispose()
 
                 If intersect_outlet(temp_region, 3) = False Then
                     outlet_offx(3) = CDbl(outletOffX4.Text)
@@ -668,6 +675,7 @@ Partial Public Class CracRSDimXYForm
                     outletOffX4unit.SelectedIndex = old_unit
                     update_crack = False
                 End If
+                temp_region.Dispose()
             End If
         End If
     End Sub
