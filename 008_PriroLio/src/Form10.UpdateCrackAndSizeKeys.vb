@@ -558,8 +558,8 @@ Partial Public Class Form10
             old_len = inlet_len
             tempu = inlet_lunit
             ' Zero is rejected as well as negatives, since a length must be strictly positive.
-            ' Text that is not a number makes this conversion throw before any check runs.
-            If CType(inletLen.Text, Double) <= 0 Then
+            ' Text that is not a number is refused the same way.
+            If Not IsNumeric(inletLen.Text) OrElse CType(inletLen.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
                 inletLen.Text = CType(old_len, String)
                 inletLenunit.SelectedIndex = tempu
@@ -598,7 +598,7 @@ Partial Public Class Form10
             Dim tempval As Double   '   for the value
             old_wid = inlet_wid
             tempu = inlet_wunit
-            If CType(inletWid.Text, Double) <= 0 Then
+            If Not IsNumeric(inletWid.Text) OrElse CType(inletWid.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
                 inletWid.Text = CType(old_wid, String)
                 inletwidUnit.SelectedIndex = tempu
@@ -635,7 +635,7 @@ Partial Public Class Form10
             Dim tempval As Double
             old_len = outlet_len
             tempu = outlet_lunit
-            If CType(outletLen.Text, Double) <= 0 Then
+            If Not IsNumeric(outletLen.Text) OrElse CType(outletLen.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
                 outletLen.Text = CType(old_len, String)
                 outletLenUnit.SelectedIndex = tempu
@@ -667,7 +667,7 @@ Partial Public Class Form10
             Dim tempval As Double
             old_wid = outlet_wid
             tempu = outlet_wunit
-            If CType(outletWid.Text, Double) <= 0 Then
+            If Not IsNumeric(outletWid.Text) OrElse CType(outletWid.Text, Double) <= 0 Then
                 MsgBox("Invalid Input")
                 outletWid.Text = CType(old_wid, String)
                 outletWidUnit.SelectedIndex = tempu
@@ -701,7 +701,7 @@ Partial Public Class Form10
             old_xoff = outlet_offx(0)
             tempu = outlet_offxu(0)
             ' Only negatives are rejected here, so an offset of 0 is accepted, unlike sizes.
-            If CType(outletOffX1.Text, Double) < 0 Then
+            If Not IsNumeric(outletOffX1.Text) OrElse CType(outletOffX1.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX1.Text = CType(old_xoff, String)
                 outletOffX1unit.SelectedIndex = tempu
@@ -714,9 +714,12 @@ Partial Public Class Form10
             ' not yet committed is not part of this test.
             gp_outlet.AddRectangle(New RectangleF(returntoInch(CType(outletOffX1.Text, Double), outletOffX1unit.SelectedIndex), returntoInch(outlet_offz(0), outlet_offzu(0)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
             Dim reg_tempo As New Region(gp_outlet)
+            gp_outlet.Dispose()
             ' A result of 0 means intersect_outlet found no conflict for supply index 0. Any other
             ' value is treated as an overlap or as leaving the unit.
-            If intersect_outlet(reg_tempo, 0) = 0 Then
+            Dim hit As Boolean = intersect_outlet(reg_tempo, 0)
+            reg_tempo.Dispose()
+            If hit = False Then
                 ' Value and unit index are committed together, so they always describe the same
                 ' measurement.
                 outlet_offx(0) = CType(outletOffX1.Text, Double)
@@ -742,7 +745,7 @@ Partial Public Class Form10
             Dim gp_outlet As New Drawing2D.GraphicsPath
             old_xoff = outlet_offx(1)
             tempu = outlet_offxu(1)
-            If CType(outletOffX2.Text, Double) < 0 Then
+            If Not IsNumeric(outletOffX2.Text) OrElse CType(outletOffX2.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX2.Text = CType(old_xoff, String)
                 outletOffX2unit.SelectedIndex = tempu
@@ -752,7 +755,10 @@ Partial Public Class Form10
             gp_outlet.Reset()
             gp_outlet.AddRectangle(New RectangleF(returntoInch(CType(outletOffX2.Text, Double), outletOffX2unit.SelectedIndex), returntoInch(outlet_offz(1), outlet_offzu(1)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
             Dim reg_tempo As New Region(gp_outlet)
-            If intersect_outlet(reg_tempo, 1) = 0 Then
+            gp_outlet.Dispose()
+            Dim hit As Boolean = intersect_outlet(reg_tempo, 1)
+            reg_tempo.Dispose()
+            If hit = False Then
                 outlet_offx(1) = CType(outletOffX2.Text, Double)
                 outlet_offxu(1) = outletOffX2unit.SelectedIndex
                 update_crack = True
@@ -777,7 +783,7 @@ Partial Public Class Form10
             Dim gp_outlet As New Drawing2D.GraphicsPath
             old_xoff = outlet_offx(2)
             tempu = outlet_offxu(2)
-            If CType(outletOffX3.Text, Double) < 0 Then
+            If Not IsNumeric(outletOffX3.Text) OrElse CType(outletOffX3.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX3.Text = CType(old_xoff, String)
                 outletOffX3unit.SelectedIndex = tempu
@@ -787,7 +793,10 @@ Partial Public Class Form10
             gp_outlet.Reset()
             gp_outlet.AddRectangle(New RectangleF(returntoInch(CType(outletOffX3.Text, Double), outletOffX3unit.SelectedIndex), returntoInch(outlet_offz(2), outlet_offzu(2)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
             Dim reg_tempo As New Region(gp_outlet)
-            If intersect_outlet(reg_tempo, 2) = 0 Then
+            gp_outlet.Dispose()
+            Dim hit As Boolean = intersect_outlet(reg_tempo, 2)
+            reg_tempo.Dispose()
+            If hit = False Then
                 outlet_offx(2) = CType(outletOffX3.Text, Double)
                 outlet_offxu(2) = outletOffX3unit.SelectedIndex
                 update_crack = True
@@ -812,7 +821,7 @@ Partial Public Class Form10
             Dim gp_outlet As New Drawing2D.GraphicsPath
             old_xoff = outlet_offx(3)
             tempu = outlet_offxu(3)
-            If CType(outletOffX4.Text, Double) < 0 Then
+            If Not IsNumeric(outletOffX4.Text) OrElse CType(outletOffX4.Text, Double) < 0 Then
                 MsgBox("Invalid Input")
                 outletOffX4.Text = CType(old_xoff, String)
                 outletOffX4unit.SelectedIndex = tempu
@@ -822,7 +831,10 @@ Partial Public Class Form10
             gp_outlet.Reset()
             gp_outlet.AddRectangle(New RectangleF(returntoInch(CType(outletOffX4.Text, Double), outletOffX4unit.SelectedIndex), returntoInch(outlet_offz(3), outlet_offzu(3)), returntoInch(outlet_len, outlet_lunit), returntoInch(outlet_wid, outlet_wunit)))
             Dim reg_tempo As New Region(gp_outlet)
-            If intersect_outlet(reg_tempo, 3) = 0 Then
+            gp_outlet.Dispose()
+            Dim hit As Boolean = intersect_outlet(reg_tempo, 3)
+            reg_tempo.Dispose()
+            If hit = False Then
                 outlet_offx(3) = CType(outletOffX4.Text, Double)
                 outlet_offxu(3) = outletOffX4unit.SelectedIndex
                 update_crack = True
