@@ -17,10 +17,10 @@ Partial Public Class TFCrackRSDimForm
             ' chosen unit.
             Dim old_len = inlet_len
             Dim old_unit = inlet_lunit
-            ' Visual Basic converts the Text to Double for this comparison, so text that is not a
-            ' number raises an InvalidCastException here instead of reaching the message box. Zero
-            ' is refused along with negatives, so a zero-size opening is never stored.
-            If inletLen.Text <= 0 Then
+            ' Text that is not a number is refused before Visual Basic converts it to Double for
+            ' this comparison. Zero is refused along with negatives, so a zero-size opening is never
+            ' stored.
+            If Not IsNumeric(inletLen.Text) OrElse inletLen.Text <= 0 Then
                 MsgBox("Invalid Input")
                 inletLen.Text = old_len
                 inletLenunit.SelectedIndex = old_unit
@@ -62,9 +62,8 @@ Partial Public Class TFCrackRSDimForm
         If e.KeyValue = Keys.Enter Then
             Dim old_wid = inlet_wid
             Dim old_unit = inlet_wunit
-            ' As for length, zero and negatives are refused, and non-numeric text fails in the
-            ' conversion.
-            If inletWid.Text <= 0 Then
+            ' As for length, zero, negatives and non-numeric text are refused.
+            If Not IsNumeric(inletWid.Text) OrElse inletWid.Text <= 0 Then
                 MsgBox("Invalid Input")
                 inletWid.Text = old_wid
                 inletwidUnit.SelectedIndex = old_unit
@@ -98,7 +97,7 @@ Partial Public Class TFCrackRSDimForm
             Dim old_x = inlet_offx(i)
             Dim old_xu = inlet_offxu(i)
             ' Only negatives are refused at this step; the overlap and bounds test follows.
-            If inletOffX1.Text < 0 Then
+            If Not IsNumeric(inletOffX1.Text) OrElse inletOffX1.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX1.Text = old_x
                 inletOffX1unit.SelectedIndex = old_xu
@@ -135,7 +134,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 1
             Dim old_x = inlet_offx(i)
             Dim old_xu = inlet_offxu(i)
-            If inletOffX2.Text < 0 Then
+            If Not IsNumeric(inletOffX2.Text) OrElse inletOffX2.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX2.Text = old_x
                 inletOffX2unit.SelectedIndex = old_xu
@@ -179,7 +178,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 2
             Dim old_x = inlet_offx(i)
             Dim old_xu = inlet_offxu(i)
-            If inletOffX3.Text < 0 Then
+            If Not IsNumeric(inletOffX3.Text) OrElse inletOffX3.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX3.Text = old_x
                 inletOffX3unit.SelectedIndex = old_xu
@@ -213,7 +212,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 3
             Dim old_x = inlet_offx(i)
             Dim old_xu = inlet_offxu(i)
-            If inletOffX4.Text < 0 Then
+            If Not IsNumeric(inletOffX4.Text) OrElse inletOffX4.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX4.Text = old_x
                 inletOffX4unit.SelectedIndex = old_xu
@@ -248,7 +247,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 4
             Dim old_x = inlet_offx(i)
             Dim old_xu = inlet_offxu(i)
-            If inletOffX5.Text < 0 Then
+            If Not IsNumeric(inletOffX5.Text) OrElse inletOffX5.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX5.Text = old_x
                 inletOffX5unit.SelectedIndex = old_xu
@@ -282,7 +281,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 5
             Dim old_x = inlet_offx(i)
             Dim old_xu = inlet_offxu(i)
-            If inletOffX6.Text < 0 Then
+            If Not IsNumeric(inletOffX6.Text) OrElse inletOffX6.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffX6.Text = old_x
                 inletOffX6unit.SelectedIndex = old_xu
@@ -317,7 +316,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 0
             Dim old_z = inlet_offz(i)
             Dim old_zu = inlet_offzu(i)
-            If inletOffZ1.Text < 0 Then
+            If Not IsNumeric(inletOffZ1.Text) OrElse inletOffZ1.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ1.Text = old_z
                 inletOffZ1unit.SelectedIndex = old_zu
@@ -353,7 +352,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 1
             Dim old_z = inlet_offz(i)
             Dim old_zu = inlet_offzu(i)
-            If inletOffZ2.Text < 0 Then
+            If Not IsNumeric(inletOffZ2.Text) OrElse inletOffZ2.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ2.Text = old_z
                 inletOffZ2unit.SelectedIndex = old_zu
@@ -393,7 +392,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 2
             Dim old_z = inlet_offz(i)
             Dim old_zu = inlet_offzu(i)
-            If inletOffZ3.Text < 0 Then
+            If Not IsNumeric(inletOffZ3.Text) OrElse inletOffZ3.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ3.Text = old_z
                 inletOffZ3unit.SelectedIndex = old_zu
@@ -427,7 +426,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 3
             Dim old_z = inlet_offz(i)
             Dim old_zu = inlet_offzu(i)
-            If inletOffZ4.Text < 0 Then
+            If Not IsNumeric(inletOffZ4.Text) OrElse inletOffZ4.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ4.Text = old_z
                 inletOffZ4unit.SelectedIndex = old_zu
@@ -461,7 +460,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 4
             Dim old_z = inlet_offz(i)
             Dim old_zu = inlet_offzu(i)
-            If inletOffZ5.Text < 0 Then
+            If Not IsNumeric(inletOffZ5.Text) OrElse inletOffZ5.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ5.Text = old_z
                 inletOffZ5unit.SelectedIndex = old_zu
@@ -496,7 +495,7 @@ Partial Public Class TFCrackRSDimForm
             Dim i = 5
             Dim old_z = inlet_offz(i)
             Dim old_zu = inlet_offzu(i)
-            If inletOffZ6.Text < 0 Then
+            If Not IsNumeric(inletOffZ6.Text) OrElse inletOffZ6.Text < 0 Then
                 MsgBox("Invalid Input")
                 inletOffZ6.Text = old_z
                 inletOffZ6unit.SelectedIndex = old_zu
