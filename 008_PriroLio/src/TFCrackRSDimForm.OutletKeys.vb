@@ -16,7 +16,7 @@ Partial Public Class TFCrackRSDimForm
 
             ' Zero is rejected along with negatives, so a stored length is always positive. The
             ' text is compared as a number in whatever unit it was typed in.
-            If outletLen.Text <= 0 Then  'check for the negative value
+            If Not IsNumeric(outletLen.Text) OrElse outletLen.Text <= 0 Then  'check for the negative value
                 MsgBox("Invalid Input")
                 ' The value and the unit are restored together so the box never shows a number
                 ' against the wrong unit.
@@ -56,7 +56,7 @@ Partial Public Class TFCrackRSDimForm
             Dim prev_otlet_unit As Integer = CracInletSpeciModule.outlet_wunit
 
             ' Zero is rejected as well as negatives, as for length.
-            If outletWid.Text <= 0 Then  'check for the negative value
+            If Not IsNumeric(outletWid.Text) OrElse outletWid.Text <= 0 Then  'check for the negative value
                 MsgBox("Invalid Input")
                 outletWid.Text = prev_otlet_wid
                 outletWidUnit.SelectedIndex = prev_otlet_unit
@@ -91,7 +91,7 @@ Partial Public Class TFCrackRSDimForm
             Dim prev_offxunit As Integer = CracInletSpeciModule.outlet_offxu(0)
             ' Only negatives are rejected here; an offset of zero is valid, unlike a length or
             ' width of zero.
-            If outletOffX1.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffX1.Text) OrElse outletOffX1.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffX1.Text = prev_offx
                 outletOffX1unit.SelectedIndex = prev_offxunit
@@ -143,7 +143,7 @@ Partial Public Class TFCrackRSDimForm
 
             Dim prev_offx As Double = CracInletSpeciModule.outlet_offx(1)
             Dim prev_offxunit As Integer = CracInletSpeciModule.outlet_offxu(1)
-            If outletOffX2.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffX2.Text) OrElse outletOffX2.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffX2.Text = prev_offx
                 outletOffX2unit.SelectedIndex = prev_offxunit
@@ -188,7 +188,7 @@ Partial Public Class TFCrackRSDimForm
 
             Dim prev_offx As Double = CracInletSpeciModule.outlet_offx(2)
             Dim prev_offxunit As Integer = CracInletSpeciModule.outlet_offxu(2)
-            If outletOffX3.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffX3.Text) OrElse outletOffX3.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffX3.Text = prev_offx
                 outletOffX3unit.SelectedIndex = prev_offxunit
@@ -232,7 +232,7 @@ Partial Public Class TFCrackRSDimForm
 
             Dim prev_offx As Double = CracInletSpeciModule.outlet_offx(3)
             Dim prev_offxunit As Integer = CracInletSpeciModule.outlet_offxu(3)
-            If outletOffX4.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffX4.Text) OrElse outletOffX4.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffX4.Text = prev_offx
                 outletOffX4unit.SelectedIndex = prev_offxunit
@@ -275,7 +275,7 @@ Partial Public Class TFCrackRSDimForm
 
             Dim prev_offx As Double = CracInletSpeciModule.outlet_offx(4)
             Dim prev_offxunit As Integer = CracInletSpeciModule.outlet_offxu(4)
-            If outletOffX5.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffX5.Text) OrElse outletOffX5.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffX5.Text = prev_offx
                 outletOffX5unit.SelectedIndex = prev_offxunit
@@ -319,7 +319,7 @@ Partial Public Class TFCrackRSDimForm
 
             Dim prev_offx As Double = CracInletSpeciModule.outlet_offx(5)
             Dim prev_offxunit As Integer = CracInletSpeciModule.outlet_offxu(5)
-            If outletOffX6.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffX6.Text) OrElse outletOffX6.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffX6.Text = prev_offx
                 outletOffX6unit.SelectedIndex = prev_offxunit
@@ -364,7 +364,7 @@ Partial Public Class TFCrackRSDimForm
             Dim prev_offz As Double = CracInletSpeciModule.outlet_offz(0)
             Dim prev_offzunit As Integer = CracInletSpeciModule.outlet_offzu(0)
             ' Only negatives are rejected, so a Z offset of zero is valid.
-            If outletOffZ1.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffZ1.Text) OrElse outletOffZ1.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffZ1.Text = prev_offz
                 outletOffZ1unit.SelectedIndex = prev_offzunit
@@ -410,7 +410,7 @@ Partial Public Class TFCrackRSDimForm
         If e.KeyValue = Keys.Enter Then
             Dim prev_offz As Double = CracInletSpeciModule.outlet_offz(1)
             Dim prev_offzunit As Integer = CracInletSpeciModule.outlet_offzu(1)
-            If outletOffZ2.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffZ2.Text) OrElse outletOffZ2.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffZ2.Text = prev_offz
                 outletOffZ2unit.SelectedIndex = prev_offzunit
@@ -451,7 +451,7 @@ Partial Public Class TFCrackRSDimForm
         If e.KeyValue = Keys.Enter Then
             Dim prev_offz As Double = CracInletSpeciModule.outlet_offz(2)
             Dim prev_offzunit As Integer = CracInletSpeciModule.outlet_offzu(2)
-            If outletOffZ3.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffZ3.Text) OrElse outletOffZ3.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffZ3.Text = prev_offz
                 outletOffZ3unit.SelectedIndex = prev_offzunit
@@ -491,7 +491,7 @@ Partial Public Class TFCrackRSDimForm
         If e.KeyValue = Keys.Enter Then
             Dim prev_offz As Double = CracInletSpeciModule.outlet_offz(3)
             Dim prev_offzunit As Integer = CracInletSpeciModule.outlet_offzu(3)
-            If outletOffZ4.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffZ4.Text) OrElse outletOffZ4.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffZ4.Text = prev_offz
                 outletOffZ4unit.SelectedIndex = prev_offzunit
@@ -531,7 +531,7 @@ Partial Public Class TFCrackRSDimForm
         If e.KeyValue = Keys.Enter Then
             Dim prev_offz As Double = CracInletSpeciModule.outlet_offz(4)
             Dim prev_offzunit As Integer = CracInletSpeciModule.outlet_offzu(4)
-            If outletOffZ5.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffZ5.Text) OrElse outletOffZ5.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffZ5.Text = prev_offz
                 outletOffZ5unit.SelectedIndex = prev_offzunit
@@ -571,7 +571,7 @@ Partial Public Class TFCrackRSDimForm
         If e.KeyValue = Keys.Enter Then
             Dim prev_offz As Double = CracInletSpeciModule.outlet_offz(5)
             Dim prev_offzunit As Integer = CracInletSpeciModule.outlet_offzu(5)
-            If outletOffZ6.Text < 0 Then  'check for the negative values
+            If Not IsNumeric(outletOffZ6.Text) OrElse outletOffZ6.Text < 0 Then  'check for the negative values
                 MsgBox("Invalid Input")
                 outletOffZ6.Text = prev_offz
                 outletOffZ6unit.SelectedIndex = prev_offzunit
