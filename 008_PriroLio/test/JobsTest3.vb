@@ -160,4 +160,24 @@ Public Class JobsTest3
         Assert.AreEqual("81 61 90 65", String.Join(" ", curve.data1(0), curve.data2(0), curve.data1(4), curve.data2(4)), String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AnEmptyReturnOffsetIsRefusedWhenTheOpeningsAreApplied()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        OnForm = Sub(f As Form)
+                     Dim d As Form10 = f
+                     d.inletOffZ1.Text = ""
+                     Try
+                         d.aaplyBttn.PerformClick()
+                     Catch ex As Exception
+                         Messages.Add(ex.GetType().Name)
+                     End Try
+                     f.Close()
+                 End Sub
+        m.inOutSpecBttn.PerformClick()
+        CollectionAssert.Contains(Messages, "Invalid Input", String.Join(" | ", Messages))
+    End Sub
+        m.inOutSpecBttn.PerformClick()
+        CollectionAssert.Contains(Messages, "Return intersects with other returns or is going out of CRAC.", String.Join(" | ", Messages))
+    End Sub
+
 End Class
