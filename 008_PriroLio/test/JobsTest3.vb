@@ -176,6 +176,17 @@ Public Class JobsTest3
         m.inOutSpecBttn.PerformClick()
         CollectionAssert.Contains(Messages, "Invalid Input", String.Join(" | ", Messages))
     End Sub
+
+    <TestMethod>
+    Public Sub AReturnMovedFarOutsideAFrontflowCracIsRefused()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.CracFLowType.SelectedItem = "Frontflow"
+        OnForm = Sub(f As Form)
+                     Messages.Add(f.GetType().Name)
+                     f.Controls.Find("inletOffX1", True)(0).Text = "1000"
+                     CType(f.Controls.Find("aaplyBttn", True)(0), Button).PerformClick()
+                     f.Close()
+                 End Sub
         m.inOutSpecBttn.PerformClick()
         CollectionAssert.Contains(Messages, "Return intersects with other returns or is going out of CRAC.", String.Join(" | ", Messages))
     End Sub
