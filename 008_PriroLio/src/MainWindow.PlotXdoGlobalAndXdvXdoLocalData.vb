@@ -239,9 +239,9 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
                             paraSimNo = CInt(PSName)
                             paraSimObject = ArrAllParaSim(paraSimNo - 1)
                             AllSupForParaSim = paraSimObject.ArrSup
-                            ' Each entry in the trial's unit list causes one draw of this cell. A
-                            ' matching name draws it by fan and coil status, and any other name
-                            ' draws it black.
+                            ' Each entry in the trial's unit list up to the matching name causes
+                            ' one draw of this cell. A matching name draws it by fan and coil
+                            ' status and ends the search, and any other name draws it black.
                             For i = 0 To AllSupForParaSim.Count - 1
                                 If AllSupForParaSim(i).ToString = SupCoolobject(supIdx).name Then
                                     If (SupCoolobject(supIdx).inds = False) Then
@@ -277,6 +277,7 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
                                             DesignSurface2.Invalidate()
                                         End If
                                     End If
+                                    Exit For
                                 Else
                                     drawRec(gX, gY, gW, gH, Color.Black, cellcount, True, Color.Black, 2, "supcool", SupCoolobject(supIdx).name)
                                 End If
