@@ -136,18 +136,19 @@ Partial Public Class MainWindow
                                     ReDim SupCoolobject(i).XDO.mass_rate(SupCoolobject(i).num)
                                     For j = 0 To SupCoolobject(i).num - 1
                                         tokens = Regex.Split(reader.ReadLine, " = ")
-                                        SupCoolobject(i).XDO.rtTemp(j) = CDbl(tokens(1))
+                                        SupCoolobject(i).XDO.rtTemp(j) = Convert.ToDouble(tokens(1), format)
                                         SupCoolobject(i).XDO.rtTemp(j) = returntoFah(SupCoolobject(i).XDO.rtTemp(j))
                                         tokens = Regex.Split(reader.ReadLine, " = ")
-                                        SupCoolobject(i).XDO.spTemp(j) = CDbl(tokens(1))
+                                        SupCoolobject(i).XDO.spTemp(j) = Convert.ToDouble(tokens(1), format)
                                         SupCoolobject(i).XDO.spTemp(j) = returntoFah(SupCoolobject(i).XDO.spTemp(j))
                                         tokens = Regex.Split(reader.ReadLine, " = ")
-                                        SupCoolobject(i).XDO.mass_rate(j) = CDbl(tokens(1))
+                                        SupCoolobject(i).XDO.mass_rate(j) = Convert.ToDouble(tokens(1), format)
                                         reader.ReadLine()
                                     Next
                                 End If
                             End If
-                        Else
+                            Exit For
+                        ElseIf supname = SupArray.Count - 1 Then
                             ReDim SupCoolobject(i).XDO.rtTemp(SupCoolobject(i).num)
                             ReDim SupCoolobject(i).XDO.spTemp(SupCoolobject(i).num)
                             ReDim SupCoolobject(i).XDO.mass_rate(SupCoolobject(i).num)
@@ -222,13 +223,14 @@ Partial Public Class MainWindow
                                         ReDim SupCoolobject(i).XDO.flux(SupCoolobject(i).num)
                                         For j = 0 To SupCoolobject(i).num - 1
                                             tokens = Regex.Split(reader.ReadLine, " = ")
-                                            SupCoolobject(i).XDO.flux(j) = CDbl(tokens(1))
+                                            SupCoolobject(i).XDO.flux(j) = Convert.ToDouble(tokens(1), format)
                                             SupCoolobject(i).XDO.flux(j) = Math.Abs(SupCoolobject(i).XDO.flux(j) / 1000)
                                             SupCoolobject(i).XDO.flux(j) = Math.Round(SupCoolobject(i).XDO.flux(j), 2)
                                         Next
                                     End If
                                 End If
-                            Else
+                                Exit For
+                            ElseIf supname = SupArray.Count - 1 Then
                                 ReDim SupCoolobject(i).XDO.flux(SupCoolobject(i).num)
                                 For j = 0 To SupCoolobject(i).num - 1
                                     tokens = Regex.Split(reader.ReadLine, " = ")
