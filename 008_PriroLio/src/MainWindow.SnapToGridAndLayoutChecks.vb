@@ -946,18 +946,13 @@ Partial Public Class MainWindow
         End If
         Dim c As Integer
         ' num was already checked equal to pCurve.num, so data1, data2 and the stored curve arrays
-        ' are indexed over the same count. A point difference returns True only when it is at the
-        ' last index.
+        ' are indexed over the same count. A difference at any point returns True.
         For c = 0 To CracSpeciModule.num - 1
             If (Math.Abs(data1(c) - crackObject(Crac_id).pCurve.data1(c)) > 0.00001) Then
-                If (c = CracSpeciModule.num - 1) Then
-                    Return True
-                End If
+                Return True
             End If
             If (Math.Abs(data2(c) - crackObject(Crac_id).pCurve.data2(c)) > 0.00001) Then
-                If (c = CracSpeciModule.num - 1) Then
-                    Return True
-                End If
+                Return True
             End If
         Next
         Return False
