@@ -319,6 +319,34 @@ Public Class JobsTest2
         Next
     End Sub
 
+    <TestMethod>
+    Public Sub CoolViewRedrawOfANonRaisedRoomDrawsItsDuctAgain()
+        m.nonRaisedFloor.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "crackObject", "crack_count"), 400, 260)
+        OnForm = Sub(f As Form)
+                     Dim d As DuctForm = f
+                     d.txtDuctName.Text = "Duct1"
+                     d.btnCreate.PerformClick()
+                     For Each it As ListViewItem In d.lstCrack.Items
+                         it.Checked = True
+                     Next
+                     d.cmbMainDir.SelectedItem = "X"
+                     d.txtDiffOnMainDuct.Text = "1"
+                     d.btnEnterDiffForMain.PerformClick()
+                     d.DGVMainDuct.Rows(0).Cells(1).Value = 2
+                     d.DGVMainDuct.Rows(0).Cells(2).Value = 1
+                     d.DGVMainDuct.Rows(0).Cells(3).Value = 1
+                     d.btnApply.PerformClick()
+                 End Sub
+        Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+        Run(m, "roomUpdate_new", -1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1)
+        Dim drawn As Integer = m.DesignSurface2.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
+        Run(m, "roomUpdate_new", -1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1)
+        Assert.IsTrue(drawn > 1, String.Join(" | ", Messages))
+        Assert.AreEqual(drawn, m.DesignSurface2.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT"))
+    End Sub
+
     Private Function Ducts() As Integer
         Return m.DesignSurface1.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
     End Function
