@@ -347,6 +347,17 @@ Public Class JobsTest2
         Assert.AreEqual(drawn, m.DesignSurface2.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT"))
     End Sub
 
+    <TestMethod>
+    Public Sub AnXdvDroppedOnAFloorBlockStandsOnIt()
+        m.editRoomSupplementalCooling.Checked = True
+        m.blockHgh.Text = "3"
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        Dim blk As Object = CType(Field(m, "blockObject"), Array).GetValue(0)
+        Dim sup As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(0)
+        Assert.AreEqual(m.returntofeetindex(blk.cub.height, blk.cub.hUnit) + m.returntofeetindex(blk.cub.Ydist, blk.cub.yunit), m.returntofeetindex(sup.XDV.sy, sup.XDV.syunit), 0.01, String.Join(" | ", Messages))
+    End Sub
+
     Private Function Ducts() As Integer
         Return m.DesignSurface1.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
     End Function
