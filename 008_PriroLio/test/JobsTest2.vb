@@ -358,6 +358,18 @@ Public Class JobsTest2
         Assert.AreEqual(m.returntofeetindex(blk.cub.height, blk.cub.hUnit) + m.returntofeetindex(blk.cub.Ydist, blk.cub.yunit), m.returntofeetindex(sup.XDV.sy, sup.XDV.syunit), 0.01, String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AStackedXdvInMetresStartsAboveTheUnitUnderIt()
+        m.editRoomSupplementalCooling.Checked = True
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 600, 300)
+        m.editXDVStartYunit.SelectedItem = "m"
+        m.editXDVStacked.Checked = True
+        Dim base As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(0)
+        Dim top As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(1)
+        Assert.AreEqual(m.returntofeetindex(base.XDV.sy, base.XDV.syunit) + 1.16, m.returntofeetindex(top.XDV.sy, top.XDV.syunit), 0.01)
+    End Sub
+
     Private Function Ducts() As Integer
         Return m.DesignSurface1.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
     End Function
