@@ -201,6 +201,16 @@ Public Class JobsTest2
         Assert.IsFalse(CBool(Run(m, "intersect_select", New Region(path))))
     End Sub
 
+    <TestMethod>
+    Public Sub DragCheckRefusesACracMovedAcrossTheWall()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 300, 300)
+        Dim g As GraphicObjects.GraphicObject = CType(Field(m, "crackObject"), Array).GetValue(0).crackGraphicObject
+        Dim room As GraphicObjects.GraphicObject = m.roomGraphicobject
+        Dim path As New Drawing2D.GraphicsPath
+        path.AddRectangle(New Rectangle(CInt(room.X + room.Width - g.Width / 2), CInt(g.Y), CInt(g.Width), CInt(g.Height)))
+        Assert.IsTrue(CBool(Run(m, "intersect_new", New Region(path), 0, -1, -1, -1, -1, -1, -1, -1, False)))
+    End Sub
+
     Private Function Drawn(ByVal type As String) As Integer
         Return m.DesignSurface1.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = type)
     End Function
