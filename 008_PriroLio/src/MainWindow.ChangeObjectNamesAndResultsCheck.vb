@@ -45,7 +45,7 @@ Partial Public Class MainWindow
         If editCableName.Text.Length <> 0 Then
             tmpCableName = editCableName.Text
             If Char.IsDigit(tmpCableName.Chars(0)) Then
-                tmpCableName = tmpCableName.Replace(tmpCableName.Chars(0), "C")
+                tmpCableName = "C" & tmpCableName.Substring(1)
                 editCableName.Text = tmpCableName
             End If
             ' Keeps only the first 11 characters, so a 15-character name loses its last 4. The
@@ -82,7 +82,7 @@ Partial Public Class MainWindow
         If editBlockName.Text.Length <> 0 Then
             tmpBlckName = editBlockName.Text
             If Char.IsDigit(tmpBlckName.Chars(0)) Then
-                tmpBlckName = tmpBlckName.Replace(tmpBlckName.Chars(0), "C")
+                tmpBlckName = "C" & tmpBlckName.Substring(1)
                 editBlockName.Text = tmpBlckName
             End If
             If tmpBlckName.Length > 11 Then
@@ -113,7 +113,7 @@ Partial Public Class MainWindow
         If editbaffleName.Text.Length <> 0 Then
             tmpBlckName = editbaffleName.Text
             If Char.IsDigit(tmpBlckName.Chars(0)) Then
-                tmpBlckName = tmpBlckName.Replace(tmpBlckName.Chars(0), "C")
+                tmpBlckName = "C" & tmpBlckName.Substring(1)
                 editbaffleName.Text = tmpBlckName
             End If
             If tmpBlckName.Length > 11 Then
@@ -147,7 +147,7 @@ Partial Public Class MainWindow
             For i = 0 To tile_count - 1
                 tmpTileName = editTileName.Text
                 If Char.IsDigit(tmpTileName.Chars(0)) Then
-                    tmpTileName = tmpTileName.Replace(tmpTileName.Chars(0), "C")
+                    tmpTileName = "C" & tmpTileName.Substring(1)
                     editTileName.Text = tmpTileName
                 End If
                 If tmpTileName.Length > 11 Then
@@ -175,7 +175,7 @@ Partial Public Class MainWindow
         If editgrilName.Text.Length <> 0 Then
             tmpName = editgrilName.Text
             If Char.IsDigit(tmpName.Chars(0)) Then
-                tmpName = tmpName.Replace(tmpName.Chars(0), "C")
+                tmpName = "C" & tmpName.Substring(1)
                 editgrilName.Text = tmpName
             End If
             If tmpName.Length > 11 Then
@@ -207,7 +207,7 @@ Partial Public Class MainWindow
             For i = 0 To rack_count - 1
                 tmpRackName = editRackName.Text
                 If Char.IsDigit(tmpRackName.Chars(0)) Then
-                    tmpRackName = tmpRackName.Replace(tmpRackName.Chars(0), "C")
+                    tmpRackName = "C" & tmpRackName.Substring(1)
                     editRackName.Text = tmpRackName
                 End If
                 If tmpRackName.Length > 11 Then
