@@ -23,9 +23,8 @@ Partial Public Class MainWindow
 
             If Char.IsDigit(ipString.Chars(0)) = True Then
 
-                ' Replace swaps every occurrence of the leading digit, not only the first, so
-                ' "1A1" becomes "CAC".
-                ipString = ipString.Replace("" & (ipString.Chars(0)), "C")
+                ' Only the leading digit is swapped, so "1A1" becomes "CA1".
+                ipString = "C" & ipString.Substring(1)
                 editCrackName.Text = ipString
 
             End If
