@@ -564,7 +564,7 @@ Partial Public Class MainWindow
                 ' The empty name was rejected above, so index 0 exists. A name starting with a
                 ' digit has that digit replaced by "C".
                 If Char.IsDigit(nameCol(0)) Then
-                    nameCol = nameCol.Replace(nameCol(0), "C")
+                    nameCol = "C" & nameCol.Substring(1)
                     editSupName.Text = nameCol
                 End If
 
