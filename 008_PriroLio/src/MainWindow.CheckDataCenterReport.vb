@@ -1994,7 +1994,7 @@ Partial Public Class MainWindow
             est_vfr_perfTiles = 0
         End If
 
-        For i = 0 To cable_count
+        For i = 0 To cable_count - 1
             If cableObject(i).flag Then
                 cnf = cnf + 1
             End If
