@@ -450,9 +450,8 @@ Partial Public Class MainWindow
 
                 If objRoom.RaisedFloor = True Then
                     Dim i As Integer
-                    ' The bound is inclusive, so cableObject must hold cable_count + 1 elements.
                     ' readcable_cutoutData runs once for every flagged cutout, not once in total.
-                    For i = 0 To cable_count
+                    For i = 0 To cable_count - 1
                         If (cableObject(i).flag = True) Then
                             'Code added on  07_04_2012
                             If postObj.Items.Contains("CABLE CUTOUT") = False Then
