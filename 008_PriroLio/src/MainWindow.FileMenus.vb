@@ -410,10 +410,9 @@ Partial Public Class MainWindow
                     End If
                 End If
             End If
-            ' Runs from 0 through cable_count inclusive, so cableObject must hold an element at
-            ' index cable_count. readcable_cutoutData is called once for every flagged cable, but
+            ' readcable_cutoutData is called once for every flagged cable, but
             ' the CABLE CUTOUT entry is added only once.
-            For j = 0 To cable_count
+            For j = 0 To cable_count - 1
                 If cableObject(j).flag Then
                     If Not postObj.Items.Contains("CABLE CUTOUT") Then
                         postObj.Items.Add("CABLE CUTOUT")
