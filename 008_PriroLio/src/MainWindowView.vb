@@ -400,10 +400,8 @@ Partial Public Class MainWindow
                     End If
                     If objRoom.RaisedFloor = True Then
                         Dim cableID1 As Integer
-                        ' The loop runs from 0 to cable_count inclusive, so cableObject must hold
-                        ' cable_count + 1 elements. readcable_cutoutData is called once for each
-                        ' flagged cable.
-                        For cableID1 = 0 To cable_count
+                        ' readcable_cutoutData is called once for each flagged cable.
+                        For cableID1 = 0 To cable_count - 1
                             If cableObject(cableID1).flag = True Then
                                 If postObj.Items.Contains("CABLE CUTOUT") = False Then
                                     postObj.Items.Add("CABLE CUTOUT")
