@@ -132,6 +132,15 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub UserDefinedSupplementalCoolerOutOfServiceIsDropped()
+        m.editRoomSupplementalCooling.Checked = True
+        m.editSupMake.SelectedIndex = 2
+        m.createsupcoolon.Checked = False
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        Assert.AreEqual(1, Drawn("supcool"))
+    End Sub
+
+    <TestMethod>
     Public Sub CheckModelNamesACracFarOutsideTheRoom()
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
         Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
