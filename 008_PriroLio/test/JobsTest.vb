@@ -150,6 +150,16 @@ Public Class JobsTest
         CollectionAssert.Contains(Messages, "Length of Room can not be less than or equal to 0.", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub RenamingACracToOneA1KeepsItsLastDigit()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Edit("CRAC")
+        m.editCrackName.Text = "1A1"
+        Run(m, "editcrackname_Keydown", m.editCrackName, New KeyEventArgs(Keys.Enter))
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        Assert.AreEqual("CA1", CStr(crac.name))
+    End Sub
+
     Private Function RackKept() As Boolean
         Dim row As Object = CType(Field(m, "rackObject"), Array).GetValue(0)
         Return CBool(row.GetType().GetField("flag").GetValue(row))
