@@ -141,7 +141,7 @@ Partial Public Class MainWindow
                     tipText = tipText & "Ave Inlet Temp(F): " & Math.Round(rackObject(Rack_id).ave_itemp(id), 2).ToString() & newLine
                     tipText = tipText & "Exit Temp(F): " & Math.Round(rackObject(Rack_id).outlet_temp(id), 2).ToString() & newLine
                     If rackObject(Rack_id).thermalCond <> 0 Then
-                        tipText = tipText & "Heat Load(kW): " & Math.Round(returntoTon(rackObject(Rack_id).heat_flux(id)) / 1000.0, 2).ToString() & newLine
+                        tipText = tipText & "Heat Load(kW): " & Math.Round(rackObject(Rack_id).heat_flux(id), 2).ToString() & newLine
                     End If
                     If rackObject(Rack_id).cable.cable(id) Then
                         tipText = tipText & "Avg Flow through Cable Cutout(CFM): " & Math.Round(convertTOcfm(rackObject(Rack_id).cable.coolscfm(id))).ToString() & newLine
