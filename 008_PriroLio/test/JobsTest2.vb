@@ -170,6 +170,16 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub UpdateRefusesARowOfNoTiles()
+        Drop(m, Slot(m, "tileobject", "tile_count"), 300, 420)
+        m.editobjTypeInput.SelectedItem = "VENT TILES"
+        m.editTileNum.Text = "0"
+        m.editupdatebttn.PerformClick()
+        Settle()
+        CollectionAssert.Contains(Messages, "Number of Tiles can not be less than or equal to 0", String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
     Public Sub ExportToAirpakWritesTheModelScriptInTheChosenFolder()
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
         m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "export.jou"))
