@@ -180,6 +180,20 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub AShallowerPlenumInInchesTrimsAPlenumBlockInInches()
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        m.editobjTypeInput.SelectedItem = "BLOCK"
+        m.editblocklocnew.SelectedIndex = 1
+        m.editobjTypeInput.SelectedItem = "ROOM"
+        m.editroomptUnit.SelectedIndex = 1
+        m.editroompt.Text = "4"
+        Run(m, "editroompt_Keydown", m.editroompt, New KeyEventArgs(Keys.Enter))
+        Dim blk As Object = CType(Field(m, "blockObject"), Array).GetValue(0)
+        Assert.AreEqual(-4.0, CDbl(blk.cub.Ydist))
+        Assert.AreEqual(1, CInt(blk.cub.yunit))
+    End Sub
+
+    <TestMethod>
     Public Sub ExportToAirpakWritesTheModelScriptInTheChosenFolder()
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
         m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "export.jou"))
