@@ -524,6 +524,7 @@ Partial Public Class MainWindow
         Dim Bmp As New System.Drawing.Bitmap(nfrm.navBox.Width, nfrm.navBox.Height)
 
 
+        If nfrm.navBox.Image IsNot Nothing Then nfrm.navBox.Image.Dispose()
         nfrm.navBox.Image = Bmp
 
         Dim g As Graphics
