@@ -1427,7 +1427,7 @@ Partial Public Class MainWindow
                                         End If
                                     Next
                                 Else
-                                    If objectRackBuilder.IndividualFlag = 1 Then
+                                    If objectRackBuilder IsNot Nothing AndAlso objectRackBuilder.IndividualFlag = 1 Then
                                         iServer = iServer + 1
 
                                         total_vol_supply = total_vol_supply + Math.Round(returntoCFM(objectRackBuilder.FlowRate, objectRackBuilder.FlowRateUnit), 0)
