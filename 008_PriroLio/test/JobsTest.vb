@@ -113,6 +113,21 @@ Public Class JobsTest
     End Sub
 
     <TestMethod>
+    Public Sub APastedRackRowsAirFlowIsEditedApartFromTheOriginal()
+        DropCracAndRack()
+        Edit("ROW OF RACK")
+        m.copyMenu.PerformClick()
+        Cursor.Position = m.DesignSurface1.PointToScreen(New Point(600, 420))
+        m.PasteMenu.PerformClick()
+        Dim original As Object = CType(Field(m, "rackObject"), Array).GetValue(0)
+        Dim flow As Double = original.flowRate(0)
+        m.editRackAirFlowInput.Text = "900"
+        Run(m, "editrackairflowinput_Keydown", m.editRackAirFlowInput, New KeyEventArgs(Keys.Enter))
+        Assert.AreEqual(900.0, CDbl(CType(Field(m, "rackObject"), Array).GetValue(1).flowRate(0)))
+        Assert.AreEqual(flow, CDbl(original.flowRate(0)))
+    End Sub
+
+    <TestMethod>
     Public Sub DeleteRemovesTheRowAndUndoBringsItBack()
         DropCracAndRack()
         Edit("ROW OF RACK")
