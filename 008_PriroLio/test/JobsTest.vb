@@ -57,6 +57,31 @@ Public Class JobsTest
     End Sub
 
     <TestMethod>
+    Public Sub TileLeakageSavedWithACommaDecimalCultureOpensAsTyped()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            DropCracAndRack()
+            OnForm = Sub(f As Form)
+                         Dim t As TileLeakageForm = f
+                         t.leakageCheck.Checked = True
+                         t.percentInput.Text = CStr(2.5)
+                         t.okBttn.PerformClick()
+                     End Sub
+            Run(m, "btnTileLekage_Click", m.btnTileLekage, EventArgs.Empty)
+            m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "leak.jou"))
+            Run(m, "saveMenu_Click", Nothing, EventArgs.Empty)
+            m.newMenu.PerformClick()
+            NextFile = Path.Combine(designs, "leak.gds")
+            m.openMenu.PerformClick()
+            Assert.AreEqual(1, Count("rack_count"))
+            Assert.AreEqual(2.5, m.objTileLeakage.Flowrate)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <TestMethod>
     Public Sub SaveAsDefaultGivesTheNextDesignTheEditedCrac()
         Dim def As String = Path.Combine(Path.GetDirectoryName(GetType(JobsTest).Assembly.Location), "CoolSim_Files", "CoolSim_Def", "CRAC.def")
         Dim shipped As String = File.ReadAllText(def)
