@@ -283,7 +283,7 @@ Partial Public Class MainWindow
                 If cracktype = "Liebert" Then
                     For ij As Integer = 0 To fileEntries.Length - 1
                         fileEntries(ij) = fileEntries(ij).Remove(0, fileEntries(ij).LastIndexOf("\") + 1)
-                        fileEntries(ij) = fileEntries(ij).Remove(fileEntries(ij).LastIndexOf("."), 4)
+                        fileEntries(ij) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(ij))
                         If cracklib <> "New" Then
                             If fileEntries(ij) = cracklib Then
                                 tlibexist = True
@@ -304,7 +304,7 @@ Partial Public Class MainWindow
 
                     For ij As Integer = 0 To fileEntries.Length - 1
                         fileEntries(ij) = fileEntries(ij).Remove(0, fileEntries(ij).LastIndexOf("\") + 1)
-                        fileEntries(ij) = fileEntries(ij).Remove(fileEntries(ij).LastIndexOf("."), 4)
+                        fileEntries(ij) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(ij))
                         If cracklib <> "New" Then
                             If fileEntries(ij) = cracklib Then
                                 tlibexist = True
@@ -323,7 +323,7 @@ Partial Public Class MainWindow
                     fileEntries = Directory.GetFiles(t_dir)
                     For ij As Integer = 0 To fileEntries.Length - 1
                         fileEntries(ij) = fileEntries(ij).Remove(0, fileEntries(ij).LastIndexOf("\") + 1)
-                        fileEntries(ij) = fileEntries(ij).Remove(fileEntries(ij).LastIndexOf("."), 4)
+                        fileEntries(ij) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(ij))
                         If cracklib <> "New" Then
                             If fileEntries(ij) = cracklib Then
                                 tlibexist = True
@@ -345,7 +345,7 @@ Partial Public Class MainWindow
 
                         For ij As Integer = 0 To fileEntries.Length - 1
                             fileEntries(ij) = fileEntries(ij).Remove(0, fileEntries(ij).LastIndexOf("\") + 1)
-                            fileEntries(ij) = fileEntries(ij).Remove(fileEntries(ij).LastIndexOf("."), 4)
+                            fileEntries(ij) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(ij))
                             If cracklib <> "New" Then
                                 If fileEntries(ij) = cracklib Then
                                     tlibexist = True
