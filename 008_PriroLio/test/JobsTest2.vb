@@ -1,5 +1,5 @@
 ''' <summary>
-''' More jobs of the design window: ducts with diffusers, align, tile layout, save as (also after a cancelled import), export, performance curves, objects beyond the walls;
+''' More jobs of the design window: ducts with diffusers and subducts, align, tile layout, save as (also after a cancelled import), export, performance curves, objects beyond the walls;
 ''' model check with baffles, the toolbar Undo, Delete after an Undo, the sixth return's units, Save Image As, Quick Reference and
 ''' many drops with undos between them.
 ''' </summary>
@@ -40,6 +40,40 @@ Public Class JobsTest2
         Assert.AreEqual(1, m.ArrAllDuctInfo.Count, String.Join(" | ", Messages))
         Assert.AreEqual(1, CType(m.ArrAllDuctInfo(0), MainDuctVO).ArrDiffOnMain.Count)
         Assert.AreEqual(drawn, Ducts())
+    End Sub
+
+    <TestMethod>
+    Public Sub ApplyRefusesASubductStartingInsideTheOneListedBeforeIt()
+        m.nonRaisedFloor.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "crackObject", "crack_count"), 400, 260)
+        OnForm = Sub(f As Form)
+                     Dim d As DuctForm = f
+                     d.txtDuctName.Text = "Duct1"
+                     d.btnCreate.PerformClick()
+                     For Each it As ListViewItem In d.lstCrack.Items
+                         it.Checked = True
+                     Next
+                     d.cmbMainDir.SelectedItem = "X"
+                     d.txtDiffOnMainDuct.Text = "1"
+                     d.btnEnterDiffForMain.PerformClick()
+                     d.DGVMainDuct.Rows(0).Cells(1).Value = 2
+                     d.DGVMainDuct.Rows(0).Cells(2).Value = 1
+                     d.DGVMainDuct.Rows(0).Cells(3).Value = 1
+                     d.tabDuct.SelectedIndex = 1
+                     d.txtSubDUctCount.Text = "2"
+                     d.btnCreateSubDuct.PerformClick()
+                     d.txtSubDuctLen.Text = "1"
+                     d.txtStartXOfSubDuct.Text = "6"
+                     d.cmbSubDuct.SelectedIndex = 1
+                     d.txtSubDuctLen.Text = "1"
+                     d.txtStartXOfSubDuct.Text = "4"
+                     d.btnApply.PerformClick()
+                     If d.Visible Then d.Close()
+                 End Sub
+        Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "Subduct overlaps", String.Join(" | ", Messages))
+        Assert.AreEqual(0, m.ArrAllDuctInfo.Count)
     End Sub
 
     <TestMethod>
