@@ -77,6 +77,33 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub ASubductDirectionThatDoesNotFitGoesBackToTheOneBefore()
+        m.nonRaisedFloor.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 200)
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 450)
+        Dim dir As Object = Nothing
+        OnForm = Sub(f As Form)
+                     Dim d As DuctForm = f
+                     d.txtDuctName.Text = "Duct1"
+                     d.btnCreate.PerformClick()
+                     For Each it As ListViewItem In d.lstCrack.Items
+                         it.Checked = True
+                     Next
+                     d.cmbMainDir.SelectedItem = "Z"
+                     d.tabDuct.SelectedIndex = 1
+                     d.txtSubDUctCount.Text = "1"
+                     d.btnCreateSubDuct.PerformClick()
+                     d.txtSubDuctLen.Text = "3"
+                     d.cmbSubDuctDir.SelectedItem = "-X"
+                     dir = d.cmbSubDuctDir.SelectedItem
+                     If d.Visible Then d.Close()
+                 End Sub
+        Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "SubDuct outside the room is not allowed", String.Join(" | ", Messages))
+        Assert.AreEqual("+X", CStr(dir), String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
     Public Sub AlignXTurnsTheSelectedCracAlongX()
         Drop(m, Slot(m, "crackObject", "crack_count"), 300, 300)
         Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
