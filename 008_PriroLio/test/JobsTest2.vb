@@ -104,6 +104,43 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub TakingTheFirstCracOffADuctInInchesKeepsItsDiffuserInPlace()
+        m.nonRaisedFloor.Checked = True
+        For Each x As Integer In {120, 400, 680}
+            Drop(m, Slot(m, "crackObject", "crack_count"), x, 260)
+        Next
+        OnForm = Sub(f As Form)
+                     Dim d As DuctForm = f
+                     d.txtDuctName.Text = "Duct1"
+                     d.btnCreate.PerformClick()
+                     For Each it As ListViewItem In d.lstCrack.Items
+                         it.Checked = True
+                     Next
+                     d.cmbMainDir.SelectedItem = "X"
+                     d.txtDiffOnMainDuct.Text = "1"
+                     d.btnEnterDiffForMain.PerformClick()
+                     d.DGVMainDuct.Rows(0).Cells(1).Value = 14
+                     d.DGVMainDuct.Rows(0).Cells(2).Value = 1
+                     d.DGVMainDuct.Rows(0).Cells(3).Value = 1
+                     d.btnApply.PerformClick()
+                 End Sub
+        Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+        Dim duct As MainDuctVO = m.ArrAllDuctInfo(0)
+        Dim feet As Double = duct.StartX + CType(duct.ArrDiffOnMain(0), DiffuserVO).StartX
+        OnForm = Sub(f As Form)
+                     Dim d As DuctForm = f
+                     d.cmbUnit.SelectedItem = "inch"
+                     For Each it As ListViewItem In d.lstCrack.Items
+                         If it.Text = "CRAC_0" Then it.Checked = False
+                     Next
+                     If d.Visible Then d.Close()
+                 End Sub
+        Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+        duct = m.ArrAllDuctInfo(0)
+        Assert.AreEqual(12 * feet, duct.StartX + CType(duct.ArrDiffOnMain(0), DiffuserVO).StartX, 0.01, String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
     Public Sub AlignXTurnsTheSelectedCracAlongX()
         Drop(m, Slot(m, "crackObject", "crack_count"), 300, 300)
         Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
