@@ -39,6 +39,16 @@ Module CracInletSpeciModule
 
     Public crack_flowtype As Integer
     Public crack_flowdir As Integer
+
+    ''' <summary>
+    ''' True when any part of reg lies outside the unit rectangle (0, 0, crlen, crwid), however far.
+    ''' </summary>
+    Public Function out_of_unit(ByVal reg As Region, ByVal g As Graphics) As Boolean
+        Dim outside As Region = reg.Clone()
+        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
+        out_of_unit = Not outside.IsEmpty(g)
+        outside.Dispose()
+    End Function
 End Module
 Module ColRowNumModuleModule
     Public colN As Integer

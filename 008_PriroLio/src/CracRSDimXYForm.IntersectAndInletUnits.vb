@@ -366,14 +366,7 @@ Partial Public Class CracRSDimXYForm
         path.AddRectangle(New RectangleF(-crlen, 0, crlen, crwid))
         regs(3) = New Region(path)
 
-        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
-        Dim outside As Region = reg1.Clone()
-        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
-        If Not outside.IsEmpty(gr) Then
-            outside.Dispose()
-            Return True
-        End If
-        outside.Dispose()
+        If out_of_unit(reg1, gr) Then Return True
 
         Dim first As Integer = 4
         Dim i As Integer
@@ -441,14 +434,7 @@ Partial Public Class CracRSDimXYForm
         path.AddRectangle(New RectangleF(-crlen, 0, crlen, crwid))
         regs(3) = New Region(path)
 
-        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
-        Dim outside As Region = reg1.Clone()
-        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
-        If Not outside.IsEmpty(gr) Then
-            outside.Dispose()
-            Return True
-        End If
-        outside.Dispose()
+        If out_of_unit(reg1, gr) Then Return True
 
         Dim first As Integer = 4
         Dim i As Integer

@@ -328,15 +328,10 @@ Partial Public Class CracRSDimYZForm
                 ir1(ind1 + i) = Nothing
             End If
         Next i
-        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
-        Dim outside As Region = reg1.Clone()
-        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
-        If Not outside.IsEmpty(reg_test) Then
-            outside.Dispose()
+        If out_of_unit(reg1, reg_test) Then
             release_regions(reg_test, gpth1, ir1)
             Return True
         End If
-        outside.Dispose()
         ' Stopping at Length - 2 skips the last slot, which is never filled. Slot 4 + s is
         ' Nothing and is skipped as well.
         For i = 0 To ir1.Length - 2
@@ -407,15 +402,10 @@ Partial Public Class CracRSDimYZForm
                 ir1(ind1 + i) = Nothing
             End If
         Next i
-        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
-        Dim outside As Region = reg1.Clone()
-        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
-        If Not outside.IsEmpty(reg_test) Then
-            outside.Dispose()
+        If out_of_unit(reg1, reg_test) Then
             release_regions(reg_test, gpth1, ir1)
             Return True
         End If
-        outside.Dispose()
         For i = 0 To ir1.Length - 2
             If Not (ir1(i) Is Nothing) Then
                 ir1(i).Intersect(reg1)

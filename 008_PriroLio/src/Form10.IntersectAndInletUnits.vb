@@ -290,15 +290,10 @@ Partial Public Class Form10
                 crac(newstart + i) = Nothing
             End If
         Next i
-        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
-        Dim outside As Region = reg1.Clone()
-        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
-        If Not outside.IsEmpty(gr) Then
-            outside.Dispose()
+        If out_of_unit(reg1, gr) Then
             gr.Dispose()
             Return True
         End If
-        outside.Dispose()
 
 
         ' crac was declared with upper bound totalreg, so it has 5 + num slots and the last one is
@@ -364,15 +359,10 @@ Partial Public Class Form10
                 crac(newstart + i) = Nothing
             End If
         Next i
-        ' Any part of reg1 outside the unit rectangle is out of the unit, however far it lies.
-        Dim outside As Region = reg1.Clone()
-        outside.Exclude(New RectangleF(0, 0, crlen, crwid))
-        If Not outside.IsEmpty(gr) Then
-            outside.Dispose()
+        If out_of_unit(reg1, gr) Then
             gr.Dispose()
             Return True
         End If
-        outside.Dispose()
 
 
         For i = 0 To crac.Length - 2
