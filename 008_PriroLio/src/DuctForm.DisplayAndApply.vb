@@ -282,11 +282,10 @@ Partial Public Class DuctForm
 
         If cmbMainDir.SelectedItem = "X" Then
             MinVal = returntofeetindex(SelCRACinfoX.StartX, SelCRACinfoX.UnitX)
-            MaxVal = returntofeetindex(SelCRACinfoX.StartX, SelCRACinfoX.UnitX)
         Else
             MinVal = returntofeetindex(SelCRACinfoX.StartZ, SelCRACinfoX.UnitZ)
-            MaxVal = returntofeetindex(SelCRACinfoX.StartZ, SelCRACinfoX.UnitZ)
         End If
+        MaxVal = MinVal
 
         For k = 0 To lstCrack.Items.Count - 1
             If lstCrack.Items(k).Checked = True Then
