@@ -14,17 +14,8 @@ Public Class JobsTest2
         Drop(m, Slot(m, "crackObject", "crack_count"), 400, 260)
         OnForm = Sub(f As Form)
                      Dim d As DuctForm = f
-                     d.txtDuctName.Text = "Duct1"
-                     d.btnCreate.PerformClick()
-                     For Each it As ListViewItem In d.lstCrack.Items
-                         it.Checked = True
-                     Next
-                     d.cmbMainDir.SelectedItem = "X"
-                     d.txtDiffOnMainDuct.Text = "1"
-                     d.btnEnterDiffForMain.PerformClick()
-                     d.DGVMainDuct.Rows(0).Cells(1).Value = 2
-                     d.DGVMainDuct.Rows(0).Cells(2).Value = 1
-                     d.DGVMainDuct.Rows(0).Cells(3).Value = 1
+                     JoinAllCracs(d, "X")
+                     AddOneMainDiffuser(d, 2)
                      d.btnApply.PerformClick()
                  End Sub
         Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
@@ -49,17 +40,8 @@ Public Class JobsTest2
         Drop(m, Slot(m, "crackObject", "crack_count"), 400, 260)
         OnForm = Sub(f As Form)
                      Dim d As DuctForm = f
-                     d.txtDuctName.Text = "Duct1"
-                     d.btnCreate.PerformClick()
-                     For Each it As ListViewItem In d.lstCrack.Items
-                         it.Checked = True
-                     Next
-                     d.cmbMainDir.SelectedItem = "X"
-                     d.txtDiffOnMainDuct.Text = "1"
-                     d.btnEnterDiffForMain.PerformClick()
-                     d.DGVMainDuct.Rows(0).Cells(1).Value = 2
-                     d.DGVMainDuct.Rows(0).Cells(2).Value = 1
-                     d.DGVMainDuct.Rows(0).Cells(3).Value = 1
+                     JoinAllCracs(d, "X")
+                     AddOneMainDiffuser(d, 2)
                      d.tabDuct.SelectedIndex = 1
                      d.txtSubDUctCount.Text = "2"
                      d.btnCreateSubDuct.PerformClick()
@@ -84,12 +66,7 @@ Public Class JobsTest2
         Dim dir As Object = Nothing
         OnForm = Sub(f As Form)
                      Dim d As DuctForm = f
-                     d.txtDuctName.Text = "Duct1"
-                     d.btnCreate.PerformClick()
-                     For Each it As ListViewItem In d.lstCrack.Items
-                         it.Checked = True
-                     Next
-                     d.cmbMainDir.SelectedItem = "Z"
+                     JoinAllCracs(d, "Z")
                      d.tabDuct.SelectedIndex = 1
                      d.txtSubDUctCount.Text = "1"
                      d.btnCreateSubDuct.PerformClick()
@@ -111,17 +88,8 @@ Public Class JobsTest2
         Next
         OnForm = Sub(f As Form)
                      Dim d As DuctForm = f
-                     d.txtDuctName.Text = "Duct1"
-                     d.btnCreate.PerformClick()
-                     For Each it As ListViewItem In d.lstCrack.Items
-                         it.Checked = True
-                     Next
-                     d.cmbMainDir.SelectedItem = "X"
-                     d.txtDiffOnMainDuct.Text = "1"
-                     d.btnEnterDiffForMain.PerformClick()
-                     d.DGVMainDuct.Rows(0).Cells(1).Value = 14
-                     d.DGVMainDuct.Rows(0).Cells(2).Value = 1
-                     d.DGVMainDuct.Rows(0).Cells(3).Value = 1
+                     JoinAllCracs(d, "X")
+                     AddOneMainDiffuser(d, 14)
                      d.btnApply.PerformClick()
                  End Sub
         Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
@@ -467,25 +435,17 @@ Public Class JobsTest2
         Drop(m, Slot(m, "crackObject", "crack_count"), 400, 260)
         OnForm = Sub(f As Form)
                      Dim d As DuctForm = f
-                     d.txtDuctName.Text = "Duct1"
-                     d.btnCreate.PerformClick()
-                     For Each it As ListViewItem In d.lstCrack.Items
-                         it.Checked = True
-                     Next
-                     d.cmbMainDir.SelectedItem = "X"
-                     d.txtDiffOnMainDuct.Text = "1"
-                     d.btnEnterDiffForMain.PerformClick()
-                     d.DGVMainDuct.Rows(0).Cells(1).Value = 2
-                     d.DGVMainDuct.Rows(0).Cells(2).Value = 1
-                     d.DGVMainDuct.Rows(0).Cells(3).Value = 1
+                     JoinAllCracs(d, "X")
+                     AddOneMainDiffuser(d, 2)
                      d.btnApply.PerformClick()
                  End Sub
         Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+        Dim coolViewDucts As Func(Of Integer) = Function() m.DesignSurface2.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
         Run(m, "roomUpdate_new", -1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1)
-        Dim drawn As Integer = m.DesignSurface2.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
+        Dim drawn As Integer = coolViewDucts()
         Run(m, "roomUpdate_new", -1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1, 1)
         Assert.IsTrue(drawn > 1, String.Join(" | ", Messages))
-        Assert.AreEqual(drawn, m.DesignSurface2.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT"))
+        Assert.AreEqual(drawn, coolViewDucts())
     End Sub
 
     <TestMethod>
@@ -509,6 +469,25 @@ Public Class JobsTest2
         Dim base As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(0)
         Dim top As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(1)
         Assert.AreEqual(m.returntofeetindex(base.XDV.sy, base.XDV.syunit) + 1.16, m.returntofeetindex(top.XDV.sy, top.XDV.syunit), 0.01)
+    End Sub
+
+    ''' <summary>Names a new duct in the duct form and joins every listed CRAC to it along dir.</summary>
+    Private Sub JoinAllCracs(ByVal d As DuctForm, ByVal dir As String)
+        d.txtDuctName.Text = "Duct1"
+        d.btnCreate.PerformClick()
+        For Each it As ListViewItem In d.lstCrack.Items
+            it.Checked = True
+        Next
+        d.cmbMainDir.SelectedItem = dir
+    End Sub
+
+    ''' <summary>Puts one 1 by 1 diffuser on the main duct, startX along it.</summary>
+    Private Sub AddOneMainDiffuser(ByVal d As DuctForm, ByVal startX As Integer)
+        d.txtDiffOnMainDuct.Text = "1"
+        d.btnEnterDiffForMain.PerformClick()
+        d.DGVMainDuct.Rows(0).Cells(1).Value = startX
+        d.DGVMainDuct.Rows(0).Cells(2).Value = 1
+        d.DGVMainDuct.Rows(0).Cells(3).Value = 1
     End Sub
 
     Private Function Ducts() As Integer
