@@ -223,8 +223,6 @@ Partial Public Class MainWindow
                     SupCoolobject(SupCool_count).pcurve.hru(la) = SupCoolobject(SupCool_id).pcurve.hru(la)
                 Next
 
-                SupCoolobject(SupCool_count).flowRate = SupCoolobject(SupCool_id).flowRate
-                SupCoolobject(SupCool_count).flowRateUnit = SupCoolobject(SupCool_id).flowRateUnit
 
 
                 SupCoolobject(SupCool_count).coolSpec = SupCoolobject(SupCool_id).coolSpec
@@ -266,7 +264,7 @@ Partial Public Class MainWindow
                 Dim rect As RectangleGraphic = New RectangleGraphic(totx, toty, wdx, wdy)
                 rect.LineWidth = line_width / 5
                 rect.LineColor = Color.Black
-                Dim region As Region = New Region()
+                Dim region As Region = Nothing
                 With rect
                     Pat.Reset()
                     ' Pat was just reset, so the region holds only this rectangle.
@@ -287,6 +285,7 @@ Partial Public Class MainWindow
                 ' SupCool_count is passed to it.
                 If intersect(region, -1, -1, -1, -1, -1, -1, -1, SupCool_count, copy_intersect) = True Or (1 - (dy1 / dx1) > 0.0001) Then
                     MsgBox("Newly created object is either out of Room or intersecting with other objects", MsgBoxStyle.Information)
+                    region.Dispose()
                     Dim Lasta As Integer
 
                     ' The name is removed from editsubobjInput, so a rejected copy cannot be
@@ -380,6 +379,7 @@ Partial Public Class MainWindow
                     Exit For
 
                 End If
+                region.Dispose()
 
                 ' The slot is kept, and the suggested name moves on to the next number.
                 SupCool_count = SupCool_count + 1
@@ -556,8 +556,6 @@ Partial Public Class MainWindow
                         SupCoolobject(SupCool_count).pcurve.hru(k) = SupCoolobject(SupCool_id).pcurve.hru(k)
                     Next
 
-                    SupCoolobject(SupCool_count).flowRate = SupCoolobject(SupCool_id).flowRate
-                    SupCoolobject(SupCool_count).flowRateUnit = SupCoolobject(SupCool_id).flowRateUnit
                     SupCoolobject(SupCool_count).coolSpec = SupCoolobject(SupCool_id).coolSpec
                     SupCoolobject(SupCool_count).color = SupCoolobject(SupCool_id).color
                     Select Case SupCoolobject(SupCool_count).XDO.sxunit
@@ -589,7 +587,7 @@ Partial Public Class MainWindow
                     Dim rect As RectangleGraphic = New RectangleGraphic(totx, toty, wdx, wdy)
                     rect.LineWidth = line_width / 5
                     rect.LineColor = Color.Black
-                    Dim region As Region = New Region()
+                    Dim region As Region = Nothing
                     With rect
                         Pat.Reset()
                         Pat.AddRectangle(New Rectangle(.X, .Y, .Width, .Height))
@@ -605,6 +603,7 @@ Partial Public Class MainWindow
                     If intersect(region, -1, -1, -1, -1, -1, -1, -1, SupCool_count, copy_intersect) = True Or (1 - (dy1 / dx1) > 0.0001) Then
                         MsgBox("Newly created object is either out of Room or intersecting with other objects", MsgBoxStyle.Information)
                         editsubobjInput.Items.Remove(SupCoolobject(SupCool_count).name)
+                        region.Dispose()
                         Dim Lasta As Integer
 
 
@@ -687,6 +686,7 @@ Partial Public Class MainWindow
                         ' A rejection stops the remaining copies. Earlier copies stay.
                         Exit For
                     End If
+                    region.Dispose()
 
                     SupCool_count = SupCool_count + 1
                     createSupName.Text = "Sup_Cool_" & SupCool_count.ToString
@@ -849,8 +849,6 @@ Partial Public Class MainWindow
                         SupCoolobject(SupCool_count).pcurve.tdu(k) = SupCoolobject(SupCool_id).pcurve.tdu(k)
                         SupCoolobject(SupCool_count).pcurve.hru(k) = SupCoolobject(SupCool_id).pcurve.hru(k)
                     Next
-                    SupCoolobject(SupCool_count).flowRate = SupCoolobject(SupCool_id).flowRate
-                    SupCoolobject(SupCool_count).flowRateUnit = SupCoolobject(SupCool_id).flowRateUnit
                     SupCoolobject(SupCool_count).coolSpec = SupCoolobject(SupCool_id).coolSpec
                     SupCoolobject(SupCool_count).color = SupCoolobject(SupCool_id).color
                     Select Case SupCoolobject(SupCool_count).Diff.sxunit
@@ -883,7 +881,7 @@ Partial Public Class MainWindow
                     Dim rect As RectangleGraphic = New RectangleGraphic(totx, toty, wdx, wdy)
                     rect.LineWidth = line_width / 5
                     rect.LineColor = Color.Black
-                    Dim region As Region = New Region()
+                    Dim region As Region = Nothing
                     With rect
                         Pat.Reset()
                         Pat.AddRectangle(New Rectangle(.X, .Y, .Width, .Height))
@@ -900,6 +898,7 @@ Partial Public Class MainWindow
                     If intersect(region, -1, -1, -1, -1, -1, -1, -1, SupCool_count, copy_intersect) = True Or (1 - (dy1 / dx1) > 0.0001) Then
                         MsgBox("Newly created object is either out of Room or intersecting with other objects", MsgBoxStyle.Information)
                         editsubobjInput.Items.Remove(SupCoolobject(SupCool_count).name)
+                        region.Dispose()
                         ' Clearing flag makes the lookup at the top skip this slot.
                         SupCoolobject(SupCool_count).flag = False
                         For A2 = 0 To SupCoolobject(SupCool_count).num - 2
@@ -981,6 +980,7 @@ Partial Public Class MainWindow
                         ' A rejection stops the remaining copies. Earlier copies stay.
                         Exit For
                     End If
+                    region.Dispose()
 
                     SupCool_count = SupCool_count + 1
                     createSupName.Text = "Sup_Cool_" & SupCool_count.ToString
