@@ -105,9 +105,9 @@ Partial Public Class MainWindow
                 copyBaffle.EzUnit = arlBaffleObject(Baffle_id).EzUnit
 
                 copyBaffle.Sx = sx
-                ' dy is added as given, unlike dx and dz, which go through returnUsingUnit.
-                copyBaffle.Sy = arlBaffleObject(Baffle_id).Sy + dy
-                copyBaffle.Ey = arlBaffleObject(Baffle_id).Ey + dy
+                ' dy goes through returnUsingUnit, like dx and dz.
+                copyBaffle.Sy = arlBaffleObject(Baffle_id).Sy + returnUsingUnit(dy, arlBaffleObject(Baffle_id).SyUnit)
+                copyBaffle.Ey = arlBaffleObject(Baffle_id).Ey + returnUsingUnit(dy, arlBaffleObject(Baffle_id).EyUnit)
                 ' For location 2 only the start height moves; the end height stays at the source
                 ' value.
                 If arlBaffleObject(Baffle_id).loc = 2 Then
@@ -236,6 +236,7 @@ Partial Public Class MainWindow
                 editBaffleupdate()
             Next
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 End Class
