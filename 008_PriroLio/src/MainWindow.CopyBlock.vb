@@ -273,8 +273,10 @@ Partial Public Class MainWindow
                         Me.editPanel.Visible = False
                         ' Copying stops at the first rejection, and copies made on earlier passes
                         ' stay.
+                        reg.Dispose()
                         Exit For
                     End If
+                    reg.Dispose()
 
                     block_count = block_count + 1
                     Me.blockName.Text = "Block_" + block_count.ToString
@@ -412,6 +414,8 @@ Partial Public Class MainWindow
 
                         blockObject(block_count).heat = blockObject(Block_id).heat
                         blockObject(block_count).heatUnit = blockObject(Block_id).heatUnit
+                        blockObject(block_count).flow = blockObject(Block_id).flow
+                        blockObject(block_count).flowUnit = blockObject(Block_id).flowUnit
                         blockObject(block_count).color = blockObject(Block_id).color
                         blockObject(block_count).fill = blockObject(Block_id).fill
                         blockObject(block_count).visible = blockObject(Block_id).visible
@@ -455,8 +459,10 @@ Partial Public Class MainWindow
                             Me.blockName.Text = "Block_" + block_count.ToString
                             Me.DesignSurface1.SelectedObject = Nothing
                             Me.editPanel.Visible = False
+                            reg.Dispose()
                             Exit For
                         End If
+                        reg.Dispose()
 
                         block_count = block_count + 1
                         Me.blockName.Text = "Block_" + block_count.ToString
@@ -589,6 +595,8 @@ Partial Public Class MainWindow
 
                         blockObject(block_count).heat = blockObject(Block_id).heat
                         blockObject(block_count).heatUnit = blockObject(Block_id).heatUnit
+                        blockObject(block_count).flow = blockObject(Block_id).flow
+                        blockObject(block_count).flowUnit = blockObject(Block_id).flowUnit
                         blockObject(block_count).color = blockObject(Block_id).color
                         blockObject(block_count).fill = blockObject(Block_id).fill
                         blockObject(block_count).visible = blockObject(Block_id).visible
@@ -617,8 +625,10 @@ Partial Public Class MainWindow
                             Me.blockName.Text = "Block_" + block_count.ToString
                             Me.DesignSurface1.SelectedObject = Nothing
                             Me.editPanel.Visible = False
+                            reg.Dispose()
                             Exit For
                         End If
+                        reg.Dispose()
 
                         ' On success the copy becomes the selection, which is where the next pass
                         ' reads its points from.
@@ -800,6 +810,8 @@ Partial Public Class MainWindow
 
                         blockObject(block_count).heat = blockObject(Block_id).heat
                         blockObject(block_count).heatUnit = blockObject(Block_id).heatUnit
+                        blockObject(block_count).flow = blockObject(Block_id).flow
+                        blockObject(block_count).flowUnit = blockObject(Block_id).flowUnit
                         blockObject(block_count).color = blockObject(Block_id).color
                         blockObject(block_count).fill = blockObject(Block_id).fill
                         blockObject(block_count).visible = blockObject(Block_id).visible
@@ -833,8 +845,10 @@ Partial Public Class MainWindow
                             Me.blockName.Text = "Block_" + block_count.ToString
                             Me.DesignSurface1.SelectedObject = Nothing
                             Me.editPanel.Visible = False
+                            reg.Dispose()
                             Exit For
                         End If
+                        reg.Dispose()
 
                         block_count = block_count + 1
                         Me.blockName.Text = "Block_" + block_count.ToString
@@ -997,6 +1011,8 @@ Partial Public Class MainWindow
 
                             blockObject(block_count).heat = blockObject(Block_id).heat
                             blockObject(block_count).heatUnit = blockObject(Block_id).heatUnit
+                            blockObject(block_count).flow = blockObject(Block_id).flow
+                            blockObject(block_count).flowUnit = blockObject(Block_id).flowUnit
                             blockObject(block_count).color = blockObject(Block_id).color
                             blockObject(block_count).fill = blockObject(Block_id).fill
                             blockObject(block_count).visible = blockObject(Block_id).visible
@@ -1031,8 +1047,10 @@ Partial Public Class MainWindow
                                 Me.blockName.Text = "Block_" + block_count.ToString
                                 Me.DesignSurface1.SelectedObject = Nothing
                                 Me.editPanel.Visible = False
+                                reg.Dispose()
                                 Exit For
                             End If
+                            reg.Dispose()
                             block_count = block_count + 1
                             Me.blockName.Text = "Block_" + block_count.ToString
                             Me.DesignSurface1.SelectedObject = blockObject(block_count - 1).blockgraphicobject
@@ -1194,6 +1212,8 @@ Partial Public Class MainWindow
 
                             blockObject(block_count).heat = blockObject(Block_id).heat
                             blockObject(block_count).heatUnit = blockObject(Block_id).heatUnit
+                            blockObject(block_count).flow = blockObject(Block_id).flow
+                            blockObject(block_count).flowUnit = blockObject(Block_id).flowUnit
                             blockObject(block_count).color = blockObject(Block_id).color
                             blockObject(block_count).fill = blockObject(Block_id).fill
                             blockObject(block_count).visible = blockObject(Block_id).visible
@@ -1225,8 +1245,10 @@ Partial Public Class MainWindow
                                 Me.blockName.Text = "Block_" + block_count.ToString
                                 Me.DesignSurface1.SelectedObject = Nothing
                                 Me.editPanel.Visible = False
+                                reg.Dispose()
                                 Exit For
                             End If
+                            reg.Dispose()
                             block_count = block_count + 1
                             Me.blockName.Text = "Block_" + block_count.ToString
                             Me.DesignSurface1.SelectedObject = blockObject(block_count - 1).blockgraphicobject
