@@ -55,9 +55,9 @@ Partial Public Class MainWindow
                         storedValue = crackObject(Crac_id).heatRejec
                         storedUnit = crackObject(Crac_id).heatRejecUnit
                         ' With Option Strict Off the field text is converted to Double for this
-                        ' comparison; an empty or non-numeric field makes the conversion throw, so
-                        ' neither the message nor the restore runs.
-                        If editCrackHeatRejecInput.Text <= 0 Then
+                        ' comparison; an empty or non-numeric field is rejected in the same way, so
+                        ' the message and the restore run.
+                        If Not IsNumeric(editCrackHeatRejecInput.Text) OrElse editCrackHeatRejecInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackHeatRejecInput.Text = CStr(storedValue)
                             ' The unit combo is restored by index, so heatRejecUnit must be a
@@ -66,8 +66,8 @@ Partial Public Class MainWindow
                             Exit Sub
                         End If
                         ' The thermostat field is checked on every Enter here, even when only
-                        ' capacity was edited; CDbl throws on text that is not a number.
-                        If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                        ' capacity was edited; text that is not a number is rejected as well.
+                        If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -106,13 +106,13 @@ Partial Public Class MainWindow
                             storedUnit = crackObject(Crac_id).heatRejecUnit
                             ' The checks run before the save; a rejected value exits with both
                             ' modes unchanged, so the save prompt appears again on the next Enter.
-                            If editCrackHeatRejecInput.Text <= 0 Then
+                            If Not IsNumeric(editCrackHeatRejecInput.Text) OrElse editCrackHeatRejecInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackHeatRejecInput.Text = CStr(storedValue)
                                 editCrackHeatRejecUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
-                            If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                            If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -180,13 +180,13 @@ Partial Public Class MainWindow
                     SaveTheScratch()
                     storedValue = crackObject(Crac_id).heatRejec
                     storedUnit = crackObject(Crac_id).heatRejecUnit
-                    If editCrackHeatRejecInput.Text <= 0 Then
+                    If Not IsNumeric(editCrackHeatRejecInput.Text) OrElse editCrackHeatRejecInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackHeatRejecInput.Text = CStr(storedValue)
                         editCrackHeatRejecUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
-                    If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                    If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -237,14 +237,14 @@ Partial Public Class MainWindow
                         storedValue = crackObject(Crac_id).heatRejec
                         storedUnit = crackObject(Crac_id).heatRejecUnit
                         ' Text is converted to Double for the comparison; empty or non-numeric
-                        ' text throws.
-                        If editCrackHeatRejecInput.Text <= 0 Then
+                        ' text is rejected as well.
+                        If Not IsNumeric(editCrackHeatRejecInput.Text) OrElse editCrackHeatRejecInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackHeatRejecInput.Text = CStr(storedValue)
                             editCrackHeatRejecUnit.SelectedIndex = storedUnit
                             Exit Sub
                         End If
-                        If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                        If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -276,13 +276,13 @@ Partial Public Class MainWindow
                             SaveTheScratch()
                             storedValue = crackObject(Crac_id).heatRejec
                             storedUnit = crackObject(Crac_id).heatRejecUnit
-                            If editCrackHeatRejecInput.Text <= 0 Then
+                            If Not IsNumeric(editCrackHeatRejecInput.Text) OrElse editCrackHeatRejecInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackHeatRejecInput.Text = CStr(storedValue)
                                 editCrackHeatRejecUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
-                            If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                            If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -338,13 +338,13 @@ Partial Public Class MainWindow
                     SaveTheScratch()
                     storedValue = crackObject(Crac_id).heatRejec
                     storedUnit = crackObject(Crac_id).heatRejecUnit
-                    If editCrackHeatRejecInput.Text <= 0 Then
+                    If Not IsNumeric(editCrackHeatRejecInput.Text) OrElse editCrackHeatRejecInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackHeatRejecInput.Text = CStr(storedValue)
                         editCrackHeatRejecUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
-                    If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                    If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -397,8 +397,8 @@ Partial Public Class MainWindow
                         storedValue = crackObject(Crac_id).tempDrop
                         storedUnit = crackObject(Crac_id).tempDropUnit
                         ' The same Double conversion as for capacity applies; zero or below is
-                        ' rejected, and text that does not convert throws.
-                        If editCrackTempDropInput.Text <= 0 Then
+                        ' rejected, and so is text that does not convert.
+                        If Not IsNumeric(editCrackTempDropInput.Text) OrElse editCrackTempDropInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackTempDropInput.Text = CStr(storedValue)
                             editCrackTempDropUnit.SelectedIndex = storedUnit
@@ -406,7 +406,7 @@ Partial Public Class MainWindow
                         End If
                         ' The thermostat field is checked here too, even when only the drop was
                         ' edited.
-                        If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                        If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -438,13 +438,13 @@ Partial Public Class MainWindow
                             SaveTheScratch()
                             storedValue = crackObject(Crac_id).tempDrop
                             storedUnit = crackObject(Crac_id).tempDropUnit
-                            If editCrackTempDropInput.Text <= 0 Then
+                            If Not IsNumeric(editCrackTempDropInput.Text) OrElse editCrackTempDropInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackTempDropInput.Text = CStr(storedValue)
                                 editCrackTempDropUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
-                            If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                            If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -497,13 +497,13 @@ Partial Public Class MainWindow
                     SaveTheScratch()
                     storedValue = crackObject(Crac_id).tempDrop
                     storedUnit = crackObject(Crac_id).tempDropUnit
-                    If editCrackTempDropInput.Text <= 0 Then
+                    If Not IsNumeric(editCrackTempDropInput.Text) OrElse editCrackTempDropInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackTempDropInput.Text = CStr(storedValue)
                         editCrackTempDropUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
-                    If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                    If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -553,13 +553,13 @@ Partial Public Class MainWindow
                         SaveTheScratch()
                         storedValue = crackObject(Crac_id).tempDrop
                         storedUnit = crackObject(Crac_id).tempDropUnit
-                        If editCrackTempDropInput.Text <= 0 Then
+                        If Not IsNumeric(editCrackTempDropInput.Text) OrElse editCrackTempDropInput.Text <= 0 Then
                             MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackTempDropInput.Text = CStr(storedValue)
                             editCrackTempDropUnit.SelectedIndex = storedUnit
                             Exit Sub
                         End If
-                        If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                        If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                             Dim storedTstat = crackObject(Crac_id).thermoStat
                             Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -591,13 +591,13 @@ Partial Public Class MainWindow
                             SaveTheScratch()
                             storedValue = crackObject(Crac_id).tempDrop
                             storedUnit = crackObject(Crac_id).tempDropUnit
-                            If editCrackTempDropInput.Text <= 0 Then
+                            If Not IsNumeric(editCrackTempDropInput.Text) OrElse editCrackTempDropInput.Text <= 0 Then
                                 MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackTempDropInput.Text = CStr(storedValue)
                                 editCrackTempDropUnit.SelectedIndex = storedUnit
                                 Exit Sub
                             End If
-                            If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                            If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                                 Dim storedTstat = crackObject(Crac_id).thermoStat
                                 Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
@@ -652,13 +652,13 @@ Partial Public Class MainWindow
                     SaveTheScratch()
                     storedValue = crackObject(Crac_id).tempDrop
                     storedUnit = crackObject(Crac_id).tempDropUnit
-                    If editCrackTempDropInput.Text <= 0 Then
+                    If Not IsNumeric(editCrackTempDropInput.Text) OrElse editCrackTempDropInput.Text <= 0 Then
                         MsgBox("Cooling Capacity of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackTempDropInput.Text = CStr(storedValue)
                         editCrackTempDropUnit.SelectedIndex = storedUnit
                         Exit Sub
                     End If
-                    If checkForTstat(CDbl(editthermotemp.Text)) = False Then
+                    If Not IsNumeric(editthermotemp.Text) OrElse checkForTstat(CDbl(editthermotemp.Text)) = False Then
                         Dim storedTstat = crackObject(Crac_id).thermoStat
                         Dim storedTstatUnit = crackObject(Crac_id).thermoStatUnit
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
