@@ -1184,7 +1184,7 @@ Partial Public Class MainWindow
                         c_y = c_y / convertGraphLength
                         c_z = c_z / convertGraphLength
 
-                        ' The old position, unit indexes and tile count, kept for rollback.
+                        ' The old position, unit indexes, tile count, alignment and colour, kept for rollback.
                         m_x = tileobject(Tile_id).xdist
                         n_x = tileobject(Tile_id).xunit
 
@@ -1193,6 +1193,8 @@ Partial Public Class MainWindow
 
                         n_num = tileobject(Tile_id).xunit
                         k3_num = tileobject(Tile_id).num
+                        s_x = editTileAlign.SelectedIndex
+                        clolr = editTileColor.BackColor
                         Select Case n_num
                             Case 0
                                 c_x = 1 * c_x
@@ -1608,7 +1610,7 @@ Partial Public Class MainWindow
 
                         Dim O1x As Double, O1y As Double, O2x As Double
                         ' O1x and O2x are the start and end Y in feet, read from the fields before
-                        ' the offset is added below. O1y is the room height in feet.
+                        ' the offset is added below; O2x is read again after it. O1y is the room height in feet.
                         O1x = returntofeetindex(CDbl(editbafflestartY.Text), editbafflestartYUnit.SelectedIndex)
                         O2x = returntofeetindex(CDbl(editbaffleEndY.Text), editbaffleEndYUnit.SelectedIndex)
 
@@ -1680,6 +1682,7 @@ Partial Public Class MainWindow
                         editbaffleEndX.Text = CDbl(editbaffleEndX.Text) + mc_x
                         editbaffleEndY.Text = CDbl(editbaffleEndY.Text) + mc_y
                         editbaffleEndZ.Text = CDbl(editbaffleEndZ.Text) + mc_z
+                        O2x = returntofeetindex(CDbl(editbaffleEndY.Text), editbaffleEndYUnit.SelectedIndex)
 
                         ' Surface position from the start X and Z text, times convertGraphLength
                         ' plus the origin.
