@@ -825,7 +825,7 @@ Partial Public Class MainWindow
                 Try
                     ' Units.def is positional, one value per line: ldUnit, cpUnit, frUnit,
                     ' presUnit, pwUnit, tileszId, tmUnit, velUnit.
-                    Dim stream As System.IO.StreamReader = New System.IO.StreamReader(def_file)
+                    Using stream As System.IO.StreamReader = New System.IO.StreamReader(def_file)
                     ldUnit = stream.ReadLine()
                     cpUnit = stream.ReadLine()
                     frUnit = stream.ReadLine()
@@ -834,7 +834,7 @@ Partial Public Class MainWindow
                     tileszId = stream.ReadLine()
                     tmUnit = stream.ReadLine()
                     velUnit = stream.ReadLine()
-                    stream.Close()
+                    End Using
                 Catch ex As Exception
                     MsgBox(" Please reinstall CoolSim " & getVersionString() & " with proper Administrative privileges ", MsgBoxStyle.Critical, "CoolSim")
                     Dim loginFrm As New CoolSimLoginForm
