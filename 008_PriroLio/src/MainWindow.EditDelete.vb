@@ -37,6 +37,9 @@ Partial Public Class MainWindow
         ' -1 means no save-as was requested. 0 is set only when the user accepts the save-as
         ' prompt, and it runs the save-as step after the deletion.
         roomvalue1 = -1
+        If DesignSurface1.SelectedObject Is Nothing Then
+            Exit Sub
+        End If
         ' GRID and BGRID objects are deleted at once, before any prompt and without confirmation.
         If DesignSurface1.SelectedObject.Type = "GRID" Or DesignSurface1.SelectedObject.Type = "BGRID" Then
             DesignSurface1.DeleteObject(DesignSurface1.SelectedObject)
