@@ -692,7 +692,7 @@ Partial Public Class MainWindow
         'loadinAirPak
         '
         Me.loadinAirPak.Index = 7
-        Me.loadinAirPak.Shortcut = System.Windows.Forms.Shortcut.CtrlShiftR
+        Me.loadinAirPak.Shortcut = System.Windows.Forms.Shortcut.None
         Me.loadinAirPak.Text = "Load in AirPak"
         Me.loadinAirPak.Visible = False
         '
