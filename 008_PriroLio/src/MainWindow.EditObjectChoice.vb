@@ -253,6 +253,7 @@ Partial Public Class MainWindow
                             ' case above shows the values unrounded.
                             editRackAirFlowInput.Text = (Math.Round(rackObject(ind).flowRate(0), 3))
                             editRackAirFlowUnit.SelectedIndex = rackObject(ind).flowRateUnit(0)
+                            editRackThermalCond.SelectedIndex = rackObject(ind).thermalCond
                             If editRackThermalCond.SelectedIndex = 0 Then
 
                                 editRackHeatLoadInput.Text = (Math.Round(rackObject(ind).heatload(0), 3))
