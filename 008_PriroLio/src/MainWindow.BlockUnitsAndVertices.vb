@@ -375,6 +375,7 @@ Partial Public Class MainWindow
 
 
         i = irregList.SelectedIndex
+        If i < 0 Then Exit Sub
         ixo = 0
 
 
