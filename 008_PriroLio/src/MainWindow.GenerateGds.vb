@@ -139,7 +139,7 @@ Partial Public Class MainWindow
         Dim blockheight As Double
         For i = 0 To count - 1
             If blockObject(i).flag = True Then
-                block_count = c
+                block_count = i
                 Dim t As Integer
 
                 ' Cube and cylinder positions are used here without an origin offset. The whole
@@ -167,7 +167,7 @@ Partial Public Class MainWindow
                         ' A horizontal cylinder is drawn as a rectangle of height by diameter.
                         ' Plane 1 puts the height along the first size argument and plane 0 along
                         ' the second, both measured from the center.
-                        If cylBlock1.plane = 1 Then
+                        If blockObject(block_count).cyl.plane = 1 Then
                             xst = blockObject(block_count).cyl.Xcent
                             zst = blockObject(block_count).cyl.zcent - returntofeetindex(blockObject(block_count).cyl.Rad, blockObject(block_count).cyl.rUnit)
                             yex = returntofeetindex(blockObject(block_count).cyl.height, blockObject(block_count).cyl.hUnit)
@@ -175,7 +175,7 @@ Partial Public Class MainWindow
                             blockObject(block_count).cyl.Xcent = returnUsingUnit(blockObject(block_count).cyl.Xcent, blockObject(block_count).cyl.xUnit)
                             blockObject(block_count).cyl.zcent = returnUsingUnit(blockObject(block_count).cyl.zcent, blockObject(block_count).cyl.zunit)
                         End If
-                        If cylBlock1.plane = 0 Then
+                        If blockObject(block_count).cyl.plane = 0 Then
                             xst = blockObject(block_count).cyl.Xcent - returntofeetindex(blockObject(block_count).cyl.Rad, blockObject(block_count).cyl.rUnit)
                             zst = blockObject(block_count).cyl.zcent
                             yex = 2 * returntofeetindex(blockObject(block_count).cyl.Rad, blockObject(block_count).cyl.rUnit)
@@ -198,7 +198,7 @@ Partial Public Class MainWindow
                     End If
                     If blockObject(block_count).poly.type = 1 Then
 
-                        blockObject(block_count).poly.irreg.num = createirregList.Items.Count
+                        blockObject(block_count).poly.irreg.num = blockObject(block_count).poly.irreg.vert.Count
                         Dim v As Integer = blockObject(block_count).poly.irreg.vert.Count
                         ' The vertex list is rebuilt with one entry per stored vertex. Its item
                         ' count then sizes the point array below, so both must agree.
@@ -241,8 +241,8 @@ Partial Public Class MainWindow
                 End If
                 blockObject(block_count).textobject = Nothing
                 createBlockObject(xst, zst, yex, brth, blockObject(block_count).color, blockObject(block_count).type, blockObject(block_count).name, blockObject(block_count).poly.reg.num, blockObject(block_count).poly.type, blockObject(block_count).poly.pts, blockObject(block_count).cyl.vert, blockObject(block_count).cyl.plane, temppp)
-                ' The graphic object is numbered by block_count, which was set from c, the running
-                ' count of drawn blocks.
+                ' The graphic object is numbered by block_count, which was set from i, the index of
+                ' the block being drawn.
                 blockObject(block_count).blockgraphicobject = gObject
                 blockObject(block_count).blockgraphicobject.Count = block_count
                 editblockupdate()
@@ -344,8 +344,8 @@ Partial Public Class MainWindow
         For i = 0 To count - 1
             If crackObject(i).flag = True Then
                 crack_count = i
-                crackObject(Crac_id).XPos = snapToGrid_New(crackObject(Crac_id).XPos, 0, 0)
-                crackObject(Crac_id).YPos = snapToGrid_New(crackObject(Crac_id).YPos, 0, 1)
+                crackObject(crack_count).XPos = snapToGrid_New(crackObject(crack_count).XPos, 0, 0)
+                crackObject(crack_count).YPos = snapToGrid_New(crackObject(crack_count).YPos, 0, 1)
                 If crackObject(crack_count).turningVane = True Then
                     crackObject(crack_count).dirObject = addArrow(crackObject(crack_count).XPos, crackObject(crack_count).YPos, crackObject(crack_count).Wid, crackObject(crack_count).Len, crackObject(crack_count).FlowDirection)
                 Else
