@@ -187,6 +187,13 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub runModel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles runModel.Click
         count_room = 1
+        count_gril = 0
+        count_crac = 0
+        count_rack = 0
+        count_tile = 0
+        count_block = 0
+        count_baffle = 0
+        count_cable = 0
         Dim i, j As Integer
         For i = 0 To gril_count - 1
             If (grilobject(i).flag = True) Then
@@ -553,9 +560,9 @@ Partial Public Class MainWindow
                     Dim astr As String
 
                     str1 = str1.Replace(" ", "_")
-                    ' In this branch SimName keeps any spaces, so "Room A.dat" gives "Room A" here
-                    ' but "Room_A" in the branch above.
-                    SimUserModule.SimName = fname1
+                    ' As in the branch above, spaces become underscores, so "Room A.dat" gives
+                    ' "Room_A".
+                    SimUserModule.SimName = str1
                     astr = SimUserModule.SimName
 
                     Dim userName As String = Environment.UserName
@@ -585,8 +592,8 @@ Partial Public Class MainWindow
                     SimUserModule.fname1 = fname.Remove(fname.Length - 4, 4) & "_model"
                     SimUserModule.fname2 = fname.Remove(fname.Length - 4, 4) & "_py"
                     SimUserModule.fname3 = fname.Remove(fname.Length - 4, 4) & "_problem"
-                    ' The fields are made writable, filled and locked again. In this path the
-                    ' credentials and name are always read-only, whatever LoginFlag holds.
+                    ' The fields are made writable and filled. The name is locked again, and the
+                    ' credentials are locked only when LoginFlag is 0.
                     f11.userName.ReadOnly = False
                     f11.userPasswd.ReadOnly = False
                     f11.SimName.ReadOnly = False
@@ -595,8 +602,8 @@ Partial Public Class MainWindow
                     f11.userPasswd.Text = SimUserModule.userPasswd
                     f11.SimName.Text = SimUserModule.SimName
 
-                    f11.userName.ReadOnly = True
-                    f11.userPasswd.ReadOnly = True
+                    f11.userName.ReadOnly = (SimUserModule.LoginFlag = 0)
+                    f11.userPasswd.ReadOnly = (SimUserModule.LoginFlag = 0)
                     f11.SimName.ReadOnly = True
                     If (f11.ShowDialog = Windows.Forms.DialogResult.Cancel) Then
                         save2file()
