@@ -152,6 +152,10 @@ Partial Public Class MainWindow
                             End If
                         End If
                     End If
+                    graphic.Dispose()
+                    rgn1.Dispose()
+                    rgn2.Dispose()
+                    path1.Dispose()
                 Next
             Next
 
@@ -243,6 +247,10 @@ Partial Public Class MainWindow
                                 End If
                             End If
                         End If
+                        graphic.Dispose()
+                        rgn1.Dispose()
+                        rgn2.Dispose()
+                        path1.Dispose()
                     End If
                 Next
             Next
@@ -414,6 +422,10 @@ Partial Public Class MainWindow
                                 End If
                             End If
                         End If
+                        graphic.Dispose()
+                        rgn1.Dispose()
+                        rgn2.Dispose()
+                        path1.Dispose()
                     End If
                 Next
             Next
@@ -506,6 +518,10 @@ Partial Public Class MainWindow
                             frm.intersectList.Items.Add(item1)
                         End If
                     End If
+                    graphic.Dispose()
+                    rgn1.Dispose()
+                    rgn2.Dispose()
+                    path1.Dispose()
                 Next
             Next
             ' Here We are comparing Each Ducts with Crack
@@ -549,7 +565,7 @@ Partial Public Class MainWindow
                         path1.Reset()
 
                         obj = crackObject(j).crackGraphicObject
-                        c2X = Math.Round(returntofeetindex(crackObject(j).XPos, rackObject(j).xunit), 3) * 1000
+                        c2X = Math.Round(returntofeetindex(crackObject(j).XPos, crackObject(j).Xunit), 3) * 1000
                         If crackObject(j).allign = 0 Then
                             ' Len and Wid are divided by convertGraphLength before the unit
                             ' conversion.
@@ -591,11 +607,15 @@ Partial Public Class MainWindow
                                 End If
                             End If
                         End If
+                        graphic.Dispose()
+                        rgn1.Dispose()
+                        rgn2.Dispose()
+                        path1.Dispose()
                     End If
                 Next
             Next
         Catch ex As Exception
-
+            MessageBox.Show("The intersection check could not be completed: " & ex.Message)
         End Try
     End Sub
 End Class
