@@ -20,10 +20,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then
             Exit Sub
         Else
-            Dim zz As New Form10
-            Dim xyform As New CracRSDimXYForm
-            Dim yzform As New CracRSDimYZForm
-            Dim tfform As New TFCrackRSDimForm
+            Using zz As New Form10, xyform As New CracRSDimXYForm, yzform As New CracRSDimYZForm, tfform As New TFCrackRSDimForm
             CracInletSpeciModule.crx = crackObject(Crac_id).XPos
             CracInletSpeciModule.cry = crackObject(Crac_id).YPos
             'set in/out flow cross- section based on flow direction
@@ -49,7 +46,7 @@ Partial Public Class MainWindow
                 CracInletSpeciModule.crwid = crackObject(Crac_id).Wid * 12 / convertGraphLength
                 ' crHgh is assigned only for FlowType 2. For other types it keeps whatever value
                 ' was stored before.
-                CracInletSpeciModule.crHgh = crackObject(Crac_id).Hgh * 12
+                CracInletSpeciModule.crHgh = returntofeetindex(crackObject(Crac_id).Hgh, crackObject(Crac_id).hghUnit) * 12
             End If
 
             ' The dimensions above are already converted. Their unit indices are all set to the
@@ -445,6 +442,7 @@ Partial Public Class MainWindow
                 End If
 
             End If
+            End Using
         End If
 
     End Sub
