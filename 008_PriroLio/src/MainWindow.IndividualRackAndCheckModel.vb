@@ -231,6 +231,7 @@ Partial Public Class MainWindow
                             rackObject(Rack_id).inds = editindividualRack.Checked
                             Dim xtemp As Double = rackObject(Rack_id).rackGraphicobject.X
                             Dim ytemp As Double = rackObject(Rack_id).rackGraphicobject.Y
+                            SaveTheScratch()
                             recentrackupdate(xtemp, ytemp)
 
                             ModeModule.dis_mode2 = 2
@@ -344,6 +345,7 @@ Partial Public Class MainWindow
 
     Private Sub editRackAirFlowUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editRackAirFlowUnit.SelectedIndexChanged
         Dim s As Integer
+        If Not IsNumeric(editRackAirFlowInput.Text) Then Exit Sub
         If DesignSurface1.SelectedObject IsNot Nothing Then
             s = editRackAirFlowUnit.SelectedIndex
 
@@ -427,7 +429,7 @@ Partial Public Class MainWindow
         ' still rounds the shown value to 3 decimals. Only the shown text is rounded, and the
         ' model keeps the unrounded value stored above. The next conversion still starts from this
         ' rounded text. Round is Math.Round, which sends a midpoint to the even digit. Empty or
-        ' non-numeric text throws here and in the multiplications above.
+        ' non-numeric text leaves the handler at its start, before any conversion.
         editRackAirFlowInput.Text = Round(CDbl(editRackAirFlowInput.Text), 3)
 
     End Sub
