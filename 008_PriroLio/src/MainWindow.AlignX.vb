@@ -72,11 +72,12 @@ Partial Public Class MainWindow
                 If DesignSurface1.SelectedObject.Height > DesignSurface1.SelectedObject.Width Then
                     OLDENTRY_GRIL_L = editGrilLen.Text
                     Dim oldunit As Integer = editGrillunit.SelectedIndex
-                    editRacklunit.SelectedIndex = editRackwunit.SelectedIndex
-                    editRackLen.Text = editRackWid.Text
-                    editRackwunit.SelectedIndex = oldunit
-                    editRackWid.Text = OLDENTRY_GRIL_L
+                    editGrillunit.SelectedIndex = editGrilwunit.SelectedIndex
+                    editGrilLen.Text = editGrilWid.Text
+                    editGrilwunit.SelectedIndex = oldunit
+                    editGrilWid.Text = OLDENTRY_GRIL_L
                     updateBttn_Click(sender, e)
+                    Exit Sub
                 End If
             End If
             ' Tiles and baffles have no dimensions to swap here. Only their alignment or plane
