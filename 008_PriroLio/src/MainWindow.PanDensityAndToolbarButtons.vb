@@ -68,9 +68,8 @@ Partial Public Class MainWindow
             'Add received Temperature & flow rate input into the scratchpad
 
             SaveTheScratch()
-            ' The count is read from the rack's num field, while the write-back stores it in
-            ' cable.num.
-            RackModule.num = rackObject(Rack_id).num
+            ' The count is read from cable.num, the same field the write-back stores it in.
+            RackModule.num = rackObject(Rack_id).cable.num
             RackModule.lcu = rackObject(Rack_id).cable.lcu
             RackModule.wcu = rackObject(Rack_id).cable.wcu
             RackModule.indCable = rackObject(Rack_id).cable.indCable
@@ -370,7 +369,7 @@ Partial Public Class MainWindow
                     Me.saveAsMenu_Click(sender, e)
                     tempName1 = fname
                     If tempName <> tempName1 Then
-                        ' "save as" canceled, restore to "save mode"
+                        ' saved under a new name: the new model starts unmodified
                         ModeModule.dis_mode2 = 0
                         ModeModule.dis_mode1 = 0
                         SimUserModule.SimName = ""
