@@ -281,6 +281,7 @@ Partial Public Class MainWindow
                                                             filesSelected.Add("Report File " & tmp + 1, reportName)
                                                         End If
                                                     Next
+                                                    sr.Close()
 
                                                     filesSelected.Add("CRAC FILE", "pp-crac-temperature.jou")
                                                     filesSelected.Add("Rack FILE", "pp-rackrow.jou")
@@ -340,12 +341,12 @@ Partial Public Class MainWindow
                                                             ModeModule.dis_mode2 = 1
 
                                                             sessionId = cfdInterface.Login(userName, userPasswd, serviceUrl)
-                                                            Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName)
+                                                            Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName.Replace(" ", "_"))
 
                                                             Exit Sub
                                                         Else
                                                             sessionId = cfdInterface.Login(userName, userPasswd, serviceUrl)
-                                                            Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName)
+                                                            Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName.Replace(" ", "_"))
                                                             MsgBox("CFD Simulation has not completed successfully on Remote Simulation Facility. Please contact CoolSim support (support@vendor.example).", MsgBoxStyle.Information, "CoolSim")
                                                         End If
                                                     Else
@@ -387,7 +388,7 @@ Partial Public Class MainWindow
                                                             Dim filesSelected As System.Collections.SortedList = New SortedList
                                                             filesSelected.Add("Main File ", "list_of_files.txt")
                                                             sessionId = cfdInterface.Login(userName, userPasswd, serviceUrl)
-                                                            Dim retrievefile As Boolean = cfdInterface.RetrieveFiles(sessionId, sPath, newSimName, filesSelected, CStr(runIDs(rId)))
+                                                            Dim retrievefile As Boolean = cfdInterface.RetrieveFiles(sessionId, sPath, newSimName.Replace(" ", "_"), filesSelected, CStr(runIDs(rId)))
 
                                                             If (retrievefile = True And System.IO.File.Exists(sPath & "list_of_files.txt")) Then
                                                                 Dim sr As System.IO.StreamReader = New System.IO.StreamReader(sPath & "list_of_files.txt")
@@ -402,6 +403,7 @@ Partial Public Class MainWindow
                                                                         filesSelected.Add("Report File " & tmp + 1, reportName)
                                                                     End If
                                                                 Next
+                                                                sr.Close()
 
                                                                 filesSelected.Add("IMAGE FILE1", "temp_at_mid_plane_x_in_room.cvf")
                                                                 filesSelected.Add("IMAGE FILE2", "temp_at_mid_plane_z_in_room.cvf")
@@ -433,7 +435,7 @@ Partial Public Class MainWindow
                                                                 filesSelected.Add("Flux FILE", "rack-flux.jou")
 
                                                                 sessionId = cfdInterface.Login(userName, userPasswd, serviceUrl)
-                                                                retrievefile = cfdInterface.RetrieveFiles(sessionId, sPath, newSimName, filesSelected, CStr(runIDs(rId)))
+                                                                retrievefile = cfdInterface.RetrieveFiles(sessionId, sPath, newSimName.Replace(" ", "_"), filesSelected, CStr(runIDs(rId)))
 
                                                                 frmSimProgress.Close()
                                                                 frmSimProgress = New SimProgressForm
@@ -441,20 +443,20 @@ Partial Public Class MainWindow
                                                                 Cursor = Windows.Forms.Cursors.Default
 
                                                                 If retrievefile = True Then
-                                                                    If System.IO.File.Exists(strImgPath & "\flow_thru_tiles_img.html") Then
-                                                                        openFile.FileName = strImgPath & "\data_center_report.html"
+                                                                    If System.IO.File.Exists(sPath & "flow_thru_tiles_img.html") Then
+                                                                        openFile.FileName = sPath & "data_center_report.html"
                                                                         proc.FileName = "iexplore"
                                                                         proc.Arguments = openFile.FileName
                                                                         Dim myProc As Process
                                                                         myProc = Diagnostics.Process.Start(proc)
                                                                         ModeModule.dis_mode2 = 1
                                                                         sessionId = cfdInterface.Login(userName, userPasswd, serviceUrl)
-                                                                        Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName)
+                                                                        Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName.Replace(" ", "_"))
 
                                                                         Exit Sub
                                                                     Else
                                                                         sessionId = cfdInterface.Login(userName, userPasswd, serviceUrl)
-                                                                        Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName)
+                                                                        Dim deleteStatus As Boolean = cfdInterface.DeleteProject(sessionId, SimName.Replace(" ", "_"))
                                                                         MsgBox("CFD Simulation has not completed successfully on Remote Simulation Facility. Please contact CoolSim support (support@vendor.example).", MsgBoxStyle.Information, "CoolSim")
                                                                     End If
                                                                 Else
