@@ -197,7 +197,8 @@ Partial Public Class MainWindow
             Else
                 showReport_Click(sender, e)
             End If
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "CoolSim")
         End Try
     End Sub
     Private Sub quickRef_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles quickRef.Click
@@ -542,6 +543,8 @@ Partial Public Class MainWindow
                 ' This needs at least one entry in postObj, or setting index 0 throws.
                 postObj.SelectedIndex = 0
             Else
+                pan = False
+                plot_mode = False
                 Exit Sub
             End If
         Else
