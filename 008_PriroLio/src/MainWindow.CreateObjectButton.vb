@@ -47,10 +47,10 @@ Partial Public Class MainWindow
                         objRoom.RoomWidth = roomWidth.Text
                         objRoom.RoomHeight = roomHeight.Text
                         objRoom.PlenumHeight = roomplenThick.Text
-                        objRoom.RoomLUnit = roomlenUnit.SelectedText
-                        objRoom.RoomWUnit = roomwidUnit.SelectedText
-                        objRoom.RoomHUnit = roomhghUnit.SelectedText
-                        objRoom.RoomPUnit = roomptUnit.SelectedText
+                        objRoom.RoomLUnit = roomlenUnit.Text
+                        objRoom.RoomWUnit = roomwidUnit.Text
+                        objRoom.RoomHUnit = roomhghUnit.Text
+                        objRoom.RoomPUnit = roomptUnit.Text
                         objRoom.Roomcolor = createroomColor.BackColor
                         objRoom.IsroomFill = CBool(createRoomFill.CheckState)
                         objRoom.IsroomVisibility = CBool(createRoomVisible.CheckState)
@@ -262,7 +262,7 @@ Partial Public Class MainWindow
                     ' The arrow is built from the pixel values computed above, so this must stay
                     ' after the scaling. When unchecked, dirObject and turobject are set to
                     ' Nothing and are passed as Nothing to createCrackObject.
-                    If editVaneCheck.Checked = True Then
+                    If crackObject(crack_count).turningVane = True Then
                         crackObject(crack_count).dirObject = addArrow(crackObject(crack_count).XPos, crackObject(crack_count).YPos, crackObject(crack_count).Wid, crackObject(crack_count).Len, crackObject(crack_count).FlowDirection)
                     Else
                         crackObject(crack_count).dirObject = Nothing
