@@ -554,12 +554,10 @@ Partial Public Class MainWindow
                 Next i
                 Array.Sort(tmp)
                 For i = 0 To crack_count
-                    If crackObject(i).flag = True Then
-                        If tmp(i) = 0 Then
-                        Else
-                            minn = tmp(i)
-                            Exit For
-                        End If
+                    If tmp(i) = 0 Then
+                    Else
+                        minn = tmp(i)
+                        Exit For
                     End If
                 Next i
                 maxx = tmp(crack_count)
@@ -605,12 +603,10 @@ Partial Public Class MainWindow
                 Next i
                 Array.Sort(tmp)
                 For i = 0 To crack_count
-                    If crackObject(i).flag = True Then
-                        If tmp(i) = 0 Then
-                        Else
-                            minn = tmp(i)
-                            Exit For
-                        End If
+                    If tmp(i) = 0 Then
+                    Else
+                        minn = tmp(i)
+                        Exit For
                     End If
                 Next i
                 maxx = tmp(crack_count)
@@ -681,36 +677,30 @@ Partial Public Class MainWindow
 
 
             For i = 0 To crack_count
-                If crackObject(i).flag = True Then
-                    If rt(i) = 0 Then
-                    Else
-                        minrt = rt(i)
-                        Exit For
-                    End If
+                If rt(i) = 0 Then
+                Else
+                    minrt = rt(i)
+                    Exit For
                 End If
             Next i
 
             maxrt = rt(crack_count)
 
             For i = 0 To crack_count
-                If crackObject(i).flag = True Then
-                    If sp(i) = 0 Then
-                    Else
-                        minsp = sp(i)
-                        Exit For
-                    End If
+                If sp(i) = 0 Then
+                Else
+                    minsp = sp(i)
+                    Exit For
                 End If
             Next i
 
             maxsp = sp(crack_count)
 
             For i = 0 To crack_count
-                If crackObject(i).flag = True Then
-                    If cc(i) = 0 Then
-                    Else
-                        mincc = cc(i)
-                        Exit For
-                    End If
+                If cc(i) = 0 Then
+                Else
+                    mincc = cc(i)
+                    Exit For
                 End If
             Next i
             maxcc = cc(crack_count)
@@ -782,7 +772,7 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' Works like cracGlob_CheckedChanged, but leaves the boxes editable. Here the minimum scan
-    ''' stops at crack_count - 1, while the maximum still comes from the last slot.
+    ''' runs to crack_count, and the maximum comes from the last slot.
     ''' </summary>
     Private Sub cracClip_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim rt(), sp(), cc() As Double
@@ -817,37 +807,31 @@ Partial Public Class MainWindow
             Array.Sort(cc)
 
 
-            For i = 0 To crack_count - 1
-                If crackObject(i).flag = True Then
-                    If rt(i) = 0 Then
-                    Else
-                        minrt = rt(i)
-                        Exit For
-                    End If
+            For i = 0 To crack_count
+                If rt(i) = 0 Then
+                Else
+                    minrt = rt(i)
+                    Exit For
                 End If
             Next i
 
             maxrt = rt(crack_count)
 
-            For i = 0 To crack_count - 1
-                If crackObject(i).flag = True Then
-                    If sp(i) = 0 Then
-                    Else
-                        minsp = sp(i)
-                        Exit For
-                    End If
+            For i = 0 To crack_count
+                If sp(i) = 0 Then
+                Else
+                    minsp = sp(i)
+                    Exit For
                 End If
             Next i
 
             maxsp = sp(crack_count)
 
-            For i = 0 To crack_count - 1
-                If crackObject(i).flag = True Then
-                    If cc(i) = 0 Then
-                    Else
-                        mincc = cc(i)
-                        Exit For
-                    End If
+            For i = 0 To crack_count
+                If cc(i) = 0 Then
+                Else
+                    mincc = cc(i)
+                    Exit For
                 End If
             Next i
             maxcc = cc(crack_count)
