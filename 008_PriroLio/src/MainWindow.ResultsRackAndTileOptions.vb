@@ -49,6 +49,7 @@ Partial Public Class MainWindow
                         ' value. For example, with num = 3 and samples 22.5, 0, 24.1, the sorted
                         ' array is {0, 0, 22.5, 24.1}, which gives a minimum of 22.5 and a maximum
                         ' of 24.1.
+                        minPresGlob = minvalue
                         For n = 0 To rackObject(jj).num
                             If (sortpres(n) <> 0.0) Then
                                 minPresGlob = sortpres(n)
@@ -112,6 +113,7 @@ Partial Public Class MainWindow
 
                         Array.Sort(sortpres)
 
+                        minPresGlob = minvalue
                         For n = 0 To rackObject(jj).num
                             If (sortpres(n) <> 0.0) Then
                                 minPresGlob = sortpres(n)
@@ -164,6 +166,7 @@ Partial Public Class MainWindow
 
                         Array.Sort(sortpres)
 
+                        minPresGlob = minvalue
                         For n = 0 To rackObject(jj).num
                             If (sortpres(n) <> 0.0) Then
                                 minPresGlob = sortpres(n)
@@ -216,6 +219,7 @@ Partial Public Class MainWindow
 
                         Array.Sort(sortpres)
 
+                        minPresGlob = minvalue
                         For n = 0 To rackObject(jj).num
                             If (sortpres(n) <> 0.0) Then
                                 minPresGlob = sortpres(n)
@@ -272,6 +276,7 @@ Partial Public Class MainWindow
 
                         Array.Sort(sortpres)
 
+                        minPresGlob = minvalue
                         For n = 0 To rackObject(jj).num
                             If (sortpres(n) <> 0.0) Then
                                 minPresGlob = sortpres(n)
@@ -317,7 +322,7 @@ Partial Public Class MainWindow
 
     ''' <summary>
     ''' Recomputes all five rack ranges at once, then writes the one chosen in postEntityRack and
-    ''' locks the boxes. These values are read as stored, without the unit conversion done in
+    ''' locks the boxes. These values are converted to the user's units as in
     ''' postEntityRack_SelectedIndexChanged.
     ''' </summary>
     Private Sub rackGlob_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -368,7 +373,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = rackObject(jj).min_itemp(n)
+                        sortpres(n) = returntempusingUnit1(returntokelvin1(rackObject(jj).min_itemp(n), 0), tmUnit)
 
                     Next
 
@@ -394,7 +399,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = rackObject(jj).max_itemp(n)
+                        sortpres(n) = returntempusingUnit1(returntokelvin1(rackObject(jj).max_itemp(n), 0), tmUnit)
 
                     Next
 
@@ -420,7 +425,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = rackObject(jj).ave_itemp(n)
+                        sortpres(n) = returntempusingUnit1(returntokelvin1(rackObject(jj).ave_itemp(n), 0), tmUnit)
 
                     Next
 
@@ -446,7 +451,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = rackObject(jj).outlet_temp(n)
+                        sortpres(n) = returntempusingUnit1(returntokelvin1(rackObject(jj).outlet_temp(n), 0), tmUnit)
 
                     Next
 
@@ -466,14 +471,14 @@ Partial Public Class MainWindow
 
             Next
 
-            ' The heat_flux range is used as stored here, without the factor of 1000 or the pwUnit
-            ' conversion, and is shown for index 4.
+            ' The heat_flux range is multiplied by 1000 and converted to pwUnit, as in the
+            ' selection handler, and is shown for index 4.
             For jj = 0 To rack_count - 1 'Check minimum and maximum values
                 If (rackObject(jj).flag = True) Then
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = rackObject(jj).heat_flux(n)
+                        sortpres(n) = returnCCapUsingUnit(rackObject(jj).heat_flux(n) * 1000, pwUnit)
 
                     Next
 
