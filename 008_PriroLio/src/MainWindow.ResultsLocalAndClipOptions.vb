@@ -52,7 +52,7 @@ Partial Public Class MainWindow
                     Next
                     ' Index num is the last slot, so tilemin holds this tile's largest reading,
                     ' not its smallest.
-                    tilemin = holder(tileobject(j).num)
+                    tilemin = If(tileobject(j).num > 0 AndAlso holder(tileobject(j).num) = 0, holder(tileobject(j).num - 1), holder(tileobject(j).num))
                     If _templocresult < mintileflow Then mintileflow = _templocresult
                     If tilemin > maxtileflow Then maxtileflow = tilemin
                 End If
@@ -98,7 +98,7 @@ Partial Public Class MainWindow
                             Exit For
                         End If
                     Next
-                    tilemin = holder(tileobject(j).num)
+                    tilemin = If(tileobject(j).num > 0 AndAlso holder(tileobject(j).num) = 0, holder(tileobject(j).num - 1), holder(tileobject(j).num))
                     If _templocresult < mintileflow Then mintileflow = _templocresult
                     If tilemin > maxtileflow Then maxtileflow = tilemin
                 End If
@@ -223,11 +223,9 @@ Partial Public Class MainWindow
 
             For i = 0 To crack_count
 
-                If crackObject(i).flag Then
-                    If Not itemp(i) = Nothing Then
-                        _tempresult = itemp(i)
-                        Exit For
-                    End If
+                If Not itemp(i) = Nothing Then
+                    _tempresult = itemp(i)
+                    Exit For
                 End If
 
             Next
@@ -235,11 +233,9 @@ Partial Public Class MainWindow
 
             For i = 0 To crack_count
 
-                If crackObject(i).flag Then
-                    If Not cracsptem(i) = Nothing Then
-                        cracspsrt = cracsptem(i)
-                        Exit For
-                    End If
+                If Not cracsptem(i) = Nothing Then
+                    cracspsrt = cracsptem(i)
+                    Exit For
                 End If
 
             Next
@@ -437,8 +433,7 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' This matches cracLoc_CheckedChanged_1, except the nonzero searches stop at crack_count-1.
-    ''' The last sorted slot is read only as the maximum.
+    ''' This matches cracLoc_CheckedChanged_1.
     ''' </summary>
     Private Sub cracClip_CheckedChanged_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles cracClip.CheckedChanged
 
@@ -470,7 +465,7 @@ Partial Public Class MainWindow
             Array.Sort(cracsptem)
             Array.Sort(didt)
 
-            For i = 0 To crack_count - 1
+            For i = 0 To crack_count
 
                 If Not itemp(i) = Nothing Then
                     _tempresult = itemp(i)
@@ -483,7 +478,7 @@ Partial Public Class MainWindow
                 _tempresult = maxCracPoint
             End If
 
-            For i = 0 To crack_count - 1
+            For i = 0 To crack_count
 
                 If Not cracsptem(i) = Nothing Then
                     cracspsrt = cracsptem(i)
@@ -496,7 +491,7 @@ Partial Public Class MainWindow
                 cracspsrt = _tempsupplyresult
             End If
 
-            For i = 0 To crack_count - 1
+            For i = 0 To crack_count
 
                 If Not didt(i) = Nothing Then
                     crackpoint = didt(i)
