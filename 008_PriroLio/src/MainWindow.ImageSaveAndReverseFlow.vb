@@ -59,9 +59,9 @@ Partial Public Class MainWindow
                         ' list can be put back when the entry is rejected.
                         old_unit = crackObject(Crac_id).thermoStatUnit
                         old_value = crackObject(Crac_id).thermoStat
-                        ' CDbl raises an exception for text that is not a number. Only values
+                        ' Text that is not a number is rejected before CDbl runs. Only values
                         ' above zero get past this check.
-                        If (CDbl(editthermotemp.Text) <= 0) Then
+                        If (Not IsNumeric(editthermotemp.Text)) OrElse (CDbl(editthermotemp.Text) <= 0) Then
                             MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editthermotemp.Text = old_value
                             editthermotempUnit.SelectedIndex = old_unit
@@ -92,7 +92,7 @@ Partial Public Class MainWindow
                             Dim old_unit As Integer
                             old_unit = crackObject(Crac_id).thermoStatUnit
                             old_value = crackObject(Crac_id).thermoStat
-                            If (CDbl(editthermotemp.Text) <= 0) Then
+                            If (Not IsNumeric(editthermotemp.Text)) OrElse (CDbl(editthermotemp.Text) <= 0) Then
                                 MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editthermotemp.Text = old_value
                                 editthermotempUnit.SelectedIndex = old_unit
@@ -151,7 +151,7 @@ Partial Public Class MainWindow
                     Dim old_unit As Integer
                     old_unit = crackObject(Crac_id).thermoStatUnit
                     old_value = crackObject(Crac_id).thermoStat
-                    If (CDbl(editthermotemp.Text) <= 0) Then
+                    If (Not IsNumeric(editthermotemp.Text)) OrElse (CDbl(editthermotemp.Text) <= 0) Then
                         MsgBox("The Thermostat Temperature value can not be specified to be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editthermotemp.Text = old_value
                         editthermotempUnit.SelectedIndex = old_unit
@@ -196,6 +196,9 @@ Partial Public Class MainWindow
         g.ReleaseHdc(startHDC)
         bmg.ReleaseHdc(endHDC)
         bm.Save("c:\Captured.jpg", System.Drawing.Imaging.ImageFormat.Jpeg)
+        bmg.Dispose()
+        g.Dispose()
+        bm.Dispose()
         System.Windows.Forms.MessageBox.Show("Finished Saving Image")
     End Sub
 
@@ -216,12 +219,14 @@ Partial Public Class MainWindow
                     ' c1 and c2 compare fname before and after Save As to tell whether a new
                     ' file was chosen.
                     Dim c1 As String = fname
+                    Dim selObj = Me.DesignSurface1.SelectedObject
                     Me.DesignSurface1.SelectedObject = Nothing
                     SimName = ""
                     SimLoc = ""
                     Me.saveAsMenu_Click(sender, e)
                     Dim c2 As String = fname
                     If (c1 <> c2) Then
+                        Me.DesignSurface1.SelectedObject = selObj
                         ModeModule.dis_mode2 = 0
                         ModeModule.dis_mode1 = 0
                         SimName = ""
@@ -472,6 +477,9 @@ Partial Public Class MainWindow
             g.ReleaseHdc(startHDC)
             bmg.ReleaseHdc(endHDC)
             bm.save(fileName, format)
+            bmg.Dispose()
+            g.Dispose()
+            bm.Dispose()
 
             ' Once the first save exists, the handler waits 2 seconds and then deletes
             ' testxr.jpg from the simulation folder or the current directory.
@@ -493,6 +501,9 @@ Partial Public Class MainWindow
             g.ReleaseHdc(startHDC)
             bmg.ReleaseHdc(endHDC)
             bm.save(fileName, format)
+            bmg.Dispose()
+            g.Dispose()
+            bm.Dispose()
             savewindow.Close()
 
         Else
@@ -523,6 +534,9 @@ Partial Public Class MainWindow
             g2.ReleaseHdc(startHDC2)
             bmg2.ReleaseHdc(endHDC2)
             bm2.save(fileName, format)
+            bmg2.Dispose()
+            g2.Dispose()
+            bm2.Dispose()
 
 
             If System.IO.File.Exists(fileName) = True Then
@@ -542,6 +556,9 @@ Partial Public Class MainWindow
             g.ReleaseHdc(startHDC)
             bmg.ReleaseHdc(endHDC)
             bm.save(fileName, format)
+            bmg.Dispose()
+            g.Dispose()
+            bm.Dispose()
             savewindow.Close()
             PictureBox2.Visible = False
         End If
