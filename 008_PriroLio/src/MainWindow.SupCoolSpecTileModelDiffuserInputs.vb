@@ -253,7 +253,7 @@ Partial Public Class MainWindow
             If Not DesignSurface1.SelectedObject Is Nothing Then
                 ' Zero is accepted and only negatives are rejected. On rejection editSupCoolUpdate
                 ' is called and the object is not updated.
-                If CDbl(editDiffStartX.Text) < 0 Then
+                If Not IsNumeric(editDiffStartX.Text) OrElse CDbl(editDiffStartX.Text) < 0 Then
                     MsgBox("The input value for X Position of a Diffuser can not be negative", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
@@ -267,7 +267,7 @@ Partial Public Class MainWindow
     Private Sub editDiffStartZ_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffStartZ.KeyDown
         If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
-                If CDbl(editDiffStartZ.Text) < 0 Then
+                If Not IsNumeric(editDiffStartZ.Text) OrElse CDbl(editDiffStartZ.Text) < 0 Then
                     MsgBox("The input value for Z Position of a Diffuser can not be negative", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
@@ -280,7 +280,7 @@ Partial Public Class MainWindow
     Private Sub editDiffStartY_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editDiffStartY.KeyDown
         If (e.KeyValue = Keys.Enter) Then
             If Not DesignSurface1.SelectedObject Is Nothing Then
-                If CDbl(editDiffStartY.Text) < 0 Then
+                If Not IsNumeric(editDiffStartY.Text) OrElse Not IsNumeric(editDiffHgh.Text) OrElse CDbl(editDiffStartY.Text) < 0 Then
                     MsgBox("The input value for Y Position of a Diffuser can not be negative", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
@@ -323,7 +323,7 @@ Partial Public Class MainWindow
                 prevobjlenunit = SupCoolobject(SupCool_id).Diff.lenunit
                 ' Length must be strictly positive. A rejected value calls editSupCoolUpdate and
                 ' leaves the diffuser as it was.
-                If CDbl(editDiffLen.Text) <= 0 Then
+                If Not IsNumeric(editDiffLen.Text) OrElse CDbl(editDiffLen.Text) <= 0 Then
                     MsgBox("The input value for length of a Diffuser can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                     editSupCoolUpdate()
                     Exit Sub
@@ -352,7 +352,7 @@ Partial Public Class MainWindow
                 prevobjwid = SupCoolobject(SupCool_id).Diff.wid
                 prevobjwidunit = SupCoolobject(SupCool_id).Diff.widunit
                 ' Width must be strictly positive. The handling is the same as for length.
-                If CDbl(editDiffWid.Text) <= 0 Then
+                If Not IsNumeric(editDiffWid.Text) OrElse CDbl(editDiffWid.Text) <= 0 Then
                     MsgBox("The input value for width of a Diffuser can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                     editSupCoolUpdate()
                     Exit Sub
@@ -382,7 +382,7 @@ Partial Public Class MainWindow
                 prevobjhghunit = SupCoolobject(SupCool_id).Diff.hghunit
                 ' Height must be strictly positive. The Y-position check uses this box, so the
                 ' height must be valid for that check to make sense.
-                If CDbl(editDiffHgh.Text) <= 0 Then
+                If Not IsNumeric(editDiffHgh.Text) OrElse CDbl(editDiffHgh.Text) <= 0 Then
                     MsgBox("The input value for height of a Diffuser can not be less than or equal to 0.", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
