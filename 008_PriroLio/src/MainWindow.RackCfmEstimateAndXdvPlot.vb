@@ -110,9 +110,9 @@ Partial Public Class MainWindow
 
         Select Case postEntityXDV.SelectedIndex
             Case 0
-                disXDVtempunit(tmUnit)
                 minXDVunit.Text = "F"
                 maxXDVunit.Text = "F"
+                disXDVtempunit(tmUnit)
                 For i = 0 To SupCool_count - 1
                     ' Units with flag cleared or make other than 0 are left out of the range.
                     If SupCoolobject(i).flag Then
