@@ -324,9 +324,9 @@ Partial Public Class MainWindow
     Private Sub editroomWid_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editroomWid.Leave
         If Not DesignSurface1.SelectedObject Is Nothing Then
             Dim ev As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
-            ' Unlike the length check, this width check skips only on an exact match of the
-            ' converted value.
-            If (Math.Abs(returntofeetindex(CType(editroomWid.Text, Double), editroomWidUnit.SelectedIndex) - objRoom.RoomWidth) = 0.0) Then Exit Sub
+            ' Like the length check, this width check skips when the converted value differs by
+            ' no more than 0.00001.
+            If (Math.Abs(returntofeetindex(CType(editroomWid.Text, Double), editroomWidUnit.SelectedIndex) - objRoom.RoomWidth) <= 0.00001) Then Exit Sub
             editroomwid_Keydown(sender, ev)
         End If
     End Sub
