@@ -31,7 +31,8 @@ Partial Public Class MainWindow
             Dim e1 As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
 
             ' CDbl throws InvalidCastException when the box is empty or not numeric, so this
-            ' handler needs a number in the box.
+            ' handler first puts the stored value back when the box holds no number.
+            If Not IsNumeric(editbaffleEndZ.Text) Then editbaffleEndZ.Text = arlBaffleObject(Baffle_id).Ez
             Dim currentVal As Object = CDbl(editbaffleEndZ.Text)
 
             ' The stored value is rounded to two places before comparing. A stored 1.234 and a
@@ -47,6 +48,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject IsNot Nothing Then
             Dim e1 As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
 
+            If Not IsNumeric(editBafflePerOpenAreaInput.Text) Then editbaffleperopenareainput_Keydown(sender, e1)
             Dim currentVal As Object = CDbl(editBafflePerOpenAreaInput.Text)
 
             If currentVal <> Math.Round(arlBaffleObject(Baffle_id).percentOpenArea, 2) Then
