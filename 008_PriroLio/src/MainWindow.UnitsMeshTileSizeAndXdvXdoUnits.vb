@@ -171,12 +171,13 @@ Partial Public Class MainWindow
                 End Select
             End If
         End If
-        ' Whatever happened above, including a cancelled dialog, the handler ends with the room
-        ' selected and its edit fields refreshed, so the room is what stays selected after this
-        ' point.
-        DesignSurface1.SelectedObject = roomGraphicobject
-        editroomupdate()
-        updateBttn_Click(sender, e)
+        ' When nothing was selected before the dialog, the handler ends with the room selected
+        ' and its edit fields refreshed.
+        If CObj(sGO) Is Nothing Then
+            DesignSurface1.SelectedObject = roomGraphicobject
+            editroomupdate()
+            updateBttn_Click(sender, e)
+        End If
 
     End Sub
 
