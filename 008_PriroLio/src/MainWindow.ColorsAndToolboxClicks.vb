@@ -558,8 +558,9 @@ Partial Public Class MainWindow
     End Sub
     Private Sub createBlockColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles createBlockColor.Click
         Dim DlgColor As New ColorDialog
-        DlgColor.ShowDialog()
-        createBlockColor.BackColor = DlgColor.Color
+        If DlgColor.ShowDialog() = DialogResult.OK Then
+            createBlockColor.BackColor = DlgColor.Color
+        End If
 
     End Sub
     Private Sub createRackColor_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -569,14 +570,16 @@ Partial Public Class MainWindow
     End Sub
     Private Sub createTileColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles createTileColor.Click
         Dim DlgColor As New ColorDialog
-        DlgColor.ShowDialog()
-        createTileColor.BackColor = DlgColor.Color
+        If DlgColor.ShowDialog() = DialogResult.OK Then
+            createTileColor.BackColor = DlgColor.Color
+        End If
 
     End Sub
     Private Sub createCrackColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles createCrackColor.Click
         Dim DlgColor As New ColorDialog
-        DlgColor.ShowDialog()
-        createCrackColor.BackColor = DlgColor.Color
+        If DlgColor.ShowDialog() = DialogResult.OK Then
+            createCrackColor.BackColor = DlgColor.Color
+        End If
 
     End Sub
     Private Sub createroomColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles createroomColor.Click
