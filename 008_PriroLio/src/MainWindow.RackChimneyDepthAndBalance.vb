@@ -91,13 +91,13 @@ Partial Public Class MainWindow
                     End Select
 
                 ElseIf editRackModel.SelectedIndex = 1 Then
-                    ' Model 1 has a single depth, and its size comes from the fixed 42.4 in unit
+                    ' Model 1 has a single depth, and its size comes from the fixed 42 in unit
                     ' index 1, not from the selected entry.
                     If rackObject(Rack_id).rackAlign = 0 Then
-                        editRackWid.Text = returnUsingUnit(returntofeetindex(42.4, 1), ldUnit)
+                        editRackWid.Text = returnUsingUnit(returntofeetindex(42, 1), ldUnit)
                         editRackwunit.SelectedIndex = ldUnit
                     Else
-                        editRackLen.Text = returnUsingUnit(returntofeetindex(42.4, 1), ldUnit)
+                        editRackLen.Text = returnUsingUnit(returntofeetindex(42, 1), ldUnit)
                         editRacklunit.SelectedIndex = ldUnit
                     End If
                 End If
