@@ -377,10 +377,10 @@ Partial Public Class MainWindow
 
 
     Private Sub editBlockYDistInputNew_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockYDistInputNew.KeyDown
-        ' CDbl throws on text that is not a number.
         If e.KeyValue = Keys.Enter Then
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
                 ' The typed value is copied first, and later steps may overwrite it.
+                If Not IsNumeric(editBlockYDistInputNew.Text) Then Exit Sub
                 editBlockYDistInput.Text = CStr(CDbl(editBlockYDistInputNew.Text))
                 If blockObject(Block_id).new_loc = 7 Then
                     Dim yce As Double
@@ -473,6 +473,8 @@ Partial Public Class MainWindow
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
 
 
+                If Not IsNumeric(editBlockstartYNew.Text) Then Exit Sub
+                editBlockstartY.Text = CStr(CDbl(editBlockstartYNew.Text))
                 If blockObject(Block_id).loc = 1 Then
                     Dim hghtroom, yss As Double
                     hghtroom = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
