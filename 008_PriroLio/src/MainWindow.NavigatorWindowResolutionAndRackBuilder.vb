@@ -272,7 +272,7 @@ Partial Public Class MainWindow
         End If
         If wres = 1280 And hres = 600 Then
             DesignSurface2.Width = wres - editPanel.Width - 80
-            DesignSurface2.Height = hres - editPanel.Top + 50
+            DesignSurface2.Height = hres - (editPanel.Top + 50)
             DesignSurface2.Refresh()
             GroupBox21.Visible = False
             GroupBox23.Visible = False
