@@ -24,7 +24,7 @@ Partial Public Class MainWindow
     Private Sub chbRackBuilder_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkRackBuilder.CheckedChanged
         Try
 
-            Dim flag As Integer = 0 ''Variable for checking the condition
+            Static flag As Integer = 0 ''Variable for checking the condition
 
             editRackAirflow.Visible = False ''Making the Rack Airflow info invisible in Rack Tab-Page
 
@@ -36,9 +36,10 @@ Partial Public Class MainWindow
                     ' vertical duct box is ticked.
                     MsgBox("To use RBT(Rack Builder Tool) first remove all cable cutout and vertical duct from Rack", MsgBoxStyle.Critical, "CoolSim")
                     flag = 1
-                    ' Setting Checked here raises this handler again with Checked False. flag is a
-                    ' local, so that nested call starts with flag at 0.
+                    ' Setting Checked here raises this handler again with Checked False. flag is kept
+                    ' between calls, so that nested call sees flag at 1 and skips the prompt.
                     chkRackBuilder.Checked = False
+                    flag = 0
                     Exit Sub
                 End If
 
@@ -99,7 +100,7 @@ Partial Public Class MainWindow
 
                             ' Drops the builder groups whose first entry names this rack, so the
                             ' rack goes back to the averaged heat load the prompt describes.
-                            For i = 0 To ArrAllRackInfo.Count - 1
+                            For i = ArrAllRackInfo.Count - 1 To 0 Step -1
                                 Dim oDummyArr() As Object
                                 Dim oDummy As New RackBuilderVO
                                 oDummyArr = ArrAllRackInfo.Item(i)
@@ -197,7 +198,6 @@ Partial Public Class MainWindow
                     SpcUnitInfoDummyObjectTemp.HeatLoad = SpcUnitInfoDummyObject.HeatLoad
                     SpcUnitInfoDummyObjectTemp.HeatLoadUnit = SpcUnitInfoDummyObject.HeatLoadUnit
                     SpcUnitInfoDummyObjectTemp.IndividualFlag = SpcUnitInfoDummyObject.IndividualFlag
-                    SpcUnitInfoDummyObjectTemp.IndvRackNames = SpcUnitInfoDummyObject.IndvRackNames
                     SpcUnitInfoDummyObjectTemp.NoOfRacks = SpcUnitInfoDummyObject.NoOfRacks
                     SpcUnitInfoDummyObjectTemp.RackHeight = SpcUnitInfoDummyObject.RackHeight
                     SpcUnitInfoDummyObjectTemp.RackLength = SpcUnitInfoDummyObject.RackLength
@@ -281,7 +281,7 @@ Partial Public Class MainWindow
 
             ' The text is converted to a number for this comparison. Zero and negative values are
             ' refused here.
-            If editTileNum.Text <= 0 Then
+            If Val(txtSensorHgh.Text) <= 0 Then
                 MsgBox("Sensor Height can not be less than or equal to 0", MsgBoxStyle.Information)
                 editTileUpdate()
                 Exit Sub
@@ -296,11 +296,11 @@ Partial Public Class MainWindow
                     RackHghinFeet = returntofeetindex(rackObject(k).height, rackObject(k).hunit)
                     SensorHghinFeet = returntofeetindex(txtSensorHgh.Text, cmbSensorHghUnit.SelectedIndex)
                     If RackHghinFeet < SensorHghinFeet Then
-                        ' The clamped value is in feet, and index 0 is set to match it. Changing
-                        ' the index raises cmbSensorHghUnit_SelectedIndexChanged, which rewrites
-                        ' this text again.
-                        txtSensorHgh.Text = RackHghinFeet
+                        ' The clamped value is in feet, and index 0 is set to match it. The index
+                        ' is set first, so cmbSensorHghUnit_SelectedIndexChanged rewrites the old
+                        ' text before the clamped value is written.
                         cmbSensorHghUnit.SelectedIndex = 0
+                        txtSensorHgh.Text = RackHghinFeet
                         MsgBox("Sensor Height can not be gretter than rack height", MsgBoxStyle.Information)
                         updateBttn_Click(sender, e)
                         txtSensorHgh.Focus()
@@ -333,8 +333,8 @@ Partial Public Class MainWindow
                     RackHghinFeet = returntofeetindex(rackObject(k).height, rackObject(k).hunit)
                     SensorHghinFeet = returntofeetindex(txtSensorHgh.Text, cmbSensorHghUnit.SelectedIndex)
                     If RackHghinFeet < SensorHghinFeet Then
-                        txtSensorHgh.Text = RackHghinFeet
                         cmbSensorHghUnit.SelectedIndex = 0
+                        txtSensorHgh.Text = RackHghinFeet
                         MsgBox("Sensor Height can not be gretter than rack height", MsgBoxStyle.Information)
                         updateBttn_Click(sender, e)
                         txtSensorHgh.Focus()
@@ -528,6 +528,7 @@ Partial Public Class MainWindow
                 ' dialog closes.
                 frmForDuctConfig.frm = Me
                 frmForDuctConfig.ShowDialog()
+                frmForDuctConfig.Dispose()
             End If
 
         Catch ex As Exception
@@ -585,7 +586,7 @@ Partial Public Class MainWindow
         If Not DesignSurface1.SelectedObject Is Nothing Then
             If editVaneCheck.Checked Then
                 ' Zero or negative heights are replaced by the plenum height.
-                If txtVaneHgh.Text <= 0 Then
+                If Val(txtVaneHgh.Text) <= 0 Then
                     ' Index 0 and VaneHghIndex are set to 0 first, so the feet value written next
                     ' is read as feet. Setting ldUnit afterwards raises
                     ' cmbVaneHghUnit_SelectedIndexChanged, which converts that value into ldUnit
