@@ -102,7 +102,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub cmbCracManfForTF_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbCracManfForTF.SelectedIndexChanged
-        ' Exceptions here are swallowed. A failure partway leaves cracType only partly filled.
+        ' Exceptions here are reported to the user. A failure partway leaves cracType only partly filled.
         Try
             If Not DesignSurface1.SelectedObject Is Nothing Then
 
@@ -119,7 +119,7 @@ Partial Public Class MainWindow
                         Dim j As Integer = 0
                         Dim Configurations As String
                         Configurations = findDir()
-                        path = getUserWorkingDir() & "\CoolSim_Files\CoolSim_Lib\CRAC_Lib\TopFlow_Liebert"
+                        path = Configurations & "\CoolSim_Files\CoolSim_Lib\CRAC_Lib\TopFlow_Liebert"
                         If Directory.Exists(path) Then
                             CrackLibFiles = Directory.GetFiles(path)
                             Array.Sort(CrackLibFiles)
@@ -187,7 +187,7 @@ Partial Public Class MainWindow
                 End Select
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "CoolSim")
         End Try
 
     End Sub
@@ -239,8 +239,10 @@ Partial Public Class MainWindow
             ' For New-Lib.jou the file is not opened, and 0 is returned.
             Return fileType
         Catch ex As Exception
-            StreamReader.Close()
-            StreamReader.Dispose()
+            If StreamReader IsNot Nothing Then
+                StreamReader.Close()
+                StreamReader.Dispose()
+            End If
         End Try
     End Function
 
