@@ -75,7 +75,7 @@ Partial Public Class MainWindow
                     ' start X. The end unit is copied from the start unit. Location/plane pairs
                     ' not listed keep their stored end values.
                     If arlBaffleObject(Baffle_id).loc = 0 And arlBaffleObject(Baffle_id).plane = 0 Then
-                        editbaffleEndZ.Text = Math.Round(arlBaffleObject(Baffle_id).Sz, 3)
+                        editbaffleEndZ.Text = Math.Round(arlBaffleObject(Baffle_id).Sz, 4)
                         editbaffleEndZUnit.SelectedIndex() = editbafflestartZUnit.SelectedIndex()
                     End If
                     If arlBaffleObject(Baffle_id).loc = 0 And arlBaffleObject(Baffle_id).plane = 1 Then
@@ -93,7 +93,7 @@ Partial Public Class MainWindow
                         editbaffleEndXUnit.SelectedIndex() = editbafflestartXUnit.SelectedIndex()
                     End If
                     If arlBaffleObject(Baffle_id).loc = 2 And arlBaffleObject(Baffle_id).plane = 0 Then
-                        editbaffleEndZ.Text = Math.Round(arlBaffleObject(Baffle_id).Sz, 3)
+                        editbaffleEndZ.Text = Math.Round(arlBaffleObject(Baffle_id).Sz, 4)
                         editbaffleEndZUnit.SelectedIndex() = editbafflestartZUnit.SelectedIndex()
                     End If
                     If arlBaffleObject(Baffle_id).loc = 2 And arlBaffleObject(Baffle_id).plane = 1 Then
