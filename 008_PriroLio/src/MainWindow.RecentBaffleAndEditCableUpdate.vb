@@ -44,6 +44,7 @@ Partial Public Class MainWindow
         ' field is rewritten too, so the form shows the forced value.
         If Me.editbaffleLocation.SelectedIndex = 0 And Me.editbafflePlane.SelectedIndex = 0 Then ' X-Y Plane
             arlBaffleObject(Baffle_id).Ez = arlBaffleObject(Baffle_id).Sz
+            arlBaffleObject(Baffle_id).EzUnit = arlBaffleObject(Baffle_id).SzUnit
             Me.editbaffleEndZ.Text = CDbl(Me.editbafflestartZ.Text)
             Me.editbaffleEndZUnit.SelectedIndex = Me.editbafflestartZUnit.SelectedIndex
         End If
@@ -64,6 +65,7 @@ Partial Public Class MainWindow
         ' if plenum and also plane is equal to X-Y
         If Me.editbaffleLocation.SelectedIndex = 1 And Me.editbafflePlane.SelectedIndex = 0 Then ' X-Y Plane
             arlBaffleObject(Baffle_id).Ez = arlBaffleObject(Baffle_id).Sz
+            arlBaffleObject(Baffle_id).EzUnit = arlBaffleObject(Baffle_id).SzUnit
 
 
             Me.editbaffleEndZ.Text = CDbl(Me.editbafflestartZ.Text)
@@ -160,6 +162,7 @@ Partial Public Class MainWindow
         ' If Ceiling and also plane is equal to X-Y
         If Me.editbaffleLocation.SelectedIndex = 2 And Me.editbafflePlane.SelectedIndex = 0 Then ' X-Y Plane
             arlBaffleObject(Baffle_id).Ez = arlBaffleObject(Baffle_id).Sz
+            arlBaffleObject(Baffle_id).EzUnit = arlBaffleObject(Baffle_id).SzUnit
 
 
             Me.editbaffleEndZ.Text = CDbl(Me.editbafflestartZ.Text)
@@ -174,6 +177,8 @@ Partial Public Class MainWindow
         End If
         ' If Ceiling and also plane is equal to x-Z Plane
         If Me.editbaffleLocation.SelectedIndex = 2 And Me.editbafflePlane.SelectedIndex = 2 Then ' X-Z Plane
+            arlBaffleObject(Baffle_id).Ey = arlBaffleObject(Baffle_id).Sy
+            arlBaffleObject(Baffle_id).EyUnit = arlBaffleObject(Baffle_id).SyUnit
             Me.editbaffleEndY.Text = CDbl(Me.editbafflestartY.Text)
             Me.editbaffleEndYUnit.SelectedIndex = Me.editbafflestartYUnit.SelectedIndex
         End If
