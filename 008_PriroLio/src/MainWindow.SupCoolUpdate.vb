@@ -265,6 +265,9 @@ Partial Public Class MainWindow
 
         Next
 
+        ' Every section holds the same fan and freq, so the curves below read section 0.
+        i = 0
+
         ' ---  Bruder
         If SupCoolobject(SupCool_count).make = SupCoolList.XDV Then
             If SupCoolobject(SupCool_count).model = 0 Then   ' bruder type N pump
@@ -521,6 +524,7 @@ Partial Public Class MainWindow
                         SupCoolobject(SupCool_count).pcurve.data5(16) = 28.3
                     End If
                 Else
+                    SupCoolobject(SupCool_count).pcurve.num = 13
 
 
                     ' At this freq the rows are written only for indices 0 to 12, data1 from 85 to
@@ -943,6 +947,7 @@ Partial Public Class MainWindow
                         SupCoolobject(SupCool_count).pcurve.data5(16) = 38
                     End If
                 Else
+                    SupCoolobject(SupCool_count).pcurve.num = 13
 
 
                     ' This fills rows 0 to 12 (85 to 110). data2 reaches 5.85 at the 106 row and
@@ -1240,9 +1245,9 @@ Partial Public Class MainWindow
                         SupCoolobject(SupCool_count).pcurve.data5(16) = 21.1
 
                     Else
-                        ' This keeps num at 17, the same value set above. It writes rows 0 to 12
+                        ' This sets num to 13, as it writes rows 0 to 12
                         ' only, 85 to 110, and data2 is already at 17.5 from the 92 row.
-                        SupCoolobject(SupCool_count).pcurve.num = 17
+                        SupCoolobject(SupCool_count).pcurve.num = 13
                         SupCoolobject(SupCool_count).pcurve.data1(0) = 85
                         SupCoolobject(SupCool_count).pcurve.data2(0) = 15.823
                         SupCoolobject(SupCool_count).pcurve.data4(0) = 15.823
