@@ -911,7 +911,7 @@ Partial Public Class MainWindow
 
 
     Private Sub createBlock_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles createBlock.MouseDown
-        Me.createCrac.DoDragDrop(blockObject(block_count), System.Windows.Forms.DragDropEffects.Copy)
+        Me.createBlock.DoDragDrop(blockObject(block_count), System.Windows.Forms.DragDropEffects.Copy)
     End Sub
 
     Private Sub createrack_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles createRack.MouseDown
