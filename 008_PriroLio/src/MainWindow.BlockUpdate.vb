@@ -71,7 +71,7 @@ Partial Public Class MainWindow
             If o > 0 Then
                 ' The new height is written back into the text box before it is stored, so the
                 ' form shows the value that was saved.
-                blockHgh.Text = returnUsingUnit((RoomHeight - o), blockHghUnit.SelectedIndex)
+                blockHgh.Text = returnUsingUnit((returntofeetindex(blockHgh.Text, blockHghUnit.SelectedIndex) - o), blockHghUnit.SelectedIndex)
             End If
             blockObject(block_count).cub.height = blockHgh.Text
             ' This is the placement point in feet from the plan origin. For example, (150 - 50) /
@@ -109,7 +109,7 @@ Partial Public Class MainWindow
                 ' ones take their sizes from the plane input objects unchecked.
                 o = returntofeetindex(blockCylHgh.Text, blockCylHghUnit.SelectedIndex) + returntofeetindex(blockYcent.Text, blockYCentUnit.SelectedIndex) - RoomHeight
                 If o > 0 Then
-                    blockCylHgh.Text = returnUsingUnit((RoomHeight - o), blockCylHghUnit.SelectedIndex)
+                    blockCylHgh.Text = returnUsingUnit((returntofeetindex(blockCylHgh.Text, blockCylHghUnit.SelectedIndex) - o), blockCylHghUnit.SelectedIndex)
                 End If
                 blockObject(block_count).cyl.height = blockCylHgh.Text
 
@@ -212,7 +212,7 @@ Partial Public Class MainWindow
                 blockObject(block_count).poly.reg.num = BlocknumSides.Text
                 o = returntofeetindex(blockReghgh.Text, BlockHghregUnit.SelectedIndex) + returntofeetindex(BlockstartY.Text, BlockSYUnit.SelectedIndex) - RoomHeight
                 If o > 0 Then
-                    blockReghgh.Text = returnUsingUnit((RoomHeight - o), BlockHghregUnit.SelectedIndex)
+                    blockReghgh.Text = returnUsingUnit((returntofeetindex(blockReghgh.Text, BlockHghregUnit.SelectedIndex) - o), BlockHghregUnit.SelectedIndex)
                 End If
                 blockObject(block_count).poly.reg.height = blockReghgh.Text
                 blockObject(block_count).poly.reg.length = blockreglen.Text
@@ -274,7 +274,7 @@ Partial Public Class MainWindow
                 ' The base height of the whole prism is taken from the first vertex's Y.
                 o = returntofeetindex(BlockIrregHgh.Text, BlockIrregHghUnit.SelectedIndex) + returntofeetindex(irregy(0), irregyu(0)) - RoomHeight
                 If o > 0 Then
-                    BlockIrregHgh.Text = returnUsingUnit((RoomHeight - o), BlockIrregHghUnit.SelectedIndex)
+                    BlockIrregHgh.Text = returnUsingUnit((returntofeetindex(BlockIrregHgh.Text, BlockIrregHghUnit.SelectedIndex) - o), BlockIrregHghUnit.SelectedIndex)
                 End If
                 blockObject(block_count).poly.irreg.height = BlockIrregHgh.Text
                 blockObject(block_count).poly.irreg.hunit = BlockIrregHghUnit.SelectedIndex
