@@ -565,8 +565,8 @@ Partial Public Class MainWindow
 		Dim value7 As Boolean = showGrill.Checked
 		Dim value8 As Boolean = showRoom.Checked
 		Dim value9 As Boolean = showPlenum.Checked
-		' All nine layer toggles are switched on before the dialog opens, and they stay on whether
-		' the user saves or cancels.
+		' All nine layer toggles are switched on before the dialog opens, and they are put back to
+		' their earlier states whether the user saves or cancels.
 		onCRAC.Checked = True
 		showRack.Checked = True
 		showTile.Checked = True
@@ -593,6 +593,15 @@ Partial Public Class MainWindow
 			Me.GenrateDuctAll()
 			DesignSurface1.SelectedObject = roomGraphicobject
 			Me.editroomupdate()
+			onCRAC.Checked = value1
+			showRack.Checked = value2
+			showTile.Checked = value3
+			showBaffle.Checked = value4
+			showBlock.Checked = value5
+			showCable.Checked = value6
+			showGrill.Checked = value7
+			showRoom.Checked = value8
+			showPlenum.Checked = value9
 			Exit Sub
 		End If
 		' Mono's dialog separates the folders with "/"; MONO_IOMAP reads the backslashes below.
@@ -631,6 +640,15 @@ Partial Public Class MainWindow
 		' Called only after fname, f2name and f3name hold the new paths.
 		save2file()
 		save3file()
+		onCRAC.Checked = value1
+		showRack.Checked = value2
+		showTile.Checked = value3
+		showBaffle.Checked = value4
+		showBlock.Checked = value5
+		showCable.Checked = value6
+		showGrill.Checked = value7
+		showRoom.Checked = value8
+		showPlenum.Checked = value9
 	End Sub
 	
 End Class
