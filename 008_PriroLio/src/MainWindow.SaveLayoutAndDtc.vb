@@ -50,10 +50,10 @@ Partial Public Class MainWindow
         Dim FILE_NAME3 As String
 
         FILE_NAME3 = f3name
-        ' Cuts three characters from f2name starting at f3name.Length - 3, then appends "gds". For
-        ' example, f3name "lay.abc" (7 characters) turns f2name "lay.abc" into "lay.gds". Throws
-        ' if f2name is shorter than f3name or f3name has fewer than 3 characters.
-        FILE_NAME2 = f2name.Remove(f3name.Length - 3, 3) + "gds"
+        ' Cuts the last three characters from f2name, then appends "gds". For
+        ' example, f2name "lay.abc" (7 characters) becomes "lay.gds". Throws
+        ' if f2name has fewer than 3 characters.
+        FILE_NAME2 = f2name.Remove(f2name.Length - 3, 3) + "gds"
 
         DesignSurface1.SaveToFile(FILE_NAME2)
         If Not run2 Then
