@@ -439,6 +439,7 @@ Partial Public Class MainWindow
                                             crkStatText.Count = CrkCount
                                             crackObject(CrkCount).text = Nothing
                                             crackObject(CrkCount).cross_fan = Nothing
+                                            crackstat_font.Dispose()
                                         Else
                                             ' The "F" marker uses the same sizing as the "C"
                                             ' marker: half the shorter side as font size, with the
