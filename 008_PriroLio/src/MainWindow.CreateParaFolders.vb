@@ -24,6 +24,7 @@ Partial Public Class MainWindow
                 Loop
             End If
         Catch exception As Exception
+            MsgBox(exception.Message, MsgBoxStyle.Critical, "CoolSim")
         End Try
     End Sub
 
