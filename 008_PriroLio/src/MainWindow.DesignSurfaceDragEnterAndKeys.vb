@@ -227,6 +227,9 @@ Partial Public Class MainWindow
                 init_z = zmin(0)
                 ' The rectangle runs from the smallest left and top edges to the largest right and
                 ' bottom edges of all the selected items.
+                If Not (selectRect Is Nothing) AndAlso Me.DesignSurface1.drawingObjects.Contains(selectRect) Then
+                    Me.DesignSurface1.DeleteObject(selectRect)
+                End If
                 selectRect = New RectangleGraphic(xmin(0), zmin(0), xmax(0) - xmin(0), zmax(0) - zmin(0))
                 CType(selectRect, ShapeGraphic).LineColor = Color.DarkRed
 
@@ -261,10 +264,11 @@ Partial Public Class MainWindow
                     tempGraphicObject = DesignSurface1.SelectedObject
                     selected = -1
 
-                    ' Grid objects are removed at once, ahead of the prompt. If that clears the
-                    ' selection, the prompt is skipped.
+                    ' Grid objects are removed at once, ahead of the prompt, and nothing further
+                    ' runs for them.
                     If DesignSurface1.SelectedObject.Type = "GRID" Or DesignSurface1.SelectedObject.Type = "BGRID" Then
                         DesignSurface1.DeleteObject(DesignSurface1.SelectedObject)
+                        Exit Sub
                     End If
 
                     If Not (DesignSurface1.SelectedObject Is Nothing) Then
