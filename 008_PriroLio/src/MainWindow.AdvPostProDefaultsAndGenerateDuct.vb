@@ -549,6 +549,7 @@ Partial Public Class MainWindow
                     Next
                 End If
 
+                If Not MainDuct.ArrDiffOnMain Is Nothing Then
                 For ic = 0 To MainDuct.ArrDiffOnMain.Count - 1
                     Dim temp_width As Double
                     Dim diff_x, diff_y As Double
@@ -576,6 +577,7 @@ Partial Public Class MainWindow
                     gObject.Count = 3 + ic
                     DesignSurface1.drawingObjects.Add(gObject)
                 Next
+                End If
 
             End If
 
@@ -610,7 +612,7 @@ Partial Public Class MainWindow
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
