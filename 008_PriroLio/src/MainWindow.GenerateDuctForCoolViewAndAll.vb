@@ -488,6 +488,7 @@ Partial Public Class MainWindow
                 End If
 
                 ''Lets draw here Diffuser because there is no such
+                If Not (objMainDuct.ArrDiffOnMain Is Nothing) Then
                 For J = 0 To objMainDuct.ArrDiffOnMain.Count - 1
                     objDifonMainDuct = objMainDuct.ArrDiffOnMain(J)
                     diffstrX = returntofeetindex(objDifonMainDuct.StartX, objDifonMainDuct.XUnit)
@@ -514,6 +515,7 @@ Partial Public Class MainWindow
                     gObject.Count = 3 + J
                     DesignSurface2.drawingObjects.Add(gObject)
                 Next
+                End If
             End If
 
             ' If Direction is neither "X" nor "Z", no point is set and the outline is pointCount
@@ -552,6 +554,7 @@ Partial Public Class MainWindow
             DesignSurface2.Invalidate()
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
