@@ -22,6 +22,8 @@ Partial Public Class MainWindow
         Dim rtbTemp As RichTextBox
         Dim errmsgs As String
         Dim ver_num As Double
+        Dim FS As FileStream = Nothing
+        Dim SR As StreamReader = Nothing
         Try
 
             Dim OpenFileDialog1 As OpenFileDialog
@@ -39,8 +41,6 @@ Partial Public Class MainWindow
             ' directory back after the dialog closes, so browsing does not change it.
             OpenFileDialog1.RestoreDirectory = True
             Dim filename As String
-            Dim FS As FileStream
-            Dim SR As StreamReader
             rtbTemp = New RichTextBox
             Cursor = Cursors.WaitCursor
             If OpenFileDialog1.ShowDialog = DialogResult.OK Then
@@ -261,8 +261,11 @@ Partial Public Class MainWindow
             OpenFileDialog1 = Nothing
             Cursor = Cursors.Default
         Catch ex As Exception
-            ' Shows the last line read, which indicates how far parsing got before the failure.
-            MsgBox(dtcheadtag, MsgBoxStyle.Information)
+            If SR IsNot Nothing Then SR.Close()
+            If FS IsNot Nothing Then FS.Close()
+            Cursor = Cursors.Default
+            ' Shows the error and the last line read, which indicates how far parsing got before the failure.
+            MsgBox(ex.Message & vbCrLf & dtcheadtag, MsgBoxStyle.Information)
         End Try
     End Sub
     ''' <summary>
@@ -367,12 +370,67 @@ Partial Public Class MainWindow
                 objRoom.Tileoffsetxunit = SReader.ReadLine
                 objRoom.Tileoffsetz = SReader.ReadLine
                 objRoom.Tileoffsetzunit = SReader.ReadLine
+            End If
+
+            ' From 2.04 on, this block of unit ids, tile settings and mesh flags must be read in
+            ' exactly this order. Older files get the defaults in the Else branch: fine mesh, snap
+            ' off and a tile size of 2.
+            If (ver_num >= 2.04) Then
+                cpUnit = SReader.ReadLine
+
+                frUnit = SReader.ReadLine
+
+                ldUnit = SReader.ReadLine
+
+                presUnit = SReader.ReadLine
+
+                pwUnit = SReader.ReadLine
+
+                tmUnit = SReader.ReadLine
+
+                velUnit = SReader.ReadLine
+
+                tileszId = SReader.ReadLine
+                TILE_SIZE = SReader.ReadLine
+                DO_TILE_SNAP = SReader.ReadLine
+                OFF_X = SReader.ReadLine
+                OFF_Z = SReader.ReadLine
+                coarseMesh.Checked = SReader.ReadLine
+                medMesh.Checked = SReader.ReadLine
+                fineMesh.Checked = SReader.ReadLine
+
             Else
-                ' TILE_SIZE here still holds its value from before this call, because the file's
-                ' tile size is only read further down. Files older than 2.15 stored no offsets, so
-                ' each layout is rebuilt as layout 0 with explicit offsets. TILE_SIZE below 2
-                ' selects the 1.96848 ft pitch. Example: a 20 ft length fits 10 tiles (19.6848
-                ' ft), leaving 0.3152 ft, so layout 0 offsets by 0.1576 ft.
+                cpUnit = 6
+
+                frUnit = 0
+
+                ldUnit = 0
+
+                presUnit = 0
+
+                pwUnit = 0
+
+                tmUnit = 0
+
+                velUnit = 0
+                tileszId = 0
+                TILE_SIZE = 2
+                DO_TILE_SNAP = False
+                OFF_X = 0
+                OFF_Z = 0
+
+                coarseMesh.Checked = False
+                medMesh.Checked = False
+                fineMesh.Checked = True
+
+            End If
+
+            If (ver_num < 2.15) Then
+                ' TILE_SIZE here holds the file's tile size, read or defaulted just above. Files
+                ' older than 2.15 stored no offsets, so each layout is rebuilt as layout 0 with
+                ' explicit offsets. TILE_SIZE below 2 selects the 1.96848 ft pitch. Example: a 20
+                ' ft length fits 10 tiles (19.6848 ft), leaving 0.3152 ft, so layout 0 offsets by
+                ' 0.1576 ft.
                 If (TILE_SIZE < 2) Then 'metric tile size
                     Select Case objRoom.RoomLayout
                         Case 0
@@ -451,58 +509,6 @@ Partial Public Class MainWindow
                 End If
             End If
 
-            ' From 2.04 on, this block of unit ids, tile settings and mesh flags must be read in
-            ' exactly this order. Older files get the defaults in the Else branch: fine mesh, snap
-            ' off and a tile size of 2.
-            If (ver_num >= 2.04) Then
-                cpUnit = SReader.ReadLine
-
-                frUnit = SReader.ReadLine
-
-                ldUnit = SReader.ReadLine
-
-                presUnit = SReader.ReadLine
-
-                pwUnit = SReader.ReadLine
-
-                tmUnit = SReader.ReadLine
-
-                velUnit = SReader.ReadLine
-
-                tileszId = SReader.ReadLine
-                TILE_SIZE = SReader.ReadLine
-                DO_TILE_SNAP = SReader.ReadLine
-                OFF_X = SReader.ReadLine
-                OFF_Z = SReader.ReadLine
-                coarseMesh.Checked = SReader.ReadLine
-                medMesh.Checked = SReader.ReadLine
-                fineMesh.Checked = SReader.ReadLine
-
-            Else
-                cpUnit = 6
-
-                frUnit = 0
-
-                ldUnit = 0
-
-                presUnit = 0
-
-                pwUnit = 0
-
-                tmUnit = 0
-
-                velUnit = 0
-                tileszId = 0
-                TILE_SIZE = 2
-                DO_TILE_SNAP = False
-                OFF_X = 0
-                OFF_Z = 0
-
-                coarseMesh.Checked = False
-                medMesh.Checked = False
-                fineMesh.Checked = True
-
-            End If
             ' The shared unit settings are taken from the values just loaded or defaulted.
             TempUnit = tmUnit
             PressureUnit = presUnit
