@@ -26,7 +26,8 @@ Partial Public Class MainWindow
     ''' Every ReadLine must line up with the writer exactly, because one extra or missing read
     ''' shifts every later field. Each section has its own Try with an empty Catch. A failed
     ''' conversion therefore silently ends that section, and the next section continues from
-    ''' wherever the reader stopped.
+    ''' wherever the reader stopped. The post-processing lines are all read before they are
+    ''' converted, so a bad one there leaves the later sections in line.
     ''' </summary>
     Sub ReadRemaning(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 
@@ -39,21 +40,26 @@ Partial Public Class MainWindow
         Dim r As New System.IO.StreamReader(M)
 
         r.ReadLine() ' Advanced Post Processing
+        Dim PostLines(11) As String
+        Dim PostIndex As Integer
+        For PostIndex = 0 To 11
+            PostLines(PostIndex) = r.ReadLine
+        Next
         Try
             ' CInt and CDbl parse using the current culture. CInt also rounds halves to even, so
             ' "2.5" gives 2.
-            DefaultTemprature = CInt(r.ReadLine)
-            ZDirection = CInt(r.ReadLine)
-            YDirection = CInt(r.ReadLine)
-            XDirection = CInt(r.ReadLine)
-            Temprature_Auto = CInt(r.ReadLine)
-            MaxTemprature = CDbl(r.ReadLine)
-            MinTemprature = CDbl(r.ReadLine)
-            Pressure_Auto = CInt(r.ReadLine)
-            MaxPressure = CDbl(r.ReadLine)
-            MinPressure = CDbl(r.ReadLine)
-            TempUnit = CInt(r.ReadLine)
-            PressureUnit = CInt(r.ReadLine)
+            DefaultTemprature = CInt(PostLines(0))
+            ZDirection = CInt(PostLines(1))
+            YDirection = CInt(PostLines(2))
+            XDirection = CInt(PostLines(3))
+            Temprature_Auto = CInt(PostLines(4))
+            MaxTemprature = CDbl(PostLines(5))
+            MinTemprature = CDbl(PostLines(6))
+            Pressure_Auto = CInt(PostLines(7))
+            MaxPressure = CDbl(PostLines(8))
+            MinPressure = CDbl(PostLines(9))
+            TempUnit = CInt(PostLines(10))
+            PressureUnit = CInt(PostLines(11))
         Catch ex As Exception
         End Try
 
@@ -539,12 +545,15 @@ Partial Public Class MainWindow
                         rtbinvalid.AppendText(name)
                         rtbinvalid.AppendText(Chr(13) & Chr(10))
                         name = r.ReadLine()
-                        While name <> "Sup_Cool_" & (count_ + 1).ToString Or name = ""
+                        While name <> "Density Specifications" AndAlso (name <> "Sup_Cool_" & (count_ + 1).ToString Or name = "")
                             rtbinvalid.AppendText(name)
                             rtbinvalid.AppendText(Chr(13) & Chr(10))
 
                             name = r.ReadLine
                         End While
+                        If name = "Density Specifications" Then
+                            Exit For
+                        End If
                         rtbinvalid = New System.Windows.Forms.RichTextBox
                         rtbinvalid.AppendText(name)
                         rtbinvalid.AppendText(Chr(13) & Chr(10))
