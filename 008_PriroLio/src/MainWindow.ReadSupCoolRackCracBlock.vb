@@ -34,6 +34,7 @@ Partial Public Class MainWindow
         Dim iCount As Integer
         Dim sLine As String = ""
         Dim isSupcoolValid As Boolean = False
+        Dim counter As Integer = 0
         Try
             ' ASCII encoding turns every character outside ASCII into '?'. Marker and header lines
             ' must be plain ASCII to match the exact comparisons below.
@@ -44,7 +45,6 @@ Partial Public Class MainWindow
             Dim breakcheck As Integer = 0
             Dim flag As Integer = 0
 
-            Dim counter As Integer = 0
             Dim total_count As Integer = 0
             Dim check As Integer = 0
             ' A fresh RichTextBox serves as the line buffer for each record. Validate and Save see
@@ -78,7 +78,7 @@ Partial Public Class MainWindow
                                     If sLine.Length > 9 Then
                                         Dim strArray(3) As String
                                         strArray = sLine.Split("_")
-                                        str = strArray(0)
+                                        str = String.Join("_", strArray, 0, Math.Min(2, strArray.Length))
                                     End If
 
                                     If str <> "Sup_Cool" Then
@@ -138,7 +138,7 @@ Partial Public Class MainWindow
                             If sLine.Length > 9 Then
                                 Dim strArray(3) As String
                                 strArray = sLine.Split("_")
-                                str = strArray(0)
+                                str = String.Join("_", strArray, 0, Math.Min(2, strArray.Length))
                             End If
                             If str <> "Sup_Cool" Then
                                 tempRTB.AppendText(sLine)
@@ -161,6 +161,7 @@ Partial Public Class MainWindow
             stream.Close()
             stream.Dispose()
         Catch ex As Exception
+            SupCool_count = counter
             MsgBox("Error is in ReadSupCool")
         End Try
 
@@ -884,6 +885,10 @@ Partial Public Class MainWindow
                                 ' buffer and the next line is fetched. The While test therefore
                                 ' sees the first data line, not the header.
                                 sLine = reader.ReadLine
+                                If sLine = "CABLE" Then
+                                    flag = 1
+                                    Exit While
+                                End If
                                 tempRTB.AppendText(sLine)
                                 tempRTB.AppendText(vbNewLine)
                                 sLine = reader.ReadLine
