@@ -47,13 +47,14 @@ Partial Public Class MainWindow
                             Dim textToCheckTemp As String
                             Dim textToCheck As String
                             textToCheckTemp = fi.Name
+                            If (textToCheckTemp.Length < 4) Then Continue For
                             If (textToCheckTemp <> "CoolSimpara.log" Or textToCheckTemp <> "parametric.out") Then
 
-                                ' A name shorter than four characters throws here, and a name with
-                                ' no dot throws below. The outer Catch swallows this and ends the
-                                ' whole scan.
+                                ' A name shorter than four characters is skipped above, and a name
+                                ' with no dot is skipped below, so the scan goes on.
                                 textToCheck = fi.Name.Substring(0, 4)
                                 If (Not (textToCheck.ToLower() = "mode") And Not (textToCheck.ToLower() = "list") And Not (textToCheck.ToLower() = "data")) Then
+                                    If (fi.Name.LastIndexOf(".") < 0) Then Continue For
                                     Dim tempFileName, tempExtName As String
                                     tempFileName = fi.Name.Substring(0, fi.Name.LastIndexOf("."))
                                     tempExtName = fi.Name.Substring(fi.Name.LastIndexOf("."), fi.Name.Length - fi.Name.LastIndexOf("."))
@@ -67,6 +68,9 @@ Partial Public Class MainWindow
                                     Else
                                         matchingString = tempFileName.Substring(tempFileName.Length - 1, 1)
                                         tempFileName = tempFileName.Substring(0, tempFileName.Length - 1)
+                                        If (j > 9 AndAlso tempFileName.Length > 0 AndAlso Char.IsDigit(tempFileName.Chars(tempFileName.Length - 1))) Then
+                                            matchingString = ""
+                                        End If
                                     End If
                                     Dim refinedName As String
                                     refinedName = tempFileName & tempExtName
@@ -79,9 +83,8 @@ Partial Public Class MainWindow
 
 
                                     Catch ex As Exception
-                                        ' When the move fails, the source file is deleted rather
-                                        ' than left in the study folder.
-                                        System.IO.File.Delete(fileName)
+                                        ' When the move fails, the source file is left in the
+                                        ' study folder.
                                     End Try
 
                                 Else
@@ -144,16 +147,18 @@ Partial Public Class MainWindow
                         If (num_file = 0) Then
 
                             Dim datastr As String
+                            If (fi.Name.Length < 4) Then Continue For
                             datastr = fi.Name.Substring(0, 4)
                             If (Not (datastr.ToLower() = "mode") And Not (datastr.ToLower() = "data") And Not (datastr.ToLower() = "para")) Then
                                 Dim tempFileName, tempExtName As String
+                                If (fi.Name.LastIndexOf(".") < 0) Then Continue For
                                 tempFileName = fi.Name.Substring(0, fi.Name.LastIndexOf("."))
                                 tempExtName = fi.Name.Substring(fi.Name.LastIndexOf("."), fi.Name.Length - fi.Name.LastIndexOf("."))
                                 Dim matchingString As String
                                 ' The case number is everything after the last underscore, so
                                 ' temp_4.txt goes to SimName4\temp.txt. A name with no underscore
-                                ' throws on the next line, outside the inner Try, and the outer
-                                ' Catch then ends the whole scan.
+                                ' is skipped.
+                                If (tempFileName.LastIndexOf("_") < 0) Then Continue For
                                 matchingString = tempFileName.Substring((tempFileName.LastIndexOf("_") + 1), tempFileName.Length - tempFileName.LastIndexOf("_") - 1)
                                 Dim refinedName As String
                                 refinedName = tempFileName.Substring(0, tempFileName.LastIndexOf("_"))
@@ -164,11 +169,11 @@ Partial Public Class MainWindow
                                     System.IO.File.Move(tempNewText & "\" & fi.Name, paraFolderPath & matchingString.ToString & "\" & refinedName)
 
                                 Catch ex As Exception
-                                    System.IO.File.Delete(fileName)
                                 End Try
 
 
                             Else
+                                Try
                                 datastr = fi.Name.Substring(0, 4)
                                 If (datastr.ToLower = "mode") Then
                                     Dim tempText As String
@@ -178,8 +183,8 @@ Partial Public Class MainWindow
                                     ' becomes the folder suffix, and the name is kept: mode_3 goes
                                     ' to SimName3\mode_3.
                                     tempValue = tempText.Substring(5, tempText.Length - 5)
-                                    ' This move has no inner Try. A failure here leaves the file
-                                    ' in place and ends the scan through the outer Catch.
+                                    ' A failure here leaves the file in place and the scan goes
+                                    ' on to the next file.
                                     System.IO.File.Move(tempNewText & "\" & fi.Name, paraFolderPath & tempValue.ToString & "\" & tempText)
                                 End If
                                 If (datastr.ToLower = "para") Then
@@ -217,6 +222,8 @@ Partial Public Class MainWindow
                                     tempZ = tempnameCheck & tempValue & ".html"
                                     System.IO.File.Move(tempNewText & "\" & fi.Name, tempNewText & "\" & tempZ)
                                 End If
+                                Catch ex As Exception
+                                End Try
                             End If
                         End If
                     Next
@@ -260,6 +267,7 @@ Partial Public Class MainWindow
                         If (num_file = 0) Then
 
                             Dim datastr As String
+                            If (fi.Name.Length < 4) Then Continue For
                             datastr = fi.Name.Substring(0, 4)
                             ' The cool and list prefixes send coolsimpara.log and
                             ' list_of_files.txt to the Else branch, which moves them to the study
@@ -267,9 +275,11 @@ Partial Public Class MainWindow
                             ' matches them, so they stay in the selected folder.
                             If (Not (datastr.ToLower() = "mode") And Not (datastr.ToLower() = "down") And Not (datastr.ToLower() = "para") And Not (datastr.ToLower() = "cool") And Not (datastr.ToLower() = "list") And Not (datastr.ToLower() = "data")) Then
                                 Dim tempFileName, tempExtName As String
+                                If (fi.Name.LastIndexOf(".") < 0) Then Continue For
                                 tempFileName = fi.Name.Substring(0, fi.Name.LastIndexOf("."))
                                 tempExtName = fi.Name.Substring(fi.Name.LastIndexOf("."), fi.Name.Length - fi.Name.LastIndexOf("."))
                                 Dim matchingString As String
+                                If (tempFileName.LastIndexOf("_") < 0) Then Continue For
                                 matchingString = tempFileName.Substring((tempFileName.LastIndexOf("_") + 1), tempFileName.Length - tempFileName.LastIndexOf("_") - 1)
                                 Dim refinedName As String
                                 refinedName = tempFileName.Substring(0, tempFileName.LastIndexOf("_"))
@@ -280,13 +290,12 @@ Partial Public Class MainWindow
                                     System.IO.File.Move(selpath & "\" & fi.Name, paraFolderPath & matchingString.ToString & "\" & refinedName)
 
                                 Catch ex As Exception
-                                    System.IO.File.Delete(fileName)
                                 End Try
 
 
                             Else
-                                ' One Try covers every reserved-prefix move here, so any failed
-                                ' move deletes the source file.
+                                ' One Try covers every reserved-prefix move here, so a failed
+                                ' move leaves the source file in the selected folder.
                                 Try
                                     fileName = selpath & "\" & fi.Name
                                     datastr = fi.Name.Substring(0, 4)
@@ -328,7 +337,7 @@ Partial Public Class MainWindow
                                     End If
                                     ' The match ignores case, but the file always lands under the
                                     ' lowercase name. An existing file of that name makes the move
-                                    ' throw, and the source is then deleted.
+                                    ' throw, and the source then stays in the selected folder.
                                     If (fi.Name.ToLower() = "coolsimpara.log") Then
                                         System.IO.File.Move(selpath & "\" & fi.Name, tempNewText & "\coolsimpara.log")
                                     End If
@@ -336,7 +345,6 @@ Partial Public Class MainWindow
                                         System.IO.File.Move(selpath & "\" & fi.Name, tempNewText & "\list_of_files.txt")
                                     End If
                                 Catch ex As Exception
-                                    System.IO.File.Delete(fileName)
                                 End Try
 
                             End If
