@@ -312,14 +312,14 @@ Partial Public Class MainWindow
                             intoffset_x = returntofeetindex(tilelayout_xoffsetdist, tilelayout_xoffsetunit) / convertGraphLength
                             intoffset_x = intoffset_x * 6.104
                             Math.Round(intoffset_x, 3)
-                            tempx = tempx - intoffset_x
+                            tempx = tempx - returnUsingUnit(intoffset_x, editroomlenUnit.SelectedIndex)
 
                             Math.Round(tempx, 3)
 
                             intoffset_z = returntofeetindex(tilelayout_zoffsetdist, tilelayout_zoffsetunit) / convertGraphLength
                             intoffset_z = intoffset_z * 6.104
                             Math.Round(intoffset_z, 3)
-                            tempy = tempy - intoffset_z
+                            tempy = tempy - returnUsingUnit(intoffset_z, editroomWidUnit.SelectedIndex)
                             Math.Round(tempy, 3)
 
                             ' findtheColumn and findtheRow take feet, so the shown values are
@@ -335,7 +335,7 @@ Partial Public Class MainWindow
                                 intoffset_x = returntofeetindex(tilelayout_xoffsetdist, tilelayout_xoffsetunit) / convertGraphLength
                                 intoffset_x = intoffset_x * 6.104
                                 Math.Round(intoffset_x, 3)
-                                tempx = tempx - intoffset_x
+                                tempx = tempx - returnUsingUnit(intoffset_x, editroomlenUnit.SelectedIndex)
 
                                 Math.Round(tempx, 3)
                                 showtext.Text = "x=" + tempx.ToString("0.000") + " " + unittypex + ", z=" + tempy.ToString("0.000") + " " + unittypey + " (Col " + _
@@ -348,7 +348,7 @@ Partial Public Class MainWindow
                                     intoffset_z = returntofeetindex(tilelayout_zoffsetdist, tilelayout_zoffsetunit) / convertGraphLength
                                     intoffset_z = intoffset_z * 6.104
                                     Math.Round(intoffset_z, 3)
-                                    tempy = tempy - intoffset_z
+                                    tempy = tempy - returnUsingUnit(intoffset_z, editroomWidUnit.SelectedIndex)
                                     Math.Round(tempy, 3)
 
                                     showtext.Text = "x=" + tempx.ToString("0.000") + " " + unittypex + ", z=" + tempy.ToString("0.000") + " " + unittypey + " (Col " + _
@@ -406,14 +406,14 @@ Partial Public Class MainWindow
                         intoffset_x = returntofeetindex(tilelayout_xoffsetdist, tilelayout_xoffsetunit) / convertGraphLength
                         intoffset_x = intoffset_x * 6.104
                         Math.Round(intoffset_x, 3)
-                        tempx = tempx - intoffset_x
+                        tempx = tempx - returnUsingUnit(intoffset_x, editroomlenUnit.SelectedIndex)
 
                         Math.Round(tempx, 3)
 
                         intoffset_z = returntofeetindex(tilelayout_zoffsetdist, tilelayout_zoffsetunit) / convertGraphLength
                         intoffset_z = intoffset_z * 6.104
                         Math.Round(intoffset_z, 3)
-                        tempy = tempy - intoffset_z
+                        tempy = tempy - returnUsingUnit(intoffset_z, editroomWidUnit.SelectedIndex)
                         Math.Round(tempy, 3)
 
                         showtext.Text = "x=" + tempx.ToString("0.000") + " " + unittypex + ", z=" + tempy.ToString("0.000") + " " + unittypey + " (Col " + _
@@ -427,7 +427,7 @@ Partial Public Class MainWindow
                             intoffset_x = returntofeetindex(tilelayout_xoffsetdist, tilelayout_xoffsetunit) / convertGraphLength
                             intoffset_x = intoffset_x * 6.104
                             Math.Round(intoffset_x, 3)
-                            tempx = tempx - intoffset_x
+                            tempx = tempx - returnUsingUnit(intoffset_x, editroomlenUnit.SelectedIndex)
 
                             Math.Round(tempx, 3)
 
@@ -441,7 +441,7 @@ Partial Public Class MainWindow
                                 intoffset_z = returntofeetindex(tilelayout_zoffsetdist, tilelayout_zoffsetunit) / convertGraphLength
                                 intoffset_z = intoffset_z * 6.104
                                 Math.Round(intoffset_z, 3)
-                                tempy = tempy - intoffset_z
+                                tempy = tempy - returnUsingUnit(intoffset_z, editroomWidUnit.SelectedIndex)
                                 Math.Round(tempy, 3)
 
                                 showtext.Text = "x=" + tempx.ToString("0.000") + " " + unittypex + ", z=" + tempy.ToString("0.000") + " " + unittypey + " (Col " + _
@@ -634,24 +634,37 @@ Partial Public Class MainWindow
                                     DesignSurface1.SelectedObject.Y = Origin_y
                                 End If
                                 ' Right-edge clamp: the box is placed so that its right side meets
-                                ' the room's right side. Members move by the same amount, applied
-                                ' through their X property.
+                                ' the room's right side. Members move by the same amount, as at the
+                                ' left edge.
                                 If selGraphic.X + selGraphic.Width > roomGraphicobject.X + roomGraphicobject.Width Then
                                     For selIndex = 0 To selectobject2.Count - 1
-                                        selectobject2(selIndex).X = selectobject2(selIndex).X - DesignSurface1.SelectedObject.X + roomGraphicobject.X + roomGraphicobject.Width - selGraphic.Width
+                                        If selectobject2(selIndex).polygon Then
+                                            For ptIndex = 0 To selectobject2(selIndex).pts.Length - 1
+                                                selectobject2(selIndex).pts(ptIndex).X = selectobject2(selIndex).pts(ptIndex).X - DesignSurface1.SelectedObject.X + roomGraphicobject.X + roomGraphicobject.Width - selGraphic.Width
+                                            Next
+                                        Else
+                                            selectobject2(selIndex).X = selectobject2(selIndex).X - DesignSurface1.SelectedObject.X + roomGraphicobject.X + roomGraphicobject.Width - selGraphic.Width
+                                        End If
                                     Next
                                     selX -= DesignSurface1.SelectedObject.X - roomGraphicobject.X - roomGraphicobject.Width + selGraphic.Width
                                     DesignSurface1.SelectedObject.X = roomGraphicobject.X + roomGraphicobject.Width - selGraphic.Width
                                 End If
                                 If selGraphic.Y + selGraphic.Height > roomGraphicobject.Y + roomGraphicobject.Height Then
                                     For selIndex = 0 To selectobject2.Count - 1
-                                        selectobject2(selIndex).Y = selectobject2(selIndex).Y - DesignSurface1.SelectedObject.Y + roomGraphicobject.Y + roomGraphicobject.Height - selGraphic.Height
+                                        If selectobject2(selIndex).polygon Then
+                                            For ptIndex = 0 To selectobject2(selIndex).pts.Length - 1
+                                                selectobject2(selIndex).pts(ptIndex).Y = selectobject2(selIndex).pts(ptIndex).Y - DesignSurface1.SelectedObject.Y + roomGraphicobject.Y + roomGraphicobject.Height - selGraphic.Height
+                                            Next
+                                        Else
+                                            selectobject2(selIndex).Y = selectobject2(selIndex).Y - DesignSurface1.SelectedObject.Y + roomGraphicobject.Y + roomGraphicobject.Height - selGraphic.Height
+                                        End If
                                     Next
                                     selZ -= DesignSurface1.SelectedObject.Y - roomGraphicobject.Y - roomGraphicobject.Height + selGraphic.Height
                                     DesignSurface1.SelectedObject.Y = roomGraphicobject.Y + roomGraphicobject.Height - selGraphic.Height
                                 End If
                                 DesignSurface1.Invalidate()
                             End If
+                            selRegion.Dispose()
                             ' down_x and down_z advance to the cursor, including any clamp
                             ' correction, so each mouse move applies only the travel since the
                             ' previous move.
@@ -720,7 +733,13 @@ Partial Public Class MainWindow
                                 End If
                                 If mselGraphic.X + mselGraphic.Width > roomGraphicobject.X + roomGraphicobject.Width Then
                                     For mselIndex = 0 To mselectobject2.Count - 1
-                                        mselectobject2(mselIndex).X = mselectobject2(mselIndex).X - SBox.X + roomGraphicobject.X + roomGraphicobject.Width - mselGraphic.Width
+                                        If mselectobject2(mselIndex).polygon Then
+                                            For ptIndex = 0 To mselectobject2(mselIndex).pts.Length - 1
+                                                mselectobject2(mselIndex).pts(ptIndex).X = mselectobject2(mselIndex).pts(ptIndex).X - SBox.X + roomGraphicobject.X + roomGraphicobject.Width - mselGraphic.Width
+                                            Next
+                                        Else
+                                            mselectobject2(mselIndex).X = mselectobject2(mselIndex).X - SBox.X + roomGraphicobject.X + roomGraphicobject.Width - mselGraphic.Width
+                                        End If
                                     Next
                                     mselX -= SBox.X - roomGraphicobject.X - roomGraphicobject.Width + mselGraphic.Width
                                     SBox.X = roomGraphicobject.X + roomGraphicobject.Width - mselGraphic.Width
@@ -728,7 +747,13 @@ Partial Public Class MainWindow
                                 End If
                                 If mselGraphic.Y + mselGraphic.Height > roomGraphicobject.Y + roomGraphicobject.Height Then
                                     For mselIndex = 0 To mselectobject2.Count - 1
-                                        mselectobject2(mselIndex).Y = mselectobject2(mselIndex).Y - SBox.Y + roomGraphicobject.Y + roomGraphicobject.Height - mselGraphic.Height
+                                        If mselectobject2(mselIndex).polygon Then
+                                            For ptIndex = 0 To mselectobject2(mselIndex).pts.Length - 1
+                                                mselectobject2(mselIndex).pts(ptIndex).Y = mselectobject2(mselIndex).pts(ptIndex).Y - SBox.Y + roomGraphicobject.Y + roomGraphicobject.Height - mselGraphic.Height
+                                            Next
+                                        Else
+                                            mselectobject2(mselIndex).Y = mselectobject2(mselIndex).Y - SBox.Y + roomGraphicobject.Y + roomGraphicobject.Height - mselGraphic.Height
+                                        End If
                                     Next
                                     mselZ -= SBox.Y - roomGraphicobject.Y - roomGraphicobject.Height + mselGraphic.Height
                                     SBox.Y = roomGraphicobject.Y + roomGraphicobject.Height - mselGraphic.Height
@@ -736,6 +761,7 @@ Partial Public Class MainWindow
                                 End If
                                 DesignSurface1.Invalidate()
                             End If
+                            mselRegion.Dispose()
                             ' Same incremental-delta rule as case 9: down_x and down_z take the
                             ' clamped cursor position.
                             down_x = mselX
@@ -777,6 +803,7 @@ Partial Public Class MainWindow
                                 If Not crackObject(Crac_id).makeText Is Nothing Then DesignSurface1.DeleteObject(crackObject(Crac_id).makeText)
                                 recentCrackUpdate(crackMoveX, crackMoveZ)
                             End If
+                            crackMoveRegion.Dispose()
                             ' last_x and last_y keep the accepted CRAC position in room units for
                             ' the next rollback. The block case stores its own reference point in
                             ' the same two fields.
@@ -847,6 +874,7 @@ Partial Public Class MainWindow
                                     rackMoveRect.LineColor = Color.Black
                                     rackMoveRect.LineWidth = line_width / 5
                                 End If
+                                rackMoveRegion.Dispose()
                                 ' last_x1 and last_y1 hold graph coordinates for the rack, cooler,
                                 ' tile, grille and cable cases. The baffle case stores its field
                                 ' text in them instead.
@@ -926,6 +954,7 @@ Partial Public Class MainWindow
                                     supMoveRect.LineColor = Color.Black
                                     supMoveRect.LineWidth = line_width / 5
                                 End If
+                                supMoveRegion.Dispose()
                                 last_x1 = supMoveX
                                 last_y1 = supMoveZ
                                 ' Which text fields receive the new start depends on the
@@ -1050,6 +1079,7 @@ Partial Public Class MainWindow
                                     tileMoveRect.LineColor = Color.Black
                                     tileMoveRect.LineWidth = line_width / 5
                                 End If
+                                tileMoveRegion.Dispose()
                                 last_x1 = tileMoveX
                                 last_y1 = tileMoveZ
                                 editTileXDistInput.Text = CStr((tileMoveX - Origin_x) / convertGraphLength)
@@ -1110,6 +1140,7 @@ Partial Public Class MainWindow
                                     grilMoveRect.LineColor = Color.Black
                                     grilMoveRect.LineWidth = line_width / 5
                                 End If
+                                grilMoveRegion.Dispose()
                                 last_x1 = grilMoveX
                                 last_y1 = grilMoveZ
                                 editGrilStartX.Text = CStr((grilMoveX - Origin_x) / convertGraphLength)
@@ -1167,6 +1198,7 @@ Partial Public Class MainWindow
                                 cableMoveRect.LineColor = Color.Black
                                 cableMoveRect.LineWidth = line_width / 5
                             End If
+                            cableMoveRegion.Dispose()
                             last_x1 = cableMoveX
                             last_y1 = cableMoveZ
                             editCableXDist.Text = CStr((cableMoveX - Origin_x) / convertGraphLength)
@@ -1549,21 +1581,24 @@ Partial Public Class MainWindow
                                             blockObject(Block_id).poly.irreg.vert(vertIndex).z = blockObject(Block_id).poly.irreg.vert(vertIndex).z + vertOffsetZ
                                         Next
                                         ' The edit boxes show whichever vertex is selected in
-                                        ' irregList. This needs a selection there, because an
-                                        ' index of -1 throws when it indexes vert.
+                                        ' irregList. With no selection there the boxes are left
+                                        ' as they are.
                                         vertListIndex = irregList.SelectedIndex
-                                        editBlockIrregXUnit.SelectedIndex = blockObject(Block_id).poly.irreg.vert(vertListIndex).xunit
-                                        editBlockIrregYUnit.SelectedIndex = blockObject(Block_id).poly.irreg.vert(vertListIndex).yunit
-                                        editBlockIrregZUnit.SelectedIndex = blockObject(Block_id).poly.irreg.vert(vertListIndex).zunit
-                                        editBlockIrregX.Text = CStr(Math.Round(blockObject(Block_id).poly.irreg.vert(vertListIndex).x, 3))
-                                        editBlockIrregY.Text = CStr(Math.Round(blockObject(Block_id).poly.irreg.vert(vertListIndex).y, 3))
-                                        editBlockIrregZ.Text = CStr(Math.Round(blockObject(Block_id).poly.irreg.vert(vertListIndex).z, 3))
+                                        If vertListIndex >= 0 Then
+                                            editBlockIrregXUnit.SelectedIndex = blockObject(Block_id).poly.irreg.vert(vertListIndex).xunit
+                                            editBlockIrregYUnit.SelectedIndex = blockObject(Block_id).poly.irreg.vert(vertListIndex).yunit
+                                            editBlockIrregZUnit.SelectedIndex = blockObject(Block_id).poly.irreg.vert(vertListIndex).zunit
+                                            editBlockIrregX.Text = CStr(Math.Round(blockObject(Block_id).poly.irreg.vert(vertListIndex).x, 3))
+                                            editBlockIrregY.Text = CStr(Math.Round(blockObject(Block_id).poly.irreg.vert(vertListIndex).y, 3))
+                                            editBlockIrregZ.Text = CStr(Math.Round(blockObject(Block_id).poly.irreg.vert(vertListIndex).z, 3))
+                                        End If
                                     End If
                                     ' Polygon blocks of either kind are redrawn from the first
                                     ' point after the fields or vertex list are updated.
                                     recentBlockupdate(blockMoveX, blockMoveZ)
                                 End If
                             End If
+                            blockMoveRegion.Dispose()
                             ' last_x and last_y keep this reference point so that the next
                             ' intersecting move can return to it.
                             last_x = blockMoveX
@@ -1666,6 +1701,7 @@ Partial Public Class MainWindow
                                 baffleZ = last_y
                                 recentBaffleUpdate(baffleX, baffleZ)
                             End If
+                            baffleRegion.Dispose()
                             ' Whatever was accepted, new or restored, is stored as the rollback
                             ' point for the next move.
                             last_x1 = CDbl(editbafflestartX.Text)
