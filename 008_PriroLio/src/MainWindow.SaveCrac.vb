@@ -80,7 +80,7 @@ Partial Public Class MainWindow
                 End If
             Else
                 crackObject(temp_enum).FlowType = 0
-                crackObject(temp_enum).FlowType = 0
+                crackObject(temp_enum).Frontflowdir = CStr(False)
             End If
             crackObject(temp_enum).airFlow = Convert.ToDouble(reader.ReadLine, formatprovider)
             crackObject(temp_enum).airFlowUnit = CInt(reader.ReadLine())
