@@ -229,7 +229,7 @@ Partial Public Class MainWindow
         NumberFormatInfo.NumberDecimalSeparator = "."
         Dim s As System.IO.MemoryStream
         Try
-            Dim Encoding As ASCIIEncoding = New ASCIIEncoding()
+            Dim Encoding As UTF8Encoding = New UTF8Encoding()
             Dim byteTemp() As Byte
 
             byteTemp = Encoding.GetBytes(rtbTemp.Text)
@@ -369,7 +369,7 @@ Partial Public Class MainWindow
             s.Close()
             s.Dispose()
 
-
+            Return True
         Catch ex As Exception
             MsgBox("Error is in SaveBlock")
             Return False
