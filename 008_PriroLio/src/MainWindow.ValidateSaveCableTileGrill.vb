@@ -71,7 +71,7 @@ Partial Public Class MainWindow
 
         Try
 
-            Dim encoding As New System.Text.ASCIIEncoding()
+            Dim encoding As New System.Text.UTF8Encoding()
             Dim b As Byte() = encoding.GetBytes(rtbTemp.Text)
             Dim ms As New System.IO.MemoryStream(b)
             Dim sr As New System.IO.StreamReader(ms)
@@ -87,7 +87,7 @@ Partial Public Class MainWindow
             cableObject(CntCable).z = Convert.ToDouble(sr.ReadLine(), nfi)
             cableObject(CntCable).len = Convert.ToDouble(sr.ReadLine(), nfi)
             cableObject(CntCable).wid = Convert.ToDouble(sr.ReadLine(), nfi)
-            cableObject(CntCable).open = CDbl(sr.ReadLine())
+            cableObject(CntCable).open = Convert.ToDouble(sr.ReadLine(), nfi)
             cableObject(CntCable).openunit = CDbl(sr.ReadLine())
             cableObject(CntCable).clr = Color.FromArgb(CInt(sr.ReadLine()))
             cableObject(CntCable).flag = CBool(sr.ReadLine())
@@ -438,15 +438,13 @@ Partial Public Class MainWindow
     Public Function waitForFile(ByVal proc As Process, ByVal path As String, ByVal id As Integer) As Boolean
         Dim filepath As String
         filepath = path & "\out.txt"
-        If proc.HasExited = False Then
+        Do While proc.HasExited = False
             System.Threading.Thread.Sleep(2000)
-            Return waitForFile(proc, path, 0)
+        Loop
+        If File.Exists(filepath) = True Then
+            Return True
         Else
-            If File.Exists(filepath) = True Then
-                Return True
-            Else
-                Return False
-            End If
+            Return False
         End If
     End Function
 
@@ -458,9 +456,9 @@ Partial Public Class MainWindow
             Case 1 'In
                 temp = 0.08333333333333333
             Case 2 'm
-                temp = 6.666666666666667
+                temp = 3.280839895013123
             Case 3 'cm
-                temp = 0.06666666666666667
+                temp = 0.03280839895013123
         End Select
         Return temp
     End Function
