@@ -68,6 +68,7 @@ Partial Public Class MainWindow
                 End If
 
             Next i
+            compoundRegion.Dispose()
 
             Array.Sort(x1)
             Array.Sort(y1)
