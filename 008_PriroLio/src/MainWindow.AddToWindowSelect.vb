@@ -64,6 +64,7 @@ Partial Public Class MainWindow
         For i As Integer = 0 To (crack_count - 1) Step +1
             If crackObject(i).flag = True Then
                 If crackObject(i).visiblility = True Then
+                    reg.Dispose()
                     ' reg has to be rebuilt from rf for every item because Intersect below changes
                     ' reg in place. Reusing it would test the next item against whatever overlap
                     ' the previous item left behind.
@@ -79,10 +80,13 @@ Partial Public Class MainWindow
                     Dim rectf3 As RectangleF = New RectangleF(crackObject(i).crackGraphicObject.X, crackObject(i).crackGraphicObject.Y, crackObject(i).crackGraphicObject.Width, crackObject(i).crackGraphicObject.Height)
                     path3.Reset()
                     path3.AddRectangle(rectf3)
+                    region3.Dispose()
                     region3 = New Region(path3)
                     ' From here reg holds only the overlap of the drag rectangle and the crack's
                     ' rectangle.
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
                     Dim regionrect3 As RectangleF = New RectangleF
                     regionrect3 = reg.GetBounds(gc)
 
@@ -139,6 +143,7 @@ Partial Public Class MainWindow
             End If
         Next
 
+        gc.Dispose()
         ' A fresh Graphics is taken for each item family; it serves only the region queries below.
         gc = DesignSurface1.CreateGraphics()
 
@@ -146,6 +151,7 @@ Partial Public Class MainWindow
         For i As Integer = 0 To (rack_count - 1) Step +1
             If rackObject(i).flag = True Then
                 If rackObject(i).visibility = True Then
+                    reg.Dispose()
                     pth.Reset()
                     pth.AddRectangle(rf)
                     ' Rebuilt per rack for the same reason as for cracks: Intersect overwrites
@@ -160,8 +166,11 @@ Partial Public Class MainWindow
                     Dim rectf3 As RectangleF = New RectangleF(rackObject(i).rackGraphicobject.X, rackObject(i).rackGraphicobject.Y, rackObject(i).rackGraphicobject.Width, rackObject(i).rackGraphicobject.Height)
                     path3.Reset()
                     path3.AddRectangle(rectf3)
+                    region3.Dispose()
                     region3 = New Region(path3)
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
                     Dim regionrect3 As RectangleF = New RectangleF
                     regionrect3 = reg.GetBounds(gc)
 
@@ -204,11 +213,13 @@ Partial Public Class MainWindow
             End If
         Next
 
+        gc.Dispose()
         gc = DesignSurface1.CreateGraphics()
         ' Tiles get the same containment test, using the bounds of tileGraphicobject.
         For i As Integer = 0 To (tile_count - 1) Step +1
             If tileobject(i).flag = True Then
                 If tileobject(i).visibility = True Then
+                    reg.Dispose()
                     pth.Reset()
                     pth.AddRectangle(rf)
                     reg = New Region(pth)
@@ -221,8 +232,11 @@ Partial Public Class MainWindow
                     Dim rectf3 As RectangleF = New RectangleF(tileobject(i).tileGraphicobject.X, tileobject(i).tileGraphicobject.Y, tileobject(i).tileGraphicobject.Width, tileobject(i).tileGraphicobject.Height)
                     path3.Reset()
                     path3.AddRectangle(rectf3)
+                    region3.Dispose()
                     region3 = New Region(path3)
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
                     Dim regionrect3 As RectangleF = New RectangleF
                     regionrect3 = reg.GetBounds(gc)
 
@@ -266,12 +280,14 @@ Partial Public Class MainWindow
             End If
         Next
 
+        gc.Dispose()
         gc = DesignSurface1.CreateGraphics()
 
         ' Grilles get the same containment test, using the bounds of grilGraphicobject.
         For i As Integer = 0 To (gril_count - 1) Step +1
             If grilobject(i).flag = True Then
                 If grilobject(i).visibility = True Then
+                    reg.Dispose()
                     pth.Reset()
                     pth.AddRectangle(rf)
                     reg = New Region(pth)
@@ -284,8 +300,11 @@ Partial Public Class MainWindow
                     Dim rectf3 As RectangleF = New RectangleF(grilobject(i).grilGraphicobject.X, grilobject(i).grilGraphicobject.Y, grilobject(i).grilGraphicobject.Width, grilobject(i).grilGraphicobject.Height)
                     path3.Reset()
                     path3.AddRectangle(rectf3)
+                    region3.Dispose()
                     region3 = New Region(path3)
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
                     Dim regionrect3 As RectangleF = New RectangleF
                     regionrect3 = reg.GetBounds(gc)
 
@@ -329,6 +348,7 @@ Partial Public Class MainWindow
             End If
         Next
 
+        gc.Dispose()
         gc = DesignSurface1.CreateGraphics()
 
         ' Cables are tested by the bounding rectangle of cablegraphicobject, so a cable counts as
@@ -336,6 +356,7 @@ Partial Public Class MainWindow
         For i As Integer = 0 To (cable_count - 1) Step +1
             If cableObject(i).flag = True Then
                 If cableObject(i).visibility = True Then
+                    reg.Dispose()
                     pth.Reset()
                     pth.AddRectangle(rf)
                     reg = New Region(pth)
@@ -348,8 +369,11 @@ Partial Public Class MainWindow
                     Dim rectf3 As RectangleF = New RectangleF(cableObject(i).cablegraphicobject.X, cableObject(i).cablegraphicobject.Y, cableObject(i).cablegraphicobject.Width, cableObject(i).cablegraphicobject.Height)
                     path3.Reset()
                     path3.AddRectangle(rectf3)
+                    region3.Dispose()
                     region3 = New Region(path3)
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
                     Dim regionrect3 As RectangleF = New RectangleF
                     regionrect3 = reg.GetBounds(gc)
 
@@ -391,12 +415,14 @@ Partial Public Class MainWindow
             End If
         Next
 
+        gc.Dispose()
         gc = DesignSurface1.CreateGraphics()
 
         ' Coolers get the same containment test, using the bounds of SupCoolGraphicobject.
         For i As Integer = 0 To (SupCool_count - 1) Step +1
             If SupCoolobject(i).flag = True Then
                 If SupCoolobject(i).visibility = True Then
+                    reg.Dispose()
                     pth.Reset()
                     pth.AddRectangle(rf)
                     reg = New Region(pth)
@@ -409,8 +435,11 @@ Partial Public Class MainWindow
                     Dim rectf3 As RectangleF = New RectangleF(SupCoolobject(i).SupCoolGraphicobject.X, SupCoolobject(i).SupCoolGraphicobject.Y, SupCoolobject(i).SupCoolGraphicobject.Width, SupCoolobject(i).SupCoolGraphicobject.Height)
                     path3.Reset()
                     path3.AddRectangle(rectf3)
+                    region3.Dispose()
                     region3 = New Region(path3)
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
                     Dim regionrect3 As RectangleF = New RectangleF
                     regionrect3 = reg.GetBounds(gc)
 
@@ -453,12 +482,14 @@ Partial Public Class MainWindow
         Next
 
 
+        gc.Dispose()
         gc = DesignSurface1.CreateGraphics()
         ' Baffles come from the arlBaffleObject list. VB evaluates the upper bound once, when the
         ' loop starts.
         For i As Integer = 0 To (arlBaffleObject.Count - 1) Step +1
             If arlBaffleObject(i).flag Then
                 If arlBaffleObject(i).visibility Then
+                    reg.Dispose()
                     pth.Reset()
                     pth.AddRectangle(rf)
                     reg = New Region(pth)
@@ -471,11 +502,14 @@ Partial Public Class MainWindow
                     Dim rectf3 As RectangleF = New RectangleF(arlBaffleObject(i).bafflerecObject.X, arlBaffleObject(i).bafflerecObject.Y, arlBaffleObject(i).bafflerecObject.Width, arlBaffleObject(i).bafflerecObject.Height)
                     path3.Reset()
                     path3.AddRectangle(rectf3)
+                    region3.Dispose()
                     region3 = New Region(path3)
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
 
                     'check the reg is include the crack r
-                    If Not (reg.IsEmpty(gc)) Then
+                    If Not (reg.IsEmpty(gc)) AndAlso rf.Contains(rectf3) Then
                         'add the crackobject to mselectobject
                         mselectedobject.Add(CType(arlBaffleObject(i).bafflerecObject, GraphicObject))
                         Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
@@ -510,6 +544,7 @@ Partial Public Class MainWindow
             End If
         Next
 
+        gc.Dispose()
         ' A new Graphics is taken for the block loop; it measures both rectangle and polygon
         ' regions.
         gc = DesignSurface1.CreateGraphics()
@@ -517,6 +552,7 @@ Partial Public Class MainWindow
         For i As Integer = 0 To (block_count - 1) Step +1
             If blockObject(i).flag = True Then
                 If blockObject(i).visibility = True Then
+                    reg.Dispose()
                     pth.Reset()
                     pth.AddRectangle(rf)
                     reg = New Region(pth)
@@ -535,11 +571,13 @@ Partial Public Class MainWindow
                         rectf3 = New RectangleF(blockObject(i).blockgraphicobject.X, blockObject(i).blockgraphicobject.Y, blockObject(i).blockgraphicobject.Width, blockObject(i).blockgraphicobject.Height)
                         path3.Reset()
                         path3.AddRectangle(rectf3)
+                        region3.Dispose()
                         region3 = New Region(path3)
                     Else
                         pts = blockObject(i).blockgraphicobject.pts
                         path3.Reset()
                         path3.AddPolygon(pts)
+                        region3.Dispose()
                         region3 = New Region(path3)
                         ' For a polygon, rectf3 becomes the bounding box of its outline. The check
                         ' below therefore compares bounding boxes, and a polygon counts as inside
@@ -547,6 +585,8 @@ Partial Public Class MainWindow
                         rectf3 = region3.GetBounds(gc)
                     End If
                     reg.Intersect(region3)
+                    region3.Dispose()
+                    path3.Dispose()
                     ' rectf4 is the bounding box of what is left of the block after clipping to
                     ' the drag rectangle.
                     rectf4 = reg.GetBounds(gc)
@@ -708,6 +748,9 @@ Partial Public Class MainWindow
                 End If
             End If
         Next
+        reg.Dispose()
+        pth.Dispose()
+        gc.Dispose()
         ' Always True, so callers cannot tell from the result whether anything was selected.
         Return True
     End Function
