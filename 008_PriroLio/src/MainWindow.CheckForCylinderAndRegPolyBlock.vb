@@ -99,9 +99,9 @@ Partial Public Class MainWindow
 
                 ElseIf (blockycentTemp + blockHghTemp > 0) Then 'Removed tray height
                     MsgBox("Block can not be placed out of the Plenum", MsgBoxStyle.Information, "CoolSim")
-                    editBlockHghCylUnit.SelectedItem = blockObject(Block_id).cyl.hUnit
+                    editBlockHghCylUnit.SelectedIndex = blockObject(Block_id).cyl.hUnit
                     editBlockHgh.Text = CStr(blockObject(Block_id).cyl.height)
-                    editBlockYcentUnit.SelectedItem = blockObject(Block_id).cyl.yUnit
+                    editBlockYcentUnit.SelectedIndex = blockObject(Block_id).cyl.yUnit
                     editBlockYcent.Text = CStr(blockObject(Block_id).cyl.Ycent)
                     Return False
                 End If
@@ -138,7 +138,7 @@ Partial Public Class MainWindow
                         'modified offset as we are calculating wrt center of the block
                         MsgBox("Block can not be placed out of the Room.", MsgBoxStyle.Information, "CoolSim")
                         editcylxyplaneyunit.SelectedIndex = blockObject(Block_id).cyl.yUnit
-                        editcylxyplaneyinput.Text = CStr(blockObject(Block_id).cyl.Ycent)
+                        editcylxyplaneyinputNew.Text = CStr(blockObject(Block_id).cyl.Ycent)
                         Return False
                     ElseIf (2 * blockyPt2Temp) > flrSurfaceTemp Then
                         MsgBox("Block can not be placed out of the Room.", MsgBoxStyle.Information, "CoolSim")
@@ -236,7 +236,7 @@ Partial Public Class MainWindow
                         editBlockYcentUnit.SelectedIndex = blockObject(Block_id).cyl.yUnit
                         editBlockYcent.Text = CStr(blockObject(Block_id).cyl.Ycent)
                         Return False
-                    ElseIf (blockyPt1Temp + blockyPt2Temp > flrSurfaceTemp) Then
+                    ElseIf (blockyPt1Temp + blockyPt2Temp > (flrSurfaceTemp + returntofeetindex(objRoom.RetPlenumhtinput, objRoom.RetPlenumhtunit))) Then
                         MsgBox("Block can not be placed out of the Room.", MsgBoxStyle.Information, "CoolSim")
                         editBlockHghCylUnit.SelectedIndex = blockObject(Block_id).cyl.hUnit
                         editBlockHgh.Text = CStr(blockObject(Block_id).cyl.height)
@@ -383,9 +383,9 @@ Partial Public Class MainWindow
 
             ElseIf blocksyTemp + blockHghTemp > 0 Then 'Removed trayht
                 MsgBox("Block can not be placed out of the Plenum", MsgBoxStyle.Information, "CoolSim")
-                editBlockHghregUnit.SelectedItem = blockObject(Block_id).poly.reg.hUnit
+                editBlockHghregUnit.SelectedIndex = blockObject(Block_id).poly.reg.hUnit
                 editblockReghgh.Text = CStr(blockObject(Block_id).poly.reg.height)
-                editBlockSYUnit.SelectedItem = blockObject(Block_id).poly.reg.sYUnit
+                editBlockSYUnit.SelectedIndex = blockObject(Block_id).poly.reg.sYUnit
                 editBlockstartY.Text = CStr(blockObject(Block_id).poly.reg.StartY)
                 Return False
             End If
