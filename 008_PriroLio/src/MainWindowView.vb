@@ -199,6 +199,7 @@ Partial Public Class MainWindow
                                                             For i_line = 0 To count_of_report - 1
                                                                 reportfileList.Add("Report File " & (i_line + 1), reader.ReadLine())
                                                             Next i_line
+                                                            reader.Close()
                                                         End If
 
                                                     End If
@@ -260,11 +261,12 @@ Partial Public Class MainWindow
                                                             MsgBox("Computation has not yet completed.", MsgBoxStyle.OkOnly)
                                                             pan = False
                                                             plot_mode = False
+                                                            RetrieveFileResult = -1
                                                         End If
                                                     End If
-                                                    ' RetrieveFileResult was set to 0 above, so the
-                                                    ' remote project is deleted by SimName once a
-                                                    ' download attempt gets this far. A failed retrieve
+                                                    ' RetrieveFileResult stays 0 only when the flux
+                                                    ' file arrived locally, so the remote project is
+                                                    ' deleted by SimName only then. A failed retrieve
                                                     ' has already left the method, which keeps the
                                                     ' project on the service.
                                                     If RetrieveFileResult = 0 Then 'delete the project only when report file retrieve is complete
