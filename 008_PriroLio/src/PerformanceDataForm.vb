@@ -13,7 +13,6 @@ Partial Public Class PerformanceDataForm
     ''' all seventeen air and heat rows together.
     ''' </summary>
     Public Sub enableInputsforCRAC(ByVal state As Boolean)
-        state = False
         Me.DataNum.Enabled = state
         Me.editthermotemp.Enabled = state
         Me.editthermotempUnit.Enabled = state
