@@ -158,6 +158,7 @@ Partial Public Class RackBuilderForm
                 fnmArry = New FileStream(filLoad, FileMode.Open)
 
                 Dim sr As New StreamReader(fnmArry)
+                Try
                 sr.ReadLine()
                 sr.ReadLine()
                 sr.ReadLine()
@@ -193,9 +194,11 @@ Partial Public Class RackBuilderForm
                 ' Every item read from the library is typed "Server".
                 obj.Type = "Server"
                 ArrServerFromLib.Add(obj)
+                Finally
                 sr.Close()
                 fnmArry.Close()
                 fnmArry.Dispose()
+                End Try
             Next fi
         End If
         FilterServers()
