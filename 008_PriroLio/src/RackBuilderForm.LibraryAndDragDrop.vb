@@ -420,7 +420,7 @@ Partial Public Class RackBuilderForm
             ValidateServerInput = ErrorFlag
             Exit Function
 
-        ElseIf CInt(txtServerSize.Text) = 0 Then
+        ElseIf CInt(txtServerSize.Text) <= 0 Then
 
             MsgBox("Server size canot be less than or equal to 0", MsgBoxStyle.Critical, "CoolSim")
             txtServerSize.Focus()
@@ -438,7 +438,7 @@ Partial Public Class RackBuilderForm
             ValidateServerInput = ErrorFlag
             Exit Function
 
-        ElseIf CDbl(txtHeatLoad.Text) = 0 Then
+        ElseIf CDbl(txtHeatLoad.Text) <= 0 Then
 
             MsgBox("Heat Load canot be less than or equal to 0", MsgBoxStyle.Critical, "CoolSim")
             txtHeatLoad.Focus()
@@ -456,7 +456,7 @@ Partial Public Class RackBuilderForm
             ValidateServerInput = ErrorFlag
             Exit Function
 
-        ElseIf CDbl(txtFlowRate.Text) = 0 Then
+        ElseIf CDbl(txtFlowRate.Text) <= 0 Then
 
             MsgBox("Flow rate canot be less than or equal to 0", MsgBoxStyle.Critical, "CoolSim")
             txtFlowRate.Focus()
@@ -474,7 +474,7 @@ Partial Public Class RackBuilderForm
             ValidateServerInput = ErrorFlag
             Exit Function
 
-        ElseIf CDbl(txtTempRise.Text) = 0 Then
+        ElseIf CDbl(txtTempRise.Text) <= 0 Then
 
             MsgBox("Temperature rise canot be less than or equal to 0", MsgBoxStyle.Critical, "CoolSim")
             txtTempRise.Focus()
