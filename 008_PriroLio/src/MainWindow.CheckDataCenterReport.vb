@@ -41,6 +41,7 @@ Partial Public Class MainWindow
         '*** variable for rack
         Dim total_rack_rows, itemCount As Integer
         Dim total_rack_heat, total_rack_flow As Double
+        Dim total_rack_heat_derived As Double
         Dim dTotalristW, dTotalristf, dTotalristT As Double
         Dim value As Double
         Dim arrRackBuilder() As Object
@@ -1352,6 +1353,7 @@ Partial Public Class MainWindow
                             ' total as the heat-load branch. 288000 × 0.075 / 3412.3 ≈ 6.33.
                             value = value * den / 3412.3
                             total_ccap_supply = Math.Round(total_ccap_supply + value, 2)
+                            total_rack_heat_derived = total_rack_heat_derived + value
                         End If
                     Next
                     ' Average temperature rise over the row's num racks, converted to tmUnit.
@@ -1388,12 +1390,12 @@ Partial Public Class MainWindow
                             ' The lookup is by row name and returns one element per rack position.
                             ' arrRackBuilder(j) is read for rack j.
                             arrRackBuilder = FindRackForModelFile(rackObject(i).name)
-                            If arrRackBuilder IsNot Nothing Then
+                            If arrRackBuilder IsNot Nothing AndAlso j < arrRackBuilder.Length Then
                                 objectRackBuilder = New RackBuilderVO
                                 ArrSer = New ArrayList
 
                                 objectRackBuilder = arrRackBuilder(j)
-                                If objectRackBuilder IsNot Nothing Then
+                                If objectRackBuilder IsNot Nothing AndAlso objectRackBuilder.ArrServerInfo IsNot Nothing Then
                                     ArrSer = objectRackBuilder.ArrServerInfo
                                 End If
 
@@ -1403,7 +1405,7 @@ Partial Public Class MainWindow
                                 If ArrSer.Count <> 0 Then
                                     Dim RackCount As Object
                                     RackCount = 0
-                                    iServer = ArrSer.Count - 1
+                                    iServer = iServer + ArrSer.Count
                                     For intCount = 0 To ArrSer.Count - 1
                                         SerVo = New ServerVO
                                         SerVo = ArrSer.Item(intCount)
@@ -1422,6 +1424,7 @@ Partial Public Class MainWindow
                                             value = returntoCFM(SerVo.FlowRate, SerVo.FlowRateUnit) * 60 * 0.24 * (tempDrop)
                                             value = value * den / 3412.3
                                             total_ccap_supply = Math.Round(total_ccap_supply + value, 2)
+                                            total_rack_heat_derived = total_rack_heat_derived + value
                                             dTotalristW = dTotalristW + Math.Round(returntoWatt(SerVo.DeratedHeatLoad, SerVo.HeatLoadUnit) / 1000, 2)
                                             dTotalristT = dTotalristT + returntoKelvin(SerVo.TempRise, SerVo.TempRiseUnit)
                                         End If
@@ -1443,6 +1446,7 @@ Partial Public Class MainWindow
                                             value = returntoCFM(objectRackBuilder.FlowRate, objectRackBuilder.FlowRateUnit) * 60 * 0.24 * (tempDrop)
                                             value = value * den / 3412.3
                                             total_ccap_supply = Math.Round(total_ccap_supply + value, 2)
+                                            total_rack_heat_derived = total_rack_heat_derived + value
                                             dTotalristW = dTotalristW + Math.Round(returntoWatt(objectRackBuilder.HeatLoad, objectRackBuilder.HeatLoadUnit) / 1000, 2)
                                             dTotalristT = dTotalristT + returntoKelvin(objectRackBuilder.TempRise, objectRackBuilder.TempRiseUnit)
                                         End If
@@ -1452,7 +1456,9 @@ Partial Public Class MainWindow
 
                             End If
                         Next
-                        dTotalristT = returntempusingUnit(dTotalristT, tmUnit) / iServer
+                        If iServer > 0 Then
+                            dTotalristT = returntempusingUnit(dTotalristT, tmUnit) / iServer
+                        End If
 
                         If rackObject(i).thermalCond = 0 Then
                             TARRackHeatload.Add(dTotalristW) 'W of heatload
@@ -2145,8 +2151,8 @@ Partial Public Class MainWindow
             If grilobject(i).flag Then
                 Dim controlArea As Double
                 ' Grill face area from length and width, each converted by returntofeetindex.
-                controlArea = returntofeetindex(grilobject(i).len, grilobject(i).lunit) * returntofeetindex(grilobject(i).wid, grilobject(i).wunit)
-                controlArea = returnUsingUnit(controlArea, ldUnit)
+                controlArea = returnUsingUnit(returntofeetindex(grilobject(i).len, grilobject(i).lunit), ldUnit)
+                controlArea = controlArea * returnUsingUnit(returntofeetindex(grilobject(i).wid, grilobject(i).wunit), ldUnit)
                 ' perOpenArea is a percentage, so dividing by 100 gives open area.
                 openAreaOfGrill = openAreaOfGrill + (grilobject(i).perOpenArea * controlArea) / 100
                 total_grill = total_grill + 1
@@ -2569,13 +2575,13 @@ Partial Public Class MainWindow
 
             ' Each TARRackHeatload entry is in kW. It is converted to pwUnit and written back in
             ' place, so Form26 later receives display-unit values. Rows with thermalCond other
-            ' than 0 hold 0 in this list, so after this loop total_rack_heat covers only rows with
-            ' thermalCond 0.
+            ' than 0 hold 0 in this list, so their heat derived from flow and temperature rise is
+            ' added to total_rack_heat separately after this loop.
             For heatIndex = 0 To TARRackHeatload.Count - 1
                 TotalRackHeatLoad = TotalRackHeatLoad + Math.Round(returnCCapUsingUnit(returntoWatt(TARRackHeatload(heatIndex), 0), pwUnit), 3)
                 TARRackHeatload(heatIndex) = Math.Round(returnCCapUsingUnit(returntoWatt(TARRackHeatload(heatIndex), 0), pwUnit), 3)
             Next
-            total_rack_heat = TotalRackHeatLoad
+            total_rack_heat = TotalRackHeatLoad + Math.Round(returnCCapUsingUnit(returntoWatt(total_rack_heat_derived, 0), pwUnit), 3)
             TotalRackHeatLoad = 0.0
 
             ' PDU entries are converted to pwUnit in place, the same way as the rack entries
@@ -2707,9 +2713,9 @@ Partial Public Class MainWindow
 
             '*** Temperature rise of supply air
             item = New System.Windows.Forms.ListViewItem
-            ' Temperature rise = heat in kW × 1000 × 3.4123 / (supply CFM × 60 × 0.24) / den.
+            ' Temperature rise = heat in W × 3.4123 / (supply CFM × 60 × 0.24) / den.
             ' Example: 300 kW, 40000 CFM and den 0.075 give 1023690 / 576000 / 0.075 ≈ 23.7.
-            totalvolumeSupply = total_rack_heat * 1000 * 3.4123 / (total_rack_flow_new * 60 * 0.24)
+            totalvolumeSupply = returntoWatt(total_rack_heat, pwUnit) * 3.4123 / (total_rack_flow_new * 60 * 0.24)
             totalvolumeSupply = totalvolumeSupply / den
 
             item = New System.Windows.Forms.ListViewItem
