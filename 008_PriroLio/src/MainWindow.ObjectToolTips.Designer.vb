@@ -50,8 +50,8 @@ Partial Public Class MainWindow
                                         avgTemp += crackInfo.FlowRate * crackInfo.Temprature
                                         totalFlow += crackInfo.FlowRate
                                     Next
-                                    avgTemp /= totalFlow
-                                    totalFlow /= diffuserCount
+                                    If totalFlow <> 0 Then avgTemp /= totalFlow
+                                    If diffuserCount <> 0 Then totalFlow /= diffuserCount
                                 End If
                                 Exit For
                             End If
