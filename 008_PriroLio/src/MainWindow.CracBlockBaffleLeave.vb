@@ -161,7 +161,7 @@ Partial Public Class MainWindow
     Private Sub editthermotemp_Leave(sender As Object, e As EventArgs) Handles editthermotemp.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If (CDbl(editthermotemp.Text) = Math.Round((crackObject(Crac_id).thermoStat), 2)) = False Then
+        If Not IsNumeric(editthermotemp.Text) OrElse (CDbl(editthermotemp.Text) = Math.Round((crackObject(Crac_id).thermoStat), 2)) = False Then
             editthermotemp_KeyDown(sender, keyeventarg)
         End If
     End Sub
