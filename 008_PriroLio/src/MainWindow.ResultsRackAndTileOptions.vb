@@ -938,14 +938,15 @@ Partial Public Class MainWindow
                         Array.Sort(sortpres)
 
                         ' Zero flow counts as no data and is skipped when choosing the minimum.
-                        ' The maximum is the top slot after sorting.
+                        ' The maximum is the top slot after sorting, or the slot below it when
+                        ' every reading is negative and the spare 0 sorts last.
                         For n = 0 To tileobject(jj).num
                             If (sortpres(n) <> 0.0) Then
                                 minPresGlob = sortpres(n)
                                 Exit For
                             End If
                         Next
-                        maxPresGlob = sortpres(tileobject(jj).num)
+                        maxPresGlob = If(tileobject(jj).num > 0 AndAlso sortpres(tileobject(jj).num) = 0, sortpres(tileobject(jj).num - 1), sortpres(tileobject(jj).num))
 
                         If (minPresGlob < minvalue) Then minvalue = minPresGlob
                         If (maxPresGlob > maxvalue) Then maxvalue = maxPresGlob
@@ -1022,7 +1023,7 @@ Partial Public Class MainWindow
                             Exit For
                         End If
                     Next
-                    maxPresGlob = sortpres(tileobject(jj).num)
+                    maxPresGlob = If(tileobject(jj).num > 0 AndAlso sortpres(tileobject(jj).num) = 0, sortpres(tileobject(jj).num - 1), sortpres(tileobject(jj).num))
 
                     If (minPresGlob < minvalue) Then minvalue = minPresGlob
                     If (maxPresGlob > maxvalue) Then maxvalue = maxPresGlob
