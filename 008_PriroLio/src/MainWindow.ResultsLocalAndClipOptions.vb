@@ -570,6 +570,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).min_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = intakemintemrack
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -579,8 +580,6 @@ Partial Public Class MainWindow
 
                     ' Index num is the last slot, so tilemax is this rack's largest value.
                     tilemax = holder(rackObject(j).num)
-                    ' _tempresult carries over from the previous rack if no nonzero slot is found
-                    ' for this one.
                     If _tempresult < intakemintemrack Then intakemintemrack = _tempresult
                     If tilemax > intakemaxtemrack Then intakemaxtemrack = tilemax
                 End If
@@ -593,6 +592,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).max_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = maxexhaustmintemrack
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -612,6 +612,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).ave_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = interfaceMin
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -631,6 +632,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).outlet_temp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = minExitTemp
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -652,6 +654,7 @@ Partial Public Class MainWindow
                         holder(i) = returnCCapUsingUnit(rackObject(j).heat_flux(i) * 1000, pwUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = minrackPOW
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -728,6 +731,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).min_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = intakemintemrack
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -748,6 +752,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).max_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = maxexhaustmintemrack
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -767,6 +772,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).ave_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = interfaceMin
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -786,6 +792,7 @@ Partial Public Class MainWindow
                         holder(i) = returntempusingUnit1(returntokelvin1((rackObject(j).outlet_temp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = minExitTemp
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
@@ -807,6 +814,7 @@ Partial Public Class MainWindow
                         holder(i) = returnCCapUsingUnit(rackObject(j).heat_flux(i) * 1000, pwUnit)
                     Next
                     Array.Sort(holder)
+                    _tempresult = minrackPOW
                     For i = 0 To rackObject(j).num
                         If Not holder(i) = 0 Then
                             _tempresult = holder(i)
