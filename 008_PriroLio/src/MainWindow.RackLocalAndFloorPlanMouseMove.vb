@@ -69,6 +69,7 @@ Partial Public Class MainWindow
 
                     ' Zeros are skipped, so the minimum is the smallest nonzero value. The bound
                     ' num includes the extra zero slot.
+                    minlocal = rackinletmimTemp
                     For j As Integer = 0 To rackObject(i).num
 
                         If lolc(j) <> 0 Then
@@ -97,6 +98,7 @@ Partial Public Class MainWindow
                     Next
                     Array.Sort(lolc)
 
+                    minlocal = rackoutletmimTemp
                     For j As Integer = 0 To rackObject(i).num
                         If lolc(j) <> 0 Then
                             minlocal = lolc(j)
@@ -124,6 +126,7 @@ Partial Public Class MainWindow
                     Next
                     Array.Sort(lolc)
 
+                    minlocal = rackaveragemimTemp
                     For j As Integer = 0 To rackObject(i).num
                         If lolc(j) <> 0 Then
                             minlocal = lolc(j)
@@ -151,6 +154,7 @@ Partial Public Class MainWindow
                     Next
                     Array.Sort(lolc)
 
+                    minlocal = rackexittempmimTemp
                     For j As Integer = 0 To rackObject(i).num
                         If lolc(j) <> 0 Then
                             minlocal = lolc(j)
@@ -179,6 +183,7 @@ Partial Public Class MainWindow
                     Next
                     Array.Sort(lolc)
 
+                    minlocal = rackheatfluxmimTemp
                     For j As Integer = 0 To rackObject(i).num
                         If lolc(j) <> 0 Then
                             minlocal = lolc(j)
