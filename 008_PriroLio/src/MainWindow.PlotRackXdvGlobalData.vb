@@ -45,6 +45,7 @@ Partial Public Class MainWindow
                 ' Zeros are taken as no reading and skipped, so the minimum is the smallest
                 ' non-zero value. The loop runs to num because the padding slot is part of the
                 ' array.
+                sort_min = min_tem
                 For i = 0 To rackObject(index).num
                     If (sort_list(i) <> 0) Then
                         sort_min = sort_list(i)
@@ -74,6 +75,7 @@ Partial Public Class MainWindow
                     sort_list(n3) = rackObject(index).max_itemp(n3)
                 Next
                 Array.Sort(sort_list)
+                sort_min = min_rtemp
                 For i3 = 0 To rackObject(index).num
                     If (sort_list(i3) <> 0) Then
                         sort_min = sort_list(i3)
@@ -102,6 +104,7 @@ Partial Public Class MainWindow
                     sort_list(n9) = rackObject(index).ave_itemp(n9)
                 Next
                 Array.Sort(sort_list)
+                sort_min = min_ltemp
                 For i9 = 0 To rackObject(index).num
                     If (sort_list(i9) <> 0) Then
                         sort_min = sort_list(i9)
@@ -129,6 +132,7 @@ Partial Public Class MainWindow
                     sort_list(n4) = rackObject(index).outlet_temp(n4)
                 Next
                 Array.Sort(sort_list)
+                sort_min = min_htemp
                 For i4 = 0 To rackObject(index).num
                     If (sort_list(i4) <> 0) Then
                         sort_min = sort_list(i4)
@@ -154,6 +158,7 @@ Partial Public Class MainWindow
                     sort_list(n5) = rackObject(index).heat_flux(n5)
                 Next
                 Array.Sort(sort_list)
+                sort_min = min_heatf
                 For i5 = 0 To rackObject(index).num
                     If (sort_list(i5) <> 0) Then
                         sort_min = sort_list(i5)
