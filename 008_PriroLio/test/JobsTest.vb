@@ -205,4 +205,13 @@ Public Class JobsTest
         Return CBool(row.GetType().GetField("flag").GetValue(row))
     End Function
 
+    <TestMethod>
+    Public Sub AThermostatTemperatureThatIsNoNumberIsRefusedWithAMessage()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Edit("CRAC")
+        m.editthermotemp.Text = "abc"
+        Run(m, "editthermotemp_Leave", m.editthermotemp, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "The Thermostat Temperature value can not be specified to be less than or equal to 0.", String.Join(" | ", Messages))
+    End Sub
+
 End Class
