@@ -214,4 +214,16 @@ Public Class JobsTest
         CollectionAssert.Contains(Messages, "The Thermostat Temperature value can not be specified to be less than or equal to 0.", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AssessmentReportCountsTheHeatOfARackRowGivenByTemperatureRise()
+        DropCracAndRack()
+        Edit("ROW OF RACK")
+        m.editRackThermalCond.SelectedIndex = 1
+        m.checkDataCenter.PerformClick()
+        Settle()
+        Dim row As String = Messages.FirstOrDefault(Function(x) x.StartsWith("Estimated total rack heat load;"))
+        Assert.IsNotNull(row, String.Join(" | ", Messages))
+        Assert.IsTrue(CDbl(row.Split(";"c)(1).Split(" "c)(0)) > 0, row)
+    End Sub
+
 End Class
