@@ -502,7 +502,7 @@ Partial Public Class MainWindow
 
                                                                 FileListArray.Add("Main File ", "list_of_files.txt")
                                                                 session_ID = objRsfLib.Login(userName, userPasswd, strRSFUrl)
-                                                                success = objRsfLib.RetrieveFiles(session_ID, ProjectDir, BACK, FileListArray, arrTrials(index))
+                                                                success = objRsfLib.RetrieveFiles(session_ID, ProjectDir, BACK.Replace(" ", "_"), FileListArray, arrTrials(index))
                                                                 If (success = True) And (System.IO.File.Exists(ProjectDir & "list_of_files.txt")) Then
 
                                                                     Dim ListFileStream As System.IO.StreamReader
@@ -604,7 +604,7 @@ Partial Public Class MainWindow
                                                                     End If
                                                                     FileListArray.Add("Tile FILE1", "pp-adaptivetile.jou")
                                                                     session_ID = objRsfLib.Login(userName, userPasswd, strRSFUrl)
-                                                                    success = objRsfLib.RetrieveFiles(session_ID, ProjectDir, BACK, FileListArray, arrTrials(index))
+                                                                    success = objRsfLib.RetrieveFiles(session_ID, ProjectDir, BACK.Replace(" ", "_"), FileListArray, arrTrials(index))
                                                                     ProgressForm.Close()
                                                                     ProgressForm = New SimProgressForm
                                                                     Me.Cursor = Cursors.Default
