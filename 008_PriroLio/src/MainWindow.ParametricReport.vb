@@ -515,6 +515,7 @@ Partial Public Class MainWindow
                                                                     For i = 0 To fileCount - 1
                                                                         FileNames(i) = ListFileStream.ReadLine()
                                                                     Next
+                                                                    ListFileStream.Close()
                                                                     FileListArray.Clear()
                                                                     Dim strFailedTrialNames As String
                                                                     Dim id As Integer
