@@ -249,9 +249,9 @@ Partial Public Class MainWindow
     Private Sub editCableopen_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editCableOpen.KeyDown
         If Not DesignSurface1.SelectedObject Is Nothing Then
             If e.KeyValue = Keys.Enter Then
-                ' Text is converted to a number for these comparisons, so text that is not numeric
-                ' raises a conversion error here. Values from 0 to 100 inclusive pass.
-                If editCableOpen.Text < 0 Then
+                ' Text is converted to a number for these comparisons; text that is not numeric
+                ' is refused with the negative one. Values from 0 to 100 inclusive pass.
+                If Not IsNumeric(editCableOpen.Text) OrElse editCableOpen.Text < 0 Then
                     MsgBox("Percent open area can not be negative", MsgBoxStyle.Information)
                     ' An out-of-range entry restores the stored value and skips the update.
                     editCableOpen.Text = cableObject(Cable_id).open
