@@ -481,7 +481,7 @@ Partial Public Class MainWindow
             If Not DesignSurface1.SelectedObject Is Nothing Then
 
 
-                If editXDOStartY.Text < 0 Then
+                If Not IsNumeric(editXDOStartY.Text) OrElse editXDOStartY.Text < 0 Then
                     MsgBox("The input value for y Position of a XDO can not be negative", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
@@ -735,7 +735,8 @@ Partial Public Class MainWindow
             If Not DesignSurface1.SelectedObject Is Nothing Then
 
 
-                If editXDVStartX.Text < 0 Then
+                Dim startX As Double
+                If Double.TryParse(editXDVStartX.Text, startX) AndAlso startX < 0 Then
                     MsgBox("The input value for X Position of a XDV can not be negative", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
@@ -771,7 +772,7 @@ Partial Public Class MainWindow
 
             If Not DesignSurface1.SelectedObject Is Nothing Then
 
-                If editXDVStartY.Text < 0 Then
+                If Not IsNumeric(editXDVStartY.Text) OrElse editXDVStartY.Text < 0 Then
                     MsgBox("The input value for y Position of a XDV can not be negative", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
