@@ -494,4 +494,15 @@ Public Class JobsTest2
         Return m.DesignSurface1.drawingObjects.Cast(Of GraphicObjects.GraphicObject).Count(Function(g) g IsNot Nothing AndAlso g.Type = "DUCT")
     End Function
 
+    <TestMethod>
+    Public Sub AnEmptiedCracCapacityIsRefusedOnEnter()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editobjTypeInput.SelectedItem = "CRAC"
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        m.editCrackHeatRejecInput.Text = ""
+        Run(m, "editcrackheatrejecInput_Keydown", m.editCrackHeatRejecInput, New KeyEventArgs(Keys.Enter))
+        CollectionAssert.Contains(Messages, "Cooling Capacity of CRAC can not be less than or equal to 0.", String.Join(" | ", Messages))
+        Assert.AreEqual(CStr(crac.heatRejec), m.editCrackHeatRejecInput.Text)
+    End Sub
+
 End Class
