@@ -505,4 +505,13 @@ Public Class JobsTest2
         Assert.AreEqual(CStr(crac.heatRejec), m.editCrackHeatRejecInput.Text)
     End Sub
 
+    <TestMethod>
+    Public Sub AnEmptiedRackAirflowTakesAnotherUnit()
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        m.editobjTypeInput.SelectedItem = "ROW OF RACK"
+        m.editRackAirFlowInput.Text = ""
+        m.editRackAirFlowUnit.SelectedIndex = 1
+        Assert.AreEqual("", m.editRackAirFlowInput.Text)
+    End Sub
+
 End Class
