@@ -514,4 +514,19 @@ Public Class JobsTest2
         Assert.AreEqual("", m.editRackAirFlowInput.Text)
     End Sub
 
+    <TestMethod>
+    Public Sub AlignXTurnsTheSelectedGrilleAlongX()
+        m.celReturn.Checked = True
+        Drop(m, Slot(m, "grilobject", "gril_count"), 500, 400)
+        m.editobjTypeInput.SelectedItem = "GRILL"
+        m.editGrilLen.Text = "1"
+        m.editGrilWid.Text = "3"
+        m.editupdatebttn.PerformClick()
+        m.DesignSurface1.SelectedObject = CType(Field(m, "grilobject"), Array).GetValue(0).grilGraphicobject
+        m.alignXBttn.PerformClick()
+        Dim grille As Object = CType(Field(m, "grilobject"), Array).GetValue(0)
+        Assert.AreEqual(3.0, CDbl(grille.len), String.Join(" | ", Messages))
+        Assert.AreEqual(1.0, CDbl(grille.wid))
+    End Sub
+
 End Class
