@@ -529,4 +529,18 @@ Public Class JobsTest2
         Assert.AreEqual(1.0, CDbl(grille.wid))
     End Sub
 
+    <TestMethod>
+    Public Sub ChoosingARackShowsItsOwnThermalCondition()
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 500)
+        m.editobjTypeInput.SelectedItem = "ROW OF RACK"
+        Dim racks As Array = CType(Field(m, "rackObject"), Array)
+        Dim second As Object = racks.GetValue(1)
+        second.thermalCond = 1
+        racks.SetValue(second, 1)
+        m.editsubobjInput.SelectedItem = racks.GetValue(0).name
+        m.editsubobjInput.SelectedItem = second.name
+        Assert.AreEqual(1, m.editRackThermalCond.SelectedIndex)
+    End Sub
+
 End Class
