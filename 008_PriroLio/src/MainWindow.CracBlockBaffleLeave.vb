@@ -95,7 +95,7 @@ Partial Public Class MainWindow
     Private Sub editCrackTempDropInput_Leave(sender As Object, e As EventArgs) Handles editCrackTempDropInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If (CDbl(editCrackTempDropInput.Text) = Math.Round((crackObject(Crac_id).tempDrop), 2)) = False Then
+        If Not IsNumeric(editCrackTempDropInput.Text) OrElse (CDbl(editCrackTempDropInput.Text) = Math.Round((crackObject(Crac_id).tempDrop), 2)) = False Then
             editcracktempdropInput_Keydown(sender, keyeventarg)
         End If
     End Sub
@@ -104,7 +104,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
         ' Heat rejection is compared at 3 places: 1.23456 matches 1.235, not 1.23.
-        If (CDbl(editCrackHeatRejecInput.Text) = Math.Round((crackObject(Crac_id).heatRejec), 3)) = False Then
+        If Not IsNumeric(editCrackHeatRejecInput.Text) OrElse (CDbl(editCrackHeatRejecInput.Text) = Math.Round((crackObject(Crac_id).heatRejec), 3)) = False Then
             editcrackheatrejecInput_Keydown(sender, keyeventarg)
         End If
     End Sub
