@@ -191,4 +191,24 @@ Public Class JobsTest3
         CollectionAssert.Contains(Messages, "Return intersects with other returns or is going out of CRAC.", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AnOfflineRunOfANeverSavedDesignTakesALogin()
+        SimUserModule.LoginFlag = 1
+        Try
+            DropARunnableDesign()
+            NextFile = Path.Combine(designs, "unsaved.gds")
+            OnForm = Sub(f As Form)
+                         OnForm = Sub(f11 As Form)
+                                      Messages.Add("login locked " & CType(f11, Form11).userName.ReadOnly)
+                                      f11.Close()
+                                  End Sub
+                         CType(f, SimAnalysisForm).okBttn.PerformClick()
+                     End Sub
+            Run(m, "runModel_Click", m.runModel, EventArgs.Empty)
+            CollectionAssert.Contains(Messages, "login locked False", String.Join(" | ", Messages))
+        Finally
+            SimUserModule.LoginFlag = 0
+        End Try
+    End Sub
+
 End Class
