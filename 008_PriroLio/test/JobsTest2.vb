@@ -543,4 +543,13 @@ Public Class JobsTest2
         Assert.AreEqual(1, m.editRackThermalCond.SelectedIndex)
     End Sub
 
+    <TestMethod>
+    Public Sub ABlockDroppedInALowRoomEndsAtTheCeiling()
+        m.editroomHgh.Text = "5"
+        m.editupdatebttn.PerformClick()
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        Dim blk As Object = CType(Field(m, "blockObject"), Array).GetValue(0)
+        Assert.AreEqual(5.0, m.returntofeetindex(blk.cub.height, blk.cub.hUnit) + m.returntofeetindex(blk.cub.Ydist, blk.cub.yunit), 0.01, String.Join(" | ", Messages))
+    End Sub
+
 End Class
