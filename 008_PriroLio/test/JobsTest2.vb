@@ -552,4 +552,17 @@ Public Class JobsTest2
         Assert.AreEqual(5.0, m.returntofeetindex(blk.cub.height, blk.cub.hUnit) + m.returntofeetindex(blk.cub.Ydist, blk.cub.yunit), 0.01, String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AnXZPartitionBaffleWithItsEndYInInchesStaysAtItsStartHeight()
+        DropBaffle(m, 500, 200)
+        m.editbaffleLocation.SelectedItem = "Partition"
+        m.editbafflePlane.SelectedItem = "X-Z"
+        m.editbafflestartY.Text = "3"
+        m.editbaffleEndYUnit.SelectedItem = "inch"
+        m.editbaffleEndY.Text = "60"
+        m.editupdatebttn.PerformClick()
+        Dim baffle As Object = CType(Field(m, "arlBaffleObject"), ArrayList)(0)
+        Assert.AreEqual(3.0, m.returntofeetindex(baffle.Ey, baffle.EyUnit), 0.001, String.Join(" | ", Messages))
+    End Sub
+
 End Class
