@@ -211,4 +211,15 @@ Public Class JobsTest3
         End Try
     End Sub
 
+    <TestMethod>
+    Public Sub PressingATwiceKeepsOneSelectionBox()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        m.addToTheSelectCollection(CType(Field(m, "crackObject"), Array).GetValue(0).crackGraphicObject)
+        m.addToTheSelectCollection(CType(Field(m, "rackObject"), Array).GetValue(0).rackGraphicobject)
+        Run(m, "designsurface1_keydown", m.DesignSurface1, New KeyEventArgs(Keys.A))
+        Run(m, "designsurface1_keydown", m.DesignSurface1, New KeyEventArgs(Keys.A))
+        Assert.AreEqual(1, m.DesignSurface1.drawingObjects.Cast(Of Object).Count(Function(g) g.Type = "SELECT"))
+    End Sub
+
 End Class
