@@ -305,7 +305,7 @@ Partial Public Class MainWindow
 
         Try
 
-            Dim encoding1 As New System.Text.ASCIIEncoding
+            Dim encoding1 As New System.Text.UTF8Encoding
             Dim buffer1 As Byte() = encoding1.GetBytes(rtbTemp.Text)
 
             Dim memstream1 As New System.IO.MemoryStream(buffer1)
