@@ -725,7 +725,7 @@ Partial Public Class MainWindow
         Dim sLine As String = ""
         Dim isBlockValid As Boolean = False
         Try
-            Dim encoding As New System.Text.ASCIIEncoding()
+            Dim encoding As New System.Text.UTF8Encoding()
             Dim byteArray() As Byte = encoding.GetBytes(rtbTemp.Text)
             Dim stream As New System.IO.MemoryStream(byteArray)
             Dim reader As New System.IO.StreamReader(stream)
