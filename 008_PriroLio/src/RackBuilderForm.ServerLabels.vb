@@ -581,7 +581,16 @@ Partial Public Class RackBuilderForm
     Private Sub GenrateRack()
         Dim NumberFormatInfo As New System.Globalization.NumberFormatInfo()
         NumberFormatInfo.NumberDecimalSeparator = "."
+        Dim oldControls(pnlRack.Controls.Count - 1) As Control
+        pnlRack.Controls.CopyTo(oldControls, 0)
         pnlRack.Controls.Clear()
+        For Each oldCtl As Control In oldControls
+            Dim oldFont As Font = oldCtl.Font
+            oldCtl.Dispose()
+            If oldFont IsNot Control.DefaultFont AndAlso oldFont IsNot pnlRack.Font Then
+                oldFont.Dispose()
+            End If
+        Next
         Dim RSz As Double = ObjRackBuilder.RackHeight
         ' Rack height times 12, divided by Usize, truncated to whole slots. For example,
         ' RackHeight 7 and Usize 1.75 give 84 / 1.75 = 48 slots. A Usize of 0 gives Infinity, and
