@@ -226,4 +226,19 @@ Public Class JobsTest
         Assert.IsTrue(CDbl(row.Split(";"c)(1).Split(" "c)(0)) > 0, row)
     End Sub
 
+    <TestMethod>
+    Public Sub ASupplementalCoolersPerformanceDataCanBeTyped()
+        m.editRoomSupplementalCooling.Checked = True
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        Edit("Supplemental Cooling")
+        m.editSupCoolSpec.SelectedItem = "Performance Data"
+        OnForm = Sub(f As Form)
+                     Dim p As PerformanceDataForm = f
+                     Messages.Add("heat box enabled: " & p.heatData1.Enabled)
+                     p.cancelBttn.PerformClick()
+                 End Sub
+        Run(m, "editSupCoolPerfBttn_Click", m.editSupCoolPerfBttn, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "heat box enabled: True", String.Join(" | ", Messages))
+    End Sub
+
 End Class
