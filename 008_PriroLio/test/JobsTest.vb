@@ -241,4 +241,14 @@ Public Class JobsTest
         CollectionAssert.Contains(Messages, "heat box enabled: True", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AnEmptyTurningVaneHeightIsRefusedWithAMessage()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Edit("CRAC")
+        m.editVaneCheck.Checked = True
+        m.txtVaneHgh.Text = ""
+        Run(m, "txtVaneHgh_Leave", m.txtVaneHgh, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "Turning Vane Height can not be less than or equal to 0", String.Join(" | ", Messages))
+    End Sub
+
 End Class
