@@ -251,4 +251,22 @@ Public Class JobsTest
         CollectionAssert.Contains(Messages, "Turning Vane Height can not be less than or equal to 0", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AWindowOverHalfABaffleLeavesItOutOfTheSelection()
+        DropBaffle(m, 500, 200)
+        Dim baffle As Object = CType(Field(m, "arlBaffleObject"), ArrayList)(0)
+        Dim band As GraphicObjects.GraphicObject = baffle.bafflerecObject
+        Dim selected = Function(width As Single) As Integer
+                           Dim window As New GraphicObjects.RectangleGraphic(band.X - 10, band.Y - 10, width, band.Height + 20)
+                           window.Type = "SELECT2"
+                           m.DesignSurface1.drawingObjects.Add(window)
+                           m.GetType().GetField("mselectrect", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(m, window)
+                           m.GetType().GetField("win_select", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(m, True)
+                           Run(m, "designsurface1_mouseup", m.DesignSurface1, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                           Return CType(Field(m, "mselectedobject"), GraphicObjects.GraphicObjectCollection).Count
+                       End Function
+        Assert.AreEqual(1, selected(band.Width + 20))
+        Assert.AreEqual(0, selected(band.Width / 2 + 10))
+    End Sub
+
 End Class
