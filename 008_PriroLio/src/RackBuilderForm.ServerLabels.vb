@@ -610,6 +610,10 @@ Partial Public Class RackBuilderForm
         ' Slot labels count down from MaxRackSize to 1, so slot 1 is at the bottom. With 48 slots
         ' the top label reads 48.
         Dim ruan As Integer = MaxRackSize + 1
+        For Each oldRu As Label In pnlOut.Controls.OfType(Of Label)().Where(Function(l) l IsNot lblStand1 AndAlso l IsNot lblStand2).ToArray()
+            oldRu.Font.Dispose()
+            oldRu.Dispose()
+        Next
 
         For i = 1 To MaxRackSize
             Dim lblRu As New Label
