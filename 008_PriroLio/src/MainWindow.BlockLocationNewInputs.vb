@@ -416,6 +416,7 @@ Partial Public Class MainWindow
     Private Sub editBlockYcentNew_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles editBlockYcentNew.KeyDown
         If e.KeyValue = Keys.Enter Then
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
+                If Not IsNumeric(editBlockYcentNew.Text) Then Exit Sub
                 editBlockYcent.Text = CStr(CDbl(editBlockYcentNew.Text))
 
 
@@ -454,6 +455,7 @@ Partial Public Class MainWindow
             If Not (DesignSurface1.SelectedObject Is Nothing) Then
                 ' The typed value is a diameter and is halved into the radius field, so typing 4
                 ' stores 2.
+                If Not IsNumeric(editBlockRadNew.Text) Then Exit Sub
                 editBlockRad.Text = CStr((CDbl(editBlockRadNew.Text) / 2))
                 updateBttn_Click(sender, e)
             End If
