@@ -269,4 +269,15 @@ Public Class JobsTest
         Assert.AreEqual(0, selected(band.Width / 2 + 10))
     End Sub
 
+    <TestMethod>
+    Public Sub ADiffuserLengthThatIsNoNumberIsRefusedWithAMessage()
+        m.editRoomSupplementalCooling.Checked = True
+        m.editSupMake.SelectedIndex = 2
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        Edit("Supplemental Cooling")
+        m.editDiffLen.Text = ""
+        Run(m, "editDiffLen_KeyDown", m.editDiffLen, New KeyEventArgs(Keys.Enter))
+        CollectionAssert.Contains(Messages, "The input value for length of a Diffuser can not be less than or equal to 0.", String.Join(" | ", Messages))
+    End Sub
+
 End Class
