@@ -280,4 +280,15 @@ Public Class JobsTest
         CollectionAssert.Contains(Messages, "The input value for length of a Diffuser can not be less than or equal to 0.", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub ATypedStartYOfAPolygonBlockIsApplied()
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        Edit("BLOCK")
+        m.editBlockType.SelectedIndex = 2
+        m.editBlockstartYNew.Text = "2"
+        Run(m, "editBlockstartYNew_KeyDown", m.editBlockstartYNew, New KeyEventArgs(Keys.Enter))
+        Dim blk As Object = CType(Field(m, "blockObject"), Array).GetValue(0)
+        Assert.AreEqual(2.0, CDbl(blk.poly.reg.StartY), String.Join(" | ", Messages))
+    End Sub
+
 End Class
