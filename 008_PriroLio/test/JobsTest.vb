@@ -291,4 +291,14 @@ Public Class JobsTest
         Assert.AreEqual(2.0, CDbl(blk.poly.reg.StartY), String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub UnitsAppliedWithACracSelectedKeepTheCracSelected()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Edit("CRAC")
+        OnForm = Sub(f As Form) CType(f, DefaultUnitsForm).Button1.PerformClick()
+        Run(m, "MenuItem24_Click", Nothing, EventArgs.Empty)
+        Assert.AreEqual("CRAC", m.DesignSurface1.SelectedObject.Type)
+        Assert.IsTrue(m.editCrackTabControl.Visible)
+    End Sub
+
 End Class
