@@ -301,4 +301,20 @@ Public Class JobsTest
         Assert.IsTrue(m.editCrackTabControl.Visible)
     End Sub
 
+    <TestMethod>
+    Public Sub APastedSupplementalCoolersAirFlowIsEditedApartFromTheOriginal()
+        m.editRoomSupplementalCooling.Checked = True
+        m.editSupMake.SelectedIndex = 2
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        m.copyMenu.PerformClick()
+        Cursor.Position = m.DesignSurface1.PointToScreen(New Point(600, 420))
+        m.PasteMenu.PerformClick()
+        Dim original As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(0)
+        Dim flow As Double = original.flowRate(0)
+        m.editSupFlowRate.Text = "900"
+        Run(m, "editSupFlowRate_KeyDown", m.editSupFlowRate, New KeyEventArgs(Keys.Enter))
+        Assert.AreEqual(900.0, CDbl(CType(Field(m, "SupCoolobject"), Array).GetValue(1).flowRate(0)), String.Join(" | ", Messages))
+        Assert.AreEqual(flow, CDbl(original.flowRate(0)))
+    End Sub
+
 End Class
