@@ -317,4 +317,17 @@ Public Class JobsTest
         Assert.AreEqual(flow, CDbl(original.flowRate(0)))
     End Sub
 
+    <TestMethod>
+    Public Sub LeavingAClearedBaffleEndZKeepsTheBaffle()
+        DropBaffle(m, 500, 200)
+        Edit("BAFFLE")
+        m.editbafflePlane.SelectedItem = "Z-Y"
+        Dim baffle As Object = CType(Field(m, "arlBaffleObject"), ArrayList)(0)
+        Dim ez As Double = baffle.Ez
+        m.editbaffleEndZ.Text = ""
+        Run(m, "editbaffleEndZ_Leave", m.editbaffleEndZ, EventArgs.Empty)
+        m.updateBttn.PerformClick()
+        Assert.AreEqual(ez, CDbl(baffle.Ez))
+    End Sub
+
 End Class
