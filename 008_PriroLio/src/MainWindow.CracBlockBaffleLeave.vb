@@ -399,6 +399,7 @@ Partial Public Class MainWindow
     Private Sub editbaffleEndX_Leave(sender As Object, e As EventArgs) Handles editbaffleEndX.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
+        If Not IsNumeric(editbaffleEndX.Text) Then editbaffleEndX.Text = arlBaffleObject(Baffle_id).Ex
         If CDbl(editbaffleEndX.Text) <> Math.Round(arlBaffleObject(Baffle_id).Ex, 2) Then
             editbaffleendx_Keydown(sender, keyeventarg)
         End If
@@ -415,6 +416,7 @@ Partial Public Class MainWindow
     Private Sub editbaffleEndY_Leave(sender As Object, e As EventArgs) Handles editbaffleEndY.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
+        If Not IsNumeric(editbaffleEndY.Text) Then editbaffleEndY.Text = arlBaffleObject(Baffle_id).Ey
         If CDbl(editbaffleEndY.Text) <> Math.Round(arlBaffleObject(Baffle_id).Ey, 2) Then
             editbaffleendy_Keydown(sender, keyeventarg)
 
