@@ -98,7 +98,7 @@ Partial Public Class MainWindow
     Private Sub editXDVStartX_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editXDVStartX.Leave
         If DesignSurface1.SelectedObject IsNot Nothing Then
             Dim e1 As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
-            If editXDVStartX.Text <> Math.Round(SupCoolobject(SupCool_id).XDV.sx, 2) Then
+            If Not IsNumeric(editXDVStartX.Text) OrElse editXDVStartX.Text <> Math.Round(SupCoolobject(SupCool_id).XDV.sx, 2) Then
                 editXDVStartX_KeyDown(sender, e1)
             End If
         End If
@@ -116,7 +116,7 @@ Partial Public Class MainWindow
     Private Sub editXDVStartY_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editXDVStartY.Leave
         If DesignSurface1.SelectedObject IsNot Nothing Then
             Dim e1 As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
-            If editXDVStartY.Text <> Math.Round(SupCoolobject(SupCool_id).XDV.sy, 2) Then
+            If Not IsNumeric(editXDVStartY.Text) OrElse editXDVStartY.Text <> Math.Round(SupCoolobject(SupCool_id).XDV.sy, 2) Then
                 editXDVStartY_KeyDown(sender, e1)
             End If
         End If
@@ -134,7 +134,7 @@ Partial Public Class MainWindow
     Private Sub editXDOStartY_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editXDOStartY.Leave
         If DesignSurface1.SelectedObject IsNot Nothing Then
             Dim e1 As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
-            If editXDOStartY.Text <> Math.Round(SupCoolobject(SupCool_id).XDV.sy, 2) Then
+            If Not IsNumeric(editXDOStartY.Text) OrElse editXDOStartY.Text <> Math.Round(SupCoolobject(SupCool_id).XDV.sy, 2) Then
                 editXDOStartY_KeyDown(sender, e1)
             End If
         End If
