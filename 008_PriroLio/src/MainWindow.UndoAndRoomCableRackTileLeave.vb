@@ -435,7 +435,7 @@ Partial Public Class MainWindow
     Private Sub editCableOpen_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editCableOpen.Leave
         If Not DesignSurface1.SelectedObject Is Nothing Then
             Dim ev As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
-            If (editCableOpen.Text <> Math.Round(cableObject(Cable_id).open, 2)) Then editCableopen_KeyDown(sender, ev)
+            If Not IsNumeric(editCableOpen.Text) OrElse (editCableOpen.Text <> Math.Round(cableObject(Cable_id).open, 2)) Then editCableopen_KeyDown(sender, ev)
         End If
     End Sub
     '........RACK OBJECT EDITING.....
@@ -507,6 +507,7 @@ Partial Public Class MainWindow
         If Not DesignSurface1.SelectedObject Is Nothing Then
             Dim ev As New System.Windows.Forms.KeyEventArgs(Keys.Enter)
             Dim i As Integer = editRackNumber.SelectedIndex
+            If Not IsNumeric(editRackAirFlowInput.Text) Then Exit Sub
             If editRackAirFlowInput.Text <> Math.Round(rackObject(Rack_id).flowRate(i), 3) Then editrackairflowinput_Keydown(sender, ev)
         End If
     End Sub
