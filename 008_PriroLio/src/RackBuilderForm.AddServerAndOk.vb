@@ -335,16 +335,7 @@ Partial Public Class RackBuilderForm
             Dim displayArray As New ArrayList
             displayArray = objRack.ArrServerInfo
             ' All labels are cleared and the rack is rebuilt from the model data.
-            Dim oldControls(pnlRack.Controls.Count - 1) As Control
-            pnlRack.Controls.CopyTo(oldControls, 0)
-            pnlRack.Controls.Clear()
-            For Each oldCtl As Control In oldControls
-                Dim oldFont As Font = oldCtl.Font
-                oldCtl.Dispose()
-                If oldFont IsNot Control.DefaultFont AndAlso oldFont IsNot pnlRack.Font Then
-                    oldFont.Dispose()
-                End If
-            Next
+            clearRackPanel()
             ' A rack in individual mode with no servers shows its stored totals. In every other
             ' case the stored individual totals are overwritten with the defaults.
             If objRack.IndividualFlag = 1 And objRack.ArrServerInfo.Count = 0 Then

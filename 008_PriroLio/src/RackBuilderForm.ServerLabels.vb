@@ -578,9 +578,10 @@ Partial Public Class RackBuilderForm
         cmbRacks.SelectedIndex = 0
     End Sub
 
-    Private Sub GenrateRack()
-        Dim NumberFormatInfo As New System.Globalization.NumberFormatInfo()
-        NumberFormatInfo.NumberDecimalSeparator = "."
+    ''' <summary>
+    ''' Empties pnlRack and disposes the labels it held, with the fonts they were given.
+    ''' </summary>
+    Private Sub clearRackPanel()
         Dim oldControls(pnlRack.Controls.Count - 1) As Control
         pnlRack.Controls.CopyTo(oldControls, 0)
         pnlRack.Controls.Clear()
@@ -591,6 +592,12 @@ Partial Public Class RackBuilderForm
                 oldFont.Dispose()
             End If
         Next
+    End Sub
+
+    Private Sub GenrateRack()
+        Dim NumberFormatInfo As New System.Globalization.NumberFormatInfo()
+        NumberFormatInfo.NumberDecimalSeparator = "."
+        clearRackPanel()
         Dim RSz As Double = ObjRackBuilder.RackHeight
         ' Rack height times 12, divided by Usize, truncated to whole slots. For example,
         ' RackHeight 7 and Usize 1.75 give 84 / 1.75 = 48 slots. A Usize of 0 gives Infinity, and
