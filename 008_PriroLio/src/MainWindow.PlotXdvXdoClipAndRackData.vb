@@ -606,7 +606,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
 
                 ' After sorting, the last slot is the largest, 0.9 in the example. When every flow
                 ' is negative the padding 0 sorts last, and the slot below it is the largest.
-                maxvaluec = If(tileobject(i).num > 0 AndAlso temp(tileobject(i).num) = 0, temp(tileobject(i).num - 1), temp(tileobject(i).num))
+                maxvaluec = largestTileFlow(temp, tileobject(i).num)
                 If minvaluec < minvalue Then minvalue = minvaluec
                 If maxvaluec > maxvalue Then maxvalue = maxvaluec
             End If

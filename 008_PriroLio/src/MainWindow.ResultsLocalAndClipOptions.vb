@@ -52,7 +52,7 @@ Partial Public Class MainWindow
                     Next
                     ' Index num is the last slot, so tilemin holds this tile's largest reading,
                     ' not its smallest.
-                    tilemin = If(tileobject(j).num > 0 AndAlso holder(tileobject(j).num) = 0, holder(tileobject(j).num - 1), holder(tileobject(j).num))
+                    tilemin = largestTileFlow(holder, tileobject(j).num)
                     If _templocresult < mintileflow Then mintileflow = _templocresult
                     If tilemin > maxtileflow Then maxtileflow = tilemin
                 End If
@@ -98,7 +98,7 @@ Partial Public Class MainWindow
                             Exit For
                         End If
                     Next
-                    tilemin = If(tileobject(j).num > 0 AndAlso holder(tileobject(j).num) = 0, holder(tileobject(j).num - 1), holder(tileobject(j).num))
+                    tilemin = largestTileFlow(holder, tileobject(j).num)
                     If _templocresult < mintileflow Then mintileflow = _templocresult
                     If tilemin > maxtileflow Then maxtileflow = tilemin
                 End If

@@ -946,7 +946,7 @@ Partial Public Class MainWindow
                                 Exit For
                             End If
                         Next
-                        maxPresGlob = If(tileobject(jj).num > 0 AndAlso sortpres(tileobject(jj).num) = 0, sortpres(tileobject(jj).num - 1), sortpres(tileobject(jj).num))
+                        maxPresGlob = largestTileFlow(sortpres, tileobject(jj).num)
 
                         If (minPresGlob < minvalue) Then minvalue = minPresGlob
                         If (maxPresGlob > maxvalue) Then maxvalue = maxPresGlob
@@ -1023,7 +1023,7 @@ Partial Public Class MainWindow
                             Exit For
                         End If
                     Next
-                    maxPresGlob = If(tileobject(jj).num > 0 AndAlso sortpres(tileobject(jj).num) = 0, sortpres(tileobject(jj).num - 1), sortpres(tileobject(jj).num))
+                    maxPresGlob = largestTileFlow(sortpres, tileobject(jj).num)
 
                     If (minPresGlob < minvalue) Then minvalue = minPresGlob
                     If (maxPresGlob > maxvalue) Then maxvalue = maxPresGlob
@@ -1044,5 +1044,14 @@ Partial Public Class MainWindow
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' The largest flow of a tile's sorted readings, num of them plus the spare 0 slot: the last
+    ''' slot, or the slot below it when every reading is negative and the spare 0 sorts last.
+    ''' </summary>
+    Private Function largestTileFlow(ByVal sorted() As Double, ByVal num As Integer) As Double
+        If num > 0 AndAlso sorted(num) = 0 Then Return sorted(num - 1)
+        Return sorted(num)
+    End Function
 
 End Class
