@@ -735,8 +735,7 @@ Partial Public Class MainWindow
             If Not DesignSurface1.SelectedObject Is Nothing Then
 
 
-                Dim startX As Double
-                If Double.TryParse(editXDVStartX.Text, startX) AndAlso startX < 0 Then
+                If Not IsNumeric(editXDVStartX.Text) OrElse editXDVStartX.Text < 0 Then
                     MsgBox("The input value for X Position of a XDV can not be negative", MsgBoxStyle.Information)
                     editSupCoolUpdate()
                     Exit Sub
