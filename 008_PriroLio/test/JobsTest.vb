@@ -330,4 +330,15 @@ Public Class JobsTest
         Assert.AreEqual(ez, CDbl(baffle.Ez))
     End Sub
 
+    <TestMethod>
+    Public Sub AnXdvPositionThatIsNoNumberIsRefusedWithAMessage()
+        m.editRoomSupplementalCooling.Checked = True
+        m.editSupMake.SelectedIndex = 0
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        Edit("Supplemental Cooling")
+        m.editXDVStartX.Text = "abc"
+        Run(m, "editXDVStartX_KeyDown", m.editXDVStartX, New KeyEventArgs(Keys.Enter))
+        CollectionAssert.Contains(Messages, "The input value for X Position of a XDV can not be negative", String.Join(" | ", Messages))
+    End Sub
+
 End Class
