@@ -245,7 +245,7 @@ Partial Public Class RackBuilderForm
     End Sub
 
     Private Sub cmbTotHeatLoadUnit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbTotHeatLoadUnit.Click
-        HeatIndex = Me.cmbTotHeatLoadUnit.SelectedIndex
+        TotHeatIndex = Me.cmbTotHeatLoadUnit.SelectedIndex
     End Sub
 
     Private Sub cmbTotFlowRateUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbTotFlowRateUnit.SelectedIndexChanged
@@ -262,7 +262,7 @@ Partial Public Class RackBuilderForm
     End Sub
 
     Private Sub cmbTotFlowRateUnit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbTotFlowRateUnit.Click
-        FlowIndex = Me.cmbTotFlowRateUnit.SelectedIndex
+        TotFlowIndex = Me.cmbTotFlowRateUnit.SelectedIndex
     End Sub
     Private Sub RemoveTabPage()
         ' With two pages, TempTab0 is put back at the front, and the page it pushes to index 1 is
@@ -440,7 +440,8 @@ Partial Public Class RackBuilderForm
             ' Checked means the rack is modelled by its total heat load; unchecked means
             ' server-level detail.
             If chkIndividual.Checked = True Then
-                tabServerSpeci.Visible = True
+                tabIndividual.Visible = True
+                tabServerSpeci.Visible = False
                 btnUpdate.Enabled = True
                 btnAddToLib.Enabled = False
                 ' While LoadFlag is 1 the rack's IndividualFlag is not written, so setting the box
@@ -530,12 +531,12 @@ Partial Public Class RackBuilderForm
     End Sub
     Private Sub cmbIndHeatLoadUnit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbIndHeatLoadUnit.Click
 
-        HeatIndex = Me.cmbIndHeatLoadUnit.SelectedIndex
+        IndHeatIndex = Me.cmbIndHeatLoadUnit.SelectedIndex
 
 
     End Sub
     Private Sub cmbIndTempRiseUnit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbIndTempRiseUnit.Click
-        TempriseIndex = Me.cmbIndTempRiseUnit.SelectedIndex
+        IndTempriseIndex = Me.cmbIndTempRiseUnit.SelectedIndex
     End Sub
 
     Private Sub cmbIndTempRiseUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbIndTempRiseUnit.SelectedIndexChanged
@@ -554,7 +555,7 @@ Partial Public Class RackBuilderForm
     End Sub
 
     Private Sub cmbIndFlowRateUnit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbIndFlowRateUnit.Click
-        FlowIndex = Me.cmbIndFlowRateUnit.SelectedIndex
+        IndFlowIndex = Me.cmbIndFlowRateUnit.SelectedIndex
     End Sub
 
     Private Sub cmbIndFlowRateUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbIndFlowRateUnit.SelectedIndexChanged
@@ -640,7 +641,7 @@ Partial Public Class RackBuilderForm
                 If ObjrackBuilderVO.IndividualFlag = 0 Then
                     ' The blanking prompt is shown at most once, for the first rack that reaches
                     ' it, and its answer is returned for the whole check.
-                    If TotSize(RackIndex) <> MaxRackSize Then
+                    If TotSize(i) <> MaxRackSize Then
                         If RackUnitName <> "" Then
                             Dim vl As Integer = MsgBox("Any remaining space at the top of the racks containing servers will be blanked ", MsgBoxStyle.OkCancel, "CoolSim")
                             ' OK gives 0 and lets the caller go on,
