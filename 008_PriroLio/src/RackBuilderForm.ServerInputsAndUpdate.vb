@@ -36,10 +36,10 @@ Partial Public Class RackBuilderForm
             For i = 0 To ArrAllRackInfo.Count - 1
                 objRackInfo = ArrAllRackInfo(i)
                 Dim objRackInfo1 As New RackBuilderVO
-                ' The first element of each stored array identifies its rack. If that element is
-                ' Nothing, reading RackUnitName throws and the Catch shows the message.
+                ' The first element of each stored array identifies its rack. An entry whose
+                ' first element is Nothing (a cleared rack) is skipped.
                 objRackInfo1 = objRackInfo(0)
-                If objRackInfo1.RackUnitName = RackName Then
+                If objRackInfo1 IsNot Nothing AndAlso objRackInfo1.RackUnitName = RackName Then
                     ' The matching entry is replaced by the emptied array so the all-racks list
                     ' reflects the clear. Only the first match is replaced.
                     ArrAllRackInfo(i) = ArrRackInfo
@@ -80,8 +80,8 @@ Partial Public Class RackBuilderForm
             objLable.Width = pnlServers.Width - 25
             ' Labels are 30 high and placed every 31, leaving a 1-pixel gap. For example, the
             ' third label (i = 2) sits 72 below the panel top.
-            objLable.Top = pnlServers.Top + top1 + 10
-            objLable.Left = pnlServers.Left + 5
+            objLable.Top = top1 + 10
+            objLable.Left = 5
             objLable.FlatStyle = FlatStyle.Flat
             objLable.BorderStyle = BorderStyle.FixedSingle
             objLable.BackColor = Color.PaleGreen
@@ -113,8 +113,8 @@ Partial Public Class RackBuilderForm
             Labels = New System.Windows.Forms.Label
             Labels.Height = 30
             Labels.Width = pnlBlank.Width - 25
-            Labels.Top = pnlBlank.Top + top1 + 10
-            Labels.Left = pnlBlank.Left + 12
+            Labels.Top = top1 + 10
+            Labels.Left = 12
             Labels.BackColor = Color.Pink
             Labels.Name = (i + 1).ToString + "U"
             Labels.BorderStyle = BorderStyle.FixedSingle
@@ -141,8 +141,8 @@ Partial Public Class RackBuilderForm
             Labels = New System.Windows.Forms.Label
             Labels.Height = 30
             Labels.Width = pnlGap.Width - 25
-            Labels.Top = pnlGap.Top + top1 + 10
-            Labels.Left = pnlGap.Left + 12
+            Labels.Top = top1 + 10
+            Labels.Left = 12
             Labels.BackColor = Color.LightYellow
             Labels.Name = (i + 1).ToString + "U"
             Labels.BorderStyle = BorderStyle.FixedSingle
@@ -172,15 +172,15 @@ Partial Public Class RackBuilderForm
                     Exit Sub
                 End If
             End If
+            ' txtTempRise is not checked here. If it is empty or not numeric, CDbl throws and the
+            ' Catch shows the message.
+            Dim dblTempRise As Double = returntoDeltaF(CDbl(txtTempRise.Text), cmbTempRiseUnit.SelectedIndex)
             Dim index As Integer
             index = cmbFlowRateUnit.SelectedIndex
             ' The value from computetheCFM is written while the flow unit is at index 0, and the
             ' user's unit is restored only after that. Keep this order.
             cmbFlowRateUnit.SelectedIndex = 0
             Dim dblHeatLoadWatt As Double = returntoWatt(CDbl(txtHeatLoad.Text), cmbHeatUnit.SelectedIndex)
-            ' txtTempRise is not checked here. If it is empty or not numeric, CDbl throws and the
-            ' Catch shows the message.
-            Dim dblTempRise As Double = returntoDeltaF(CDbl(txtTempRise.Text), cmbTempRiseUnit.SelectedIndex)
             Dim dblAirFlowRate As Double = computetheCFM(dblTempRise, dblHeatLoadWatt)
             ' Rounded to three decimals, e.g. 123.45678 becomes 123.457.
             txtFlowRate.Text = Math.Round(dblAirFlowRate, 3)
@@ -196,7 +196,7 @@ Partial Public Class RackBuilderForm
             MsgBox("Please enter proper Temperature rise", vbOKOnly + vbCritical, "CoolSim")
             txtTempRise.Focus()
         Else
-            If CDbl(txtTempRise.Text) = 0 Then
+            If Val(txtTempRise.Text) = 0 Then
                 MsgBox("Temperature rise cannot be less than or equal to 0", vbOKOnly + vbCritical, "CoolSim")
                 txtTempRise.Focus()
             End If
@@ -485,11 +485,11 @@ Partial Public Class RackBuilderForm
     End Function
 
     ''' <summary>
-    ''' A new ToolTip is created on each mouse entry to set the delete button's hint.
+    ''' One ToolTip is created on the first mouse entry and reused to set the delete button's hint.
     ''' </summary>
     Private Sub btnDelete_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelete.MouseEnter
         Try
-            Dim ToolTipHelp As New System.Windows.Forms.ToolTip()
+            Static ToolTipHelp As New System.Windows.Forms.ToolTip()
             ToolTipHelp.SetToolTip(Me.btnDelete, "Remove Server from Rack")
         Catch ex As Exception
             MsgBox(ex.Message)
