@@ -143,15 +143,19 @@ Partial Public Class RackBuilderForm
     End Sub
 
     Private Sub txtFlowRate_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtFlowRate.Leave
-        If txtFlowRate.Text = "" Then
-            MsgBox("Please enter proper Flow rate", MsgBoxStyle.Critical, "CoolSim")
-            txtFlowRate.Focus()
-            Exit Sub
-        ElseIf txtFlowRate.Text = 0 Then
-            MsgBox("Flow rate cannot be less than or equal to 0", MsgBoxStyle.Critical, "CoolSim")
-            txtFlowRate.Focus()
-            Exit Sub
-        End If
+        Try
+            If txtFlowRate.Text = "" Then
+                MsgBox("Please enter proper Flow rate", MsgBoxStyle.Critical, "CoolSim")
+                txtFlowRate.Focus()
+                Exit Sub
+            ElseIf txtFlowRate.Text = 0 Then
+                MsgBox("Flow rate cannot be less than or equal to 0", MsgBoxStyle.Critical, "CoolSim")
+                txtFlowRate.Focus()
+                Exit Sub
+            End If
+        Catch ex As Exception
+
+        End Try
     End Sub
 
     Private Sub CaluculateRackSummary()
@@ -355,15 +359,19 @@ Partial Public Class RackBuilderForm
     End Sub
 
     Private Sub txtDerating_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDerating.Leave
-        If txtDerating.Text = "" Then
-            MsgBox("Please enter proper heat load", MsgBoxStyle.Critical, "CoolSim")
-            txtDerating.Focus()
-            Exit Sub
-        ElseIf txtDerating.Text > 100 Then
-            MsgBox("Derating cannot be gretter than 100", MsgBoxStyle.Critical, "CoolSim")
-            txtDerating.Focus()
-            Exit Sub
-        End If
+        Try
+            If txtDerating.Text = "" Then
+                MsgBox("Please enter proper heat load", MsgBoxStyle.Critical, "CoolSim")
+                txtDerating.Focus()
+                Exit Sub
+            ElseIf txtDerating.Text > 100 Then
+                MsgBox("Derating cannot be gretter than 100", MsgBoxStyle.Critical, "CoolSim")
+                txtDerating.Focus()
+                Exit Sub
+            End If
+        Catch ex As Exception
+
+        End Try
     End Sub
 
     Private Sub txtDerating_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtDerating.KeyPress
