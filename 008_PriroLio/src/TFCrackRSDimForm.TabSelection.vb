@@ -31,12 +31,12 @@ Partial Public Class TFCrackRSDimForm
 
                 Else
 
-                    PictureBoxZY1.Visible = True
+                    PictureBoxZY1.Visible = False
                     PictureBoxZY2.Visible = False
                     PictureBoxZY3.Visible = False
                     PictureBoxZY4.Visible = False
 
-                    PictureBoxXY1.Visible = False
+                    PictureBoxXY1.Visible = True
                     PictureBoxXY2.Visible = False
 
                 End If
