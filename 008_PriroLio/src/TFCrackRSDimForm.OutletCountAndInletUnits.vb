@@ -192,9 +192,9 @@ Partial Public Class TFCrackRSDimForm
 
                     End If
 
+                    Me.max_outlet_len = crlen - 2 * Delta_x
+                    Me.max_outlet_wid = (crwid - (outlet_num + 1) * Delta_z) / (outlet_num)
                 End If
-                Me.max_outlet_len = crlen - 2 * Delta_x
-                Me.max_outlet_wid = (crwid - (outlet_num + 1) * Delta_z) / (outlet_num)
             End If
 
 
