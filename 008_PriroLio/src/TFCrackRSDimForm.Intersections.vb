@@ -87,6 +87,7 @@ Partial Public Class TFCrackRSDimForm
                     ' The first overlap found ends the check. False is returned only when no strip
                     ' and no other opening overlaps, and with n_reg = 0 only the four strips are
                     ' tested.
+                    ReleaseGdi(gra, path, reg)
                     Return True
 
                 Else
@@ -97,6 +98,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
+        ReleaseGdi(gra, path, reg)
         Return bl
 
 
@@ -169,6 +171,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
+                    ReleaseGdi(gra, path, reg)
                     Return True
 
                 Else
@@ -179,6 +182,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
+        ReleaseGdi(gra, path, reg)
         Return bl
 
     End Function
@@ -248,6 +252,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
+                    ReleaseGdi(gra, path, reg)
                     Return True
 
                 Else
@@ -258,6 +263,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
+        ReleaseGdi(gra, path, reg)
         Return bl
 
     End Function
@@ -327,6 +333,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
+                    ReleaseGdi(gra, path, reg)
                     Return True
 
                 Else
@@ -337,6 +344,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
+        ReleaseGdi(gra, path, reg)
         Return bl
 
     End Function
@@ -390,7 +398,7 @@ Partial Public Class TFCrackRSDimForm
                 returntoInch(outlet_offx(i), outlet_offxu(i)), _
                 returntoInch(outlet_offz(i), outlet_offzu(i)), _
                 returntoInch(outlet_len, outlet_lunit), _
-                returntoInch(outlet_wid, inlet_wunit)))
+                returntoInch(outlet_wid, outlet_wunit)))
 
                 reg(k + i) = New Region(path)
 
@@ -407,6 +415,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
+                    ReleaseGdi(gra, path, reg)
                     Return True
 
                 Else
@@ -417,6 +426,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
+        ReleaseGdi(gra, path, reg)
         Return bl
 
     End Function
@@ -469,7 +479,7 @@ Partial Public Class TFCrackRSDimForm
              returntoInch(outlet_offx(i), outlet_offxu(i)), _
              returntoInch(outlet_offz(i), outlet_offzu(i)), _
              returntoInch(outlet_len, outlet_lunit), _
-             returntoInch(outlet_wid, inlet_wunit)))
+             returntoInch(outlet_wid, outlet_wunit)))
 
                 reg(k + i) = New Region(path)
 
@@ -486,6 +496,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
+                    ReleaseGdi(gra, path, reg)
                     Return True
 
                 Else
@@ -496,6 +507,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
+        ReleaseGdi(gra, path, reg)
         Return bl
 
     End Function
@@ -548,7 +560,7 @@ Partial Public Class TFCrackRSDimForm
             returntoInch(outlet_offx(i), outlet_offxu(i)), _
             returntoInch(outlet_offz(i), outlet_offzu(i)), _
             returntoInch(outlet_len, outlet_lunit), _
-            returntoInch(outlet_wid, inlet_wunit)))
+            returntoInch(outlet_wid, outlet_wunit)))
 
                 reg(k + i) = New Region(path)
 
@@ -565,6 +577,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
+                    ReleaseGdi(gra, path, reg)
                     Return True
 
                 Else
@@ -575,9 +588,18 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
+        ReleaseGdi(gra, path, reg)
         Return bl
 
     End Function
+
+    Private Sub ReleaseGdi(ByVal gra As Graphics, ByVal path As Drawing2D.GraphicsPath, ByVal reg() As Region)
+        For Each r As Region In reg
+            If r IsNot Nothing Then r.Dispose()
+        Next
+        path.Dispose()
+        gra.Dispose()
+    End Sub
 
 
     ''' <summary>
