@@ -117,6 +117,7 @@ Partial Public Class MainWindow
 
         xdv_plot = False
         xdo_plot = False
+        objTypesCreate.Items.Clear()
         objTypesCreate.Items.Add("ROOM")
 
         editobjTypeInput.Items.Clear()
@@ -132,6 +133,7 @@ Partial Public Class MainWindow
 
             editobjTypeInput.Items.Add("ROOM")
             ' The room name is taken from the text box as it stands at this point.
+            editsubobjInput.Items.Clear()
             editsubobjInput.Items.Add(roomName.Text)
             flag = False
         End If
