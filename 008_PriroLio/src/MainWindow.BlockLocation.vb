@@ -327,8 +327,8 @@ Partial Public Class MainWindow
                             Me.editBlockHghregUnit.SelectedItem = objRoom.RoomPUnit
                             Me.editBlockstartY.Text = -(returnUsingUnit(returntofeetindex(objRoom.PlenumHeight, editBlockSYUnit.SelectedIndex), ldUnit)) / 2
                             Me.editblockReghgh.Text = (returnUsingUnit(returntofeetindex(objRoom.PlenumHeight, editBlockHghregUnit.SelectedIndex), ldUnit)) / 3
-                            Me.editBlockSYUnit.SelectedItem = ldUnit
-                            Me.editBlockHghregUnit.SelectedItem = ldUnit
+                            Me.editBlockSYUnit.SelectedIndex = ldUnit
+                            Me.editBlockHghregUnit.SelectedIndex = ldUnit
 
                             DesignSurface1.SelectedObject = tmpObject
                             If Not DesignSurface1.SelectedObject Is Nothing Then
@@ -373,7 +373,7 @@ Partial Public Class MainWindow
                     ' On the ceiling the heat load is forced to zero in the stored block and the
                     ' inputs are locked. Moving the block back to another location re-enables the
                     ' inputs but does not restore the old value.
-                    blockObject(Block_id).heat = 0
+                    If Not (blocktype = 1 And Not Me.editVertCyl.Checked) Then blockObject(Block_id).heat = 0
                     'Setting the Shape and width of the floor tile
                     editBlockType.Enabled = True
 
@@ -459,6 +459,8 @@ Partial Public Class MainWindow
                             ' callTheUpdate still runs once the selection is restored.
                             DesignSurface1.SelectedObject = Nothing
                             Me.editBlockLocation.SelectedIndex = preLoc
+                            editblockheatgenInput.Enabled = True
+                            editBlockHeatGenUnit.Enabled = True
                             DesignSurface1.SelectedObject = tmpObject
 
                         End If
@@ -601,9 +603,9 @@ Partial Public Class MainWindow
 
                 Case 4  'Setting the Shape and width of the floor tile
 
-                    ' This location returns early for type 0 or 2, so the defaults below run only
-                    ' when type 1 is selected. Exit Sub skips the final callTheUpdate as well.
-                    If editBlockType.SelectedIndex = 0 Or editBlockType.SelectedIndex = 2 Then
+                    ' This location returns early for type 1 or 2, so the defaults below run only
+                    ' when type 0 is selected. Exit Sub skips the final callTheUpdate as well.
+                    If editBlockType.SelectedIndex = 1 Or editBlockType.SelectedIndex = 2 Then
 
                         Call editblockupdate()
 
@@ -632,8 +634,8 @@ Partial Public Class MainWindow
                     Me.editblockHghInput.Enabled = True
                     Me.editblockHghUnit.Enabled = True
                     'Enter the default values
-                    Me.editBlockYDistUnit.SelectedItem = ldUnit 'This is the default value of the "length unit"
-                    Me.editblockHghUnit.SelectedItem = ldUnit 'This is the default value of the "length unit"
+                    Me.editBlockYDistUnit.SelectedIndex = ldUnit 'This is the default value of the "length unit"
+                    Me.editblockHghUnit.SelectedIndex = ldUnit 'This is the default value of the "length unit"
 
                     'Initialize the lenth and width unit to same as the distance and height
                     Me.editblockLenUnit.SelectedIndex = ldUnit
