@@ -1,7 +1,7 @@
 Partial Class TFCrackRSDimForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub TFCrackRSDimForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TFCrackRSDimForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         ' The aspect ratio must be taken before Height changes, otherwise it would mix the new
         ' height with the old width.
