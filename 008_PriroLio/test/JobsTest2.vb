@@ -565,4 +565,21 @@ Public Class JobsTest2
         Assert.AreEqual(3.0, m.returntofeetindex(baffle.Ey, baffle.EyUnit), 0.001, String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub ATemperatureRiseOfOnlyAPointIsRefusedWithAMessage()
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        OnForm = Sub(f As Form)
+                     Dim r As RackBuilderForm = f
+                     r.txtTempRise.Text = "."
+                     Try
+                         Run(r, "txtTempRise_Leave", r.txtTempRise, EventArgs.Empty)
+                     Catch ex As Exception
+                         Messages.Add(ex.Message)
+                     End Try
+                     f.Close()
+                 End Sub
+        Run(m, "btnRackBuilder_Click", m.btnRackBuilder, EventArgs.Empty)
+        CollectionAssert.Contains(Messages, "Temperature rise cannot be less than or equal to 0", String.Join(" | ", Messages))
+    End Sub
+
 End Class
