@@ -582,4 +582,21 @@ Public Class JobsTest2
         CollectionAssert.Contains(Messages, "Temperature rise cannot be less than or equal to 0", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AHeatLoadLeftBeforeATemperatureRiseKeepsTheFlowRateUnit()
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        Dim unit As Integer = -1
+        OnForm = Sub(f As Form)
+                     Dim r As RackBuilderForm = f
+                     r.cmbFlowRateUnit.SelectedIndex = 1
+                     r.txtHeatLoad.Text = "4"
+                     r.txtTempRise.Text = ""
+                     Run(r, "txtHeatLoad_Leave", r.txtHeatLoad, EventArgs.Empty)
+                     unit = r.cmbFlowRateUnit.SelectedIndex
+                     f.Close()
+                 End Sub
+        Run(m, "btnRackBuilder_Click", m.btnRackBuilder, EventArgs.Empty)
+        Assert.AreEqual(1, unit, String.Join(" | ", Messages))
+    End Sub
+
 End Class
