@@ -222,4 +222,21 @@ Public Class JobsTest3
         Assert.AreEqual(1, m.DesignSurface1.drawingObjects.Cast(Of Object).Count(Function(g) g.Type = "SELECT"))
     End Sub
 
+    <TestMethod>
+    Public Sub AZFlowTopFlowCracShowsTheXYReturnDiagramAgain()
+        m.nonRaisedFloor.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editCrackLenInput.Text = "6"
+        m.updateBttn.PerformClick()
+        OnForm = Sub(f As Form)
+                     Dim tf As TFCrackRSDimForm = f
+                     tf.tabRSDimForTFCrac.SelectedIndex = 1
+                     tf.tabRSDimForTFCrac.SelectedIndex = 0
+                     Messages.Add(CracInletFlowModule.TFFlowDir & " XY1 " & tf.PictureBoxXY1.Visible & " ZY1 " & tf.PictureBoxZY1.Visible)
+                     f.Close()
+                 End Sub
+        m.inOutSpecBttn.PerformClick()
+        CollectionAssert.Contains(Messages, "+Z XY1 True ZY1 False", String.Join(" | ", Messages))
+    End Sub
+
 End Class
