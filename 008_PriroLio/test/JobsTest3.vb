@@ -239,4 +239,17 @@ Public Class JobsTest3
         CollectionAssert.Contains(Messages, "+Z XY1 True ZY1 False", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub ATopFlowCracsReturnAndSupplyOpenFilledAndApply()
+        m.nonRaisedFloor.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        OnForm = Sub(f As Form)
+                     Dim tf As TFCrackRSDimForm = f
+                     tf.aaplyBttn.PerformClick()
+                     Messages.Add(tf.inletLen.Text & " " & tf.DialogResult.ToString())
+                 End Sub
+        m.inOutSpecBttn.PerformClick()
+        CollectionAssert.Contains(Messages, "24 OK", String.Join(" | ", Messages))
+    End Sub
+
 End Class
