@@ -341,4 +341,21 @@ Public Class JobsTest
         CollectionAssert.Contains(Messages, "The input value for X Position of a XDV can not be negative", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub TickingTotalHeatLoadAfterDefiningAServerShowsTheAverageLoad()
+        DropCracAndRack()
+        Dim shown As Control = Nothing, average As Control = Nothing
+        OnForm = Sub(f As Form)
+                     Dim r As RackBuilderForm = f
+                     r.btnAddServer.PerformClick()
+                     r.chkIndividual.Checked = False
+                     r.chkIndividual.Checked = True
+                     average = r.tabIndividual
+                     shown = r.grboxRackBuilder.GetChildAtPoint(r.tabIndividual.Location + New Size(20, 20), GetChildAtPointSkip.Invisible)
+                     f.Close()
+                 End Sub
+        Run(m, "btnRackBuilder_Click", m.btnRackBuilder, EventArgs.Empty)
+        Assert.AreSame(average, shown)
+    End Sub
+
 End Class
