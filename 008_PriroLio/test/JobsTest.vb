@@ -358,4 +358,21 @@ Public Class JobsTest
         Assert.AreSame(average, shown)
     End Sub
 
+    <TestMethod>
+    Public Sub AServersHeatLoadKeepsItsValueWhenItsUnitChangesAfterAClickOnTheTotalUnit()
+        DropCracAndRack()
+        Dim heat As String = Nothing
+        OnForm = Sub(f As Form)
+                     Dim r As RackBuilderForm = f
+                     r.btnAddServer.PerformClick()
+                     r.cmbTotHeatLoadUnit.SelectedIndex = 4
+                     Run(r, "cmbTotHeatLoadUnit_Click", r.cmbTotHeatLoadUnit, EventArgs.Empty)
+                     r.cmbHeatUnit.SelectedIndex = 1
+                     heat = r.txtHeatLoad.Text
+                     f.Close()
+                 End Sub
+        Run(m, "btnRackBuilder_Click", m.btnRackBuilder, EventArgs.Empty)
+        Assert.AreEqual("100", heat)
+    End Sub
+
 End Class
