@@ -375,4 +375,23 @@ Public Class JobsTest
         Assert.AreEqual("100", heat)
     End Sub
 
+    <TestMethod>
+    Public Sub LeavingAServersFlowRateOfADecimalPointRaisesNoError()
+        DropCracAndRack()
+        Dim err As Exception = Nothing
+        OnForm = Sub(f As Form)
+                     Dim r As RackBuilderForm = f
+                     r.btnAddServer.PerformClick()
+                     r.txtFlowRate.Text = "."
+                     Try
+                         Run(r, "txtFlowRate_Leave", r.txtFlowRate, EventArgs.Empty)
+                     Catch ex As Exception
+                         err = ex
+                     End Try
+                     f.Close()
+                 End Sub
+        Run(m, "btnRackBuilder_Click", m.btnRackBuilder, EventArgs.Empty)
+        Assert.IsNull(err)
+    End Sub
+
 End Class
