@@ -394,4 +394,30 @@ Public Class JobsTest
         Assert.IsNull(err)
     End Sub
 
+    <TestMethod>
+    Public Sub LeavingARackedServersDeratingOfADecimalPointRaisesNoError()
+        AppDirModule.AppDir = Path.GetDirectoryName(GetType(Designer).Assembly.Location)
+        DropCracAndRack()
+        Dim err As Exception = Nothing, editable As Boolean
+        OnForm = Sub(f As Form)
+                     Dim r As RackBuilderForm = f
+                     r.chkIndividual.Checked = False
+                     Dim server As Label = r.pnlServers.Controls(0)
+                     Dim p As Point = r.PointToScreen(New Point(r.pnlOut.Left + r.pnlOut.Width \ 2, r.pnlOut.Top + r.pnlOut.Height \ 2))
+                     Run(r, "RackBuilderForm_DragDrop", r, New DragEventArgs(New DataObject(server), 0, p.X, p.Y, DragDropEffects.Copy, DragDropEffects.Copy))
+                     r.Label_MouseClick(server, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                     editable = r.txtDerating.Enabled AndAlso server.Parent Is r.pnlRack
+                     r.txtDerating.Text = "."
+                     Try
+                         Run(r, "txtDerating_Leave", r.txtDerating, EventArgs.Empty)
+                     Catch ex As Exception
+                         err = ex
+                     End Try
+                     f.Close()
+                 End Sub
+        Run(m, "btnRackBuilder_Click", m.btnRackBuilder, EventArgs.Empty)
+        Assert.IsTrue(editable)
+        Assert.IsNull(err)
+    End Sub
+
 End Class
