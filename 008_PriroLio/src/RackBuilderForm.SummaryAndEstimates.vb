@@ -44,13 +44,13 @@ Partial Public Class RackBuilderForm
                 txtIndHeatLoad.Focus()
                 Exit Sub
             End If
+            Dim delta_T As Double = returntoDeltaF(txtIndTempRise.Text, cmbIndTempRiseUnit.SelectedIndex)
             ' The computed value is in CFM and is written while index 0 is selected, then the
             ' user's unit is restored. Index 0 of this list must therefore be the CFM unit for the
             ' text to match its unit.
             Dim prevUnit As Integer = cmbIndFlowRateUnit.SelectedIndex
             cmbIndFlowRateUnit.SelectedIndex = 0
             Dim temp_load As Double = returntoWatt(txtIndHeatLoad.Text, cmbIndHeatLoadUnit.SelectedIndex)
-            Dim delta_T As Double = returntoDeltaF(txtIndTempRise.Text, cmbIndTempRiseUnit.SelectedIndex)
             Dim CFM As Double = computetheCFM(delta_T, temp_load)
             txtIndFlowRate.Text = Math.Round(CFM, 3)
             cmbIndFlowRateUnit.SelectedIndex = prevUnit
