@@ -514,6 +514,7 @@ Partial Public Class MainWindow
             LoadSpec.outlet_offzu(i) = 1
         Next
 
+        objTypesCreate.Items.Clear()
         objTypesCreate.Items.Add("ROOM")
         editSupMake.SelectedIndex = 0
         If (editSupMake.SelectedIndex = 0) Then
