@@ -420,4 +420,17 @@ Public Class JobsTest
         Assert.IsNull(err)
     End Sub
 
+    <TestMethod>
+    Public Sub APolygonBlockMovedIntoAnInchPlenumIsPlacedInIt()
+        Edit("ROOM")
+        m.editroomptUnit.SelectedItem = "inch"
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        Edit("BLOCK")
+        m.editBlockType.SelectedIndex = 2
+        m.editblocklocnew2.SelectedIndex = 1
+        Dim blk As Object = CType(Field(m, "blockObject"), Array).GetValue(0)
+        Assert.AreEqual(1, CInt(blk.loc), String.Join(" | ", Messages))
+        Assert.AreEqual(-0.75, CDbl(blk.poly.reg.StartY))
+    End Sub
+
 End Class
