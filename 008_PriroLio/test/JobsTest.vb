@@ -433,4 +433,13 @@ Public Class JobsTest
         Assert.AreEqual(-0.75, CDbl(blk.poly.reg.StartY))
     End Sub
 
+    <TestMethod>
+    Public Sub UndoKeepsOneOfEachTypeToCreate()
+        DropCracAndRack()
+        Edit("ROW OF RACK")
+        Run(m, "editDeleteBttn_Click", Nothing, EventArgs.Empty)
+        Run(m, "editUndo_Click", Nothing, EventArgs.Empty)
+        Assert.AreEqual("ROOM CRAC ROW OF RACK VENT TILES BLOCKS BAFFLES", String.Join(" ", m.objTypesCreate.Items.Cast(Of String)))
+    End Sub
+
 End Class
