@@ -442,4 +442,14 @@ Public Class JobsTest
         Assert.AreEqual("ROOM CRAC ROW OF RACK VENT TILES BLOCKS BAFFLES", String.Join(" ", m.objTypesCreate.Items.Cast(Of String)))
     End Sub
 
+    <TestMethod>
+    Public Sub OpeningADesignKeepsOneOfEachTypeToCreate()
+        DropCracAndRack()
+        m.GetType().GetField("fname", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, Path.Combine(designs, "types.jou"))
+        Run(m, "saveMenu_Click", Nothing, EventArgs.Empty)
+        NextFile = Path.Combine(designs, "types.gds")
+        m.openMenu.PerformClick()
+        Assert.AreEqual("ROOM CRAC ROW OF RACK VENT TILES BLOCKS BAFFLES", String.Join(" ", m.objTypesCreate.Items.Cast(Of String)))
+    End Sub
+
 End Class
