@@ -107,10 +107,10 @@ Partial Public Class TFCrackRSDimForm
                 tempgraph = New System.Drawing.Drawing2D.GraphicsPath
                 tempgraph.Reset()
                 Dim tempregion As System.Drawing.Region
-                tempregion = New System.Drawing.Region(tempgraph)
                 If TFFlowDir = "+Z" Or TFFlowDir = "-Z" Then
                     tempgraph.AddRectangle(New RectangleF(returntoInch(inletOffX1.Text, inletOffX1unit.SelectedIndex), returntoInch(inlet_offz(0), inlet_offzu(0)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 End If
+                tempregion = New System.Drawing.Region(tempgraph)
                 If intersect_inletXY(tempregion, 0) = False Then
                     inlet_offx(i) = inletOffX1.Text
                     inlet_offxu(i) = inletOffX1unit.SelectedIndex
@@ -324,9 +324,7 @@ Partial Public Class TFCrackRSDimForm
             Else
                 Dim tempgraph As System.Drawing.Drawing2D.GraphicsPath
                 tempgraph = New System.Drawing.Drawing2D.GraphicsPath
-                If TFFlowDir = "+X" Or TFFlowDir = "-X" Then
-                    tempgraph.AddRectangle(New RectangleF(returntoInch(inlet_offx(0), inlet_offxu(0)), returntoInch(inletOffZ1.Text, inletOffZ1unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
-                End If
+                tempgraph.AddRectangle(New RectangleF(returntoInch(inlet_offx(0), inlet_offxu(0)), returntoInch(inletOffZ1.Text, inletOffZ1unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
                 If intersect_inlet(tempregion, 0) = False Then
