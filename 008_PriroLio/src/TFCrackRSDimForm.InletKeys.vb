@@ -111,6 +111,7 @@ Partial Public Class TFCrackRSDimForm
                     tempgraph.AddRectangle(New RectangleF(returntoInch(inletOffX1.Text, inletOffX1unit.SelectedIndex), returntoInch(inlet_offz(0), inlet_offzu(0)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 End If
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inletXY(tempregion, 0) = False Then
                     inlet_offx(i) = inletOffX1.Text
                     inlet_offxu(i) = inletOffX1unit.SelectedIndex
@@ -121,6 +122,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffX1unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -152,6 +154,7 @@ Partial Public Class TFCrackRSDimForm
                 ' The region is built after the rectangle is added, so it holds the candidate
                 ' outline that intersect_inlet tests.
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 ' The index passed is this return's own, the same slot that is written on
                 ' acceptance.
                 If intersect_inlet(tempregion, 1) = False Then
@@ -166,6 +169,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffX2unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -190,6 +194,7 @@ Partial Public Class TFCrackRSDimForm
                 tempgraph.AddRectangle(New RectangleF(returntoInch(inletOffX3.Text, inletOffX3unit.SelectedIndex), returntoInch(inlet_offz(2), inlet_offzu(2)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 2) = False Then
                     inlet_offx(i) = inletOffX3.Text
                     inlet_offxu(i) = inletOffX3unit.SelectedIndex
@@ -200,6 +205,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffX3unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -225,6 +231,7 @@ Partial Public Class TFCrackRSDimForm
 
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 3) = False Then
                     inlet_offx(i) = inletOffX4.Text
                     inlet_offxu(i) = inletOffX4unit.SelectedIndex
@@ -235,6 +242,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffX4unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -259,6 +267,7 @@ Partial Public Class TFCrackRSDimForm
                 tempgraph.AddRectangle(New RectangleF(returntoInch(inletOffX5.Text, inletOffX5unit.SelectedIndex), returntoInch(inlet_offz(4), inlet_offzu(4)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 4) = False Then
                     inlet_offx(i) = inletOffX5.Text
                     inlet_offxu(i) = inletOffX5unit.SelectedIndex
@@ -269,6 +278,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffX5unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -293,6 +303,7 @@ Partial Public Class TFCrackRSDimForm
                 tempgraph.AddRectangle(New RectangleF(returntoInch(inletOffX6.Text, inletOffX6unit.SelectedIndex), returntoInch(inlet_offz(5), inlet_offzu(5)), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 5) = False Then
                     inlet_offx(i) = inletOffX6.Text
                     inlet_offxu(i) = inletOffX6unit.SelectedIndex
@@ -303,6 +314,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffX6unit.SelectedIndex = old_xu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -327,6 +339,7 @@ Partial Public Class TFCrackRSDimForm
                 tempgraph.AddRectangle(New RectangleF(returntoInch(inlet_offx(0), inlet_offxu(0)), returntoInch(inletOffZ1.Text, inletOffZ1unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 0) = False Then
                     inlet_offz(i) = inletOffZ1.Text
                     inlet_offzu(i) = inletOffZ1unit.SelectedIndex
@@ -337,6 +350,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffZ1unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -365,6 +379,7 @@ Partial Public Class TFCrackRSDimForm
 
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 ' Acceptance depends only on intersect_inlet for this index; length and width
                 ' limits are not checked again here.
                 If intersect_inlet(tempregion, 1) = False Then
@@ -378,6 +393,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffZ2unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -402,6 +418,7 @@ Partial Public Class TFCrackRSDimForm
 
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 2) = False Then
                     inlet_offz(i) = inletOffZ3.Text
                     inlet_offzu(i) = inletOffZ3unit.SelectedIndex
@@ -412,6 +429,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffZ3unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -436,6 +454,7 @@ Partial Public Class TFCrackRSDimForm
 
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 3) = False Then
                     inlet_offz(i) = inletOffZ4.Text
                     inlet_offzu(i) = inletOffZ4unit.SelectedIndex
@@ -446,6 +465,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffZ4unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -471,6 +491,7 @@ Partial Public Class TFCrackRSDimForm
 
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 4) = False Then
                     inlet_offz(i) = inletOffZ5.Text
                     inlet_offzu(i) = inletOffZ5unit.SelectedIndex
@@ -481,6 +502,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffZ5unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
@@ -504,6 +526,7 @@ Partial Public Class TFCrackRSDimForm
                 tempgraph.AddRectangle(New RectangleF(returntoInch(inlet_offx(5), inlet_offxu(5)), returntoInch(inletOffZ6.Text, inletOffZ6unit.SelectedIndex), returntoInch(inlet_len, inlet_lunit), returntoInch(inlet_wid, inlet_wunit)))
                 Dim tempregion As System.Drawing.Region
                 tempregion = New System.Drawing.Region(tempgraph)
+                tempgraph.Dispose()
                 If intersect_inlet(tempregion, 5) = False Then
                     inlet_offz(i) = inletOffZ6.Text
                     inlet_offzu(i) = inletOffZ6unit.SelectedIndex
@@ -514,6 +537,7 @@ Partial Public Class TFCrackRSDimForm
                     inletOffZ6unit.SelectedIndex = old_zu
                     update_crack = False
                 End If
+                tempregion.Dispose()
             End If
         End If
     End Sub
