@@ -113,6 +113,7 @@ Partial Public Class TFCrackRSDimForm
                 ' The rectangle is turned into a Region so intersect_outlet can test area overlap
                 ' rather than compare numbers.
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
                 ' Index 0 tells intersect_outlet which outlet is being placed.
                 If intersect_outlet(in_region, 0) = False Then   ' no grill intersection
                     ' The module arrays change only on success, so they always hold the last
@@ -129,6 +130,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
 
             End If
 
@@ -161,6 +163,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 ' Index 1 identifies the outlet being placed.
                 If intersect_outlet(in_region, 1) = False Then     ' no grill intersection
@@ -174,6 +177,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
 
             End If
 
@@ -206,6 +210,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 2) = False Then       ' no grill intersection
                     CracInletSpeciModule.outlet_offx(2) = CDbl(outletOffX3.Text)
@@ -219,6 +224,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
 
             End If
 
@@ -250,6 +256,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 3) = False Then      ' no grill intersection
                     CracInletSpeciModule.outlet_offx(3) = CDbl(outletOffX4.Text)
@@ -262,6 +269,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
 
             End If
 
@@ -293,6 +301,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 4) = False Then      ' no grill intersection
                     CracInletSpeciModule.outlet_offx(4) = CDbl(outletOffX5.Text)
@@ -305,6 +314,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
 
             End If
 
@@ -337,6 +347,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 5) = False Then      ' no grill intersection
                     CracInletSpeciModule.outlet_offx(5) = CDbl(outletOffX6.Text)
@@ -349,6 +360,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
 
             End If
 
@@ -382,6 +394,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 ' Index 0 identifies the outlet being placed.
                 If intersect_outlet(in_region, 0) = False Then       ' no grill intersection
@@ -399,6 +412,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
             End If
 
         End If
@@ -427,6 +441,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 1) = False Then      ' no grill intersection
                     CracInletSpeciModule.outlet_offz(1) = CDbl(outletOffZ2.Text)
@@ -439,6 +454,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
             End If
 
 
@@ -468,6 +484,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 2) = False Then       ' no grill intersection
                     CracInletSpeciModule.outlet_offz(2) = CDbl(outletOffZ3.Text)
@@ -480,6 +497,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
             End If
 
         End If
@@ -508,6 +526,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 3) = False Then     ' no grill intersection
                     CracInletSpeciModule.outlet_offz(3) = CDbl(outletOffZ4.Text)
@@ -520,6 +539,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
             End If
 
         End If
@@ -548,6 +568,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 4) = False Then      ' no grill intersection
                     CracInletSpeciModule.outlet_offz(4) = CDbl(outletOffZ5.Text)
@@ -560,6 +581,7 @@ Partial Public Class TFCrackRSDimForm
                     update_crack = False
 
                 End If
+                in_region.Dispose()
             End If
 
         End If
@@ -588,6 +610,7 @@ Partial Public Class TFCrackRSDimForm
                                                      CSng(returntoInch(CracInletSpeciModule.outlet_wid, CracInletSpeciModule.outlet_wunit))))
 
                 Dim in_region As New System.Drawing.Region(rec_path)
+                rec_path.Dispose()
 
                 If intersect_outlet(in_region, 5) = False Then       ' no grill intersection
                     CracInletSpeciModule.outlet_offz(5) = CDbl(outletOffZ6.Text)
@@ -599,6 +622,7 @@ Partial Public Class TFCrackRSDimForm
                     outletOffZ6unit.SelectedIndex = prev_offzunit
                     update_crack = False
                 End If
+                in_region.Dispose()
             End If
 
         End If
