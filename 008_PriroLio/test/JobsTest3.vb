@@ -252,4 +252,20 @@ Public Class JobsTest3
         CollectionAssert.Contains(Messages, "24 OK", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub AZFlowTopFlowReturnMovedPastTheUnitsEndIsRefused()
+        m.nonRaisedFloor.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editCrackLenInput.Text = "6"
+        m.updateBttn.PerformClick()
+        OnForm = Sub(f As Form)
+                     Dim tf As TFCrackRSDimForm = f
+                     tf.inletOffX1.Text = "5"
+                     tf.aaplyBttn.PerformClick()
+                     f.Close()
+                 End Sub
+        m.inOutSpecBttn.PerformClick()
+        CollectionAssert.Contains(Messages, "Return intersects with other returns or is going out of CRAC.", String.Join(" | ", Messages))
+    End Sub
+
 End Class
