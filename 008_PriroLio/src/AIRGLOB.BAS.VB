@@ -49,6 +49,15 @@ Module CracInletSpeciModule
         out_of_unit = Not outside.IsEmpty(g)
         outside.Dispose()
     End Function
+
+    ''' <summary>Disposes the Graphics, path and regions an overlap check made for itself.</summary>
+    Public Sub release_regions(ByVal g As Graphics, ByVal p As Drawing2D.GraphicsPath, ByVal regs() As Region)
+        g.Dispose()
+        p.Dispose()
+        For Each r As Region In regs
+            If r IsNot Nothing Then r.Dispose()
+        Next
+    End Sub
 End Module
 Module ColRowNumModuleModule
     Public colN As Integer

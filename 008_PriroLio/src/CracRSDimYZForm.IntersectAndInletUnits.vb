@@ -421,14 +421,6 @@ Partial Public Class CracRSDimYZForm
         Return has_inter
     End Function
 
-    Private Sub release_regions(ByVal g As Graphics, ByVal p As Drawing2D.GraphicsPath, ByVal regs() As Region)
-        g.Dispose()
-        p.Dispose()
-        For Each r As Region In regs
-            If r IsNot Nothing Then r.Dispose()
-        Next
-    End Sub
-
     ''' <summary>
     ''' Unit index 0 is feet, 1 inches, 2 metres, 3 centimetres and 4 millimetres, and metric
     ''' values pass through feet first. Example: index 2 with 1 gives 1 / 0.3048 * 12, about

@@ -87,7 +87,7 @@ Partial Public Class TFCrackRSDimForm
                     ' The first overlap found ends the check. False is returned only when no strip
                     ' and no other opening overlaps, and with n_reg = 0 only the four strips are
                     ' tested.
-                    ReleaseGdi(gra, path, reg)
+                    release_regions(gra, path, reg)
                     Return True
 
                 Else
@@ -98,7 +98,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
-        ReleaseGdi(gra, path, reg)
+        release_regions(gra, path, reg)
         Return bl
 
 
@@ -171,7 +171,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
-                    ReleaseGdi(gra, path, reg)
+                    release_regions(gra, path, reg)
                     Return True
 
                 Else
@@ -182,7 +182,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
-        ReleaseGdi(gra, path, reg)
+        release_regions(gra, path, reg)
         Return bl
 
     End Function
@@ -252,7 +252,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
-                    ReleaseGdi(gra, path, reg)
+                    release_regions(gra, path, reg)
                     Return True
 
                 Else
@@ -263,7 +263,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
-        ReleaseGdi(gra, path, reg)
+        release_regions(gra, path, reg)
         Return bl
 
     End Function
@@ -333,7 +333,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
-                    ReleaseGdi(gra, path, reg)
+                    release_regions(gra, path, reg)
                     Return True
 
                 Else
@@ -344,7 +344,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
-        ReleaseGdi(gra, path, reg)
+        release_regions(gra, path, reg)
         Return bl
 
     End Function
@@ -415,7 +415,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
-                    ReleaseGdi(gra, path, reg)
+                    release_regions(gra, path, reg)
                     Return True
 
                 Else
@@ -426,7 +426,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
-        ReleaseGdi(gra, path, reg)
+        release_regions(gra, path, reg)
         Return bl
 
     End Function
@@ -496,7 +496,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
-                    ReleaseGdi(gra, path, reg)
+                    release_regions(gra, path, reg)
                     Return True
 
                 Else
@@ -507,7 +507,7 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
-        ReleaseGdi(gra, path, reg)
+        release_regions(gra, path, reg)
         Return bl
 
     End Function
@@ -577,7 +577,7 @@ Partial Public Class TFCrackRSDimForm
                 reg(i).Intersect(reg1)
                 If reg(i).IsEmpty(gra) = False Then
 
-                    ReleaseGdi(gra, path, reg)
+                    release_regions(gra, path, reg)
                     Return True
 
                 Else
@@ -588,18 +588,10 @@ Partial Public Class TFCrackRSDimForm
 
         Next
 
-        ReleaseGdi(gra, path, reg)
+        release_regions(gra, path, reg)
         Return bl
 
     End Function
-
-    Private Sub ReleaseGdi(ByVal gra As Graphics, ByVal path As Drawing2D.GraphicsPath, ByVal reg() As Region)
-        For Each r As Region In reg
-            If r IsNot Nothing Then r.Dispose()
-        Next
-        path.Dispose()
-        gra.Dispose()
-    End Sub
 
 
     ''' <summary>
