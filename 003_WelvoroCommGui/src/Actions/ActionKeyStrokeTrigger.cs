@@ -123,7 +123,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// </summary>
         public override bool IsMatch( CommandEventArgs args ) {
             if ( args.CommandName == "KeyStrokeAction" && args.Data is Dictionary<string, object> && !args.Handled ) {
-                Dictionary<string, object> data         = ( Dictionary<string, object> ) args.Data;
+                Dictionary<string, object> data         = args.Data;
                 // Collects the names of failed matches for checkArgs; the list is thrown away
                 // after the call.
                 List<string>               matchfailure = new List<string>();

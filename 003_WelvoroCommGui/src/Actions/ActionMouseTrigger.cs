@@ -30,8 +30,8 @@ namespace Welvoro.Comm.Gui.Actions {
         /// MouseActions throws an invalid cast instead of returning false.
         /// </summary>
         public override bool IsMatch( CommandEventArgs args ) {
-            return args.CommandName == "MouseAction" && args.Data is Dictionary<string, object> && ((Dictionary<string, object>)args.Data).ContainsKey("MouseType") &&
-                   ((MouseActions)((Dictionary<string, object>)args.Data)["MouseType"]) == MouseActionsType;
+            return args.CommandName == "MouseAction" && args.Data is Dictionary<string, object> && args.Data.ContainsKey("MouseType") &&
+                   ((MouseActions)args.Data["MouseType"]) == MouseActionsType;
         }
 
         /// <summary>

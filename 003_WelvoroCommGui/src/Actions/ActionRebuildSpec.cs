@@ -31,8 +31,8 @@ namespace Welvoro.Comm.Gui.Actions {
             // before the redo; Data must be a string-keyed dictionary or the cast throws.
             context.CurrentNode = this;
 
-            foreach( string s in ( ( Dictionary<string, object> ) args.Data ).Keys ) {
-                context.AddDataItem( s, ( ( Dictionary<string, object> ) args.Data )[s] );
+            foreach( string s in args.Data.Keys ) {
+                context.AddDataItem( s, args.Data[s] );
 			}
 			ICommBase target = GetTarget( args );
             if (target is IViewSpec) {

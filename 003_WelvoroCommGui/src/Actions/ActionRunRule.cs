@@ -41,7 +41,7 @@ namespace Welvoro.Comm.Gui.Actions {
         public override bool IsMatch(CommandEventArgs args) {
             // Matches only when the command data is a dictionary whose "RuleAction" entry equals
             // this action's Name, so several rules can share the "RunRule" command.
-            var data = args.Data as Dictionary<string, object>;
+            var data = args.Data;
             var isMatch = args.CommandName == CommandKey && 
                 (data != null && data.ContainsKey("RuleAction") && this.Name == (string)data["RuleAction"]);
             return isMatch;

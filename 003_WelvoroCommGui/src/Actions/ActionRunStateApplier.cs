@@ -37,7 +37,7 @@ namespace Welvoro.Comm.Gui.Actions {
             context.AddObjectItem("ViewSpec", targetSpec);
             // Data is assumed to be a dictionary; a missing "RuleAction" is set to empty before
             // all entries are copied in.
-            var data = args.Data as Dictionary<string, object>;
+            var data = args.Data;
             if (data.ContainsKey("RuleAction")) {
                 context.AddDataItem("RuleAction", data["RuleAction"]);
             }

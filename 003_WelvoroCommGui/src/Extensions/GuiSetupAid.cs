@@ -909,7 +909,7 @@ namespace Welvoro.Comm.Gui.Extensions
       // Editors whose proxy is not an editor proxy are always treated as not synching.
       if (proxy is IEditorProxy)
       {
-        return ((IEditorProxy)proxy as IEditorProxy).IsSynchronize;
+        return ((IEditorProxy)proxy).IsSynchronize;
       }
 
       return false;
@@ -933,7 +933,7 @@ namespace Welvoro.Comm.Gui.Extensions
       IControlProxy proxy = GetViewSpec(context).ControlProxy;
       if (proxy is IEditorProxy)
       {
-        ((IEditorProxy)proxy as IEditorProxy).IsSynchronize = m_isSynching;
+        ((IEditorProxy)proxy).IsSynchronize = m_isSynching;
       }
     }
 
@@ -1486,7 +1486,7 @@ namespace Welvoro.Comm.Gui.Extensions
           bSuspended = true;
         }
       }
-      else if ((view is RadioButtonViewSpec) && ((args.CommandName == "Checked") || ((args.CommandName == "ValueChanged") && (String.IsNullOrEmpty((String)(((Dictionary<string, Object>)args.Data)["ValueChanged"]))))))
+      else if ((view is RadioButtonViewSpec) && ((args.CommandName == "Checked") || ((args.CommandName == "ValueChanged") && (String.IsNullOrEmpty((String)(args.Data["ValueChanged"]))))))
       {
       }
       else if ((view is BooleanViewSpec) && (args.CommandName == "Checked"))
@@ -1520,9 +1520,9 @@ namespace Welvoro.Comm.Gui.Extensions
         args.Context.AddDataItem("ViewCommandName", args.CommandName);
         // Missing event data keys fall back to an empty string so scripts always find these
         // context items.
-        args.Context.AddDataItem("ValueOfViewThatChanged", ((Dictionary<string, Object>)args.Data).ContainsKey("ValueChanged") ? ((Dictionary<string, Object>)args.Data)["ValueChanged"] : "");
-        args.Context.AddDataItem("OriginalValueOfViewThatChanged", ((Dictionary<string, Object>)args.Data).ContainsKey("OriginalValue") ? ((Dictionary<string, Object>)args.Data)["OriginalValue"] : "");
-        args.Context.AddDataItem("OriginalDataValueOfViewThatChanged", ((Dictionary<string, Object>)args.Data).ContainsKey("TargetValueBeforeChange") ? ((Dictionary<string, Object>)args.Data)["TargetValueBeforeChange"] : "");
+        args.Context.AddDataItem("ValueOfViewThatChanged", args.Data.ContainsKey("ValueChanged") ? args.Data["ValueChanged"] : "");
+        args.Context.AddDataItem("OriginalValueOfViewThatChanged", args.Data.ContainsKey("OriginalValue") ? args.Data["OriginalValue"] : "");
+        args.Context.AddDataItem("OriginalDataValueOfViewThatChanged", args.Data.ContainsKey("TargetValueBeforeChange") ? args.Data["TargetValueBeforeChange"] : "");
         args.Context.AddDataItem("PathOfViewThatChanged", view.Path);
         args.Context.AddDataItem("DataPathOfViewThatChanged", view.DataPath);
         // An unchecked radio button takes no part in validate and apply; only a checked one does,

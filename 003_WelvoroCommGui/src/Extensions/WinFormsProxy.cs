@@ -1909,8 +1909,8 @@ namespace Welvoro.Comm.Gui.Extensions
 			ViewSpec.FireKeyStrokeAction(Interfaces.KeyStrokeActions.KeyUp, results, true);
 			// KeyAllUp fires only when Shift, Alt and Control are all clear at this release.
 			if (results.ContainsKey("KeyShift") && (bool)results["KeyShift"] == false
-				&& (bool)results.ContainsKey("KeyAlt") && (bool)results["KeyAlt"] == false
-				&& (bool)results.ContainsKey("KeyControl") && (bool)results["KeyControl"] == false)
+				&& results.ContainsKey("KeyAlt") && (bool)results["KeyAlt"] == false
+				&& results.ContainsKey("KeyControl") && (bool)results["KeyControl"] == false)
 			{
 				ViewSpec.FireKeyStrokeAction(Interfaces.KeyStrokeActions.KeyAllUp, results, true);
 			}

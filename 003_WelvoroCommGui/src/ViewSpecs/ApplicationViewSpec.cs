@@ -540,7 +540,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // kept.
             if (!prefs.HasPreference("General", Name, context))
             {
-                var sa = (IStateApplierContainer)CreateStateApplier(context, false, true);
+                var sa = CreateStateApplier(context, false, true);
                 sa.Name = Name;
                 prefs.AddPreferenceObject("General", sa, false, context);
             }

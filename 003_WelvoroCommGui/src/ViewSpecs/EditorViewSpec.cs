@@ -798,7 +798,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     var srcDefaults = (IDefaultId)src;
                     var prefsLib = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
                     var defaultsStateApplier = (DefaultsStateApplier)((IStateApplierSpecSystem)context.CurrentApplication["StateAppliers"])["Defaults"];
-                    var props = ((DefaultsStateApplier)defaultsStateApplier).GetDefaultProperties(src.FullType, GetDefaultTestProperties(src));
+                    var props = defaultsStateApplier.GetDefaultProperties(src.FullType, GetDefaultTestProperties(src));
 
                     // The editor is shown as the default only when the default stored for this
                     // type and these test values carries the source's own GUID.
@@ -1215,7 +1215,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
             if (!String.IsNullOrEmpty(Rules) && context.CurrentApplication.Contains("Rules"))
             {
-                var rules = ((string)Rules).Split(',');
+                var rules = Rules.Split(',');
 
                 foreach (var rule in rules)
                 {

@@ -75,7 +75,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     {
                         if (null != aid)
                         {
-                            ((IViewSpec)aid.GetViewSpec(args.Context)).Rebuild(args.Context, true);
+                            aid.GetViewSpec(args.Context).Rebuild(args.Context, true);
                         }
                     }
                     else if (sender.Name == "RunRefreshValues")

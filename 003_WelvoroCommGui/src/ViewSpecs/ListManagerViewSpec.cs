@@ -501,7 +501,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
          {    
             if (args.CommandName=="MouseAction")
             {
-               MouseActions mouse = (MouseActions)((Dictionary<string, object>)args.Data)["MouseType"];
+               MouseActions mouse = (MouseActions)args.Data["MouseType"];
                if (SelectedId != m_lineItems.SelectedId &&( mouse == MouseActions.LeftRelease || mouse == MouseActions.RightRelease))
                {
                   SelectedId = m_lineItems.SelectedId;

@@ -41,8 +41,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs {
                 var list = (IntegerListComm)data[0];
                 // The first two atoms of the list must be IntegerComm, main index first and sub
                 // index second. A shorter list throws.
-                MainIndex = ((IntegerComm)list.Atoms[0]).Value;
-                SubIndex = ((IntegerComm)list.Atoms[1]).Value;
+                MainIndex = list.Atoms[0].Value;
+                SubIndex = list.Atoms[1].Value;
             }
 
             // Events are detached while the radios are re-checked, so the programmatic changes do

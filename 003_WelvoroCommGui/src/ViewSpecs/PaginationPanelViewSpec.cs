@@ -244,7 +244,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 // Args.Data must be a dictionary holding a string under "SortField", as
                 // FireSortColumnPressed builds it.
-                string sortField = (string)((Dictionary<string, object>)args.Data)["SortField"];
+                string sortField = (string)args.Data["SortField"];
 
                 // Pressing the current sort column flips the direction. Pressing a different
                 // column sorts it ascending.

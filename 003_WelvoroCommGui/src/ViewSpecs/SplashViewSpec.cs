@@ -193,7 +193,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 // The data must be a Dictionary<string, object> with a string "AppStatus" entry;
                 // otherwise the cast or lookup throws.
-                this.CurrentStatus = (string) ((Dictionary<string, object>)args.Data)["AppStatus"];
+                this.CurrentStatus = (string) args.Data["AppStatus"];
                 // The status change shows only after this refresh, because the setter only stores
                 // the value.
                 this.RefreshValues(args.Context, true);

@@ -574,7 +574,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
                 else
                 {
-                    onVal = m_defaultViewSpec.ProxyRawValue is bool ? (bool)m_defaultViewSpec.ProxyRawValue : ((string)m_defaultViewSpec.ProxyStringValue).ParseStringToBool();
+                    onVal = m_defaultViewSpec.ProxyRawValue is bool ? (bool)m_defaultViewSpec.ProxyRawValue : m_defaultViewSpec.ProxyStringValue.ParseStringToBool();
                 }
 
                 // While the option is on, every collected input is disabled.

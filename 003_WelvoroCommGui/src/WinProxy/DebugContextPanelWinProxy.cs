@@ -163,7 +163,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 			m_selectedComm = ViewSpec;
 			if (selectedComm.Count > 0)
 			{
-				m_selectedComm = (ICommBase)selectedComm[0];
+				m_selectedComm = selectedComm[0];
 			}
 
 			base.Refresh();

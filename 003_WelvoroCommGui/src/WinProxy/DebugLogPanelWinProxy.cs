@@ -126,7 +126,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             CommPropertyCtrl l_propCtrl = m_control as CommPropertyCtrl;
             if (data.Count > 0 && l_propCtrl != null)
             {
-               l_propCtrl.PropertyView.SelectedObject = (ICommBase)data[0];
+               l_propCtrl.PropertyView.SelectedObject = data[0];
             }
         }
 

@@ -186,7 +186,7 @@ namespace Welvoro.Comm.Gui.WinProxy {
             // Children after the second are still added to Panel2 and replace the stored second
             // child.
             if (this.m_child1 == null) {
-                this.m_child1 = child as Interfaces.IControlProxy;
+                this.m_child1 = child;
                 ctrl = (Control)this.m_child1.RawControl;
 
                 split.Panel1.Controls.Add(ctrl);
@@ -194,7 +194,7 @@ namespace Welvoro.Comm.Gui.WinProxy {
                 return;
             }
 
-            this.m_child2 = child as Interfaces.IControlProxy;
+            this.m_child2 = child;
             Control ctrl2 = (Control)this.m_child2.RawControl;
 
             split.Panel2.Controls.Add(ctrl2);

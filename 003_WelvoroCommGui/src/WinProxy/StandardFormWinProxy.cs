@@ -361,7 +361,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 } 
                 #endregion
 
-                FormWinProxy p = (StandardFormWinProxy)this;
+                FormWinProxy p = this;
                 string text = ((FormViewSpec)ViewSpec).CurrentTitle;
                 p.Label = text;
                 winForm.Text = p.Label;

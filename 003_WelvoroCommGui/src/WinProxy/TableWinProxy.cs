@@ -71,7 +71,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 						// When line numbers are shown, column 0 is the auto-increment id, so the
 						// record id is read from cell 1.
 						int 
-							idOffset = (int) 
+							idOffset = 
 							(((TableViewSpec) ViewSpec).
 								ShowLineNumbers ? 1 : 0);
 
@@ -374,7 +374,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 			if((grid.SelectedRows.Count > 0) && 
 			   (grid.SelectedRows[0].Cells.Count > 0))
 			{
-				int idOffset = (int) (((TableViewSpec) ViewSpec).
+				int idOffset = (((TableViewSpec) ViewSpec).
 				                       ShowLineNumbers ? 1 : 0);
 
 				var id = (string) ((ExtendedDataGridView) sender).
