@@ -53,8 +53,7 @@ namespace Welvoro.Comm.Gui.Actions {
         }
 
         public override bool IsMatch(CommandEventArgs args) {
-            var isMatch = args.CommandName == CommandKey;
-            return isMatch;
+            return args.CommandName == CommandKey;
         }
         /// <summary>
         /// The sender is read as an IViewSpec whose DataPath locates the data object in the command

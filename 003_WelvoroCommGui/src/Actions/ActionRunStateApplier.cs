@@ -23,8 +23,7 @@ namespace Welvoro.Comm.Gui.Actions {
         /// <param name="args">The <see cref="CommandEventArgs"/> instance containing the event data.</param>
         /// <returns><c>true</c> if the specified <see cref="CommandEventArgs"/> args is match; otherwise, <c>false</c>.</returns>
         public override bool IsMatch(CommandEventArgs args) {
-            var isMatch = args.CommandName == CommandKey;
-            return isMatch;
+            return args.CommandName == CommandKey;
         }
         /// <summary>
         /// Runs the Action command.

@@ -18,8 +18,7 @@ namespace Welvoro.Comm.Gui.Actions {
             var comm = args.ResolveTargets().FirstOrDefault();
             var isMatch1 = comm == this.Parent;
             var isMatch2 = args.CommandName == CommandKey;
-            var isMatch = isMatch1 && isMatch2;
-            return isMatch;
+            return isMatch1 && isMatch2;
         }
 
         /// <summary>

@@ -75,8 +75,7 @@ namespace Welvoro.Comm.Gui.Extensions
         /// </summary>
         protected RootNodeViewSpec getNewRootNode(ICommContext context)
         {
-            RootNodeViewSpec root = new RootNodeViewSpec() { Name = "RootSpec" };
-            return root;
+            return new RootNodeViewSpec() { Name = "RootSpec" };
         }
 
         /// <summary>

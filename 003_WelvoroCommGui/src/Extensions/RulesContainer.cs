@@ -131,8 +131,7 @@ namespace Welvoro.Comm.Gui.Extensions
             IRuleAction ruleComm = (IRuleAction)rule;
             Dictionary<string, object> data = new Dictionary<string, object>();
             data["RuleAction"] = action;
-            CommandEventArgs args = new CommandEventArgs("RunRule", target, context, data);
-            return args;
+            return new CommandEventArgs("RunRule", target, context, data);
         }
     }
 }

@@ -561,8 +561,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // Builds a three-level label map: root tree node label, then child labels, then
             // grandchild labels.
             List<CBPair<string, List<CBPair<string, List<string>>>>> filterMap = new List<CBPair<string, List<CBPair<string, List<string>>>>>();
-            var x = this.GetCommChildren<ITreeNodeViewSpec>(false);
-            foreach (ITreeNodeViewSpec tree in x)
+            foreach (ITreeNodeViewSpec tree in this.GetCommChildren<ITreeNodeViewSpec>(false))
             {
                 CBPair<string, List<CBPair<string, List<string>>>> parentMap = new CBPair<string,List<CBPair<string,List<string>>>>();
                 parentMap.First = tree.Label;

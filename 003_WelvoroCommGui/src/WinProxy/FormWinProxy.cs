@@ -971,8 +971,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         private IScreenManagerComm getScreenManager()
         {
-            IScreenManagerComm mgr = ViewSpec.CurrentContext.CurrentApplication.Session.ScreenManager;
-            return mgr;
+            return ViewSpec.CurrentContext.CurrentApplication.Session.ScreenManager;
         }
         private string getScreenSetName()
         {
