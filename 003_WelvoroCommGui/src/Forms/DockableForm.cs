@@ -14,7 +14,7 @@ namespace Welvoro.Comm.Gui.Forms
 	/// </summary>
 	public class DockableForm : DockContent, IWindowUpdate
 	{
-		static int m_mycount = 0;
+		static int m_visibleChangedCount = 0;
 
 		/// <summary>
 		/// Required designer variable.
@@ -59,7 +59,7 @@ namespace Welvoro.Comm.Gui.Forms
 		}
 		private void DockableForm_VisibleChanged(object sender, EventArgs e)
 		{
-			m_mycount++;
+			m_visibleChangedCount++;
 		}
 
 
