@@ -98,7 +98,7 @@ namespace Welvoro.Comm.Gui.UtilityControls
                 : DaylightTheme.InkMuted;
             // The strong font is used only at the default 8.25-point size, so a custom font the
             // host has set is kept on the selected tab.
-            var font = selected && Font.Size == 8.25f ? DaylightTheme.Strong : Font;
+            var font = selected && Font.Size == DaylightTheme.BodySize ? DaylightTheme.Strong : Font;
             TextRenderer.DrawText(graphics, page.Text, font, tab, foreground, TextFlags);
 
             if (selected && Focused && ShowFocusCues)
