@@ -190,8 +190,7 @@ namespace Welvoro.Comm.Gui.WinProxy {
 						};
 			}
 
-			IViewSpec thisVs = ViewSpec;
-			IDynamicMenuItem dynamicItem = thisVs as IDynamicMenuItem;
+			IDynamicMenuItem dynamicItem = ViewSpec as IDynamicMenuItem;
 			if (dynamicItem != null)
 			{
 						// A placeholder child makes the item show a submenu arrow and raise
