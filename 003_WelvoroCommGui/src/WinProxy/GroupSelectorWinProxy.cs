@@ -232,8 +232,8 @@ namespace Welvoro.Comm.Gui.WinProxy
                 {
                     // Only the selected radio ends up checked, whatever state the panel held
                     // before.
-                    bool check = radio != selected;
-                    radio.Checked = !check;
+                    bool unselected = radio != selected;
+                    radio.Checked = !unselected;
                 }
             }
             else
