@@ -136,7 +136,7 @@ namespace Welvoro.Comm.Gui.Test
             Assert.IsNotNull(spec, path);
             Assert.IsNotNull(spec.ControlProxy, path + " has no control");
             Assert.IsInstanceOfType(spec.ControlProxy.RawControl, typeof(T), path);
-            return (T)(object)spec.ControlProxy.RawControl;
+            return (T)spec.ControlProxy.RawControl;
         }
 
         [TestMethod]
