@@ -536,7 +536,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                 // reach here, and none of them act while the viewport is suspended.
                 ButtonViewSpec bvspec = (ButtonViewSpec)sender;
 
-                switch (((CommBase)bvspec).Name)
+                switch (bvspec.Name)
                 {
                     case "Print":
                         PrintImage();
@@ -556,33 +556,33 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
                     case "Toggle Outlines":
                         // Scribe
-                        Scribe = ((GuiSpec)bvspec).Checked;
+                        Scribe = bvspec.Checked;
                         break;
 
                     case "Toggle Perspective":
                         // The button is checked when perspective is shown, so the orthographic
                         // flag is its inverse.
-                        IsOrtho = !((GuiSpec)bvspec).Checked;
+                        IsOrtho = !bvspec.Checked;
                         break;
 
                     case "Toggle Lighting":
                         // get the toggle lighting
-                        HasLighting = ((GuiSpec)bvspec).Checked;
+                        HasLighting = bvspec.Checked;
                         // The shadow button is found as a sibling named "Toggle Shadows" under the
                         // same parent. Its Enabled state follows lighting.
-                        ButtonViewSpec toggleShadow = ((CommBase)bvspec).Parent["Toggle Shadows"] as ButtonViewSpec;
+                        ButtonViewSpec toggleShadow = bvspec.Parent["Toggle Shadows"] as ButtonViewSpec;
 
                         if (HasLighting)
-                            ((GuiSpec)toggleShadow).Enabled = true;
+                            toggleShadow.Enabled = true;
                         else
-                            ((GuiSpec)toggleShadow).Enabled = false;
+                            toggleShadow.Enabled = false;
                         // Shadows are cleared on every lighting toggle, including when lighting is
                         // turned back on. The user has to turn shadows on again.
                         HasShadows = false;
                         break;
 
                     case "Toggle Shadows":
-                        HasShadows = ((GuiSpec)bvspec).Checked;
+                        HasShadows = bvspec.Checked;
                         break;
 
                     case "Undo":
@@ -611,12 +611,12 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             {
                 ButtonViewSpec menu = (ButtonViewSpec)sender;
 
-                if (((CommBase)menu).Name == "View")
+                if (menu.Name == "View")
                 {
                     // The selected menu item is resolved from its GUID, and its Name picks the
                     // view.
                     string viewMenuItemGuid = menu.SelectedId;
-                    string viewId = ((CommBase)(SearchManager.Instance.GetGuidById<MenuItemViewSpec>(viewMenuItemGuid, args.Context))).Name;
+                    string viewId = SearchManager.Instance.GetGuidById<MenuItemViewSpec>(viewMenuItemGuid, args.Context).Name;
 
                     switch (viewId)
                     {
@@ -936,7 +936,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                     bool removeParentItem = true;
                                                     foreach (IGeometryComm child in children4Parent)
                                                     {
-                                                        if (!(listGeomGuids.Contains(((IGuidComm)child).GUID)))
+                                                        if (!(listGeomGuids.Contains(child.GUID)))
                                                         {
                                                             removeParentItem = false;
                                                             break;
@@ -949,7 +949,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                         // therefore, remove all children in parent list that have the same parent
                                                         foreach (IGeometryComm child in children4Parent)
                                                         {
-                                                            removeFromListItemsInDontMoveList.Add(((IGuidComm)child).GUID);
+                                                            removeFromListItemsInDontMoveList.Add(child.GUID);
                                                         }
 
                                                     }
@@ -972,13 +972,13 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                         
                                                         foreach (IGeometryComm child in children4Parent)
                                                         {
-                                                            if (!listGeomGuids.Contains(((IGuidComm)child).GUID))
+                                                            if (!listGeomGuids.Contains(child.GUID))
                                                             {
                                                                 removeParentItem = false;
                                                                 // Outside perspective, only the duct itself is marked here. The sibling
                                                                 // loop stops at the first sibling outside the box.
                                                                 if (m_initialView != StandardView.Perspective)
-                                                                    removeFromListItemsInDontMoveList.Add(((IGuidComm)geom).GUID) ;
+                                                                    removeFromListItemsInDontMoveList.Add(geom.GUID) ;
                                                                 break;
                                                             }
                                                         }
@@ -994,7 +994,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                             // therefore, remove all children in parent list that have the same parent
                                                             foreach (IGeometryComm child in children4Parent)
                                                             {
-                                                                removeFromListItemsInDontMoveList.Add(((IGuidComm)child).GUID);// remove the child
+                                                                removeFromListItemsInDontMoveList.Add(child.GUID);// remove the child
                                                             }
                                                         }
                                                     }
@@ -1003,16 +1003,16 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                     {
                                                         // In perspective, the missing parent and siblings
                                                         // are added so the whole duct family gets selected.
-                                                        if (!((listGeomGuids).Contains(((IGuidComm)(parent)).GUID)))
+                                                        if (!((listGeomGuids).Contains(parent.GUID)))
                                                         {
-                                                            parentEndPtItemsLeftInList.Add(((IGuidComm)parent).GUID);
+                                                            parentEndPtItemsLeftInList.Add(parent.GUID);
                                                         }
 
                                                         foreach (IGeometryComm child in children4Parent)
                                                         {
-                                                            if (!listGeomGuids.Contains(((IGuidComm)child).GUID)) 
+                                                            if (!listGeomGuids.Contains(child.GUID)) 
                                                             {
-                                                                parentEndPtItemsLeftInList.Add(((IGuidComm)child).GUID);
+                                                                parentEndPtItemsLeftInList.Add(child.GUID);
                                                             }
                                                         }
 
@@ -1044,12 +1044,12 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
 
                                                     foreach(IGeometryComm comm in children4Parent)
                                                     {
-                                                        if (!listGeomGuids.Contains((((IGuidComm)comm).GUID))) 
-                                                        removeIsolatedSelectmentDuctItemsInAisle.Add(((IGuidComm)comm).GUID);
+                                                        if (!listGeomGuids.Contains(comm.GUID)) 
+                                                        removeIsolatedSelectmentDuctItemsInAisle.Add(comm.GUID);
                                                     }
 
-                                                    if(!listGeomGuids.Contains(((IGuidComm)parent).GUID))
-                                                        removeIsolatedSelectmentDuctItemsInAisle.Add(((IGuidComm)parent).GUID);
+                                                    if(!listGeomGuids.Contains(parent.GUID))
+                                                        removeIsolatedSelectmentDuctItemsInAisle.Add(parent.GUID);
                                                 }
                                             }
                                             foreach (string item in removeIsolatedSelectmentDuctItemsInAisle)
