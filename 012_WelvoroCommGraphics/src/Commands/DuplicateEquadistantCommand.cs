@@ -52,7 +52,7 @@ namespace Welvoro.Comm.Graphics.Commands
             {
                 foreach (IDocumentComm idoc in selections[key])
                 {
-                    ICommBase comm = (ICommBase)idoc;
+                    ICommBase comm = idoc;
 
                     // The copy keeps the source object's name.
                     IDocumentComm newIdoc = (IDocumentComm)comm.Duplicate(comm.Name);

@@ -353,7 +353,7 @@ namespace Welvoro.Comm.Graphics.Setup
                     m_lastParent = legacyGeomDoc.Parent;
                     if (m_lastParent != null)
                     {
-                        m_lastParent.Remove(m_currentDoc as ICommBase);
+                        m_lastParent.Remove(m_currentDoc);
                     }
 
                     // Legacy data is kept unless the environment variable is set to exactly "0";

@@ -263,16 +263,16 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
             m_package = context.CurrentApplication.Session.CurrentContext.CurrentPackage;
             m_package.Add(comm);
             m_Comms.Add(comm);
-            IViewSpec checkBox = GuiSpecManager.Instance.GetView((ICommBase)comm, parent);
+            IViewSpec checkBox = GuiSpecManager.Instance.GetView(comm, parent);
             checkBox.CurrentContext = context;
             // The path ends in the package name and the comm name, which binds the checkbox to the
             // BoolComm just added.
-            checkBox.DataPath = DataPath + "/" + ((ICommBase)m_package).Name + "/" + controlName;
+            checkBox.DataPath = DataPath + "/" + m_package.Name + "/" + controlName;
             checkBox.Label = controlLabel;
-            ((IGuiSpec)checkBox).Alignment = AlignmentTypes.AnchorLeftTopRight;
-            ((IGuiSpec)checkBox).Height = 7; ((IGuiSpec)checkBox).MaximumHeight = 7;
-            ((IGuiSpec)checkBox).BottomMargin = 0; ((IGuiSpec)checkBox).TopMargin = 0;
-            ((IGuiSpec)checkBox).TopPadding = 0; ((IGuiSpec)checkBox).BottomPadding = 0;
+            checkBox.Alignment = AlignmentTypes.AnchorLeftTopRight;
+            checkBox.Height = 7; checkBox.MaximumHeight = 7;
+            checkBox.BottomMargin = 0; checkBox.TopMargin = 0;
+            checkBox.TopPadding = 0; checkBox.BottomPadding = 0;
 
             return (BooleanViewSpec)checkBox;
         }

@@ -698,7 +698,7 @@ namespace Welvoro.Comm.Graphics.WinProxy
                 float topMargin = e.MarginBounds.Top;
                 float width = e.MarginBounds.Width;
                 float pageWidth = width / (m_screenImage.Width * 100f / m_screenImage.HorizontalResolution);
-                float height = (float) m_screenImage.Height / (float)m_screenImage.Width;
+                float height = (float) m_screenImage.Height / m_screenImage.Width;
                 e.Graphics.DrawImage(m_screenImage, leftMargin, topMargin, width, width * height);
                 m_screenImage.Dispose();
             }
