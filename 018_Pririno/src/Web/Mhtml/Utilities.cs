@@ -95,8 +95,7 @@ namespace Pririno.Web.Mhtml
         public static String GetResolutionPattern(String patternName)
         {
             ResourceManager rm = new ResourceManager("Pririno.MhtmlLib.LinkMatchPatterns",Assembly.GetExecutingAssembly());
-            String rString = rm.GetString(patternName);
-            return rString;
+            return rm.GetString(patternName);
         }
     }
 }

@@ -107,8 +107,7 @@ namespace Pririno.MhtmlLib.Media.Handlers
 				{
 					// The chosen handler's result is returned as is, even if it is null; later
 					// handlers are not tried.
-					ArtifactBase artifact = mhi.Handler.CreateArtifact(webResponse);
-					return artifact;
+					return mhi.Handler.CreateArtifact(webResponse);
 				}
 			}
 
