@@ -86,10 +86,10 @@ namespace Welvoro.RSFLib
                     if (exitCode != 0)
                         continue;
 
-				    String[] projects;
+				    String[] jobs;
                     try
                     {
-                        exitCode = msgApiService.jobList(SessionId, curProjectId, curQueueId, curAppId, 0, out projects);
+                        exitCode = msgApiService.jobList(SessionId, curProjectId, curQueueId, curAppId, 0, out jobs);
                     }
                     catch
                     {
@@ -100,7 +100,7 @@ namespace Welvoro.RSFLib
                     {
                         try
                         {
-                            theProjectJobsCount = projects.Length;
+                            theProjectJobsCount = jobs.Length;
                         }
                         catch
                         {
@@ -117,7 +117,7 @@ namespace Welvoro.RSFLib
 
                     for (int j = 0; j < theProjectJobsCount; j++)
                     {
-                        JobInfoStruct jis = msgApiService.jobInfo(SessionId, Convert.ToInt32(projects[j]));
+                        JobInfoStruct jis = msgApiService.jobInfo(SessionId, Convert.ToInt32(jobs[j]));
                         if (jis.status != 0)
                         {
                             // One failed jobInfo ends the whole listing and returns only the
