@@ -443,7 +443,7 @@ namespace Welvoro.RSFLib
         {
             ArrayList AR = new ArrayList();
             String[] Filenames = null;
-            int projectsCount = 0;
+            int filesCount = 0;
 
             try
             {
@@ -463,16 +463,16 @@ namespace Welvoro.RSFLib
 
             try
             {
-                projectsCount = Filenames.Length;
+                filesCount = Filenames.Length;
             }
             catch (NullReferenceException e)
             {
                 // A null name array gives -1, so the loop is skipped and an empty list is
                 // returned.
-                projectsCount = -1;
+                filesCount = -1;
             }
          
-            for (int i = 0; i < projectsCount; i++)
+            for (int i = 0; i < filesCount; i++)
             {
                     AR.Add(Filenames[i]);
             }
