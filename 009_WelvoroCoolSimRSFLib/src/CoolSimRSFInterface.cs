@@ -146,7 +146,7 @@ namespace Welvoro.CoolSimRSFLib
                         s[i] = FilesToDownload.GetByIndex(i).ToString();
                     }
 
-                    var result = Convert.FromBase64String(m_CoolSimService.downloadFile(Username, ProjectId, s[i].ToString()));
+                    var result = Convert.FromBase64String(m_CoolSimService.downloadFile(Username, ProjectId, s[i]));
                     // File.Create overwrites any existing file of that name.
                     var stream = File.Create(WorkingDir + s[i], result.Length);
                     stream.Write(result, 0, result.Length);
@@ -181,7 +181,7 @@ namespace Welvoro.CoolSimRSFLib
                         s[i] = FilesToDownload.GetByIndex(i).ToString();
                     }
 
-                    var result = Convert.FromBase64String(m_CoolSimService.downloadFile_Post(UserName, ProjectId, s[i].ToString()));
+                    var result = Convert.FromBase64String(m_CoolSimService.downloadFile_Post(UserName, ProjectId, s[i]));
                     var stream = File.Create(WorkingDir + s[i], result.Length);
                     stream.Write(result, 0, result.Length);
                     stream.Close();
@@ -213,7 +213,7 @@ namespace Welvoro.CoolSimRSFLib
                     {
                         s[i] = FilesToDownload.GetByIndex(i).ToString();
                     }
-                    byte[] result = Convert.FromBase64String(m_CoolSimService.downloadFile_Energy(UserName, ProjectId, s[i].ToString()));
+                    byte[] result = Convert.FromBase64String(m_CoolSimService.downloadFile_Energy(UserName, ProjectId, s[i]));
                     System.IO.FileStream stream = System.IO.File.Create(WorkingDir + s[i], result.Length);
                     stream.Write(result, 0, result.Length);
                     stream.Close();
