@@ -234,22 +234,22 @@ namespace Welvoro.Comm.Graphics.ViewSpec
                 StringComm tempSecondObjGuid = new StringComm(SecondGeom.GUID);
                 if (!((GeometryComm)FirstGeom).AttachedObjectsList.Contains(tempSecondObjGuid)) 
                 {
-                    StringComm secondObjName = new StringComm(SecondGeom.GUID);
-                    ((GeometryComm)FirstGeom).AttachedObjectsList.Add(secondObjName);
+                    StringComm secondObjGuid = new StringComm(SecondGeom.GUID);
+                    ((GeometryComm)FirstGeom).AttachedObjectsList.Add(secondObjGuid);
 
                     // The EP list holds the resolved objects, while AttachedObjectsList holds only
                     // their GUID strings. The two lists grow together inside this block.
-                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(secondObjName.DisplayValue, context);
+                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(secondObjGuid.DisplayValue, context);
                     ((GeometryComm)FirstGeom).AttachedObjectsListForEP.Add(AttachedObject);
                 }
 
                 StringComm tempFirstObjGuid = new StringComm(FirstGeom.GUID);
                 if (!((GeometryComm)SecondGeom).AttachedObjectsList.Contains(tempFirstObjGuid)) 
                 {
-                    StringComm firstObjName = new StringComm(FirstGeom.GUID);
-                    ((GeometryComm)SecondGeom).AttachedObjectsList.Add(firstObjName);
+                    StringComm firstObjGuid = new StringComm(FirstGeom.GUID);
+                    ((GeometryComm)SecondGeom).AttachedObjectsList.Add(firstObjGuid);
 
-                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(firstObjName.DisplayValue, context);
+                    GeometryComm AttachedObject = (GeometryComm)SearchManager.Instance.GetGuidById(firstObjGuid.DisplayValue, context);
                     ((GeometryComm)SecondGeom).AttachedObjectsListForEP.Add(AttachedObject);
                 }
             }
