@@ -372,10 +372,10 @@ namespace Welvoro.Comm.Graphics.ViewSpec
                 return null;
             }
 
-            var BB = (CBTuple<DoubleTriple>)dict["FirstBoundingBox"];
-            var BB1 = (CBTuple<DoubleTriple>)dict["SecondBoundingBox"];
+            var firstBoundingBox = (CBTuple<DoubleTriple>)dict["FirstBoundingBox"];
+            var secondBoundingBox = (CBTuple<DoubleTriple>)dict["SecondBoundingBox"];
 
-            return new List<CBTuple<DoubleTriple>>() { BB, BB1 };
+            return new List<CBTuple<DoubleTriple>>() { firstBoundingBox, secondBoundingBox };
         }
 
         /// <summary>
