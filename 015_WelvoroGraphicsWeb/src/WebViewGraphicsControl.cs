@@ -894,7 +894,7 @@ namespace Welvoro.Graphics.Web
 
 					// Hover is timed only while no button is down and only once per entry; "enter"
 					// clears hoverRaised.
-					if ((int) down == 0 && !hoverRaised)
+					if (down == MouseButtons.None && !hoverRaised)
 					{
 						hoverTimer.Stop();
 						hoverTimer.Start();
