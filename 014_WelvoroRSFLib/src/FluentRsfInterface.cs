@@ -646,11 +646,8 @@ namespace Welvoro.RSFLib
         /// <returns></returns>
         public int Disconnect(string SessionId)
         {
-            int retValue = 0;
             // This is called on the proxy without a null check, so Login must have run first.
-            retValue = msgApiService.disconnect(SessionId);
-
-            return retValue;
+            return msgApiService.disconnect(SessionId);
         }
 
         /// <summary>
@@ -771,7 +768,6 @@ namespace Welvoro.RSFLib
                          string RSFapplication, string StackSize, int FluentCPUsToBeUsed, string FluentDimToBeUsed, string FluentJournalFileDir)
         {
             string theAppPars = null;
-            string curLabel= null;
 			int QueueId = 0;
             int labelJobId = 0;
             
@@ -822,10 +818,9 @@ namespace Welvoro.RSFLib
                 }
 
                 // RSF Create Job.
-                curLabel = labelProject;
                 // An exception here is swallowed and labelJobId stays 0. jobSubmit is still called
                 // with that id, and 0 is returned.
-                exitCode = msgApiService.jobCreate(SessionId, curProjectId, RSFapplication, theAppPars, curLabel, out labelJobId);
+                exitCode = msgApiService.jobCreate(SessionId, curProjectId, RSFapplication, theAppPars, labelProject, out labelJobId);
              }
             catch
             {
