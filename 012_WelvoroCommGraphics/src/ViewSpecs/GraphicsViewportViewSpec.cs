@@ -879,7 +879,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                             // inside the box. If one visible member lies
                                                             // outside, all of the group's members are dropped
                                                             // from the box result.
-                                                            bool aGroupIsHidden = true;
+                                                            bool allVisibleMembersInBox = true;
                                                             List<IGeometryGroup> groupChildren = geomGrp.GetAllItems();
                                                             foreach (IGeometryGroup child in groupChildren)
                                                             {
@@ -887,11 +887,11 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                                 if(childGeom.IsGeometryVisible)
                                                                 if (!listGeomGuids.Contains(child.DataPath.Value))
                                                                 {
-                                                                    aGroupIsHidden = false;
+                                                                    allVisibleMembersInBox = false;
                                                                     break;
                                                                 }
                                                             }
-                                                            if (!aGroupIsHidden)
+                                                            if (!allVisibleMembersInBox)
                                                             {
                                                                 foreach (IGeometryGroup child in groupChildren)
                                                                 {
