@@ -1033,7 +1033,7 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                         else
                                         {
                                             // For ducts, also select the rest of their end parent and its children
-                                            List<string> removeIsolatedSelectmentDuctItemsInAisle = new List<string>();
+                                            List<string> ductFamilyItemsToAdd = new List<string>();
                                             foreach(string currGuid in listGeomGuids)
                                             {
                                                 IGeometryComm currGeom = geomDoc.FindObject<IGeometryComm>(currGuid, args.Context);
@@ -1045,14 +1045,14 @@ namespace Welvoro.Comm.Graphics.ViewSpecs
                                                     foreach(IGeometryComm comm in children4Parent)
                                                     {
                                                         if (!listGeomGuids.Contains(comm.GUID)) 
-                                                        removeIsolatedSelectmentDuctItemsInAisle.Add(comm.GUID);
+                                                        ductFamilyItemsToAdd.Add(comm.GUID);
                                                     }
 
                                                     if(!listGeomGuids.Contains(parent.GUID))
-                                                        removeIsolatedSelectmentDuctItemsInAisle.Add(parent.GUID);
+                                                        ductFamilyItemsToAdd.Add(parent.GUID);
                                                 }
                                             }
-                                            foreach (string item in removeIsolatedSelectmentDuctItemsInAisle)
+                                            foreach (string item in ductFamilyItemsToAdd)
                                                  listGeomGuids.Add(item);
                                         }
 
