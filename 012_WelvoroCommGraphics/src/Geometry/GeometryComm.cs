@@ -1361,8 +1361,8 @@ namespace Welvoro.Comm.Graphics.Geometry
             if (GraphicsEngine == null || !IsGeometryActive)
                 return;
 
-            bool aseditng = IsSuspendingEngineUpdates;
-            if(!aseditng)
+            bool wasSuspendingUpdates = IsSuspendingEngineUpdates;
+            if(!wasSuspendingUpdates)
                 IsSuspendingEngineUpdates = true;
             repair(data, context);
             // Children are repaired only when this object is visible. Dead child GUIDs are removed
@@ -1410,7 +1410,7 @@ namespace Welvoro.Comm.Graphics.Geometry
                 Transform.Translation.Z.RangeMin = (range.First.Third);
                 Transform.Translation.Z.RangeMax = (range.Second.Third);
             }
-            if(!aseditng)
+            if(!wasSuspendingUpdates)
                 IsSuspendingEngineUpdates = false;
         }
         protected virtual void repair(Dictionary<string, object> data, ICommContext context)
