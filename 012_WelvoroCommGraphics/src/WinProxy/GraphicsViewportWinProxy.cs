@@ -67,12 +67,12 @@ namespace Welvoro.Comm.Graphics.WinProxy
             }
             set
             {
-                bool hraisedEvent = value != null;
+                bool hasEngine = value != null;
 
                 if (value != m_engine)
                     this.UnhookEngine();
 
-                if (hraisedEvent)
+                if (hasEngine)
                 {
                     m_engine = value;
                     this.InitializeEngine();
