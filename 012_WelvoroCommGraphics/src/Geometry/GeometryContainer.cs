@@ -207,9 +207,7 @@ namespace Welvoro.Comm.Graphics.Geometry {
     public virtual List<double> SnapTo(CBTriple<double> center,
       CBTriple<double> size, CBTriple<double> offset, CBTriple<double> gridSize,
       ICommContext context) {
-      List<double> ans = new List<double>();
-
-      return ans;
+      return new List<double>();
     }
 
     /// <summary>Set all contained geometries to have the passed geometry as
