@@ -38,7 +38,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"]) ).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
             return dt;
         }
@@ -71,7 +71,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-               ((MessageLibrary)( ( ICommBase)((IContainerComm)context.CurrentApplication)["Messages"])).AddLightException(ex, context);
+               ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
             return rows;
         }
@@ -96,7 +96,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"])).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
             return rows;
         }
@@ -125,7 +125,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"])).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
             return dt;
         }
@@ -155,7 +155,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"])).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
             return dt;
         }
@@ -190,7 +190,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"]) ).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
 
         }
@@ -231,7 +231,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"]) ).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
 
         }
@@ -326,7 +326,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"]) ).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
 
             return sqlScript;
@@ -381,7 +381,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"])).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
             // Compare regardless of case
             foreach (string needed in columns)
@@ -420,7 +420,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"])).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
             return guid;
         }
@@ -446,7 +446,7 @@ namespace Welvoro.Comm.Containers
             }
             catch (Exception ex)
             {
-                ((MessageLibrary)((ICommBase)((IContainerComm)context.CurrentApplication)["Messages"])).AddLightException(ex, context);
+                ((MessageLibrary)((IContainerComm)context.CurrentApplication)["Messages"]).AddLightException(ex, context);
             }
         }
 
