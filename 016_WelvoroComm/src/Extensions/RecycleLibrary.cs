@@ -237,7 +237,7 @@ namespace Welvoro.Comm.Extensions
                     // A removal is inverted by the add of what it brought back, known only now.
                     ICommBase restored = doSnapShot(sp, context);
                     if (restored != null)
-                        inverses.Add(new RLSnapShot(sp.SnapType == SnapShotType.Remove ? SnapShotType.Add : SnapShotType.AddVirtual, sp.SnapPathReferenceObject, ((ICommBase)PathComm.FindObject(sp.SnapPathReferenceObject, context)).GetRelativePath(restored, context), sp.SnapVirtualParent, sp.SnapDoForBoth, sp.SnapData, sp.PropertyInfo) { UndoOperation = sp.UndoOperation });
+                        inverses.Add(new RLSnapShot(sp.SnapType == SnapShotType.Remove ? SnapShotType.Add : SnapShotType.AddVirtual, sp.SnapPathReferenceObject, PathComm.FindObject(sp.SnapPathReferenceObject, context).GetRelativePath(restored, context), sp.SnapVirtualParent, sp.SnapDoForBoth, sp.SnapData, sp.PropertyInfo) { UndoOperation = sp.UndoOperation });
                 }
             }
             catch
@@ -280,7 +280,7 @@ namespace Welvoro.Comm.Extensions
             // reduce code paranoia, most applications check for NULL later and move on.
             ICommBase comm;
             IDocumentComm root;
-            comm = PathComm.FindObject(next.SnapPathReferenceObject, context) as ICommBase;
+            comm = PathComm.FindObject(next.SnapPathReferenceObject, context);
             root = comm is IDocumentComm ? comm.FindObject<IDocumentComm>(next.SnapPathToTarget, context) : null;
             // A missing target counts as success with no inverse, so the rest of the group still
             // runs.
@@ -422,7 +422,7 @@ namespace Welvoro.Comm.Extensions
             }
             ICommBase comm;
             IDocumentComm root;
-            comm = PathComm.FindObject(next.SnapPathReferenceObject, context) as ICommBase;
+            comm = PathComm.FindObject(next.SnapPathReferenceObject, context);
             if (!(comm is IDocumentComm))
                 return null;
 
