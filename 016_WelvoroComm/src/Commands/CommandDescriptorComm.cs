@@ -73,7 +73,7 @@ namespace Welvoro.Comm.Commands
 
             // The duplicate keeps the command's name; Copy returns it, while GetOriginal looks up
             // the live command by GUID.
-            m_original = (ICommandBase)((ICommBase)command).Duplicate(command.Name);
+            m_original = (ICommandBase)command.Duplicate(command.Name);
             this.Add(m_original);
         }
 

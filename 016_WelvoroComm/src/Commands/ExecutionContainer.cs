@@ -93,7 +93,7 @@ namespace Welvoro.Comm.Commands
             }
             set
             {
-                this["Expression"] = (ICommBase)value;
+                this["Expression"] = value;
             }
         }
         public IContainerComm PassedActions

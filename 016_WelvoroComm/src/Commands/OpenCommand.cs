@@ -113,7 +113,7 @@ namespace Welvoro.Comm.Commands
 				{
 					// Values set on the sender override this command's own properties; values that
 					// are not of the expected type are ignored.
-					ICommBase sen = sender as ICommBase;
+					ICommBase sen = sender;
 					object objDataPath = sen.GetPropertyOrAtomValue("DataPath", false);
 					if(objDataPath is string)
 					{
@@ -237,7 +237,7 @@ namespace Welvoro.Comm.Commands
 					// is detached and closed.
 					if (args.Context.CurrentApplication.IsRunningInDebugMode(args.Context))
 					{
-						args.Context.CurrentApplication.GetRecycleLibrary().RecycleObject((IGuidComm)((ICommBase)Package).Duplicate(Package.Name + " Copy"), args.Context);
+						args.Context.CurrentApplication.GetRecycleLibrary().RecycleObject((IGuidComm)Package.Duplicate(Package.Name + " Copy"), args.Context);
 					}
 
 					Package.DetachObject(true, args.Context);
