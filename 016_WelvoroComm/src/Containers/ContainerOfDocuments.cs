@@ -315,7 +315,7 @@ namespace Welvoro.Comm.Containers
       names.Sort();
       foreach (string childName in names) {
         IStateApplierContainer childTree = dict[childName].GetBrowsableTree(context);
-        ((IContainerComm)tree).Add((ICommBase)childTree);
+        tree.Add(childTree);
       }
       return tree;
     }

@@ -499,7 +499,7 @@ public abstract class GuidComm : VersionedComm, IGuidComm
         // This loop walks the shared library list; adding a library while it runs would invalidate
         // the enumeration.
         foreach ( ILibraryComm library in m_libraryCache ) {
-          foreach ( ILibraryTableComm table in ((IContainerComm)library).GetCommChildren<ILibraryTableComm>(false)) {
+          foreach ( ILibraryTableComm table in library.GetCommChildren<ILibraryTableComm>(false)) {
             IGuidComm guidComm = library.GetCommFromGuid(table.Name, guid, context);
             if (guidComm != null) {
               return guidComm; }}}
@@ -938,7 +938,7 @@ public abstract class GuidComm : VersionedComm, IGuidComm
         makeChildGuidsAsReferences(this); }
 
       protected virtual void makeChildGuidsAsReferences( IGuidComm guid ) {
-        foreach ( IGuidComm child in ((IContainerComm)guid).GetCommChildren<IGuidComm>(true) )
+        foreach ( IGuidComm child in guid.GetCommChildren<IGuidComm>(true) )
           if ( ! child.CanAddToLibrary && ! string.IsNullOrEmpty( child.ReferenceId ) )
             child.IsReference = true; }
 

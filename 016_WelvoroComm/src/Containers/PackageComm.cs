@@ -1255,7 +1255,7 @@ namespace Welvoro.Comm.Containers
                     IFileComm file = (IFileComm)next;
                     // A loose file is filed under the GUID of the nearest GUID-bearing ancestor,
                     // starting with the package itself.
-                    string gid = ((IGuidComm)container).GUID;
+                    string gid = container.GUID;
                     PackageZip.AddStream(zip, System.IO.Path.Combine(gid, file.StorageName),
                         File.OpenRead(file.CurrentTempFile), progress);
                 }

@@ -377,7 +377,7 @@ namespace Welvoro.Comm.Containers
         {
             List<T> retVal = new List<T>();
             // GetRoot here returns null, so a subclass must override it before this is called.
-            foreach (IDocumentComm item in ((IContainerComm)GetRoot(context)).GetCommChildren<IDocumentComm>())
+            foreach (IDocumentComm item in GetRoot(context).GetCommChildren<IDocumentComm>())
             {
                 if (item is T)
                 {

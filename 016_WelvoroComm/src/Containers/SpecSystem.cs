@@ -185,7 +185,7 @@ namespace Welvoro.Comm.Containers
         {
             List<string> list = StringUtilities.SplitByString(group, ".");
 
-            IContainerComm parent = (IContainerComm)this;
+            IContainerComm parent = this;
             int pos = 0;
             foreach (string node in list)
             {

@@ -16,7 +16,7 @@ namespace Welvoro.Comm.Containers
         {
             if (itemComm is ITemplateComm)
             {
-                base.Add((ICommBase)itemComm);
+                base.Add(itemComm);
             }
         }
         public string RunTemplate(string name)
