@@ -102,7 +102,7 @@ namespace Welvoro.Comm.Context {
 			prop.PropertyVersion = version;
 			// The child's name equals the property name, so lookup by child name and by property
 			// name find the same entry.
-			this.Add((ICommBase)prop);
+			this.Add(prop);
 		}
 
 		public virtual void RunCommands(string name, ICommBase caller, ICommContext context) {
@@ -128,7 +128,7 @@ namespace Welvoro.Comm.Context {
 		public virtual void AttachApplier(IStateApplierUser comm, bool recurse, ICommContext context) {
 			// Only direct children are visited. A user whose name has no matching child container
 			// keeps its current state.
-			foreach (IStateApplierUser user in ((IContainerComm)comm).GetCommChildren<IStateApplierUser>(false)) {
+			foreach (IStateApplierUser user in comm.GetCommChildren<IStateApplierUser>(false)) {
 				if (this.Contains(user.Name)) {
 					if (this[user.Name] is IStateApplierContainer) {
 						user.StateApplier.State = this[user.Name].State;
@@ -140,7 +140,7 @@ namespace Welvoro.Comm.Context {
 			}
 			// A jump is first resolved to its target, and the target is then matched by name like
 			// a direct child.
-			foreach (IStateApplierJump jump in ((IContainerComm)comm).GetCommChildren<IStateApplierJump>(false)) {
+			foreach (IStateApplierJump jump in comm.GetCommChildren<IStateApplierJump>(false)) {
 				if (jump.GetNextToApply() is IStateApplierUser) {
 					IStateApplierUser user = (IStateApplierUser)jump.GetNextToApply();
 					if (this.Contains(user.Name)) {
@@ -184,7 +184,7 @@ namespace Welvoro.Comm.Context {
 			foreach (IStateApplierProperty prop in this.GetCommChildren<IStateApplierProperty>(false)) {
 				if (target is IGuidComm) {
 					IGuidComm targetGuild = (IGuidComm)target;
-					object val = ((ICommBase)targetGuild).GetPropertyOrAtomValue(prop.PropertyName);
+					object val = targetGuild.GetPropertyOrAtomValue(prop.PropertyName);
 					if (val != null) {
 						prop.PropertyValue = val.ToString();
 						int version = targetGuild.GetPropertyVersion(prop.PropertyName);
@@ -302,7 +302,7 @@ namespace Welvoro.Comm.Context {
 				// Test groups are conditions, not appliers for a child, so they are never matched
 				// to the object's children by name.
 				if (!(applier is IStateApplierTestGroup) && cont.Contains(applier.Name)) {
-					IStateApplierContainer contApplier = (IStateApplierContainer)applier;
+					IStateApplierContainer contApplier = applier;
 					if (cont[applier.Name] is IStateApplierJump) {
 						// This replaces the jump inside the target container with the object it
 						// points to, so the document itself is changed, not only this lookup.
@@ -533,7 +533,7 @@ namespace Welvoro.Comm.Context {
 				return (IStateApplierTest)this["Test"];
 			}
 			set {
-				this["Test"] = (ICommBase)value;
+				this["Test"] = value;
 			}
 		}
 		#endregion
@@ -598,11 +598,11 @@ namespace Welvoro.Comm.Context {
 		}
 
 		public virtual void AddTestGroup(IStateApplierTestGroup group, ICommContext context) {
-			this.Add((ICommBase)group);
+			this.Add(group);
 		}
 
 		public virtual void AddTestGroup(IStateApplierTestGroup<T> group, ICommContext context) {
-			this.Add((ICommBase)group);
+			this.Add(group);
 		}
 
 		public virtual void RemoveTestGroup(string name, ICommContext context) {
