@@ -133,7 +133,7 @@ namespace Welvoro.Comm.Extensions
 			// "a.b.c" splits into the segments a, b and c, which are walked from this system's
 			// root.
 			List<string> subGroups = StringUtilities.SplitByString( group, "." );
-			IContainerComm nameCont = ( IContainerComm )this;
+			IContainerComm nameCont = this;
 			foreach( string name in subGroups ) {
 				if( !nameCont.Contains( name ) ) {
 					if( !createIfNotExist ) {

@@ -59,7 +59,7 @@ namespace Welvoro.Comm.Extensions
         {
             if (OnDataDependencyChange != null)
             {
-                args.Handlers.Push((IDocumentComm)sender);
+                args.Handlers.Push(sender);
                 OnDataDependencyChange.Invoke(this, args);
             }
         }

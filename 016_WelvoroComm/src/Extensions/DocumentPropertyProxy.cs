@@ -132,7 +132,7 @@ namespace Welvoro.Comm.Extensions
                 Type type;
                 IAtomComm value;
                 // grab this one from doc.
-                Add(m_propertyProxyPrefix + property, CommFactory.ConvertToComm(((ICommBase)doc).GetPropertyOrAtomValue(property, false, out type, out value)));
+                Add(m_propertyProxyPrefix + property, CommFactory.ConvertToComm(doc.GetPropertyOrAtomValue(property, false, out type, out value)));
             }
         }
 

@@ -37,14 +37,14 @@ namespace Welvoro.Comm.Extensions
             // Expressions are stored as named children, so the cast fails if a child of another
             // type is put under the same name.
             get { return (ISQLExpressionComm)this["WhereExpression"]; }
-            set { this["WhereExpression"] = (ICommBase)value; }
+            set { this["WhereExpression"] = value; }
         }
 
         ///COMPLETE
         public ISQLExpressionComm SetExpression
         {
             get { return (ISQLExpressionComm)this["SetExpression"]; }
-            set { this["SetExpression"] = (ICommBase)value; }
+            set { this["SetExpression"] = value; }
         }
 
         private RequestAction m_action;

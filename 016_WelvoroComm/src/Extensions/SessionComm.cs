@@ -196,7 +196,7 @@ namespace Welvoro.Comm.Extensions
                 args["ProgressMaximum"] = 100;
                 args["ProgressValue"] = reportedValue;
                 string target = CommUtilities.BuildTarget(
-                    (IGuidComm)this,
+                    this,
                     "Application.ProgressReport",
                     this.CurrentContext);
                 // Sent as a targeted "ProgressReport" to the application's progress report target
@@ -259,7 +259,7 @@ namespace Welvoro.Comm.Extensions
             }
 
             context.CurrentApplication = (IApplicationComm)this.Parent;
-            List<IPackageComm> packages = ((IContainerComm)context.CurrentApplication).
+            List<IPackageComm> packages = context.CurrentApplication.
                             GetCommChildren<IPackageComm>(false);
             if (packages.Count > 0)
             {
@@ -267,7 +267,7 @@ namespace Welvoro.Comm.Extensions
                 // context fields are left unchanged.
                 context.CurrentPackage = packages[packages.Count - 1];
                 List<IRootDocumentComm> documents =
-                    ((IContainerComm)context.CurrentPackage).
+                    context.CurrentPackage.
                     GetCommChildren<IRootDocumentComm>(false);
                 if (documents.Count > 0)
                 {

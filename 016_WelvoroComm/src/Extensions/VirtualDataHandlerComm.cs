@@ -139,7 +139,7 @@ namespace Welvoro.Comm.Extensions
 			// against it.
 			if (string.IsNullOrEmpty(RecorderPath))
 			{
-				return this as IDocumentComm;
+				return this;
 			}
 			return this.FindObject<IDocumentComm>(RecorderPath, context);
 		}
@@ -203,7 +203,7 @@ namespace Welvoro.Comm.Extensions
 					string rsrvdName = "";
 					if (!string.IsNullOrWhiteSpace(newName))
 					{
-						IContainerComm container = dataCopies[i].Parent as IContainerComm;
+						IContainerComm container = dataCopies[i].Parent;
 						if (container != null)
 						{
 							if (!container.ReserveName(newName))
@@ -299,7 +299,7 @@ namespace Welvoro.Comm.Extensions
 					}
 					else
 					{
-						IGuidComm newDocComm = cb.Duplicate(iden, DataCopy, GetRecorder(context) as IContainerComm, context) as IGuidComm;
+						IGuidComm newDocComm = cb.Duplicate(iden, DataCopy, GetRecorder(context), context) as IGuidComm;
 						DataCopy.Add(iden, newDocComm);
 					}
 				}
@@ -324,7 +324,7 @@ namespace Welvoro.Comm.Extensions
 					}
 					else
 					{
-						IGuidComm newDocComm = cb.Duplicate(name, Defaults, GetRecorder(context) as IContainerComm, context) as IGuidComm;
+						IGuidComm newDocComm = cb.Duplicate(name, Defaults, GetRecorder(context), context) as IGuidComm;
 						Defaults.Add(name, newDocComm);
 					}
 				}
@@ -355,7 +355,7 @@ namespace Welvoro.Comm.Extensions
 			// DataCopy is refilled from Defaults, so edits made since the last load are lost.
 			foreach (ICommBase duplicate in this.Defaults)
 			{
-				duplicate.Duplicate(duplicate.Name, DataCopy, GetRecorder(context) as IContainerComm, context);
+				duplicate.Duplicate(duplicate.Name, DataCopy, GetRecorder(context), context);
 			}
 		}
 
@@ -403,7 +403,7 @@ namespace Welvoro.Comm.Extensions
 			{
 				foreach (ICommBase comm in SearchManager.Instance.PathSearch(TransformersPath, context))
 				{
-					comm.Duplicate(comm.Name, Transforms, GetRecorder(context) as IContainerComm, context);
+					comm.Duplicate(comm.Name, Transforms, GetRecorder(context), context);
 				}
 			}
 		}
