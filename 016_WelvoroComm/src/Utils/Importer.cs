@@ -263,8 +263,8 @@ namespace Welvoro.Comm.Utils {
                         if (DoNotIncludeNull && string.IsNullOrEmpty(item[itemkey])) continue;
                         newComm.SetPropertyOrAtomValue(itemkey, item[itemkey]);
                     }
-                    m_comms.Add((ICommBase)newComm);
-                    guidComms.Add((IGuidComm)newComm);
+                    m_comms.Add(newComm);
+                    guidComms.Add(newComm);
 
                     newComm.PostContruct(context);
 
@@ -312,7 +312,7 @@ namespace Welvoro.Comm.Utils {
 
                 if (internalParent != null) {
                     foreach (IGuidComm guidComm in guidComms) {
-                        internalParent.Add((ICommBase)guidComm);
+                        internalParent.Add(guidComm);
                         if (importSettings.ContainsKey("ScriptsToRunPostAddToParent")) {
                             context.AddObjectItem("RecentlyAdded", guidComm);
                             List<string> split = StringUtilities.SplitByComma(importSettings["ScriptsToRunPostAddToParent"], false);
@@ -360,7 +360,7 @@ namespace Welvoro.Comm.Utils {
                                 context);
                             if (dataTable.Rows.Count > 0) {
                                 string guid = (string)dataTable.Rows[0]["GUID"];
-                                ((ICommBase)library.GetCommFromGuid(libraryTable.Name, guid, context)).MergeWith((ICommBase)comm, MergeTypes.DoOnlyRequired, new List<string>(), new List<string>(), parent, context);
+                                library.GetCommFromGuid(libraryTable.Name, guid, context).MergeWith(comm, MergeTypes.DoOnlyRequired, new List<string>(), new List<string>(), parent, context);
                                 library.DeleteGuidFromLibrary(libraryTable.Name, guid, context);
                             }
                         }

@@ -50,7 +50,7 @@ namespace Welvoro.Comm.Utils {
             int count = 0;
             int subcount = 0;
             while (count < numItems) {
-                IDocumentComm docComm = (IDocumentComm)((ICommBase)templateComm).Duplicate(nameOrder + "_" + string.Format("{0:D8}", count));
+                IDocumentComm docComm = (IDocumentComm)templateComm.Duplicate(nameOrder + "_" + string.Format("{0:D8}", count));
                 foreach (ICommBase comm in docComm) {
                     if (comm is IAtomComm) {
                         IAtomComm atomComm = (IAtomComm)comm;
@@ -77,7 +77,7 @@ namespace Welvoro.Comm.Utils {
                         }
                     }
                 }
-                aRequest.Add((ICommBase)docComm);
+                aRequest.Add(docComm);
                 if (subcount == commsBeforeExecute) {
                     aRequest.Request.Execute(context);
                     aRequest.ClearAll();
@@ -102,11 +102,11 @@ namespace Welvoro.Comm.Utils {
 
             if (templateName == "all") {
                 ret = new DocumentComm();
-                ((IContainerComm)ret).Add("TestInteger", new IntegerComm());
-                ((IContainerComm)ret).Add("TestDouble", new DoubleComm());
-                ((IContainerComm)ret).Add("TestString", new StringComm());
-                ((IContainerComm)ret).Add("TestBool", new BoolComm());
-                ((IContainerComm)ret).Add("TestFile", new FileComm());
+                ret.Add("TestInteger", new IntegerComm());
+                ret.Add("TestDouble", new DoubleComm());
+                ret.Add("TestString", new StringComm());
+                ret.Add("TestBool", new BoolComm());
+                ret.Add("TestFile", new FileComm());
 
                 ret.TableName = "Comm_" + getRandomString(6, false, false);
             }
