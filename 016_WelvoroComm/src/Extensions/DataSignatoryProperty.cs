@@ -104,10 +104,10 @@ namespace Welvoro.Comm.Extensions
                 else if (testObject is short) atom = new IntegerComm((int)Convert.ChangeType(testObject, typeof(int)));
                 else if (testObject is long) atom = new IntegerComm((int)Convert.ChangeType(testObject, typeof(int)));
                 else if (testObject is bool) atom = new BoolComm((bool)testObject);
-                else atom = new StringComm((string)testObject.ToString());
+                else atom = new StringComm(testObject.ToString());
                 // The atom is stored under NameSegment, which is where GetLocalObject looks when
                 // LocalDataPath is empty.
-                this[this.NameSegment] = atom as ICommBase;
+                this[this.NameSegment] = atom;
             }
             else
             {
