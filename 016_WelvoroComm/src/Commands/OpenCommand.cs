@@ -129,15 +129,13 @@ namespace Welvoro.Comm.Commands
 					objOverwrite = sen.GetPropertyOrAtomValue("Overwrite", false);
 					if( objOverwrite is bool)
 					{
-						bool val = (bool)objOverwrite;
-						this.Overwrite = val;
+						this.Overwrite = (bool)objOverwrite;
 					}
 					
 					objIgnoreParentInXML = sen.GetPropertyOrAtomValue("IgnoreParentInXML", false);
 					if( objIgnoreParentInXML is bool)
 					{
-						bool val = (bool)objIgnoreParentInXML;
-						this.IgnoreParentInXML = val;
+						this.IgnoreParentInXML = (bool)objIgnoreParentInXML;
 					}
 
 
@@ -157,15 +155,13 @@ namespace Welvoro.Comm.Commands
 				// Update Overwrite variable from Data.
 				if (args.Data.ContainsKey("Overwrite"))
 				{
-					bool overwrite = (bool)args.Data["Overwrite"];
-					this.Overwrite = overwrite;
+					this.Overwrite = (bool)args.Data["Overwrite"];
 				}
 
 				// Update IgnoreParentInXML variable from Data.
 				if (args.Data.ContainsKey("IgnoreParentInXML"))
 				{
-					bool overwrite = (bool)args.Data["IgnoreParentInXML"];
-					this.IgnoreParentInXML = overwrite;
+					this.IgnoreParentInXML = (bool)args.Data["IgnoreParentInXML"];
 				}
 
 				// With no path or file name nothing is opened, but OpenEnd and then Idle are still
