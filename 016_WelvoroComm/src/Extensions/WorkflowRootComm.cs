@@ -220,8 +220,7 @@ namespace Welvoro.Comm.Extensions
 				{
 					// A path that does not resolve to a node sets CurrentNode to null, which
 					// raises Entering with no current node.
-					var newNode = PathComm.FindObject(CurrentNode.NextNode, context) as IWorkflowNodeComm;
-					CurrentNode = newNode;
+					CurrentNode = PathComm.FindObject(CurrentNode.NextNode, context) as IWorkflowNodeComm;
 				}
 			}
 		}

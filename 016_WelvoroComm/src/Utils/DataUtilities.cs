@@ -168,8 +168,7 @@ where T : IDictionary<K, V>, new()
                 dataTable.Rows.Add(new object[] { sourceArray[i] });
             }
             // 5. Finally, wrap the single table in a DataSet.
-            DataSet dataSet = new DataSet() { Tables = { dataTable } };
-            return dataSet;
+            return new DataSet() { Tables = { dataTable } };
         }
 
         /// <summary>
@@ -205,8 +204,7 @@ where T : IDictionary<K, V>, new()
                 dataTable.Rows.Add(objectArray);
             }
             // 7. Wrap the single table in a Dataset.
-            DataSet dataSet = new DataSet() { Tables = { dataTable } };
-            return dataSet;
+            return new DataSet() { Tables = { dataTable } };
         }
 
         /// <summary>

@@ -533,8 +533,7 @@ namespace Welvoro.Comm.Utils
             if (y == 0)
                 throw new DivideByZeroException("float division by zero");
 
-            double result = Math.Floor(x/y);
-            return result;
+            return Math.Floor(x/y);
         }
 
         public static double Div(double x, double y)
