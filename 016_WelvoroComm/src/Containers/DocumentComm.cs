@@ -1386,8 +1386,7 @@ namespace Welvoro.Comm.Containers
             {
                 if(changedProperties.ContainsKey(propertySelf))
                 {
-                    CBTriplet<string, string, ICommBase> gl = new CBTriplet<string, string, ICommBase>(propertySelf, TemplateComm.ReplaceLocalVariablesInString(m_browsablePropertyDisplayNames[index], this, context), this);
-                    propertyPairs.Add(gl);
+                    propertyPairs.Add(new CBTriplet<string, string, ICommBase>(propertySelf, TemplateComm.ReplaceLocalVariablesInString(m_browsablePropertyDisplayNames[index], this, context), this));
                     changedProperties.Remove(propertySelf);
                 }
                 index++;
