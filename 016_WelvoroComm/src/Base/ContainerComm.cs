@@ -1566,8 +1566,8 @@ namespace Welvoro.Comm.Base
 			if( ( comm is IContainerComm ) ==  false )
 				return;
 
-			bool mergingathan = ( ( this is IContainerOfDocuments ) && ( comm is IContainerOfDocuments ) );
-			IContainerOfDocuments containerAsDocument = mergingathan ? comm as IContainerOfDocuments : null;
+			bool mergingDocumentContainers = ( ( this is IContainerOfDocuments ) && ( comm is IContainerOfDocuments ) );
+			IContainerOfDocuments containerAsDocument = mergingDocumentContainers ? comm as IContainerOfDocuments : null;
 
 			List<CBPair<string, MergeWithAction>> thingsToDo = new List<CBPair<string, MergeWithAction>>();
 
@@ -1577,10 +1577,10 @@ namespace Welvoro.Comm.Base
 
 			// Only when both sides hold documents does RemoveAllChildren queue every one of their
 			// children for removal.
-			if( mergingathan == true )
+			if( mergingDocumentContainers == true )
 			{
 				if( mergeType.HasFlag( MergeTypes.RemoveAllChildren ) ||
-					( mergingathan && containerAsDocument.RemoveAllChildrenDuringMerge ) )
+					( mergingDocumentContainers && containerAsDocument.RemoveAllChildrenDuringMerge ) )
 				{
 					removeAll = true;
 					foreach( IDocumentComm item in commCont )
@@ -1639,7 +1639,7 @@ namespace Welvoro.Comm.Base
 						childnamesBeingRemoved.Add( item.Name );
 						action = MergeWithAction.Remove;
 					}
-					else if( mergingathan == true && includedelsewhere == true &&
+					else if( mergingDocumentContainers == true && includedelsewhere == true &&
 						mergeType.HasFlag( MergeTypes.RemoveUnmatchedUnderDocContainers ) == true &&
 						includedhere == false && excludedhere == false )
 					{
@@ -1666,7 +1666,7 @@ namespace Welvoro.Comm.Base
 				}
 			}
 
-			if( mergingathan == true )
+			if( mergingDocumentContainers == true )
 			{
 				if( mergeType.HasFlag( MergeTypes.RemoveUnmatchedChildren ) ||
 					mergeType.HasFlag( MergeTypes.RemoveUnmatched) || containerAsDocument.RemoveUnmatchedDuringMerge )
