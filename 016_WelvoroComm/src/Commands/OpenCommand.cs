@@ -259,34 +259,34 @@ namespace Welvoro.Comm.Commands
 				}
 				else if (dataObject is IPackageComm || dataObject is IApplicationComm)
 				{
-					IPackageComm earthworks = null;
+					IPackageComm openedPackage = null;
 					if (dataObject is IPackageComm)
 					{
-						earthworks = dataObject as IPackageComm;
+						openedPackage = dataObject as IPackageComm;
 					}
 					else
 					{
-						earthworks = (dataObject as IApplicationComm).AddPackage(args.Context);
+						openedPackage = (dataObject as IApplicationComm).AddPackage(args.Context);
 					}
 
-					earthworks.GetPackage(fileName, args.Context);
+					openedPackage.GetPackage(fileName, args.Context);
                     // When renaming is needed the saved locations are cleared and SaveNew is set,
                     // so the next save asks for a new location.
                     if (!NeedsRenaming)
                     {
-                        earthworks.LastKnownUserSetFileLocation = fileName;
+                        openedPackage.LastKnownUserSetFileLocation = fileName;
                     }
                     else
                     {
-                        earthworks.LastKnownUserSetFileLocation = "";
-                        earthworks.LastKnownFileLocation = "";
-                        earthworks.SaveNew = true;
+                        openedPackage.LastKnownUserSetFileLocation = "";
+                        openedPackage.LastKnownFileLocation = "";
+                        openedPackage.SaveNew = true;
                     }
                     DateTime maxDate = DateTime.MinValue;
 					IRootDocumentComm maxDateDoc = null;
 					// A strict greater-than keeps the first document among equal dates; when no
 					// documents exist or all dates are MinValue, maxDateDoc stays null.
-					foreach (IRootDocumentComm document in earthworks.GetCommChildren<IRootDocumentComm>())
+					foreach (IRootDocumentComm document in openedPackage.GetCommChildren<IRootDocumentComm>())
 					{
 						if (document.ModificationDate > maxDate)
 						{
@@ -298,9 +298,9 @@ namespace Welvoro.Comm.Commands
 
 					
 
-					args.Context.CurrentPackage = earthworks;
-					CurrentContext.CurrentPackage = earthworks;
-					earthworks.SetAsActivePackage(args.Context);
+					args.Context.CurrentPackage = openedPackage;
+					CurrentContext.CurrentPackage = openedPackage;
+					openedPackage.SetAsActivePackage(args.Context);
 
 					if (maxDateDoc != null)
 					{
@@ -313,17 +313,17 @@ namespace Welvoro.Comm.Commands
 
 					if (NeedsRenaming)
 					{
-						earthworks.IsModified = true;
+						openedPackage.IsModified = true;
 					}
 
 					// The session context, this command's context and the args context are all
 					// pointed at the new package and document, so each one sees the same
 					// selection.
-					args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage = earthworks;
+					args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage = openedPackage;
 					args.Context.CurrentApplication.Session.CurrentContext.CurrentDocument = maxDateDoc;
 					args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument = maxDateDoc;
 					
-					args.Context.CurrentPackage = earthworks;
+					args.Context.CurrentPackage = openedPackage;
 					args.Context.CurrentDocument = maxDateDoc;
 					args.Context.CurrentRootDocument = maxDateDoc;
 				}
