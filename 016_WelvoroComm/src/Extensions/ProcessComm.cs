@@ -97,17 +97,17 @@ namespace Welvoro.Comm.Extensions
                 Process process = startProcess(data, asyncOp);
 
                 // Read the stream
-                string vague;
-                System.Collections.Generic.List<string> vagueList = new System.Collections.Generic.List<string>();
+                string line;
+                System.Collections.Generic.List<string> output = new System.Collections.Generic.List<string>();
                 // Reading stops at end of output or when the task is cancelled, checked before
                 // each line.
                 while ((!isTaskCancelled(asyncOp.UserSuppliedState))
-                        && ((vague = m_outReader.ReadLine()) != null))
+                        && ((line = m_outReader.ReadLine()) != null))
                 {
                     int progressPercent = 0;
                     // Lines starting with digits and "%" are progress; other lines are buffered
                     // and sent as text with the next progress update.
-                    Match match = Regex.Match(vague, "^([0-9]+)\\%"); // check for progress
+                    Match match = Regex.Match(line, "^([0-9]+)\\%"); // check for progress
                     if ( match.Success )
                     {
                         // A digit run too long for an int makes Parse throw.
@@ -119,12 +119,12 @@ namespace Welvoro.Comm.Extensions
 
                         // Scaled so 100% reports 100000; for example "45%" reports 45000.
                         progressUpdate(data, (int)(progressPercent * ThreadHandlerComm.c_threadMaxPercentSize / 100.0),
-                            vagueList.JoinByString("\n"), asyncOp);
+                            output.JoinByString("\n"), asyncOp);
 
-                        vagueList.Clear();
+                        output.Clear();
                     }
                     else
-                        vagueList.Add(vague);
+                        output.Add(line);
                 }
 
                 // On cancel the process is killed rather than waited on.
