@@ -7,8 +7,8 @@ namespace Welvoro.Comm.Plugins
         public IControlProxy GetNewControl(IViewSpec spec)
         {
             // A missing SpecSystem falls back to WindowsForms (value 0).
-            ControlTargets controlType = spec.SpecSystem?.ControlTarget ?? ControlTargets.WindowsForms;
-            IControlProxy control = GetNewControl(spec.ControlType, controlType);
+            ControlTargets target = spec.SpecSystem?.ControlTarget ?? ControlTargets.WindowsForms;
+            IControlProxy control = GetNewControl(spec.ControlType, target);
             // The overload below always returns null, so ViewSpec is never set here.
             if (control != null)
             {
