@@ -76,7 +76,7 @@ namespace Welvoro.Comm.Test
 			PackageComm opened = new PackageComm();
 			m_app.AddPackage(opened);
 			opened.GetPackage(file, false, m_context);
-			IContainerComm openedDocument = (IContainerComm)opened.GetDocument("Room");
+			IContainerComm openedDocument = opened.GetDocument("Room");
 			Assert.IsNotNull(openedDocument);
 			Assert.AreEqual(42, ((IntegerComm)openedDocument["Width"]).Value);
 		}
@@ -97,7 +97,7 @@ namespace Welvoro.Comm.Test
 			library.InsertInLibrary("Racks", rack, m_context);
 
 			Assert.AreEqual(1, library.GetCommCount("Racks", m_context));
-			IContainerComm stored = (IContainerComm)library.GetCommFromGuid("Racks", rack.GUID, m_context);
+			IContainerComm stored = library.GetCommFromGuid("Racks", rack.GUID, m_context);
 			Assert.AreEqual(7, ((IntegerComm)stored["Width"]).Value);
 			System.Data.DataTable page = library.GetPagedCommList(0, 10, "Name", true, "Racks", new System.Collections.Generic.List<string>() { "Name", "Width" }, m_context);
 			Assert.AreEqual(1, page.Rows.Count);

@@ -71,7 +71,7 @@ namespace Welvoro.Comm.Develop.Test
             Assert.IsNotNull(info, "the object item info dialog is added");
             Form form = (Form)info.ControlProxy.RawControl;
             Assert.IsTrue(form.Visible);
-            IViewSpec panel = ((IContainerComm)info).GetCommChildren<ObjectItemViewSpec>(true).First();
+            IViewSpec panel = info.GetCommChildren<ObjectItemViewSpec>(true).First();
             Assert.IsInstanceOfType(panel.ControlProxy, typeof(Gui.WinProxy.ObjectItemInfoPanelWinProxy));
             Assert.IsInstanceOfType(((Control)panel.ControlProxy.RawControl).Parent, typeof(TabControl), "the panel's tab page is on a tab control");
             // The main window shows after the dialog; once the start has made it opaque, the
