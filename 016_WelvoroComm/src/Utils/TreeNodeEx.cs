@@ -109,7 +109,7 @@ namespace Welvoro.Comm.Utils
             SizeF node_size = Data.GetSize(gr, MyFont); 
             float child_xmin = xmin;
             float subtree_bottom = ymin + node_size.Height;
-            float child_ymin = ymin + node_size.Height + 10;
+            float child_ymin = ymin + node_size.Height + Voffset;
 
             // Arrange the children.
             foreach (TreeNodeEx<T> child in Children)
@@ -119,10 +119,10 @@ namespace Welvoro.Comm.Utils
                 if (subtree_bottom < child_ymax)
                     subtree_bottom = child_ymax;
 
-                child_xmin += 5;
+                child_xmin += Hoffset;
             }
             if (Children.Count > 0)
-                child_xmin -= 5;
+                child_xmin -= Hoffset;
 
             // See how wide the children were.
             float child_width = child_xmin - xmin;
@@ -136,7 +136,7 @@ namespace Welvoro.Comm.Utils
                 {
                     float child_ymax = child_ymin;
                     child.Arrange(gr, ref child_xmin, ref child_ymax);
-                    child_xmin += 5;
+                    child_xmin += Hoffset;
                 }
 
                 child_width = node_size.Width;
