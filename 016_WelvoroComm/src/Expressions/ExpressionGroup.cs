@@ -16,7 +16,7 @@ namespace Welvoro.Comm.Expressions
         /// <summary>
         /// Returns null rather than throwing when no "Left" child exists.
         /// </summary>
-        public IExpressionBase Left {get{ return Contains("Left") ? (IExpressionBase)this["Left"] :  (IExpressionBase)null;} set{this["Left"] = value;}}
+        public IExpressionBase Left {get{ return Contains("Left") ? (IExpressionBase)this["Left"] :  null;} set{this["Left"] = value;}}
         #endregion
         #region public methods
 

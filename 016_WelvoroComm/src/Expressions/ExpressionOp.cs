@@ -15,7 +15,7 @@ namespace Welvoro.Comm.Expressions
         /// <summary>
         /// Returns null when no "Right" child exists. Text and Execute then throw.
         /// </summary>
-        public IExpressionBase Right { get { return Contains("Right") ? (IExpressionBase)this["Right"] : (IExpressionBase)null; } set { this["Right"] = value; } }
+        public IExpressionBase Right { get { return Contains("Right") ? (IExpressionBase)this["Right"] : null; } set { this["Right"] = value; } }
         #endregion
 
         #region ExpressionBase Members
