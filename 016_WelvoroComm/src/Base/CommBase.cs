@@ -755,9 +755,9 @@ namespace Welvoro.Comm.Base {
     virtual public T GetNextParentByType<T>() where T : IContainerComm {
       // GetParents lists the root first, so the reverse makes the search start at the nearest
       // ancestor.
-      var qty = this.GetParents();
-      qty.Reverse();
-      foreach (var parent in qty) {
+      var parents = this.GetParents();
+      parents.Reverse();
+      foreach (var parent in parents) {
         if (parent is T)
           return (T)parent;
       }
