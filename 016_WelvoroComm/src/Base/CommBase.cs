@@ -975,8 +975,7 @@ namespace Welvoro.Comm.Base {
       if (this is IContainerComm && (this as IContainerComm).DisableSearchingAnyContents)
          return false;
 
-      var cur = this.GetParents();
-      foreach (var parent in cur) {
+      foreach (var parent in this.GetParents()) {
         if (parent.DisableSearchingAnyContents)
           return false;
       }
