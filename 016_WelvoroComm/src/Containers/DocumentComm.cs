@@ -720,9 +720,9 @@ namespace Welvoro.Comm.Containers
                 }
                 if (s[0] == '*')
                 {
-                    string le = s.Substring(1, 36);
+                    string guid = s.Substring(1, 36);
 
-                    IGuidComm gc = GetComm(le, this.CurrentContext);
+                    IGuidComm gc = GetComm(guid, this.CurrentContext);
                     if (s.Length == 37 && gc != null)
                     {
                         objects.Add(gc);
