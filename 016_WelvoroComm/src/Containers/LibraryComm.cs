@@ -1589,8 +1589,7 @@ namespace Welvoro.Comm.Containers
       {
         return File.ReadAllText(GetLibraryContainer(context) + System.IO.Path.DirectorySeparatorChar + name);
       }
-      var c = context.CurrentApplication;
-      var bytes = c.GetResourceAsBytes(name);
+      var bytes = context.CurrentApplication.GetResourceAsBytes(name);
       return Encoding.ASCII.GetString(bytes);
     }
 
