@@ -20,7 +20,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then
             Exit Sub
         Else
-            Using zz As New Form10, xyform As New CracRSDimXYForm, yzform As New CracRSDimYZForm, tfform As New TFCrackRSDimForm
+            Using zz As New CracRSDimXZForm, xyform As New CracRSDimXYForm, yzform As New CracRSDimYZForm, tfform As New TFCrackRSDimForm
             CracInletSpeciModule.crx = crackObject(Crac_id).XPos
             CracInletSpeciModule.cry = crackObject(Crac_id).YPos
             'set in/out flow cross- section based on flow direction

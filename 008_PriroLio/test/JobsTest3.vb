@@ -106,7 +106,7 @@ Public Class JobsTest3
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
         Dim dark As Integer = -1
         OnForm = Sub(f As Form)
-                     Dim units As ComboBox = CType(f, Form10).inletLenunit
+                     Dim units As ComboBox = CType(f, CracRSDimXZForm).inletLenunit
                      units.DroppedDown = True
                      ' The third row of the open list ("m"), inside its edges, as the screen shows it.
                      Dim row As New Rectangle(units.PointToScreen(New Point(2, units.Height + 2 * units.ItemHeight + 3)), New Size(units.DropDownWidth - 4, units.ItemHeight - 4))
@@ -164,7 +164,7 @@ Public Class JobsTest3
     Public Sub AnEmptyReturnOffsetIsRefusedWhenTheOpeningsAreApplied()
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
         OnForm = Sub(f As Form)
-                     Dim d As Form10 = f
+                     Dim d As CracRSDimXZForm = f
                      d.inletOffZ1.Text = ""
                      Try
                          d.aaplyBttn.PerformClick()

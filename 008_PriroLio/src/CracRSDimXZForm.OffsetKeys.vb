@@ -7,7 +7,7 @@ Imports System.Drawing.Printing
 Imports System.Printing
 Imports System.Runtime.Serialization.Formatters.Binary
 
-Partial Public Class Form10
+Partial Public Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
 
 #Region " Windows Form Designer generated code "

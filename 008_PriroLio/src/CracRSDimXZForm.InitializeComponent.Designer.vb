@@ -1,4 +1,4 @@
-Partial Class Form10
+Partial Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
 
     'NOTE: The following procedure is required by the Windows Form Designer
@@ -6,7 +6,7 @@ Partial Class Form10
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form10))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(CracRSDimXZForm))
         Me.TabControl1 = New System.Windows.Forms.TabControl
         Me.inletTabControl = New System.Windows.Forms.TabPage
         Me.GroupBox3 = New System.Windows.Forms.GroupBox
@@ -1223,7 +1223,7 @@ Partial Class Form10
         Me.PictureBox4.TabIndex = 22
         Me.PictureBox4.TabStop = False
         '
-        'Form10
+        'CracRSDimXZForm
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(336, 502)

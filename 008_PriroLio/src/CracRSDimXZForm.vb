@@ -5,7 +5,7 @@ Imports System.ComponentModel
 Imports System.Drawing
 Imports System.Windows.Forms
 
-Partial Public Class Form10
+Partial Public Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
     Dim oil As Double
     Dim oiw As Double

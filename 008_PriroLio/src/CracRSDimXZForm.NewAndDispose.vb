@@ -1,4 +1,4 @@
-Partial Public Class Form10
+Partial Public Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
 
     Private flag As Boolean = False

@@ -1,4 +1,4 @@
-Partial Class Form10
+Partial Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents Label As System.Windows.Forms.Label

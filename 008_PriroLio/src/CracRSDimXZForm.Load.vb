@@ -6,7 +6,7 @@ Imports GraphicsSurface
 
 Imports Welvoro.RSFLib
 
-Partial Public Class Form10
+Partial Public Class CracRSDimXZForm
   Inherits System.Windows.Forms.Form
 
   ''' <summary>

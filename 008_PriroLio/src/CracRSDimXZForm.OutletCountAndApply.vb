@@ -1,5 +1,5 @@
 Imports Welvoro.RSFLib
-Partial Public Class Form10
+Partial Public Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
 
 #Region "GlobalVariant"

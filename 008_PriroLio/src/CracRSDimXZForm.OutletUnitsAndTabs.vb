@@ -1,6 +1,6 @@
 Imports PriroLio.GraphicObjects
 Imports System.Runtime.Serialization.Formatters.Soap
-Partial Public Class Form10
+Partial Public Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
 
     ''' <summary>

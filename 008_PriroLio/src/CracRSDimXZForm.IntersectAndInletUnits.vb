@@ -1,5 +1,5 @@
 Imports System.Drawing.Drawing2D
-Partial Public Class Form10
+Partial Public Class CracRSDimXZForm
     Inherits System.Windows.Forms.Form
 
     Private Sub inletoffx6_keydown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
