@@ -140,7 +140,7 @@ Partial Public Class MainWindow
             type_id = 10
         End If
 
-        ' Each kind shows Form5 for an offset and a copy count. mvorcp is a field that is set only
+        ' Each kind shows CopyPanelForm for an offset and a copy count. mvorcp is a field that is set only
         ' when the dialog returns OK. After Cancel it keeps the previous command's choice, and the
         ' offsets and counts stay 0.
         Select Case type_id
@@ -148,7 +148,7 @@ Partial Public Class MainWindow
                 MsgBox(" Copy of Room is not allowed", MsgBoxStyle.Information)
             Case 1
                 If DesignSurface1.SelectedObject IsNot Nothing Then
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
 
                     dialog.yDist.Enabled = False
@@ -341,7 +341,7 @@ Partial Public Class MainWindow
                 Dim mselectobject4 = New GraphicObjects.GraphicObjectCollection
                 Dim mselectobject5 = New GraphicObjects.GraphicObjectCollection
                 Dim mselectobject6 = New GraphicObjects.GraphicObjectCollection
-                Dim dialog As New Form5
+                Dim dialog As New CopyPanelForm
                 dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
                 dialog.yDist.Enabled = False
                 dialog.yDistUnit.Enabled = False
@@ -651,7 +651,7 @@ Partial Public Class MainWindow
                 Dim selectobject4 = New GraphicObjects.GraphicObjectCollection
                 Dim selectobject5 = New GraphicObjects.GraphicObjectCollection
                 Dim selectobject6 = New GraphicObjects.GraphicObjectCollection
-                Dim dialog As New Form5
+                Dim dialog As New CopyPanelForm
                 dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
                 dialog.yDist.Enabled = False
                 dialog.yDistUnit.Enabled = False
@@ -936,7 +936,7 @@ Partial Public Class MainWindow
                 End If
             Case 2
                 If DesignSurface1.SelectedObject IsNot Nothing Then
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
                     dialog.yDist.Enabled = False
                     dialog.yDistUnit.Enabled = False
@@ -1080,7 +1080,7 @@ Partial Public Class MainWindow
             Case 8
                 If DesignSurface1.SelectedObject IsNot Nothing Then
 
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
                     If dialog.ShowDialog() = DialogResult.OK Then
                         mvorcp = dialog.mvBttn.Checked
@@ -1115,7 +1115,7 @@ Partial Public Class MainWindow
                 End If
             Case 6
                 If DesignSurface1.SelectedObject IsNot Nothing Then
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
 
                     dialog.yDist.Enabled = False
@@ -1153,7 +1153,7 @@ Partial Public Class MainWindow
                 End If
             Case 3
                 If DesignSurface1.SelectedObject IsNot Nothing Then
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
 
                     dialog.yDist.Enabled = False
@@ -1506,7 +1506,7 @@ Partial Public Class MainWindow
                 End If
             Case 7
                 If DesignSurface1.SelectedObject IsNot Nothing Then
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
 
                     dialog.yDist.Enabled = False
@@ -1548,7 +1548,7 @@ Partial Public Class MainWindow
                     ' editmcp stays True for the rest of this case and is reset at the end of the
                     ' method.
                     editmcp = True
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
                     If dialog.ShowDialog() = DialogResult.OK Then
                         mvorcp = dialog.mvBttn.Checked
@@ -1752,7 +1752,7 @@ Partial Public Class MainWindow
                     ' editmcp stays True for the rest of this case and is reset at the end of the
                     ' method.
                     editmcp = True
-                    Dim dialog As New Form5
+                    Dim dialog As New CopyPanelForm
                     dialog.StartPosition = FormStartPosition.WindowsDefaultLocation
                     If dialog.ShowDialog() = DialogResult.OK Then
                         mvorcp = dialog.mvBttn.Checked

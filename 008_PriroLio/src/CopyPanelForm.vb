@@ -1,4 +1,4 @@
-Public Class Form5
+Public Class CopyPanelForm
 
     Public Sub New()
         MyBase.New()

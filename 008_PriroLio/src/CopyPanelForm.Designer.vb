@@ -1,4 +1,4 @@
-Partial Class Form5
+Partial Class CopyPanelForm
     Inherits System.Windows.Forms.Form
 
 #Region " Windows Form Designer generated code "
@@ -36,7 +36,7 @@ Partial Class Form5
     Friend WithEvents cpBttn As System.Windows.Forms.RadioButton
     Friend WithEvents mvBttn As System.Windows.Forms.RadioButton
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form5))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(CopyPanelForm))
         Me.Label1 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
@@ -203,7 +203,7 @@ Partial Class Form5
         Me.mvBttn.Text = "Move"
         Me.mvBttn.Visible = False
         '
-        'Form5
+        'CopyPanelForm
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(312, 230)
