@@ -410,7 +410,7 @@ Partial Public Class MainWindow
                         fineMesh.Checked = True
                         coarseMesh.Checked = False
                 End Select
-                Dim f11 As New Form11
+                Dim f11 As New StartSimulationForm
                 f11.SimLoc.Text = Directory.GetParent(fname).ToString
                 SimUserModule.SimLoc = Directory.GetParent(fname).ToString
                 f11.ParaSimCount = ArrAllParaSim.Count
@@ -536,7 +536,7 @@ Partial Public Class MainWindow
                             fineMesh.Checked = True
                             coarseMesh.Checked = False
                     End Select
-                    Dim f11 As New Form11
+                    Dim f11 As New StartSimulationForm
                     f11.ParaSimCount = ArrAllParaSim.Count
                     f11.ParaSimFlag = ParaSimFlag
                     Dim RbtFlag As Integer = 0

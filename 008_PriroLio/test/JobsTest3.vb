@@ -92,7 +92,7 @@ Public Class JobsTest3
         StringAssert.EndsWith(m.Text, " named")
         OnForm = Sub(f As Form)
                      OnForm = Sub(f11 As Form)
-                                  Messages.Add("simulation " & CType(f11, Form11).SimName.Text)
+                                  Messages.Add("simulation " & CType(f11, StartSimulationForm).SimName.Text)
                                   f11.Close()
                               End Sub
                      CType(f, SimAnalysisForm).okBttn.PerformClick()
@@ -199,7 +199,7 @@ Public Class JobsTest3
             NextFile = Path.Combine(designs, "unsaved.gds")
             OnForm = Sub(f As Form)
                          OnForm = Sub(f11 As Form)
-                                      Messages.Add("login locked " & CType(f11, Form11).userName.ReadOnly)
+                                      Messages.Add("login locked " & CType(f11, StartSimulationForm).userName.ReadOnly)
                                       f11.Close()
                                   End Sub
                          CType(f, SimAnalysisForm).okBttn.PerformClick()

@@ -3,7 +3,7 @@ Imports Welvoro.RSFLib
 Imports Microsoft.Win32
 Imports System.IO
 
-Public Class Form11
+Public Class StartSimulationForm
     Inherits System.Windows.Forms.Form
     Dim frmw As New SimProgressForm
 
