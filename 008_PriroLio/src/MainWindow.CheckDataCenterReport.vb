@@ -7,7 +7,7 @@ Partial Public Class MainWindow
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Builds the room-check report in Form26. It lists the room specifications, then totals supply
+    ''' Builds the room-check report in AssessmentReportForm. It lists the room specifications, then totals supply
     ''' flow and cooling capacity for CRACs and for XDV and XDO rows, and demand flow and heat for
     ''' racks and PDUs. It then estimates flow through tiles, cable cutouts and grills and the
     ''' pressure drop across the tiles, and adds warnings. Section order matters because several
@@ -16,7 +16,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub checkDataCenter_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles checkDataCenter.Click
 
-        Dim frm As New Form26 ' variable for intersect form
+        Dim frm As New AssessmentReportForm ' variable for intersect form
         Dim ldunitstr, cpUnitStr, hlUnitStr, frUnitStr As String 'unit for room size, cooling capacity and heat load, flow rate
         Dim tmUnitStr As String 'unit for temperature
         Dim item As ListViewItem 'variable for a listview item
@@ -152,7 +152,7 @@ Partial Public Class MainWindow
             ' When none is open, a new one is created and ParaCnt starts at 0.
             frm = Application.OpenForms.Item("Form26")
             If (frm Is Nothing) Then
-                frm26 = New Form26
+                frm26 = New AssessmentReportForm
                 ParaCnt = 0
             Else
                 frm26 = frm
@@ -298,7 +298,7 @@ Partial Public Class MainWindow
                                 ' Every case must add exactly one entry to each of
                                 ' TARCrackCoolingCap, TARCrackTempDrop, TARCrackSupTemp and
                                 ' TARCrackTemprisePD. Name and flow are added after the Select.
-                                ' Form26 reads these lists by shared index, so one unit's values
+                                ' AssessmentReportForm reads these lists by shared index, so one unit's values
                                 ' sit at the same position in all six lists. A ccSpec outside 0 to
                                 ' 3 adds only the name and flow.
                                 Select Case crackObject(i).ccSpec
@@ -2574,7 +2574,7 @@ Partial Public Class MainWindow
             Next
 
             ' Each TARRackHeatload entry is in kW. It is converted to pwUnit and written back in
-            ' place, so Form26 later receives display-unit values. Rows with thermalCond other
+            ' place, so AssessmentReportForm later receives display-unit values. Rows with thermalCond other
             ' than 0 hold 0 in this list, so their heat derived from flow and temperature rise is
             ' added to total_rack_heat separately after this loop.
             For heatIndex = 0 To TARRackHeatload.Count - 1
@@ -2766,7 +2766,7 @@ Partial Public Class MainWindow
         End If
 
         frm26.MainForm = Me
-        ' Form26 receives these ArrayList objects themselves for its detail views. The heat-load
+        ' AssessmentReportForm receives these ArrayList objects themselves for its detail views. The heat-load
         ' lists already hold pwUnit values.
         frm26.TARCrackName = TARCrackName
         frm26.TARCrackCoolingCap = TARCrackCoolingCap
@@ -2790,7 +2790,7 @@ Partial Public Class MainWindow
         frm26.CCUnit = cpUnitStr
         frm26.TMUnit = tmUnitStr
 
-        ' Reusing an open Form26 avoids a second report window. Normal state and BringToFront
+        ' Reusing an open AssessmentReportForm avoids a second report window. Normal state and BringToFront
         ' bring back a minimized or hidden-behind window.
         frm26.Show()
         frm26.WindowState = FormWindowState.Normal

@@ -57,7 +57,7 @@ Partial Public Class MainWindow
         ' can differ, for example when the program is started from a shortcut, so the two are not
         ' interchangeable.
         ins_area = System.Windows.Forms.Application.StartupPath
-        frm26 = New Form26()
+        frm26 = New AssessmentReportForm()
         ' Snapping is on by default with a tile size of 2.0 and zero offsets, so snapped positions
         ' start as whole multiples of 2.0 from the origin.
         DO_TILE_SNAP = True

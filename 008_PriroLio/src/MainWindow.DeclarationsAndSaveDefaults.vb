@@ -10,7 +10,7 @@ Partial Public Class MainWindow
     Dim ins_area As String
     Dim licPath As String
     Dim version As Double
-    Dim frm26 As Form26
+    Dim frm26 As AssessmentReportForm
     Dim grid As mesh
     Dim LoadCurve1 As PerformCurve
     Dim loadrack As cableRack

@@ -30,7 +30,7 @@ Partial Public Class MainWindow
         Try
             frm26.Close()
             frm26.Dispose()
-            frm26 = New Form26
+            frm26 = New AssessmentReportForm
         Catch ex As Exception
 
         End Try

@@ -3,7 +3,7 @@
 ''' caller fills the TAR lists and unit strings through the properties before showing it. Lists of
 ''' one group (Crack, Rack, PDU) are parallel: entry i of each belongs to the same unit.
 ''' </summary>
-Public Class Form26
+Public Class AssessmentReportForm
     ''' <summary>
     ''' Detail window, found again by the name "dtlTARForm" set when it is created.
     ''' </summary>

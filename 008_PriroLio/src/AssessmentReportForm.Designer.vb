@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class Form26
+Partial Class AssessmentReportForm
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -167,7 +167,7 @@ Partial Class Form26
         Me.Label1.TabIndex = 7
         Me.Label1.Text = "CoolSim Data Center Assessment Report"
         '
-        'Form26
+        'AssessmentReportForm
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(1016, 726)
