@@ -410,12 +410,12 @@ Partial Public Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' Opens Form4 without the credential prompt or the SimName and SimLoc swap that ViewStat_Click
+    ''' Opens SimulationStatusForm without the credential prompt or the SimName and SimLoc swap that ViewStat_Click
     ''' does.
     ''' </summary>
     Private Sub refreshBttn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles refreshBttn.Click
 
-        Dim rForm As New Form4
+        Dim rForm As New SimulationStatusForm
         rForm.ShowDialog()
 
     End Sub
@@ -447,7 +447,7 @@ Partial Public Class MainWindow
 
     Private Sub ViewStat_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ViewStat.Click
 
-        ' The prompt appears only when both name and password are empty. If either is set, Form4
+        ' The prompt appears only when both name and password are empty. If either is set, SimulationStatusForm
         ' opens directly.
         If SimUserModule.userName = "" And SimUserModule.userPasswd = "" Then
             Dim userinfoform As RSFUserInfoForm
@@ -459,7 +459,7 @@ Partial Public Class MainWindow
                 Dim tempSimLoc As String
                 SimUserModule.userName = userinfoform.userName.Text
                 SimUserModule.userPasswd = userinfoform.userPasswd.Text
-                ' SimName and SimLoc are replaced for the duration of the Form4 dialog and
+                ' SimName and SimLoc are replaced for the duration of the SimulationStatusForm dialog and
                 ' restored afterwards, so the model's own name and location survive the viewer.
                 tempSimName = SimUserModule.SimName
                 tempSimLoc = SimUserModule.SimLoc
@@ -471,7 +471,7 @@ Partial Public Class MainWindow
                 Me.Cursor = Cursors.WaitCursor
                 Me.MinimizeBox = False
                 Me.MaximizeBox = False
-                Dim rForm As New Form4
+                Dim rForm As New SimulationStatusForm
                 rForm.ShowDialog()
                 rForm.Refresh()
                 Me.Cursor = Cursors.Default
@@ -486,7 +486,7 @@ Partial Public Class MainWindow
             Me.Cursor = Cursors.WaitCursor
             Me.MinimizeBox = False
             Me.MaximizeBox = False
-            Dim rForm As New Form4
+            Dim rForm As New SimulationStatusForm
             rForm.ShowDialog()
             rForm.Refresh()
             Me.MinimizeBox = True

@@ -875,7 +875,7 @@ Public Class StartSimulationForm
     End Function
 
     ''' <summary>
-    ''' All four fields are copied into SimUserModule before Form4 opens, the simulation name
+    ''' All four fields are copied into SimUserModule before SimulationStatusForm opens, the simulation name
     ''' without passing through checkSimname.
     ''' </summary>
     Sub viewStatBttn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles viewStatBttn.Click
@@ -887,8 +887,8 @@ Public Class StartSimulationForm
         Me.Cursor = Cursors.WaitCursor
 
         viewStatBttn.Enabled = False
-        Dim simstat As Form4
-        simstat = New Form4
+        Dim simstat As SimulationStatusForm
+        simstat = New SimulationStatusForm
         simstat.ShowDialog()
         simstat.Refresh()
         viewStatBttn.Enabled = True

@@ -4,7 +4,7 @@ Imports Welvoro.RSFLib
 ''' Job status: signs in to the Remote Simulation Facility with the user of SimUserModule and
 ''' lists the simulations there.
 ''' </summary>
-Public Class Form4
+Public Class SimulationStatusForm
     Inherits System.Windows.Forms.Form
 
     Friend WithEvents statusList As System.Windows.Forms.ListBox
