@@ -222,7 +222,7 @@ Partial Public Class MainWindow
         form23.ShowDialog()
     End Sub
     Private Sub about_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles about.Click
-        Dim formabout As New Form17
+        Dim formabout As New AboutForm
         formabout.ShowDialog()
     End Sub
 

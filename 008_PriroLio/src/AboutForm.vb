@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The About box of the Help menu; it names the product, version and company the program's assembly carries.
 ''' </summary>
-Public Class Form17
+Public Class AboutForm
     Inherits System.Windows.Forms.Form
 
 
