@@ -241,7 +241,7 @@ Partial Public Class MainWindow
         AppDir = test
         AppDir = Application.StartupPath
         Dim outDir As String = AppDir
-        Dim l As New Form23
+        Dim l As New SplashForm
         initBlock()
         If firsttime Then
             ' Refresh paints the splash before the two-second Sleep blocks the UI thread. It is

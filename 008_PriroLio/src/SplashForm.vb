@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The splash screen MainWindow shows while it loads.
 ''' </summary>
-Public Class Form23
+Public Class SplashForm
     Inherits System.Windows.Forms.Form
 
 
