@@ -262,7 +262,7 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub guideMeBlock_Click(ByVal sender As Object, ByVal e As EventArgs) Handles guideMeBlock.Click
-        Dim gm As New Form39
+        Dim gm As New GuideMeBlockForm
         Dim rslt As DialogResult = gm.ShowDialog
         If rslt = DialogResult.OK Then
 

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Guide for creating a block, opened by Guide Me on the block panel.
 ''' </summary>
-Public Class Form39
+Public Class GuideMeBlockForm
     Inherits System.Windows.Forms.Form
 
 
