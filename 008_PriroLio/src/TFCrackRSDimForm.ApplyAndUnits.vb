@@ -124,30 +124,30 @@ Partial Public Class TFCrackRSDimForm
     Public Function updateOutletCrack() As Boolean
         Dim inlnet = outlet_num
         Dim sd = New Object
-        Dim erte = New KeyEventArgs(Keys.Enter)
-        outletLen_keydown(sd, erte)
+        Dim enterKey = New KeyEventArgs(Keys.Enter)
+        outletLen_keydown(sd, enterKey)
         If update_crack = True Then
-            outletwid_keydown(sd, erte)
+            outletwid_keydown(sd, enterKey)
             If update_crack = True Then
                 ' As with the inlet count, a value outside 1 to 6 leaves this function returning
                 ' False.
                 Select Case inlnet
                     Case 1
-                        outletoffx1_keydown(sd, erte)
+                        outletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            outletoffz1_keydown(sd, erte)
+                            outletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
                                 Return True
                             End If
                         End If
                     Case 2
-                        outletoffx1_keydown(sd, erte)
+                        outletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            outletoffz1_keydown(sd, erte)
+                            outletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                outletoffx2_keydown(sd, erte)
+                                outletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    outletoffz2_keydown(sd, erte)
+                                    outletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
                                         Return True
                                     End If
@@ -156,17 +156,17 @@ Partial Public Class TFCrackRSDimForm
                         End If
 
                     Case 3
-                        outletoffx1_keydown(sd, erte)
+                        outletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            outletoffz1_keydown(sd, erte)
+                            outletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                outletoffx2_keydown(sd, erte)
+                                outletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    outletoffz2_keydown(sd, erte)
+                                    outletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        outletoffx3_keydown(sd, erte)
+                                        outletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            outletoffz3_keydown(sd, erte)
+                                            outletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
                                                 Return True
                                             End If
@@ -176,21 +176,21 @@ Partial Public Class TFCrackRSDimForm
                             End If
                         End If
                     Case 4
-                        outletoffx1_keydown(sd, erte)
+                        outletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            outletoffz1_keydown(sd, erte)
+                            outletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                outletoffx2_keydown(sd, erte)
+                                outletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    outletoffz2_keydown(sd, erte)
+                                    outletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        outletoffx3_keydown(sd, erte)
+                                        outletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            outletoffz3_keydown(sd, erte)
+                                            outletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
-                                                outletoffx4_keydown(sd, erte)
+                                                outletoffx4_keydown(sd, enterKey)
                                                 If update_crack = True Then
-                                                    outletoffz4_keydown(sd, erte)
+                                                    outletoffz4_keydown(sd, enterKey)
                                                     If update_crack = True Then
                                                         Return True
                                                     End If
@@ -202,25 +202,25 @@ Partial Public Class TFCrackRSDimForm
                             End If
                         End If
                     Case 5
-                        outletoffx1_keydown(sd, erte)
+                        outletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            outletoffz1_keydown(sd, erte)
+                            outletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                outletoffx2_keydown(sd, erte)
+                                outletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    outletoffz2_keydown(sd, erte)
+                                    outletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        outletoffx3_keydown(sd, erte)
+                                        outletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            outletoffz3_keydown(sd, erte)
+                                            outletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
-                                                outletoffx4_keydown(sd, erte)
+                                                outletoffx4_keydown(sd, enterKey)
                                                 If update_crack = True Then
-                                                    outletoffz4_keydown(sd, erte)
+                                                    outletoffz4_keydown(sd, enterKey)
                                                     If update_crack = True Then
-                                                        outletoffx5_keydown(sd, erte)
+                                                        outletoffx5_keydown(sd, enterKey)
                                                         If update_crack = True Then
-                                                            outletoffz5_keydown(sd, erte)
+                                                            outletoffz5_keydown(sd, enterKey)
                                                             If update_crack = True Then
                                                                 Return True
                                                             End If
@@ -234,29 +234,29 @@ Partial Public Class TFCrackRSDimForm
                             End If
                         End If
                     Case 6
-                        outletoffx1_keydown(sd, erte)
+                        outletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            outletoffz1_keydown(sd, erte)
+                            outletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                outletoffx2_keydown(sd, erte)
+                                outletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    outletoffz2_keydown(sd, erte)
+                                    outletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        outletoffx3_keydown(sd, erte)
+                                        outletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            outletoffz3_keydown(sd, erte)
+                                            outletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
-                                                outletoffx4_keydown(sd, erte)
+                                                outletoffx4_keydown(sd, enterKey)
                                                 If update_crack = True Then
-                                                    outletoffz4_keydown(sd, erte)
+                                                    outletoffz4_keydown(sd, enterKey)
                                                     If update_crack = True Then
-                                                        outletoffx5_keydown(sd, erte)
+                                                        outletoffx5_keydown(sd, enterKey)
                                                         If update_crack = True Then
-                                                            outletoffz5_keydown(sd, erte)
+                                                            outletoffz5_keydown(sd, enterKey)
                                                             If update_crack = True Then
-                                                                outletoffx6_keydown(sd, erte)
+                                                                outletoffx6_keydown(sd, enterKey)
                                                                 If update_crack = True Then
-                                                                    outletoffz6_keydown(sd, erte)
+                                                                    outletoffz6_keydown(sd, enterKey)
                                                                     If update_crack = True Then
                                                                         Return True
                                                                     End If
@@ -290,37 +290,37 @@ Partial Public Class TFCrackRSDimForm
         ' The handlers get a plain Object as sender and a fresh Enter event, so their checks must
         ' not rely on the sender being the text box.
         Dim sd = New Object
-        Dim erte = New KeyEventArgs(Keys.Enter)
+        Dim enterKey = New KeyEventArgs(Keys.Enter)
         ' Order is length, width, then X and Z for each opening in turn. The chain stops at the
         ' first field that leaves update_crack False, so later fields are not checked on that
         ' pass.
-        inletLen_keydown(sd, erte)
+        inletLen_keydown(sd, enterKey)
         ' update_crack is only read here, never reset, so every keydown handler must assign it
         ' when it gets Enter. Otherwise the value left by the previous field would decide this
         ' one.
         If update_crack = True Then
-            inletwid_keydown(sd, erte)
+            inletwid_keydown(sd, enterKey)
             If update_crack = True Then
                 ' An inlet_num outside 1 to 6 matches no Case and falls through to End Function,
                 ' which returns the Boolean default False. In that case Apply can never close the
                 ' dialog.
                 Select Case inlnet
                     Case 1
-                        inletoffx1_keydown(sd, erte)
+                        inletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            inletoffz1_keydown(sd, erte)
+                            inletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
                                 Return True
                             End If
                         End If
                     Case 2
-                        inletoffx1_keydown(sd, erte)
+                        inletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            inletoffz1_keydown(sd, erte)
+                            inletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                inletoffx2_keydown(sd, erte)
+                                inletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    inletoffz2_keydown(sd, erte)
+                                    inletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
                                         Return True
                                     End If
@@ -329,17 +329,17 @@ Partial Public Class TFCrackRSDimForm
                         End If
 
                     Case 3
-                        inletoffx1_keydown(sd, erte)
+                        inletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            inletoffz1_keydown(sd, erte)
+                            inletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                inletoffx2_keydown(sd, erte)
+                                inletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    inletoffz2_keydown(sd, erte)
+                                    inletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        inletoffx3_keydown(sd, erte)
+                                        inletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            inletoffz3_keydown(sd, erte)
+                                            inletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
                                                 Return True
                                             End If
@@ -349,21 +349,21 @@ Partial Public Class TFCrackRSDimForm
                             End If
                         End If
                     Case 4
-                        inletoffx1_keydown(sd, erte)
+                        inletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            inletoffz1_keydown(sd, erte)
+                            inletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                inletoffx2_keydown(sd, erte)
+                                inletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    inletoffz2_keydown(sd, erte)
+                                    inletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        inletoffx3_keydown(sd, erte)
+                                        inletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            inletoffz3_keydown(sd, erte)
+                                            inletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
-                                                inletoffx4_keydown(sd, erte)
+                                                inletoffx4_keydown(sd, enterKey)
                                                 If update_crack = True Then
-                                                    inletoffz4_keydown(sd, erte)
+                                                    inletoffz4_keydown(sd, enterKey)
                                                     If update_crack = True Then
                                                         Return True
                                                     End If
@@ -375,25 +375,25 @@ Partial Public Class TFCrackRSDimForm
                             End If
                         End If
                     Case 5
-                        inletoffx1_keydown(sd, erte)
+                        inletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            inletoffz1_keydown(sd, erte)
+                            inletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                inletoffx2_keydown(sd, erte)
+                                inletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    inletoffz2_keydown(sd, erte)
+                                    inletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        inletoffx3_keydown(sd, erte)
+                                        inletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            inletoffz3_keydown(sd, erte)
+                                            inletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
-                                                inletoffx4_keydown(sd, erte)
+                                                inletoffx4_keydown(sd, enterKey)
                                                 If update_crack = True Then
-                                                    inletoffz4_keydown(sd, erte)
+                                                    inletoffz4_keydown(sd, enterKey)
                                                     If update_crack = True Then
-                                                        inletoffx5_keydown(sd, erte)
+                                                        inletoffx5_keydown(sd, enterKey)
                                                         If update_crack = True Then
-                                                            inletoffz5_keydown(sd, erte)
+                                                            inletoffz5_keydown(sd, enterKey)
                                                             If update_crack = True Then
                                                                 Return True
                                                             End If
@@ -407,29 +407,29 @@ Partial Public Class TFCrackRSDimForm
                             End If
                         End If
                     Case 6
-                        inletoffx1_keydown(sd, erte)
+                        inletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
-                            inletoffz1_keydown(sd, erte)
+                            inletoffz1_keydown(sd, enterKey)
                             If update_crack = True Then
-                                inletoffx2_keydown(sd, erte)
+                                inletoffx2_keydown(sd, enterKey)
                                 If update_crack = True Then
-                                    inletoffz2_keydown(sd, erte)
+                                    inletoffz2_keydown(sd, enterKey)
                                     If update_crack = True Then
-                                        inletoffx3_keydown(sd, erte)
+                                        inletoffx3_keydown(sd, enterKey)
                                         If update_crack = True Then
-                                            inletoffz3_keydown(sd, erte)
+                                            inletoffz3_keydown(sd, enterKey)
                                             If update_crack = True Then
-                                                inletoffx4_keydown(sd, erte)
+                                                inletoffx4_keydown(sd, enterKey)
                                                 If update_crack = True Then
-                                                    inletoffz4_keydown(sd, erte)
+                                                    inletoffz4_keydown(sd, enterKey)
                                                     If update_crack = True Then
-                                                        inletoffx5_keydown(sd, erte)
+                                                        inletoffx5_keydown(sd, enterKey)
                                                         If update_crack = True Then
-                                                            inletoffz5_keydown(sd, erte)
+                                                            inletoffz5_keydown(sd, enterKey)
                                                             If update_crack = True Then
-                                                                inletoffx6_keydown(sd, erte)
+                                                                inletoffx6_keydown(sd, enterKey)
                                                                 If update_crack = True Then
-                                                                    inletoffz6_keydown(sd, erte)
+                                                                    inletoffz6_keydown(sd, enterKey)
                                                                     If update_crack = True Then
                                                                         Return True
                                                                     End If
