@@ -122,7 +122,7 @@ Partial Public Class TFCrackRSDimForm
     ''' True only when length, width and offset pairs 1 to outlet_num all pass.
     ''' </summary>
     Public Function updateOutletCrack() As Boolean
-        Dim inlnet = outlet_num
+        Dim outletCount = outlet_num
         Dim sd = New Object
         Dim enterKey = New KeyEventArgs(Keys.Enter)
         outletLen_keydown(sd, enterKey)
@@ -131,7 +131,7 @@ Partial Public Class TFCrackRSDimForm
             If update_crack = True Then
                 ' As with the inlet count, a value outside 1 to 6 leaves this function returning
                 ' False.
-                Select Case inlnet
+                Select Case outletCount
                     Case 1
                         outletoffx1_keydown(sd, enterKey)
                         If update_crack = True Then
