@@ -24,21 +24,21 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.Reset()
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.Reset()
                 ' Candidate footprint: X is the typed offset, Y is the stored Z offset of the same
                 ' slot, and the size is the shared supply length and width. Each value goes
                 ' through returntoInch with its own unit index, so fields set in different units
                 ' end up on one scale. CSng narrows to Single only for this test; the Double typed
                 ' in is what gets stored.
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX5.Text), outletOffX5unit.SelectedIndex)), CSng(returntoInch(outlet_offz(4), outlet_offzu(4))), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX5.Text), outletOffX5unit.SelectedIndex)), CSng(returntoInch(outlet_offz(4), outlet_offzu(4))), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
                 ' The slot number passed here must be the same one written below, so the test and
                 ' the store refer to the same opening.
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 4)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 4)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     ' The text is stored as typed, in its chosen unit, not as the converted
                     ' length. The unit index is stored beside it so later conversions use the
                     ' right unit.
@@ -74,14 +74,14 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.Reset()
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX6.Text), outletOffX6unit.SelectedIndex)), CSng(returntoInch(outlet_offz(5), outlet_offzu(5))), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 5)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.Reset()
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(outletOffX6.Text), outletOffX6unit.SelectedIndex)), CSng(returntoInch(outlet_offz(5), outlet_offzu(5))), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 5)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.outlet_offx(5) = CDbl(Me.outletOffX6.Text())
                     CracInletSpeciModule.outlet_offxu(5) = outletOffX6unit.SelectedIndex()
                     update_crack = True
@@ -113,16 +113,16 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
                 ' RectangleF takes X, Y, width, height. The Z offset is the Y of the footprint in
                 ' plan, the supply length runs along X and its width along Z.
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(0), CracInletSpeciModule.outlet_offxu(0))), CSng(returntoInch(CDbl(outletOffZ1.Text), outletOffZ1unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(0), CracInletSpeciModule.outlet_offxu(0))), CSng(returntoInch(CDbl(outletOffZ1.Text), outletOffZ1unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
                 ' Slot 0 here must match the slot written below.
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 0)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 0)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.outlet_offz(0) = CDbl(Me.outletOffZ1.Text())
                     CracInletSpeciModule.outlet_offzu(0) = outletOffZ1unit.SelectedIndex()
                     update_crack = True
@@ -155,13 +155,13 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
 
             Else
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(1), CracInletSpeciModule.outlet_offxu(1))), CSng(returntoInch(CDbl(outletOffZ2.Text), outletOffZ2unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 1)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(1), CracInletSpeciModule.outlet_offxu(1))), CSng(returntoInch(CDbl(outletOffZ2.Text), outletOffZ2unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 1)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.outlet_offz(1) = CDbl(Me.outletOffZ2.Text())
                     CracInletSpeciModule.outlet_offzu(1) = outletOffZ2unit.SelectedIndex()
                     update_crack = True
@@ -192,13 +192,13 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(2), CracInletSpeciModule.outlet_offxu(2))), CSng(returntoInch(CDbl(outletOffZ3.Text), outletOffZ3unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 2)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(2), CracInletSpeciModule.outlet_offxu(2))), CSng(returntoInch(CDbl(outletOffZ3.Text), outletOffZ3unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 2)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.outlet_offz(2) = CDbl(Me.outletOffZ3.Text())
                     CracInletSpeciModule.outlet_offzu(2) = outletOffZ3unit.SelectedIndex()
                     update_crack = True
@@ -231,13 +231,13 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(3), CracInletSpeciModule.outlet_offxu(3))), CSng(returntoInch(CDbl(outletOffZ4.Text), outletOffZ4unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 3)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(3), CracInletSpeciModule.outlet_offxu(3))), CSng(returntoInch(CDbl(outletOffZ4.Text), outletOffZ4unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 3)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
 
 
                     CracInletSpeciModule.outlet_offz(3) = CDbl(Me.outletOffZ4.Text())
@@ -273,13 +273,13 @@ Partial Public Class CracRSDimXYForm
 
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(4), CracInletSpeciModule.outlet_offxu(4))), CSng(returntoInch(CDbl(outletOffZ5.Text), outletOffZ5unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 4)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(4), CracInletSpeciModule.outlet_offxu(4))), CSng(returntoInch(CDbl(outletOffZ5.Text), outletOffZ5unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 4)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.outlet_offz(4) = CDbl(Me.outletOffZ5.Text())
                     CracInletSpeciModule.outlet_offzu(4) = outletOffZ5unit.SelectedIndex()
                     update_crack = True
@@ -311,13 +311,13 @@ Partial Public Class CracRSDimXYForm
 
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(5), CracInletSpeciModule.outlet_offxu(5))), CSng(returntoInch(CDbl(outletOffZ6.Text), outletOffZ6unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_outlet(add_m20_region, 5)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CracInletSpeciModule.outlet_offx(5), CracInletSpeciModule.outlet_offxu(5))), CSng(returntoInch(CDbl(outletOffZ6.Text), outletOffZ6unit.SelectedIndex)), CSng(returntoInch(outlet_len, outlet_lunit)), CSng(returntoInch(outlet_wid, outlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_outlet(candidateRegion, 5)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.outlet_offz(5) = CDbl(Me.outletOffZ6.Text())
                     CracInletSpeciModule.outlet_offzu(5) = outletOffZ6unit.SelectedIndex()
                     update_crack = True
@@ -347,17 +347,17 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.Reset()
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.Reset()
                 ' Footprint built as for supplies, but from inlet_len, inlet_wid and the stored
                 ' inlet Z of this slot, each with its own unit index.
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX1.Text), inletOffX1unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(0), CracInletSpeciModule.inlet_offzu(0))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX1.Text), inletOffX1unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(0), CracInletSpeciModule.inlet_offzu(0))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
                 ' The slot passed to intersect_inlet must match the inlet slot written below.
-                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 0)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidateHit As Boolean = intersect_inlet(candidateRegion, 0)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.inlet_offx(0) = CDbl(Me.inletOffX1.Text())
                     CracInletSpeciModule.inlet_offxu(0) = inletOffX1unit.SelectedIndex()
                     update_crack = True
@@ -388,13 +388,13 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX2.Text), inletOffX2unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(1), CracInletSpeciModule.inlet_offzu(1))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 1)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX2.Text), inletOffX2unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(1), CracInletSpeciModule.inlet_offzu(1))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_inlet(candidateRegion, 1)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.inlet_offx(1) = CDbl(Me.inletOffX2.Text())
                     CracInletSpeciModule.inlet_offxu(1) = inletOffX2unit.SelectedIndex()
                     update_crack = True
@@ -424,14 +424,14 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.Reset()
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX3.Text), inletOffX3unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(2), CracInletSpeciModule.inlet_offzu(2))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 2)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.Reset()
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX3.Text), inletOffX3unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(2), CracInletSpeciModule.inlet_offzu(2))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_inlet(candidateRegion, 2)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.inlet_offx(2) = CDbl(Me.inletOffX3.Text())
                     CracInletSpeciModule.inlet_offxu(2) = inletOffX3unit.SelectedIndex()
                     update_crack = True
@@ -460,14 +460,14 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.Reset()
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX4.Text), inletOffX4unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(3), CracInletSpeciModule.inlet_offzu(3))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 3)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.Reset()
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX4.Text), inletOffX4unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(3), CracInletSpeciModule.inlet_offzu(3))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_inlet(candidateRegion, 3)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.inlet_offx(3) = CDbl(Me.inletOffX4.Text())
                     CracInletSpeciModule.inlet_offxu(3) = inletOffX4unit.SelectedIndex()
                     update_crack = True
@@ -496,14 +496,14 @@ Partial Public Class CracRSDimXYForm
                 update_crack = False
             Else
 
-                Dim add_m20 As New System.Drawing.Drawing2D.GraphicsPath
-                add_m20.Reset()
-                add_m20.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX5.Text), inletOffX5unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(4), CracInletSpeciModule.inlet_offzu(4))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
-                Dim add_m20_region As Region = New Region(add_m20)
-                add_m20.Dispose()
-                Dim add_m20_hit As Boolean = intersect_inlet(add_m20_region, 4)
-                add_m20_region.Dispose()
-                If add_m20_hit = False Then
+                Dim candidatePath As New System.Drawing.Drawing2D.GraphicsPath
+                candidatePath.Reset()
+                candidatePath.AddRectangle(New RectangleF(CSng(returntoInch(CDbl(inletOffX5.Text), inletOffX5unit.SelectedIndex)), CSng(returntoInch(CracInletSpeciModule.inlet_offz(4), CracInletSpeciModule.inlet_offzu(4))), CSng(returntoInch(inlet_len, inlet_lunit)), CSng(returntoInch(inlet_wid, inlet_wunit))))
+                Dim candidateRegion As Region = New Region(candidatePath)
+                candidatePath.Dispose()
+                Dim candidateHit As Boolean = intersect_inlet(candidateRegion, 4)
+                candidateRegion.Dispose()
+                If candidateHit = False Then
                     CracInletSpeciModule.inlet_offx(4) = CDbl(Me.inletOffX5.Text())
                     CracInletSpeciModule.inlet_offxu(4) = inletOffX5unit.SelectedIndex()
                     update_crack = True
