@@ -555,7 +555,7 @@ Partial Public Class RackBuilderForm
             Dim lbl As Label = CType(sender, Label)
             ' KeyValue 46 is the Delete key code, so both checks test the same key. Deleting
             ' reuses the context-menu handler and applies only to labels in the rack.
-            If e.KeyCode.ToString().ToLower() = "delete" And e.KeyValue = 46 Then
+            If e.KeyCode.ToString().ToLower() = "delete" And e.KeyValue = Keys.Delete Then
                 If lbl.Parent.Name = "pnlRack" Then
                     AddToolStripMenuItem_Click(sender, e)
                 End If
