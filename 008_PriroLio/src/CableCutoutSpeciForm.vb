@@ -537,7 +537,7 @@ Public Class CableCutoutSpeciForm
             Case 4
                 temp = val / 304.8
             Case 5
-                temp = Math.Round(val * 1.75 * 25.4 + 150) / 304.8
+                temp = Math.Round(val * RackBuilderForm.Usize * 25.4 + 150) / 304.8
         End Select
         Return temp
     End Function

@@ -462,7 +462,7 @@ Partial Public Class DuctForm
             ' to a whole number before dividing. Example: 10 gives 10 * 1.75 * 25.4 + 150 = 594.5.
             ' Math.Round makes that 594 because ties go to even, and 594 / 304.8 is about 1.949
             ' feet.
-            Return Math.Round((val * 1.75 * 25.4 + 150)) / 304.8
+            Return Math.Round((val * RackBuilderForm.Usize * 25.4 + 150)) / 304.8
         End If
     End Function
 
