@@ -53,8 +53,7 @@ Partial Public Class RackBuilderForm
                                     Dim ws As Integer
                                     If DelServerVO.Type = "Server" Then
                                         ws = MsgBox("Are you sure you want to delete the server from the rack?", MsgBoxStyle.YesNo, "CoolSim")
-                                        ' A return value of 6 means Yes.
-                                        If ws = 6 Then
+                                        If ws = MsgBoxResult.Yes Then
                                             Dim dHeatLoadWatt As Double
                                             Dim dFlowRateCfm As Double
                                             dHeatLoadWatt = returntoWatt(DelServerVO.HeatLoad, DelServerVO.HeatLoadUnit)
@@ -140,7 +139,7 @@ Partial Public Class RackBuilderForm
                                 If DelServerVO.Type = "Server" Then
                                     Dim res As Integer
                                     res = MsgBox("If you delete a server in the middle of the rack, it will be replaced by a blank.  Do you wish to delete the server?", MsgBoxStyle.YesNo, "CoolSim")
-                                    If res = 6 Then
+                                    If res = MsgBoxResult.Yes Then
                                         Dim dHeatLoadWatt As Double
                                         Dim dFlowRateCfm As Double
                                         dHeatLoadWatt = returntoWatt(DelServerVO.HeatLoad, DelServerVO.HeatLoadUnit)
@@ -790,7 +789,7 @@ Partial Public Class RackBuilderForm
                             Dim flg As Integer
                             flg = MsgBox("Are you sure you want to delete the server from the library?", MsgBoxStyle.YesNo, "CoolSim")
 
-                            If flg = 6 Then
+                            If flg = MsgBoxResult.Yes Then
                                 File.Delete(ServerDir & servername & ".def")
                                 ' Clearing the selection first makes setting index 0 raise
                                 ' SelectedIndexChanged, even if it was already 0.
