@@ -536,9 +536,7 @@ Partial Public Class DuctForm
 
                     If Not Islstcraczero Then Exit Sub
                     '''/////////////////////////////////////////////////////////
-                    Dim IsValidate1 As Boolean
-                    IsValidate1 = AtListOneDiff(objDuct)
-                    If Not IsValidate1 Then
+                    If Not AtListOneDiff(objDuct) Then
                         Exit Sub
                     End If
                     '/////////////////////////////////////////////////////////////////////////

@@ -245,8 +245,7 @@ Partial Public Class DuctForm
                 ' The inline CRAC check runs only for user changes, not while the form is loading
                 ' values.
                 If Loadflag = 0 Then
-                    Dim bln As Boolean = CheckForInlineCRAC()
-                    If bln = False Then
+                    If CheckForInlineCRAC() = False Then
                         cmbMainDir.Focus()
                         ' Assigning SelectedItem raises this handler again, which rebuilds the sub
                         ' duct directions and labels for the restored direction and runs the check

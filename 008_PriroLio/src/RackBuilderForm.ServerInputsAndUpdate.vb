@@ -333,8 +333,7 @@ Partial Public Class RackBuilderForm
             ' The server path runs only while tabIndividual is hidden, and the rack path only
             ' while it is visible, so one click never runs both.
             If Not (tabIndividual.Visible) Then
-                Dim retVal As Integer = ValidateServerInput()
-                If retVal = 0 Then
+                If ValidateServerInput() = 0 Then
                     btnEstimate.PerformClick()
                     ' These unit selections are written back to the combos after the update and
                     ' summaries have run, so the user's units are shown afterwards.
@@ -408,9 +407,7 @@ Partial Public Class RackBuilderForm
     ''' and 0 gives 0.
     ''' </summary>
     Private Function CalDeratedLoad(ByVal Derate As Double, ByVal MaxLoad As Double) As Double
-        Dim DeralodedLoad As Double
-        DeralodedLoad = (Derate / 100) * MaxLoad
-        Return DeralodedLoad
+        Return (Derate / 100) * MaxLoad
 
     End Function
     ''' <summary>
