@@ -23,7 +23,7 @@ Partial Public Class MainWindow
     ''' ArrAllParaSim.Count down to 0. It matches k against the trailing characters of each file
     ''' name.
     ''' </summary>
-    Private Function GenrateParaFolders111() As Integer
+    Private Function GenrateParaFoldersByTrailingNumber() As Integer
         Dim i As Integer = 0
         Try
             If (ArrAllParaSim.Count > 0) Then
