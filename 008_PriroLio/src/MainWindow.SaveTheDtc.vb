@@ -33,13 +33,13 @@ Partial Public Class MainWindow
         Dim Info As New System.Globalization.NumberFormatInfo()
         Info.NumberDecimalSeparator = "."
         Dim i, j As Integer
-        Dim ssads As String = Directory.GetCurrentDirectory()
-        ssads = ssads & "\GDS_Scratch"
-        ssads = scratch_dir
+        Dim scratchPath As String = Directory.GetCurrentDirectory()
+        scratchPath = scratchPath & "\GDS_Scratch"
+        scratchPath = scratch_dir
         ' Without a target (a saved model's .dtc), the undo counter is the file name prefix. For
         ' example, undo_count 3 writes "3dtcscr.dtc"
         ' in scratch_dir. FileMode.Create replaces any existing file with the same number.
-        If target = "" Then target = ssads & "\" & undo_count.ToString & "dtcscr.dtc"
+        If target = "" Then target = scratchPath & "\" & undo_count.ToString & "dtcscr.dtc"
         Dim fs_dtc As New FileStream(target, FileMode.Create)
         Dim sr_dtc As New StreamWriter(fs_dtc)
         ' The file has no field names. Every value is identified only by its position, so the
