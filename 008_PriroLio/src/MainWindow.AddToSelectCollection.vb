@@ -402,7 +402,7 @@ Partial Public Class MainWindow
                     ' Polygon blocks (type 2) take no rectangle bounds. For them, dimension keeps
                     ' whatever was last assigned, starting from an all-zero RectangleF, and the
                     ' polygon branch uses pts instead.
-                    If blockObject(i).type <> 2 Then
+                    If blockObject(i).type <> [CType].poly Then
                         dimension = New System.Drawing.RectangleF(blockObject(i).blockgraphicobject.X, blockObject(i).blockgraphicobject.Y, blockObject(i).blockgraphicobject.Width, blockObject(i).blockgraphicobject.Height)
                     Else
                         Dim rr As System.Drawing.PointF() = blockObject(i).blockgraphicobject.pts
@@ -412,7 +412,7 @@ Partial Public Class MainWindow
                     If blockObject(i).blockgraphicobject Is gobj Then
 
                         'rect
-                        If blockObject(i).type = 0 Then
+                        If blockObject(i).type = [CType].cub Then
                             '********************
                             'initialization
                             '
@@ -449,7 +449,7 @@ Partial Public Class MainWindow
                             DesignSurface1.drawingObjects.Add(b)
                         End If
                         'ellipse
-                        If blockObject(i).type = 1 Then
+                        If blockObject(i).type = [CType].cyl Then
                             ' When cyl.vert is True the overlay is an ellipse inside the block's
                             ' bounds. Otherwise it is a rectangle over the same bounds.
                             If blockObject(i).cyl.vert Then
@@ -525,7 +525,7 @@ Partial Public Class MainWindow
                             End If
                         End If
                         'polygon
-                        If blockObject(i).type = 2 Then
+                        If blockObject(i).type = [CType].poly Then
                             ' An upper bound of Length - 1 gives exactly Length elements. Empty
                             ' pts gives a zero-length array and the copy loop does not run. If pts
                             ' is Nothing, reading Length throws NullReferenceException.

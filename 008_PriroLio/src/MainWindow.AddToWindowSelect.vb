@@ -566,7 +566,7 @@ Partial Public Class MainWindow
                     Dim rectf4 As RectangleF = New RectangleF()
                     ' Type 2 blocks are polygons built from their pts; every other type uses the
                     ' rectangle of blockgraphicobject.
-                    If Not (blockObject(i).type = 2) Then
+                    If Not (blockObject(i).type = [CType].poly) Then
 
                         rectf3 = New RectangleF(blockObject(i).blockgraphicobject.X, blockObject(i).blockgraphicobject.Y, blockObject(i).blockgraphicobject.Width, blockObject(i).blockgraphicobject.Height)
                         path3.Reset()
@@ -599,7 +599,7 @@ Partial Public Class MainWindow
                             'add the crackobject to mselectobject
                             mselectedobject.Add(blockObject(i).blockgraphicobject)
 
-                            If blockObject(i).type = 0 Then
+                            If blockObject(i).type = [CType].cub Then
                                 Dim outlineShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                                 Dim filledShape As RectangleGraphic = New RectangleGraphic(rectf3.X, rectf3.Y, rectf3.Width, rectf3.Height)
                                 outlineShape.LineColor = Color.Black
@@ -628,7 +628,7 @@ Partial Public Class MainWindow
                                 DesignSurface1.drawingObjects.Add(filledShape)
                             End If
 
-                            If blockObject(i).type = 1 Then
+                            If blockObject(i).type = [CType].cyl Then
 
                                 ' A type 1 block with cyl.vert set is highlighted with an ellipse;
                                 ' otherwise it gets rectangles like type 0.
@@ -695,7 +695,7 @@ Partial Public Class MainWindow
                                 End If
                             End If ' for type =1
 
-                            If blockObject(i).type = 2 Then
+                            If blockObject(i).type = [CType].poly Then
                                 ' Each highlight polygon gets its own array of points, so neither
                                 ' shares an array with the block or with the other shape. PointF
                                 ' is a structure, so copying X and Y copies the point itself.

@@ -406,7 +406,7 @@ Partial Public Class MainWindow
             If DesignSurface1.SelectedObject.Type = "BLOCK" Then
                 ' Type 0 blocks swap length and width. Type 1 blocks only change plane when the
                 ' cylinder is not vertical, and vertical cylinders are left as they are.
-                If blockObject(Block_id).type = 0 Then
+                If blockObject(Block_id).type = [CType].cub Then
                     If returntofeetindex(blockObject(Block_id).cub.length, blockObject(Block_id).cub.lUnit) < returntofeetindex(blockObject(Block_id).cub.width, blockObject(Block_id).cub.wUnit) Then
                         Dim oldunit As Integer = editblockLenUnit.SelectedIndex
                         editblockLenUnit.SelectedIndex = editblockWidUnit.SelectedIndex
@@ -416,7 +416,7 @@ Partial Public Class MainWindow
                         updateBttn_Click(sender, e)
                     End If
                 End If
-                If blockObject(Block_id).type = 1 Then
+                If blockObject(Block_id).type = [CType].cyl Then
 
                     If blockObject(Block_id).cyl.vert = False Then
                         editblockplane.SelectedIndex = 1

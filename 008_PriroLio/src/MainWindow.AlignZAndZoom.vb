@@ -367,7 +367,7 @@ Partial Public Class MainWindow
             End If
 
             If DesignSurface1.SelectedObject.Type = "BLOCK" Then
-                If blockObject(Block_id).type = 0 Then
+                If blockObject(Block_id).type = [CType].cub Then
                     ' Only cuboid blocks (type 0) are swapped by size. A type 1 block that is not
                     ' vertical just has its plane selector set to 0, with no update.
                     If returntofeetindex(blockObject(Block_id).cub.width, blockObject(Block_id).cub.wUnit) < returntofeetindex(blockObject(Block_id).cub.length, blockObject(Block_id).cub.lUnit) Then
@@ -380,7 +380,7 @@ Partial Public Class MainWindow
                         updateBttn_Click(sender, e)
                     End If
                 End If
-                If blockObject(Block_id).type = 1 Then
+                If blockObject(Block_id).type = [CType].cyl Then
                     If blockObject(Block_id).cyl.vert = False Then
                         editblockplane.SelectedIndex = 0
                     End If

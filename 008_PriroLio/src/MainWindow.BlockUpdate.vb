@@ -61,7 +61,7 @@ Partial Public Class MainWindow
         blockObject(block_count).new_loc = create_bl_loc
         blockObject(block_count).visibility = True
 
-        If blockObject(block_count).type = 0 Then
+        If blockObject(block_count).type = [CType].cub Then
 
             blockObject(block_count).cub.length = blockLen.Text
             blockObject(block_count).cub.width = blockWid.Text
@@ -99,7 +99,7 @@ Partial Public Class MainWindow
 
         End If
 
-        If blockObject(block_count).type = 1 Then
+        If blockObject(block_count).type = [CType].cyl Then
             blockObject(block_count).cyl.vert = cylBlock1.vert
             blockObject(block_count).cyl.plane = cylBlock1.plane
             If blockObject(block_count).cyl.vert Then
@@ -196,7 +196,7 @@ Partial Public Class MainWindow
         End If
 
 
-        If blockObject(block_count).type = 2 Then
+        If blockObject(block_count).type = [CType].poly Then
 
             ' When neither radio button is checked, poly.type keeps whatever value it already had.
             If createregularPoly.Checked = True Then

@@ -58,7 +58,7 @@ Partial Public Class MainWindow
         ' Only one of the three type branches runs, because Block_id and its type do not change
         ' inside the loops; the loops write only to slot block_count. Type 0 uses cub, 2 uses poly
         ' and 1 uses cyl.
-        If blockObject(Block_id).type = 0 Then
+        If blockObject(Block_id).type = [CType].cub Then
                 gr_x = blockObject(Block_id).cub.Xdist * convertGraphLength
                 gr_z = blockObject(Block_id).cub.Zdist * convertGraphLength
                 gr_l = blockObject(Block_id).cub.length * convertGraphLength
@@ -158,7 +158,7 @@ Partial Public Class MainWindow
                     End If
 
                     blockObject(block_count).visibility = blockObject(Block_id).visibility
-                    blockObject(block_count).type = 0
+                    blockObject(block_count).type = [CType].cub
 
                     blockObject(block_count).cub.length = blockObject(Block_id).cub.length
                     blockObject(block_count).cub.width = blockObject(Block_id).cub.width
@@ -287,7 +287,7 @@ Partial Public Class MainWindow
             End If
 
 
-            If blockObject(Block_id).type = 2 Then
+            If blockObject(Block_id).type = [CType].poly Then
                 If blockObject(Block_id).poly.type = 0 Then
                     Dim npts As Integer
                     Dim reg_sortpts() As Double
@@ -398,7 +398,7 @@ Partial Public Class MainWindow
                         blockObject(block_count).new_loc = blockObject(Block_id).new_loc 'whether block is new or not
                         blockObject(block_count).visibility = blockObject(Block_id).visibility
 
-                        blockObject(block_count).type = 2
+                        blockObject(block_count).type = [CType].poly
                         blockObject(block_count).poly.reg.num = npts
                         blockObject(block_count).poly.reg.height = sbheight
                         blockObject(block_count).poly.reg.length = sblength
@@ -583,7 +583,7 @@ Partial Public Class MainWindow
                         blockObject(block_count).visibility = blockObject(Block_id).visibility
 
 
-                        blockObject(block_count).type = 2
+                        blockObject(block_count).type = [CType].poly
 
                         ' poly.type 1 matches the Else of the poly.type = 0 test above.
                         blockObject(block_count).poly.type = 1
@@ -641,7 +641,7 @@ Partial Public Class MainWindow
                 End If
             End If
 
-            If blockObject(Block_id).type = 1 Then
+            If blockObject(Block_id).type = [CType].cyl Then
                 Dim gr_yup As Double
                 ' For a vertical cylinder the footprint is drawn from the corner of its bounding
                 ' square. gr_x is Xcent minus the radius in the X unit: with Xcent 10 and radius
@@ -757,7 +757,7 @@ Partial Public Class MainWindow
                         blockObject(block_count).new_loc = blockObject(Block_id).new_loc 'whether block is new or not
                         blockObject(block_count).visibility = blockObject(Block_id).visibility
 
-                        blockObject(block_count).type = 1
+                        blockObject(block_count).type = [CType].cyl
 
                         blockObject(block_count).cyl.height = blockObject(Block_id).cyl.height
                         dist = blockObject(Block_id).cyl.Rad
@@ -965,7 +965,7 @@ Partial Public Class MainWindow
                             blockObject(block_count).new_loc = blockObject(Block_id).new_loc 'whether block is new or not
                             blockObject(block_count).visibility = blockObject(Block_id).visibility
 
-                            blockObject(block_count).type = 1
+                            blockObject(block_count).type = [CType].cyl
 
                             blockObject(block_count).cyl.height = blockObject(Block_id).cyl.height
                             dist = blockObject(Block_id).cyl.Rad
@@ -1166,7 +1166,7 @@ Partial Public Class MainWindow
                             blockObject(block_count).visibility = blockObject(Block_id).visibility
 
 
-                            blockObject(block_count).type = 1
+                            blockObject(block_count).type = [CType].cyl
 
                             blockObject(block_count).cyl.height = blockObject(Block_id).cyl.height
                             dist = blockObject(Block_id).cyl.Rad

@@ -339,7 +339,7 @@ Partial Public Class MainWindow
                     ' Type 0 fills cub, 1 fills cyl and 2 fills poly. The three If blocks are
                     ' independent, so a type outside 0 to 2 leaves x, y, len and wid as this slot
                     ' already held them.
-                    If blockObject(block_count).type = 0 Then
+                    If blockObject(block_count).type = [CType].cub Then
                         blockObject(block_count).cub.length = CDbl(blockLen.Text)
                         blockObject(block_count).cub.width = CDbl(blockWid.Text)
                         blockObject(block_count).cub.height = CDbl(blockHgh.Text)
@@ -438,7 +438,7 @@ Partial Public Class MainWindow
                         blockObject(block_count).wid = blockObject(block_count).cub.width
                     End If
 
-                    If blockObject(block_count).type = 1 Then
+                    If blockObject(block_count).type = [CType].cyl Then
                         blockObject(block_count).cyl.height = CDbl(blockCylHgh.Text)
                         blockObject(block_count).cyl.Xcent = CDbl(blockXCent.Text)
                         blockObject(block_count).cyl.Ycent = CDbl(blockYcent.Text)
@@ -513,7 +513,7 @@ Partial Public Class MainWindow
                         blockObject(block_count).wid = 2 * blockObject(block_count).cyl.Rad
                     End If
 
-                    If blockObject(block_count).type = 2 Then
+                    If blockObject(block_count).type = [CType].poly Then
                         If regularPoly.Checked Then
                             blockObject(block_count).poly.reg.num = editBlocknumSides.Text
                             blockObject(block_count).poly.reg.height = editblockReghgh.Text

@@ -1290,15 +1290,15 @@ Partial Public Class MainWindow
                 ' The region shape follows the block type: 0 rectangle, 1 ellipse, 2 polygon from
                 ' the graphic's points. For any other type Pat stays empty after Reset, so the
                 ' region is empty.
-                If blockObject(block_count).type = 0 Then
+                If blockObject(block_count).type = [CType].cub Then
                     Pat.AddRectangle(New Rectangle(CInt(po11.X), _
                       CInt(po11.Y), CInt(po11.Width), CInt(po11.Height)))
                 End If
-                If blockObject(block_count).type = 1 Then
+                If blockObject(block_count).type = [CType].cyl Then
 
                     Pat.AddEllipse(New Rectangle(CInt(po11.X), CInt(po11.Y), CInt(po11.Width), CInt(po11.Height)))
                 End If
-                If blockObject(block_count).type = 2 Then
+                If blockObject(block_count).type = [CType].poly Then
                     Pat.AddPolygon(po11.pts)
                 End If
 
@@ -1307,7 +1307,7 @@ Partial Public Class MainWindow
                 If (intersect(Reg, -1, block_count, -1, -1, -1, -1, -1, -1, create_intersect) = True) Then
                     ' In this branch each block type has its own size test. A type other than 0, 1
                     ' or 2 matches none of them, so nothing is kept, deleted or shown.
-                    If blockObject(block_count).type = 0 Then
+                    If blockObject(block_count).type = [CType].cub Then
                         If (out_room = True) And (blockObject(block_count).blockgraphicobject.Width <= roomGraphicobject.Width) And (blockObject(block_count).blockgraphicobject.Height <= roomGraphicobject.Height) Then
 
                             ' The count is incremented before the selection test, so the block is
@@ -1355,7 +1355,7 @@ Partial Public Class MainWindow
                             editroomupdate()
                         End If
                     End If
-                    If blockObject(block_count).type = 1 Then
+                    If blockObject(block_count).type = [CType].cyl Then
                         If (out_room = True) And (blockObject(block_count).blockgraphicobject.Width <= roomGraphicobject.Width) And (blockObject(block_count).blockgraphicobject.Height <= roomGraphicobject.Height) Then
                             block_count = block_count + 1
                             blockName.Text = "Block_" & block_count.ToString
@@ -1399,7 +1399,7 @@ Partial Public Class MainWindow
 
                         End If
                     End If
-                    If blockObject(block_count).type = 2 Then
+                    If blockObject(block_count).type = [CType].poly Then
                         Dim bw As Double
                         Dim bh As Double
                         ' For a polygon the size test uses the bounding box of the selected

@@ -1143,7 +1143,7 @@ Try
                             ' centre of its bounds. A horizontal one uses a point chosen by
                             ' cyl.plane: plane 0 is offset along X by half the Height, and other
                             ' planes are offset along Y by half the Width.
-                            If blockObject(Block_id).type = 1 Then
+                            If blockObject(Block_id).type = [CType].cyl Then
                                 If blockObject(Block_id).cyl.vert = True Then
                                     last_x = DesignSurface1.SelectedObject.X + DesignSurface1.SelectedObject.Width / 2
                                     last_y = DesignSurface1.SelectedObject.Y + DesignSurface1.SelectedObject.Height / 2
@@ -1161,7 +1161,7 @@ Try
                             ' Block type 2 with poly.type 1 marks the vertex chosen in irregList
                             ' with a circle. irregList.SelectedIndex must be a valid index into
                             ' pts; otherwise the read throws and the Catch ends the handler.
-                            If blockObject(Block_id).type = 2 Then
+                            If blockObject(Block_id).type = [CType].poly Then
                                 If blockObject(Block_id).poly.type = 1 Then
                                     If Not (dummyblock Is Nothing) Then
                                         DesignSurface1.DeleteObject(dummyblock)
@@ -1794,7 +1794,7 @@ Try
                                         ' Blocks are also taken on any overlap. Types other than 2
                                         ' are tested by their bounding rectangle; type 2 is tested
                                         ' by its polygon.
-                                        If blockObject(fg).type <> 2 Then
+                                        If blockObject(fg).type <> [CType].poly Then
                                             Dim r2 As New RectangleF(blockObject(fg).blockgraphicobject.X, blockObject(fg).blockgraphicobject.Y, blockObject(fg).blockgraphicobject.Width, blockObject(fg).blockgraphicobject.Height)
                                             gpath2.Reset()
                                             gpath2.AddRectangle(r2)
@@ -1813,7 +1813,7 @@ Try
                                             ' rectangle, type 1 an ellipse when the cylinder is
                                             ' vertical and a rectangle otherwise, and type 2 a
                                             ' polygon.
-                                            If blockObject(fg).type = 0 Then
+                                            If blockObject(fg).type = [CType].cub Then
                                                 Dim r2 As New RectangleF(blockObject(fg).blockgraphicobject.X, blockObject(fg).blockgraphicobject.Y, blockObject(fg).blockgraphicobject.Width, blockObject(fg).blockgraphicobject.Height)
                                                 Dim newRect As New RectangleGraphic(r2.X, r2.Y, r2.Width, r2.Height)
                                                 Dim newRect1 As New RectangleGraphic(r2.X, r2.Y, r2.Width, r2.Height)
@@ -1837,7 +1837,7 @@ Try
                                                 DesignSurface1.drawingObjects.Add(newRect1)
 
                                             End If
-                                            If blockObject(fg).type = 1 Then
+                                            If blockObject(fg).type = [CType].cyl Then
                                                 If blockObject(fg).cyl.vert = True Then
                                                     Dim r2 As New RectangleF(blockObject(fg).blockgraphicobject.X, blockObject(fg).blockgraphicobject.Y, blockObject(fg).blockgraphicobject.Width, blockObject(fg).blockgraphicobject.Height)
                                                     Dim newRect As New EllipseGraphic(r2.X, r2.Y, r2.Width, r2.Height)
@@ -1886,7 +1886,7 @@ Try
 
                                                 End If
                                             End If
-                                            If blockObject(fg).type = 2 Then
+                                            If blockObject(fg).type = [CType].poly Then
                                                 ' The vertices are copied into two new arrays, so
                                                 ' neither overlay shares the block's pts array or
                                                 ' each other's.
@@ -2136,7 +2136,7 @@ Try
                 last_obj = DesignSurface1.SelectedObject
             End If
             If DesignSurface1.SelectedObject.Type = "BLOCK" Then
-                If blockObject(Block_id).type = 2 Then
+                If blockObject(Block_id).type = [CType].poly Then
                     If irregularPoly.Checked = True Then
                         ' An irregular polygon block whose graphic is still at (0, 0) is placed at
                         ' the origin (Origin_x, Origin_y).

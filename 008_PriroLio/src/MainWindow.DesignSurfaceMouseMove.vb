@@ -29,7 +29,7 @@ Partial Public Class MainWindow
         If Not DesignSurface1.SelectedObject Is Nothing Then
             If DesignSurface1.SelectedObject.Type <> "ROOM" Then
                 If DesignSurface1.SelectedObject.Type = "BLOCK" Then
-                    If blockObject(Block_id).type = 2 Then
+                    If blockObject(Block_id).type = [CType].poly Then
 
                         If irregularPoly.Checked Then
 
@@ -1269,15 +1269,15 @@ Partial Public Class MainWindow
                             ' The collision region follows the block's shape: a rectangle for type
                             ' 0, an ellipse for a vertical cylinder, a rectangle for a horizontal
                             ' one, and the actual points for a polygon.
-                            If blockObject(Block_id).type = 0 Then Pat.AddRectangle(New Rectangle(CInt(blockMoveGraphic.X), CInt(blockMoveGraphic.Y), CInt(blockMoveGraphic.Width), CInt(blockMoveGraphic.Height)))
-                            If blockObject(Block_id).type = 1 Then
+                            If blockObject(Block_id).type = [CType].cub Then Pat.AddRectangle(New Rectangle(CInt(blockMoveGraphic.X), CInt(blockMoveGraphic.Y), CInt(blockMoveGraphic.Width), CInt(blockMoveGraphic.Height)))
+                            If blockObject(Block_id).type = [CType].cyl Then
                                 If blockObject(Block_id).cyl.vert Then
                                     Pat.AddEllipse(New Rectangle(CInt(blockMoveGraphic.X), CInt(blockMoveGraphic.Y), CInt(blockMoveGraphic.Width), CInt(blockMoveGraphic.Height)))
                                 Else
                                     Pat.AddRectangle(New Rectangle(CInt(blockMoveGraphic.X), CInt(blockMoveGraphic.Y), CInt(blockMoveGraphic.Width), CInt(blockMoveGraphic.Height)))
                                 End If
                             End If
-                            If blockObject(Block_id).type = 2 Then Pat.AddPolygon(DesignSurface1.SelectedObject.pts)
+                            If blockObject(Block_id).type = [CType].poly Then Pat.AddPolygon(DesignSurface1.SelectedObject.pts)
                             blockMoveRegion = New System.Drawing.Region(Pat)
                             ' On intersection the block goes back to last_x and last_y and is
                             ' redrawn there. None of the position text boxes are touched in this
@@ -1287,7 +1287,7 @@ Partial Public Class MainWindow
                                 blockMoveZ = DesignSurface1.SelectedObject.Y
                                 blockMoveX = last_x
                                 blockMoveZ = last_y
-                                If blockObject(Block_id).type = 2 Then
+                                If blockObject(Block_id).type = [CType].poly Then
                                     blockMoveX = DesignSurface1.SelectedObject.pts(0).X
                                     blockMoveZ = DesignSurface1.SelectedObject.pts(0).Y
                                     blockMoveX = last_x
@@ -1295,7 +1295,7 @@ Partial Public Class MainWindow
                                 End If
                                 recentBlockupdate(blockMoveX, blockMoveZ)
                             Else
-                                If blockObject(Block_id).type = 0 Then
+                                If blockObject(Block_id).type = [CType].cub Then
                                     blockMoveX = DesignSurface1.SelectedObject.X
                                     blockMoveZ = DesignSurface1.SelectedObject.Y
                                     Select Case editblockXDistUnit.SelectedIndex
@@ -1326,7 +1326,7 @@ Partial Public Class MainWindow
                                     editblockZDistInput.Text = CStr(Math.Round((blockMoveZ - Origin_y) / convertGraphLength, 3))
                                     recentBlockupdate(blockMoveX, blockMoveZ)
                                 End If
-                                If blockObject(Block_id).type = 1 Then
+                                If blockObject(Block_id).type = [CType].cyl Then
                                     If blockObject(Block_id).cyl.vert Then
                                         ' Converts the radius to feet. Index 1 is inches (1/12), 2
                                         ' is metres (3.2808 ft per m), 3 is centimetres and 4 is
@@ -1471,7 +1471,7 @@ Partial Public Class MainWindow
                                         End If
                                     End If
                                 End If
-                                If blockObject(Block_id).type = 2 Then
+                                If blockObject(Block_id).type = [CType].poly Then
                                     If blockObject(Block_id).poly.type = 0 Then
                                         blockMoveX = DesignSurface1.SelectedObject.pts(0).X
                                         blockMoveZ = DesignSurface1.SelectedObject.pts(0).Y

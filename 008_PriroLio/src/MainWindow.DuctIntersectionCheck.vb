@@ -292,11 +292,11 @@ Partial Public Class MainWindow
                         graphic = DesignSurface1.CreateGraphics()
                         ' Type 0 is a cuboid: X runs from Xdist over length, Z from Zdist over
                         ' width, and height from Ydist over height.
-                        If blockObject(j).type = 0 Then
+                        If blockObject(j).type = [CType].cub Then
                             c2X = Math.Round(returntofeetindex(blockObject(j).cub.Xdist, blockObject(j).cub.xUnit), 3) * 1000
                             c2width = Math.Round(returntofeetindex(blockObject(j).cub.length, blockObject(j).cub.lUnit), 3) * 1000
                         End If
-                        If blockObject(j).type = 1 Then
+                        If blockObject(j).type = [CType].cyl Then
                             ' A standing cylinder shows in plan as a circle. Its box starts at
                             ' centre minus radius and spans twice the radius. Example: Xcent 4 and
                             ' Rad 1.5 give a start of 2500 and a width of 3000.
@@ -322,7 +322,7 @@ Partial Public Class MainWindow
                         ' Type 2 polygons use the block's drawn points, converted the same way as
                         ' the duct points. The count comes from reg.num for a regular polygon and
                         ' from irreg.num for an irregular one.
-                        If blockObject(j).type = 2 Then
+                        If blockObject(j).type = [CType].poly Then
                             If blockObject(j).poly.type = 0 Then
                                 ReDim bx(blockObject(j).poly.reg.num)
                                 ReDim by(blockObject(j).poly.reg.num)
@@ -346,11 +346,11 @@ Partial Public Class MainWindow
                                 Next
                             End If
                         End If
-                        If blockObject(j).type = 0 Then
+                        If blockObject(j).type = [CType].cub Then
                             c2Y = Math.Round(returntofeetindex(blockObject(j).cub.Zdist, blockObject(j).cub.zUnit), 3) * 1000
                             c2ht = Math.Round(returntofeetindex(blockObject(j).cub.width, blockObject(j).cub.wUnit), 3) * 1000
                         End If
-                        If blockObject(j).type = 1 Then
+                        If blockObject(j).type = [CType].cyl Then
                             If blockObject(j).cyl.vert Then
                                 c2Y = Math.Round(returntofeetindex(blockObject(j).cyl.zcent, blockObject(j).cyl.zunit) - returntofeetindex(blockObject(j).cyl.Rad, blockObject(j).cyl.rUnit), 3) * 1000
                                 c2ht = 2000 * Math.Round(returntofeetindex(blockObject(j).cyl.Rad, blockObject(j).cyl.rUnit), 3)
@@ -370,9 +370,9 @@ Partial Public Class MainWindow
                         obj = blockObject(j).blockgraphicobject
                         ' Each block type adds one shape to the path: a rectangle for cuboids, an
                         ' ellipse for cylinders, a polygon for type 2.
-                        If blockObject(j).type = 0 Then path1.AddRectangle(New Rectangle(Math.Floor(c2X), Math.Floor(c2Y), Math.Floor(c2width), Math.Floor(c2ht)))
-                        If blockObject(j).type = 1 Then path1.AddEllipse(New Rectangle(Math.Floor(c2X), Math.Floor(c2Y), Math.Floor(c2width), Math.Floor(c2ht)))
-                        If blockObject(j).type = 2 Then path1.AddPolygon(p2)
+                        If blockObject(j).type = [CType].cub Then path1.AddRectangle(New Rectangle(Math.Floor(c2X), Math.Floor(c2Y), Math.Floor(c2width), Math.Floor(c2ht)))
+                        If blockObject(j).type = [CType].cyl Then path1.AddEllipse(New Rectangle(Math.Floor(c2X), Math.Floor(c2Y), Math.Floor(c2width), Math.Floor(c2ht)))
+                        If blockObject(j).type = [CType].poly Then path1.AddPolygon(p2)
                         rgn2 = New Region(path1)
                         rgn2.Intersect(rgn1)
                         temp = mDuct1.StartXUnit
@@ -382,11 +382,11 @@ Partial Public Class MainWindow
                             If t5.Width > 10 And t5.Height > 10 Then
                                 Dim flag = True
                                 Dim sz, ez, sy, ey As Double
-                                If blockObject(j).type = 0 Then
+                                If blockObject(j).type = [CType].cub Then
                                     sy = returntofeetindex(blockObject(j).cub.Ydist, blockObject(j).cub.yunit)
                                     ey = returntofeetindex(blockObject(j).cub.height, blockObject(j).cub.hUnit) + sy
                                 End If
-                                If blockObject(j).type = 1 Then
+                                If blockObject(j).type = [CType].cyl Then
                                     If blockObject(j).cyl.vert Then
                                         sy = returntofeetindex(blockObject(j).cyl.Ycent, blockObject(j).cyl.yUnit)
                                         ey = returntofeetindex(blockObject(j).cyl.height, blockObject(j).cyl.hUnit) + sy
@@ -398,7 +398,7 @@ Partial Public Class MainWindow
                                         ey = 2 * returntofeetindex(blockObject(j).cyl.Rad, blockObject(j).cyl.rUnit) + sy
                                     End If
                                 End If
-                                If blockObject(j).type = 2 Then
+                                If blockObject(j).type = [CType].poly Then
                                     If blockObject(j).poly.type = 0 Then
                                         sy = returntofeetindex(blockObject(j).poly.reg.StartY, blockObject(j).poly.reg.sYUnit)
                                         ey = returntofeetindex(blockObject(j).poly.reg.height, blockObject(j).poly.reg.hUnit) + sy

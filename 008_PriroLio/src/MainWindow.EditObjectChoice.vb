@@ -635,7 +635,7 @@ Partial Public Class MainWindow
 
                         editBlockName.Text = blockObject(ind).name
 
-                        If blockObject(ind).type = 0 Then ' cuboid configuration data
+                        If blockObject(ind).type = [CType].cub Then ' cuboid configuration data
                             editblockCubPanel.Visible = True
                             editBlockCylPanel.Visible = False
                             polyPanel.Visible = False
@@ -701,7 +701,7 @@ Partial Public Class MainWindow
                             editBlockType.SelectedIndex = 0
 
 
-                        ElseIf blockObject(ind).type = 1 Then 'Cylinder configuration data
+                        ElseIf blockObject(ind).type = [CType].cyl Then 'Cylinder configuration data
 
                             editblockCubPanel.Visible = False
                             editBlockCylPanel.Visible = True
@@ -854,7 +854,7 @@ Partial Public Class MainWindow
 
 
                             End If
-                        ElseIf blockObject(ind).type = 2 Then ' configuration data for General Block
+                        ElseIf blockObject(ind).type = [CType].poly Then ' configuration data for General Block
                             editblockCubPanel.Visible = False
                             editBlockCylPanel.Visible = False
                             polyPanel.Visible = True
@@ -956,7 +956,7 @@ Partial Public Class MainWindow
 
                         DesignSurface1.SelectedObject = blockObject(ind).blockgraphicobject
 
-                        If blockObject(ind).type = 2 Then
+                        If blockObject(ind).type = [CType].poly Then
                             If blockObject(ind).poly.type = 1 Then
 
                                 If Not dummyblock Is Nothing Then

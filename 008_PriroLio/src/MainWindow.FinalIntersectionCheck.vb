@@ -62,9 +62,9 @@ Partial Public Class MainWindow
         Dim w As Single = IIf(bf >= 0 And obj.Width = 0, 3, obj.Width)
         Dim h As Single = IIf(bf >= 0 And obj.Height = 0, 3, obj.Height)
         Dim path As New Drawing2D.GraphicsPath
-        If l >= 0 AndAlso blockObject(l).type = 2 Then
+        If l >= 0 AndAlso blockObject(l).type = [CType].poly Then
             path.AddPolygon(obj.pts)
-        ElseIf l >= 0 AndAlso blockObject(l).type = 1 AndAlso blockObject(l).cyl.vert Then
+        ElseIf l >= 0 AndAlso blockObject(l).type = [CType].cyl AndAlso blockObject(l).cyl.vert Then
             path.AddEllipse(New RectangleF(obj.X, obj.Y, w, h))
         Else
             path.AddRectangle(New RectangleF(obj.X, obj.Y, w, h))

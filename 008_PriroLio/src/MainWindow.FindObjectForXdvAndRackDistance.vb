@@ -53,7 +53,7 @@ Partial Public Class MainWindow
             If blockObject(i).flag = True Then
                 ' Only loc 0 blocks of type 0 update x2 and ty2 and take the overlap test.
                 If blockObject(i).loc = 0 Then
-                    If blockObject(i).type = 0 Then
+                    If blockObject(i).type = [CType].cub Then
                         x2 = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit)
                         y2 = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit)
                         tx2 = x2 + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
@@ -172,7 +172,7 @@ Partial Public Class MainWindow
                     If blockObject(i).flag = True Then
                         If blockObject(i).name = tpName Then
                             If blockObject(i).loc = 0 Then
-                                If blockObject(i).type = 0 Then
+                                If blockObject(i).type = [CType].cub Then
                                     x2 = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit)
                                     y2 = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit)
                                     tx2 = x2 + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
@@ -730,15 +730,15 @@ Partial Public Class MainWindow
                 ' Only blocks with loc 2 are added to the column floor area.
                 If blockObject(i).loc = 2 Then
                     'there is a column
-                    If blockObject(i).type = 0 Then
+                    If blockObject(i).type = [CType].cub Then
                         ' type 0 is length times width. For example, 2 by 3 adds 6.
                         cArea = cArea + (returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)) * (returntofeetindex(blockObject(i).cub.width, blockObject(i).cub.wUnit))
                     End If
-                    If blockObject(i).type = 1 Then
+                    If blockObject(i).type = [CType].cyl Then
                         ' type 1 is pi r². For example, radius 1 adds about 3.14.
                         cArea = cArea + Math.PI * Math.Pow(returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit), 2)
                     End If
-                    If blockObject(i).type = 2 Then
+                    If blockObject(i).type = [CType].poly Then
                         ' Polygon points are taken back from graphic units to floor units and
                         ' rounded to two places before the area is computed.
                         Dim ta(blockObject(i).blockgraphicobject.pts.Length - 1) As PointF

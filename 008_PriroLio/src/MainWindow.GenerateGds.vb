@@ -145,7 +145,7 @@ Partial Public Class MainWindow
                 ' Cube and cylinder positions are used here without an origin offset. The whole
                 ' box is multiplied by convertGraphLength in one place further down.
                 blockheight = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
-                If blockObject(block_count).type = 0 Then
+                If blockObject(block_count).type = [CType].cub Then
                     xst = blockObject(block_count).cub.Xdist
                     zst = blockObject(block_count).cub.Zdist
                     yex = returntofeetindex(blockObject(block_count).cub.length, blockObject(block_count).cub.lUnit)
@@ -153,7 +153,7 @@ Partial Public Class MainWindow
                     blockObject(block_count).cub.Xdist = returnUsingUnit(blockObject(block_count).cub.Xdist, blockObject(block_count).cub.xUnit)
                     blockObject(block_count).cub.Zdist = returnUsingUnit(blockObject(block_count).cub.Zdist, blockObject(block_count).cub.zUnit)
                 End If
-                If blockObject(block_count).type = 1 Then
+                If blockObject(block_count).type = [CType].cyl Then
                     If blockObject(block_count).cyl.vert = True Then
                         ' A vertical cylinder is drawn in its bounding square. For a center of 10
                         ' ft and a radius of 1.5 ft, the corner is at 8.5 ft and the side is 3 ft.
@@ -185,7 +185,7 @@ Partial Public Class MainWindow
                         End If
                     End If
                 End If
-                If blockObject(block_count).type = 2 Then
+                If blockObject(block_count).type = [CType].poly Then
                     ' A regular polygon is boxed in a square whose side is its stored length.
                     If blockObject(block_count).poly.type = 0 Then
                         xst = blockObject(block_count).poly.reg.startX

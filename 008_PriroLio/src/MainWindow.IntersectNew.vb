@@ -161,7 +161,7 @@ Partial Public Class MainWindow
                     ' polygon through pts. A cylinder is an ellipse when vertical and a rectangle
                     ' when lying down. Any other type leaves the slot Nothing, so the block is
                     ' ignored.
-                    If blockObject(i).type = 0 Then
+                    If blockObject(i).type = [CType].cub Then
                         rect.Reset()
                         rect.AddRectangle(New Rectangle(c_gra.X, c_gra.Y, c_gra.Width, c_gra.Height))
 
@@ -171,7 +171,7 @@ Partial Public Class MainWindow
                         g_objct(k1 + 4 + i).Name = blockObject(i).name
                     End If
 
-                    If blockObject(i).type = 1 Then
+                    If blockObject(i).type = [CType].cyl Then
                         rect.Reset()
                         If blockObject(i).cyl.vert = True Then
                             rect.AddEllipse(New Rectangle(c_gra.X, c_gra.Y, c_gra.Width, c_gra.Height))
@@ -184,7 +184,7 @@ Partial Public Class MainWindow
                         g_objct(k1 + 4 + i).Type = "BLOCK"
                         g_objct(k1 + 4 + i).Name = blockObject(i).name
                     End If
-                    If blockObject(i).type = 2 Then
+                    If blockObject(i).type = [CType].poly Then
                         rect.Reset()
                         rect.AddPolygon(c_gra.pts)
                         ref_reg(k1 + 4 + i) = New Region(rect)
@@ -362,7 +362,7 @@ Partial Public Class MainWindow
 
                 b_ind = l
                 bol = True
-                If (blockObject(b_ind).type = 0) Then
+                If (blockObject(b_ind).type = [CType].cub) Then
                     dst = blockObject(b_ind).cub.Ydist
                     unt = CStr(editBlockYDistUnit.SelectedItem)
                     dst = returntofeetindex(dst, blockObject(b_ind).cub.yunit)
@@ -372,7 +372,7 @@ Partial Public Class MainWindow
                     ' 3 give 2 to 5.
                     hgh = returntofeetindex(hgh, blockObject(b_ind).cub.hUnit) + dst
                 End If
-                If (blockObject(b_ind).type = 1) Then
+                If (blockObject(b_ind).type = [CType].cyl) Then
 
                     ' For a vertical cylinder, Ycent is taken as its base.
                     If (blockObject(b_ind).cyl.vert = True) Then
@@ -396,7 +396,7 @@ Partial Public Class MainWindow
                 End If
                 ' A regular polygon starts at StartY, and an irregular one starts at the y of its
                 ' first vertex. Both add their height on top.
-                If (blockObject(b_ind).type = 2) Then
+                If (blockObject(b_ind).type = [CType].poly) Then
                     If (blockObject(b_ind).poly.type = 0) Then
                         dst = blockObject(b_ind).poly.reg.StartY
                         dst = returntofeetindex(dst, blockObject(b_ind).poly.reg.sYUnit)
@@ -606,7 +606,7 @@ Partial Public Class MainWindow
                                     If blockObject(cnt).name = g_objct(i).Name Then
 
 
-                                        If blockObject(cnt).type = 0 Then
+                                        If blockObject(cnt).type = [CType].cub Then
                                             dst1 = blockObject(cnt).cub.Ydist
                                             unt11 = editBlockYDistUnit.Text
                                             dst1 = returntofeetindex(dst1, blockObject(cnt).cub.yunit)
@@ -616,7 +616,7 @@ Partial Public Class MainWindow
 
                                         End If
 
-                                        If blockObject(cnt).type = 1 Then
+                                        If blockObject(cnt).type = [CType].cyl Then
                                             If blockObject(cnt).cyl.vert = True Then
 
                                                 dst1 = blockObject(cnt).cyl.Ycent
@@ -634,7 +634,7 @@ Partial Public Class MainWindow
 
                                             End If
                                         End If
-                                        If blockObject(cnt).type = 2 Then
+                                        If blockObject(cnt).type = [CType].poly Then
                                             If blockObject(cnt).poly.type = 0 Then
                                                 dst1 = blockObject(cnt).poly.reg.StartY
                                                 dst1 = returntofeetindex(dst1, blockObject(cnt).poly.reg.sYUnit)

@@ -217,7 +217,7 @@ Partial Public Class MainWindow
                     ' Block footprints: cuboids and horizontal cylinders use the bounding
                     ' rectangle, vertical cylinders the ellipse inscribed in it, and polygon
                     ' blocks their pts.
-                    If blockObject(i).type = 0 Then
+                    If blockObject(i).type = [CType].cub Then
                         crac_rect.Reset()
                         crac_rect.AddRectangle(New Rectangle(crac_graphic.X, crac_graphic.Y, crac_graphic.Width, crac_graphic.Height))
                         st_coll(indx + 4 + i) = New Region(crac_rect)
@@ -225,7 +225,7 @@ Partial Public Class MainWindow
                         graphic_coll(indx + 4 + i).Type = "BLOCK"
                         graphic_coll(indx + 4 + i).Name = blockObject(i).name
                     End If
-                    If blockObject(i).type = 1 Then
+                    If blockObject(i).type = [CType].cyl Then
                         If blockObject(i).cyl.vert = True Then
                             crac_rect.Reset()
 
@@ -254,7 +254,7 @@ Partial Public Class MainWindow
                         End If
                     End If
 
-                    If blockObject(i).type = 2 Then
+                    If blockObject(i).type = [CType].poly Then
                         crac_rect.Reset()
                         crac_rect.AddPolygon(crac_graphic.pts)
                         st_coll(indx + 4 + i) = New Region(crac_rect)
@@ -445,7 +445,7 @@ Partial Public Class MainWindow
 
 
                 chkBlock = True
-                If blockObject(l_ij).type = 0 Then  '''cub
+                If blockObject(l_ij).type = [CType].cub Then  '''cub
                     roomstartY = blockObject(l_ij).cub.Ydist
                     roomYunit = Me.editBlockYDistUnit.SelectedItem
                     roomstartY = returntofeetindex(roomstartY, blockObject(l_ij).cub.yunit)
@@ -458,7 +458,7 @@ Partial Public Class MainWindow
 
                 End If
 
-                If blockObject(l_ij).type = 1 Then ''' Cyl
+                If blockObject(l_ij).type = [CType].cyl Then ''' Cyl
                     If blockObject(l_ij).cyl.vert = True Then
 
                         roomstartY = blockObject(l_ij).cyl.Ycent
@@ -489,7 +489,7 @@ Partial Public Class MainWindow
                         End If
                     End If
                 End If
-                If blockObject(l_ij).type = 2 Then
+                If blockObject(l_ij).type = [CType].poly Then
                     If blockObject(l_ij).poly.type = 0 Then
                         roomstartY = blockObject(l_ij).poly.reg.StartY
                         roomstartY = returntofeetindex(roomstartY, blockObject(l_ij).poly.reg.sYUnit)
@@ -785,7 +785,7 @@ Partial Public Class MainWindow
                                     Dim bl_count As Integer = 0
                                     For bl_count = 0 To block_count - 1
                                         If blockObject(bl_count).name = graphic_coll(i).Name Then
-                                            If blockObject(bl_count).type = 0 Then  '''cub
+                                            If blockObject(bl_count).type = [CType].cub Then  '''cub
                                                 BlockY = blockObject(bl_count).cub.Ydist
                                                 BlockYunit = Me.editBlockYDistUnit.Text
 
@@ -797,7 +797,7 @@ Partial Public Class MainWindow
 
 
                                             End If
-                                            If blockObject(bl_count).type = 1 Then ''' Cyl
+                                            If blockObject(bl_count).type = [CType].cyl Then ''' Cyl
                                                 If blockObject(bl_count).cyl.vert = True Then
 
                                                     BlockY = blockObject(bl_count).cyl.Ycent
@@ -817,7 +817,7 @@ Partial Public Class MainWindow
                                                     BlockHgt = returntofeetindex(BlockHgt, blockObject(bl_count).cyl.rUnit) + BlockY
                                                 End If
                                             End If
-                                            If blockObject(bl_count).type = 2 Then
+                                            If blockObject(bl_count).type = [CType].poly Then
                                                 If blockObject(bl_count).poly.type = 0 Then
                                                     BlockY = blockObject(bl_count).poly.reg.StartY
                                                     BlockY = returntofeetindex(BlockY, blockObject(bl_count).poly.reg.sYUnit)

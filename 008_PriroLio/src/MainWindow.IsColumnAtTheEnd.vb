@@ -49,7 +49,7 @@ Partial Public Class MainWindow
                 ' Only floor- or ceiling-level blocks (loc 1 or 2) count, and both levels add into
                 ' the same totals.
                 If blockObject(im).loc = 2 Or blockObject(im).loc = 1 Then
-                    If blockObject(im).type = 0 Then
+                    If blockObject(im).type = [CType].cub Then
                         ''''''''''''  FOR CUBOID BLOCK
                         lb = blockObject(im).cub.length
                         db = blockObject(im).cub.width

@@ -466,7 +466,7 @@ Partial Public Class MainWindow
 
                     Dim updateBlock As Integer
 
-                    If blockObject(Block_id).type = 0 Then
+                    If blockObject(Block_id).type = [CType].cub Then
                         If blockObject(Block_id).cub.Xdist < 0 Then
                             editblockXDistInput.Text = 0
                             updateBlock = 1
@@ -506,7 +506,7 @@ Partial Public Class MainWindow
 
                     End If
 
-                    If blockObject(Block_id).type = 1 Then
+                    If blockObject(Block_id).type = [CType].cyl Then
                         Dim xdist, width, xroom, ydist, length, yroom As Double
                         If blockObject(Block_id).cyl.vert = True Then
                             If returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit) - returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit) < 0 Then
@@ -614,7 +614,7 @@ Partial Public Class MainWindow
 
                     End If
 
-                    If blockObject(Block_id).type = 2 Then
+                    If blockObject(Block_id).type = [CType].poly Then
                         Dim xroom As Double = objRoom.RoomLength
                         Dim zroom As Double = objRoom.RoomWidth
                         If blockObject(Block_id).poly.type = 0 Then

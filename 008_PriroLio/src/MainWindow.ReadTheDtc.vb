@@ -640,7 +640,7 @@ Partial Public Class MainWindow
             blockObject(i).fill = myfile.ReadLine()
             blockObject(i).flag = myfile.ReadLine()
             If blockObject(i).loc = 2 Then
-                If blockObject(i).type = 0 Then
+                If blockObject(i).type = [CType].cub Then
                     blockObject(i).cub.Ydist = -returnUsingUnit(returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit), blockObject(i).cub.yunit)
                 End If
             End If

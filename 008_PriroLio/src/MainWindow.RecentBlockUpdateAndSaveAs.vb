@@ -28,7 +28,7 @@ Partial Public Class MainWindow
         Dim blockx, blockz As Double
 		Dim SelectIndex As Integer = editBlockType.SelectedIndex
 		
-		If (blockObject(Block_id).type = 0) Then
+		If (blockObject(Block_id).type = [CType].cub) Then
 			blockObject(Block_id).cub.lUnit = editblockLenUnit.SelectedIndex
 			blockObject(Block_id).cub.wUnit = editblockWidUnit.SelectedIndex
 			blockObject(Block_id).cub.hUnit = editblockHghUnit.SelectedIndex
@@ -134,7 +134,7 @@ Partial Public Class MainWindow
 		End If
 		
 		
-		If (blockObject(Block_id).type = 1) Then
+		If (blockObject(Block_id).type = [CType].cyl) Then
 			
 			If (editVertCyl.Checked = True) Then
                 blockObject(Block_id).cyl.vert = True
@@ -419,7 +419,7 @@ Partial Public Class MainWindow
 		End If
 		
 		
-		If (blockObject(Block_id).type = 2) Then
+		If (blockObject(Block_id).type = [CType].poly) Then
 			
             If (regularPoly.Checked = True) Then
                 blockObject(Block_id).poly.type = 0

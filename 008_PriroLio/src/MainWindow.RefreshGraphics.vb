@@ -660,13 +660,13 @@ Partial Public Class MainWindow
                                         ' unit selected in the matching edit control, and scaled
                                         ' to the screen again. The result therefore depends on
                                         ' those controls' SelectedIndex.
-                                        If (blockObject(index).type = 0) Then
+                                        If (blockObject(index).type = [CType].cub) Then
                                             recent_block_Pos_x = (snapToGrid(returntofeetindex(blockObject(index).cub.Xdist, blockObject(index).cub.xUnit), 0)) * convertGraphLength + Origin_x - sdx
                                             recent_block_Pos_z = (snapToGrid(returntofeetindex(blockObject(index).cub.Zdist, blockObject(index).cub.zUnit), 2)) * convertGraphLength + Origin_y - sdz
                                             recent_block_Pos_x = returnUsingUnit((recent_block_Pos_x - Origin_x) / convertGraphLength, editblockXDistUnit.SelectedIndex) * convertGraphLength + Origin_x
                                             recent_block_Pos_z = returnUsingUnit((recent_block_Pos_z - Origin_y) / convertGraphLength, editblockZDistUnit.SelectedIndex) * convertGraphLength + Origin_y
                                         End If
-                                        If (blockObject(index).type = 1) Then
+                                        If (blockObject(index).type = [CType].cyl) Then
                                             If blockObject(index).cyl.vert = True Then
                                                 recent_block_Pos_x = (snapToGrid(returntofeetindex(blockObject(index).cyl.Xcent, blockObject(index).cyl.xUnit), 0)) * convertGraphLength + Origin_x - sdx
                                                 recent_block_Pos_z = (snapToGrid(returntofeetindex(blockObject(index).cyl.zcent, blockObject(index).cyl.zunit), 2)) * convertGraphLength + Origin_y - sdz
@@ -694,7 +694,7 @@ Partial Public Class MainWindow
                                                 End If
                                             End If
                                         End If
-                                        If (blockObject(index).type = 2) Then
+                                        If (blockObject(index).type = [CType].poly) Then
 
                                             If (blockObject(index).poly.type = 0) Then
                                                 recent_block_Pos_x = editblockstartX.Text * convertGraphLength + Origin_x

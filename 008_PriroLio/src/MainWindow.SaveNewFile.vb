@@ -977,7 +977,7 @@ Partial Public Class MainWindow
         For ijk = 0 To block_count - 1
             'checks if the cractile exists
             If blockObject(ijk).flag = True Then
-                If blockObject(ijk).type = 0 Then
+                If blockObject(ijk).type = [CType].cub Then
                     If Math.Abs(Math.IEEERemainder(blockObject(ijk).cub.Zdist, 1)) < 0.0000000001 Then
                         blockObject(ijk).cub.Zdist = blockObject(ijk).cub.Zdist + Math.Abs(Math.IEEERemainder(blockObject(ijk).cub.Zdist, 1))
                     End If
@@ -1003,7 +1003,7 @@ Partial Public Class MainWindow
                         herate = snapToGrid(herate, 1) - sdy / convertGraphLength
                     End If
                 End If
-                If blockObject(ijk).type = 1 Then
+                If blockObject(ijk).type = [CType].cyl Then
                     inlt = returntofeetindex(blockObject(ijk).cyl.Xcent, blockObject(ijk).cyl.xUnit)
                     outt = returntofeetindex(blockObject(ijk).cyl.Ycent, blockObject(ijk).cyl.yUnit)
                     massflow = returntofeetindex(blockObject(ijk).cyl.zcent, blockObject(ijk).cyl.zunit)
@@ -1020,7 +1020,7 @@ Partial Public Class MainWindow
                     End If
                     radi = snapToGrid(radi, 0) - sdx / convertGraphLength
                 End If
-                If blockObject(ijk).type = 2 Then
+                If blockObject(ijk).type = [CType].poly Then
                     If blockObject(ijk).poly.type = 0 Then
                         inlt = 0
                         outt = 0
@@ -1101,7 +1101,7 @@ Partial Public Class MainWindow
                 massflow = Math.Round(massflow, 3)
                 radi = Math.Round(radi, 3)
                 'checking whether it is snapped to grid
-                If blockObject(ijk).type = 0 Or blockObject(ijk).type = 2 Then
+                If blockObject(ijk).type = [CType].cub Or blockObject(ijk).type = [CType].poly Then
                     If blockObject(ijk).loc = 1 Then
                         If (rmpht - herate) < 0.125 Then
                             herate = Math.Round(rmpht, 3)
@@ -1112,7 +1112,7 @@ Partial Public Class MainWindow
                     End If
                 End If
 
-                If blockObject(ijk).type = 1 Then
+                If blockObject(ijk).type = [CType].cyl Then
                     If blockObject(ijk).cyl.vert Then
                         If blockObject(ijk).loc = 1 Then
                             If (rmpht - herate) < 0.125 Then
@@ -1124,10 +1124,10 @@ Partial Public Class MainWindow
                         End If
                     End If
                 End If
-                If blockObject(ijk).type = 0 Then
+                If blockObject(ijk).type = [CType].cub Then
                     shape = "rectangle"
                 End If
-                If blockObject(ijk).type = 1 Then
+                If blockObject(ijk).type = [CType].cyl Then
                     shape = "round"
                     If blockObject(ijk).cyl.vert Then
                         axis = "y"
@@ -1139,7 +1139,7 @@ Partial Public Class MainWindow
                         End If
                     End If
                 End If
-                If blockObject(ijk).type = 2 Then
+                If blockObject(ijk).type = [CType].poly Then
                     shape = "polygonal"
                 End If
                 If blockObject(ijk).loc = 0 Then

@@ -212,7 +212,7 @@ Partial Public Class MainWindow
                 tip = tip & "Name: " & blockObject(Block_id).name + NewLine
 
                 ' Type 0 is located by the cube's Xdist and Zdist.
-                If blockObject(Block_id).type = 0 Then
+                If blockObject(Block_id).type = [CType].cub Then
                     tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cub.Xdist, blockObject(Block_id).cub.xUnit), returntofeetindex(blockObject(Block_id).cub.Zdist, blockObject(Block_id).cub.zUnit)) & ", "
                     tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cub.Xdist, blockObject(Block_id).cub.xUnit), returntofeetindex(blockObject(Block_id).cub.Zdist, blockObject(Block_id).cub.zUnit)) & NewLine
 
@@ -220,7 +220,7 @@ Partial Public Class MainWindow
                 End If
                 ' For type 1, vertical cylinders and horizontal ones with plane 0 or 1 all use the
                 ' centre point. A horizontal cylinder with any other plane gets no Col/Row line.
-                If blockObject(Block_id).type = 1 Then
+                If blockObject(Block_id).type = [CType].cyl Then
                     If blockObject(Block_id).cyl.vert = True Then
                         tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & ", "
                         tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine
@@ -237,7 +237,7 @@ Partial Public Class MainWindow
                     End If
 
                 End If
-                If blockObject(Block_id).type = 2 Then
+                If blockObject(Block_id).type = [CType].poly Then
 
                     ' Poly type 0 uses its start corner. Any other poly type uses the first vertex
                     ' of the irregular outline, and an empty vertex list throws, leaving the
@@ -305,13 +305,13 @@ Partial Public Class MainWindow
                 tip = ""
                 tip = tip & "Name: " & blockObject(Block_id).name + NewLine
 
-                If blockObject(Block_id).type = 0 Then
+                If blockObject(Block_id).type = [CType].cub Then
                     tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cub.Xdist, blockObject(Block_id).cub.xUnit), returntofeetindex(blockObject(Block_id).cub.Zdist, blockObject(Block_id).cub.zUnit)) & ", "
                     tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cub.Xdist, blockObject(Block_id).cub.xUnit), returntofeetindex(blockObject(Block_id).cub.Zdist, blockObject(Block_id).cub.zUnit)) & NewLine
 
 
                 End If
-                If blockObject(Block_id).type = 1 Then
+                If blockObject(Block_id).type = [CType].cyl Then
                     If blockObject(Block_id).cyl.vert = True Then
                         tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & ", "
                         tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine
@@ -331,7 +331,7 @@ Partial Public Class MainWindow
                     End If
 
                 End If
-                If blockObject(Block_id).type = 2 Then
+                If blockObject(Block_id).type = [CType].poly Then
                     If blockObject(Block_id).poly.type = 0 Then
                         tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).poly.reg.startX, blockObject(Block_id).poly.reg.sXUnit), returntofeetindex(blockObject(Block_id).poly.reg.startz, blockObject(Block_id).poly.reg.sZUnit)) & ", "
                         tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).poly.reg.startX, blockObject(Block_id).poly.reg.sXUnit), returntofeetindex(blockObject(Block_id).poly.reg.startz, blockObject(Block_id).poly.reg.sZUnit)) & NewLine

@@ -617,7 +617,7 @@ Partial Public Class MainWindow
                             ' feet and is entered with unit index 0. For example, room 10,
                             ' plenum 2 and return 3 give a height of 17 starting at -2.
                             Case 2
-                                If blockObject(Block_id).type = 0 Then
+                                If blockObject(Block_id).type = [CType].cub Then
 
                                     editBlockYDistUnit.SelectedItem = objRoom.RoomPUnit
                                     editBlockYDistInput.Text = -(objRoom.PlenumHeight)
@@ -629,7 +629,7 @@ Partial Public Class MainWindow
                                     End If
 
                                 End If
-                                If blockObject(Block_id).type = 1 Then
+                                If blockObject(Block_id).type = [CType].cyl Then
                                     If editVertCyl.Checked Then
 
                                         editBlockYcentUnit.SelectedItem = objRoom.RoomPUnit
@@ -643,7 +643,7 @@ Partial Public Class MainWindow
 
                                     End If
                                 End If
-                                If blockObject(Block_id).type = 2 Then
+                                If blockObject(Block_id).type = [CType].poly Then
                                     If regularPoly.Checked Then
                                         editBlockSYUnit.SelectedItem = objRoom.RoomPUnit
                                         editBlockstartY.Text = -(objRoom.PlenumHeight)

@@ -294,7 +294,7 @@ Partial Public Class MainWindow
                     Dim prev As Integer = blockObject(Block_id).type
 
                     If Not DesignSurface1.SelectedObject Is Nothing Then
-                        If blockObject(Block_id).type = 0 Then 'updating cube panel based on last saved values
+                        If blockObject(Block_id).type = [CType].cub Then 'updating cube panel based on last saved values
                             ' Surface position to model: remove origin and offset, divide by
                             ' convertGraphLength, snap, then scale back and re-add the origin. For
                             ' example, with origin 0, offset 0 and 20 px per unit, 47 px snaps in
@@ -322,7 +322,7 @@ Partial Public Class MainWindow
                             blockObject(Block_id).cub.wUnit = ldUnit
                             editblockupdate()
                         End If
-                        If blockObject(Block_id).type = 1 Then 'for updating spanel
+                        If blockObject(Block_id).type = [CType].cyl Then 'for updating spanel
                             x = snapToGrid((DesignSurface1.SelectedObject.X - Origin_x - sdx) / convertGraphLength, 0) * convertGraphLength + Origin_x
                             ' Coming from a cylinder, y is measured from the shape's Y, as x is
                             ' from its X.
@@ -360,7 +360,7 @@ Partial Public Class MainWindow
                             reg.Dispose()
                             editblockupdate()
                         End If
-                        If blockObject(Block_id).type = 2 Then 'updating panel based on last saved values
+                        If blockObject(Block_id).type = [CType].poly Then 'updating panel based on last saved values
                             ' A polygon is placed by its first point rather than its bounds.
                             x = snapToGrid((DesignSurface1.SelectedObject.pts(0).X - sdx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x
                             y = snapToGrid((DesignSurface1.SelectedObject.pts(0).Y - sdz - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y
@@ -405,20 +405,20 @@ Partial Public Class MainWindow
                     editBlockZcentUnit.SelectedIndex = 0
 
                     If Not DesignSurface1.SelectedObject Is Nothing Then
-                        If blockObject(Block_id).type = 0 Then 'updating cylinderical default values based on the last set values
+                        If blockObject(Block_id).type = [CType].cub Then 'updating cylinderical default values based on the last set values
                             ' A cylinder is placed by its centre, so half the width and height are
                             ' added to the top-left corner.
                             x = snapToGrid((DesignSurface1.SelectedObject.X + DesignSurface1.SelectedObject.Width / 2.0 - sdx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x
                             y = snapToGrid((DesignSurface1.SelectedObject.Y + DesignSurface1.SelectedObject.Height / 2.0 - sdz - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y
 
                         End If
-                        If blockObject(Block_id).type = 1 Then
+                        If blockObject(Block_id).type = [CType].cyl Then
                             x = snapToGrid((DesignSurface1.SelectedObject.X + DesignSurface1.SelectedObject.Width / 2.0 - sdx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x
                             y = snapToGrid((DesignSurface1.SelectedObject.Y + DesignSurface1.SelectedObject.Height / 2.0 - sdz - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y
 
 
                         End If
-                        If blockObject(Block_id).type = 2 Then 'updating cylinderical based on the last set values
+                        If blockObject(Block_id).type = [CType].poly Then 'updating cylinderical based on the last set values
                             ' The half-side offset comes from the regular polygon length. It is
                             ' converted to feet with the unit currently selected in
                             ' editblockreglenunit, then scaled to surface units. For example,
@@ -474,7 +474,7 @@ Partial Public Class MainWindow
                         ' the block is already a polygon.
                         x = snapToGrid((DesignSurface1.SelectedObject.X - sdx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x
                         y = snapToGrid((DesignSurface1.SelectedObject.Y - sdz - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y
-                        If blockObject(Block_id).type = 2 Then
+                        If blockObject(Block_id).type = [CType].poly Then
                             x = snapToGrid((DesignSurface1.SelectedObject.pts(0).X - sdx - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x
                             y = snapToGrid((DesignSurface1.SelectedObject.pts(0).Y - sdz - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y
                         End If

@@ -409,7 +409,7 @@ Partial Public Class MainWindow
                 ' above it is shortened so its top lands exactly on the top. For example, with top
                 ' 12, Ydist 3 and height 10 it reaches 13, so height becomes 9. Without celReturn
                 ' nothing is trimmed here.
-                If blockObject(b).type = 0 Then
+                If blockObject(b).type = [CType].cub Then
                     If celReturn.Checked = True Then
                         If returntofeetindex(blockObject(b).cub.Ydist, blockObject(b).cub.yunit) < returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex) Then
                             hr = returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex)
@@ -425,7 +425,7 @@ Partial Public Class MainWindow
 
                 ' A vertical cylinder is trimmed by height. A horizontal one reaches up to Ycent +
                 ' Rad, so its radius is reduced instead.
-                If blockObject(b).type = 1 Then
+                If blockObject(b).type = [CType].cyl Then
                     If celReturn.Checked = True Then
                         If returntofeetindex(blockObject(b).cyl.Ycent, blockObject(b).cyl.yUnit) < returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex) Then
                             If blockObject(b).cyl.vert = True Then
@@ -446,7 +446,7 @@ Partial Public Class MainWindow
                     End If
                 End If
 
-                If blockObject(b).type = 2 Then
+                If blockObject(b).type = [CType].poly Then
                     If celReturn.Checked = True Then
                         If blockObject(b).poly.type = 0 Then
                             If returntofeetindex(blockObject(b).poly.reg.StartY, blockObject(b).poly.reg.sYUnit) < returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex) Then
@@ -476,18 +476,18 @@ Partial Public Class MainWindow
                     ' A loc 2 block always spans the full depth, from -editroompt up through the
                     ' room and return plenum, whatever its previous size. For example, with pt 2,
                     ' room 10 and plenum 3, Ydist becomes -2 and height 15, so the top is at 13.
-                    If blockObject(b).type = 0 Then
+                    If blockObject(b).type = [CType].cub Then
                         blockObject(b).cub.height = returnUsingUnit(returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex), blockObject(b).cub.hUnit)
                         blockObject(b).cub.Ydist = -1.0 * returnUsingUnit(returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex), blockObject(b).cub.yunit)
 
                     End If
-                    If blockObject(b).type = 1 Then
+                    If blockObject(b).type = [CType].cyl Then
                         If blockObject(b).cyl.vert = True Then
                             blockObject(b).cyl.height = returnUsingUnit(returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex), blockObject(b).cyl.hUnit)
                             blockObject(b).cyl.Ycent = -1.0 * returnUsingUnit(returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex), blockObject(b).cyl.yUnit)
                         End If
                     End If
-                    If blockObject(b).type = 2 Then
+                    If blockObject(b).type = [CType].poly Then
                         If blockObject(b).poly.type = 0 Then
                             blockObject(b).poly.reg.height = returnUsingUnit(returntofeetindex(CDbl(editroomHgh.Text), editroomHghUnit.SelectedIndex) + returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex) + returntofeetindex(CDbl(returnPlenht.Text), returnPlenhtunit.SelectedIndex), blockObject(b).poly.reg.hUnit)
                             blockObject(b).poly.reg.StartY = -1.0 * returnUsingUnit(returntofeetindex(CDbl(editroompt.Text), editroomptUnit.SelectedIndex), blockObject(b).poly.reg.sYUnit)
@@ -516,13 +516,13 @@ Partial Public Class MainWindow
                 tmpLunit = objRoom.RoomLUnit
                 tmpWunit = objRoom.RoomWUnit
                 tmpHunit = objRoom.RoomHUnit
-                If blockObject(i).type = 0 Then
+                If blockObject(i).type = [CType].cub Then
                     hbl_X = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit) + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
                     hbl_z = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit) + returntofeetindex(blockObject(i).cub.width, blockObject(i).cub.wUnit)
                     hbl_y_min = returntofeetindex(blockObject(i).cub.Ydist, blockObject(i).cub.yunit) + returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit)
                 End If
 
-                If blockObject(i).type = 1 Then
+                If blockObject(i).type = [CType].cyl Then
                     If blockObject(i).cyl.vert = True Then
                         hbl_X = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                         hbl_z = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
@@ -543,7 +543,7 @@ Partial Public Class MainWindow
                 Dim pt, j As Integer
                 Dim ptsx() As Double
                 Dim ptsy() As Double
-                If blockObject(i).type = 2 Then
+                If blockObject(i).type = [CType].poly Then
                     If blockObject(i).poly.type = 0 Then
                         pt = blockObject(i).poly.reg.num
                         ReDim ptsx(pt - 1)
@@ -628,7 +628,7 @@ Partial Public Class MainWindow
                     ' htmp uses returnToFeet with the selected item, not the selected index used
                     ' elsewhere.
                     htmp = returnToFeet(CDbl(editroompt.Text), editroomptUnit.SelectedItem)
-                    If blockObject(i).type = 0 Then
+                    If blockObject(i).type = [CType].cub Then
                         hx = returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit)
                         If hx > htmp Then
                             blockObject(i).cub.Ydist = -CDbl(editroompt.Text)
@@ -638,7 +638,7 @@ Partial Public Class MainWindow
                         End If
                     End If
 
-                    If blockObject(i).type = 1 Then
+                    If blockObject(i).type = [CType].cyl Then
                         If blockObject(i).cyl.vert = True Then
                             hx = returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
                             If hx > htmp Then
@@ -673,7 +673,7 @@ Partial Public Class MainWindow
 
                     ' The block height is also compared with the room top hbl_y_max, which
                     ' includes the plenum when celReturn is checked.
-                    If blockObject(i).type = 0 Then
+                    If blockObject(i).type = [CType].cub Then
                         hx = returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit)
                         If hx > hbl_y_max Then
                             blockObject(i).cub.Ydist = -CDbl(editroompt.Text)
@@ -682,7 +682,7 @@ Partial Public Class MainWindow
                             blockObject(i).cub.hUnit = editroomptUnit.SelectedIndex
                         End If
                     End If
-                    If blockObject(i).type = 0 Then
+                    If blockObject(i).type = [CType].cub Then
                         hx = returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit)
                         If hx > hbl_y_max Then
                             blockObject(i).cub.Ydist = -CDbl(editroompt.Text)

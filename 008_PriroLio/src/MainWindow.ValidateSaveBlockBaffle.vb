@@ -132,7 +132,7 @@ Partial Public Class MainWindow
             ' A count of -1 becomes 0 only for type 0 blocks. With 0, the ReDim below gives an
             ' empty vertex array and the loop reads no lines.
             If (blockObject(i).poly.irreg.num = -1) Then
-                If blockObject(i).type = 0 Then
+                If blockObject(i).type = [CType].cub Then
                     blockObject(i).poly.irreg.num = 0
                 End If
             End If
@@ -190,7 +190,7 @@ Partial Public Class MainWindow
             blockObject(i).flag = CBool(sr.ReadLine())
             'cHANGE FOR VERSION
             If (blockObject(i).loc = 2) Then 'Then for Floor or Grid
-                If blockObject(i).type = 0 Then         'If type is irregular floor
+                If blockObject(i).type = [CType].cub Then         'If type is irregular floor
                     blockObject(i).cub.Ydist = -(returnUsingUnit(returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit), blockObject(i).cub.yunit))
                 End If
 
@@ -310,7 +310,7 @@ Partial Public Class MainWindow
             blockObject(CntBlock).poly.type = CInt(sr.ReadLine())
             blockObject(CntBlock).poly.irreg.num = CInt(sr.ReadLine())
             If (blockObject(CntBlock).poly.irreg.num = -1) Then
-                If blockObject(CntBlock).type = 0 Then
+                If blockObject(CntBlock).type = [CType].cub Then
                     blockObject(CntBlock).poly.irreg.num = 0
                 End If
             End If
@@ -358,7 +358,7 @@ Partial Public Class MainWindow
             blockObject(CntBlock).flag = CBool(sr.ReadLine())
             'cHANGE FOR VERSION
             If (blockObject(CntBlock).loc = 2) Then 'Then for Floor or Grid
-                If blockObject(CntBlock).type = 0 Then    'If type is irregular floor
+                If blockObject(CntBlock).type = [CType].cub Then    'If type is irregular floor
                     ' Same override as in ValidateBlock; it needs objRoom set.
                     blockObject(CntBlock).cub.Ydist = -(returnUsingUnit(returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit), blockObject(CntBlock).cub.yunit))
                 End If

@@ -274,7 +274,7 @@ line:
         Next
         For i = 0 To block_count - 1
             If blockObject(i).flag Then
-                If blockObject(i).type = 0 Then
+                If blockObject(i).type = [CType].cub Then
                     x33 = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit)
                     y33 = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit)
                     x44 = x33 + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
@@ -370,7 +370,7 @@ line:
         ' rack over a CRAC and a CRAC over a block.
         For i = 0 To block_count - 1
             If blockObject(i).flag Then
-                If blockObject(i).type = 0 Then
+                If blockObject(i).type = [CType].cub Then
                     x33 = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit)
                     y33 = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit)
                     x44 = x33 + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
@@ -680,7 +680,7 @@ line:
                         ' Only blocks with loc 0 and type 0 are used as a base. Other blocks leave
                         ' the XDV unmoved.
                         If blockObject(i).loc = 0 Then
-                            If blockObject(i).type = 0 Then
+                            If blockObject(i).type = [CType].cub Then
                                 x33 = returntofeetindex(blockObject(i).cub.Xdist, blockObject(i).cub.xUnit)
                                 y33 = returntofeetindex(blockObject(i).cub.Zdist, blockObject(i).cub.zUnit)
                                 x44 = x33 + returntofeetindex(blockObject(i).cub.length, blockObject(i).cub.lUnit)
