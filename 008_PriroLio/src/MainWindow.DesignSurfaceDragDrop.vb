@@ -172,8 +172,7 @@ Partial Public Class MainWindow
 
                     ' The test region is built from a separate RectangleGraphic with the cable's
                     ' bounds, not from the cable graphic itself.
-                    Dim po11 As New PriroLio.GraphicObjects.RectangleGraphic(i, j, j1, j2)
-                    sg = po11
+                    sg = New PriroLio.GraphicObjects.RectangleGraphic(i, j, j1, j2)
                     Pat.Reset()
                     ' CInt rounds to the nearest integer with halves going to even, so a graphic
                     ' at X 12.5 is tested from 12 and one at 13.5 from 14. The tested region can
@@ -400,15 +399,13 @@ Partial Public Class MainWindow
                     Dim tempp As New PriroLio.GraphicObjects.RectangleGraphic(i, j, j1, j2)
                     tempp.LineColor = Color.Black
                     tempp.LineWidth = (line_width / 5.0#)
-                    Dim po11 As GraphicObjects.GraphicObject
-                    po11 = tempp
 
                     Pat.Reset()
                     ' Tiles, grilles and coolers test a region one unit narrower and one unit
                     ' shorter than their graphic. Cables, racks, CRACs and rectangular blocks test
                     ' the full size.
-                    Pat.AddRectangle(New Rectangle(CInt(po11.X), _
-                           CInt(po11.Y), CInt(po11.Width - 1), CInt(po11.Height - 1)))
+                    Pat.AddRectangle(New Rectangle(CInt(tempp.X), _
+                           CInt(tempp.Y), CInt(tempp.Width - 1), CInt(tempp.Height - 1)))
                     Reg = New Region(Pat)
 
                     If (intersect(Reg, -1, -1, -1, -1, (tile_count), -1, -1, -1, create_intersect) = True) Then
@@ -516,13 +513,11 @@ Partial Public Class MainWindow
                     Dim tempp As New PriroLio.GraphicObjects.RectangleGraphic(i, j, j1, j2)
                     tempp.LineColor = Color.Black
                     tempp.LineWidth = (line_width / 5.0#)
-                    Dim po11 As GraphicObjects.GraphicObject
-                    po11 = tempp
 
 
                     Pat.Reset()
-                    Pat.AddRectangle(New Rectangle(CInt(po11.X), _
-                           CInt(po11.Y), CInt(po11.Width - 1), CInt(po11.Height - 1)))
+                    Pat.AddRectangle(New Rectangle(CInt(tempp.X), _
+                           CInt(tempp.Y), CInt(tempp.Width - 1), CInt(tempp.Height - 1)))
                     Reg = New Region(Pat)
 
                     If (intersect(Reg, -1, -1, -1, -1, -1, -1, gril_count, -1, create_intersect) = True) Then
@@ -632,11 +627,9 @@ Partial Public Class MainWindow
                     Dim tempp As New PriroLio.GraphicObjects.RectangleGraphic(i, j, j1, j2)
                     tempp.LineColor = Color.Black
                     tempp.LineWidth = (line_width / 5.0#)
-                    Dim po11 As GraphicObjects.GraphicObject
-                    po11 = tempp
 
                     Pat.Reset()
-                    Pat.AddRectangle(New Rectangle(CInt(po11.X), CInt(po11.Y), CInt(po11.Width - 1), CInt(po11.Height - 1)))
+                    Pat.AddRectangle(New Rectangle(CInt(tempp.X), CInt(tempp.Y), CInt(tempp.Width - 1), CInt(tempp.Height - 1)))
                     Reg = New Region(Pat)
                     If (intersect(Reg, -1, -1, -1, -1, -1, -1, -1, SupCool_count, create_intersect) = True) Then
 
@@ -835,13 +828,10 @@ Partial Public Class MainWindow
                     Dim tempp As New PriroLio.GraphicObjects.RectangleGraphic(i, j, j1, j2)
                     tempp.LineColor = Color.Black
                     tempp.LineWidth = (line_width / 5.0#)
-                    Dim po11 As GraphicObjects.GraphicObject
-
-                    po11 = tempp
 
                     Pat.Reset()
-                    Pat.AddRectangle(New Rectangle(CInt(po11.X), _
-                           CInt(po11.Y), CInt(po11.Width), CInt(po11.Height)))
+                    Pat.AddRectangle(New Rectangle(CInt(tempp.X), _
+                           CInt(tempp.Y), CInt(tempp.Width), CInt(tempp.Height)))
                     Reg = New Region(Pat)
 
                     If (intersect(Reg, -1, -1, -1, rack_count, -1, -1, -1, -1, create_intersect) = True) Then
