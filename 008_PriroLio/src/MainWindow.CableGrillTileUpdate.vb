@@ -113,7 +113,7 @@ Partial Public Class MainWindow
                 tileobject(tile_count).AdaptiveTileFlag(i) = 1
                 ' Throws NullReferenceException if adaptive is checked but no rack is selected.
                 tileobject(tile_count).RackName(i) = cmbRacksForAdaptive.SelectedItem.ToString()
-                tileobject(tile_count).SensorHeight(i) = CDbl(DirectCast(txtSensorHgh, TextBox).Text)
+                tileobject(tile_count).SensorHeight(i) = CDbl(txtSensorHgh.Text)
                 tileobject(tile_count).SensorHghUnit(i) = cmbSensorHghUnit.SelectedIndex
             Else
                 ' Rack name, sensor height and sensor unit stay at their defaults for non-adaptive

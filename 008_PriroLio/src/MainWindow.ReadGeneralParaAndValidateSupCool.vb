@@ -245,7 +245,7 @@ Partial Public Class MainWindow
             Dim ent As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
             Dim barraybuffer As Byte() = ent.GetBytes(rtbTemp.Text)
             Dim mstr As New System.IO.MemoryStream(barraybuffer)
-            Dim readerp As New System.IO.StreamReader(CType(mstr, Stream))
+            Dim readerp As New System.IO.StreamReader(mstr)
             firstline = readerp.ReadLine()
             Dim start As Regex = New Regex(",")
             ' A header of 16 characters or fewer leaves ver_num at 0. The temperature and wall
@@ -382,7 +382,7 @@ Partial Public Class MainWindow
             ' from the box.
             Dim barraybuffer As Byte() = ent.GetBytes(rtbTemp.Text)
             Dim mstr As New System.IO.MemoryStream(barraybuffer)
-            Dim readerp As New System.IO.StreamReader(CType(mstr, Stream))
+            Dim readerp As New System.IO.StreamReader(mstr)
 
             ' This local array hides the field of the same name, so the record read here is
             ' discarded and only the Boolean result leaves the function.
