@@ -236,9 +236,7 @@ Partial Public Class MainWindow
                      editRoomTabControl.Visible = True
                      editroomupdate()
                      editPanel.Visible = False
-                     Dim mod2 As String
-                     mod2 = fname
-                     If Not test = mod2 Then
+                     If Not test = fname Then
                         ModeModule.dis_mode2 = 0
                         ModeModule.dis_mode1 = 0
                         SimUserModule.SimName = ""
@@ -704,9 +702,7 @@ Partial Public Class MainWindow
                         editRoomTabControl.Visible = True
                         editroomupdate()
                         editPanel.Visible = False
-                        Dim mod2 As String
-                        mod2 = fname
-                        If Not test = mod2 Then
+                        If Not test = fname Then
                            ModeModule.dis_mode2 = 0
                            ModeModule.dis_mode1 = 0
                            SimUserModule.SimName = ""

@@ -139,9 +139,7 @@ Partial Public Class MainWindow
                             Call saveAsMenu_Click(sender, e)
                             DesignSurface1.SelectedObject = roomGraphicobject
                             editPanel.Visible = False
-                            Dim temp_name1 As String
-                            temp_name1 = fname
-                            If Not temp_name = temp_name1 Then
+                            If Not temp_name = fname Then
                                 ModeModule.dis_mode2 = 0
                                 ModeModule.dis_mode1 = 0
                                 SimName = ""
@@ -315,9 +313,7 @@ Partial Public Class MainWindow
                             Call saveAsMenu_Click(sender, e)
                             DesignSurface1.SelectedObject = roomGraphicobject
                             editPanel.Visible = False
-                            Dim temp_name1 As String
-                            temp_name1 = fname
-                            If Not temp_name = temp_name1 Then
+                            If Not temp_name = fname Then
                                 ModeModule.dis_mode2 = 0
                                 ModeModule.dis_mode1 = 0
                                 SimName = ""

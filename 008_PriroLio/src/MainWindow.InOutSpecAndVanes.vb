@@ -409,9 +409,7 @@ Partial Public Class MainWindow
                                         editRoomTabControl.Visible = True
                                         editroomupdate()
                                         editPanel.Visible = False
-                                        Dim tempfil1 As String
-                                        tempfil1 = fname
-                                        If (tempfil = tempfil1) = False Then
+                                        If (tempfil = fname) = False Then
                                             dis_mode2 = 0
                                             dis_mode1 = 0
                                             SimName = ""
@@ -740,9 +738,7 @@ Partial Public Class MainWindow
                                 saveAsMenu_Click(sender, e)
                                 DesignSurface1.SelectedObject = roomGraphicobject
                                 editPanel.Visible = False
-                                Dim tempfil1 As String
-                                tempfil1 = fname
-                                If (tempfil = tempfil1) = False Then
+                                If (tempfil = fname) = False Then
                                     dis_mode2 = 0
                                     dis_mode1 = 0
                                     SimName = ""
