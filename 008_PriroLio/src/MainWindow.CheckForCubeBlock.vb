@@ -25,7 +25,7 @@ Partial Public Class MainWindow
         Dim roomheightfeet As Double = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
         Dim roomplenheightfeet As Double = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
         Dim XDist As Double
-        Dim zzzz As Double
+        Dim ZDist As Double
         Dim YDist As Double
         ' Each field must hold numeric text, because CDbl throws on anything else. Start Y is not
         ' checked here, since in the plenum it is legitimately negative; it is checked per
@@ -52,7 +52,7 @@ Partial Public Class MainWindow
                 blockheight = returntofeetindex((CDbl(editblockHghInput.Text)), editblockHghUnit.SelectedIndex)
                 XDist = returntofeetindex((CDbl(editblockXDistInput.Text)), editblockXDistUnit.SelectedIndex)
                 YDist = returntofeetindex((CDbl(editBlockYDistInput.Text)), editBlockYDistUnit.SelectedIndex)
-                zzzz = returntofeetindex((CDbl(editblockZDistInput.Text)), editblockZDistUnit.SelectedIndex)
+                ZDist = returntofeetindex((CDbl(editblockZDistInput.Text)), editblockZDistUnit.SelectedIndex)
             End If
             ' Locations 0 and 3 measure Y upward from the floor. All comparisons below are in
             ' feet, so every entry is converted with its own unit first.
