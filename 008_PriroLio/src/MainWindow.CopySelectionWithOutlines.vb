@@ -25,7 +25,7 @@ Partial Public Class MainWindow
     ''' rectangle with them. Returns False, with nothing moved, when the shifted bounding box fails
     ''' the room check. Returns True otherwise, even if some single copies were not made.
     ''' </summary>
-    Public Function copyTheSelect2(ByVal selectobj As GraphicObject, ByVal dx As Double, ByVal dz As Double) As Boolean
+    Public Function copyTheSelectWithOutlines(ByVal selectobj As GraphicObject, ByVal dx As Double, ByVal dz As Double) As Boolean
 
         Dim br_x As Integer
         Dim br_y As Integer

@@ -225,7 +225,7 @@ Partial Public Class MainWindow
                         Dim i As Integer
                         Dim createnew As Boolean = False
                         ' The m collections are working copies of the stored complex selection;
-                        ' copyTheSelect2 works on them and on mselectrect.
+                        ' copyTheSelectWithOutlines works on them and on mselectrect.
                         mselectedobject.Clear()
                         mselectobject2.Clear()
                         mselectobject3.Clear()
@@ -242,7 +242,7 @@ Partial Public Class MainWindow
 
                         ' On failure the rectangle and any third-group objects still on the
                         ' surface are removed and the stored c collections stay as they were.
-                        If copyTheSelect2(SelectCopy, px, py) = False Then
+                        If copyTheSelectWithOutlines(SelectCopy, px, py) = False Then
                             DesignSurface1.DeleteObject(mselectrect)
                             For i = 0 To mselectobject3.Count - 1
                                 If DesignSurface1.drawingObjects.Contains(mselectobject3(i)) Then DesignSurface1.DeleteObject(mselectobject3(i))

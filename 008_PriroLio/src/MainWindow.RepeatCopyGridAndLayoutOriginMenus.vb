@@ -192,11 +192,11 @@ Partial Public Class MainWindow
                     oldCopy = newCopy
                     newCopy = DesignSurface1.SelectedObject
                 Case "SELECT2"
-                    ' This position is captured before copyTheSelect2 runs; the next SELECT2
+                    ' This position is captured before copyTheSelectWithOutlines runs; the next SELECT2
                     ' repeat uses it as its reference in place of oldCopy.
                     oldcopy_x = newCopy.X
                     oldcopy_z = newCopy.Y
-                    copyTheSelect2(newCopy, cdx, cdz)
+                    copyTheSelectWithOutlines(newCopy, cdx, cdz)
                     oldCopy = newCopy
                     newCopy = DesignSurface1.SelectedObject
                     If Not SelectCopy Is Nothing Then
