@@ -358,23 +358,23 @@ Partial Public Class MainWindow
                     z0 = z0 + OFF_Z / convertGraphLength
                 Else
                     ' Without tile snapping the position is only converted to room units;
-                    ' snapToGrid_New2 below still snaps it.
+                    ' snapToGrid_NewFromOffset below still snaps it.
                     x0 = (x0 - Origin_x - sdx) / convertGraphLength
                     z0 = (z0 - Origin_y - sdz) / convertGraphLength
                 End If
 
 
                 ' Converting back to drawing units adds sdx and sdz, so the subtraction in the
-                ' next step gives back x0 and z0 before snapToGrid_New2 is applied.
+                ' next step gives back x0 and z0 before snapToGrid_NewFromOffset is applied.
                 u = (x0 * (convertGraphLength) + Origin_x) + sdx
                 w = (z0 * (convertGraphLength) + Origin_y) + sdz
 
                 If (TILE_SIZE < 2.0#) Then
-                    u = snapToGrid_New2((((u - Origin_x - sdx) / convertGraphLength)), 1, 0) * (convertGraphLength) + Origin_x
-                    w = snapToGrid_New2(((w - Origin_y - sdz) / convertGraphLength), 1, 1) * (convertGraphLength) + Origin_y
+                    u = snapToGrid_NewFromOffset((((u - Origin_x - sdx) / convertGraphLength)), 1, 0) * (convertGraphLength) + Origin_x
+                    w = snapToGrid_NewFromOffset(((w - Origin_y - sdz) / convertGraphLength), 1, 1) * (convertGraphLength) + Origin_y
                 Else
-                    u = snapToGrid_New2((((u - Origin_x - sdx) / convertGraphLength)), 0, 0) * (convertGraphLength) + Origin_x
-                    w = snapToGrid_New2(((w - Origin_y - sdz) / convertGraphLength), 0, 1) * (convertGraphLength) + Origin_y
+                    u = snapToGrid_NewFromOffset((((u - Origin_x - sdx) / convertGraphLength)), 0, 0) * (convertGraphLength) + Origin_x
+                    w = snapToGrid_NewFromOffset(((w - Origin_y - sdz) / convertGraphLength), 0, 1) * (convertGraphLength) + Origin_y
                 End If
 
 

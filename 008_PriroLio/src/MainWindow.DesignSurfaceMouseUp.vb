@@ -731,15 +731,15 @@ Partial Public Class MainWindow
                             mlen = mlen + (OFF_Z / convertGraphLength)
                         End If
                         ' Back to drawing coordinates with sdx and sdz added back. The final
-                        ' snapToGrid_New2 pass works relative to the origin only.
+                        ' snapToGrid_NewFromOffset pass works relative to the origin only.
                         x2 = mwid * convertGraphLength + Origin_x + sdx
                         y2 = mlen * convertGraphLength + Origin_y + sdz
                         If TILE_SIZE < 2 Then
-                            x2 = (snapToGrid_New2((x2 - Origin_x) / convertGraphLength, 1, 0) * convertGraphLength) + Origin_x
-                            y2 = (snapToGrid_New2((y2 - Origin_y) / convertGraphLength, 1, 1) * convertGraphLength) + Origin_y
+                            x2 = (snapToGrid_NewFromOffset((x2 - Origin_x) / convertGraphLength, 1, 0) * convertGraphLength) + Origin_x
+                            y2 = (snapToGrid_NewFromOffset((y2 - Origin_y) / convertGraphLength, 1, 1) * convertGraphLength) + Origin_y
                         Else
-                            x2 = (snapToGrid_New2((x2 - Origin_x) / convertGraphLength, 0, 0) * convertGraphLength) + Origin_x
-                            y2 = (snapToGrid_New2((y2 - Origin_y) / convertGraphLength, 0, 1) * convertGraphLength) + Origin_y
+                            x2 = (snapToGrid_NewFromOffset((x2 - Origin_x) / convertGraphLength, 0, 0) * convertGraphLength) + Origin_x
+                            y2 = (snapToGrid_NewFromOffset((y2 - Origin_y) / convertGraphLength, 0, 1) * convertGraphLength) + Origin_y
                         End If
                         'recent updates
                         recenttileupdate(x2, y2)

@@ -591,7 +591,7 @@ Partial Public Class MainWindow
     ''' 0 with offset 0.5: 1.7 becomes 1.2 ft, which is 14.4 in; remainder 2.4 rounds up to 15 in,
     ''' giving 1.25 ft and then 1.75.
     ''' </summary>
-    Function snapToGrid_New2(ByVal x As Double, ByVal id As Integer, ByVal id2 As Integer) As Double
+    Function snapToGrid_NewFromOffset(ByVal x As Double, ByVal id As Integer, ByVal id2 As Integer) As Double
         Select Case id
             Case 0
                 If id2 = 0 Then
@@ -618,7 +618,7 @@ Partial Public Class MainWindow
                 Else
                     x += OFF_Z / convertGraphLength
                 End If
-                snapToGrid_New2 = Math.Round(x, 4)
+                snapToGrid_NewFromOffset = Math.Round(x, 4)
             Case 1
                 If id2 = 0 Then
                     x -= OFF_X / convertGraphLength
@@ -641,7 +641,7 @@ Partial Public Class MainWindow
                 Else
                     x += OFF_Z / convertGraphLength
                 End If
-                snapToGrid_New2 = Math.Round(x, 4)
+                snapToGrid_NewFromOffset = Math.Round(x, 4)
 
         End Select
 
