@@ -621,7 +621,7 @@ Partial Public Class MainWindow
             End If
         End If
     End Function
-    Public Function checkPerformDiff1() As Boolean
+    Public Function checkPerformDiffForSupCool() As Boolean
         'datanum
         If SupCoolSpeciModule.supdatanum <> SupCoolobject(SupCool_id).pcurve.num Then
             Return True

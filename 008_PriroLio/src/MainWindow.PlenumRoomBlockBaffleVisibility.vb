@@ -173,7 +173,7 @@ Partial Public Class MainWindow
         Next i
 
     End Sub
-    Public Sub changePerformdata1()
+    Public Sub changePerformdataForSupCool()
 
         Dim i As Integer
         ' SupCool_id must be a valid index into SupCoolobject. The curve settings are overwritten

@@ -96,15 +96,15 @@ Partial Public Class MainWindow
 				If ModeModule.dis_mode1 = 0 Then
 					If ModeModule.dis_mode2 = 0 Then
 
-						changePerformdata1()
+						changePerformdataForSupCool()
 						Exit Sub
 
 					Else
 
-						If checkPerformDiff1() Then
+						If checkPerformDiffForSupCool() Then
 							Dim result As Integer = MsgBox("The model is modified, do you want to save the new model?", MsgBoxStyle.OkCancel, "CoolSim")
 							If result = MsgBoxResult.Ok Then
-								changePerformdata1()
+								changePerformdataForSupCool()
 								ModeModule.dis_mode2 = 2
 								ModeModule.dis_mode1 = 1
 								' The file name is captured before save-as so a change of name
@@ -168,11 +168,11 @@ Partial Public Class MainWindow
 				End If
 
 				' After a save-as in the branch above, dis_mode1 is already 1 when the file
-				' name did not change, so changePerformdata1 runs a second time here. If the
+				' name did not change, so changePerformdataForSupCool runs a second time here. If the
 				' name changed, both modes were reset to 0 and this step is skipped.
 				If ModeModule.dis_mode1 = 1 Then
 
-					changePerformdata1()
+					changePerformdataForSupCool()
 				End If
 
 
