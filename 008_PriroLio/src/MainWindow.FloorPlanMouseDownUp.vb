@@ -369,7 +369,7 @@ Partial Public Class MainWindow
                                     dx = DesignSurface2.SelectedObject.Width
                                     dy *= convertGraphLength
                                 End If
-                                showToolTipForTile1(number, 1)
+                                showToolTipForTileOnLayout(number, 1)
                                 drawRack(X, Y, dx, dy, 1)
                                 DesignSurface2.SelectedObject = Nothing
                             End If

@@ -435,7 +435,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Second-view tile tooltip. It also shows the tile type, but only when inds is True.
     ''' </summary>
-    Public Sub showToolTipForTile1(ByVal id As Integer, ByVal num As Integer)
+    Public Sub showToolTipForTileOnLayout(ByVal id As Integer, ByVal num As Integer)
 
         If (DesignSurface2.SelectedObject Is Nothing = False) Then
             Try
