@@ -64,7 +64,7 @@ Partial Public Class MainWindow
                             crackloadwatt = crackloadwatt + returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit) / 3517.0
                         Case 1
                             krate = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60 * 0.24
-                            slop = returntoFah1(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
+                            slop = returntoFahDiff(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
                             ' The result is in tons. CFM × 60 min/h × 0.24 Btu/lb·°F × denvalue ×
                             ' drop in °F gives Btu/h, and one ton is 12001.0591 Btu/h. Example:
                             ' 1000 CFM × 60 × 0.24 = 14400, then × 0.075 × 20 = 21600 Btu/h, which
@@ -98,7 +98,7 @@ Partial Public Class MainWindow
                                     ' two temperature series at the same index. Both series are
                                     ' converted with returntokelvin1 before the difference is
                                     ' taken.
-                                    slop = Math.Abs(returntoFah1(returntokelvin1(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.stu(0)) - returntokelvin1(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
+                                    slop = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.stu(0)) - returntokelvin1(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 temp = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60.0 * 0.24
@@ -113,7 +113,7 @@ Partial Public Class MainWindow
                                 For k = 0 To crackObject(i).pCurve.num - 1
                                     ' Method 2 uses the largest single drop value, converted with
                                     ' returntoKelvin.
-                                    slop = returntoFah1(returntoKelvin(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.stu(0)))
+                                    slop = returntoFahDiff(returntoKelvin(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.stu(0)))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 temp = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60.0 * 0.24
@@ -181,12 +181,12 @@ Partial Public Class MainWindow
                         If SupCoolobject(i).coolSpec = 1 Then
                             If SupCoolobject(i).inds Then
                                 krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
-                                slop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
+                                slop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
                                 krate = Math.Round(krate * denvalue * slop / 12001.0591, 3)
                                 crackloadwatt = crackloadwatt + krate
                             Else
                                 krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                slop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                slop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                 krate = Math.Round(krate * denvalue * slop / 12001.0591, 3)
                                 crackloadwatt = crackloadwatt + krate
                             End If
@@ -206,7 +206,7 @@ Partial Public Class MainWindow
                             End If
                             If SupCoolobject(i).pcurve.method = 1 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
-                                    slop = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                    slop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 If SupCoolobject(i).inds Then
@@ -220,7 +220,7 @@ Partial Public Class MainWindow
                             End If
                             If SupCoolobject(i).pcurve.method = 2 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
-                                    slop = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
+                                    slop = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 If SupCoolobject(i).inds Then
@@ -290,12 +290,12 @@ Partial Public Class MainWindow
                         If SupCoolobject(i).coolSpec = 1 Then
                             If SupCoolobject(i).inds Then
                                 krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
-                                slop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
+                                slop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
                                 krate = Math.Round(krate * denvalue * slop / 12001.0591, 3)
                                 crackloadwatt = crackloadwatt + krate
                             Else
                                 krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                slop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                slop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                 krate = Math.Round(krate * denvalue * slop / 12001.0591, 3)
                                 crackloadwatt = crackloadwatt + krate
                             End If
@@ -315,7 +315,7 @@ Partial Public Class MainWindow
                             End If
                             If SupCoolobject(i).pcurve.method = 1 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
-                                    slop = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                    slop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 If SupCoolobject(i).inds Then
@@ -329,7 +329,7 @@ Partial Public Class MainWindow
                             End If
                             If SupCoolobject(i).pcurve.method = 2 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
-                                    slop = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
+                                    slop = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 If SupCoolobject(i).inds Then
@@ -394,9 +394,9 @@ Partial Public Class MainWindow
                         End If
                     Else
                         If rackObject(i).inds Then
-                            slop = returntoFah1(returntoKelvin(rackObject(i).tempRise(j), rackObject(i).tempRiseunit(j)))
+                            slop = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(j), rackObject(i).tempRiseunit(j)))
                         Else
-                            slop = returntoFah1(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
+                            slop = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
                         End If
                         krate = returntoCFM(rackObject(i).flowRate(If(rackObject(i).inds, j, 0)), rackObject(i).flowRateUnit(If(rackObject(i).inds, j, 0))) * 60.0 * 0.24 * slop
                         ' The Btu/h figure is multiplied by the same 39.758/(°F + 460) density and

@@ -90,7 +90,7 @@ Partial Public Class MainWindow
                             ' in lb/ft³ × difference in °F. The density and the difference are
                             ' applied two lines down.
                             coolcapelec = returntoCFM(crackObject(checkIntFun).airFlow, crackObject(checkIntFun).airFlowUnit) * 60 * 0.24
-                            Heat_crac1 = returntoFah1(returntoKelvin(crackObject(checkIntFun).tempDrop, crackObject(checkIntFun).tempDropUnit))
+                            Heat_crac1 = returntoFahDiff(returntoKelvin(crackObject(checkIntFun).tempDrop, crackObject(checkIntFun).tempDropUnit))
                             ' 12001.0591 is 3517 W × 3.4123 BTU/h per W, which is one ton in
                             ' BTU/h, so the result is in tons. Example: 1000 CFM at 0.075 lb/ft³
                             ' and 20 °F gives 21600 BTU/h, or 1.80 tons.
@@ -128,7 +128,7 @@ Partial Public Class MainWindow
                             ' (tempu, retu), so the order within a pair does not matter.
                             If crackObject(checkIntFun).pCurve.method = 1 Then
                                 For k As Integer = 0 To crackObject(checkIntFun).pCurve.num - 1
-                                    Heat_crac1 = Math.Abs(returntoFah1(returntokelvin1(crackObject(checkIntFun).pCurve.data2(k), crackObject(checkIntFun).pCurve.tempu) - returntokelvin1(crackObject(checkIntFun).pCurve.data1(k), crackObject(checkIntFun).pCurve.retu)))
+                                    Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(checkIntFun).pCurve.data2(k), crackObject(checkIntFun).pCurve.tempu) - returntokelvin1(crackObject(checkIntFun).pCurve.data1(k), crackObject(checkIntFun).pCurve.retu)))
                                     If (Heat_crac1 >= chAir) Then
                                         chAir = Heat_crac1
                                     End If
@@ -143,7 +143,7 @@ Partial Public Class MainWindow
                             ' and keeps the largest.
                             If crackObject(checkIntFun).pCurve.method = 2 Then
                                 For k As Integer = 0 To crackObject(checkIntFun).pCurve.num - 1
-                                    Heat_crac1 = returntoFah1(returntoKelvin(crackObject(checkIntFun).pCurve.data2(k), crackObject(checkIntFun).pCurve.dropu))
+                                    Heat_crac1 = returntoFahDiff(returntoKelvin(crackObject(checkIntFun).pCurve.data2(k), crackObject(checkIntFun).pCurve.dropu))
                                     If (Heat_crac1 >= chAir) Then
                                         chAir = Heat_crac1
                                     End If
@@ -262,7 +262,7 @@ Partial Public Class MainWindow
                                     If SupCoolobject(checkIntFun).coilstatus(j) = True Then
                                         Dim coolcapelec As Double
                                         coolcapelec = returntoCFM(SupCoolobject(checkIntFun).flowRate(j), SupCoolobject(checkIntFun).flowRateUnit(j)) * 60 * 0.24
-                                        Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(j), SupCoolobject(checkIntFun).tempDropUnit(j)))
+                                        Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(j), SupCoolobject(checkIntFun).tempDropUnit(j)))
                                         coolcapelec = Math.Round((coolcapelec * suppdensity * Heat_crac1) / 12001.0591, 3)
                                         cool_crac1 += coolcapelec
                                     Else
@@ -278,7 +278,7 @@ Partial Public Class MainWindow
                                     If SupCoolobject(checkIntFun).coilstatus(0) = True Then
                                         Dim coolcapelec As Double
                                         coolcapelec = returntoCFM(SupCoolobject(checkIntFun).flowRate(0), SupCoolobject(checkIntFun).flowRateUnit(0)) * 60 * 0.24
-                                        Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(0), SupCoolobject(checkIntFun).tempDropUnit(0)))
+                                        Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(0), SupCoolobject(checkIntFun).tempDropUnit(0)))
                                         coolcapelec = Math.Round((coolcapelec * suppdensity * Heat_crac1) / 12001.0591, 3)
                                         cool_crac1 += coolcapelec
                                     Else
@@ -314,7 +314,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -329,7 +329,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 2 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
+                                                Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -364,7 +364,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -379,7 +379,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 2 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
+                                                Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -508,7 +508,7 @@ Partial Public Class MainWindow
                                     If SupCoolobject(checkIntFun).coilstatus(j) = True Then
                                         Dim coolcapelec As Double
                                         coolcapelec = returntoCFM(SupCoolobject(checkIntFun).flowRate(j), SupCoolobject(checkIntFun).flowRateUnit(j)) * 60 * 0.24
-                                        Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(j), SupCoolobject(checkIntFun).tempDropUnit(j)))
+                                        Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(j), SupCoolobject(checkIntFun).tempDropUnit(j)))
                                         coolcapelec = Math.Round((coolcapelec * suppdensity * Heat_crac1) / 12001.0591, 3)
                                         cool_crac1 += coolcapelec
                                     Else
@@ -526,7 +526,7 @@ Partial Public Class MainWindow
                                     If SupCoolobject(checkIntFun).coilstatus(0) = True Then
                                         Dim coolcapelec As Double
                                         coolcapelec = returntoCFM(SupCoolobject(checkIntFun).flowRate(0), SupCoolobject(checkIntFun).flowRateUnit(0)) * 60 * 0.24
-                                        Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(0), SupCoolobject(checkIntFun).tempDropUnit(0)))
+                                        Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).tempDrop(0), SupCoolobject(checkIntFun).tempDropUnit(0)))
                                         coolcapelec = Math.Round((coolcapelec * suppdensity * Heat_crac1) / 12001.0591, 3)
                                         cool_crac1 += coolcapelec
                                     Else
@@ -559,7 +559,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -574,7 +574,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 2 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
+                                                Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -610,7 +610,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -625,7 +625,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 2 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = returntoFah1(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
+                                                Heat_crac1 = returntoFahDiff(returntoKelvin(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.dropu))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -734,10 +734,10 @@ Partial Public Class MainWindow
                             End If
                         Else
                             If rackObject(checkIntFun).inds = True Then
-                                Heat_crac1 = returntoFah1(returntoKelvin(rackObject(checkIntFun).tempRise(j), rackObject(checkIntFun).tempRiseunit(j)))
+                                Heat_crac1 = returntoFahDiff(returntoKelvin(rackObject(checkIntFun).tempRise(j), rackObject(checkIntFun).tempRiseunit(j)))
                                 check = returntoCFM(rackObject(checkIntFun).flowRate(j), rackObject(checkIntFun).flowRateUnit(j)) * 60 * 0.24 * Heat_crac1
                             Else
-                                Heat_crac1 = returntoFah1(returntoKelvin(rackObject(checkIntFun).tempRise(0), rackObject(checkIntFun).tempRiseunit(0)))
+                                Heat_crac1 = returntoFahDiff(returntoKelvin(rackObject(checkIntFun).tempRise(0), rackObject(checkIntFun).tempRiseunit(0)))
                                 check = returntoCFM(rackObject(checkIntFun).flowRate(0), rackObject(checkIntFun).flowRateUnit(0)) * 60 * 0.24 * Heat_crac1
                             End If
                             ' 3412.3 is BTU/h per kW, so check is in kW. Example: 1000 CFM at
@@ -780,7 +780,7 @@ Partial Public Class MainWindow
                                     If (rackObject(checkIntFun).thermalCond = 0) Then
                                         cool_crac1 = Math.Round(cool_crac1 + ((suppdensity * 16.019 / 1.225) * (returntoWatt(obj_server.HeatLoad, obj_server.HeatLoadUnit)) / 1000), 2)
                                     Else
-                                        Heat_crac1 = returntoFah1(returntoKelvin(obj_server.TempRise, obj_server.TempRiseUnit))
+                                        Heat_crac1 = returntoFahDiff(returntoKelvin(obj_server.TempRise, obj_server.TempRiseUnit))
                                         check = returntoCFM(obj_server.FlowRate, obj_server.FlowRateUnit) * 60 * 0.24 * Heat_crac1
                                         check = check * suppdensity / 3412.3
                                         cool_crac1 = Math.Round((cool_crac1 + check), 2)
@@ -795,7 +795,7 @@ Partial Public Class MainWindow
                                     If (rackObject(checkIntFun).thermalCond = 0) Then
                                         cool_crac1 = Math.Round(cool_crac1 + ((suppdensity * 16.019 / 1.225) * (returntoWatt(obj_rack.HeatLoad, obj_rack.HeatLoadUnit)) / 1000), 2)
                                     Else
-                                        Heat_crac1 = returntoFah1(returntoKelvin(obj_rack.TempRise, obj_rack.TempRiseUnit))
+                                        Heat_crac1 = returntoFahDiff(returntoKelvin(obj_rack.TempRise, obj_rack.TempRiseUnit))
                                         check = returntoCFM(obj_rack.FlowRate, obj_rack.FlowRateUnit) * 60 * 0.24 * Heat_crac1
                                         check = check * suppdensity / 3412.3
                                         cool_crac1 = Math.Round((cool_crac1 + check), 2)

@@ -122,7 +122,7 @@ Partial Public Class MainWindow
                                             ' example, 1000 cfm at 0.075 lb/ft³ and 20 °F gives
                                             ' 21600 Btu/h, about 1.80 tons.
                                             Dim cracktemp2 As Double = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60 * 0.24
-                                            stemp_var1 = returntoFah1(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
+                                            stemp_var1 = returntoFahDiff(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
                                             ' This unit's share is rounded to 3 decimals before it
                                             ' is added. The curve and refrigerant branches add
                                             ' unrounded values.
@@ -159,7 +159,7 @@ Partial Public Class MainWindow
                                                     ' data1 (retu) to kelvin and takes the absolute gap
                                                     ' in °F. The largest gap becomes ΔT in the
                                                     ' sensible-heat formula.
-                                                    stemp_var1 = Math.Abs(returntoFah1(returntokelvin1(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
+                                                    stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
                                                     If (stemp_var1 >= max_heat_rejec) Then
                                                         max_heat_rejec = stemp_var1
                                                     End If
@@ -173,7 +173,7 @@ Partial Public Class MainWindow
                                                     ' Method 2 reads data2 directly as a temperature
                                                     ' drop in dropu units, and the largest drop becomes
                                                     ' ΔT.
-                                                    stemp_var1 = returntoFah1(returntoKelvin(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.dropu))
+                                                    stemp_var1 = returntoFahDiff(returntoKelvin(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.dropu))
                                                     If (stemp_var1 >= max_heat_rejec) Then
                                                         max_heat_rejec = stemp_var1
                                                     End If
@@ -298,7 +298,7 @@ Partial Public Class MainWindow
                                 If (SupCoolobject(i).fanstatus(j) = True) Then
                                     If (SupCoolobject(i).coilstatus(j) = True) Then
                                         Dim ahutemp2 As Double = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
-                                        stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
+                                        stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
                                         ahutemp2 = Math.Round(ahutemp2 * dens * stemp_var1 / 12001.0591, 3)
                                         halon_sup_cool = halon_sup_cool + ahutemp2
                                     Else
@@ -311,7 +311,7 @@ Partial Public Class MainWindow
                                 If (SupCoolobject(i).fanstatus(0) = True) Then
                                     If (SupCoolobject(i).coilstatus(0) = True) Then
                                         Dim ahutemp2 As Double = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                        stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                        stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                         ahutemp2 = Math.Round(ahutemp2 * dens * stemp_var1 / 12001.0591, 3)
                                         halon_sup_cool = halon_sup_cool + ahutemp2
                                     Else
@@ -345,7 +345,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -363,7 +363,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
+                                                stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -398,7 +398,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -416,7 +416,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
+                                                stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -544,7 +544,7 @@ Partial Public Class MainWindow
                                 If (SupCoolobject(i).fanstatus(j) = True) Then
                                     If (SupCoolobject(i).coilstatus(j) = True) Then
                                         Dim ahutemp2 As Double = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
-                                        stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
+                                        stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
                                         ahutemp2 = Math.Round(ahutemp2 * dens * stemp_var1 / 12001.0591, 3)
                                         halon_sup_cool = halon_sup_cool + ahutemp2
                                     Else
@@ -557,7 +557,7 @@ Partial Public Class MainWindow
                                 If (SupCoolobject(i).fanstatus(0) = True) Then
                                     If (SupCoolobject(i).coilstatus(0) = True) Then
                                         Dim ahutemp2 As Double = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                        stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                        stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                         ahutemp2 = Math.Round(ahutemp2 * dens * stemp_var1 / 12001.0591, 3)
                                         halon_sup_cool = halon_sup_cool + ahutemp2
                                     Else
@@ -588,7 +588,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -604,7 +604,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
+                                                stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -639,7 +639,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -655,7 +655,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
+                                                stemp_var1 = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.dropu))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -754,14 +754,14 @@ Partial Public Class MainWindow
                             End If
                         Else
                             If (rackObject(i).inds = True) Then
-                                stemp_var1 = returntoFah1(returntoKelvin(rackObject(i).tempRise(j), rackObject(i).tempRiseunit(j)))
+                                stemp_var1 = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(j), rackObject(i).tempRiseunit(j)))
                                 ' Heat here follows from airflow and temperature rise: cfm × 60 ×
                                 ' 0.24 × ΔT °F × density gives Btu/h, and dividing by 3412.3 Btu/h
                                 ' per kW gives kW. For example, 500 cfm at 20 °F and 0.075 lb/ft³
                                 ' gives 10800 Btu/h, about 3.17 kW.
                                 halon_room_sup_temp = returntoCFM(rackObject(i).flowRate(j), rackObject(i).flowRateUnit(j)) * 60 * 0.24 * stemp_var1
                             Else
-                                stemp_var1 = returntoFah1(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
+                                stemp_var1 = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
                                 halon_room_sup_temp = returntoCFM(rackObject(i).flowRate(0), rackObject(i).flowRateUnit(0)) * 60 * 0.24 * stemp_var1
                             End If
                             halon_room_sup_temp = halon_room_sup_temp * dens / 3412.3
@@ -798,7 +798,7 @@ Partial Public Class MainWindow
                                     If (rackObject(i).thermalCond = 0) Then
                                         halon_sup_cool = Math.Round(halon_sup_cool + ((dens * 16.019) / 1.225) * returntoWatt(objRackBuilderVO.HeatLoad, objRackBuilderVO.HeatLoadUnit) / 1000, 2)
                                     Else
-                                        stemp_var1 = returntoFah1(returntoKelvin(objRackBuilderVO.TempRise, objRackBuilderVO.TempRiseUnit))
+                                        stemp_var1 = returntoFahDiff(returntoKelvin(objRackBuilderVO.TempRise, objRackBuilderVO.TempRiseUnit))
                                         halon_du_curve = returntoCFM(objRackBuilderVO.FlowRate, objRackBuilderVO.FlowRateUnit) * 60 * 0.24 * stemp_var1
                                         halon_du_curve = halon_du_curve * dens / 3412.3
                                         halon_sup_cool = Math.Round(halon_sup_cool + halon_du_curve, 2)
@@ -816,7 +816,7 @@ Partial Public Class MainWindow
                                     If (rackObject(i).thermalCond = 0) Then
                                         halon_sup_cool = Math.Round(halon_sup_cool + ((dens * 16.019) / 1.225) * returntoWatt(objserverVO.HeatLoad, objserverVO.HeatLoadUnit) / 1000, 2)
                                     Else
-                                        stemp_var1 = returntoFah1(returntoKelvin(objserverVO.TempRise, objserverVO.TempRiseUnit))
+                                        stemp_var1 = returntoFahDiff(returntoKelvin(objserverVO.TempRise, objserverVO.TempRiseUnit))
                                         halon_du_curve = returntoCFM(objserverVO.FlowRate, objserverVO.FlowRateUnit) * 60 * 0.24 * stemp_var1
                                         halon_du_curve = halon_du_curve * dens / 3412.3
                                         halon_sup_cool = Math.Round(halon_sup_cool + halon_du_curve, 2)

@@ -343,7 +343,7 @@ Partial Public Class MainWindow
                                             ' same ton totals. Example: 1000 CFM, den 0.075, drop
                                             ' 20 gives 14400 × 0.075 × 20 / 12001.0591 ≈ 1.80.
                                             dIndividual = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60 * 0.24
-                                            tempDrop = returntoFah1(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
+                                            tempDrop = returntoFahDiff(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
                                             dIndividual = Math.Round(dIndividual * den * tempDrop / (12001.0591), 3)
 
                                             If crackObject(i).FlowType = 0 Then
@@ -405,7 +405,7 @@ Partial Public Class MainWindow
                                                     ' between data2 (unit tempu) and data1 (unit retu)
                                                     ' over all curve points, and uses it as the
                                                     ' temperature drop in the airflow formula.
-                                                    tempDrop = Math.Abs(returntoFah1(returntokelvin1(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
+                                                    tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
                                                     If tempDrop >= value1 Then
                                                         value1 = tempDrop
                                                     End If
@@ -428,7 +428,7 @@ Partial Public Class MainWindow
                                                 For iind As Integer = 0 To crackObject(i).pCurve.num - 1
                                                     ' method 2 takes the largest data2 value read as a
                                                     ' temperature drop in unit dropu.
-                                                    tempDrop = returntoFah1(returntoKelvin(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.dropu))
+                                                    tempDrop = returntoFahDiff(returntoKelvin(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.dropu))
                                                     If tempDrop >= value1 Then
                                                         value1 = tempDrop
                                                     End If
@@ -466,7 +466,7 @@ Partial Public Class MainWindow
 
                                             dIndividual = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60 * 0.24
                                             ' With no drop given, a fixed 20 goes into the same
-                                            ' formula that in case 1 receives the returntoFah1
+                                            ' formula that in case 1 receives the returntoFahDiff
                                             ' result. Example: 1000 CFM at den 0.075 gives ≈ 1.80.
                                             tempDrop = 20
                                             dIndividual = dIndividual * den * tempDrop / (12001.0591)
@@ -556,7 +556,7 @@ Partial Public Class MainWindow
                                 If crackObject(i).coilstat Then
 
                                     dIndividual = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60 * 0.24
-                                    tempDrop = returntoFah1(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
+                                    tempDrop = returntoFahDiff(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
                                     dIndividual = Math.Round(dIndividual * den * tempDrop / (12001.0591), 3)
 
                                     If crackObject(i).FlowType = 0 Then
@@ -606,7 +606,7 @@ Partial Public Class MainWindow
 
                                     If crackObject(i).pCurve.method = 1 Then
                                         For iind As Integer = 0 To crackObject(i).pCurve.num - 1
-                                            tempDrop = Math.Abs(returntoFah1(returntokelvin1(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
+                                            tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
                                             If tempDrop >= value1 Then
                                                 value1 = tempDrop
                                             End If
@@ -627,7 +627,7 @@ Partial Public Class MainWindow
 
                                     If crackObject(i).pCurve.method = 2 Then
                                         For iind As Integer = 0 To crackObject(i).pCurve.num - 1
-                                            tempDrop = returntoFah1(returntoKelvin(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.dropu))
+                                            tempDrop = returntoFahDiff(returntoKelvin(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.dropu))
                                             If tempDrop >= value1 Then
                                                 value1 = tempDrop
                                             End If
@@ -811,7 +811,7 @@ Partial Public Class MainWindow
                                         ' Same airflow × drop formula as CRAC case 1. Each unit's
                                         ' result is rounded to 3 decimals before being added.
                                         coolcap = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
-                                        tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
+                                        tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
                                         coolcap = Math.Round(coolcap * den * tempDrop / (12001.0591), 3)
                                         total_ccap_supply = total_ccap_supply + coolcap
                                     Else
@@ -824,7 +824,7 @@ Partial Public Class MainWindow
                                 If SupCoolobject(i).fanstatus(0) Then
                                     If SupCoolobject(i).coilstatus(0) Then
                                         coolcap1 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                        tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                        tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                         coolcap1 = Math.Round(coolcap1 * den * tempDrop / (12001.0591), 3)
                                         total_ccap_supply = total_ccap_supply + coolcap1
                                     Else
@@ -859,7 +859,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -878,7 +878,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 2 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
+                                                tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -915,7 +915,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -932,7 +932,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 2 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
+                                                tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -1081,7 +1081,7 @@ Partial Public Class MainWindow
                                 If SupCoolobject(i).fanstatus(j) Then
                                     If SupCoolobject(i).coilstatus(j) Then
                                         coolcap = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
-                                        tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
+                                        tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(j), SupCoolobject(i).tempDropUnit(j)))
                                         coolcap = Math.Round(coolcap * den * tempDrop / (12001.0591), 3)
                                         total_ccap_supply = total_ccap_supply + coolcap
                                     Else
@@ -1094,7 +1094,7 @@ Partial Public Class MainWindow
                                 If SupCoolobject(i).fanstatus(0) Then
                                     If SupCoolobject(i).coilstatus(0) Then
                                         coolcap1 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                        tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                        tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                         coolcap1 = Math.Round(coolcap1 * den * tempDrop / (12001.0591), 3)
                                         total_ccap_supply = total_ccap_supply + coolcap1
                                     Else
@@ -1126,7 +1126,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -1143,7 +1143,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 2 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
+                                                tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -1180,7 +1180,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -1197,7 +1197,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 2 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
+                                                tempDrop = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.dropu))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -1335,7 +1335,7 @@ Partial Public Class MainWindow
 
                         Else
                             If rackObject(i).inds Then
-                                tempDrop = returntoFah1(returntoKelvin(rackObject(i).tempRise(j), rackObject(i).tempRiseunit(j)))
+                                tempDrop = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(j), rackObject(i).tempRiseunit(j)))
                                 ' For thermalCond other than 0, heat is derived from flow and
                                 ' temperature rise instead of the heat-load field. Example: 1000
                                 ' CFM × 60 × 0.24 × 20 = 288000.
@@ -1343,7 +1343,7 @@ Partial Public Class MainWindow
                                 dTotalristW = dTotalristW + Math.Round(returntoWatt(rackObject(i).heatload(j), rackObject(i).heatloadunit(j)) / 1000, 2)
                                 dTotalristT = dTotalristT + returntoKelvin(rackObject(i).tempRise(j), rackObject(i).tempRiseunit(j))
                             Else
-                                tempDrop = returntoFah1(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
+                                tempDrop = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
                                 value = returntoCFM(rackObject(i).flowRate(0), rackObject(i).flowRateUnit(0)) * 60 * 0.24 * (tempDrop)
                                 dTotalristW = dTotalristW + Math.Round(returntoWatt(rackObject(i).heatload(0), rackObject(i).heatloadunit(0)) / 1000, 2)
                                 dTotalristT = dTotalristT + returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0))
@@ -1420,7 +1420,7 @@ Partial Public Class MainWindow
                                             dTotalristW = dTotalristW + Math.Round(returntoWatt(SerVo.DeratedHeatLoad, SerVo.HeatLoadUnit) / 1000, 2)
                                             dTotalristT = dTotalristT + returntoKelvin(SerVo.TempRise, SerVo.TempRiseUnit)
                                         Else
-                                            tempDrop = returntoFah1(returntoKelvin(SerVo.TempRise, SerVo.TempRiseUnit))
+                                            tempDrop = returntoFahDiff(returntoKelvin(SerVo.TempRise, SerVo.TempRiseUnit))
                                             value = returntoCFM(SerVo.FlowRate, SerVo.FlowRateUnit) * 60 * 0.24 * (tempDrop)
                                             value = value * den / 3412.3
                                             total_ccap_supply = Math.Round(total_ccap_supply + value, 2)
@@ -1442,7 +1442,7 @@ Partial Public Class MainWindow
                                             dTotalristW = dTotalristW + Math.Round(returntoWatt(objectRackBuilder.HeatLoad, objectRackBuilder.HeatLoadUnit) / 1000, 2)
                                             dTotalristT = dTotalristT + returntoKelvin(objectRackBuilder.TempRise, objectRackBuilder.TempRiseUnit)
                                         Else
-                                            tempDrop = returntoFah1(returntoKelvin(objectRackBuilder.TempRise, objectRackBuilder.TempRiseUnit))
+                                            tempDrop = returntoFahDiff(returntoKelvin(objectRackBuilder.TempRise, objectRackBuilder.TempRiseUnit))
                                             value = returntoCFM(objectRackBuilder.FlowRate, objectRackBuilder.FlowRateUnit) * 60 * 0.24 * (tempDrop)
                                             value = value * den / 3412.3
                                             total_ccap_supply = Math.Round(total_ccap_supply + value, 2)

@@ -235,7 +235,7 @@ Partial Public Class MainWindow
                                 ' CFM, 0.0765 lb/ft3, 20 °F gives 14400 × 0.0765 × 20 = 22032
                                 ' Btu/h ≈ 1.84 tons.
                                 CoolHeatcap = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60 * 0.24
-                                tempDeltaT = returntoFah1(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
+                                tempDeltaT = returntoFahDiff(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit))
                                 ' Each unit's tons are rounded to 3 decimals before being added.
                                 CoolHeatcap = Math.Round(CoolHeatcap * DenValue * (tempDeltaT) / 12001.0591, 3)
                                 If crackObject(i).FlowType = 0 Then
@@ -284,7 +284,7 @@ Partial Public Class MainWindow
                                 ' difference which column is the higher one.
                                 If crackObject(i).pCurve.method = 1 Then
                                     For i7 = 0 To crackObject(i).pCurve.num - 1
-                                        Pcurvemaxheat = Abs(returntoFah1(returntokelvin1(crackObject(i).pCurve.data2(i7), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(i7), crackObject(i).pCurve.retu)))
+                                        Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(i7), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(i7), crackObject(i).pCurve.retu)))
                                         If Pcurvemaxheat >= MaxpHeatCap Then
                                             MaxpHeatCap = Pcurvemaxheat
                                         End If
@@ -310,7 +310,7 @@ Partial Public Class MainWindow
                                 ' Method 2 uses the largest temperature drop listed on the curve.
                                 If crackObject(i).pCurve.method = 2 Then
                                     For i7 = 0 To crackObject(i).pCurve.num - 1
-                                        Pcurvemaxheat = returntoFah1(returntoKelvin(crackObject(i).pCurve.data2(i7), crackObject(i).pCurve.dropu))
+                                        Pcurvemaxheat = returntoFahDiff(returntoKelvin(crackObject(i).pCurve.data2(i7), crackObject(i).pCurve.dropu))
                                         If Pcurvemaxheat >= MaxpHeatCap Then
                                             MaxpHeatCap = Pcurvemaxheat
                                         End If
@@ -440,7 +440,7 @@ Partial Public Class MainWindow
                                         ' Same Btu/h-to-tons formula as the CRAC temperature drop
                                         ' case, applied to the sub-unit's own flow and drop.
                                         CoolHeatcap = returntoCFM(SupCoolobject(i).flowRate(i1), SupCoolobject(i).flowRateUnit(i1)) * 60 * 0.24
-                                        tempDeltaT = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(i1), SupCoolobject(i).tempDropUnit(i1)))
+                                        tempDeltaT = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(i1), SupCoolobject(i).tempDropUnit(i1)))
                                         CoolHeatcap = Math.Round(CoolHeatcap * DenValue * (tempDeltaT) / 12001.0591, 3)
                                         HeatTotalWatt += CoolHeatcap
                                     Else
@@ -453,7 +453,7 @@ Partial Public Class MainWindow
                                 If SupCoolobject(i).fanstatus(0) Then
                                     If SupCoolobject(i).coilstatus(0) Then
                                         CoolHeatcap = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                        tempDeltaT = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                        tempDeltaT = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                         CoolHeatcap = Math.Round(CoolHeatcap * DenValue * (tempDeltaT) / 12001.0591, 3)
                                         HeatTotalWatt += CoolHeatcap
                                     Else
@@ -487,7 +487,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -506,7 +506,7 @@ Partial Public Class MainWindow
                                         If (SupCoolobject(i).pcurve.method = 2) Then 'temp drop
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
+                                                Pcurvemaxheat = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -545,7 +545,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -564,7 +564,7 @@ Partial Public Class MainWindow
                                         If (SupCoolobject(i).pcurve.method = 2) Then 'temp drop
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
+                                                Pcurvemaxheat = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -698,7 +698,7 @@ Partial Public Class MainWindow
                                 If SupCoolobject(i).fanstatus(i1) Then
                                     If SupCoolobject(i).coilstatus(i1) Then
                                         CoolHeatcap = returntoCFM(SupCoolobject(i).flowRate(i1), SupCoolobject(i).flowRateUnit(i1)) * 60 * 0.24
-                                        tempDeltaT = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(i1), SupCoolobject(i).tempDropUnit(i1)))
+                                        tempDeltaT = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(i1), SupCoolobject(i).tempDropUnit(i1)))
                                         CoolHeatcap = Math.Round(CoolHeatcap * DenValue * (tempDeltaT) / 12001.0591, 3)
                                         HeatTotalWatt += CoolHeatcap
                                     Else
@@ -711,7 +711,7 @@ Partial Public Class MainWindow
                                 If SupCoolobject(i).fanstatus(0) Then
                                     If SupCoolobject(i).coilstatus(0) Then
                                         CoolHeatcap = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
-                                        tempDeltaT = returntoFah1(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
+                                        tempDeltaT = returntoFahDiff(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)))
                                         CoolHeatcap = Math.Round(CoolHeatcap * DenValue * (tempDeltaT) / 12001.0591, 3)
                                         HeatTotalWatt += CoolHeatcap
                                     Else
@@ -743,7 +743,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -762,7 +762,7 @@ Partial Public Class MainWindow
                                         If (SupCoolobject(i).pcurve.method = 2) Then 'temp drop
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
+                                                Pcurvemaxheat = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -801,7 +801,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFah1(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -820,7 +820,7 @@ Partial Public Class MainWindow
                                         If (SupCoolobject(i).pcurve.method = 2) Then 'temp drop
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = returntoFah1(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
+                                                Pcurvemaxheat = returntoFahDiff(returntoKelvin(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.dropu))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -933,10 +933,10 @@ Partial Public Class MainWindow
                                 ' Otherwise the heat comes from the flow and the temperature rise
                                 ' in Btu/h, divided by 3412.3 Btu/h per kW. Example: 1000 CFM, a
                                 ' 20 °F rise and 0.0765 lb/ft3 give 22032 / 3412.3 ≈ 6.46 kW.
-                                tempDeltaT = returntoFah1(returntoKelvin(rackObject(i).tempRise(i1), rackObject(i).tempRiseunit(i1)))
+                                tempDeltaT = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(i1), rackObject(i).tempRiseunit(i1)))
                                 HeatRejecair = returntoCFM(rackObject(i).flowRate(i1), rackObject(i).flowRateUnit(i1)) * 60 * 0.24 * tempDeltaT
                             Else
-                                tempDeltaT = returntoFah1(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
+                                tempDeltaT = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
                                 HeatRejecair = returntoCFM(rackObject(i).flowRate(0), rackObject(i).flowRateUnit(0)) * 60 * 0.24 * tempDeltaT
                             End If
                             HeatRejecair = (HeatRejecair * DenValue / 3412.3)
@@ -971,7 +971,7 @@ Partial Public Class MainWindow
                                 If rackObject(i).thermalCond = 0 Then
                                     HeatTotalWatt = Math.Round(HeatTotalWatt + DenValue * 16.019 / 1.225 * returntoWatt(ServerObjectItem.HeatLoad, ServerObjectItem.HeatLoadUnit) / 1000.0, 2)
                                 Else
-                                    tempDeltaT = returntoFah1(returntoKelvin(ServerObjectItem.TempRise, ServerObjectItem.TempRiseUnit))
+                                    tempDeltaT = returntoFahDiff(returntoKelvin(ServerObjectItem.TempRise, ServerObjectItem.TempRiseUnit))
                                     HeatRejecair = returntoCFM(ServerObjectItem.FlowRate, ServerObjectItem.FlowRateUnit) * 60 * 0.24 * tempDeltaT
                                     HeatRejecair = (HeatRejecair * DenValue / 3412.3)
                                     HeatTotalWatt = Math.Round(HeatTotalWatt + HeatRejecair, 2)
@@ -983,7 +983,7 @@ Partial Public Class MainWindow
                             If rackObject(i).thermalCond = 0 Then
                                 HeatTotalWatt = Math.Round(HeatTotalWatt + DenValue * 16.019 / 1.225 * returntoWatt(rackObject(i).heatload(0), rackObject(i).heatloadunit(0)) / 1000.0, 2)
                             Else
-                                tempDeltaT = returntoFah1(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
+                                tempDeltaT = returntoFahDiff(returntoKelvin(rackObject(i).tempRise(0), rackObject(i).tempRiseunit(0)))
                                 HeatRejecair = returntoCFM(rackObject(i).flowRate(0), rackObject(i).flowRateUnit(0)) * 60 * 0.24 * tempDeltaT
                                 HeatRejecair = (HeatRejecair * DenValue / 3412.3)
                                 HeatTotalWatt = Math.Round(HeatTotalWatt + HeatRejecair, 2)

@@ -121,9 +121,9 @@ Partial Public Class MainWindow
                     End If
                 Else
                     If rackObject(Rack_id).inds Then
-                        tipText = tipText & "Temp Rise(F): " & Math.Round(returntoFah1(returntoKelvin(rackObject(Rack_id).tempRise(id), rackObject(Rack_id).tempRiseunit(id))), 2).ToString() & newLine
+                        tipText = tipText & "Temp Rise(F): " & Math.Round(returntoFahDiff(returntoKelvin(rackObject(Rack_id).tempRise(id), rackObject(Rack_id).tempRiseunit(id))), 2).ToString() & newLine
                     Else
-                        tipText = tipText & "Temp Rise(F): " & Math.Round(returntoFah1(returntoKelvin(rackObject(Rack_id).tempRise(0), rackObject(Rack_id).tempRiseunit(0))), 2).ToString() & newLine
+                        tipText = tipText & "Temp Rise(F): " & Math.Round(returntoFahDiff(returntoKelvin(rackObject(Rack_id).tempRise(0), rackObject(Rack_id).tempRiseunit(0))), 2).ToString() & newLine
                     End If
                 End If
                 If rackObject(Rack_id).inds Then
@@ -199,9 +199,9 @@ Partial Public Class MainWindow
                 End If
                 If SupCoolobject(SupCool_id).coolSpec = 1 Then
                     If SupCoolobject(SupCool_id).inds Then
-                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(id), SupCoolobject(SupCool_id).tempDropUnit(id))), 2).ToString() & newLine
+                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(id), SupCoolobject(SupCool_id).tempDropUnit(id))), 2).ToString() & newLine
                     Else
-                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(0), SupCoolobject(SupCool_id).tempDropUnit(0))), 2).ToString() & newLine
+                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(0), SupCoolobject(SupCool_id).tempDropUnit(0))), 2).ToString() & newLine
                     End If
                 End If
                 If SupCoolobject(SupCool_id).coolSpec = 2 Then
@@ -209,9 +209,9 @@ Partial Public Class MainWindow
                 End If
                 If SupCoolobject(SupCool_id).coolSpec = 3 Then
                     If SupCoolobject(SupCool_id).inds Then
-                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).supTemp(id), SupCoolobject(SupCool_id).supTempUnit(id))), 2).ToString() & newLine
+                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).supTemp(id), SupCoolobject(SupCool_id).supTempUnit(id))), 2).ToString() & newLine
                     Else
-                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).supTemp(0), SupCoolobject(SupCool_id).supTempUnit(0))), 2).ToString() & newLine
+                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).supTemp(0), SupCoolobject(SupCool_id).supTempUnit(0))), 2).ToString() & newLine
                     End If
                 End If
                 If SupCoolobject(SupCool_id).inds Then
@@ -287,9 +287,9 @@ Partial Public Class MainWindow
                 End If
                 If SupCoolobject(SupCool_id).coolSpec = 1 Then
                     If SupCoolobject(SupCool_id).inds Then
-                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(id), SupCoolobject(SupCool_id).tempDropUnit(id))), 2).ToString() & newLine
+                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(id), SupCoolobject(SupCool_id).tempDropUnit(id))), 2).ToString() & newLine
                     Else
-                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(0), SupCoolobject(SupCool_id).tempDropUnit(0))), 2).ToString() & newLine
+                        tipText = tipText & "Temp Drop(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(0), SupCoolobject(SupCool_id).tempDropUnit(0))), 2).ToString() & newLine
                     End If
                 End If
                 If SupCoolobject(SupCool_id).coolSpec = 2 Then
@@ -297,9 +297,9 @@ Partial Public Class MainWindow
                 End If
                 If SupCoolobject(SupCool_id).coolSpec = 3 Then
                     If SupCoolobject(SupCool_id).inds Then
-                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).supTemp(id), SupCoolobject(SupCool_id).supTempUnit(id))), 2).ToString() & newLine
+                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).supTemp(id), SupCoolobject(SupCool_id).supTempUnit(id))), 2).ToString() & newLine
                     Else
-                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFah1(returntoKelvin(SupCoolobject(SupCool_id).supTemp(0), SupCoolobject(SupCool_id).supTempUnit(0))), 2).ToString() & newLine
+                        tipText = tipText & "Supply Temp(F): " & Math.Round(returntoFahDiff(returntoKelvin(SupCoolobject(SupCool_id).supTemp(0), SupCoolobject(SupCool_id).supTempUnit(0))), 2).ToString() & newLine
                     End If
                 End If
                 If SupCoolobject(SupCool_id).inds Then

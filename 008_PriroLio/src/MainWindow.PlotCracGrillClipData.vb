@@ -489,10 +489,10 @@ Partial Public Class MainWindow
     ''' There is no 32 or 273.15 offset, so this suits temperature differences only. For example, a
     ''' 10 K difference gives 18.
     ''' </summary>
-    Public Function returntoFah1(ByVal temp As Double) As Double
+    Public Function returntoFahDiff(ByVal temp As Double) As Double
         temp = 1.8 * (temp)
         temp = Math.Round(temp, 2)
-        returntoFah1 = temp
+        returntoFahDiff = temp
         Exit Function
 
     End Function

@@ -115,12 +115,12 @@ Partial Public Class MainWindow
                 End If
             Else
                 If (rackObject(Rack_id).inds) Then
-                    ' Rise and drop values go through returntoKelvin and returntoFah1. Absolute
+                    ' Rise and drop values go through returntoKelvin and returntoFahDiff. Absolute
                     ' temperatures such as the thermostat and supply go through returntokelvin1
                     ' and returntoFah. Keep each pair together.
-                    drackinfo += "Temp Rise(F): " + Round(returntoFah1(returntoKelvin(rackObject(Rack_id).tempRise(id), rackObject(Rack_id).tempRiseunit(id))), 2).ToString() + vbCrLf
+                    drackinfo += "Temp Rise(F): " + Round(returntoFahDiff(returntoKelvin(rackObject(Rack_id).tempRise(id), rackObject(Rack_id).tempRiseunit(id))), 2).ToString() + vbCrLf
                 Else
-                    drackinfo += "Temp Rise(F): " + Round(returntoFah1(returntoKelvin(rackObject(Rack_id).tempRise(0), rackObject(Rack_id).tempRiseunit(0))), 2).ToString() + vbCrLf
+                    drackinfo += "Temp Rise(F): " + Round(returntoFahDiff(returntoKelvin(rackObject(Rack_id).tempRise(0), rackObject(Rack_id).tempRiseunit(0))), 2).ToString() + vbCrLf
                 End If
             End If
             If (rackObject(Rack_id).RackBuilderFlag = 0) Then
@@ -211,7 +211,7 @@ Partial Public Class MainWindow
                 End Select
             End If
             If crackObject(Crac_id).ccSpec = 1 Then
-                crackinfo += "Temp Drop(F):" + Round(returntoFah1(returntoKelvin(crackObject(Crac_id).tempDrop, crackObject(Crac_id).tempDropUnit)), 2).ToString() + vbCrLf
+                crackinfo += "Temp Drop(F):" + Round(returntoFahDiff(returntoKelvin(crackObject(Crac_id).tempDrop, crackObject(Crac_id).tempDropUnit)), 2).ToString() + vbCrLf
             End If
             If crackObject(Crac_id).ccSpec = 2 Then
                 crackinfo += "Performance Data" + vbCrLf
@@ -280,7 +280,7 @@ Partial Public Class MainWindow
                 End Select
             End If
             If crackObject(Crac_id).ccSpec = 1 Then
-                crackinfo += "Temp Drop(F):" + Round(returntoFah1(returntoKelvin(crackObject(Crac_id).tempDrop, crackObject(Crac_id).tempDropUnit)), 2).ToString() + vbCrLf
+                crackinfo += "Temp Drop(F):" + Round(returntoFahDiff(returntoKelvin(crackObject(Crac_id).tempDrop, crackObject(Crac_id).tempDropUnit)), 2).ToString() + vbCrLf
             End If
             If crackObject(Crac_id).ccSpec = 2 Then
                 crackinfo += "Performance Data" + vbCrLf
