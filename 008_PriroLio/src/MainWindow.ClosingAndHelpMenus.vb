@@ -40,7 +40,7 @@ Partial Public Class MainWindow
                 e.Cancel = False
                 'Closing the windows process and resetting the resolution to its original form after closing the Coolsim Software
                 If org_res_wid <> Screen.PrimaryScreen.Bounds.Width Or org_res_ht <> Screen.PrimaryScreen.Bounds.Height Then
-                    SetResolution(CInt(CDbl(org_res_wid)), CInt(CDbl(org_res_ht)), 32)
+                    SetResolution(CInt(org_res_wid), CInt(org_res_ht), 32)
                 End If
                 If System.IO.Directory.Exists(scratch_dir) = True Then
                     System.IO.Directory.Delete(scratch_dir, True)
@@ -94,7 +94,7 @@ Partial Public Class MainWindow
             e.Cancel = False
             'Closing the windows process and resetting the resolution to its original form after closing the Coolsim Software
             If org_res_wid <> Screen.PrimaryScreen.Bounds.Width Or org_res_ht <> Screen.PrimaryScreen.Bounds.Height Then
-                SetResolution(CInt(CDbl(org_res_wid)), CInt(CDbl(org_res_ht)), 32)
+                SetResolution(CInt(org_res_wid), CInt(org_res_ht), 32)
             End If
             If System.IO.Directory.Exists(scratch_dir) = True Then
                 System.IO.Directory.Delete(scratch_dir, True)

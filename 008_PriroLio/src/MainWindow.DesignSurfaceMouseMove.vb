@@ -265,9 +265,9 @@ Partial Public Class MainWindow
                 If Not DesignSurface1.SelectedObject Is Nothing Then
 
                     ' In individual-rack mode a hint is shown instead of coordinates.
-                    If DesignSurface1.SelectedObject.Type = "RACK" And CBool(editindividualRack.Checked) = True Then
+                    If DesignSurface1.SelectedObject.Type = "RACK" And editindividualRack.Checked = True Then
                         showtext.Text = "To select individual Rack, hold control key and click on the rack or select from drop down list"
-                    ElseIf DesignSurface1.SelectedObject.Type = "TILE" And CBool(editindividualtile.Checked) = True Then
+                    ElseIf DesignSurface1.SelectedObject.Type = "TILE" And editindividualtile.Checked = True Then
                         showtext.Text = "To select individual Tile, hold control key and click on the rack or select from drop down list"
                     Else
                         Dim unittypex, unittypey As String
@@ -465,9 +465,9 @@ Partial Public Class MainWindow
                 ' individual-tile hint is kept.
                 If Not DesignSurface1.SelectedObject Is Nothing Then
 
-                    If DesignSurface1.SelectedObject.Type = "RACK" And CBool(editindividualRack.Checked) = True Then
+                    If DesignSurface1.SelectedObject.Type = "RACK" And editindividualRack.Checked = True Then
                         showtext.Text = "To select individual Rack, hold control key and click on the rack or select from drop down list"
-                    ElseIf DesignSurface1.SelectedObject.Type = "TILE" And CBool(editindividualtile.Checked) = True Then
+                    ElseIf DesignSurface1.SelectedObject.Type = "TILE" And editindividualtile.Checked = True Then
                         showtext.Text = "To select individual Tile, hold control key and click on the rack or select from drop down list"
                     Else
                         showtext.Text = ""
