@@ -67,9 +67,8 @@ Partial Public Class MainWindow
         'Reading Rack Info
         r.ReadLine() '-- Rack Information
         Try
-            ' Despite the name, this is the number of rack rows; each row then supplies its own
-            ' count of rack entries.
-            Dim TotalRacks As Integer = CInt(r.ReadLine)
+            ' Each rack row then supplies its own count of rack entries.
+            Dim TotalRackRows As Integer = CInt(r.ReadLine)
             Dim j, i, k As Integer
             j = 0
             i = 0
@@ -82,7 +81,7 @@ Partial Public Class MainWindow
             Dim RowRackBuilderObject() As Object
             ''------------------------ Rack Type Variables ------------------------
 
-            For j = 0 To TotalRacks - 1
+            For j = 0 To TotalRackRows - 1
                 RowNumber = CInt(r.ReadLine)
                 ' RowNumber = 0 gives an empty array, and that empty array is still added to
                 ' ArrAllRackInfo.
