@@ -40,7 +40,7 @@ Partial Public Class MainWindow
 
         Select Case blockObject(id).type
 
-            Case 0
+            Case [CType].cub
 
                 'block rectangular
 
@@ -74,7 +74,7 @@ Partial Public Class MainWindow
                     editBlockYDistInputNew.Text = CDbl(editBlockYDistInput.Text)
                 End If
 
-            Case 1
+            Case [CType].cyl
 
                 'block cylinder
                 If blockObject(id).cyl.vert = True Then
@@ -190,7 +190,7 @@ Partial Public Class MainWindow
 
                 End If
 
-            Case 2
+            Case [CType].poly
                 'block polygon
 
                 If blockObject(Block_id).poly.type = 0 Then
