@@ -367,7 +367,7 @@ Partial Public Class MainWindow
         If editobjTypeInput.Items.Contains("BLOCK") = False Then
             editobjTypeInput.Items.Add("BLOCK")
         End If
-        If type = 0 Then
+        If type = [CType].cub Then
             Dim rec As New RectangleGraphic(x + Origin_x, y + Origin_y, len, wid)
             rec.LineWidth = line_width / 5
             rec.LineColor = Color.Salmon
@@ -382,7 +382,7 @@ Partial Public Class MainWindow
             Dim rect As Rectangle = New Rectangle(0, 0, 100, 100)
             Me.gObject = rec
         End If
-        If type = 1 Then
+        If type = [CType].cyl Then
 
             If vert = True Then
                 Dim cir As New EllipseGraphic(x + Origin_x, y + Origin_y, len, wid)
@@ -434,7 +434,7 @@ Partial Public Class MainWindow
 
         End If
         'reg poly or irreg
-        If type = 2 Then
+        If type = [CType].poly Then
             If rir = 0 Then
                 ' num must be at least 1 for pts(0) to exist, and at least 3 to enclose an area.
                 Dim pts(num - 1) As System.Drawing.PointF
