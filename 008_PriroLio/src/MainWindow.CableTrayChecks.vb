@@ -152,7 +152,7 @@ Partial Public Class MainWindow
                                 ' along x: Xcent 5, zcent 3, Rad 1, height 4 gives x 5 to 9 and z
                                 ' 2 to 4. Otherwise the axis runs along z, with x spanning Xcent ±
                                 ' Rad.
-                                If (blockObject(i).cyl.plane = 1) Then
+                                If (blockObject(i).cyl.plane = PLANEd.yz) Then
                                     xStart = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit)
                                     zStart = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) - returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                     xlength = xStart + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
@@ -297,7 +297,7 @@ Partial Public Class MainWindow
                             ' The direction of a horizontal cylinder comes from cyl.plane. When it
                             ' is 1 the footprint runs along x from Xcent for height; otherwise it
                             ' runs along z from zcent.
-                            If (blockObject(i).cyl.plane = 1) Then
+                            If (blockObject(i).cyl.plane = PLANEd.yz) Then
                                 xStart = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit)
                                 zStart = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) - returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                 xlength = xStart + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
@@ -482,7 +482,7 @@ Partial Public Class MainWindow
                                         Dim xStart, zStart, xlength, yWidth As Double
                                         dd = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                         If dd = 0 Then
-                                            If (blockObject(i).cyl.plane = 1) Then
+                                            If (blockObject(i).cyl.plane = PLANEd.yz) Then
                                                 xStart = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit)
                                                 zStart = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) - returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                                 xlength = xStart + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
@@ -584,7 +584,7 @@ Partial Public Class MainWindow
                                     Dim xStart, zStart, xlength, yWidth As Double
                                     dd = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                     If dd = 0 Then
-                                        If blockObject(i).cyl.plane = 1 Then
+                                        If blockObject(i).cyl.plane = PLANEd.yz Then
                                             xStart = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit)
                                             zStart = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) - returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                             xlength = xStart + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)

@@ -408,7 +408,7 @@ Partial Public Class MainWindow
                     blockObject(r).cyl.zunit = id
                     ' Only a non-vertical cylinder in plane 0 has its height follow the width
                     ' unit. Every other cylinder keeps its height in the length unit.
-                    If blockObject(r).cyl.plane = 0 Then
+                    If blockObject(r).cyl.plane = PLANEd.xy Then
                         blockObject(r).cyl.height = returnUsingUnit(returntofeetindex(blockObject(r).cyl.height, blockObject(r).cyl.hUnit), id)
                         blockObject(r).cyl.hUnit = id
                     End If

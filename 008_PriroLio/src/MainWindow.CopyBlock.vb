@@ -130,7 +130,7 @@ Partial Public Class MainWindow
                     ' Everything after this treats gObject and DesignSurface1.SelectedObject as
                     ' the copy just created. The overlap region and the removal on rejection both
                     ' act on the selected object.
-                    createBlockObject(gr_x, gr_z, gr_l, gr_w, blockObject(Block_id).color, 0, blockName.Text, 0, blockObject(Block_id).poly.type, blockObject(Block_id).poly.pts, blockObject(Block_id).cyl.plane <> 0, blockObject(Block_id).cyl.plane, bln)
+                    createBlockObject(gr_x, gr_z, gr_l, gr_w, blockObject(Block_id).color, 0, blockName.Text, 0, blockObject(Block_id).poly.type, blockObject(Block_id).poly.pts, blockObject(Block_id).cyl.plane <> PLANEd.xy, blockObject(Block_id).cyl.plane, bln)
 
 
                     ' The copy is written into slot block_count. block_count advances only after
@@ -863,7 +863,7 @@ Partial Public Class MainWindow
                     ' For a horizontal cylinder in plane 0, the footprint is a rectangle: 2·Rad
                     ' along X by height along Z. X is stored as a centre and shifted back by the
                     ' radius, while Z is used as stored, with no radius offset.
-                    If blockObject(Block_id).cyl.plane = 0 Then
+                    If blockObject(Block_id).cyl.plane = PLANEd.xy Then
 
                         gr_x = blockObject(Block_id).cyl.Rad
                         gr_x = returnToFeet(gr_x, editcylxyplanerunit.SelectedItem)

@@ -1148,7 +1148,7 @@ Try
                                     last_x = DesignSurface1.SelectedObject.X + DesignSurface1.SelectedObject.Width / 2
                                     last_y = DesignSurface1.SelectedObject.Y + DesignSurface1.SelectedObject.Height / 2
                                 Else
-                                    If blockObject(Block_id).cyl.plane = 0 Then
+                                    If blockObject(Block_id).cyl.plane = PLANEd.xy Then
                                         last_x = DesignSurface1.SelectedObject.X + DesignSurface1.SelectedObject.Height / 2
                                         last_y = DesignSurface1.SelectedObject.Y
                                     Else

@@ -1379,7 +1379,7 @@ Partial Public Class MainWindow
                                     Else
                                         ' Plane 0 horizontal cylinder: the centre is offset by the
                                         ' radius along X only. Z stays at the top edge.
-                                        If blockObject(Block_id).cyl.plane = 0 Then
+                                        If blockObject(Block_id).cyl.plane = PLANEd.xy Then
                                             cylXYRadius = CDbl(editcylxyplanerinput.Text)
                                             Select Case editcylxyplanerunit.SelectedIndex
                                                 Case 0
@@ -1425,7 +1425,7 @@ Partial Public Class MainWindow
                                         End If
                                         ' Plane 1 horizontal cylinder: the centre is offset by the
                                         ' radius along Z only.
-                                        If blockObject(Block_id).cyl.plane = 1 Then
+                                        If blockObject(Block_id).cyl.plane = PLANEd.yz Then
                                             cylYZRadius = CDbl(editcylyzplanerinput.Text)
                                             Select Case editcylyzplanerunit.SelectedIndex
                                                 Case 0

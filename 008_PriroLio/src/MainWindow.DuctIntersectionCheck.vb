@@ -309,7 +309,7 @@ Partial Public Class MainWindow
                                 ' For a lying cylinder with plane 0, the diameter spans X and the
                                 ' cylinder's length runs along Z from zcent. Otherwise the length
                                 ' runs along X from Xcent and the diameter spans Z.
-                                If blockObject(j).cyl.plane = 0 Then
+                                If blockObject(j).cyl.plane = PLANEd.xy Then
                                     c2X = Math.Round(returntofeetindex(blockObject(j).cyl.Xcent, blockObject(j).cyl.xUnit) - returntofeetindex(blockObject(j).cyl.Rad, blockObject(j).cyl.rUnit), 3) * 1000
                                     c2width = 2000 * Math.Round(returntofeetindex(blockObject(j).cyl.Rad, blockObject(j).cyl.rUnit), 3)
                                 Else
@@ -355,7 +355,7 @@ Partial Public Class MainWindow
                                 c2Y = Math.Round(returntofeetindex(blockObject(j).cyl.zcent, blockObject(j).cyl.zunit) - returntofeetindex(blockObject(j).cyl.Rad, blockObject(j).cyl.rUnit), 3) * 1000
                                 c2ht = 2000 * Math.Round(returntofeetindex(blockObject(j).cyl.Rad, blockObject(j).cyl.rUnit), 3)
                             Else
-                                If blockObject(j).cyl.plane = 0 Then
+                                If blockObject(j).cyl.plane = PLANEd.xy Then
                                     c2Y = Math.Round(returntofeetindex(blockObject(j).cyl.zcent, blockObject(j).cyl.zunit), 3) * 1000
                                     c2ht = Math.Round(returntofeetindex(blockObject(j).cyl.height, blockObject(j).cyl.hUnit), 3) * 1000
                                 Else

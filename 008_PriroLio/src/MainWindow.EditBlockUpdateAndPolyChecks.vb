@@ -115,7 +115,7 @@ Partial Public Class MainWindow
                     editHorzCyl.Checked = True
                     editblockplane.Enabled = True
 
-                    If blockObject(id).cyl.plane = 0 Then
+                    If blockObject(id).cyl.plane = PLANEd.xy Then
 
                         editblockplane.SelectedIndex = 0
                         editcylyzpanel.SendToBack()
@@ -153,7 +153,7 @@ Partial Public Class MainWindow
 
                     ' Only planes 0 and 1 fill a panel. Any other plane value leaves both
                     ' horizontal panels as they were.
-                    If blockObject(id).cyl.plane = 1 Then
+                    If blockObject(id).cyl.plane = PLANEd.yz Then
 
                         editcylxypanel.SendToBack()
                         editcylyzpanel.BringToFront()

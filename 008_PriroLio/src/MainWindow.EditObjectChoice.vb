@@ -781,7 +781,7 @@ Partial Public Class MainWindow
                                 editHorzCyl.Checked = True ' this will trigger horz check box checkchanged event
                                 ' Plane 0 loads the xy-plane controls and plane 1 the yz-plane
                                 ' controls. Any other plane value loads neither.
-                                If blockObject(ind).cyl.plane = 0 Then
+                                If blockObject(ind).cyl.plane = PLANEd.xy Then
 
                                     editcylxyplanerunit.SelectedIndex = blockObject(ind).cyl.rUnit
                                     editcylxyplanehunit.SelectedIndex = blockObject(ind).cyl.hUnit
@@ -816,7 +816,7 @@ Partial Public Class MainWindow
                                     End If
                                 End If
 
-                                If blockObject(ind).cyl.plane = 1 Then
+                                If blockObject(ind).cyl.plane = PLANEd.yz Then
                                     editcylyzplanerunit.SelectedIndex = blockObject(ind).cyl.rUnit
                                     editcylyzplanehunit.SelectedIndex = blockObject(ind).cyl.hUnit
                                     editcylyzplanexunit.SelectedIndex = blockObject(ind).cyl.xUnit

@@ -167,7 +167,7 @@ Partial Public Class MainWindow
                         ' A horizontal cylinder is drawn as a rectangle of height by diameter.
                         ' Plane 1 puts the height along the first size argument and plane 0 along
                         ' the second, both measured from the center.
-                        If blockObject(block_count).cyl.plane = 1 Then
+                        If blockObject(block_count).cyl.plane = PLANEd.yz Then
                             xst = blockObject(block_count).cyl.Xcent
                             zst = blockObject(block_count).cyl.zcent - returntofeetindex(blockObject(block_count).cyl.Rad, blockObject(block_count).cyl.rUnit)
                             yex = returntofeetindex(blockObject(block_count).cyl.height, blockObject(block_count).cyl.hUnit)
@@ -175,7 +175,7 @@ Partial Public Class MainWindow
                             blockObject(block_count).cyl.Xcent = returnUsingUnit(blockObject(block_count).cyl.Xcent, blockObject(block_count).cyl.xUnit)
                             blockObject(block_count).cyl.zcent = returnUsingUnit(blockObject(block_count).cyl.zcent, blockObject(block_count).cyl.zunit)
                         End If
-                        If blockObject(block_count).cyl.plane = 0 Then
+                        If blockObject(block_count).cyl.plane = PLANEd.xy Then
                             xst = blockObject(block_count).cyl.Xcent - returntofeetindex(blockObject(block_count).cyl.Rad, blockObject(block_count).cyl.rUnit)
                             zst = blockObject(block_count).cyl.zcent
                             yex = 2 * returntofeetindex(blockObject(block_count).cyl.Rad, blockObject(block_count).cyl.rUnit)

@@ -236,7 +236,7 @@ Partial Public Class MainWindow
                             graphic_coll(indx + 4 + i).Name = blockObject(i).name
                         Else
                             ' Both horizontal planes give the same rectangle footprint.
-                            If blockObject(i).cyl.plane = 0 Then
+                            If blockObject(i).cyl.plane = PLANEd.xy Then
                                 crac_rect.Reset()
                                 crac_rect.AddRectangle(New Rectangle(crac_graphic.X, crac_graphic.Y, crac_graphic.Width, crac_graphic.Height))
                                 st_coll(indx + 4 + i) = New Region(crac_rect)
@@ -470,7 +470,7 @@ Partial Public Class MainWindow
 
                         ' A horizontal cylinder spans from centre minus radius to centre plus
                         ' radius. Example: Ycent 3 ft and Rad 0.5 ft give 2.5 to 3.5 ft.
-                        If blockObject(l_ij).cyl.plane = 0 Then
+                        If blockObject(l_ij).cyl.plane = PLANEd.xy Then
 
                             roomstartY = blockObject(l_ij).cyl.Ycent
                             roomstartY = returntofeetindex(roomstartY, blockObject(l_ij).cyl.yUnit) - returntofeetindex(blockObject(l_ij).cyl.Rad, blockObject(l_ij).cyl.rUnit)
@@ -479,7 +479,7 @@ Partial Public Class MainWindow
                             roomHgt = returntofeetindex(roomHgt, blockObject(l_ij).cyl.rUnit) + roomstartY
 
                         End If
-                        If blockObject(l_ij).cyl.plane = 1 Then
+                        If blockObject(l_ij).cyl.plane = PLANEd.yz Then
 
                             roomstartY = blockObject(l_ij).cyl.Ycent
                             roomstartY = returntofeetindex(roomstartY, blockObject(l_ij).cyl.yUnit) - returntofeetindex(blockObject(l_ij).cyl.Rad, blockObject(l_ij).cyl.rUnit)

@@ -544,7 +544,7 @@ Partial Public Class MainWindow
                         Else
 
 
-                            If blockObject(Block_id).cyl.plane = 0 Then
+                            If blockObject(Block_id).cyl.plane = PLANEd.xy Then
                                 If returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit) - returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit) < 0 Then
                                     editcylxyplanexinput.Text = 0 + returnUsingUnit(returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit), blockObject(Block_id).cyl.xUnit)
                                     updateBlock = 1
@@ -577,7 +577,7 @@ Partial Public Class MainWindow
 
                             End If
 
-                            If blockObject(Block_id).cyl.plane = 1 Then
+                            If blockObject(Block_id).cyl.plane = PLANEd.yz Then
 
                                 If returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit) < 0 Then
                                     editcylyzplanexinput.Text = 0

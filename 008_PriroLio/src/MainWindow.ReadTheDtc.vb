@@ -585,7 +585,7 @@ Partial Public Class MainWindow
                 blockObject(i).cyl.plane = myfile.ReadLine()
             Else
                 blockObject(i).cyl.vert = True
-                blockObject(i).cyl.plane = 0
+                blockObject(i).cyl.plane = PLANEd.xy
             End If
             blockObject(i).cyl.rUnit = myfile.ReadLine()
             blockObject(i).cyl.hUnit = myfile.ReadLine()

@@ -220,7 +220,7 @@ Partial Public Class MainWindow
                 blockObject(Block_id).cyl.Rad = savedLength
             Else 'horizontal
                 blockObject(Block_id).cyl.plane = editblockplane.SelectedIndex
-                If (blockObject(Block_id).cyl.plane = 0) Then
+                If (blockObject(Block_id).cyl.plane = PLANEd.xy) Then
 				
                     blockObject(Block_id).cyl.hUnit = editcylxyplanehunit.SelectedIndex
                     blockObject(Block_id).cyl.xUnit = editcylxyplanexunit.SelectedIndex
@@ -319,7 +319,7 @@ Partial Public Class MainWindow
                     blockObject(Block_id).cyl.Rad = savedLength
                     blockObject(Block_id).cyl.height = savedSize
                 End If
-                If (blockObject(Block_id).cyl.plane = 1) Then
+                If (blockObject(Block_id).cyl.plane = PLANEd.yz) Then
                     blockObject(Block_id).cyl.hUnit = editcylyzplanehunit.SelectedIndex
                     blockObject(Block_id).cyl.xUnit = editcylyzplanexunit.SelectedIndex
                     blockObject(Block_id).cyl.yUnit = editcylyzplaneyunit.SelectedIndex

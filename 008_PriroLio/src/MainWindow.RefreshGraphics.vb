@@ -678,14 +678,14 @@ Partial Public Class MainWindow
                                                 ' uses the horizontal centre and top edge. Plane 1
                                                 ' uses the left edge and vertical centre. Any other
                                                 ' plane leaves both positions at 0.
-                                                If blockObject(index).cyl.plane = 0 Then
+                                                If blockObject(index).cyl.plane = PLANEd.xy Then
 
                                                     recent_block_Pos_x = (snapToGrid(((DesignSurface1.SelectedObject.X + (DesignSurface1.SelectedObject.Width / 2)) - Origin_x - sdx) / convertGraphLength, 0)) * convertGraphLength + Origin_x
                                                     recent_block_Pos_z = (snapToGrid(((DesignSurface1.SelectedObject.Y) - Origin_y - sdz) / convertGraphLength, 2)) * convertGraphLength + Origin_y
                                                     recent_block_Pos_x = returnUsingUnit((recent_block_Pos_x - Origin_x) / convertGraphLength, editcylxyplanexunit.SelectedIndex) * convertGraphLength + Origin_x
                                                     recent_block_Pos_z = returnUsingUnit((recent_block_Pos_z - Origin_y) / convertGraphLength, editcylxyplanezunit.SelectedIndex) * convertGraphLength + Origin_y
                                                 End If
-                                                If blockObject(index).cyl.plane = 1 Then
+                                                If blockObject(index).cyl.plane = PLANEd.yz Then
 
                                                     recent_block_Pos_x = (snapToGrid(((DesignSurface1.SelectedObject.X - Origin_x - sdx) / convertGraphLength), 0)) * convertGraphLength + Origin_x
                                                     recent_block_Pos_z = (snapToGrid(((DesignSurface1.SelectedObject.Y + (DesignSurface1.SelectedObject.Height / 2)) - Origin_y - sdz) / convertGraphLength, 2)) * convertGraphLength + Origin_y

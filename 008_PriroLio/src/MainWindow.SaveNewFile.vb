@@ -1132,7 +1132,7 @@ Partial Public Class MainWindow
                     If blockObject(ijk).cyl.vert Then
                         axis = "y"
                     Else
-                        If blockObject(ijk).cyl.plane = 0 Then
+                        If blockObject(ijk).cyl.plane = PLANEd.xy Then
                             axis = "z"
                         Else
                             axis = "x"

@@ -226,11 +226,11 @@ Partial Public Class MainWindow
                         tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine
 
                     Else
-                        If blockObject(Block_id).cyl.plane = 0 Then
+                        If blockObject(Block_id).cyl.plane = PLANEd.xy Then
                             tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & ", "
                             tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine
                         End If
-                        If blockObject(Block_id).cyl.plane = 1 Then
+                        If blockObject(Block_id).cyl.plane = PLANEd.yz Then
                             tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & ", "
                             tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine
                         End If
@@ -316,12 +316,12 @@ Partial Public Class MainWindow
                         tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & ", "
                         tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine
                     Else
-                        If blockObject(Block_id).cyl.plane = 0 Then
+                        If blockObject(Block_id).cyl.plane = PLANEd.xy Then
 
                             tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & ", "
                             tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine
                         End If
-                        If blockObject(Block_id).cyl.plane = 1 Then
+                        If blockObject(Block_id).cyl.plane = PLANEd.yz Then
 
                             tip = tip & "Col: " & findtheColumn(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & ", "
                             tip = tip & "Row: " & findtheRow(returntofeetindex(blockObject(Block_id).cyl.Xcent, blockObject(Block_id).cyl.xUnit), returntofeetindex(blockObject(Block_id).cyl.zcent, blockObject(Block_id).cyl.zunit)) & NewLine

@@ -528,12 +528,12 @@ Partial Public Class MainWindow
                         hbl_z = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                         hbl_y_min = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
                     Else
-                        If blockObject(i).cyl.plane = 0 Then
+                        If blockObject(i).cyl.plane = PLANEd.xy Then
                             hbl_X = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                             hbl_z = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
                             hbl_y_min = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                         End If
-                        If blockObject(i).cyl.plane = 1 Then
+                        If blockObject(i).cyl.plane = PLANEd.yz Then
                             hbl_X = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit) + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
                             hbl_z = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                             hbl_y_min = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
@@ -648,7 +648,7 @@ Partial Public Class MainWindow
                                 blockObject(i).cyl.hUnit = editroomptUnit.SelectedIndex
                             End If
                         Else
-                            If blockObject(i).cyl.plane = 0 Then
+                            If blockObject(i).cyl.plane = PLANEd.xy Then
                                 ' A horizontal cylinder stands 2 * Rad tall in either plane; its
                                 ' height field is its length.
                                 hx = 2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
@@ -659,7 +659,7 @@ Partial Public Class MainWindow
                                     blockObject(i).cyl.rUnit = editroomptUnit.SelectedIndex
                                 End If
                             End If
-                            If blockObject(i).cyl.plane = 1 Then
+                            If blockObject(i).cyl.plane = PLANEd.yz Then
                                 hx = 2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                                 If hx > htmp Then
                                     blockObject(i).cyl.Ycent = -CDbl(editroompt.Text) / 2

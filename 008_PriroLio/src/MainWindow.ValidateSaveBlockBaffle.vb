@@ -99,7 +99,7 @@ Partial Public Class MainWindow
                 blockObject(i).cyl.plane = CInt(sr.ReadLine())
             Else
                 blockObject(i).cyl.vert = True
-                blockObject(i).cyl.plane = 0
+                blockObject(i).cyl.plane = PLANEd.xy
             End If
 
 
@@ -278,7 +278,7 @@ Partial Public Class MainWindow
                 blockObject(CntBlock).cyl.plane = CInt(sr.ReadLine())
             Else
                 blockObject(CntBlock).cyl.vert = True
-                blockObject(CntBlock).cyl.plane = 0
+                blockObject(CntBlock).cyl.plane = PLANEd.xy
             End If
 
 
