@@ -69,8 +69,8 @@ Partial Public Class MainWindow
                             ' exists after undo, nothing matches and the room stays selected. The
                             ' loop does not exit on a match, so if two live CRACs share a name,
                             ' the last one wins.
-                            If CType(crackObject(tempint).flag, Boolean) = True AndAlso crackObject(tempint).crackGraphicObject.Name = trackselectedobject.Name Then
-                                DesignSurface1.SelectedObject = CType(crackObject(tempint).crackGraphicObject, GraphicObject)
+                            If crackObject(tempint).flag = True AndAlso crackObject(tempint).crackGraphicObject.Name = trackselectedobject.Name Then
+                                DesignSurface1.SelectedObject = crackObject(tempint).crackGraphicObject
                                 editPanel.Visible = True
                                 editCrackTabControl.BringToFront()
                                 editRoomTabControl.Visible = False
@@ -96,8 +96,8 @@ Partial Public Class MainWindow
 
                             ' As with CRACs, the last live rack with a matching name is the one
                             ' left selected.
-                            If CType(rackObject(tempint).flag, Boolean) = True AndAlso rackObject(tempint).rackGraphicobject.Name = trackselectedobject.Name Then
-                                DesignSurface1.SelectedObject = CType(rackObject(tempint).rackGraphicobject, GraphicObject)
+                            If rackObject(tempint).flag = True AndAlso rackObject(tempint).rackGraphicobject.Name = trackselectedobject.Name Then
+                                DesignSurface1.SelectedObject = rackObject(tempint).rackGraphicobject
                                 editPanel.Visible = True
                                 editRackTabControl.BringToFront()
                                 editRoomTabControl.Visible = False
@@ -122,8 +122,8 @@ Partial Public Class MainWindow
                     If editobjTypeInput.Items.Contains("VENT TILES") Then
                         For tempint = 0 To (tile_count - 1)
 
-                            If CType(tileobject(tempint).flag, Boolean) = True AndAlso tileobject(tempint).tileGraphicobject.Name = trackselectedobject.Name Then
-                                DesignSurface1.SelectedObject = CType(tileobject(tempint).tileGraphicobject, GraphicObject)
+                            If tileobject(tempint).flag = True AndAlso tileobject(tempint).tileGraphicobject.Name = trackselectedobject.Name Then
+                                DesignSurface1.SelectedObject = tileobject(tempint).tileGraphicobject
                                 editPanel.Visible = True
                                 editTileTabControl.BringToFront()
                                 editRoomTabControl.Visible = False
@@ -147,8 +147,8 @@ Partial Public Class MainWindow
                     If editobjTypeInput.Items.Contains("BLOCK") Then
                         For tempint = 0 To (block_count - 1)
 
-                            If CType(blockObject(tempint).flag, Boolean) = True AndAlso blockObject(tempint).blockgraphicObject.Name = trackselectedobject.Name Then
-                                DesignSurface1.SelectedObject = CType(blockObject(tempint).blockgraphicobject, GraphicObject)
+                            If blockObject(tempint).flag = True AndAlso blockObject(tempint).blockgraphicObject.Name = trackselectedobject.Name Then
+                                DesignSurface1.SelectedObject = blockObject(tempint).blockgraphicobject
                                 editPanel.Visible = True
                                 editblockTabControl.BringToFront()
                                 editRoomTabControl.Visible = False
@@ -204,7 +204,7 @@ Partial Public Class MainWindow
                             ' The flag is compared to True directly here, with no Boolean
                             ' conversion.
                             If cableObject(tempint).flag = True AndAlso cableObject(tempint).cablegraphicobject.Name = trackselectedobject.Name Then
-                                DesignSurface1.SelectedObject = CType(cableObject(tempint).cablegraphicobject, GraphicObject)
+                                DesignSurface1.SelectedObject = cableObject(tempint).cablegraphicobject
                                 editPanel.Visible = True
                                 editCableTabcontrol.BringToFront()
                                 editRoomTabControl.Visible = False
@@ -229,7 +229,7 @@ Partial Public Class MainWindow
                     If editobjTypeInput.Items.Contains("GRILL") Then
                         For tempint = 0 To (gril_count - 1)
                             If grilobject(tempint).flag = True AndAlso grilobject(tempint).grilGraphicobject.Name = trackselectedobject.Name Then
-                                DesignSurface1.SelectedObject = CType(grilobject(tempint).grilGraphicobject, GraphicObject)
+                                DesignSurface1.SelectedObject = grilobject(tempint).grilGraphicobject
                                 editPanel.Visible = True
                                 editGrilTabcontrol.BringToFront()
                                 editRoomTabControl.Visible = False
@@ -250,7 +250,7 @@ Partial Public Class MainWindow
                     If editobjTypeInput.Items.Contains("Supplemental Cooling") Then
                         For tempint = 0 To (SupCool_count - 1)
                             If SupCoolobject(tempint).flag = True AndAlso SupCoolobject(tempint).SupCoolGraphicobject.Name = trackselectedobject.Name Then
-                                DesignSurface1.SelectedObject = CType(SupCoolobject(tempint).SupCoolGraphicobject, GraphicObject)
+                                DesignSurface1.SelectedObject = SupCoolobject(tempint).SupCoolGraphicobject
                                 editPanel.Visible = True
                                 editSupCoolTabControl.BringToFront()
                                 editRoomTabControl.Visible = False
