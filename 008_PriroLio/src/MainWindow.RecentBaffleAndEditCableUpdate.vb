@@ -271,7 +271,7 @@ Partial Public Class MainWindow
         Me.editCableLen.Text = Math.Round(cableObject(i).len, 4)
         Me.editCableWid.Text = Math.Round(cableObject(i).wid, 4)
         Me.editCableOpen.Text = Math.Round(cableObject(i).open, 3)
-        Me.editCableOpenunit.SelectedIndex = CInt(cableObject(i).openunit)
+        Me.editCableOpenunit.SelectedIndex = cableObject(i).openunit
         Me.editCableColor.BackColor = cableObject(i).clr
         Me.DesignSurface1.SelectedObject = i_orig
     End Sub
