@@ -63,7 +63,7 @@ Partial Public Class MainWindow
                             Case 0
                                 objRoom.RoomLength = CDbl(roomLength.Text)
                             Case 1
-                                objRoom.RoomLength = CDbl(objRoom.RoomLength) / 12
+                                objRoom.RoomLength = objRoom.RoomLength / 12
                             Case 2
                                 objRoom.RoomLength = objRoom.RoomLength / 0.3048
                             Case 3

@@ -203,7 +203,7 @@ Partial Public Class MainWindow
             grid.grid_usesize_z = 1
             Dim xlen As Double = objRoom.RoomLength
             Dim ywid As Double = objRoom.RoomWidth
-            Dim zhgt As Double = returnToFeet(CDbl(objRoom.RoomHeight), objRoom.RoomHUnit)
+            Dim zhgt As Double = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
             ' Cell sizes scale with the room, and room width drives z while y gets a fixed value.
             ' With a room length of 40, x is 40 / 20 = 2 before returntoMeter. The medium and fine
             ' presets divide by 25 and 30, and set y to 1 and 1/2.
@@ -265,7 +265,7 @@ Partial Public Class MainWindow
             grid.grid_usesize_z = 1
             Dim xlen As Double = objRoom.RoomLength
             Dim ywid As Double = objRoom.RoomWidth
-            Dim zhgt As Double = returnToFeet(CDbl(objRoom.RoomHeight), objRoom.RoomHUnit)
+            Dim zhgt As Double = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
             grid.grid_size_x = returntoMeter(CDbl(xlen / 25))
             grid.grid_size_z = returntoMeter(CDbl(ywid / 25))
             grid.grid_size_y = returntoMeter(1)
@@ -316,7 +316,7 @@ Partial Public Class MainWindow
             grid.grid_usesize_z = 1
             Dim xlen As Double = objRoom.RoomLength
             Dim ywid As Double = objRoom.RoomWidth
-            Dim zhgt As Double = returnToFeet(CDbl(objRoom.RoomHeight), objRoom.RoomHUnit)
+            Dim zhgt As Double = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
             grid.grid_size_x = returntoMeter(CDbl(xlen / 30))
             grid.grid_size_z = returntoMeter(CDbl(ywid / 30))
             grid.grid_size_y = returntoMeter(1 / 2)
