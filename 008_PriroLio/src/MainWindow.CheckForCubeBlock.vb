@@ -58,13 +58,13 @@ Partial Public Class MainWindow
             ' feet, so every entry is converted with its own unit first.
             If editBlockLocation.SelectedIndex = 0 Or editBlockLocation.SelectedIndex = 3 Then
                 Dim basebloc As Double = returntofeetindex((CDbl(editBlockYDistInput.Text)), editBlockYDistUnit.SelectedIndex)
-                Dim aa As Double = returntofeetindex((CDbl(editblockHghInput.Text)), editblockHghUnit.SelectedIndex)
+                Dim heightbloc As Double = returntofeetindex((CDbl(editblockHghInput.Text)), editblockHghUnit.SelectedIndex)
                 Dim base_room As Double = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
                 Dim base_room1 As Double = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
                 Dim base_room2 As Double = returntofeetindex(objRoom.RetPlenumhtinput, objRoom.RetPlenumhtunit)
                 ' Repeats the height check on the converted value, and restores only the height
                 ' fields because Y was not at fault.
-                If aa <= 0 Then
+                If heightbloc <= 0 Then
                     MsgBox("Height of a Block can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                     editblockHghUnit.SelectedIndex = blockObject(Block_id).cub.hUnit
                     editblockHghInput.Text = blockObject(Block_id).cub.height
@@ -81,7 +81,7 @@ Partial Public Class MainWindow
                     ' The block's top must not pass room height plus return plenum height.
                     ' Example: Y 2 ft and height 8 ft give a top of 10 ft; with a 9 ft room and a
                     ' 2 ft return plenum the limit is 11 ft, so it passes.
-                    If basebloc + aa > base_room + base_room2 Then
+                    If basebloc + heightbloc > base_room + base_room2 Then
                         MsgBox("Block can not be placed out of the Room.", MsgBoxStyle.Information, "CoolSim")
                         editblockHghUnit.SelectedIndex = blockObject(Block_id).cub.hUnit
                         editblockHghInput.Text = blockObject(Block_id).cub.height
@@ -91,7 +91,7 @@ Partial Public Class MainWindow
                     End If
                 Else
                     If editBlockLocation.SelectedIndex = 0 Then
-                        If basebloc + aa > base_room + base_room2 Then
+                        If basebloc + heightbloc > base_room + base_room2 Then
                             MsgBox("Block can not be placed out of the Room.", MsgBoxStyle.Information, "CoolSim")
                             editblockHghUnit.SelectedIndex = blockObject(Block_id).cub.hUnit
                             editblockHghInput.Text = blockObject(Block_id).cub.height
@@ -102,7 +102,7 @@ Partial Public Class MainWindow
                     ElseIf editBlockLocation.SelectedIndex = 3 Then
                         ' Location 3 gets no return plenum allowance; the top must stay within the
                         ' room height alone.
-                        If basebloc + aa > base_room Then
+                        If basebloc + heightbloc > base_room Then
                             MsgBox("Block can not be placed out of the Room.", MsgBoxStyle.Information, "CoolSim")
                             editblockHghUnit.SelectedIndex = blockObject(Block_id).cub.hUnit
                             editblockHghInput.Text = blockObject(Block_id).cub.height
@@ -120,11 +120,11 @@ Partial Public Class MainWindow
             ' -1.5 ft and height 1 ft give a top of -0.5 ft, so it fits.
             If editBlockLocation.SelectedIndex = 1 Then
                 Dim basebloc As Double = returntofeetindex((CDbl(editBlockYDistInput.Text)), editBlockYDistUnit.SelectedIndex)
-                Dim aa As Double = returntofeetindex((CDbl(editblockHghInput.Text)), editblockHghUnit.SelectedIndex)
+                Dim heightbloc As Double = returntofeetindex((CDbl(editblockHghInput.Text)), editblockHghUnit.SelectedIndex)
                 Dim base_room As Double = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
                 Dim base_room1 As Double = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
 
-                If aa <= 0 Then
+                If heightbloc <= 0 Then
                     MsgBox("Height of a Block can not be less than or equal to 0", MsgBoxStyle.Information, "CoolSim")
                     editblockHghUnit.SelectedIndex = blockObject(Block_id).cub.hUnit
                     editblockHghInput.Text = blockObject(Block_id).cub.height
@@ -132,7 +132,7 @@ Partial Public Class MainWindow
                 End If
 
                 ' The top of the block may not rise above floor level, which is 0.
-                If basebloc + aa > 0 Then
+                If basebloc + heightbloc > 0 Then
                     MsgBox("Block can not be placed out of the Plenum.", MsgBoxStyle.Information, "CoolSim")
                     editblockHghUnit.SelectedIndex = blockObject(Block_id).cub.hUnit
                     editblockHghInput.Text = blockObject(Block_id).cub.height
