@@ -185,15 +185,15 @@ Partial Public Class MainWindow
 
     Private Sub editTileModel_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editTileModel.SelectedIndexChanged
         If Not DesignSurface1.SelectedObject Is Nothing Then
-            Dim aa As Integer
-            aa = editTileModel.SelectedIndex
+            Dim modelIndex As Integer
+            modelIndex = editTileModel.SelectedIndex
             Dim numofTile As Integer
             ' The tile number is saved before the update and set back after it, so the same tile
             ' stays selected once the object is refreshed.
             numofTile = editTileNumber.SelectedIndex
             If editTileMake.SelectedIndex = 0 Then
                 ' Models 0 and 1 have an open area of 56. Every other listed model has 25.
-                Select Case aa
+                Select Case modelIndex
                     Case 0
                         editTileopenAreaInput.Text = 56
                     Case 1
