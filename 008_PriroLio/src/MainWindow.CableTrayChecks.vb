@@ -143,11 +143,11 @@ Partial Public Class MainWindow
                 If blockObject(i).type = [CType].cyl Then
                     If ((blockObject(i).new_loc = 4) Or (blockObject(i).new_loc = 1)) Then
                         If blockObject(i).cyl.vert = False Then
-                            Dim dd As Double
+                            Dim cylTop As Double
                             Dim xStart, zStart, xlength, yWidth As Double
-                            dd = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
+                            cylTop = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
                             ' Tested only when Ycent plus Rad is exactly 0.
-                            If dd = 0 Then
+                            If cylTop = 0 Then
                                 ' Horizontal cylinder footprint. When plane = 1 the axis runs
                                 ' along x: Xcent 5, zcent 3, Rad 1, height 4 gives x 5 to 9 and z
                                 ' 2 to 4. Otherwise the axis runs along z, with x spanning Xcent ±
@@ -175,7 +175,7 @@ Partial Public Class MainWindow
                             ' A vertical cylinder is tested by the square around its circle:
                             ' centre (5, 3) with Rad 1 gives x 4 to 6 and z 2 to 4. It needs Ycent
                             ' plus height to be exactly 0.
-                            Dim dd As Double
+                            Dim cylTop As Double
                             Dim xStart, zStart, xlength, yWidth As Double
                             Dim fg As Double
                             fg = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
@@ -288,7 +288,7 @@ Partial Public Class MainWindow
             If (blockObject(i).new_loc = location.plenum) Or (blockObject(i).new_loc = location.both) Then
                 If blockObject(i).type = [CType].cyl Then
                     If blockObject(i).cyl.vert = False Then
-                        Dim dd As Double
+                        Dim cylTop As Double
                         Dim xStart, zStart, xlength, yWidth As Double
                         ' This compares Abs(Ycent - 2*Rad - PlenumHeight) against 0.000001, so only
                         ' a value within that tolerance of PlenumHeight passes. With Ycent 4, Rad 1
@@ -317,7 +317,7 @@ Partial Public Class MainWindow
                         End If
 
                     Else
-                        Dim dd As Double
+                        Dim cylTop As Double
                         Dim xStart, zStart, xlength, yWidth As Double
                         Dim fg As Double
                         fg = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
@@ -478,10 +478,10 @@ Partial Public Class MainWindow
                             If (blockObject(i).new_loc = location.plenum) Or (blockObject(i).new_loc = location.both) Then
                                 If blockObject(i).type = [CType].cyl Then
                                     If blockObject(i).cyl.vert = False Then
-                                        Dim dd As Double
+                                        Dim cylTop As Double
                                         Dim xStart, zStart, xlength, yWidth As Double
-                                        dd = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
-                                        If dd = 0 Then
+                                        cylTop = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
+                                        If cylTop = 0 Then
                                             If (blockObject(i).cyl.plane = PLANEd.yz) Then
                                                 xStart = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit)
                                                 zStart = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) - returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
@@ -499,7 +499,7 @@ Partial Public Class MainWindow
                                             End If
                                         End If
                                     Else
-                                        Dim dd As Double
+                                        Dim cylTop As Double
                                         Dim xStart, zStart, xlength, yWidth As Double
                                         Dim fg As Double
                                         fg = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
@@ -580,10 +580,10 @@ Partial Public Class MainWindow
                         If (blockObject(i).new_loc = location.plenum) Or (blockObject(i).new_loc = location.both) Then
                             If blockObject(i).type = [CType].cyl Then
                                 If blockObject(i).cyl.vert = False Then
-                                    Dim dd As Double
+                                    Dim cylTop As Double
                                     Dim xStart, zStart, xlength, yWidth As Double
-                                    dd = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
-                                    If dd = 0 Then
+                                    cylTop = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
+                                    If cylTop = 0 Then
                                         If blockObject(i).cyl.plane = PLANEd.yz Then
                                             xStart = returntofeetindex(blockObject(i).cyl.Xcent, blockObject(i).cyl.xUnit)
                                             zStart = returntofeetindex(blockObject(i).cyl.zcent, blockObject(i).cyl.zunit) - returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit)
@@ -602,7 +602,7 @@ Partial Public Class MainWindow
                                     End If
 
                                 Else
-                                    Dim dd As Double
+                                    Dim cylTop As Double
                                     Dim xStart, zStart, xlength, yWidth As Double
                                     Dim fg As Double
                                     fg = returntofeetindex(blockObject(i).cyl.Ycent, blockObject(i).cyl.yUnit) + returntofeetindex(blockObject(i).cyl.height, blockObject(i).cyl.hUnit)
