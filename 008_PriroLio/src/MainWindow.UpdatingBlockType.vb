@@ -57,10 +57,10 @@ Partial Public Class MainWindow
                         ' The selection is cleared while editVertCyl is checked and put back right
                         ' after. Anything reacting to that check change therefore sees no selected
                         ' object; keep the three lines together.
-                        Dim cc As GraphicObjects.GraphicObject = DesignSurface1.SelectedObject
+                        Dim savedSelection As GraphicObjects.GraphicObject = DesignSurface1.SelectedObject
                         DesignSurface1.SelectedObject = Nothing
                         editVertCyl.Checked = True
-                        DesignSurface1.SelectedObject = cc
+                        DesignSurface1.SelectedObject = savedSelection
                         editBlockYcent.Enabled = True
                         editBlockYcentUnit.Enabled = True
                         editBlockHgh.Enabled = True
@@ -130,10 +130,10 @@ Partial Public Class MainWindow
                         editblockHghUnit.SelectedIndex = ldUnit
                     End If
                     If s = 1 Then 'updating cylinderical block default values for plenum
-                        Dim cc As GraphicObjects.GraphicObject = DesignSurface1.SelectedObject
+                        Dim savedSelection As GraphicObjects.GraphicObject = DesignSurface1.SelectedObject
                         DesignSurface1.SelectedObject = Nothing
                         editVertCyl.Checked = True
-                        DesignSurface1.SelectedObject = cc
+                        DesignSurface1.SelectedObject = savedSelection
                         editBlockYcent.Enabled = True
                         editBlockYcentUnit.Enabled = True
                         editBlockHgh.Enabled = True
@@ -212,10 +212,10 @@ Partial Public Class MainWindow
 
                     End If
                     If s = 1 Then 'updating default values for cylinderical block for room
-                        Dim cc As GraphicObjects.GraphicObject = DesignSurface1.SelectedObject
+                        Dim savedSelection As GraphicObjects.GraphicObject = DesignSurface1.SelectedObject
                         DesignSurface1.SelectedObject = Nothing
                         editVertCyl.Checked = True
-                        DesignSurface1.SelectedObject = cc
+                        DesignSurface1.SelectedObject = savedSelection
                         ' Cylinder fields follow the same rule as the room cube: locked, Y at
                         ' minus the plenum height, height spanning room plus plenum.
                         editBlockYcent.Enabled = False
