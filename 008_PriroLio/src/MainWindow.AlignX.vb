@@ -148,14 +148,14 @@ Partial Public Class MainWindow
                     ' pass values through one another.
                     editCrackLenInput.Text = returnUsingUnit(crackObject(Crac_id).Wid / convertGraphLength, editCracklenUnit.SelectedIndex)
                     editCrackWidInput.Text = returnUsingUnit(crackObject(Crac_id).Len / convertGraphLength, temp)
-                    Dim cc As Double
-                    Dim ccc As Double
+                    Dim newLen As Double
+                    Dim newWid As Double
                     Dim n As Integer
                     Dim m As Integer
-                    ' The new length text is kept in cc so it can be compared with the length
+                    ' The new length text is kept in newLen so it can be compared with the length
                     ' field after the update calls.
-                    cc = editCrackLenInput.Text
-                    ccc = editCrackWidInput.Text
+                    newLen = editCrackLenInput.Text
+                    newWid = editCrackWidInput.Text
                     CracInletSpeciModule.crx = crackObject(Crac_id).XPos
                     CracInletSpeciModule.cry = crackObject(Crac_id).YPos
                     ' Sizes go to the module scaled by 12 and tagged with unit index 1. These two
@@ -260,7 +260,7 @@ Partial Public Class MainWindow
                     ' Vents are swapped back only if the length field still holds the value
                     ' written before the update, within 0.001 to absorb text round-trip rounding.
                     ' Otherwise the vents stay as the update and reverse calls left them.
-                    If (Math.Abs(cc - editCrackLenInput.Text) < 0.001) Then
+                    If (Math.Abs(newLen - editCrackLenInput.Text) < 0.001) Then
 
                         ' Vent counts are restored to the values captured before the update calls.
                         CracInletSpeciModule.inlet_num = n
