@@ -352,7 +352,7 @@ line:
         Dim i As Integer
         Dim x11, y11, x22, y22, x33, y33, x44, y44 As Double
         Dim obj1type, obj1name As String
-        Dim x333, y333 As Double
+        Dim supcoolX, supcoolY As Double
         ' The XDV footprint is 2 ft per unit along its row and 3.25 ft across. With align 1 and
         ' num 4, that is 3.25 ft in x by 8 ft in z.
         x11 = returntofeetindex(SupCoolobject(SupCool_id).XDV.sx, SupCoolobject(SupCool_id).XDV.sxunit)
@@ -457,30 +457,30 @@ line:
                             ' flowdir 0 puts the XDV 2.25 grid units above the CRAC's lower edge.
                             ' flowdir 1 puts it 1 grid unit before the upper edge.
                             If SupCoolobject(SupCool_id).flowdir = 0 Then
-                                x333 = DesignSurface1.SelectedObject.X
-                                y333 = crackObject(i).crackGraphicObject.Y + crackObject(i).crackGraphicObject.Height - 2.25 * convertGraphLength
+                                supcoolX = DesignSurface1.SelectedObject.X
+                                supcoolY = crackObject(i).crackGraphicObject.Y + crackObject(i).crackGraphicObject.Height - 2.25 * convertGraphLength
                             End If
                             If SupCoolobject(SupCool_id).flowdir = 1 Then
-                                x333 = DesignSurface1.SelectedObject.X
-                                y333 = crackObject(i).crackGraphicObject.Y - 1 * convertGraphLength
+                                supcoolX = DesignSurface1.SelectedObject.X
+                                supcoolY = crackObject(i).crackGraphicObject.Y - 1 * convertGraphLength
                             End If
                         Else
                             If SupCoolobject(SupCool_id).flowdir = 0 Then
-                                x333 = crackObject(i).crackGraphicObject.X + crackObject(i).crackGraphicObject.Width - 2.25 * convertGraphLength
-                                y333 = DesignSurface1.SelectedObject.Y
+                                supcoolX = crackObject(i).crackGraphicObject.X + crackObject(i).crackGraphicObject.Width - 2.25 * convertGraphLength
+                                supcoolY = DesignSurface1.SelectedObject.Y
                             End If
                             If SupCoolobject(SupCool_id).flowdir = 1 Then
-                                x333 = crackObject(i).crackGraphicObject.X - 1 * convertGraphLength
-                                y333 = DesignSurface1.SelectedObject.Y
+                                supcoolX = crackObject(i).crackGraphicObject.X - 1 * convertGraphLength
+                                supcoolY = DesignSurface1.SelectedObject.Y
                             End If
                         End If
                         ' Converts the position to grid units from the origin, snaps it, converts
                         ' it back and removes the sdx and sdz offsets. With 20 units per grid step
                         ' and Origin_x 100, a snapped value of 7 gives 240 - sdx.
-                        x333 = snapToGrid((x333 - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
-                        y333 = snapToGrid((y333 - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
+                        supcoolX = snapToGrid((supcoolX - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
+                        supcoolY = snapToGrid((supcoolY - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
 
-                        recentsupcoolupdate(x333, y333)
+                        recentsupcoolupdate(supcoolX, supcoolY)
                         ' The XDV elevation becomes the CRAC height, converted to the XDV's own
                         ' height unit.
                         SupCoolobject(SupCool_id).XDV.sy = returnUsingUnit(returntofeetindex(crackObject(i).Hgh, crackObject(i).hghUnit), SupCoolobject(SupCool_id).XDV.syunit)
@@ -519,13 +519,13 @@ line:
                             ' edge.
                             If rackObject(i).flowDir = 0 Then
                                 editSupFlowDir.SelectedIndex = 1
-                                x333 = DesignSurface1.SelectedObject.X
-                                y333 = rackObject(i).rackGraphicobject.Y - 1 * convertGraphLength
+                                supcoolX = DesignSurface1.SelectedObject.X
+                                supcoolY = rackObject(i).rackGraphicobject.Y - 1 * convertGraphLength
                             End If
                             If rackObject(i).flowDir = 1 Then
                                 editSupFlowDir.SelectedIndex = 0
-                                x333 = DesignSurface1.SelectedObject.X
-                                y333 = rackObject(i).rackGraphicobject.Y + rackObject(i).rackGraphicobject.Height - 2.25 * convertGraphLength
+                                supcoolX = DesignSurface1.SelectedObject.X
+                                supcoolY = rackObject(i).rackGraphicobject.Y + rackObject(i).rackGraphicobject.Height - 2.25 * convertGraphLength
                             End If
                         Else
                             editSupAlign.SelectedIndex = 1
@@ -534,20 +534,20 @@ line:
                             editSupFlowDir.Items.Add("-X")
                             If rackObject(i).flowDir = 0 Then
                                 editSupFlowDir.SelectedIndex = 1
-                                y333 = DesignSurface1.SelectedObject.Y
-                                x333 = rackObject(i).rackGraphicobject.X - 1 * convertGraphLength
+                                supcoolY = DesignSurface1.SelectedObject.Y
+                                supcoolX = rackObject(i).rackGraphicobject.X - 1 * convertGraphLength
                             End If
                             If rackObject(i).flowDir = 1 Then
                                 editSupFlowDir.SelectedIndex = 0
-                                y333 = DesignSurface1.SelectedObject.Y
-                                x333 = rackObject(i).rackGraphicobject.X + rackObject(i).rackGraphicobject.Width - 2.25 * convertGraphLength
+                                supcoolY = DesignSurface1.SelectedObject.Y
+                                supcoolX = rackObject(i).rackGraphicobject.X + rackObject(i).rackGraphicobject.Width - 2.25 * convertGraphLength
                             End If
                         End If
 
-                        x333 = snapToGrid((x333 - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
-                        y333 = snapToGrid((y333 - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
+                        supcoolX = snapToGrid((supcoolX - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
+                        supcoolY = snapToGrid((supcoolY - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
 
-                        recentsupcoolupdate(x333, y333)
+                        recentsupcoolupdate(supcoolX, supcoolY)
 
                         ' The XDV elevation equals the rack height, so the unit sits on top.
                         SupCoolobject(SupCool_id).XDV.sy = returnUsingUnit(returntofeetindex(rackObject(i).height, rackObject(i).hunit), SupCoolobject(SupCool_id).XDV.syunit)
@@ -565,8 +565,8 @@ line:
             ' The selection is cleared while the stacked fields are reset and restored afterwards,
             ' so the editor changes run with nothing selected. Keep the restore after the edits.
             selectedobject = DesignSurface1.SelectedObject
-            x333 = DesignSurface1.SelectedObject.X
-            y333 = DesignSurface1.SelectedObject.Y
+            supcoolX = DesignSurface1.SelectedObject.X
+            supcoolY = DesignSurface1.SelectedObject.Y
 
             DesignSurface1.SelectedObject = Nothing
             ' A stacked XDV dropped on open floor is reset to a start height of 6 in unit index 0,
@@ -579,9 +579,9 @@ line:
             End If
             DesignSurface1.SelectedObject = selectedobject
 
-            x333 = snapToGrid((x333 - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
-            y333 = snapToGrid((y333 - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
-            recentsupcoolupdate(x333, y333)
+            supcoolX = snapToGrid((supcoolX - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
+            supcoolY = snapToGrid((supcoolY - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
+            recentsupcoolupdate(supcoolX, supcoolY)
             editSupCoolUpdate()
             GoTo line
             'code for check for block ends
@@ -613,15 +613,15 @@ line:
                                     Dim j333 As Integer
                                     j333 = Math.Round((DesignSurface1.SelectedObject.X - SupCoolobject(i).SupCoolGraphicobject.X) / (2 * convertGraphLength))
 
-                                    x333 = DesignSurface1.SelectedObject.X
-                                    y333 = SupCoolobject(i).SupCoolGraphicobject.Y + 1 * convertGraphLength
+                                    supcoolX = DesignSurface1.SelectedObject.X
+                                    supcoolY = SupCoolobject(i).SupCoolGraphicobject.Y + 1 * convertGraphLength
                                 End If
                                 If SupCoolobject(i).flowdir = 1 Then
                                     editSupFlowDir.SelectedIndex = 1
                                     Dim j333 As Integer
                                     j333 = Math.Round((DesignSurface1.SelectedObject.X - SupCoolobject(i).SupCoolGraphicobject.X) / (2 * convertGraphLength))
-                                    x333 = DesignSurface1.SelectedObject.X
-                                    y333 = SupCoolobject(i).SupCoolGraphicobject.Y - 1 * convertGraphLength
+                                    supcoolX = DesignSurface1.SelectedObject.X
+                                    supcoolY = SupCoolobject(i).SupCoolGraphicobject.Y - 1 * convertGraphLength
                                 End If
                             Else
                                 editSupAlign.SelectedIndex = 1
@@ -632,20 +632,20 @@ line:
                                     editSupFlowDir.SelectedIndex = 0
                                     Dim j333 As Integer
                                     j333 = Math.Round((DesignSurface1.SelectedObject.Y - SupCoolobject(i).SupCoolGraphicobject.Y) / (2 * convertGraphLength))
-                                    y333 = DesignSurface1.SelectedObject.Y
-                                    x333 = SupCoolobject(i).SupCoolGraphicobject.X + 1 * convertGraphLength
+                                    supcoolY = DesignSurface1.SelectedObject.Y
+                                    supcoolX = SupCoolobject(i).SupCoolGraphicobject.X + 1 * convertGraphLength
                                 End If
                                 If SupCoolobject(i).flowdir = 1 Then
                                     editSupFlowDir.SelectedIndex = 1
                                     Dim j333 As Integer
                                     j333 = Math.Round((DesignSurface1.SelectedObject.Y - SupCoolobject(i).SupCoolGraphicobject.Y) / (2 * convertGraphLength))
 
-                                    y333 = DesignSurface1.SelectedObject.Y
-                                    x333 = SupCoolobject(i).SupCoolGraphicobject.X - 1 * convertGraphLength
+                                    supcoolY = DesignSurface1.SelectedObject.Y
+                                    supcoolX = SupCoolobject(i).SupCoolGraphicobject.X - 1 * convertGraphLength
                                 End If
                             End If
-                            x333 = snapToGrid((x333 - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
-                            y333 = snapToGrid((y333 - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
+                            supcoolX = snapToGrid((supcoolX - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
+                            supcoolY = snapToGrid((supcoolY - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
 
                             Dim selectedobject As PriroLio.GraphicObjects.GraphicObject
                             selectedobject = DesignSurface1.SelectedObject
@@ -662,7 +662,7 @@ line:
 
                             DesignSurface1.SelectedObject = selectedobject
 
-                            recentsupcoolupdate(x333, y333)
+                            recentsupcoolupdate(supcoolX, supcoolY)
                             ' The stacked XDV sits 1.16 ft above the one below. A base elevation
                             ' of 6 ft gives 7.16 ft, converted to this unit's height unit.
                             SupCoolobject(SupCool_id).XDV.sy = returnUsingUnit(returntofeetindex(SupCoolobject(i).XDV.sy, SupCoolobject(i).XDV.syunit) + 1.16, SupCoolobject(SupCool_id).XDV.syunit)
@@ -687,27 +687,27 @@ line:
                                 y44 = y33 + returntofeetindex(blockObject(i).cub.width, blockObject(i).cub.wUnit)
                                 If SupCoolobject(SupCool_id).align = 0 Then
                                     If SupCoolobject(SupCool_id).flowdir = 0 Then
-                                        x333 = DesignSurface1.SelectedObject.X
-                                        y333 = blockObject(i).blockgraphicobject.Y + blockObject(i).blockgraphicobject.Height - 2.25 * convertGraphLength
+                                        supcoolX = DesignSurface1.SelectedObject.X
+                                        supcoolY = blockObject(i).blockgraphicobject.Y + blockObject(i).blockgraphicobject.Height - 2.25 * convertGraphLength
                                     End If
                                     If SupCoolobject(SupCool_id).flowdir = 1 Then
-                                        x333 = DesignSurface1.SelectedObject.X
-                                        y333 = blockObject(i).blockgraphicobject.Y - 1 * convertGraphLength
+                                        supcoolX = DesignSurface1.SelectedObject.X
+                                        supcoolY = blockObject(i).blockgraphicobject.Y - 1 * convertGraphLength
                                     End If
                                 Else
                                     If SupCoolobject(SupCool_id).flowdir = 0 Then
-                                        x333 = blockObject(i).blockgraphicobject.X + blockObject(i).blockgraphicobject.Width - 2.25 * convertGraphLength
-                                        y333 = DesignSurface1.SelectedObject.Y
+                                        supcoolX = blockObject(i).blockgraphicobject.X + blockObject(i).blockgraphicobject.Width - 2.25 * convertGraphLength
+                                        supcoolY = DesignSurface1.SelectedObject.Y
                                     End If
                                     If SupCoolobject(SupCool_id).flowdir = 1 Then
-                                        x333 = blockObject(i).blockgraphicobject.X - 1 * convertGraphLength
-                                        y333 = DesignSurface1.SelectedObject.Y
+                                        supcoolX = blockObject(i).blockgraphicobject.X - 1 * convertGraphLength
+                                        supcoolY = DesignSurface1.SelectedObject.Y
                                     End If
                                 End If
-                                x333 = snapToGrid((x333 - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
-                                y333 = snapToGrid((y333 - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
+                                supcoolX = snapToGrid((supcoolX - Origin_x) / convertGraphLength, 0) * convertGraphLength + Origin_x - sdx
+                                supcoolY = snapToGrid((supcoolY - Origin_y) / convertGraphLength, 2) * convertGraphLength + Origin_y - sdz
 
-                                recentsupcoolupdate(x333, y333)
+                                recentsupcoolupdate(supcoolX, supcoolY)
                                 ' The elevation is the block's height plus its Ydist. A 3 ft block
                                 ' raised 1 ft puts the XDV at 4 ft.
                                 SupCoolobject(SupCool_id).XDV.sy = returnUsingUnit(returntofeetindex(blockObject(i).cub.height, blockObject(i).cub.hUnit) + returntofeetindex(blockObject(i).cub.Ydist, blockObject(i).cub.yunit), SupCoolobject(SupCool_id).XDV.syunit)
