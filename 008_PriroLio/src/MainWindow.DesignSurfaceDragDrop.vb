@@ -1034,14 +1034,14 @@ Partial Public Class MainWindow
                     End If
                 End If
                 changeMyCRAC()
-                Dim po11 As GraphicObjects.GraphicObject
+                Dim droppedGraphic As GraphicObjects.GraphicObject
                 ' Unlike the other types, the CRAC region is taken from the CRAC graphic itself,
                 ' at full size.
-                po11 = crackObject(crack_count).crackGraphicObject
+                droppedGraphic = crackObject(crack_count).crackGraphicObject
 
                 Pat.Reset()
-                Pat.AddRectangle(New Rectangle(CInt(po11.X), _
-                       CInt(po11.Y), CInt(po11.Width), CInt(po11.Height)))
+                Pat.AddRectangle(New Rectangle(CInt(droppedGraphic.X), _
+                       CInt(droppedGraphic.Y), CInt(droppedGraphic.Width), CInt(droppedGraphic.Height)))
                 Reg = New Region(Pat)
 
                 If (intersect(Reg, crack_count, -1, -1, -1, -1, -1, -1, -1, create_intersect) = True) Then
@@ -1274,22 +1274,22 @@ Partial Public Class MainWindow
 
                 SaveTheScratch()
                 blockUpdate(u, w)
-                Dim po11 As GraphicObjects.GraphicObject
-                po11 = blockObject(block_count).blockgraphicobject
+                Dim droppedGraphic As GraphicObjects.GraphicObject
+                droppedGraphic = blockObject(block_count).blockgraphicobject
                 Pat.Reset()
                 ' The region shape follows the block type: 0 rectangle, 1 ellipse, 2 polygon from
                 ' the graphic's points. For any other type Pat stays empty after Reset, so the
                 ' region is empty.
                 If blockObject(block_count).type = [CType].cub Then
-                    Pat.AddRectangle(New Rectangle(CInt(po11.X), _
-                      CInt(po11.Y), CInt(po11.Width), CInt(po11.Height)))
+                    Pat.AddRectangle(New Rectangle(CInt(droppedGraphic.X), _
+                      CInt(droppedGraphic.Y), CInt(droppedGraphic.Width), CInt(droppedGraphic.Height)))
                 End If
                 If blockObject(block_count).type = [CType].cyl Then
 
-                    Pat.AddEllipse(New Rectangle(CInt(po11.X), CInt(po11.Y), CInt(po11.Width), CInt(po11.Height)))
+                    Pat.AddEllipse(New Rectangle(CInt(droppedGraphic.X), CInt(droppedGraphic.Y), CInt(droppedGraphic.Width), CInt(droppedGraphic.Height)))
                 End If
                 If blockObject(block_count).type = [CType].poly Then
-                    Pat.AddPolygon(po11.pts)
+                    Pat.AddPolygon(droppedGraphic.pts)
                 End If
 
                 Reg = New Region(Pat)
