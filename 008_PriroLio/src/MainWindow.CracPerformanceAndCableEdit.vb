@@ -154,11 +154,9 @@ Partial Public Class MainWindow
                                 editRoomTabControl.Visible = True
                                 editroomupdate()
                                 editPanel.Visible = False
-                                Dim fapp As String
-                                fapp = fname
                                 ' The flags and SimName/SimLoc are reset only when the file name
                                 ' changed. Otherwise the flags stay at 2 and 1.
-                                If fappname <> fapp Then
+                                If fappname <> fname Then
                                     ModeModule.dis_mode2 = 0
                                     ModeModule.dis_mode1 = 0
                                     SimName = ""

@@ -145,9 +145,7 @@ Partial Public Class MainWindow
                                     editRoomTabControl.Visible = True
                                     editroomupdate()
                                     editPanel.Visible = False
-                                    Dim tempfil1 As String
-                                    tempfil1 = fname
-                                    If (tempfil = tempfil1) = False Then
+                                    If (tempfil = fname) = False Then
                                         dis_mode2 = 0
                                         dis_mode1 = 0
                                         SimName = ""
@@ -217,9 +215,7 @@ Partial Public Class MainWindow
                                         editRoomTabControl.Visible = True
                                         editroomupdate()
                                         editPanel.Visible = False
-                                        Dim tempfil1 As String
-                                        tempfil1 = fname
-                                        If (tempfil = tempfil1) = False Then
+                                        If (tempfil = fname) = False Then
                                             dis_mode2 = 0
                                             dis_mode1 = 0
                                             SimName = ""
@@ -277,9 +273,7 @@ Partial Public Class MainWindow
                                         editRoomTabControl.Visible = True
                                         editroomupdate()
                                         editPanel.Visible = False
-                                        Dim tempfil1 As String
-                                        tempfil1 = fname
-                                        If (tempfil = tempfil1) = False Then
+                                        If (tempfil = fname) = False Then
                                             dis_mode2 = 0
                                             dis_mode1 = 0
                                             SimName = ""
@@ -349,9 +343,7 @@ Partial Public Class MainWindow
                                         editRoomTabControl.Visible = True
                                         editroomupdate()
                                         editPanel.Visible = False
-                                        Dim tempfil1 As String
-                                        tempfil1 = fname
-                                        If (tempfil = tempfil1) = False Then
+                                        If (tempfil = fname) = False Then
                                             dis_mode2 = 0
                                             dis_mode1 = 0
                                             SimName = ""
@@ -533,9 +525,7 @@ Partial Public Class MainWindow
                                     saveAsMenu_Click(sender, e)
                                     DesignSurface1.SelectedObject = roomGraphicobject
                                     editPanel.Visible = False
-                                    Dim tempfil1 As String
-                                    tempfil1 = fname
-                                    If (tempfil = tempfil1) = False Then
+                                    If (tempfil = fname) = False Then
                                         dis_mode2 = 0
                                         dis_mode1 = 0
                                         SimName = ""
@@ -607,9 +597,7 @@ Partial Public Class MainWindow
                                     saveAsMenu_Click(sender, e)
                                     DesignSurface1.SelectedObject = roomGraphicobject
                                     editPanel.Visible = False
-                                    Dim tempfil1 As String
-                                    tempfil1 = fname
-                                    If (tempfil = tempfil1) = False Then
+                                    If (tempfil = fname) = False Then
                                         dis_mode2 = 0
                                         dis_mode1 = 0
                                         SimName = ""
@@ -679,9 +667,7 @@ Partial Public Class MainWindow
                                     saveAsMenu_Click(sender, e)
                                     DesignSurface1.SelectedObject = roomGraphicobject
                                     editPanel.Visible = False
-                                    Dim tempfil1 As String
-                                    tempfil1 = fname
-                                    If (tempfil = tempfil1) = False Then
+                                    If (tempfil = fname) = False Then
                                         dis_mode2 = 0
                                         dis_mode1 = 0
                                         SimName = ""
