@@ -362,11 +362,11 @@ namespace Welvoro.CoolSim.Comms
 
             // Color
             color = (ColorComm)Legacy["Baffle Color"];
-			geometryColor = (ColorComm)Color;
-			geometryColor.R.Value = ((ColorComm)color).R.Value;
-			geometryColor.G.Value = ((ColorComm)color).G.Value;
-			geometryColor.B.Value = ((ColorComm)color).B.Value;
-			geometryColor.A.Value = ((ColorComm)color).A.Value;
+			geometryColor = Color;
+			geometryColor.R.Value = color.R.Value;
+			geometryColor.G.Value = color.G.Value;
+			geometryColor.B.Value = color.B.Value;
+			geometryColor.A.Value = color.A.Value;
             base.RefreshFromLegacy(context);
         }
 

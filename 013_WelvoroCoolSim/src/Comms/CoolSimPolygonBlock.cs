@@ -134,7 +134,7 @@ namespace Welvoro.CoolSim.Comms
 			// The room is found from the owning document first, then from the geometry parent id,
 			// and last from the context object "Room", which covers deep cloning. When none is
 			// found, repair stops without snapping or clipping.
-			ICommBase cob = (ICommBase)this.GetNextCommParentByType("CoolSimDoc");
+			ICommBase cob = this.GetNextCommParentByType("CoolSimDoc");
 			Room room = null;
 			if (cob is CoolSimDoc)
 			{
@@ -142,7 +142,7 @@ namespace Welvoro.CoolSim.Comms
 			}
 			else if (!String.IsNullOrEmpty(this.GeometryParent))
 			{
-				IGeometryComm igc = SearchManager.Instance.GetGuidById<IGeometryComm>((string)this.GeometryParent, context);
+				IGeometryComm igc = SearchManager.Instance.GetGuidById<IGeometryComm>(this.GeometryParent, context);
 				if (igc != null)
 				{
 					if (igc is Room)

@@ -108,13 +108,13 @@ namespace Welvoro.CoolSim.Comms
                     }
 
                     go.Name = m_go.Name + " Return";
-                    ColorComm ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Return"];
+                    ColorComm ColorCommInstance = CoolSimColors.Instance["CRAC Return"];
                     // This writes the unit's alpha into the shared colour entry itself, so the
                     // stored colour changes for every reader, not just this plane.
                     ColorCommInstance.A.Value = this.Color.A.Value;
                     go.Color.Set(ColorCommInstance.R.Value, ColorCommInstance.G.Value, ColorCommInstance.B.Value, ColorCommInstance.A.Value);
 
-                    ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Return Outline"];
+                    ColorCommInstance = CoolSimColors.Instance["CRAC Return Outline"];
                     ColorCommInstance.A.Value = this.Color.A.Value;
                     go.LineColor.Set(ColorCommInstance.R.Value, ColorCommInstance.G.Value, ColorCommInstance.B.Value, ColorCommInstance.A.Value);
                     
@@ -144,7 +144,7 @@ namespace Welvoro.CoolSim.Comms
                             arrow.Radius = arrowRadius;
                             arrow.Length = arrowLength;
                             arrow.TipToTailRatio = arrowHeadLength;
-                            ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Return Arrow"];
+                            ColorCommInstance = CoolSimColors.Instance["CRAC Return Arrow"];
                             ColorCommInstance.A.Value = this.Color.A.Value;
                             arrow.Color.Set(ColorCommInstance.R.Value, ColorCommInstance.G.Value, ColorCommInstance.B.Value, ColorCommInstance.A.Value);
 
@@ -188,11 +188,11 @@ namespace Welvoro.CoolSim.Comms
                     }
 
                     go.Name = m_go.Name + " Supply";
-                    ColorComm ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Supply"];
+                    ColorComm ColorCommInstance = CoolSimColors.Instance["CRAC Supply"];
                     ColorCommInstance.A.Value = this.Color.A.Value;
                     go.Color.Set(ColorCommInstance.R.Value, ColorCommInstance.G.Value, ColorCommInstance.B.Value, ColorCommInstance.A.Value);
 
-                    ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Supply Outline"];
+                    ColorCommInstance = CoolSimColors.Instance["CRAC Supply Outline"];
                     ColorCommInstance.A.Value = this.Color.A.Value;
                     go.LineColor.Set(ColorCommInstance.R.Value, ColorCommInstance.G.Value, ColorCommInstance.B.Value, ColorCommInstance.A.Value);
 
@@ -227,9 +227,9 @@ namespace Welvoro.CoolSim.Comms
                                 // the return arrow colour, which shows air leaving the unit
                                 // uncooled.
                                 if (!this.CoilOn.Value)
-                                    ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Return Arrow"];
+                                    ColorCommInstance = CoolSimColors.Instance["CRAC Return Arrow"];
                                 else
-                                    ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Supply Arrow"];
+                                    ColorCommInstance = CoolSimColors.Instance["CRAC Supply Arrow"];
 
                                 ColorCommInstance.A.Value = this.Color.A.Value;
                                 arrow.Color.Set(ColorCommInstance.R.Value, ColorCommInstance.G.Value, ColorCommInstance.B.Value, ColorCommInstance.A.Value);
@@ -321,7 +321,7 @@ namespace Welvoro.CoolSim.Comms
                     arrow.Radius = arrowRadius;
                     arrow.Length = arrowLength;
                     arrow.TipToTailRatio = arrowHeadLength;
-                    ColorComm ColorCommInstance = (ColorComm)CoolSimColors.Instance["CRAC Turning Vane Arrow"];
+                    ColorComm ColorCommInstance = CoolSimColors.Instance["CRAC Turning Vane Arrow"];
                     ColorCommInstance.A.Value = this.Color.A.Value;
                     arrow.Color.Set(ColorCommInstance.R.Value, ColorCommInstance.G.Value, ColorCommInstance.B.Value, ColorCommInstance.A.Value);
 

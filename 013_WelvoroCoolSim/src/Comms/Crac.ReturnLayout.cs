@@ -443,7 +443,7 @@ namespace Welvoro.CoolSim.Comms
             item.Normal.X.Value = normal.First;
             item.Normal.Y.Value = normal.Second;
             item.Normal.Z.Value = normal.Third;
-            ((CommBase)item).Description = String.Format("SetRetPos: x={0}, z={1}, sx={2}, sz={3}, nr={4}", x, z, sx, sz, item.Normal.ShortString);
+            item.Description = String.Format("SetRetPos: x={0}, z={1}, sx={2}, sz={3}, nr={4}", x, z, sx, sz, item.Normal.ShortString);
             // Get Size
             double cx = this.Size.X.Value;
             double cy = this.Size.Y.Value;

@@ -649,14 +649,14 @@ namespace Welvoro.CoolSim.Comms
 			Add("Plug Fans", new PlugFanContainer());
             Add("Connected Guid List", new StringListComm());
 
-            ((ContainerComm)Returns).ContainerNotStoredInDB = false;
-            ((ContainerComm)Supplies).ContainerNotStoredInDB = false;
-            ((ContainerComm)TurningVanes).ContainerNotStoredInDB = false;
-            ((ContainerComm)PlugFans).ContainerNotStoredInDB = false;           
+            Returns.ContainerNotStoredInDB = false;
+            Supplies.ContainerNotStoredInDB = false;
+            TurningVanes.ContainerNotStoredInDB = false;
+            PlugFans.ContainerNotStoredInDB = false;           
 
-            ((ContainerComm)Performance).ContainerNotStoredInDB = false;
-            ((ContainerComm)FanCurveData).ContainerNotStoredInDB = false;
-            ((ContainerComm)VariableFrequencyDriveData).ContainerNotStoredInDB = false;
+            Performance.ContainerNotStoredInDB = false;
+            FanCurveData.ContainerNotStoredInDB = false;
+            VariableFrequencyDriveData.ContainerNotStoredInDB = false;
 
             // This runs after "VFD Data" and "VFD Data Item" have been added, since it works on
             // those entries.

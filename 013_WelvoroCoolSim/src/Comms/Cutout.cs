@@ -136,7 +136,7 @@ namespace Welvoro.CoolSim.Comms
                 BoxObject brickObj = new BoxObject();
                 brickObj.Name = Name;
                 brickObj.Color.Set(Color.R.Value, Color.G.Value, Color.B.Value, Color.A.Value);
-                ColorComm scribeColor = (ColorComm)CoolSimColors.Instance["Cable Cutout Outline"];
+                ColorComm scribeColor = CoolSimColors.Instance["Cable Cutout Outline"];
                 brickObj.ScribeColor.Set(scribeColor.R.Value, scribeColor.G.Value, scribeColor.B.Value, scribeColor.A.Value);
                 brickObj.Scribe = true;
                 CBTriple<double> dispTrans = getDisplayOffset(context);

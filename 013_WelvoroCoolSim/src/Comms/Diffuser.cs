@@ -122,10 +122,10 @@ namespace Welvoro.CoolSim.Comms
             m_Plane = DiffuserPlane.XY;
             // Each channel is copied from the shared "Grill" colour, so later edits to that colour
             // do not reach diffusers already built.
-            Color.R.Value = ((ColorComm)Singletons.CoolSimColors.Instance["Grill"]).R.Value;
-            Color.G.Value = ((ColorComm)Singletons.CoolSimColors.Instance["Grill"]).G.Value;
-            Color.B.Value = ((ColorComm)Singletons.CoolSimColors.Instance["Grill"]).B.Value;
-            Color.A.Value = ((ColorComm)Singletons.CoolSimColors.Instance["Grill"]).A.Value;
+            Color.R.Value = Singletons.CoolSimColors.Instance["Grill"].R.Value;
+            Color.G.Value = Singletons.CoolSimColors.Instance["Grill"].G.Value;
+            Color.B.Value = Singletons.CoolSimColors.Instance["Grill"].B.Value;
+            Color.A.Value = Singletons.CoolSimColors.Instance["Grill"].A.Value;
             // Starts true so repair clamps a new diffuser into its duct; clearing it makes repair
             // do nothing.
             NeedManualRepair = true;
@@ -201,7 +201,7 @@ namespace Welvoro.CoolSim.Comms
                 {
                     // The highlight keeps the alpha of the shared "Duct" colour so it blends like
                     // a duct.
-                    box.Color.Set(0.1, 0.63, 0.886, ((ColorComm)Singletons.CoolSimColors.Instance["Duct"]).A.Value);
+                    box.Color.Set(0.1, 0.63, 0.886, Singletons.CoolSimColors.Instance["Duct"].A.Value);
                 }
                 else
                 {
@@ -229,10 +229,10 @@ namespace Welvoro.CoolSim.Comms
                 }
                 box.Scribe = true;
                 box.ScribeColor.Set(
-                    ((ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).R.Value,
-                    ((ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).G.Value,
-                    ((ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).B.Value,
-                    ((ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).A.Value);
+                    Singletons.CoolSimColors.Instance["Diffuser Outline"].R.Value,
+                    Singletons.CoolSimColors.Instance["Diffuser Outline"].G.Value,
+                    Singletons.CoolSimColors.Instance["Diffuser Outline"].B.Value,
+                    Singletons.CoolSimColors.Instance["Diffuser Outline"].A.Value);
                 // The display offset is added only to the drawn box; the stored translation is
                 // unchanged.
                 box.Translation.Set(Transform.Translation.X.Value + o.First, Transform.Translation.Y.Value + o.Second, Transform.Translation.Z.Value + o.Third);

@@ -58,10 +58,10 @@ namespace Welvoro.CoolSim.Comms
         public GeometryGroup()
         {
             // These keys back the GroupItems and DataPath properties, whose getters cast them.
-            Add("GroupsItem", (ICommBase)new GeometryGroupContainer());
-            Add("TargetPath", (ICommBase)new StringComm());
-            Add("ModelName", (ICommBase)new StringComm("UserDefined"));
-            Add("MakerName", (ICommBase)new StringComm("User"));
+            Add("GroupsItem", new GeometryGroupContainer());
+            Add("TargetPath", new StringComm());
+            Add("ModelName", new StringComm("UserDefined"));
+            Add("MakerName", new StringComm("User"));
             isCloned = false;
             IsGeometryVisible = false;
         }
@@ -392,13 +392,13 @@ namespace Welvoro.CoolSim.Comms
                 baseItem.IsAutoSnap = false;
                 baseItem.UsePreferencesForSnap = false;
                 GeometryGroup group = new GeometryGroup();
-                group.Name = ((IGuidComm)baseItem).GUID;
-                group.DataPath.Value = ((IGuidComm)baseItem).GUID;
+                group.Name = baseItem.GUID;
+                group.DataPath.Value = baseItem.GUID;
                 group.Description = baseComm.ToString();
                 bool isExist = false;
                 foreach (GeometryGroup item in parentGroup.GroupItems)
                 {
-                    if (item.DataPath.Value == ((IGuidComm)baseItem).GUID)
+                    if (item.DataPath.Value == baseItem.GUID)
                         isExist = true;
                 }
                 if (!isExist)
@@ -825,8 +825,8 @@ namespace Welvoro.CoolSim.Comms
                         {
                             groupItem.Add(duplicate);
                             var groupitem = groupItem.GetItem(((IGuidComm)(IGeometryComm)obj).GUID);
-                            groupitem.DataPath.Value = ((IGuidComm)duplicate).GUID;
-                            groupitem.Name = ((IGuidComm)duplicate).GUID;
+                            groupitem.DataPath.Value = duplicate.GUID;
+                            groupitem.Name = duplicate.GUID;
                             duplicate.Add("GroupRelation", new StringComm(groupitem.DataPath.Value));
                         }
                     }
@@ -836,10 +836,10 @@ namespace Welvoro.CoolSim.Comms
         }
         private void addItemToGroup(GeometryGroup duplicateGroup, IGeometryComm comm, IGeometryComm duplicateComm)
         {
-            var groupitem = duplicateGroup.GetItem(((IGuidComm)comm).GUID);
+            var groupitem = duplicateGroup.GetItem(comm.GUID);
             if (groupitem == null) return;
-            groupitem.DataPath.Value = ((IGuidComm)duplicateComm).GUID;
-            groupitem.Name = ((IGuidComm)duplicateComm).GUID;
+            groupitem.DataPath.Value = duplicateComm.GUID;
+            groupitem.Name = duplicateComm.GUID;
             duplicateComm.Add("GroupRelation", new StringComm(groupitem.Name));
         }
         /// <summary>
@@ -854,7 +854,7 @@ namespace Welvoro.CoolSim.Comms
             {
                 if (item is RackRow)
                 {
-                    var copy = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
+                    var copy = item.Duplicate(item.Name) as IGeometryComm;
                     ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(copy, true, false, true, context);
                     foreach (Rack rack in (copy as RackRow).Racks)
                     {
@@ -863,7 +863,7 @@ namespace Welvoro.CoolSim.Comms
                 }
                 else if (item is TileRow)
                 {
-                    var copy = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
+                    var copy = item.Duplicate(item.Name) as IGeometryComm;
                     ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(copy, true, false, true, context);
                     foreach (Tile tile in (copy as TileRow).Tiles)
                     {
@@ -872,7 +872,7 @@ namespace Welvoro.CoolSim.Comms
                 }
                 else if (item is NewDuct)
                 {
-                    var ductCopy = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
+                    var ductCopy = item.Duplicate(item.Name) as IGeometryComm;
                     NewDuct duct = ductCopy as NewDuct;
                     validateGroupItem(duct, groupComm);
                     foreach(var child in duct.GetAllGeometryChildren(context))
@@ -886,7 +886,7 @@ namespace Welvoro.CoolSim.Comms
                 }
                 else
                 {
-                    var copy = ((ICommBase)item).Duplicate(((ICommBase)item).Name) as IGeometryComm;
+                    var copy = item.Duplicate(item.Name) as IGeometryComm;
                     ((CoolSimDoc)context.CurrentDocument).AddGeometryObject(copy, true, false, true, context);
                     validateGroupItem(copy, groupComm);
                 }
@@ -899,7 +899,7 @@ namespace Welvoro.CoolSim.Comms
                     (deleteItems[i] as NewDuct).RemoveWholeDuctHierarchy();
                 }
                 groupComm.Remove(deleteItems[i]);
-                groupComm.RemoveChildGeometry(((IGuidComm)deleteItems[i]).GUID);
+                groupComm.RemoveChildGeometry(deleteItems[i].GUID);
             }
         }
         /// <summary>
@@ -912,8 +912,8 @@ namespace Welvoro.CoolSim.Comms
             var gitem = groupComm.GetItem(relations[0].Value);
             if(gitem!=null)
             {
-                gitem.Name = ((IGuidComm)comm).GUID;
-                gitem.DataPath.Value = ((IGuidComm)comm).GUID;
+                gitem.Name = comm.GUID;
+                gitem.DataPath.Value = comm.GUID;
                 comm.Remove(relations[0]);
             }
         }

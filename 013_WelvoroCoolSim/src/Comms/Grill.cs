@@ -83,10 +83,10 @@ namespace Welvoro.CoolSim.Comms
             PercentOpenArea.RangeMin = 2.0;
             PercentOpenArea.Value = 80.0;
             m_grilleLocationType = GrilleLocationType.Ceiling;
-            Color.R.Value = (((ColorComm)CoolSimColors.Instance["Grill"]).R.Value);
-            Color.G.Value = (((ColorComm)CoolSimColors.Instance["Grill"]).G.Value);
-            Color.B.Value = (((ColorComm)CoolSimColors.Instance["Grill"]).B.Value);
-            Color.A.Value = (((ColorComm)CoolSimColors.Instance["Grill"]).A.Value);
+            Color.R.Value = (CoolSimColors.Instance["Grill"].R.Value);
+            Color.G.Value = (CoolSimColors.Instance["Grill"].G.Value);
+            Color.B.Value = (CoolSimColors.Instance["Grill"].B.Value);
+            Color.A.Value = (CoolSimColors.Instance["Grill"].A.Value);
         }
 
         /// <summary>
@@ -228,7 +228,7 @@ namespace Welvoro.CoolSim.Comms
             grid.SpacingY = (displayOff.Second == 0.0275) ? 0 : gridSize;
             grid.SpacingZ = (displayOff.Third == 0.0275) ? 0 : gridSize;
 
-            ColorComm outlineColor = (ColorComm)CoolSimColors.Instance["Grill Outline"];
+            ColorComm outlineColor = CoolSimColors.Instance["Grill Outline"];
             grid.LineColor.Set(outlineColor.R.Value, outlineColor.G.Value, outlineColor.B.Value, outlineColor.A.Value);
             CreateObject(grid);
         }

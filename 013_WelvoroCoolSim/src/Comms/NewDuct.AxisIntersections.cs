@@ -26,7 +26,7 @@ namespace Welvoro.CoolSim.Comms
         {
             // The parent is cast to IGeometryComm without a check, and getObjectStart reads its
             // Transform and Size, so a duct with no geometry parent fails here.
-            var roomcomm = (ACGI.IGeometryComm)GetGeometryParent(context);
+            var roomcomm = GetGeometryParent(context);
 
             // get room and duct start and end
             var roomStart = getObjectStart(roomcomm);

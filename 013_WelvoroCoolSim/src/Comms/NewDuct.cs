@@ -230,10 +230,10 @@ namespace Welvoro.CoolSim.Comms
             // Requires the Bounds entry added above to already exist.
             this.populateBoundingBox(this);
             this.UseDirectEditDialog = true;
-            this.Color.R.Value = ((ColorComm)CoolSimColors.Instance["Duct"]).R.Value;
-            this.Color.G.Value = ((ColorComm)CoolSimColors.Instance["Duct"]).G.Value;
-            this.Color.B.Value = ((ColorComm)CoolSimColors.Instance["Duct"]).B.Value;
-            this.Color.A.Value = ((ColorComm)CoolSimColors.Instance["Duct"]).A.Value;
+            this.Color.R.Value = CoolSimColors.Instance["Duct"].R.Value;
+            this.Color.G.Value = CoolSimColors.Instance["Duct"].G.Value;
+            this.Color.B.Value = CoolSimColors.Instance["Duct"].B.Value;
+            this.Color.A.Value = CoolSimColors.Instance["Duct"].A.Value;
             DuctContainer subDucts = (DuctContainer)this["Subducts"];
             // Child names take the form "<base>_<n>", and the format string below builds new names
             // the same way.
@@ -303,7 +303,7 @@ namespace Welvoro.CoolSim.Comms
                 // Only the first DuctContainer child of the document is used; the subducts are
                 // moved there as top-level ducts, so they survive the ClearAll below instead of
                 // being discarded.
-                DuctContainer ducts = (DuctContainer)((IContainerComm)current).GetCommChildrenByType("DuctContainer", false)[0];
+                DuctContainer ducts = (DuctContainer)current.GetCommChildrenByType("DuctContainer", false)[0];
                 // The subducts are copied to a separate list first because the loop below removes
                 // them from this.Subducts, and changing a collection while enumerating it throws.
                 List<NewDuct> subDuctList = new List<NewDuct>();
@@ -340,9 +340,9 @@ namespace Welvoro.CoolSim.Comms
             bool addNewObject = true;
             if (geometry is NewDuct)
             {
-                this.Subducts.Add(((ICommBase)geometry).Name, geometry);
+                this.Subducts.Add(geometry.Name, geometry);
                 geometry.GeometryParent = this.GUID;
-                this.AddChildGeometry(((IGuidComm)geometry).GUID);
+                this.AddChildGeometry(geometry.GUID);
                 // The bounds must be recomputed with the new child in place before
                 // isBoundOutsideRoom can test them.
                 updateBounds(context);
@@ -353,12 +353,12 @@ namespace Welvoro.CoolSim.Comms
                     // On rejection, the GeometryParent set above is cleared again.
                     geometry.GeometryParent = null;
                     this.Subducts.Remove(geometry);
-                    this.RemoveChildGeometry(((IGuidComm)geometry).GUID);
+                    this.RemoveChildGeometry(geometry.GUID);
                 }
                 else
                 {
                     geometry.RefreshObject(context);
-                    ((IDocumentComm)geometry).CanBeSelectedIndividually = false;
+                    geometry.CanBeSelectedIndividually = false;
                     addNewObject = true;
                 }                
             }
@@ -366,7 +366,7 @@ namespace Welvoro.CoolSim.Comms
             {
                 this.Diffusers.Add(geometry);
                 geometry.GeometryParent = this.GUID;
-                this.AddChildGeometry(((IGuidComm)geometry).GUID);
+                this.AddChildGeometry(geometry.GUID);
                 addNewObject = true;
             }
             return addNewObject;
@@ -443,8 +443,8 @@ namespace Welvoro.CoolSim.Comms
                 }                
                 ductObject.TextFaces = AlignFaces.Top;
                 ductObject.Scribe = true;
-                ductObject.ScribeColor.Set((double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).R.Value, (double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).G.Value,
-                                            (double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).B.Value, (double)((ColorComm)CoolSimColors.Instance["Duct Outline"]).A.Value);
+                ductObject.ScribeColor.Set((double)(CoolSimColors.Instance["Duct Outline"]).R.Value, (double)(CoolSimColors.Instance["Duct Outline"]).G.Value,
+                                            (double)(CoolSimColors.Instance["Duct Outline"]).B.Value, (double)(CoolSimColors.Instance["Duct Outline"]).A.Value);
                 this.CreateObject(ductObject);
             }
             

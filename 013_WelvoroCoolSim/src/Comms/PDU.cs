@@ -1017,16 +1017,16 @@ namespace Welvoro.CoolSim.Comms
           var sup = ((ReturnSupply)Supplies[i]);
           if (
             (
-              (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.X.Value, 1)
+              (GeometryComm.compareIsClose(sup.Normal.X.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.Z.Value, 1)
+              || (GeometryComm.compareIsClose(sup.Normal.Z.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.X.Value, -1)
+              || (GeometryComm.compareIsClose(sup.Normal.X.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, 1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.Z.Value, -1)
+              || (GeometryComm.compareIsClose(sup.Normal.Z.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, 1)
               )
             )
@@ -1039,16 +1039,16 @@ namespace Welvoro.CoolSim.Comms
           }
           else if (
             (
-              (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.X.Value, 1)
+              (GeometryComm.compareIsClose(sup.Normal.X.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.Z.Value, 1)
+              || (GeometryComm.compareIsClose(sup.Normal.Z.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.X.Value, -1)
+              || (GeometryComm.compareIsClose(sup.Normal.X.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, 1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)sup).Normal.Z.Value, -1)
+              || (GeometryComm.compareIsClose(sup.Normal.Z.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, 1)
               )
             )
@@ -1076,16 +1076,16 @@ namespace Welvoro.CoolSim.Comms
           var ret = ((ReturnSupply)Returns[i]);
           if (
             (
-              (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.X.Value, 1)
+              (GeometryComm.compareIsClose(ret.Normal.X.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.Z.Value, 1)
+              || (GeometryComm.compareIsClose(ret.Normal.Z.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.X.Value, -1)
+              || (GeometryComm.compareIsClose(ret.Normal.X.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, 1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.Z.Value, -1)
+              || (GeometryComm.compareIsClose(ret.Normal.Z.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, 1)
               )
             )
@@ -1096,16 +1096,16 @@ namespace Welvoro.CoolSim.Comms
           }
           else if (
             (
-             (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.X.Value, 1)
+             (GeometryComm.compareIsClose(ret.Normal.X.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.Z.Value, 1)
+              || (GeometryComm.compareIsClose(ret.Normal.Z.Value, 1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, -1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.X.Value, -1)
+              || (GeometryComm.compareIsClose(ret.Normal.X.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.X.Value, 1)
               )
-              || (GeometryComm.compareIsClose(((ReturnSupply)ret).Normal.Z.Value, -1)
+              || (GeometryComm.compareIsClose(ret.Normal.Z.Value, -1)
                 && GeometryComm.compareIsClose(this.FlowDirection.Z.Value, 1)
               )
             )
@@ -1510,7 +1510,7 @@ namespace Welvoro.CoolSim.Comms
 
           oSup.Name = oPDU.Name + " Return";
 
-          var supColor = (ColorComm)CoolSimColors.Instance["PDU Supply"];
+          var supColor = CoolSimColors.Instance["PDU Supply"];
           supColor.A.Value = Color.A.Value;
           oSup.Color.Set(
               supColor.R.Value,
@@ -1518,7 +1518,7 @@ namespace Welvoro.CoolSim.Comms
               supColor.B.Value,
               supColor.A.Value);
 
-          supColor = (ColorComm)CoolSimColors.Instance["PDU Supply Outline"];
+          supColor = CoolSimColors.Instance["PDU Supply Outline"];
           supColor.A.Value = Color.A.Value;
           oSup.LineColor.Set(
               supColor.R.Value,
@@ -1552,7 +1552,7 @@ namespace Welvoro.CoolSim.Comms
               arrow.Length = arrowLengthSupply;
               arrow.TipToTailRatio = arrowRatio;
 
-              supColor = (ColorComm)CoolSimColors.Instance["PDU Supply Arrow"];
+              supColor = CoolSimColors.Instance["PDU Supply Arrow"];
               supColor.A.Value = Color.A.Value;
               arrow.Color.Set(
                   supColor.R.Value,
@@ -1600,7 +1600,7 @@ namespace Welvoro.CoolSim.Comms
 
       oSup.Name = oPDU.Name + " Supply";
 
-      var retColor = (ColorComm)CoolSimColors.Instance["PDU Return"];
+      var retColor = CoolSimColors.Instance["PDU Return"];
       retColor.A.Value = Color.A.Value;
       oSup.Color.Set(
           retColor.R.Value,
@@ -1608,7 +1608,7 @@ namespace Welvoro.CoolSim.Comms
           retColor.B.Value,
           retColor.A.Value);
 
-      retColor = (ColorComm)CoolSimColors.Instance["PDU Return Outline"];
+      retColor = CoolSimColors.Instance["PDU Return Outline"];
       retColor.A.Value = Color.A.Value;
       oSup.LineColor.Set(
           retColor.R.Value,
@@ -1646,11 +1646,11 @@ namespace Welvoro.CoolSim.Comms
 
           if (!CoilOn.Value)
           {
-            retColor = (ColorComm)CoolSimColors.Instance["PDU Supply Arrow"];
+            retColor = CoolSimColors.Instance["PDU Supply Arrow"];
           }
           else
           {
-            retColor = (ColorComm)CoolSimColors.Instance["PDU Return Arrow"];
+            retColor = CoolSimColors.Instance["PDU Return Arrow"];
           }
           retColor.A.Value = Color.A.Value;
           arrow.Color.Set(
@@ -1762,7 +1762,7 @@ namespace Welvoro.CoolSim.Comms
 					vaneArrow.Length = arrowLengthSupply;
 					vaneArrow.TipToTailRatio = arrowRatio;
 
-					var arrCol = (ColorComm)CoolSimColors.Instance["CRAC Turning Vane Arrow"];
+					var arrCol = CoolSimColors.Instance["CRAC Turning Vane Arrow"];
 					arrCol.A.Value = Color.A.Value;
 					vaneArrow.Color.Set(
 							arrCol.R.Value,

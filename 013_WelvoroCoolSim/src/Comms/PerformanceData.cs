@@ -289,8 +289,8 @@ namespace Welvoro.CoolSim.Comms
             // Refreshes the cached method from the owning PerformanceData (item, then container,
             // then owner) when attached; otherwise uses the last value set.
             get {
-                if (Parent != null && ((ICommBase)Parent).Parent is PerformanceData)
-                    m_lastMethod = ((PerformanceData)((ICommBase)Parent).Parent).Method;
+                if (Parent != null && Parent.Parent is PerformanceData)
+                    m_lastMethod = ((PerformanceData)Parent.Parent).Method;
                 if (m_lastMethod == PerformanceDataMethod.Cooling)
                     return (DoubleComm)this["Data 1 Power"];
                 if (m_lastMethod == PerformanceDataMethod.Temperature)

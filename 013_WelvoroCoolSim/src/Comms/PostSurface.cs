@@ -63,10 +63,10 @@ namespace Welvoro.CoolSim.Comms {
   	  
     // Kludge to get initial non-default colors. 
     // Set base class color to the configured grill color. 
- 	this.Color.R.Value = ((ColorComm)CoolSimColors.Instance["Grill"]).R.Value; 
- 	this.Color.G.Value = ((ColorComm)CoolSimColors.Instance["Grill"]).G.Value; 
- 	this.Color.B.Value = ((ColorComm)CoolSimColors.Instance["Grill"]).B.Value; 
- 	this.Color.A.Value = ((ColorComm)CoolSimColors.Instance["Grill"]).A.Value; 
+ 	this.Color.R.Value = CoolSimColors.Instance["Grill"].R.Value; 
+ 	this.Color.G.Value = CoolSimColors.Instance["Grill"].G.Value; 
+ 	this.Color.B.Value = CoolSimColors.Instance["Grill"].B.Value; 
+ 	this.Color.A.Value = CoolSimColors.Instance["Grill"].A.Value; 
  
   } 
  
@@ -89,8 +89,8 @@ namespace Welvoro.CoolSim.Comms {
                 GeometryParent = ""; 
             } 
 
-            if (((IApplicationComm)context.CurrentMainApplication).IsRunningInDebugMode(context)) { 
-                ((IApplicationComm)context.CurrentMainApplication).GetRecycleLibrary().RecycleObject(this, context); 
+            if (context.CurrentMainApplication.IsRunningInDebugMode(context)) { 
+                context.CurrentMainApplication.GetRecycleLibrary().RecycleObject(this, context); 
             } 
             return; 
         } 

@@ -141,7 +141,7 @@ namespace Welvoro.CoolSim.Comms {
                 CreateObject(gridBox);
                 // createLines searches other objects through the context, so the root document
                 // must be set first.
-                context.CurrentRootDocument = (IRootDocumentComm)RootDocument;
+                context.CurrentRootDocument = RootDocument;
                 createLines(context);
 				
 				

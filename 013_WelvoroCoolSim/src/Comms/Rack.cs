@@ -122,7 +122,7 @@ namespace Welvoro.CoolSim.Comms
            this.Add("Use Total Heat Load", new BoolComm(false));
 
             // set the default value of the color to the deault value from the color singleton
-            ColorComm csc = (ColorComm)CoolSimColors.Instance["RackRow Fill"];
+            ColorComm csc = CoolSimColors.Instance["RackRow Fill"];
             Color.R.Value = csc.R.Value;
             Color.G.Value = csc.G.Value;
             Color.B.Value = csc.B.Value;
@@ -140,10 +140,10 @@ namespace Welvoro.CoolSim.Comms
             this.Add( "Top Arrow Length", new DoubleComm( 0.70, "Length" ) );
             this.Add( "Top Arrow Tip Tail Ratio", new DoubleComm( 0.55 ) );
 
-            csc = (ColorComm)CoolSimColors.Instance[ "Rack Arrow" ];
+            csc = CoolSimColors.Instance[ "Rack Arrow" ];
             this.Add( "Top Arrow Color", new ColorComm( csc.R.Value, csc.G.Value, csc.B.Value, csc.A.Value ) );
 
-            csc = (ColorComm)CoolSimColors.Instance[ "Rack Arrow First" ];
+            csc = CoolSimColors.Instance[ "Rack Arrow First" ];
             this.Add( "Top Arrow Color First", new ColorComm( csc.R.Value, csc.G.Value, csc.B.Value, csc.A.Value ) );
 
             this.Add( "Top Arrow Restrain Length", new BoolComm( true ) );
@@ -221,7 +221,7 @@ namespace Welvoro.CoolSim.Comms
             RackRowContainer doc_contain = null;
             // Takes the first RackRowContainer found in the document; if the document has none,
             // indexing [0] throws.
-            doc_contain = (RackRowContainer)((ContainerComm)doc).GetCommChildrenByType("RackRowContainer", true)[0];
+            doc_contain = (RackRowContainer)doc.GetCommChildrenByType("RackRowContainer", true)[0];
             List<RackRow> rack_rows = new List<RackRow>();
             foreach (RackRow start_rack in ( (DocumentComm)doc_contain ) )
             rack_rows.Add( start_rack );
@@ -307,8 +307,8 @@ namespace Welvoro.CoolSim.Comms
             if (this.IsGeometryVisible && LineColor.A.Value > 0) { a = LineColor.A.Value; }                     // but if visible and line alpha is greater than zero, use it as alpha
             double alpha_value = a;                                                                             // initialize the alpha holder to this alpha that we have
 
-            ColorComm src_color = (ColorComm)CoolSimColors.Instance["Rack Frame"];                              // initialize the color source to the rack frame
-            if (HighlightRack) { src_color = (ColorComm)CoolSimColors.Instance["Highlight Color"]; obj.Margin = 0.025; }   // if highlight selected, use highlight color
+            ColorComm src_color = CoolSimColors.Instance["Rack Frame"];                              // initialize the color source to the rack frame
+            if (HighlightRack) { src_color = CoolSimColors.Instance["Highlight Color"]; obj.Margin = 0.025; }   // if highlight selected, use highlight color
 
             // With line alpha at 0, each object takes the alpha of its own colour source. This
             // rule is repeated for every arrow and cutout below.
@@ -425,11 +425,11 @@ namespace Welvoro.CoolSim.Comms
                     BoxObject ccgc = new BoxObject();
                     ccgc.Name = cc.Name;
                     // get color from singleton
-                    csc = (ColorComm)CoolSimColors.Instance["Cable Cutout"];
+                    csc = CoolSimColors.Instance["Cable Cutout"];
                     alpha_value = (IsGeometryVisible && (a == 0)) ? csc.A.Value : alpha_value;                    // if geometry is visible and not alpha fully transparent, then use the source alpha
                     ccgc.Color.Set(csc.R.Value, csc.G.Value, csc.B.Value, alpha_value);               // set the alpha channel
                     // get color from singleton
-                    csc = (ColorComm)CoolSimColors.Instance["Cable Cutout Outline"];
+                    csc = CoolSimColors.Instance["Cable Cutout Outline"];
                     alpha_value = (IsGeometryVisible && (a == 0)) ? csc.A.Value : alpha_value;                    // if geometry is visible and not alpha fully transparent, then use the source alpha
                     ccgc.ScribeColor.Set(csc.R.Value, csc.G.Value, csc.B.Value, alpha_value);         // set the alpha channel
                     ccgc.Scribe = true;
@@ -445,11 +445,11 @@ namespace Welvoro.CoolSim.Comms
                     PlaneObject planeObj = new PlaneObject();
                     planeObj.Name = ccgc.Name + " Indicator";
                     // get color from singleton
-                    csc = (ColorComm)CoolSimColors.Instance["Cable Cutout Outline"];
+                    csc = CoolSimColors.Instance["Cable Cutout Outline"];
                     alpha_value = (IsGeometryVisible && (a == 0)) ? csc.A.Value : alpha_value;                    // if geometry is visible and not alpha fully transparent, then use the source alpha
                     planeObj.Color.Set(csc.R.Value, csc.G.Value, csc.B.Value, alpha_value);           // set the alpha channel
                     // get color from singleton
-                    csc = (ColorComm)CoolSimColors.Instance["Cable Cutout Outline"];
+                    csc = CoolSimColors.Instance["Cable Cutout Outline"];
                     alpha_value = (IsGeometryVisible && (a == 0)) ? csc.A.Value : alpha_value;                    // if geometry is visible and not alpha fully transparent, then use the source alpha
                     planeObj.LineColor.Set(csc.R.Value, csc.G.Value, csc.B.Value, alpha_value);        // set the alpha channel
                     planeObj.Filled = true;

@@ -303,7 +303,7 @@ namespace Welvoro.CoolSim.Comms
             this.Add("Head rejected by liquid", new DoubleComm(0) {RangeMin = 0, RangeMax = 100 });
             this.Add("Temperature Rise", new DoubleComm(11.11) { Quantity = "RelativeTemperature", Default = 11.11, RangeMin = 0, RangeMinIsFixed = true, IsDefaultSet = true, ResetIfOutOfRange = true});
             this.Add("Temperature Rise Expected", new DoubleComm(11.11) { Quantity = "RelativeTemperature", Default = 11.11, RangeMin = 0, RangeMinIsFixed = true, IsDefaultSet = true, ResetIfOutOfRange = true });
-            ColorComm ductColor = new ColorComm((ColorComm)CoolSimColors.Instance["Duct"]);
+            ColorComm ductColor = new ColorComm(CoolSimColors.Instance["Duct"]);
             this.Add("Default Duct Color", ductColor);
 
             // Placement
@@ -333,9 +333,9 @@ namespace Welvoro.CoolSim.Comms
             this.Add("Top Arrow Tip Radius", new DoubleComm(0.06, "Length"));
             this.Add("Top Arrow Length", new DoubleComm(0.7, "Length"));
             this.Add("Top Arrow Tip Tail Ratio", new DoubleComm(0.55));
-            ColorComm arrowColor = (ColorComm)CoolSimColors.Instance["Rack Arrow"];
+            ColorComm arrowColor = CoolSimColors.Instance["Rack Arrow"];
             this.Add("Top Arrow Color", new ColorComm(arrowColor.R.Value, arrowColor.G.Value, arrowColor.B.Value, arrowColor.A.Value));
-            arrowColor = (ColorComm)CoolSimColors.Instance["Rack Arrow First"];
+            arrowColor = CoolSimColors.Instance["Rack Arrow First"];
             this.Add("Top Arrow Color First", new ColorComm(arrowColor.R.Value, arrowColor.G.Value, arrowColor.B.Value, arrowColor.A.Value));
             this.Add("Top Arrow Restrain Length", new BoolComm(true));
 
@@ -985,7 +985,7 @@ namespace Welvoro.CoolSim.Comms
                                                 // half the rack. For example, with startLoc 10, size
                                                 // 2 and a rack 2.0 high: 10*U + (2U - 2.0)/2.
                                                 serverGap.Transform.Translation.Y.Value = System.Convert.ToDouble(startLoc) * CoolSimConstants.Instance.UHeight.Value + (serverGap.Size.Y.Value - rack.Size.Y.Value) * 0.5;
-                                                ColorComm gapColor = (ColorComm)CoolSimColors.Instance["Rack Gap"];
+                                                ColorComm gapColor = CoolSimColors.Instance["Rack Gap"];
                                                 serverGap.Color.R.Value = gapColor.R.Value;
                                                 serverGap.Color.G.Value = gapColor.G.Value;
                                                 serverGap.Color.B.Value = gapColor.B.Value;
@@ -1010,7 +1010,7 @@ namespace Welvoro.CoolSim.Comms
                                                     startLoc = ((IntegerComm)RackLegacyData["Total Size of Rack in Us"]).Value;
 
                                                 serverBlank.Transform.Translation.Y.Value = System.Convert.ToDouble(startLoc) * CoolSimConstants.Instance.UHeight.Value + (serverBlank.Size.Y.Value - rack.Size.Y.Value) * 0.5;
-                                                ColorComm blankColor = (ColorComm)CoolSimColors.Instance["Rack Blank"];
+                                                ColorComm blankColor = CoolSimColors.Instance["Rack Blank"];
                                                 serverBlank.Color.R.Value = blankColor.R.Value;
                                                 serverBlank.Color.G.Value = blankColor.G.Value;
                                                 serverBlank.Color.B.Value = blankColor.B.Value;
@@ -1049,7 +1049,7 @@ namespace Welvoro.CoolSim.Comms
                                                     startLoc = ((IntegerComm)RackLegacyData["Total Size of Rack in Us"]).Value;
 
                                                 serverItem.Transform.Translation.Y.Value = System.Convert.ToDouble(startLoc) * CoolSimConstants.Instance.UHeight.Value + (serverItem.Size.Y.Value - rack.Size.Y.Value) * 0.5;
-                                                ColorComm serverColor = (ColorComm)CoolSimColors.Instance["Rack Server"];
+                                                ColorComm serverColor = CoolSimColors.Instance["Rack Server"];
                                                 serverItem.Color.R.Value = serverColor.R.Value;
                                                 serverItem.Color.G.Value = serverColor.G.Value;
                                                 serverItem.Color.B.Value = serverColor.B.Value;

@@ -32,7 +32,7 @@ namespace Welvoro.CoolSim.Comms
 		{
 			SmallIconResource = "blocksregularbtn.png";
 
-			((AtomComm<int>)NumberOfVertices).Value = 5;
+			NumberOfVertices.Value = 5;
 
 			Add(new DoubleComm() { Name = "Edge Length", Quantity = "Length", Description = "The length of one edge of polygon face.", Value = 1.0 });
 			Add("Direction", new TripletComm());
@@ -82,15 +82,15 @@ namespace Welvoro.CoolSim.Comms
 
 			((DoubleComm)this["Edge Length"]).Value = ((DoubleComm)polygon_data["Reg Polygon Edge Length"]).Value;
 
-			((AtomComm<int>)NumberOfVertices).Value = Convert.ToInt32(((DoubleComm)polygon_data["Reg Polygon Number of Vertices"]).Value);
-			((AtomComm<double>)ExtrusionLength).Value = ((DoubleComm)polygon_data["Reg Polygon Height"]).Value;
+			NumberOfVertices.Value = Convert.ToInt32(((DoubleComm)polygon_data["Reg Polygon Number of Vertices"]).Value);
+			ExtrusionLength.Value = ((DoubleComm)polygon_data["Reg Polygon Height"]).Value;
 
 			Transform.Translation.X.Value = ((DoubleComm)polygon_data["Reg Polygon Start X"]).Value;
 			Transform.Translation.Y.Value = ((DoubleComm)polygon_data["Reg Polygon Start Y"]).Value;
 			Transform.Translation.Z.Value = ((DoubleComm)polygon_data["Reg Polygon Start Z"]).Value;
 
-			((AtomComm<int>)BlockLocation).Value = ((IntegerComm)Legacy["Block Location"]).Value;
-			BlockType = BlockUtilities.ConvertBlockType(this, ((AtomComm<int>)BlockLocation).Value);
+			BlockLocation.Value = ((IntegerComm)Legacy["Block Location"]).Value;
+			BlockType = BlockUtilities.ConvertBlockType(this, BlockLocation.Value);
 
 			// This must run after edge length and vertex count are read, because the centre
 			// offsets added next come from the cache.
@@ -99,7 +99,7 @@ namespace Welvoro.CoolSim.Comms
 			// Legacy start values give a corner of the shape, but Translation is kept at the
 			// centre. The shift is half an edge in X, the apothem in Z, and half the height in Y.
 			Transform.Translation.X.Value += m_center_offset_x;
-			Transform.Translation.Y.Value += 0.5 * ((AtomComm<double>)ExtrusionLength).Value;
+			Transform.Translation.Y.Value += 0.5 * ExtrusionLength.Value;
 			Transform.Translation.Z.Value += m_center_offset_z;
 
 			UpdateNormalizedVertices(context);
@@ -127,7 +127,7 @@ namespace Welvoro.CoolSim.Comms
 		{
 			// Central angle per vertex. With NumberOfVertices at 0 the division yields infinity
 			// rather than throwing, so the later results come out as NaN.
-			m_angle = 2.0 * Math.PI / Convert.ToDouble(((AtomComm<int>)NumberOfVertices).Value);
+			m_angle = 2.0 * Math.PI / Convert.ToDouble(NumberOfVertices.Value);
 			m_half_angle = 0.5 * m_angle;
 			m_center_offset_x = 0.5 * ((DoubleComm)this["Edge Length"]).Value;
 			// Apothem: distance from the centre to the middle of an edge, half-edge / tan(pi/n).
@@ -148,7 +148,7 @@ namespace Welvoro.CoolSim.Comms
 			// axis. For n = 5 the first vertex sits at 126°.
 			double angle = 0.5 * Math.PI + m_half_angle;
 			Vertices.ClearAll();
-			for (int i = 0; i < ((AtomComm<int>)NumberOfVertices).Value; ++i)
+			for (int i = 0; i < NumberOfVertices.Value; ++i)
 			{
 				PairComm p = new PairComm(m_radius * Math.Cos(angle), m_radius * Math.Sin(angle));
 				Vertices.Add("Vertex " + (i + 1).ToString(), p);

@@ -1300,7 +1300,7 @@ namespace Welvoro.CoolSim.Comms
             if (File.Exists(path))
             {
 
-                CommandEventArgs args = new CommandEventArgs("InitializeServer", ((ApplicationComm)m_app).AppSpec, m_context, null);
+                CommandEventArgs args = new CommandEventArgs("InitializeServer", m_app.AppSpec, m_context, null);
                 InitializeServerCommand checkForServer = new InitializeServerCommand();
                 checkForServer.Run(this, args);
                 
@@ -1449,7 +1449,7 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         protected string buildTarget(string key, ICommContext context)
         {
-            string targets = ((GuidComm)m_doc).GUID;
+            string targets = m_doc.GUID;
             string ProjectTarget = context.CurrentApplication.GetDataSystem(context).GetDataItems(key, context);
 
             if (!string.IsNullOrEmpty(ProjectTarget))

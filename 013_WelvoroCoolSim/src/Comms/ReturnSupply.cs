@@ -75,7 +75,7 @@ namespace Welvoro.CoolSim.Comms
         [LaunchableMethodAttribute("CRAC")]
         public virtual void UpdateTranslationFromBoundaryOffsets(ICommContext context)
         {
-            if (this.Parent is SupplyReturnContainer && ((ICommBase)this.Parent).Parent is PDU)
+            if (this.Parent is SupplyReturnContainer && this.Parent.Parent is PDU)
             {
                 double tXBrick = 0f;
                 double tYBrick = 0f;
@@ -118,19 +118,19 @@ namespace Welvoro.CoolSim.Comms
 
                 // The container name decides whether the return or the supply list is updated; any
                 // other name leaves the unit unchanged.
-                if (((ICommBase)this.Parent).Name == "Returns")
+                if (this.Parent.Name == "Returns")
                 {
-                    ((PDU)((ICommBase)Parent).Parent).SetReturnPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
+                    ((PDU)Parent.Parent).SetReturnPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
                 }
-                else if (((ICommBase)this.Parent).Name == "Supplies")
+                else if (this.Parent.Name == "Supplies")
                 {
-                    ((PDU)((ICommBase)Parent).Parent).SetSupplyPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
+                    ((PDU)Parent.Parent).SetSupplyPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
                 }
             }
 
             // This check is separate from the PDU block, so both blocks run only if the
             // grandparent is both types.
-            if (this.Parent is SupplyReturnContainer && ((ICommBase)this.Parent).Parent is Crac)
+            if (this.Parent is SupplyReturnContainer && this.Parent.Parent is Crac)
             {
                 double tXBrick = 0f;
                 double tYBrick = 0f;
@@ -167,13 +167,13 @@ namespace Welvoro.CoolSim.Comms
                     tYBrick = Size.Y.Value;
                 }
 
-                if (((ICommBase)this.Parent).Name == "Returns")
+                if (this.Parent.Name == "Returns")
                 {
-                    ((Crac)((ICommBase)Parent).Parent).SetReturnPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
+                    ((Crac)Parent.Parent).SetReturnPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
                 }
-                else if (((ICommBase)this.Parent).Name == "Supplies")
+                else if (this.Parent.Name == "Supplies")
                 {
-                    ((Crac)((ICommBase)Parent).Parent).SetSupplyPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
+                    ((Crac)Parent.Parent).SetSupplyPosition(GetIndexInParent(), yOffset, zOffset, tXBrick, tYBrick, context);
                 }
             }
 

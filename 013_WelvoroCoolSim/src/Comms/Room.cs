@@ -938,8 +938,8 @@ namespace Welvoro.CoolSim.Comms
 			// picked up here.
 			RefreshLabels();
 			
-			var floorColor =  (ColorComm)Singletons.CoolSimColors.Instance["Room"];
-			var gridColor =  (ColorComm)Singletons.CoolSimColors.Instance["Room Gridlines"];
+			var floorColor =  Singletons.CoolSimColors.Instance["Room"];
+			var gridColor =  Singletons.CoolSimColors.Instance["Room Gridlines"];
 
 			if ((this.RenderComponents & Room.RoomComponent.Room) == Room.RoomComponent.Room)
 			{

@@ -47,10 +47,10 @@ namespace Welvoro.CoolSim.Comms
 				this.Name = (string.IsNullOrEmpty(name)) ? this.Parent.GetNextAvailableName(this.getCommonName()) :
 					((this.Parent.Contains(name)) ? this.Parent.GetNextAvailableName(name) : name);
 				
-				this.Color.R.Value = ((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct"]).R.Value;
-				this.Color.G.Value = ((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct"]).G.Value;
-				this.Color.B.Value = ((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct"]).B.Value;
-				this.Color.A.Value = ((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct"]).A.Value;
+				this.Color.R.Value = Singletons.CoolSimColors.Instance["Duct"].R.Value;
+				this.Color.G.Value = Singletons.CoolSimColors.Instance["Duct"].G.Value;
+				this.Color.B.Value = Singletons.CoolSimColors.Instance["Duct"].B.Value;
+				this.Color.A.Value = Singletons.CoolSimColors.Instance["Duct"].A.Value;
 
 				AtomLists.TripletComm dir = new AtomLists.TripletComm();
 				this.stringToUnitVector(((StringComm)Legacy["Sub Duct Direction"]).Value, ref dir);
@@ -212,27 +212,27 @@ namespace Welvoro.CoolSim.Comms
 			bo.Color.Set(this.Color.R.Value, this.Color.G.Value, this.Color.B.Value, this.Color.A.Value);
 			bo.TextFaces = Welvoro.Graphics.Base.AlignFaces.Right | Welvoro.Graphics.Base.AlignFaces.Left;
 			bo.Scribe = true;
-			bo.ScribeColor.Set(((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct Outline"]).R.Value,
-				((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct Outline"]).G.Value,
-				((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct Outline"]).B.Value,
-				((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Duct Outline"]).A.Value);
+			bo.ScribeColor.Set(Singletons.CoolSimColors.Instance["Duct Outline"].R.Value,
+				Singletons.CoolSimColors.Instance["Duct Outline"].G.Value,
+				Singletons.CoolSimColors.Instance["Duct Outline"].B.Value,
+				Singletons.CoolSimColors.Instance["Duct Outline"].A.Value);
 
 			foreach (Diffuser diff in Diffusers)
 			{
 				diff.DebugOut("UpdateEngine foreach diffuser: Name=" + diff.Name);
 				Welvoro.Graphics.Base.PlaneObject plu = new Welvoro.Graphics.Base.PlaneObject();
-				plu.Color.Set(((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser"]).R.Value,
-					((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser"]).G.Value,
-					((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser"]).B.Value,
-					((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser"]).A.Value);
+				plu.Color.Set(Singletons.CoolSimColors.Instance["Diffuser"].R.Value,
+					Singletons.CoolSimColors.Instance["Diffuser"].G.Value,
+					Singletons.CoolSimColors.Instance["Diffuser"].B.Value,
+					Singletons.CoolSimColors.Instance["Diffuser"].A.Value);
 				plu.SizeX = Convert.ToSingle(diff.Size.X.Value);
 				plu.SizeZ = Convert.ToSingle(diff.Size.Z.Value);
 				plu.Filled = true;
 				plu.Scribe = true;
-				plu.ScribeColor.Set(((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).R.Value,
-					((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).G.Value,
-					((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).B.Value,
-					((AtomLists.ColorComm)Singletons.CoolSimColors.Instance["Diffuser Outline"]).A.Value);
+				plu.ScribeColor.Set(Singletons.CoolSimColors.Instance["Diffuser Outline"].R.Value,
+					Singletons.CoolSimColors.Instance["Diffuser Outline"].G.Value,
+					Singletons.CoolSimColors.Instance["Diffuser Outline"].B.Value,
+					Singletons.CoolSimColors.Instance["Diffuser Outline"].A.Value);
 				plu.Translation.Set(diff.Transform.Translation.X.Value, diff.Transform.Translation.Y.Value, diff.Transform.Translation.Z.Value);
 				bo.AddChild(plu);
 			}

@@ -175,7 +175,7 @@ namespace Welvoro.CoolSim.Comms
 
             if (IsGeometryVisible)
             {
-                ColorComm lineColors = (ColorComm)CoolSimColors.Instance["Tile Outline"];
+                ColorComm lineColors = CoolSimColors.Instance["Tile Outline"];
                 double alpha = lineColors.A.Value;
                 if (LineColor.A.Value > 0)
                 {
@@ -193,7 +193,7 @@ namespace Welvoro.CoolSim.Comms
                 // This changes the stored colour, not just the drawn one.
                 if (Color.A.Value == 1.0)
                 {
-                    Color.A.Value = ((ColorComm)CoolSimColors.Instance["Tile"]).A.Value;
+                    Color.A.Value = CoolSimColors.Instance["Tile"].A.Value;
                 }
                 go.Color.Set(Color.R.Value, Color.G.Value, Color.B.Value, Color.A.Value);
             }

@@ -309,10 +309,10 @@ namespace Welvoro.CoolSim.Comms
                 newTile.Transform.Translation.X.Value = Transform.Translation.X.Value;
                 newTile.Transform.Translation.Y.Value = 0;
                 newTile.Transform.Translation.Z.Value = Transform.Translation.Z.Value;
-                newTile.Color.R.Value = ((ColorComm)CoolSimColors.Instance["Tile"]).R.Value;
-                newTile.Color.G.Value = ((ColorComm)CoolSimColors.Instance["Tile"]).G.Value;
-                newTile.Color.B.Value = ((ColorComm)CoolSimColors.Instance["Tile"]).B.Value;
-                newTile.Color.A.Value = ((ColorComm)CoolSimColors.Instance["Tile"]).A.Value;
+                newTile.Color.R.Value = CoolSimColors.Instance["Tile"].R.Value;
+                newTile.Color.G.Value = CoolSimColors.Instance["Tile"].G.Value;
+                newTile.Color.B.Value = CoolSimColors.Instance["Tile"].B.Value;
+                newTile.Color.A.Value = CoolSimColors.Instance["Tile"].A.Value;
                 // Without a previous tile the open area defaults to 25 percent, matching the
                 // default used when legacy data lacks a value.
                 newTile.PercentOpenArea.Value = 25;
