@@ -243,7 +243,7 @@ namespace Welvoro.CoolSim.Forms
                                 SortedList sortedReports = new SortedList();
                                 SortedList sortedReportsInFolder = new SortedList();
                                 // Report Scenario Count
-                                int ResultCount = ((ContainerComm)(cracFailureAnalysis.RunDataContainer)).Count;
+                                int ResultCount = cracFailureAnalysis.RunDataContainer.Count;
 
                                 sortedReports.Add("Main HTML File ", this.MainReportFileName);
                                 sortedReports.Clear();
@@ -475,7 +475,7 @@ namespace Welvoro.CoolSim.Forms
             // 
             // btnIntegrateReport
             // 
-            this.btnIntegrateReport.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Right)));
+            this.btnIntegrateReport.Anchor = ((System.Windows.Forms.AnchorStyles.Top | System.Windows.Forms.AnchorStyles.Right));
             this.btnIntegrateReport.Location = new System.Drawing.Point(156, 60);
             this.btnIntegrateReport.Margin = new System.Windows.Forms.Padding(4);
             this.btnIntegrateReport.Name = "btnIntegrateReport";

@@ -111,7 +111,7 @@ namespace Welvoro.CoolSim.Forms
             {
                 if (args.CommandName == "UpdateRowCount")
                 {
-                    this.updateRowCount((Dictionary<string, object>)args.Data);
+                    this.updateRowCount(args.Data);
                 }
                 else if (args.CommandName == "UpdateData")
                 {
@@ -123,7 +123,7 @@ namespace Welvoro.CoolSim.Forms
                 }
                 else if(args.CommandName == "UpdatePumpUnit")
                 {
-                    updatePumpUnit((Dictionary<string, object>)args.Data);
+                    updatePumpUnit(args.Data);
                 }
             }
             catch (Exception e)

@@ -107,42 +107,42 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     case "UpdateName":
                         {
-                            this.updateName((Dictionary<string, object>)args.Data);
+                            this.updateName(args.Data);
                             break;
                         }
                     case "UpdateAirFlowSpecMethod":
                         {
-                            this.updateAirFlowSpecMethod((Dictionary<string, object>)args.Data);
+                            this.updateAirFlowSpecMethod(args.Data);
                             break;
                         }
                     case "UpdateAirFlowRateUnit":
                         {
-                            this.updateAirFlowRateUnit((Dictionary<string, object>)args.Data);
+                            this.updateAirFlowRateUnit(args.Data);
                             break;
                         }
                     case "UpdateSupplyAirAvgTemperatureUnit":
                         {
-                            this.updateSupplyAirAvgTemperatureUnit((Dictionary<string, object>)args.Data);
+                            this.updateSupplyAirAvgTemperatureUnit(args.Data);
                             break;
                         }
                     case "UpdateReturnAirAvgTemperatureUnit":
                         {
-                            this.updateReturnAirAvgTemperatureUnit((Dictionary<string, object>)args.Data);
+                            this.updateReturnAirAvgTemperatureUnit(args.Data);
                             break;
                         }
                     case "UpdateCoolingCapacityUnit":
                         {
-                            this.updateCoolingCapacityUnit((Dictionary<string, object>)args.Data);
+                            this.updateCoolingCapacityUnit(args.Data);
                             break;
                         }
                     case "UpdateSupplyFanStaticPressureUnit":
                         {
-                            this.updateSupplyFanStaticPressureUnit((Dictionary<string, object>)args.Data);
+                            this.updateSupplyFanStaticPressureUnit(args.Data);
                             break;
                         }
                     case "UpdateData":
                         {
-                            this.updateData((Dictionary<string, object>)args.Data);
+                            this.updateData(args.Data);
                             break;
                         }
                 }

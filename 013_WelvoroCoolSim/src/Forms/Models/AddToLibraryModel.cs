@@ -60,7 +60,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 // The long-operation events wrap the work, and ObjectAdded fires afterwards with
                 // the result, even when it is false.
                 FireStartLongOperationEvent(args.Context);
-                bool result = addObjectsToLibrary((Dictionary<string, object>)args.Data);
+                bool result = addObjectsToLibrary(args.Data);
                 FireEndLongOperationEvent(args.Context);
                 CommandEventArgs cea = CreateCommandEventArgs("ObjectAdded", new Dictionary<string, object>() { { "Result", result } });
                 FireModelPropertyChanged(this, cea);
@@ -68,20 +68,20 @@ namespace Welvoro.CoolSim.Forms.Models
             else if (args.CommandName == "RemoveObject")
             {
                 FireStartLongOperationEvent(args.Context);
-                bool result = removeObjectsFromLibrary((Dictionary<string, object>)args.Data);
+                bool result = removeObjectsFromLibrary(args.Data);
                 FireEndLongOperationEvent(args.Context);
                 CommandEventArgs cea = CreateCommandEventArgs("ObjectRemoved", new Dictionary<string, object>() { { "Result", result } });
                 FireModelPropertyChanged(this, cea);
             }
             else if (args.CommandName == "LibraryChanged")
             {
-                libraryChanged((Dictionary<string, object>)args.Data);
+                libraryChanged(args.Data);
             }
             else if (args.CommandName == "CheckEntry")
             {
                 // "Exists" = this name+maker already has an entry in the chosen catalog, so Add
                 // will replace it and Remove has something to remove.
-                Dictionary<string, object> libraryData = (Dictionary<string, object>)args.Data;
+                Dictionary<string, object> libraryData = args.Data;
                 // isDataValid runs first because entryGuid indexes the four keys directly and
                 // would throw on a missing one.
                 bool exists = isDataValid(libraryData) && entryGuid(libraryData) != null;
@@ -238,7 +238,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 copy.SetFieldValue<string>("MakerName", makerName);
                 addedGuid = copy.GUID;
 
-                libComm.InsertInLibrary(catalog, (IDocumentComm)copy, false, InsertIntoLibraryAction.InsertOrFail, Context);
+                libComm.InsertInLibrary(catalog, copy, false, InsertIntoLibraryAction.InsertOrFail, Context);
             }
             else if (selectionInLibrary)
             {
@@ -246,7 +246,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 IGeometryComm copy = (IGeometryComm)m_object.Duplicate(m_object.Name);
                 addedGuid = copy.GUID;
 
-                libComm.InsertInLibrary(catalog, (IDocumentComm)copy, false, InsertIntoLibraryAction.InsertOrFail, Context);
+                libComm.InsertInLibrary(catalog, copy, false, InsertIntoLibraryAction.InsertOrFail, Context);
             }
             else
             {
@@ -272,7 +272,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
                 // Here the selection itself is inserted, so addedGuid stays m_object.GUID for the
                 // check after Publish.
-                libComm.InsertInLibrary(catalog, (IDocumentComm)m_object, false, InsertIntoLibraryAction.InsertOrFail, Context);
+                libComm.InsertInLibrary(catalog, m_object, false, InsertIntoLibraryAction.InsertOrFail, Context);
 
                 // The selection is replaced in the scene by the copy.
                 GeometryDocument.RemoveObject(m_object, Context);

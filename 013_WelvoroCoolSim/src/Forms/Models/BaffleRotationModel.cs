@@ -54,7 +54,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         // The cast throws if Data is not a string-to-object dictionary; the catch
                         // below reports it through the message library rather than letting it
                         // escape.
-                        updateRotationAngle((Dictionary<string, object>)args.Data);
+                        updateRotationAngle(args.Data);
 
                         break;
                     case "ResetData":

@@ -49,10 +49,10 @@ namespace Welvoro.CoolSim.Forms.Models
             switch (args.CommandName)
             {
 				case "UpdateSelection":
-					updateSelection((Dictionary<string, object>)args.Data);
+					updateSelection(args.Data);
 					break;
 				case "GroupSelected":
-					groupSelected((Dictionary<string, object>)args.Data);
+					groupSelected(args.Data);
 					break;
 				case "OpenEditor":
 					openEditor(args);
@@ -112,14 +112,14 @@ namespace Welvoro.CoolSim.Forms.Models
 
 		private void openEditor(CommandEventArgs args)
 		{
-			Dictionary<string, object> data = (Dictionary<string, object>)args.Data;
+			Dictionary<string, object> data = args.Data;
 			if( data.ContainsKey("SelectedObjectName") && data["SelectedObjectName"] is string)
             {
 			    // The indexer throws if the name was not gathered by populateSelectionData.
 			    string guid = m_nameGuid[(string)data["SelectedObjectName"]];
                 var currentRootDocument = Context.CurrentRootDocument;
 				var graphicsDocument = (IGeometryDocument)currentRootDocument;
-				var geometryComm = ((ICommBase)currentRootDocument).FindObject<IGeometryComm>(guid, Context);
+				var geometryComm = currentRootDocument.FindObject<IGeometryComm>(guid, Context);
                 // Groups open the group editor; every other geometry object opens the graphics
                 // engine's own editor.
                 if(geometryComm != null && geometryComm is not GeometryGroup)
@@ -130,9 +130,9 @@ namespace Welvoro.CoolSim.Forms.Models
 					var editGroupCommand = new EditGroupCommand()
 					{
 						Name = "Edit Group",
-						ForObjectType = ((ICommBase)geometryComm).FullType,
-						DataPath = ((IGuidComm)geometryComm).GUID,
-						TargetPaths = ((IGuidComm)geometryComm).GUID
+						ForObjectType = geometryComm.FullType,
+						DataPath = geometryComm.GUID,
+						TargetPaths = geometryComm.GUID
 					};
 
 					editGroupCommand.Run(null, args);
@@ -143,14 +143,14 @@ namespace Welvoro.CoolSim.Forms.Models
 		}
 		private void hideObject(CommandEventArgs args)
 		{
-			Dictionary<string, object> data = (Dictionary<string, object>)args.Data;
+			Dictionary<string, object> data = args.Data;
 			if (data.ContainsKey("SelectedObjectName") && data["SelectedObjectName"] is string)
 			{
 				string guid = m_nameGuid[(string)data["SelectedObjectName"]];
-				IGeometryComm existingObj = ((ICommBase)Context.CurrentRootDocument).FindObject<IGeometryComm>(guid, Context);
+				IGeometryComm existingObj = Context.CurrentRootDocument.FindObject<IGeometryComm>(guid, Context);
 				var hideCmd = new HideSelectedObjectCommand()
 				{
-					ForObjectType = ((ICommBase)existingObj).Type,
+					ForObjectType = existingObj.Type,
 					DataPath = guid,
 				};
 
@@ -159,14 +159,14 @@ namespace Welvoro.CoolSim.Forms.Models
 	    }
         private void nearlyHideObject(CommandEventArgs args)
         {
-			Dictionary<string, object> data = (Dictionary<string, object>)args.Data;
+			Dictionary<string, object> data = args.Data;
 			if (data.ContainsKey("SelectedObjectName") && data["SelectedObjectName"] is string)
 			{
 				string guid = m_nameGuid[(string)data["SelectedObjectName"]];
-				IGeometryComm existingObj = ((ICommBase)Context.CurrentRootDocument).FindObject<IGeometryComm>(guid, Context);
+				IGeometryComm existingObj = Context.CurrentRootDocument.FindObject<IGeometryComm>(guid, Context);
 				var hideCmd = new NearelyHideSelectedObjects()
 				{
-					ForObjectType = ((ICommBase)existingObj).Type,
+					ForObjectType = existingObj.Type,
 					DataPath = guid,
 				};
 
@@ -175,14 +175,14 @@ namespace Welvoro.CoolSim.Forms.Models
 		}
         private void showObject(CommandEventArgs args)
         {
-			Dictionary<string, object> data = (Dictionary<string, object>)args.Data;
+			Dictionary<string, object> data = args.Data;
 			if (data.ContainsKey("SelectedObjectName") && data["SelectedObjectName"] is string)
 			{
 				string guid = m_nameGuid[(string)data["SelectedObjectName"]];
-				IGeometryComm existingObj = ((ICommBase)Context.CurrentRootDocument).FindObject<IGeometryComm>(guid, Context);
+				IGeometryComm existingObj = Context.CurrentRootDocument.FindObject<IGeometryComm>(guid, Context);
 				var showCmd = new ShowIndividualObjectCommand()
 				{
-					ForObjectType = ((ICommBase)existingObj).Type,
+					ForObjectType = existingObj.Type,
 					DataPath = guid,
 				};
 
@@ -194,7 +194,7 @@ namespace Welvoro.CoolSim.Forms.Models
 		{
 			if (m_graphicsViewPort != null && m_nameGuid.ContainsKey(name))
 			{
-				var geomObj = ((ICommBase)(GeometryDocument)).FindObject<ICommBase>(m_nameGuid[name], Context) as IGeometryComm;
+				var geomObj = GeometryDocument.FindObject<ICommBase>(m_nameGuid[name], Context) as IGeometryComm;
 				// Containers are routed to the multiple-selection path so their members are
 				// selected together instead of the container alone.
 				if(geomObj is IGeometryGroup || geomObj is RackRow || geomObj is TileRow || geomObj is NewDuct)
@@ -221,7 +221,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			var geomCommList = new List<IGeometryComm>();
 			foreach (string name in selectionNames)
 			{
-				ICommBase? baseObject = ((ICommBase)(GeometryDocument)).FindObject<ICommBase>(m_nameGuid[name], Context);
+				ICommBase? baseObject = GeometryDocument.FindObject<ICommBase>(m_nameGuid[name], Context);
 				if (baseObject is IGeometryComm)
 				{
 				  IGeometryComm geomObj = baseObject as IGeometryComm;
@@ -344,7 +344,7 @@ namespace Welvoro.CoolSim.Forms.Models
             HashSet <string> groupMembers = new HashSet <string> ();
 			foreach (IGeometryGroup subGroup in geometryGroup.GetAllItems())
 			{
-				IGeometryComm childObject = ((ICommBase)(rootDocument)).FindObject<IGeometryComm>(subGroup.DataPath.Value, Context);
+				IGeometryComm childObject = rootDocument.FindObject<IGeometryComm>(subGroup.DataPath.Value, Context);
 				if (childObject != null)
 				{
 					// Members are shown by their owning row or root duct, so a rack becomes its
@@ -391,7 +391,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			}
 			if (!m_nameGuid.ContainsKey(name))
 			{
-				m_nameGuid.Add(name, ((IGuidComm)(geomObj)).GUID);
+				m_nameGuid.Add(name, geomObj.GUID);
 			}
 		}
 
@@ -401,7 +401,7 @@ namespace Welvoro.CoolSim.Forms.Models
 		/// </summary>
 		private void addObjectToSelectionData(string guid)
         {
-			ICommBase? tempBaseObject = ((ICommBase)(GeometryDocument)).FindObject<ICommBase>(guid, Context);
+			ICommBase? tempBaseObject = GeometryDocument.FindObject<ICommBase>(guid, Context);
 			if (!(tempBaseObject is IGeometryComm))
 				return;
 			IGeometryComm geomObj = (IGeometryComm)(tempBaseObject);

@@ -80,43 +80,43 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "UpdateName":
-                        this.updateName((Dictionary<string, object>)args.Data);
+                        this.updateName(args.Data);
                         break;
 
                     case "UpdateChillerType":
-                        this.updateChillerType((Dictionary<string, object>)args.Data);
+                        this.updateChillerType(args.Data);
                         break;
 
                     case "UpdateCondensorType":
-                        this.updateCondensorType((Dictionary<string, object>)args.Data);
+                        this.updateCondensorType(args.Data);
                         break;
 
                     case "UpdateChillerWaterResetType":
-                        this.updateChillerWaterResetType((Dictionary<string, object>)args.Data);
+                        this.updateChillerWaterResetType(args.Data);
                         break;
 
                     case "UpdateWaterTempUnit":
-                        this.updateWaterTempUnit((Dictionary<string, object>)args.Data);
+                        this.updateWaterTempUnit(args.Data);
                         break;
 
                     case "UpdateCondensorWaterSupplyTempUnit":
-                        this.updateCondensorWaterSupplyTempUnit((Dictionary<string, object>)args.Data);
+                        this.updateCondensorWaterSupplyTempUnit(args.Data);
                         break;
 
                     case "UpdateChillerWaterDeltaTUnit":
-                        this.updateChillerWaterDeltaTUnit((Dictionary<string, object>)args.Data);
+                        this.updateChillerWaterDeltaTUnit(args.Data);
                         break;
 
                     case "UpdateRatedCapacityUnit":
-                        this.updateRatedCapacityUnit((Dictionary<string, object>)args.Data);
+                        this.updateRatedCapacityUnit(args.Data);
                         break;
 
                     case "UpdateData":
-                        this.updateData((Dictionary<string, object>)args.Data);
+                        this.updateData(args.Data);
                         break;
 
                     case "RestoreData":
-                        this.restoreData((Dictionary<string, object>)args.Data);
+                        this.restoreData(args.Data);
                         break;
 
                     default:

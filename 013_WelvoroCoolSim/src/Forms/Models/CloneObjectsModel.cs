@@ -139,7 +139,7 @@ namespace Welvoro.CoolSim.Forms.Models
       HashSet<IGeometryComm> standing = new HashSet<IGeometryComm>();
 
       foreach (String typeName in (RoomObjects + "," + FloorObjects).Split(','))
-        foreach (ICommBase cb in ((ContainerComm)CoolSimDocument).GetCommChildrenByType(typeName, true))
+        foreach (ICommBase cb in CoolSimDocument.GetCommChildrenByType(typeName, true))
         {
           IGeometryComm geom = cb as IGeometryComm;
           if ((geom != null) && geom.IsGeometryActive)

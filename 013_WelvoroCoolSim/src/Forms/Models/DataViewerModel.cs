@@ -61,7 +61,7 @@ namespace Welvoro.CoolSim.Forms.Models
 		{
 			// Commands that send no data get an empty dictionary. Even so, commands that read keys
 			// still need those keys to be there.
-			var data = (Dictionary<string, object>)args.Data ?? new Dictionary<string, object>();
+			var data = args.Data ?? new Dictionary<string, object>();
 			switch (args.CommandName)
 			{
 				case "SetCells":
@@ -230,7 +230,7 @@ namespace Welvoro.CoolSim.Forms.Models
 				case "GRILL":
 					// Only children whose Type is exactly "Grill" are used, because a search by
 					// type may also return other objects.
-					buildOpenings(sheet, members, "Grilles", ((ContainerComm)CoolSimDocument).GetCommChildrenByType("Grill", true).Where(c => c.Type == "Grill"));
+					buildOpenings(sheet, members, "Grilles", CoolSimDocument.GetCommChildrenByType("Grill", true).Where(c => c.Type == "Grill"));
 					break;
 				case "CABLE":
 					var cables = CableSortContainer.GetInstance();
@@ -238,12 +238,12 @@ namespace Welvoro.CoolSim.Forms.Models
 					// is read, so that rows follow the ordering list but cover what is in the
 					// model.
 					DetailsRules.SyncOrder(cables.CutOutList,
-						((CableContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("CableContainer", true)[0]).OfType<Cutout>().ToList(),
+						((CableContainer)CoolSimDocument.GetCommChildrenByType("CableContainer", true)[0]).OfType<Cutout>().ToList(),
 						c => c.Name);
 					buildOpenings(sheet, members, "Cable cutouts", cables.CutOutList);
 					break;
 				case "DIFFUSER":
-					buildOpenings(sheet, members, "Diffusers", ((ContainerComm)CoolSimDocument).GetCommChildrenByType("DiffuserContainer", true).OfType<IContainerComm>().SelectMany(c => c.OfType<Diffuser>()));
+					buildOpenings(sheet, members, "Diffusers", CoolSimDocument.GetCommChildrenByType("DiffuserContainer", true).OfType<IContainerComm>().SelectMany(c => c.OfType<Diffuser>()));
 					break;
 				case "VelocityIO":
 					buildVelocityIOs(sheet, members);
@@ -282,7 +282,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			sheet.Heading = "Cooling units";
 			sheet.Intro = EditIntro + " A dash means the value is not used by how that unit is set; point at it to see why.";
 			var cracs = CracSortContainer.GetInstance();
-			DetailsRules.SyncOrder(cracs.ItemList, ((CracContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("CracContainer", true)[0]).OfType<Crac>().ToList(), c => c.Name);
+			DetailsRules.SyncOrder(cracs.ItemList, ((CracContainer)CoolSimDocument.GetCommChildrenByType("CracContainer", true)[0]).OfType<Crac>().ToList(), c => c.Name);
 			bool runsOn = parameterVariationOn();
 
 			sheet.Columns.Add(text("Method", "Cooling set by"));
@@ -344,7 +344,7 @@ namespace Welvoro.CoolSim.Forms.Models
 		{
 			sheet.Heading = "Supplemental coolers";
 			sheet.Intro = EditIntro + " A dash means the value is not used by how that cooler is set; point at it to see why.";
-			var coolers = ((SupplementalCoolingContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("SupplementalCoolingContainer", true)[0])
+			var coolers = ((SupplementalCoolingContainer)CoolSimDocument.GetCommChildrenByType("SupplementalCoolingContainer", true)[0])
 			    .OfType<SupplementalCooler>().ToList();
 			// The drop column takes its quantity from the first cooler that has one of its own. It
 			// falls back to the blanket relative temperature quantity.
@@ -388,7 +388,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			sheet.Intro = EditIntro + " Airflow per rack follows from the heat, the share of it going to liquid cooling and the expected rise.";
 			sheet.LinkLabel = "Open in Rack Builder";
 			var rows = RackSortContainer.GetInstance();
-			DetailsRules.SyncOrder(rows.ItemList, ((RackRowContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("RackRowContainer", true)[0]).OfType<RackRow>().ToList(), r => r.Name);
+			DetailsRules.SyncOrder(rows.ItemList, ((RackRowContainer)CoolSimDocument.GetCommChildrenByType("RackRowContainer", true)[0]).OfType<RackRow>().ToList(), r => r.Name);
 
 			sheet.Columns.Add(count("Racks", "Racks"));
 			sheet.Columns.Add(floored(number("Heat", "Heat per rack", m_quantityCostant.Power), 1, 1));
@@ -434,7 +434,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			sheet.Intro = EditIntro + " Airflow follows from the heat and the temperature rise.";
 			var container = HDUSortContainer.GetInstance();
 			DetailsRules.SyncOrder(container.PDUList,
-				((ContainerComm)CoolSimDocument).GetCommChildrenByType("PDU", true).Where(c => c.Type == "PDU").OfType<PDU>().ToList(),
+				CoolSimDocument.GetCommChildrenByType("PDU", true).Where(c => c.Type == "PDU").OfType<PDU>().ToList(),
 				p => p.Name);
 			sheet.Columns.Add(floored(number("Heat", "Heat", m_quantityCostant.Power), 1, 1));
 			var rise = number("Rise", "Temperature rise", m_quantityCostant.RelativeTemperature);
@@ -460,7 +460,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			sheet.Intro = EditIntro + " A row whose tiles are set one by one opens in its own editor.";
 			sheet.LinkLabel = "Edit tile row";
 			var rows = TileSortContainer.GetInstance();
-			DetailsRules.SyncOrder(rows.TileList, ((TileRowContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("TileRowContainer", true)[0]).OfType<TileRow>().ToList(), t => t.Name);
+			DetailsRules.SyncOrder(rows.TileList, ((TileRowContainer)CoolSimDocument.GetCommChildrenByType("TileRowContainer", true)[0]).OfType<TileRow>().ToList(), t => t.Name);
 
 			sheet.Columns.Add(count("Tiles", "Tiles"));
 			sheet.Columns.Add(percent("Open", "Open area per tile"));
@@ -489,7 +489,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			sheet.Heading = "Baffles";
 			sheet.Intro = EditIntro;
 			var baffles = BaffleSortContainer.GetInstance();
-			DetailsRules.SyncOrder(baffles.baffleList, ((BaffleContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("BaffleContainer", true)[0]).OfType<Baffle>().ToList(), b => b.Name);
+			DetailsRules.SyncOrder(baffles.baffleList, ((BaffleContainer)CoolSimDocument.GetCommChildrenByType("BaffleContainer", true)[0]).OfType<Baffle>().ToList(), b => b.Name);
 			sheet.Columns.Add(text("Flow", "Lets air through"));
 			sheet.Columns.Add(percent("Open", "Open area"));
 			foreach (var baffle in baffles.baffleList.Where(b => inGroup(b, members)))
@@ -529,7 +529,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			sheet.Heading = "Air inlets and outlets";
 			sheet.Intro = EditIntro;
 			var container = VelContainer.GetInstance();
-			DetailsRules.SyncOrder(container.velocityIOList, ((VelocityIOContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("VelocityIOContainer", true)[0]).OfType<VelocityIO>().ToList(), v => v.Name);
+			DetailsRules.SyncOrder(container.velocityIOList, ((VelocityIOContainer)CoolSimDocument.GetCommChildrenByType("VelocityIOContainer", true)[0]).OfType<VelocityIO>().ToList(), v => v.Name);
 			sheet.Columns.Add(number("Airflow", "Airflow", m_quantityCostant.VolumeFlowRate));
 			sheet.Columns.Add(number("Temperature", "Air temperature", m_quantityCostant.Temperature));
 			foreach (var io in container.velocityIOList.Where(v => inGroup(v, members)))
@@ -812,7 +812,7 @@ namespace Welvoro.CoolSim.Forms.Models
 		{
 			var members = new HashSet<string>();
 			foreach (IGeometryGroup item in m_group.GetAllItems())
-				if (((ICommBase)Context.CurrentRootDocument).FindObject<ICommBase>(item.DataPath.Value, Context) is IGuidComm guid)
+				if (Context.CurrentRootDocument.FindObject<ICommBase>(item.DataPath.Value, Context) is IGuidComm guid)
 					members.Add(guid.GUID);
 			return members;
 		}
@@ -827,7 +827,7 @@ namespace Welvoro.CoolSim.Forms.Models
 				if (here is IGuidComm guid && members.Contains(guid.GUID))
 					return true;
 			// A rack row under a group that holds its racks, and a tile row under one that holds its tiles.
-			var group = comm is RackRow rackRow ? (IEnumerable<ICommBase>)rackRow.Racks
+			var group = comm is RackRow rackRow ? rackRow.Racks
 			    : comm is TileRow tileRow ? tileRow.Tiles
 			    : Enumerable.Empty<ICommBase>();
 			return group.Any(p => p is IGuidComm child && members.Contains(child.GUID));
@@ -913,7 +913,7 @@ namespace Welvoro.CoolSim.Forms.Models
 				yield break;
 			foreach (ICommBase sibling in comm.Parent)
 			{
-				if ((object)sibling == comm)
+				if (sibling == comm)
 					continue;
 				var pending = sibling is IGuidComm guid ? m_changes.Get(guid.GUID, "Name") : null;
 				yield return pending != null ? pending.Text : sibling.Name;
@@ -1080,7 +1080,7 @@ namespace Welvoro.CoolSim.Forms.Models
 					// Every rack in the row is selected first, so that Rack Builder opens with
 					// them already selected.
 					foreach (var rack in geometry.GetGeometryChildren<IGeometryComm>(Context))
-						Context.CurrentApplication.AppSpec.SelectObject(((IGuidComm)rack).GUID, Context);
+						Context.CurrentApplication.AppSpec.SelectObject(rack.GUID, Context);
 					new Welvoro.CoolSim.Forms.RackBuilder(Context).Load();
 				}
 				else if (geometry is TileRow)
@@ -1181,7 +1181,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			hiperLinkedCells = new Dictionary<int, int>();
 			disableColumns = new List<string>();
 			var cracs = CracSortContainer.GetInstance();
-			var container = (CracContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("CracContainer", true)[0];
+			var container = (CracContainer)CoolSimDocument.GetCommChildrenByType("CracContainer", true)[0];
 			try
 			{
 				// The ordering list is walked backwards so that RemoveAt does not shift entries
@@ -1191,7 +1191,7 @@ namespace Welvoro.CoolSim.Forms.Models
 				for (var i = cracs.Count - 1; i >= 0; i--)
 				{
 					var crac = cracs[i];
-					if (!((ContainerComm)container).Contains(crac.Name))
+					if (!container.Contains(crac.Name))
 						cracs.ItemList.RemoveAt(i);
 				}
 				foreach (Crac crac in (DocumentComm)container)
@@ -1226,7 +1226,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			dataTable.Columns.Add(m_headerconstants.CRACVFDDataHeader).Caption = "VFD Data";
 			dataTable.Columns.Add("GUID");
 			// When the container is empty, only the headers are returned.
-			if (((ContainerComm)container).Count == 0)
+			if (container.Count == 0)
 				return;
 			foreach (var crac in cracs.ItemList)
 			{
@@ -1281,7 +1281,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			var cracs = new List<ICommBase>();
 			foreach (IGeometryGroup item in group.GetAllItems())
 			{
-				var comm = ((ICommBase)Context.CurrentRootDocument).FindObject<ICommBase>(item.DataPath.Value, Context);
+				var comm = Context.CurrentRootDocument.FindObject<ICommBase>(item.DataPath.Value, Context);
 				if (comm is IGeometryComm && comm.ObjectType == "Crac")
 					cracs.Add(comm);
 			}
@@ -1343,13 +1343,13 @@ namespace Welvoro.CoolSim.Forms.Models
 			hiperLinkedCells = new Dictionary<int, int>();
 			disableColumns = new List<string>();
 			var rows = RackSortContainer.GetInstance();
-			var container = (RackRowContainer)((ContainerComm)CoolSimDocument).GetCommChildrenByType("RackRowContainer", true)[0];
+			var container = (RackRowContainer)CoolSimDocument.GetCommChildrenByType("RackRowContainer", true)[0];
 			try
 			{
 				for (var i = rows.Count - 1; i >= 0; i--)
 				{
 					var rackRow = rows[i];
-					if (!((ContainerComm)container).Contains(rackRow.Name))
+					if (!container.Contains(rackRow.Name))
 						rows.ItemList.RemoveAt(i);
 				}
 				foreach (RackRow rackRow in (DocumentComm)container)
@@ -1424,7 +1424,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			var racks = new List<ICommBase>();
 			foreach (IGeometryGroup item in group.GetAllItems())
 			{
-				var comm = ((ICommBase)Context.CurrentRootDocument).FindObject<ICommBase>(item.DataPath.Value, Context);
+				var comm = Context.CurrentRootDocument.FindObject<ICommBase>(item.DataPath.Value, Context);
 				if (comm is IGeometryComm && comm.ObjectType == "Rack")
 					racks.Add(comm);
 			}
@@ -1437,7 +1437,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			{
 				if (rack == null)
 					continue;
-				var rackRow = ((GeometryComm)rack).GetGeometryParent(Context) as RackRow;
+				var rackRow = rack.GetGeometryParent(Context) as RackRow;
 				if (!rows.Contains(rackRow) && rackRow != null)
 					rows.Add(rackRow);
 			}
@@ -1484,7 +1484,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			hiperLinkedCells = new Dictionary<int, int>();
 			disableColumns = new List<string>();
 			var container = HDUSortContainer.GetInstance();
-			var found = ((ContainerComm)CoolSimDocument).GetCommChildrenByType("PDU", true);
+			var found = CoolSimDocument.GetCommChildrenByType("PDU", true);
 			if (found == null)
 				throw new Exception("No PDU Container Found!!");
 			var pdus = new List<PDU>();
@@ -1545,7 +1545,7 @@ namespace Welvoro.CoolSim.Forms.Models
 			var pdus = new List<ICommBase>();
 			foreach (IGeometryGroup item in group.GetAllItems())
 			{
-				var comm = ((ICommBase)Context.CurrentRootDocument).FindObject<ICommBase>(item.DataPath.Value, Context);
+				var comm = Context.CurrentRootDocument.FindObject<ICommBase>(item.DataPath.Value, Context);
 				if (comm is IGeometryComm && comm.ObjectType == "PDU")
 					pdus.Add(comm);
 			}

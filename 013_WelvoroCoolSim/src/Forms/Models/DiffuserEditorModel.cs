@@ -45,31 +45,31 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             // Every command reads args.Data as a Dictionary<string, object>; other
                             // data ends in the catch with an invalid cast.
-                            m_ductManager.UpdateObjectPosition((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateObjectPosition(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateSize":
                         {
-                            m_ductManager.UpdateObjectSize((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateObjectSize(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "RenameObject":
                         {
-                            m_ductManager.RenameObject((Dictionary<string, object>)args.Data);
+                            m_ductManager.RenameObject(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateUnit":
                         {
-                            m_ductManager.UpdateUnits((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateUnits(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdatePercentageOpening":
                         {
-                            m_ductManager.UpdateDiffuserPercentageOpening((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateDiffuserPercentageOpening(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
@@ -77,12 +77,12 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             // Apply and Restore do not fire ReloadData, unlike the editing
                             // commands.
-                            m_ductManager.ApplyModifications((Dictionary<string, object>)args.Data);
+                            m_ductManager.ApplyModifications(args.Data);
                             break;
                         }
                     case "RestoreDuctSystem":
                         {
-                            m_ductManager.RestoreSystem((Dictionary<string, object>)args.Data);
+                            m_ductManager.RestoreSystem(args.Data);
                             break;
                         }
                 }

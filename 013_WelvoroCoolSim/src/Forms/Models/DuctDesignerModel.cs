@@ -43,31 +43,31 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             // Every command reads args.Data as a Dictionary<string, object>; other
                             // data ends in the catch with an invalid cast.
-                            m_ductManager.UpdateObjectPosition((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateObjectPosition(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateSize":
                         {
-                            m_ductManager.UpdateObjectSize((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateObjectSize(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateAxis":
                         {
-                            m_ductManager.UpdateObjectAxis((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateObjectAxis(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "AddDuct":
                         {
-                            m_ductManager.AddDuct((Dictionary<string, object>)args.Data);
+                            m_ductManager.AddDuct(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "AddDiffuser":
                         {
-                            m_ductManager.AddDiffuser((Dictionary<string, object>)args.Data);
+                            m_ductManager.AddDiffuser(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
@@ -75,44 +75,44 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             // This one command method name is lowercase on the manager; the
                             // command string is not.
-                            m_ductManager.objectSelected((Dictionary<string, object>)args.Data);
+                            m_ductManager.objectSelected(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateSubDuctLengthDirection":
                         {
-                            m_ductManager.UpdateSubDuctLengthDirection((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateSubDuctLengthDirection(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "RenameObject":
                         {
-                            m_ductManager.RenameObject((Dictionary<string, object>)args.Data);
+                            m_ductManager.RenameObject(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "RemoveObject":
                         {
-                            m_ductManager.RemoveObject((Dictionary<string, object>)args.Data);
+                            m_ductManager.RemoveObject(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateLockState":
                         {
-                            m_ductManager.UpdateSubDuctLockState((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateSubDuctLockState(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
 
                     case "ExtendToNextObject":
                         {
-                            m_ductManager.ExtendToNextObject((Dictionary<string, object>)args.Data);
+                            m_ductManager.ExtendToNextObject(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateConnectedState":
                         {
-                            m_ductManager.UpdateSubDuctConnectedState((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateSubDuctConnectedState(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
@@ -120,23 +120,23 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             // Apply and Restore do not fire ReloadData, unlike the editing
                             // commands.
-                            m_ductManager.ApplyModifications((Dictionary<string, object>)args.Data);
+                            m_ductManager.ApplyModifications(args.Data);
                             break;
                         }
                     case "RestoreDuctSystem":
                         {
-                            m_ductManager.RestoreSystem((Dictionary<string, object>)args.Data);
+                            m_ductManager.RestoreSystem(args.Data);
                             break;
                         }
                     case "UpdatePercentageOpening":
                         {
-                            m_ductManager.UpdateDiffuserPercentageOpening((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateDiffuserPercentageOpening(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateUnit":
                         {
-                            m_ductManager.UpdateUnits((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateUnits(args.Data);
                             fireReloadDataEvent();
                             break;
                         }

@@ -45,49 +45,49 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             // Every command reads args.Data as a Dictionary<string, object>; other
                             // data ends in the catch with an invalid cast.
-                            m_ductManager.UpdateObjectPosition((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateObjectPosition(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateSize":
                         {
-                            m_ductManager.UpdateObjectSize((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateObjectSize(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateSubDuctLengthDirection":
                         {
-                            m_ductManager.UpdateSubDuctLengthDirection((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateSubDuctLengthDirection(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "RenameObject":
                         {
-                            m_ductManager.RenameObject((Dictionary<string, object>)args.Data);
+                            m_ductManager.RenameObject(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateLockState":
                         {
-                            m_ductManager.UpdateSubDuctLockState((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateSubDuctLockState(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "ExtendToNextObject":
                         {
-                            m_ductManager.ExtendToNextObject((Dictionary<string, object>)args.Data);
+                            m_ductManager.ExtendToNextObject(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateConnectedState":
                         {
-                            m_ductManager.UpdateSubDuctConnectedState((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateSubDuctConnectedState(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
                     case "UpdateUnit":
                         {
-                            m_ductManager.UpdateUnits((Dictionary<string, object>)args.Data);
+                            m_ductManager.UpdateUnits(args.Data);
                             fireReloadDataEvent();
                             break;
                         }
@@ -95,12 +95,12 @@ namespace Welvoro.CoolSim.Forms.Models
                         {
                             // Apply and Restore do not fire ReloadData, unlike the editing
                             // commands.
-                            m_ductManager.ApplyModifications((Dictionary<string, object>)args.Data);
+                            m_ductManager.ApplyModifications(args.Data);
                             break;
                         }
                     case "RestoreDuctSystem":
                         {
-                            m_ductManager.RestoreSystem((Dictionary<string, object>)args.Data);
+                            m_ductManager.RestoreSystem(args.Data);
                             break;
                         }
                 }

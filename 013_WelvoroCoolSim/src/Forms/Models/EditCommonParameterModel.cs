@@ -43,7 +43,7 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 if (args.CommandName == "ApplyData")
                 {
-                    applyData((Dictionary<string, object>)args.Data);
+                    applyData(args.Data);
                 }
             }
             catch (Exception ex)

@@ -87,15 +87,15 @@ namespace Welvoro.CoolSim.Forms.Models
                 // Unknown command names are ignored. Any exception from a handler, including a bad
                 // cast of args.Data, is reported through the Messages service and not rethrown.
                 if (args.CommandName == "UpdateRowCount")
-                    this.updateRowCount((Dictionary<string, object>)args.Data);
+                    this.updateRowCount(args.Data);
                 else if (args.CommandName == "UpdateData")
                     this.applyData();
                 else if (args.CommandName == "RestoreData")
                     this.restoreData();
                 else if(args.CommandName == "UpdatePressureJumpUnit")
-                  this.updatePressureJumpUnit((Dictionary<string, object>)args.Data);
+                  this.updatePressureJumpUnit(args.Data);
                 else if (args.CommandName == "UpdateFlowRateUnit")
-                    this.updateFlowRateUnit((Dictionary<string, object>)args.Data);		
+                    this.updateFlowRateUnit(args.Data);		
             }
             catch (Exception ex)
             {

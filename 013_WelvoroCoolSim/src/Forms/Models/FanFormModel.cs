@@ -78,13 +78,13 @@ namespace Welvoro.CoolSim.Forms.Models
             try
             {
                 if (args.CommandName == "UpdateRowCount")
-                    this.updateRowCount((Dictionary<string, object>)args.Data);
+                    this.updateRowCount(args.Data);
                 else if (args.CommandName == "UpdateData")
                     this.applyData();
                 else if (args.CommandName == "RestoreData")
                     this.restoreData();
                 else if (args.CommandName == "UpdateFanUnit")
-                  this.updateFanUnit((Dictionary<string, object>)args.Data);
+                  this.updateFanUnit(args.Data);
             }
             catch (Exception ex)
             {

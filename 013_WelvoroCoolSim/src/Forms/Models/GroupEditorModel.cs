@@ -124,19 +124,19 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 if (args.CommandName == "ApplyData")
                 {
-                    this.applyData((Dictionary<string, object>)args.Data);
+                    this.applyData(args.Data);
                 }
                 else if (args.CommandName == "UpdateUnit")
                 {
-                    this.updateUnit((Dictionary<string, object>)args.Data);
+                    this.updateUnit(args.Data);
                 }
                 else if (args.CommandName == "UpdateRotation")
                 {
-                    this.updateRotation((Dictionary<string, object>)args.Data);
+                    this.updateRotation(args.Data);
                 }
                 else if (args.CommandName == "EditComponent")
                 {
-                    this.editComponent((Dictionary<string, object>)args.Data);
+                    this.editComponent(args.Data);
                 }
             }
             catch (Exception ex)

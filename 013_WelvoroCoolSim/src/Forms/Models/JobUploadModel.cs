@@ -57,16 +57,16 @@ namespace Welvoro.CoolSim.Forms.Models
                     case "Solve":
                         // args.Data must be a Dictionary<string, object>; any other type makes the
                         // cast throw, and the catch below reports it.
-                        solve((Dictionary<string, object>)args.Data);
+                        solve(args.Data);
                         break;
                     case "PreSim":
-                        preSim((Dictionary<string, object>)args.Data);
+                        preSim(args.Data);
                         break;
                     case "Post":
-                        post((Dictionary<string, object>)args.Data);
+                        post(args.Data);
                         break;
                     case "UpdateStoreSimulationCheck":
-                        updateStoreSimualtionCheck((Dictionary<string, object>)args.Data);
+                        updateStoreSimualtionCheck(args.Data);
                         break;
                 }
             }

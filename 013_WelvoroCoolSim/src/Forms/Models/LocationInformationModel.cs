@@ -50,10 +50,10 @@ namespace Welvoro.CoolSim.Forms.Models
                     case "ApplyData":
                         // The view's data must be a string-keyed dictionary; another type throws
                         // and is reported as above.
-                        applyData((Dictionary<string, object>)args.Data);
+                        applyData(args.Data);
                         break;
                     case "UpdateCountry":
-                        updateCountry((Dictionary<string, object>)args.Data);
+                        updateCountry(args.Data);
                         break;
                     case "UpdateState":
                         updateState();

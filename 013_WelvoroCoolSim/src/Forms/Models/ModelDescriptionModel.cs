@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 if (args.CommandName == "UpdateInformation")
                 {
-                    updateInformation((Dictionary<string, object>)args.Data);
+                    updateInformation(args.Data);
                 }
             }
             catch (Exception ex)

@@ -45,7 +45,7 @@ namespace Welvoro.CoolSim.Forms.Models
             switch (cmdName)
             {
                 case "OpenEditor": openEditor(args); break;
-                case "UpdateSelection": updateSelection((Dictionary<string,object>)args.Data);break;
+                case "UpdateSelection": updateSelection(args.Data);break;
             }
         }
         public override void Load()
@@ -59,7 +59,7 @@ namespace Welvoro.CoolSim.Forms.Models
             m_categoryNames = new Dictionary<string, Dictionary<string, HashSet<string>>>();
             m_nameGuid = new Dictionary<string, string>();
 
-            Dictionary<string, List<IDocumentComm>> selectDict = ((IRootDocumentComm)GeometryDocument).GetSelections("Graphics", Context);
+            Dictionary<string, List<IDocumentComm>> selectDict = GeometryDocument.GetSelections("Graphics", Context);
             IContainerComm groupContainer = (IContainerComm)GeometryDocument.GetCommChildrenByType("GeometryGroupContainer", false)[0];
             List<IGeometryGroup> processedGroupsList = new List<IGeometryGroup>();
 
@@ -218,9 +218,9 @@ namespace Welvoro.CoolSim.Forms.Models
         {
             // The selected name arrives as a StringBuilder; any other type is ignored. The lookup
             // below throws if the name was not collected by the last load.
-            if (((Dictionary<string, object>)args.Data).ContainsKey("SelectedObjectName") && ((Dictionary<string, object>)args.Data)["SelectedObjectName"] is System.Text.StringBuilder)
+            if (args.Data.ContainsKey("SelectedObjectName") && args.Data["SelectedObjectName"] is System.Text.StringBuilder)
             {
-                string guid = m_nameGuid[((Dictionary<string, object>)args.Data)["SelectedObjectName"].ToString()];
+                string guid = m_nameGuid[args.Data["SelectedObjectName"].ToString()];
                 IRootDocumentComm rootDocument = Context.CurrentRootDocument;
                 IGeometryDocument geomDoc = (IGeometryDocument)rootDocument;
                 IGeometryComm geomObj = rootDocument.FindObject<IGeometryComm>(guid, Context);

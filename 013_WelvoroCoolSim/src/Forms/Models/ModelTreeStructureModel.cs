@@ -96,10 +96,10 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 case "RefreshModelTree": sendOutline(); break;
                 case "PollSelection":    pollSelection(); break;
-                case "SelectItems":      selectItems((List<string>)((Dictionary<string, object>)args.Data)["Ids"]); break;
-                case "OpenEditor":       openEditor((string)((Dictionary<string, object>)args.Data)["Id"], args); break;
-                case "SetVisibility":    setVisibility((List<string>)((Dictionary<string, object>)args.Data)["Ids"],
-                                             (OutlineVisibility)((Dictionary<string, object>)args.Data)["State"], args); break;
+                case "SelectItems":      selectItems((List<string>)args.Data["Ids"]); break;
+                case "OpenEditor":       openEditor((string)args.Data["Id"], args); break;
+                case "SetVisibility":    setVisibility((List<string>)args.Data["Ids"],
+                                             (OutlineVisibility)args.Data["State"], args); break;
             }
         }
 
@@ -112,7 +112,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 // The context's document and package are moved together so later lookups through
                 // Context target the same document as the outline.
                 Context.CurrentRootDocument = root;
-                Context.CurrentDocument = (IDocumentComm)root;
+                Context.CurrentDocument = root;
                 Context.CurrentPackage = Context.CurrentApplication.Session.CurrentContext.CurrentPackage;
             }
             return Context.CurrentRootDocument as IGeometryDocument;
@@ -331,7 +331,7 @@ namespace Welvoro.CoolSim.Forms.Models
             // An alpha at or below 0.3 counts as ghosted; the added 0.000001 lets a stored 0.3
             // that rounded slightly upward still match, so 0.3000004 is ghosted and 0.31 is
             // visible.
-            return ((AtomComm<double>)geom.Color.A).Value <= 0.3 + 0.000001 ? OutlineVisibility.Ghosted : OutlineVisibility.Visible;
+            return geom.Color.A.Value <= 0.3 + 0.000001 ? OutlineVisibility.Ghosted : OutlineVisibility.Visible;
         }
 
         private static OutlineVisibility visibilityOf(List<IGeometryComm> parts)

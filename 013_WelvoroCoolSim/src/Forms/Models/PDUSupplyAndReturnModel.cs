@@ -121,11 +121,11 @@ namespace Welvoro.CoolSim.Forms.Models
             {
                 if (args.CommandName == "UpdateRowCount")
                 {
-                    updateRowCount((Dictionary<string, object>)args.Data); 
+                    updateRowCount(args.Data); 
                 }
                 else if (args.CommandName == "AutoDistributeData")
                 {
-                    autoDistribute((Dictionary<string , object>)args.Data);
+                    autoDistribute(args.Data);
                 }
                 else if(args.CommandName == "UpdateData")
                 {
@@ -137,7 +137,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 }
                 else if(args.CommandName == "UpdateUnit")
                 {
-                    updateUnit((Dictionary<string , object>)args.Data);
+                    updateUnit(args.Data);
                 }
             }
             catch(Exception e)

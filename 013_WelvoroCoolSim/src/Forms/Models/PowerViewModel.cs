@@ -70,7 +70,7 @@ namespace Welvoro.CoolSim.Forms.Models
 					openEditor();
 					break;
 				case "ApplyRange":
-					applyRange((Dictionary<string, object>)args.Data);
+					applyRange(args.Data);
 					break;
 				case "TurnOff":
 					m_container.HeatBasedViewRackColorON = false;
@@ -268,7 +268,7 @@ namespace Welvoro.CoolSim.Forms.Models
 					{
 						row.InvalidateLocalChildGeometry(Context);
 						foreach (var rack in row.Racks.OfType<Rack>())
-							((GeometryComm)rack).InvalidateLocalChildGeometry(Context);
+							rack.InvalidateLocalChildGeometry(Context);
 						row.RefreshObject(Context);
 					}
 				}

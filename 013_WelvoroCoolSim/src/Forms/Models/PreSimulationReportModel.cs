@@ -55,10 +55,10 @@ namespace Welvoro.CoolSim.Forms.Models
             switch (args.CommandName)
             {
                 case "ExportFile":
-                    exportFile((Dictionary<string, object>)args.Data);
+                    exportFile(args.Data);
                     break;
                 case "EditComponent":
-                    editComponent((Dictionary<string, object>)args.Data);
+                    editComponent(args.Data);
                     break;
             }
         }

@@ -43,13 +43,13 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "UpdateName":
-                        updateName((Dictionary<string, object>)args.Data);
+                        updateName(args.Data);
                         break;
                     case "UpdateModellingMethod":
-                        updateModellingMethod((Dictionary<string, object>)args.Data);
+                        updateModellingMethod(args.Data);
                         break;
                     case "UpdateData":
-                        updateData((Dictionary<string, object>)args.Data);
+                        updateData(args.Data);
                         break;
                     case "CreateLines":
                         createLines();
@@ -211,7 +211,7 @@ namespace Welvoro.CoolSim.Forms.Models
         /// </summary>
         private void createLines()
         {
-            GeometryComm pump = (GeometryComm)m_pump;
+            GeometryComm pump = m_pump;
             CBTuple<DoubleTriple> pumpBounds = pump.GetBounds(Context);
             List<DoubleTriple> pumpPts = new List<DoubleTriple>();
             DoubleTriple pumpOutPt = default(DoubleTriple);

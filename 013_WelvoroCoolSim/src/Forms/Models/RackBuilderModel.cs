@@ -147,7 +147,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     setDirection(rack, server);
                     if (device.Kind != RackDeviceKind.Server || device.Color == 0)
                     {
-                        device.Color = ((ColorComm)CoolSimColors.Instance[device.Kind == RackDeviceKind.Server ? "Rack Server" : device.Kind == RackDeviceKind.Blank ? "Rack Blank" : "Rack Gap"]).GetAsSystemColor().ToArgb();
+                        device.Color = CoolSimColors.Instance[device.Kind == RackDeviceKind.Server ? "Rack Server" : device.Kind == RackDeviceKind.Blank ? "Rack Blank" : "Rack Gap"].GetAsSystemColor().ToArgb();
                     }
                     if (device.Kind != RackDeviceKind.Server && string.IsNullOrEmpty(device.Name))
                     {

@@ -92,7 +92,7 @@ namespace Welvoro.CoolSim.Forms.Models
         public RoomEditorModel(ICommContext context) : base(context)
         {
             this.m_room = ((CoolSimDoc)(object)context.CurrentRootDocument).GetRoom();
-            this.temp = (ExternalFlowUtils)this.m_room.ExternalFLow;
+            this.temp = this.m_room.ExternalFLow;
         }
 
         /// <summary>
@@ -107,62 +107,62 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "UpdateEngine":
-                        this.updateEngine((Dictionary<string, object>)args.Data);
+                        this.updateEngine(args.Data);
                         break;
 
                     case "LoadExternalFlow":
-                        this.loadExternalFlow((Dictionary<string, object>)args.Data);
+                        this.loadExternalFlow(args.Data);
                         break;
 
                     case "LoadTileLeakage":
-                        this.loadTileLeakage((Dictionary<string, object>)args.Data);
+                        this.loadTileLeakage(args.Data);
                         break;
 
                     case "LoadCeilingLeakage":
-                        this.loadCeilingLeakage((Dictionary<string, object>)args.Data);
+                        this.loadCeilingLeakage(args.Data);
                         break;
 
                     case "UpdateData":
-                        this.updateData((Dictionary<string, object>)args.Data);
+                        this.updateData(args.Data);
                         break;
                     case "ReloadDimX":
-                        this.reloadDimX((Dictionary<string, object>)args.Data);
+                        this.reloadDimX(args.Data);
                         break;
                     case "ReloadDimZ":
-                        this.reloadDimZ((Dictionary<string, object>)args.Data);
+                        this.reloadDimZ(args.Data);
                         break;
                     case "ReloadDimY":
-                        this.reloadDimY((Dictionary<string, object>)args.Data);
+                        this.reloadDimY(args.Data);
                         break;
                     case "ReloadSupplyPlenumHeight":
-                        this.reloadSupplyPlenumHeight((Dictionary<string, object>)args.Data);
+                        this.reloadSupplyPlenumHeight(args.Data);
                         break;
                     case "ReloadCeilingHeight":
-                        this.reloadCeilingHeight((Dictionary<string, object>)args.Data);
+                        this.reloadCeilingHeight(args.Data);
                         break;
                     case "ReloadTotalHeight":
-                        this.reloadTotalHeight((Dictionary<string, object>)args.Data);
+                        this.reloadTotalHeight(args.Data);
                         break;
                     case "ReloadTileOffsetX":
-                        this.reloadTileOffsetX((Dictionary<string, object>)args.Data);
+                        this.reloadTileOffsetX(args.Data);
                         break;
                     case "ReloadTileOffsetZ":
-                        this.reloadTileOffsetZ((Dictionary<string, object>)args.Data);
+                        this.reloadTileOffsetZ(args.Data);
                         break;
                     case "ReloadAltitudeFromSeaLevel":
-                        this.reloadAltitudeFromSeaLevel((Dictionary<string, object>)args.Data);
+                        this.reloadAltitudeFromSeaLevel(args.Data);
                         break;
                     case "ReloadAdjacentRoomTemperature":
-                        this.reloadAdjacentRoomTemperature((Dictionary<string, object>)args.Data);
+                        this.reloadAdjacentRoomTemperature(args.Data);
                         break;
                     case "ReloadDensity":
-                        this.reloadDensity((Dictionary<string, object>)args.Data);
+                        this.reloadDensity(args.Data);
                         break;
                     case "ReloadWallThermalResistance":
-                        this.reloadWallThermalResistance((Dictionary<string, object>)args.Data);
+                        this.reloadWallThermalResistance(args.Data);
                         break;
                     case "UpdateRoomName":
-                        this.updateRoomName((Dictionary<string, object>)args.Data);
+                        this.updateRoomName(args.Data);
                         break;
                 }
             }
@@ -243,42 +243,42 @@ namespace Welvoro.CoolSim.Forms.Models
             AxisLabelType zAxisLabelType = this.m_room.ZAxisLabelType;
             int fromStartNumberForZ = this.m_room.ZAxisLabelStartIndex;
             bool showFloorTiles = this.m_room.ShowFloorTiles.Value;
-            string name = ((CommBase)this.m_room).Name;
+            string name = this.m_room.Name;
             bool allWalls = m_room.AllWalls.Value;
             double adjacentRoomTemperatureValue = this.GetDisplayStringForUnits(this.m_room.WallTemperature.Value, "Temperature", this.getTemperatureUnitString(TemperatureUnit.K), preferredTemperatureUnit);
             double wallThermalResistance = this.m_room.WallThermalResistance.Value;
             Dictionary<string, object> dictionary = new Dictionary<string, object>();
-            dictionary.Add("RaisedFloor", (object)RaisedFloor);
-            dictionary.Add("SupplyPlenumHeight", (object)supplyPlenumDisplay);
-            dictionary.Add("ReturnPlenumHeight", (object)returnPlenumDisplay);
-            dictionary.Add("TotalHeight", (object)totalHeight);
-            dictionary.Add("IsExternalFlow", (object)isExternalFlow);
-            dictionary.Add("SizeX", (object)SizeX);
-            dictionary.Add("SizeY", (object)SizeY);
-            dictionary.Add("SizeZ", (object)SizeZ);
-            dictionary.Add("TileOffsetX", (object)tileOffsetX);
-            dictionary.Add("TileOffsetZ", (object)tileOffsetZ);
-            dictionary.Add("UseAltitude", (object)useAltitude);
-            dictionary.Add("Density", (object)density);
-            dictionary.Add("Altitude", (object)altitude);
-            dictionary.Add("FloorTileSize", (object)floorTileSizeValue);
-            dictionary.Add("XAxisLabelType", (object)xAxisLabelType);
-            dictionary.Add("XAxisStartIndex", (object)fromStartNumberForX);
-            dictionary.Add("ZAxisLabelType", (object)zAxisLabelType);
-            dictionary.Add("ShowTiles", (object)showFloorTiles);
-            dictionary.Add("ZAxisStartIndex", (object)fromStartNumberForZ);
-            dictionary.Add("RoomAdjacentTemperature", (object)adjacentRoomTemperatureValue);
-            dictionary.Add("WallThermalResistance", (object)wallThermalResistance);
-            dictionary.Add("LengthPreferedUnit", (object)preferredLengthUnit);
-            dictionary.Add("TemperaturePrefferedUnit", (object)preferredTemperatureUnit);
-            dictionary.Add("ExternalFlowDimX", (object)externalFlowRoomDimX);
-            dictionary.Add("ExternalFlowDimY", (object)externalFlowRoomDimY);
-            dictionary.Add("ExternalFlowDimZ", (object)externalFlowRoomDimZ);
-            dictionary.Add("ReturnPlenumDefault", (object)returnPlenumDefault);
-            dictionary.Add("SupplyPlenumDefault", (object)supplyPlenumDefault);
-            dictionary.Add("RoomName", (object)name);
-            dictionary.Add("TileSize", (object)floorTileSize);
-            dictionary.Add("AllWalls", (object)allWalls);
+            dictionary.Add("RaisedFloor", RaisedFloor);
+            dictionary.Add("SupplyPlenumHeight", supplyPlenumDisplay);
+            dictionary.Add("ReturnPlenumHeight", returnPlenumDisplay);
+            dictionary.Add("TotalHeight", totalHeight);
+            dictionary.Add("IsExternalFlow", isExternalFlow);
+            dictionary.Add("SizeX", SizeX);
+            dictionary.Add("SizeY", SizeY);
+            dictionary.Add("SizeZ", SizeZ);
+            dictionary.Add("TileOffsetX", tileOffsetX);
+            dictionary.Add("TileOffsetZ", tileOffsetZ);
+            dictionary.Add("UseAltitude", useAltitude);
+            dictionary.Add("Density", density);
+            dictionary.Add("Altitude", altitude);
+            dictionary.Add("FloorTileSize", floorTileSizeValue);
+            dictionary.Add("XAxisLabelType", xAxisLabelType);
+            dictionary.Add("XAxisStartIndex", fromStartNumberForX);
+            dictionary.Add("ZAxisLabelType", zAxisLabelType);
+            dictionary.Add("ShowTiles", showFloorTiles);
+            dictionary.Add("ZAxisStartIndex", fromStartNumberForZ);
+            dictionary.Add("RoomAdjacentTemperature", adjacentRoomTemperatureValue);
+            dictionary.Add("WallThermalResistance", wallThermalResistance);
+            dictionary.Add("LengthPreferedUnit", preferredLengthUnit);
+            dictionary.Add("TemperaturePrefferedUnit", preferredTemperatureUnit);
+            dictionary.Add("ExternalFlowDimX", externalFlowRoomDimX);
+            dictionary.Add("ExternalFlowDimY", externalFlowRoomDimY);
+            dictionary.Add("ExternalFlowDimZ", externalFlowRoomDimZ);
+            dictionary.Add("ReturnPlenumDefault", returnPlenumDefault);
+            dictionary.Add("SupplyPlenumDefault", supplyPlenumDefault);
+            dictionary.Add("RoomName", name);
+            dictionary.Add("TileSize", floorTileSize);
+            dictionary.Add("AllWalls", allWalls);
             CommandEventArgs data = this.CreateCommandEventArgs("UpdateAndShowDialog", dictionary);
             FireModelPropertyChanged(this, data);
         }
@@ -298,7 +298,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = GetDisplayStringForUnits(value, "Length", this.m_dimXLastUnit, unit);
             this.m_dimXLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedDimXValue", (object)convertedValue);
+            data.Add("UpdatedDimXValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateDimXValue", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -310,7 +310,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_dimZLastUnit, unit);
             this.m_dimZLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedDimZValue", (object)convertedValue);
+            data.Add("UpdatedDimZValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateDimZValue", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -322,7 +322,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_supplyPlenumHeightLastUnit, unit);
             this.m_supplyPlenumHeightLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedSupplyPlenumHeightValue", (object)convertedValue);
+            data.Add("UpdatedSupplyPlenumHeightValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateSupplyPlenumHeightValue", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -334,7 +334,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_roomHeightLastUnit, unit);
             this.m_roomHeightLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedRoomHeightValue", (object)convertedValue);
+            data.Add("UpdatedRoomHeightValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateRoomHeightValue", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -346,7 +346,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_ceilingPlenumLastHeightUnit, unit);
             this.m_ceilingPlenumLastHeightUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedCeilingHeightValue", (object)convertedValue);
+            data.Add("UpdatedCeilingHeightValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateCeilingHeight", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -361,7 +361,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Density", this.m_densityLastUnit, unit);
             this.m_densityLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedDensityValue", (object)convertedValue);
+            data.Add("UpdatedDensityValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateDensity", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -377,7 +377,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "WallThermalResistance", this.m_wallResistanceLastUnit, unit);
             this.m_wallResistanceLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedWallThermalResistanceValue", (object)convertedValue);
+            data.Add("UpdatedWallThermalResistanceValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateThermalResistance", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -389,7 +389,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_totalHeightLastUnit, unit);
             this.m_totalHeightLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedTotalHeightValue", (object)convertedValue);
+            data.Add("UpdatedTotalHeightValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateTotalHeight", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -401,7 +401,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_tileOffsetXLastUnit, unit);
             this.m_tileOffsetXLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedTileOffsetXValue", (object)convertedValue);
+            data.Add("UpdatedTileOffsetXValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateTileOffsetX", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -413,7 +413,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_tileOffsetZLastUnit, unit);
             this.m_tileOffsetZLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedTileOffsetZValue", (object)convertedValue);
+            data.Add("UpdatedTileOffsetZValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateTileOffsetZ", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -425,7 +425,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Length", this.m_altitudeLastUnit, unit);
             this.m_altitudeLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedAltitudeFromSeaLevelValue", (object)convertedValue);
+            data.Add("UpdatedAltitudeFromSeaLevelValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateAltitudeFromSeaLevel", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -441,7 +441,7 @@ namespace Welvoro.CoolSim.Forms.Models
             double convertedValue = this.GetDisplayStringForUnits(value, "Temperature", this.m_adjacentRoomTemperatureLastUnit, unit);
             this.m_adjacentRoomTemperatureLastUnit = unit;
             data = new Dictionary<string, object>();
-            data.Add("UpdatedAdjacentRoomTemperatureValue", (object)convertedValue);
+            data.Add("UpdatedAdjacentRoomTemperatureValue", convertedValue);
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateAdjacentRoomTemperature", data);
             FireModelPropertyChanged(this, eventArgs);
         }
@@ -456,38 +456,38 @@ namespace Welvoro.CoolSim.Forms.Models
         {
             try
             {
-                double RoomDimensionX = Convert.ToDouble((object)data["RoomDimensionX"]);
+                double RoomDimensionX = Convert.ToDouble(data["RoomDimensionX"]);
                 string roomDimensionXUnit = data["RoomDimensionXUnit"].ToString();
                 RoomDimensionX = this.GetDisplayStringForUnits(RoomDimensionX, "Length", roomDimensionXUnit, this.getLengthUnitString(LengthUnit.M));
-                double RoomDimensionY = Convert.ToDouble((object)data["RoomDimensionY"]);
+                double RoomDimensionY = Convert.ToDouble(data["RoomDimensionY"]);
                 string roomDimensionYUnit = data["RoomDimensionYUnit"].ToString();
                 RoomDimensionY = this.GetDisplayStringForUnits(RoomDimensionY, "Length", roomDimensionYUnit, this.getLengthUnitString(LengthUnit.M));
-                double RoomDimensionZ = Convert.ToDouble((object)data["RoomDimensionZ"]);
+                double RoomDimensionZ = Convert.ToDouble(data["RoomDimensionZ"]);
                 string roomDimensionZUnit = data["RoomDimensionZUnit"].ToString();
                 RoomDimensionZ = this.GetDisplayStringForUnits(RoomDimensionZ, "Length", roomDimensionZUnit, this.getLengthUnitString(LengthUnit.M));
-                double SupplyPlenumHeight = Convert.ToDouble((object)data["SupplyPlenumHeight"]);
+                double SupplyPlenumHeight = Convert.ToDouble(data["SupplyPlenumHeight"]);
                 string plenumHeightUnit = data["SupplyPlenumHeightUnit"].ToString();
                 SupplyPlenumHeight = this.GetDisplayStringForUnits(SupplyPlenumHeight, "Length", plenumHeightUnit, this.getLengthUnitString(LengthUnit.M));
-                double CeilingPlenumHeight = Convert.ToDouble((object)data["CeilingPlenumHeight"]);
+                double CeilingPlenumHeight = Convert.ToDouble(data["CeilingPlenumHeight"]);
                 string ceilingPlenumHeightUnit = data["CeilingPlenumHeightUnit"].ToString();
                 CeilingPlenumHeight = this.GetDisplayStringForUnits(CeilingPlenumHeight, "Length", ceilingPlenumHeightUnit, this.getLengthUnitString(LengthUnit.M));
-                double tileOffsetX = Convert.ToDouble((object)data["TileOffsetX"]);
+                double tileOffsetX = Convert.ToDouble(data["TileOffsetX"]);
                 string tileOffsetXUnit = data["TileOffsetXUnit"].ToString();
                 tileOffsetX = this.GetDisplayStringForUnits(tileOffsetX, "Length", tileOffsetXUnit, this.getLengthUnitString(LengthUnit.M));
-                double tileOffsetZ = Convert.ToDouble((object)data["TileOffsetZ"]);
+                double tileOffsetZ = Convert.ToDouble(data["TileOffsetZ"]);
                 string tileOffsetZUnit = data["TileOffsetZUnit"].ToString();
                 tileOffsetZ = this.GetDisplayStringForUnits(tileOffsetZ, "Length", tileOffsetZUnit, this.getLengthUnitString(LengthUnit.M));
                 // The total height is not read back from the dialog. It is rebuilt from the parts
                 // below, and only its display unit is taken from the dialog.
                 string roomHeightUnit = data["RoomTotalHeightUnit"].ToString();
                 bool useAltitude = (bool)data["IsAltitude"];
-                double altitudevalue = Convert.ToDouble((object)data["Altitude"]);
+                double altitudevalue = Convert.ToDouble(data["Altitude"]);
                 string altitudeUnit = data["AltitudeUnit"].ToString();
                 double Altitude = this.GetDisplayStringForUnits(altitudevalue, "Length", altitudeUnit, this.getLengthUnitString(LengthUnit.M));
-                double densityvalue = Convert.ToDouble((object)data["Density"]);
+                double densityvalue = Convert.ToDouble(data["Density"]);
                 string densityUnit = data["DensityUnit"].ToString();
                 double Density = this.GetDisplayStringForUnits(densityvalue, "Density", densityUnit, "kg/m3");
-                double AdjacentRoomTemperature = Convert.ToDouble((object)data["AdjacentRoomTemperature"]);
+                double AdjacentRoomTemperature = Convert.ToDouble(data["AdjacentRoomTemperature"]);
                 string adjacentRoomTemperatureUnit = data["AdjacentRoomTemperatureUnit"].ToString();
                 AdjacentRoomTemperature = this.GetDisplayStringForUnits(AdjacentRoomTemperature, "Temperature", adjacentRoomTemperatureUnit, this.getTemperatureUnitString(TemperatureUnit.K));
                 // Every term is in metres at this point. The result is converted to the
@@ -495,7 +495,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 // shown in ft as 13.12.
                 double RoomTotalHeight = RoomDimensionY + SupplyPlenumHeight + CeilingPlenumHeight;
                 RoomTotalHeight = this.GetDisplayStringForUnits(RoomTotalHeight, "Length", this.getLengthUnitString(LengthUnit.M), roomHeightUnit);
-                double wallResistanceValue = Convert.ToDouble((object)data["WallResistance"]);
+                double wallResistanceValue = Convert.ToDouble(data["WallResistance"]);
                 string wallResistanceUnit = data["WallResistanceUnit"].ToString();
                 double wallThermalResistance = this.GetDisplayStringForUnits(wallResistanceValue, "WallThermalResistance", wallResistanceUnit, "m2-K/W");
                 bool showFloorTiles = (bool)data["ShowTiles"];
@@ -581,7 +581,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
                 // Walks the graphics view-spec tree down to the toolbar's "Grille" button. If any
                 // node is missing or of another type, the button is left unchanged.
-                ICommBase rootItem = ((ICommBase)this.Context.CurrentApplication).GetChildByName("Graphics");
+                ICommBase rootItem = this.Context.CurrentApplication.GetChildByName("Graphics");
 
                 if (rootItem is IGuiSpecSystem)
                 {
@@ -606,7 +606,7 @@ namespace Welvoro.CoolSim.Forms.Models
                                     if (engineViewSpec is ToolBarViewSpec)
                                     {
                                         ToolBarViewSpec toolViewSpec = (ToolBarViewSpec)engineViewSpec;
-                                        ICommBase Diffuser_Grille_01 = ((CommBase)toolViewSpec).GetChildByName("Grille");
+                                        ICommBase Diffuser_Grille_01 = toolViewSpec.GetChildByName("Grille");
 
                                         if (Diffuser_Grille_01 is ButtonViewSpec)
                                         {
@@ -637,10 +637,10 @@ namespace Welvoro.CoolSim.Forms.Models
                 // The dialog gets back the sizes in each field's unit and the total height in its
                 // own unit.
                 Dictionary<string, object> dictionary = new Dictionary<string, object>();
-                dictionary.Add("updatedRoomDimX", (object)RoomDimensionX);
-                dictionary.Add("updatedRoomDimY", (object)RoomDimensionY);
-                dictionary.Add("updatedRoomDimZ", (object)RoomDimensionZ);
-                dictionary.Add("UpdatedRoomTotalHeight", (object)RoomTotalHeight);
+                dictionary.Add("updatedRoomDimX", RoomDimensionX);
+                dictionary.Add("updatedRoomDimY", RoomDimensionY);
+                dictionary.Add("updatedRoomDimZ", RoomDimensionZ);
+                dictionary.Add("UpdatedRoomTotalHeight", RoomTotalHeight);
                 CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateRoomData", dictionary);
                 FireModelPropertyChanged(this, eventArgs);
 
@@ -734,7 +734,7 @@ namespace Welvoro.CoolSim.Forms.Models
                                     // no height is left behind on a CRAC without an extension.
                                     crac.CeilingExtension.Value = false;
                                     crac.CeilingExtensionHeight.Value = 0.0;
-                                    ((MessageLibrary)((ContainerComm)this.CoolSimApplication)["Messages"]).AddWarning("Ceiling extension removed", ((CommBase)crac).Name + ": raising this CRAC to stand its turning vane on the solid floor put its top where the ceiling extension ended, so the extension was removed and the CRAC now takes its return air at its top. Check the CRAC's height and return before you run.", this.Context);
+                                    ((MessageLibrary)((ContainerComm)this.CoolSimApplication)["Messages"]).AddWarning("Ceiling extension removed", crac.Name + ": raising this CRAC to stand its turning vane on the solid floor put its top where the ceiling extension ended, so the extension was removed and the CRAC now takes its return air at its top. Check the CRAC's height and return before you run.", this.Context);
                                 }
                             }
                         }
@@ -751,7 +751,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         (MessageLibrary)((ContainerComm)this.CoolSimApplication)["Messages"];
                     messages.AddWarning(
                         "Plug fan removed",
-                        ((CommBase)crac).Name + ": the room has no raised floor for its plug fan to sit in, so the plug fan was removed. This CRAC now supplies air through a plain opening.",
+                        crac.Name + ": the room has no raised floor for its plug fan to sit in, so the plug fan was removed. This CRAC now supplies air through a plain opening.",
                         this.Context);
                 }
             }
@@ -798,7 +798,7 @@ namespace Welvoro.CoolSim.Forms.Models
             // The name is passed through ModelBase.paraAllignedName before it is stored. The raw
             // text is never assigned.
             string alignedName = ModelBase.paraAllignedName(roomName);
-            ((CommBase)this.m_room).Name = alignedName;
+            this.m_room.Name = alignedName;
             this.Context.CurrentRootDocument.DocumentHasChanged(this.Context);
         }
 

@@ -70,19 +70,19 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     case "KillJob":
 
-                        killJob((Dictionary<string, object>)args.Data);
+                        killJob(args.Data);
 
                         break;
 
                     case "StartDownloading":
 
-                        startDownloadingReport((Dictionary<string, object>)args.Data);
+                        startDownloadingReport(args.Data);
 
                         break;
 
                     case "ViewReport":
 
-                        viewReportLink((Dictionary<string, object>)args.Data);
+                        viewReportLink(args.Data);
 
                         break;
                     default:
@@ -341,7 +341,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
             // send signal to check report status
             m_rsf = new CoolSimRSF(Context);
-            string projectID = ((CoolSimDoc)((m_app.CurrentContext.CurrentRootDocument) as CoolSimDoc)).ProjectID.Value;
+            string projectID = ((m_app.CurrentContext.CurrentRootDocument) as CoolSimDoc).ProjectID.Value;
             // "-1" from this call means no online report exists for the project.
             string url = m_rsf.DownloadLinkFile(projectID);
 

@@ -47,44 +47,44 @@ namespace Welvoro.CoolSim.Forms.Models
             switch (args.CommandName)
             {
                 case "HighLightCracs":
-                    select((Dictionary<string, object>)args.Data);
+                    select(args.Data);
                     break;
                 case "ShowReference":
                     // A missing or non-bool "On" value turns reference mode off.
-                    this.m_reference = ((Dictionary<string, object>)args.Data).TryGetValue("On", out object m_result) && m_result is bool && (bool)m_result;
+                    this.m_reference = args.Data.TryGetValue("On", out object m_result) && m_result is bool && (bool)m_result;
                     break;
                 case "ConnectObjects":
-                    connectObjects((Dictionary<string, object>)args.Data);
+                    connectObjects(args.Data);
                     break;
                 case "DisconnectObjects":
-                    disconnectObjects((Dictionary<string, object>)args.Data);
+                    disconnectObjects(args.Data);
                     break;
                 case "OpenVFDData":
-                    openVFDData((Dictionary<string, object>)args.Data);
+                    openVFDData(args.Data);
                     break;
                 case "CopySensorConnections":
-                    copySensorConnections((Dictionary<string, object>)args.Data);
+                    copySensorConnections(args.Data);
                     break;
                 case "CopyVFDData":
-                    copyVFDData((Dictionary<string, object>)args.Data);
+                    copyVFDData(args.Data);
                     break;
                 case "PasteSensorConnections":
-                    pasteSensorConnections((Dictionary<string, object>)args.Data);
+                    pasteSensorConnections(args.Data);
                     break;
                 case "PasteVFDData":
-                    pasteVFDData((Dictionary<string, object>)args.Data);
+                    pasteVFDData(args.Data);
                     break;
                 case "RemoveConnections":
-                    removeConnections((Dictionary<string, object>)args.Data);
+                    removeConnections(args.Data);
                     break;
                 case "RSUpdateTriggerCriteria":
-                    RSupdateTriggerCriteria((Dictionary<string, object>)args.Data);
+                    RSupdateTriggerCriteria(args.Data);
                     break;
                 case "RSConnectObjects":
-                    RSconnectObjects((Dictionary<string, object>)args.Data);
+                    RSconnectObjects(args.Data);
                     break;
                 case "RSDisconnectObjects":
-                    RSdisconnectObjects((Dictionary<string, object>)args.Data);
+                    RSdisconnectObjects(args.Data);
                     break;
                 case "Close":
                     close();

@@ -62,19 +62,19 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "ApplyData":
-                        applyData((Dictionary<string, object>)args.Data);
+                        applyData(args.Data);
                         break;
 
                     case "UpdateUnit":
-                        updateUnit((Dictionary<string, object>)args.Data);
+                        updateUnit(args.Data);
                         break;
 
                     case "UpdateStartValues":
-                        updateStartValues((Dictionary<string, object>)args.Data);
+                        updateStartValues(args.Data);
                         break;
 
                     case "UpdateName":
-                        updateName((Dictionary<string, object>)args.Data);
+                        updateName(args.Data);
                         break;
                 }
             }

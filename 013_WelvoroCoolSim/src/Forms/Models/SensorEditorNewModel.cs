@@ -52,27 +52,27 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "UpdatePosition":
-                        updatePosition((Dictionary<string, object>)args.Data);
+                        updatePosition(args.Data);
                         break;
 
                     case "UpdateStartXUnit":
-                        updateStartXUnit((Dictionary<string, object>)args.Data);
+                        updateStartXUnit(args.Data);
                         break;
 
                     case "UpdateStartYUnit":
-                        updateStartYUnit((Dictionary<string, object>)args.Data);
+                        updateStartYUnit(args.Data);
                         break;
 
                     case "UpdateStartZUnit":
-                        updateStartZUnit((Dictionary<string, object>)args.Data);
+                        updateStartZUnit(args.Data);
                         break;
 
                     case "UpdateName":
-                        updateName((Dictionary<string, object>)args.Data);
+                        updateName(args.Data);
                         break;
 
                     case "ReloadData":
-                        reloadData((Dictionary<string, object>)args.Data);
+                        reloadData(args.Data);
                         break;
                 }
                

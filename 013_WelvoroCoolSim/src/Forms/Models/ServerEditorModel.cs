@@ -24,13 +24,13 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "UpdateData":
-                        updateData((Dictionary<string, object>)args.Data);
+                        updateData(args.Data);
                         break;
                     case "Close":
                         close();
                         break;
                     case "RefreshData":
-                        refreshData((Dictionary<string, object>)args.Data);
+                        refreshData(args.Data);
                         break;
                 }
             }

@@ -103,7 +103,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 case "Mode":
                 {
                     object c;
-                    bool corners = ((Dictionary<string, object>)args.Data).TryGetValue("Corners", out c) && c is bool
+                    bool corners = args.Data.TryGetValue("Corners", out c) && c is bool
                                    && (bool)c;
                     m_corners = corners;
                     m_note = null;
@@ -115,7 +115,7 @@ namespace Welvoro.CoolSim.Forms.Models
                     // Only PickFrom and PickTo may be asked for; any other
                     // number is ignored.
                     object s;
-                    if (((Dictionary<string, object>)args.Data).TryGetValue("Slot", out s) && s is int &&
+                    if (args.Data.TryGetValue("Slot", out s) && s is int &&
                         ((int)s == SmartMeasureModel.PickFrom ||
                          (int)s == SmartMeasureModel.PickTo))
                     {
@@ -142,7 +142,7 @@ namespace Welvoro.CoolSim.Forms.Models
         public bool IsCurrent
         {
             get { return !m_closed &&
-                  ReferenceEquals(((ICommBase)((IApplicationComm)Context.CurrentMainApplication).Session).CurrentContext.CurrentRootDocument, CoolSimDocument); }
+                  ReferenceEquals(Context.CurrentMainApplication.Session.CurrentContext.CurrentRootDocument, CoolSimDocument); }
         }
 
         /// <summary>
@@ -215,7 +215,7 @@ namespace Welvoro.CoolSim.Forms.Models
             // The timer is the only watch on the active document, so a switch can take up to 500
             // ms to close the tool.
             if (!ReferenceEquals(
-                    ((ICommBase)((IApplicationComm)Context.CurrentMainApplication).Session).CurrentContext.CurrentRootDocument,
+                    Context.CurrentMainApplication.Session.CurrentContext.CurrentRootDocument,
                     CoolSimDocument))
             {
                 FireModelPropertyChanged(this,

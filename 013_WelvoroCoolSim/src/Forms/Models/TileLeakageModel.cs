@@ -82,7 +82,7 @@ namespace Welvoro.CoolSim.Forms.Models
 						this.applyData( (Dictionary<string,object> ) args.Data );
 						break;
 					case "UpdateUnit":
-						this.updateUnit( (Dictionary<string,object> )args.Data );
+						this.updateUnit( args.Data );
 						break;
 					case "UpdateVolumetricFlowratePerArea":
 						this.m_volumetricFlowratePerArea = Convert.ToDouble( args.Data[ "VolumetricFlowratePerArea" ] );

@@ -164,14 +164,14 @@ namespace Welvoro.CoolSim.Forms.Models
                     case "UpdateTriggerCriteria":
                         // A missing key or a value that is not a string leaves the current
                         // criterion unchanged.
-                        if (((Dictionary<string, object>)args.Data).TryGetValue("TriggerCriteria", out object trigObj) &&
+                        if (args.Data.TryGetValue("TriggerCriteria", out object trigObj) &&
                             trigObj is string trigString)
                         {
                             m_trigCriteria = TriggerFromString(trigString);
                         }
                         break;
                     case "UpdateData":
-                        updateData((Dictionary<string, object>)args.Data);
+                        updateData(args.Data);
                         break;
                 }
             }

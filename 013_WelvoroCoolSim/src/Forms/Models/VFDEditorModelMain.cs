@@ -95,27 +95,27 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "UpdateSensorType":                            //Occurs when User changes the Sensor Type in the dialog
-                        updateSensorType((Dictionary<string, object>)args.Data);
+                        updateSensorType(args.Data);
 
                         break;
 
                     case "UpdateTriggerCriteria":                       //Occurs when user changes the Trigger Criteria
-                        updateTriggerCriteria((Dictionary<string, object>)args.Data);
+                        updateTriggerCriteria(args.Data);
 
                         break;
 
                     case "UpdateTemperatureAndPressureUnits":           //Occurs when user changes the Temperature and Pressure Units
-                        updateTemperatureAndPressureUnits((Dictionary<string, object>)args.Data);
+                        updateTemperatureAndPressureUnits(args.Data);
 
                         break;
 
                     case "UpdateFlowrateUnits":                         //Occurs when user changes the Flowrate Units
-                        updateFlowrateUnits((Dictionary<string, object>)args.Data);
+                        updateFlowrateUnits(args.Data);
 
                         break;
 
                     case "UpdateData":                                  //Occurs when user clicks on Update CRAC button
-                        updateData((Dictionary<string, object>)args.Data);
+                        updateData(args.Data);
 
                         break;
 

@@ -141,103 +141,103 @@ namespace Welvoro.CoolSim.Forms.Models
         switch (args.CommandName)
         {
           case "UpdatedimensionXUnit":
-            this.updatedimensionXUnit((Dictionary<string, object>)args.Data);
+            this.updatedimensionXUnit(args.Data);
             break;
           case "UpdatedimensionYUnit":
-            this.updatedimensionYUnit((Dictionary<string, object>)args.Data);
+            this.updatedimensionYUnit(args.Data);
             break;
           case "UpdatedimensionZUnit":
-            this.updatedimensionZUnit((Dictionary<string, object>)args.Data);
+            this.updatedimensionZUnit(args.Data);
             break;
           case "UpdateInRoomStartXUnit":
-            this.updateInRoomStartXUnit((Dictionary<string, object>)args.Data);
+            this.updateInRoomStartXUnit(args.Data);
             break;
           case "UpdateInRoomStartYUnit":
-            this.updateInRoomStartYUnit((Dictionary<string, object>)args.Data);
+            this.updateInRoomStartYUnit(args.Data);
             break;
           case "UpdateInRoomStartZUnit":
-            this.updateInRoomStartZUnit((Dictionary<string, object>)args.Data);
+            this.updateInRoomStartZUnit(args.Data);
             break;
           case "UpdateAirFlowRateUnit":
-            this.updateAirFlowRateUnit((Dictionary<string, object>)args.Data);
+            this.updateAirFlowRateUnit(args.Data);
             break;
           case "UpdateVelocityUnit":
-            this.updateVelocityUnit((Dictionary<string, object>)args.Data);
+            this.updateVelocityUnit(args.Data);
             break;
           case "FlipFlowDirection":
-            this.flipFlowDirection((Dictionary<string, object>)args.Data);
+            this.flipFlowDirection(args.Data);
             break;
           case "UpdateTemperatureUnit":
-            this.updateTemperatureUnit((Dictionary<string, object>)args.Data);
+            this.updateTemperatureUnit(args.Data);
             break;
           case "UpdatePressureUnit":
-            this.updatePressureUnit((Dictionary<string, object>)args.Data);
+            this.updatePressureUnit(args.Data);
             break;
           case "UpdateInRoomStartXValue":
-            this.updateInRoomStartXValue((Dictionary<string, object>)args.Data);
+            this.updateInRoomStartXValue(args.Data);
             break;
           case "UpdateInRoomStartYValue":
-            this.updateInRoomStartYValue((Dictionary<string, object>)args.Data);
+            this.updateInRoomStartYValue(args.Data);
             break;
           case "UpdateInRoomStartZValue":
-            this.updateInRoomStartZValue((Dictionary<string, object>)args.Data);
+            this.updateInRoomStartZValue(args.Data);
             break;
           case "UpdateDimensionXValue":
-            this.updateDimensionXValue((Dictionary<string, object>)args.Data);
+            this.updateDimensionXValue(args.Data);
             break;
           case "UpdateDimensionYValue":
-            this.updateDimensionYValue((Dictionary<string, object>)args.Data);
+            this.updateDimensionYValue(args.Data);
             break;
           case "UpdateDimensionZValue":
-            this.updateDimensionZValue((Dictionary<string, object>)args.Data);
+            this.updateDimensionZValue(args.Data);
             break;
           case "UpdatePlane":
-            this.updatePlane((Dictionary<string, object>)args.Data);
+            this.updatePlane(args.Data);
             break;
           case "UpdateAirFlowRate":
-            this.updateAirFlowRate((Dictionary<string, object>)args.Data);
+            this.updateAirFlowRate(args.Data);
             break;
           case "UpdatePressureValue":
-            this.updatePressureValue((Dictionary<string, object>)args.Data);
+            this.updatePressureValue(args.Data);
             break;
           case "UpdateTempValue":
-            this.updateTempValue((Dictionary<string, object>)args.Data);
+            this.updateTempValue(args.Data);
             break;
           case "AlignArrowTowardZ":
-            this.AlignArrowTowardZ((Dictionary<string, object>)args.Data);
+            this.AlignArrowTowardZ(args.Data);
             break;
           case "UpdateArrows":
-            this.UpdateArrows((Dictionary<string, object>)args.Data);
+            this.UpdateArrows(args.Data);
             break;
           case "UpdateOnRoomWallStartIndex":
-            this.updateOnRoomWallStartIndex((Dictionary<string, object>)args.Data);
+            this.updateOnRoomWallStartIndex(args.Data);
             break;
           case "UpdateIsOnRoomChecked":
-            this.updateIsOnRoomChecked((Dictionary<string, object>)args.Data);
+            this.updateIsOnRoomChecked(args.Data);
             break;
           case "UpdateOnRoomWallStartZUnit":
-            this.updateOnRoomWallStartZUnit((Dictionary<string, object>)args.Data);
+            this.updateOnRoomWallStartZUnit(args.Data);
             break;
           case "UpdateOnRoomWallStartYUnit":
-            this.updateOnRoomWallStartYUnit((Dictionary<string, object>)args.Data);
+            this.updateOnRoomWallStartYUnit(args.Data);
             break;
           case "UpdateInletToOutlet":
-            this.updateInletToOutlet((Dictionary<string, object>)args.Data);
+            this.updateInletToOutlet(args.Data);
             break;
           case "UpdateOutletToInlet":
-            this.updateOutletToInlet((Dictionary<string, object>)args.Data);
+            this.updateOutletToInlet(args.Data);
             break;
           case "UpdateOnRoomWallStartXUnit":
-            this.updateOnRoomWallStartXUnit((Dictionary<string, object>)args.Data);
+            this.updateOnRoomWallStartXUnit(args.Data);
             break;
           case "UpdatePositions":
-            this.updatePositions((Dictionary<string, object>)args.Data);
+            this.updatePositions(args.Data);
             break;
           case "UpdatePositionsWRTInletOrOutlet":
-            this.updatePositionsWRTInletOrOutlet((Dictionary<string, object>)args.Data);
+            this.updatePositionsWRTInletOrOutlet(args.Data);
             break;
           case "UpdateName":
-            this.updateName((Dictionary<string, object>)args.Data);
+            this.updateName(args.Data);
             break;
           default:
             break;

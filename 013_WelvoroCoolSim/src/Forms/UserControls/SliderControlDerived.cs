@@ -50,7 +50,7 @@ namespace Welvoro.CoolSim.Forms.UserControls
         {
             // This runs from the base constructor, so a current session document with a room must
             // exist whenever this control is created, including in the designer.
-            CoolSimDoc cDoc = (CoolSimDoc)((ICommBase)ApplicationManager.Instance.CurrentApplication.Session).CurrentContext.CurrentDocument;
+            CoolSimDoc cDoc = (CoolSimDoc)ApplicationManager.Instance.CurrentApplication.Session.CurrentContext.CurrentDocument;
             m_room = cDoc.GetRoom();
 
             // The bar's lower end is the negated plenum height. Example: height 1.76 gives -1.76,

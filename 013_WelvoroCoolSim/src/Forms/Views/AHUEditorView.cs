@@ -114,28 +114,28 @@ namespace Welvoro.CoolSim.Forms.Views
 					Refresh();
 					break;
 				case "UpdateAndShowDialog":
-					updateAndShowDialog((Dictionary<string, object>)args.Data);
+					updateAndShowDialog(args.Data);
 					break;
 				case "ReloadAirFlowSpecMethod":
-					reloadAirFlowSpecMethod((Dictionary<string, object>)args.Data);
+					reloadAirFlowSpecMethod(args.Data);
 					break;
 				case "ReloadAirFlowRateUnit":
-					reloadAirFlowRateUnit((Dictionary<string, object>)args.Data);
+					reloadAirFlowRateUnit(args.Data);
 					break;
 				case "ReloadSupplyAirAvgTemperatureUnit":
-					reloadSupplyAirAvgTemperatureUnit((Dictionary<string, object>)args.Data);
+					reloadSupplyAirAvgTemperatureUnit(args.Data);
 					break;
 				case "ReloadReturnAirAvgTemperatureUnit":
-					reloadReturnAirAvgTemperatureUnit((Dictionary<string, object>)args.Data);
+					reloadReturnAirAvgTemperatureUnit(args.Data);
 					break;
 				case "ReloadCoolingCapacityUnit":
-					reloadCoolingCapacityUnit((Dictionary<string, object>)args.Data);
+					reloadCoolingCapacityUnit(args.Data);
 					break;
 				case "ReloadSupplyFanStaticPressureUnit":
-					reloadSupplyFanStaticPressureUnit((Dictionary<string, object>)args.Data);
+					reloadSupplyFanStaticPressureUnit(args.Data);
 					break;
 				case "ReloadData":
-					reloadData((Dictionary<string, object>)args.Data);
+					reloadData(args.Data);
 					break;
 			}
 		}

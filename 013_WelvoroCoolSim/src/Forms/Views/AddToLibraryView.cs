@@ -96,20 +96,20 @@ namespace Welvoro.CoolSim.Forms.Views
 				case "UpdateAndShowDialog":
 					// The dialog is shown modally from inside this call, so the command handler
 					// does not return until the dialog closes.
-					updateAndShow((Dictionary<string, object>)args.Data);
+					updateAndShow(args.Data);
 					break;
 
 				case "ReloadData":
 					// The catalog list is rebuilt for the newly chosen library, and checkNow asks
 					// again because the catalog may have changed.
-					setCatalogs(((Dictionary<string, object>)args.Data).TryGetValue("CatalogNames", out object v)
+					setCatalogs(args.Data.TryGetValue("CatalogNames", out object v)
 						? v as List<string> : null);
 					checkNow();
 					break;
 
 				case "EntryState":
 					// Anything but a boolean true, including a missing key, counts as not filed.
-					m_exists = ((Dictionary<string, object>)args.Data).TryGetValue("Exists", out object e)
+					m_exists = args.Data.TryGetValue("Exists", out object e)
 						&& e is bool x && x;
 					render();
 					break;
@@ -117,7 +117,7 @@ namespace Welvoro.CoolSim.Forms.Views
 				case "ObjectAdded":
 				case "ObjectRemoved":
 					// A false or missing Result leaves the dialog open so the user can try again.
-					if (((Dictionary<string, object>)args.Data).TryGetValue("Result", out object done)
+					if (args.Data.TryGetValue("Result", out object done)
 						&& done is bool ok && ok)
 					{
 						DialogResult = DialogResult.OK;

@@ -31,12 +31,12 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    showData((Dictionary<string, object>)args.Data);
+                    showData(args.Data);
                     ShowDialog();
                     break;
 
                 case "ReloadData":
-                    showData((Dictionary<string, object>)args.Data);
+                    showData(args.Data);
                     break;
             }
         }

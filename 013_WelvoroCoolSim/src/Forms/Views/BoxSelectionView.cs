@@ -75,7 +75,7 @@ namespace Welvoro.CoolSim.Forms.Views {
         /// <param name="args">The command event that defines the state change</param>
         public override void HandleCommandEvent(IModel sender, CommandEventArgs args) {
             if (args.CommandName == "UpdateAndShowDialog") {
-                updateAndShowDialog((Dictionary<string, Object>)args.Data);
+                updateAndShowDialog(args.Data);
             }
         }
 

@@ -75,40 +75,40 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    updateAndShowDialog((Dictionary<string, object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
                 case "ManageCondensorsType":
-                    manageCondensorsType((Dictionary<string, object>)args.Data);
+                    manageCondensorsType(args.Data);
                     break;
                 case "Invalid":
                     invalid();
                     break;
                 case "Refresh":
-                    refresh((Dictionary<string, object>)args.Data);
+                    refresh(args.Data);
                     break;
                 case "ReloadChillerType":
-                    reloadChillerType((Dictionary<string, object>)args.Data);
+                    reloadChillerType(args.Data);
                     break;
                 case "ReloadCondensorType":
-                    reloadCondensorType((Dictionary<string, object>)args.Data);
+                    reloadCondensorType(args.Data);
                     break;
                 case "ReloadChillerWaterResetType":
-                    reloadChillerWaterResetType((Dictionary<string, object>)args.Data);
+                    reloadChillerWaterResetType(args.Data);
                     break;
                 case "ReloadWaterTempUnit":
-                    reloadWaterTempUnit((Dictionary<string, object>)args.Data);
+                    reloadWaterTempUnit(args.Data);
                     break;
                 case "ReloadCondensorWaterSupplyTempUnit":
-                    reloadCondensorWaterSupplyTempUnit((Dictionary<string, object>)args.Data);
+                    reloadCondensorWaterSupplyTempUnit(args.Data);
                     break;
                 case "ReloadChillerWaterDeltaTUnit":
-                    reloadChillerWaterDeltaTUnit((Dictionary<string, object>)args.Data);
+                    reloadChillerWaterDeltaTUnit(args.Data);
                     break;
                 case "ReloadRatedCapacityUnit":
-                    reloadRatedCapacityUnit((Dictionary<string, object>)args.Data);
+                    reloadRatedCapacityUnit(args.Data);
                     break;
                 case "ReloadData":
-                    reloadData((Dictionary<string, object>)args.Data);
+                    reloadData(args.Data);
                     break;
                 default:
                     break;

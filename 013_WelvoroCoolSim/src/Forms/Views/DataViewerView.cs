@@ -54,7 +54,7 @@ namespace Welvoro.CoolSim.Forms.Views
             switch( args.CommandName )
             {
                 case "LoadAndShowDialog":
-                    this.take( (Dictionary<string, object>)args.Data );
+                    this.take( args.Data );
                     this.buildColumns();
                     this.showSheet();
                     // The first load opens the dialog modally. Later loads, while it is already
@@ -63,7 +63,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     break;
 
                 case "SheetChanged":
-                    this.take( (Dictionary<string, object>)args.Data );
+                    this.take( args.Data );
                     if( this.m_validating )
                     {
                         //An edit is being submitted: only the status catches up

@@ -54,10 +54,10 @@ namespace Welvoro.CoolSim.Forms.Views
                 switch (args.CommandName)
                 {
                     case "UpdateAndShow":
-                        updateAndShow((Dictionary<string, object>)args.Data);
+                        updateAndShow(args.Data);
                         break;
                     case "ReloadData":
-                        reloadData((Dictionary<string, object>)args.Data);
+                        reloadData(args.Data);
                         break;
                 }
             }
@@ -310,7 +310,7 @@ namespace Welvoro.CoolSim.Forms.Views
             pc.X.Value = center1DfSlider.Value;
             pc.Y.Value = center2DfSlider.Value;
             Dictionary<string, object> dictargs = new Dictionary<string, object>() {
-                {"Position",(object)pc}
+                {"Position",pc}
             };
             m_CurrentCommand = "UpdatePosition";
             CommandEventArgs newargs = CreateCommandEventArgs(m_CurrentCommand, dictargs);
@@ -347,7 +347,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     break;
             }
             Dictionary<string, object> dictargs = new Dictionary<string, object>() {
-                {"Size",(object)pc}
+                {"Size",pc}
             };
             m_CurrentCommand = "UpdateSize";
             CommandEventArgs newargs = CreateCommandEventArgs(m_CurrentCommand, dictargs);
@@ -363,7 +363,7 @@ namespace Welvoro.CoolSim.Forms.Views
             // DecimalPlaces is raised.
             int opning = Convert.ToInt32(diffuserPercentageOpening.Value);
             Dictionary<string, object> dictargs = new Dictionary<string, object>() {
-                {"PercentageOpening",(object)opning}
+                {"PercentageOpening",opning}
             };
             m_CurrentCommand = "UpdatePercentageOpening";
             CommandEventArgs newargs = CreateCommandEventArgs(m_CurrentCommand, dictargs);
@@ -378,7 +378,7 @@ namespace Welvoro.CoolSim.Forms.Views
             // OnValueChanged again, this method runs again with the already aligned text.
             renamingControl.Text = paraAllignedName(renamingControl.Text);
             Dictionary<string, object> dictargs = new Dictionary<string, object>() {
-                {"NewName",(object)renamingControl.Text}
+                {"NewName",renamingControl.Text}
             };
             m_CurrentCommand = "RenameObject";
             CommandEventArgs newargs = CreateCommandEventArgs(m_CurrentCommand, dictargs);
@@ -387,7 +387,7 @@ namespace Welvoro.CoolSim.Forms.Views
         private void fireUnitChanged()
         {
             Dictionary<string, object> dictargs = new Dictionary<string, object>() {
-                { "CurrentUnit",(object)comboSDPreferedUnit.Text }
+                { "CurrentUnit",comboSDPreferedUnit.Text }
             };
             m_CurrentCommand = "UpdateUnit";
             CommandEventArgs newargs = CreateCommandEventArgs(m_CurrentCommand,dictargs);

@@ -37,10 +37,10 @@ namespace Welvoro.CoolSim.Forms.Views
                 switch (args.CommandName)
                 {
                     case "UpdateAndShow":
-                        updateAndShow((Dictionary<string, object>)args.Data);
+                        updateAndShow(args.Data);
                         break;
                     case "ReloadData":
-                        this.reloadData((Dictionary<string, object>)args.Data);
+                        this.reloadData(args.Data);
                         break;
                 }
             }

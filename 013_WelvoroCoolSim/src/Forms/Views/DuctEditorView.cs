@@ -48,10 +48,10 @@ namespace Welvoro.CoolSim.Forms.Views
                 switch (args.CommandName)
                 {
                     case "UpdateAndShow":
-                        updateAndShow((Dictionary<string, object>)args.Data);
+                        updateAndShow(args.Data);
                         break;
                     case "ReloadData":
-                        reloadData((Dictionary<string, object>)args.Data);
+                        reloadData(args.Data);
                         break;
                 }
             }

@@ -37,11 +37,11 @@ namespace Welvoro.CoolSim.Forms.Views
                 case @"UploadAndShowDialog":
                     // Data must be a Dictionary<string, object>. Any other type throws
                     // InvalidCastException, and null reaches ContainsKey and throws there.
-                    updateAndShowDialog((System.Collections.Generic.Dictionary<string, object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
 
                 case @"ReloadData":
-                    reloadData((System.Collections.Generic.Dictionary<string, object>)args.Data);
+                    reloadData(args.Data);
                     break;
 
                 case @"Invalid":

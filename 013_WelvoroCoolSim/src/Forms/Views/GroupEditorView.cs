@@ -61,13 +61,13 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    updateAndShowDialog((Dictionary<string,object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
                 case "ReloadData":
-                    reloadData((Dictionary<string,object>)args.Data);
+                    reloadData(args.Data);
                     break;
                 case "PopulateReport":
-                    populateReport((Dictionary<string,object>)args.Data);
+                    populateReport(args.Data);
                     break;
                 default:
                     break;

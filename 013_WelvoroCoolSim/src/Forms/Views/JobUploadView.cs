@@ -83,10 +83,10 @@ namespace Welvoro.CoolSim.Forms.Views
                 switch (args.CommandName)
                 {
                     case "UpdateAndShowDialog":
-                        updateAndShowDialog((Dictionary<string, object>)args.Data);
+                        updateAndShowDialog(args.Data);
                         break;
                     case "ReloadData":
-                        reloadData((Dictionary<string, object>)args.Data);
+                        reloadData(args.Data);
                         break;
                 }
             }

@@ -45,23 +45,23 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             if (args.CommandName == "UpdateAndShowDialog")
             {
-                ShowDialogData((Dictionary<string, object>)args.Data);
+                ShowDialogData(args.Data);
             }
             else if (args.CommandName == "Refresh")
             {
-                refresh((Dictionary<string, object>)args.Data);
+                refresh(args.Data);
             }
             else if (args.CommandName == "ReloadCountry")
             {
-                reloadCountry((Dictionary<string, object>)args.Data);
+                reloadCountry(args.Data);
             }
             else if (args.CommandName == "ReloadState")
             {
-                reloadState((Dictionary<string, object>)args.Data);
+                reloadState(args.Data);
             }
             else if (args.CommandName == "ReloadLocation")
             {
-                reloadLocation((Dictionary<string, object>)args.Data);
+                reloadLocation(args.Data);
             }
         }
         #endregion

@@ -47,13 +47,13 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             if (args.CommandName == "Refresh")
             {
-                fill((Dictionary<string, object>)args.Data);
+                fill(args.Data);
                 return;
             }
             if (args.CommandName != "UpdateAndShowDialog")
                 return;
 
-            var data = (Dictionary<string, object>)args.Data;
+            var data = args.Data;
             object value;
             // Without a string "ModelDescription" the dialog is not opened. "Refresh" instead
             // fills an empty editor when the key is missing.

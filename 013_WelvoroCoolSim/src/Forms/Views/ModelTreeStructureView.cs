@@ -174,12 +174,12 @@ public class ModelTreeStructureView : ViewBase {
 		switch (args.CommandName) {
 		case "Outline":
 			showOutline(
-				(List<OutlineCategory>)((Dictionary<string, object>)args.Data)["Categories"],
-				(HashSet<string>)((Dictionary<string, object>)args.Data)["Selected"],
-				(bool)((Dictionary<string, object>)args.Data)["HasDocument"]);
+				(List<OutlineCategory>)args.Data["Categories"],
+				(HashSet<string>)args.Data["Selected"],
+				(bool)args.Data["HasDocument"]);
 			break;
 		case "Selection":
-			if (m_list.Selection.Sync(m_list.AllEntries(), (HashSet<string>)((Dictionary<string, object>)args.Data)["Selected"])) {
+			if (m_list.Selection.Sync(m_list.AllEntries(), (HashSet<string>)args.Data["Selected"])) {
 				m_list.Invalidate();
 				reveal();
 				updateFooter();
@@ -188,7 +188,7 @@ public class ModelTreeStructureView : ViewBase {
 		case "Visibility":
 			// A rename changes display names, so the categories are set again; other visibility
 			// changes only need a repaint.
-			if ((bool)((Dictionary<string, object>)args.Data)["Renamed"])
+			if ((bool)args.Data["Renamed"])
 				m_list.SetCategories(m_list.Categories); // display names follow a rename
 			else
 				m_list.Invalidate();

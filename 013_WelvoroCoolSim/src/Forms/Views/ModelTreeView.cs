@@ -56,7 +56,7 @@ namespace Welvoro.CoolSim.Forms.Views
 			{
 				// The cast throws if Data is not a string-keyed dictionary. A missing or mistyped
 				// "SelectionData" entry is ignored quietly, and no dialog is shown.
-				updateAndShowDialog((Dictionary<String, Object>)(args.Data));
+				updateAndShowDialog((args.Data));
 			}
 		}
 		#endregion

@@ -32,7 +32,7 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    updateAndShowDialog((Dictionary<string, object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
             }
         }

@@ -35,7 +35,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             if (args.CommandName == "UpdateAndShowDialog")
             {
-                updateAndShow((Dictionary<string, object>)args.Data);
+                updateAndShow(args.Data);
             }
         }
 
@@ -114,7 +114,7 @@ namespace Welvoro.CoolSim.Forms.Views
             render();
 
             // The boxes are disabled under fit, so focus goes to the radio there.
-            this.ActiveControl = asFit ? (Control)fitRadio : (Control)fromBox;
+            this.ActiveControl = asFit ? fitRadio : fromBox;
             // Modal; this call returns only after Apply or Cancel closes the form.
             ShowDialog();
         }

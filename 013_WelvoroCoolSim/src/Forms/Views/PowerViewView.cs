@@ -28,7 +28,7 @@ namespace Welvoro.CoolSim.Forms.Views {
 
         public override void HandleCommandEvent(IModel sender, CommandEventArgs args) {
             if (args.CommandName == "ShowLegend")
-                show((Dictionary<string, object>)args.Data);
+                show(args.Data);
             else if (args.CommandName == "HideLegend" && m_legend != null && !m_legend.IsDisposed)
                 m_legend.Visible = false;
         }

@@ -51,7 +51,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 // whatever rows were added before the failure.
                 try
                 {
-                    populateReport((Dictionary<string,object>)args.Data);
+                    populateReport(args.Data);
                 }
                 catch (Exception)
                 {

@@ -31,19 +31,19 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    this.updateAndShowDialog((Dictionary<string, object>)args.Data);
+                    this.updateAndShowDialog(args.Data);
                     break;
                 case "Invalid":
                     invalid();
                     break;
                 case "Refresh":
-                    refresh((Dictionary<string, object>)args.Data);
+                    refresh(args.Data);
                     break;
                 case "ReloadModellingMethod":
-                    reloadModellingMethod((Dictionary<string, object>)args.Data);
+                    reloadModellingMethod(args.Data);
                     break;
                 case "ReloadData":
-                    reloadData((Dictionary<string, object>)args.Data);
+                    reloadData(args.Data);
                     break;
                 default:
                     break;

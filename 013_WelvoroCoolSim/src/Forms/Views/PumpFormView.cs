@@ -36,7 +36,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             if (args.CommandName == "UpdateAndShowDialog")
             {
-                Dictionary<string, object> data = (Dictionary<string, object>)args.Data;
+                Dictionary<string, object> data = args.Data;
                 m_loading = true;
                 if (data.ContainsKey("DataTable") && data["DataTable"] is DataTable)
                 {

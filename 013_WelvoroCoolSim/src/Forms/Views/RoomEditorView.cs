@@ -143,59 +143,59 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    updateAndShowDialog((Dictionary<string, object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
                     
                 case "UpdateRoomData":
-                    updateRoomData((Dictionary<string, object>)args.Data);
+                    updateRoomData(args.Data);
                     break;
 
                 case "UpdateDimXValue":
-                    updateDimXValue((Dictionary<string, object>)args.Data);
+                    updateDimXValue(args.Data);
                     break;
 
                 case "UpdateDimZValue":
-                    updateDimZValue((Dictionary<string, object>)args.Data);
+                    updateDimZValue(args.Data);
                     break;
 
                 case "UpdateRoomHeightValue":
-                    updateRoomHeightValue((Dictionary<string, object>)args.Data);
+                    updateRoomHeightValue(args.Data);
                     break;
 
                 case "UpdateCeilingHeight":
-                    updateCeilingHeight((Dictionary<string, object>)args.Data);
+                    updateCeilingHeight(args.Data);
                     break;
 
                 case "UpdateTotalHeight":
-                    updateTotalHeight((Dictionary<string, object>)args.Data);
+                    updateTotalHeight(args.Data);
                     break;
 
                 case "UpdateTileOffsetX":
-                    updateTileOffsetX((Dictionary<string, object>)args.Data);
+                    updateTileOffsetX(args.Data);
                     break;
 
                 case "UpdateTileOffsetZ":
-                    updateTileOffsetZ((Dictionary<string, object>)args.Data);
+                    updateTileOffsetZ(args.Data);
                     break;
 
                 case "UpdateAltitudeFromSeaLevel":
-                    updateAltitudeFromSeaLevel((Dictionary<string, object>)args.Data);
+                    updateAltitudeFromSeaLevel(args.Data);
                     break;
 
                 case "UpdateDensity":
-                    updateDensity((Dictionary<string, object>)args.Data);
+                    updateDensity(args.Data);
                     break;
 
                 case "UpdateThermalResistance":
-                    updateThermalResistance((Dictionary<string, object>)args.Data);
+                    updateThermalResistance(args.Data);
                     break;
 
                 case "UpdateAdjacentRoomTemperature":
-                    updateAdjacentRoomTemperature((Dictionary<string, object>)args.Data);
+                    updateAdjacentRoomTemperature(args.Data);
                     break;
 
                 case "UpdateSupplyPlenumHeightValue":
-                    updateSupplyPlenumHeightValue((Dictionary<string, object>)args.Data);
+                    updateSupplyPlenumHeightValue(args.Data);
                     break;
             }
 
@@ -323,7 +323,7 @@ namespace Welvoro.CoolSim.Forms.Views
             AllWallsCheckBox.Checked = this.m_allWalls;
 
             // The ceiling leakage button is both shown and enabled only in beta mode.
-            bool betaMode = ((IApplicationComm)Context.CurrentMainApplication).IsRunningInBetaMode(Context);
+            bool betaMode = Context.CurrentMainApplication.IsRunningInBetaMode(Context);
             ceilingLeakageButton.Visible = betaMode;
 
             // Initialize geometry state with initial values

@@ -56,9 +56,9 @@ namespace Welvoro.CoolSim.Forms.Views
             {
                 switch (args.CommandName)
                 {
-                    case "UpdateAndShowDialog": updateAndShowDialog((System.Collections.Generic.Dictionary<string, object>)args.Data); break;
-                    case "ReloadData": reloadData((System.Collections.Generic.Dictionary<string, object>)args.Data); break;
-                    case "KillResult": stopResult((System.Collections.Generic.Dictionary<string, object>)args.Data); break;
+                    case "UpdateAndShowDialog": updateAndShowDialog(args.Data); break;
+                    case "ReloadData": reloadData(args.Data); break;
+                    case "KillResult": stopResult(args.Data); break;
                 }
             }
             catch (Exception ex)

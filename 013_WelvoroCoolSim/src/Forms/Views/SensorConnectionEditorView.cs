@@ -32,13 +32,13 @@ namespace Welvoro.CoolSim.Forms.Views
     {
       if (args.CommandName == "UpdateAndShowDialog")
       {
-        updateAndShow((Dictionary<string, object>)args.Data);
+        updateAndShow(args.Data);
       }
       else if (args.CommandName == "Refresh")
       {
         // A Refresh keeps the CRAC and sensor lists from the last UpdateAndShowDialog and only
         // rereads the copied CRACs and the criteria.
-        readState((Dictionary<string, object>)args.Data);
+        readState(args.Data);
         render();
       }
     }

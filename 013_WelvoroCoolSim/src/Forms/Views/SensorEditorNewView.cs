@@ -40,19 +40,19 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    updateAndShowDialog((Dictionary<string, object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
                 case "UpdateStartXValue":
-                    updateStartXValue((Dictionary<string, object>)args.Data);
+                    updateStartXValue(args.Data);
                     break;
                 case "UpdateStartYValue":
-                    updateStartYValue((Dictionary<string, object>)args.Data);
+                    updateStartYValue(args.Data);
                     break;
                 case "UpdateStartZValue":
-                    updateStartZValue((Dictionary<string, object>)args.Data);
+                    updateStartZValue(args.Data);
                     break;
                 case "ReloadData":
-                    reloadData((Dictionary<string, object>)args.Data);
+                    reloadData(args.Data);
                     break;
                 // The model refuses an empty name.
                 case "InValid":

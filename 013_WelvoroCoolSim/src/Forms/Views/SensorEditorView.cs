@@ -47,11 +47,11 @@ namespace Welvoro.CoolSim.Forms.Views
             {
                 //Updatevalues and show dialog
                 case "UpdateAndShowDialog":
-                    updateAndShowDialog((Dictionary<string, object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
                 //Load component values.
                 case "ReloadData":
-                    reloadData((Dictionary<string, object>)args.Data);
+                    reloadData(args.Data);
                     break;
 
                 //Invalid values
@@ -59,7 +59,7 @@ namespace Welvoro.CoolSim.Forms.Views
                     invalid();
                     break;
                 case "Refresh":
-                    refresh((Dictionary<string, object>)args.Data);
+                    refresh(args.Data);
                     break;
             }
         }

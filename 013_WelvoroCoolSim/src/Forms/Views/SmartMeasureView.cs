@@ -96,7 +96,7 @@ namespace Welvoro.CoolSim.Forms.Views {
           // The data is assumed to be a Dictionary<string, object>. Any other type throws here. A
           // missing or wrongly typed "Reading" leaves the dialog showing what it had, but it is
           // still brought forward.
-          if (((Dictionary<string, object>)args.Data).TryGetValue("Reading", out object pending)) {
+          if (args.Data.TryGetValue("Reading", out object pending)) {
             if (pending is SmartMeasureModel.Reading reading) {
               render(reading);
             }
@@ -111,7 +111,7 @@ namespace Welvoro.CoolSim.Forms.Views {
         case "ReloadData":
           // "ReloadData" only refreshes the content. Unlike "UpdateAndShowDialog", it never shows
           // or activates the dialog.
-          if (!IsDisposed && ((Dictionary<string, object>)args.Data).TryGetValue("Reading", out object current)
+          if (!IsDisposed && args.Data.TryGetValue("Reading", out object current)
               && current is SmartMeasureModel.Reading reload) {
             render(reload);
           }

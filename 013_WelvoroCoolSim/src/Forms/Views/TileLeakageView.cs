@@ -60,11 +60,11 @@ namespace Welvoro.CoolSim.Forms.Views
                 switch (args.CommandName)
                 {
                     case "UpdateAndShowDialog":
-                        updateAndShowDialog((Dictionary<string, object>)args.Data);
+                        updateAndShowDialog(args.Data);
                         break;
 
                     case "ReloadData":
-                        reloadData((Dictionary<string, object>)args.Data);
+                        reloadData(args.Data);
                         break;
                 }
             }
@@ -159,9 +159,9 @@ namespace Welvoro.CoolSim.Forms.Views
             Dictionary<string, object> percentOfTotalFlowrate = new Dictionary<string,object>()
 			{
                 {"PercentOfTotalFlowrate", (object) percentTotalFlowrateNumericUpDown.Value},
-                {"VolumetricFlowratePerArea",(object)volumetricFlowrateAreaNumericUpDown.Value},
-                {"PercentOfTotalFlowrateFlag",(object)percentOfTotalFlowrateFlag},
-                {"VolumetricFlowratePerAreaFlag",(object)volumetricFlowratePerAreaFlag}
+                {"VolumetricFlowratePerArea",volumetricFlowrateAreaNumericUpDown.Value},
+                {"PercentOfTotalFlowrateFlag",percentOfTotalFlowrateFlag},
+                {"VolumetricFlowratePerAreaFlag",volumetricFlowratePerAreaFlag}
 			};
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("ApplyData", percentOfTotalFlowrate);
             this.FireViewPropertyChanged(this, eventArgs);
@@ -196,7 +196,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateVolumetricFlowratePerArea", new Dictionary<string, object>()
 			{
-                {"VolumetricFlowratePerArea",(object)volumetricFlowrateAreaNumericUpDown.Value}
+                {"VolumetricFlowratePerArea",volumetricFlowrateAreaNumericUpDown.Value}
 			});
             this.FireViewPropertyChanged(this, eventArgs);
         }
@@ -231,7 +231,7 @@ namespace Welvoro.CoolSim.Forms.Views
         {
             CommandEventArgs eventArgs = this.CreateCommandEventArgs("UpdateUnit", new Dictionary<string, object>()
 			{
-                {"Unit",(object)unitComboBox.Text}
+                {"Unit",unitComboBox.Text}
 			});
             this.FireViewPropertyChanged(this, eventArgs);
         }

@@ -86,7 +86,7 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    this.updateAndShow((Dictionary<string, object>)args.Data);
+                    this.updateAndShow(args.Data);
                     break;
                 case "Saved":
                     this.DialogResult = DialogResult.OK;

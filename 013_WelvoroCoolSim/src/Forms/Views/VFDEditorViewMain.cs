@@ -49,19 +49,19 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":
-                    updateAndShowDialog((Dictionary<string, object>)args.Data);
+                    updateAndShowDialog(args.Data);
                     break;
                 case "ManageUnits":
-                    manageUnits((Dictionary<string, object>)args.Data);
+                    manageUnits(args.Data);
                     break;
                 case "ReloadData":
-                    reloadData((Dictionary<string, object>)args.Data);
+                    reloadData(args.Data);
                     break;
                 case "ReloadTempAndPressureData":
-                    reloadTempAndPressureData((Dictionary<string, object>)args.Data);
+                    reloadTempAndPressureData(args.Data);
                     break;
                 case "ReloadFlowRateData":
-                    reloadFlowRateData((Dictionary<string, object>)args.Data);
+                    reloadFlowRateData(args.Data);
                     break;
             }
         }

@@ -132,61 +132,61 @@ namespace Welvoro.CoolSim.Forms.Views
       switch (args.CommandName)
       {
         case "UpdateAndShowDialog":
-          updateAndShowDialog((Dictionary<string, object>)args.Data);
+          updateAndShowDialog(args.Data);
           break;
         case "UpdateDimensionXValue":
-          updateDimensionXValue((Dictionary<string, object>)args.Data);
+          updateDimensionXValue(args.Data);
           break;
         case "UpdateDimensionYValue":
-          updateDimensionYValue((Dictionary<string, object>)args.Data);
+          updateDimensionYValue(args.Data);
           break;
         case "UpdateDimensionZValue":
-          updateDimensionZValue((Dictionary<string, object>)args.Data);
+          updateDimensionZValue(args.Data);
           break;
         case "UpdateInRoomStartXValue":
-          updateInRoomStartXValue((Dictionary<string, object>)args.Data);
+          updateInRoomStartXValue(args.Data);
           break;
         case "UpdateInRoomStartYValue":
-          updateInRoomStartYValue((Dictionary<string, object>)args.Data);
+          updateInRoomStartYValue(args.Data);
           break;
         case "UpdateInRoomStartZValue":
-          updateInRoomStartZValue((Dictionary<string, object>)args.Data);
+          updateInRoomStartZValue(args.Data);
           break;
         case "UpdateAirFlowRateValue":
-          updateAirFlowRateValue((Dictionary<string, object>)args.Data);
+          updateAirFlowRateValue(args.Data);
           break;
         case "UpdateVelocityValue":
-          updateVelocityValue((Dictionary<string, object>)args.Data);
+          updateVelocityValue(args.Data);
           break;
         case "UpdateTemperatureValue":
-          updateTemperatureValue((Dictionary<string, object>)args.Data);
+          updateTemperatureValue(args.Data);
           break;
         case "UpdatePressureValue":
-          updatePressureValue((Dictionary<string, object>)args.Data);
+          updatePressureValue(args.Data);
           break;
         case "UpdateDimensions":
-          updateDimensions((Dictionary<string, object>)args.Data);
+          updateDimensions(args.Data);
           break;
         case "UpdateAirVelocityWrtFlowRate":
-          updateAirVelocityWrtFlowRate((Dictionary<string, object>)args.Data);
+          updateAirVelocityWrtFlowRate(args.Data);
           break;
         case "UpdateAirVelocityWrtPressure":
-          updateAirVelocityWrtPressure((Dictionary<string, object>)args.Data);
+          updateAirVelocityWrtPressure(args.Data);
           break;
         case "UpdateVelocityWrtDimension":
-          updateVelocityWrtDimension((Dictionary<string, object>)args.Data);
+          updateVelocityWrtDimension(args.Data);
           break;
         case "UpdateOnRoomWallStartZ":
-          updateOnRoomWallStartZ((Dictionary<string, object>)args.Data);
+          updateOnRoomWallStartZ(args.Data);
           break;
         case "UpdateOnRoomWallStartY":
-          updateOnRoomWallStartY((Dictionary<string, object>)args.Data);
+          updateOnRoomWallStartY(args.Data);
           break;
         case "UpdateOnRoomWallStartX":
-          updateOnRoomWallStartX((Dictionary<string, object>)args.Data);
+          updateOnRoomWallStartX(args.Data);
           break;
         case "UpdateOnRoomWallPosition":
-          updateOnRoomWallPosition((Dictionary<string, object>)args.Data);
+          updateOnRoomWallPosition(args.Data);
           break;
         // The model refuses an empty name.
         case "InValid":
