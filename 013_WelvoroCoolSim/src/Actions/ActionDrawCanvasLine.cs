@@ -81,7 +81,7 @@ namespace Welvoro.CoolSim.Actions
 
             // Assumes the root document is a CoolSimDoc whose room is a GeometryComm; otherwise
             // the casts throw.
-            var geoms = ((GeometryComm)((CoolSimDoc)((CoolSimApplication)args.Context.CurrentApplication).CurrentContext.CurrentRootDocument).GetRoom()).GetAllGeometryChildren(args.Context);
+            var geoms = ((CoolSimDoc)((CoolSimApplication)args.Context.CurrentApplication).CurrentContext.CurrentRootDocument).GetRoom().GetAllGeometryChildren(args.Context);
             var clickedPoint = new TripletComm();
         }
 
@@ -107,9 +107,9 @@ namespace Welvoro.CoolSim.Actions
             double a = 0, b = 0, c = 0;
             foreach (var pt in midPts)
             {
-                var dx = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.X).Value - pt.X;
-                var dy = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Y).Value - pt.Y;
-                var dz = ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Z).Value - pt.Y;
+                var dx = clickedPt.X.Value - pt.X;
+                var dy = clickedPt.Y.Value - pt.Y;
+                var dz = clickedPt.Z.Value - pt.Y;
 
                 // Each coordinate is set from a midpoint's component only when the difference is
                 // smaller than it, so a later point overwrites an earlier one.
@@ -120,9 +120,9 @@ namespace Welvoro.CoolSim.Actions
                 if (dz < pt.Z)
                     c = pt.Z;
 
-                ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.X).Value = a;
-                ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Y).Value = b;
-                ((Welvoro.Comm.Base.AtomComm<double>)clickedPt.Z).Value = c;
+                clickedPt.X.Value = a;
+                clickedPt.Y.Value = b;
+                clickedPt.Z.Value = c;
 
             }
 
@@ -160,10 +160,10 @@ namespace Welvoro.CoolSim.Actions
         private List<DoubleTriple> computeMidPoints(IGeometryComm geom, CBTuple<DoubleTriple> bBox)
         {
             var midPts = new List<DoubleTriple>();
-            var maxPt = new DoubleTriple() { X = bBox.First.X + ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.X).Value * 0.5, Y = bBox.First.Y + ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.Y).Value, Z = bBox.First.Z };
-            var xAxis = new DoubleTriple() { X = bBox.First.X, Y = bBox.First.Y + ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.Y).Value, Z = bBox.First.Z + ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.Z).Value * 0.5 };
-            var minPt = new DoubleTriple() { X = bBox.Second.X, Y = bBox.Second.Y, Z = bBox.Second.Z - ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.Z).Value * 0.5 };
-            var invxAxis = new DoubleTriple() { X = bBox.Second.X - ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.X).Value * 0.5, Y = bBox.Second.Y, Z = bBox.Second.Z };
+            var maxPt = new DoubleTriple() { X = bBox.First.X + geom.Size.X.Value * 0.5, Y = bBox.First.Y + geom.Size.Y.Value, Z = bBox.First.Z };
+            var xAxis = new DoubleTriple() { X = bBox.First.X, Y = bBox.First.Y + geom.Size.Y.Value, Z = bBox.First.Z + geom.Size.Z.Value * 0.5 };
+            var minPt = new DoubleTriple() { X = bBox.Second.X, Y = bBox.Second.Y, Z = bBox.Second.Z - geom.Size.Z.Value * 0.5 };
+            var invxAxis = new DoubleTriple() { X = bBox.Second.X - geom.Size.X.Value * 0.5, Y = bBox.Second.Y, Z = bBox.Second.Z };
 
             midPts.Add(maxPt);
             midPts.Add(xAxis);
@@ -182,19 +182,19 @@ namespace Welvoro.CoolSim.Actions
             CBTuple<DoubleTriple> bBox = default(CBTuple<DoubleTriple>);
 
             var size = default(DoubleTriple);
-            size.X = ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.X).Value * 0.5;
-            size.Y = ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.Y).Value * 0.5;
-            size.Z = ((Welvoro.Comm.Base.AtomComm<double>)geom.Size.Z).Value * 0.5;
+            size.X = geom.Size.X.Value * 0.5;
+            size.Y = geom.Size.Y.Value * 0.5;
+            size.Z = geom.Size.Z.Value * 0.5;
 
             var orig = default(DoubleTriple);
-            orig.First = ((Welvoro.Comm.Base.AtomComm<double>)geom.Transform.Translation.X).Value - size.X;
-            orig.Second = ((Welvoro.Comm.Base.AtomComm<double>)geom.Transform.Translation.Y).Value - size.Y;
-            orig.Third = ((Welvoro.Comm.Base.AtomComm<double>)geom.Transform.Translation.Z).Value - size.Z;
+            orig.First = geom.Transform.Translation.X.Value - size.X;
+            orig.Second = geom.Transform.Translation.Y.Value - size.Y;
+            orig.Third = geom.Transform.Translation.Z.Value - size.Z;
 
             var end = default(DoubleTriple);
-            end.First = ((Welvoro.Comm.Base.AtomComm<double>)geom.Transform.Translation.X).Value + size.X;
-            end.Second = ((Welvoro.Comm.Base.AtomComm<double>)geom.Transform.Translation.Y).Value + size.Y;
-            end.Third = ((Welvoro.Comm.Base.AtomComm<double>)geom.Transform.Translation.Z).Value + size.Z;
+            end.First = geom.Transform.Translation.X.Value + size.X;
+            end.Second = geom.Transform.Translation.Y.Value + size.Y;
+            end.Third = geom.Transform.Translation.Z.Value + size.Z;
 
             bBox.First = orig;
             bBox.Second = end;

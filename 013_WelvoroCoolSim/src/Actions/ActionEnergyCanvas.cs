@@ -39,18 +39,18 @@ namespace Welvoro.CoolSim.Actions
             coolsimPackage.AddDocument(coolsimDoc);
             // The room is fetched before any context points at the new document.
             coolsimDoc.GetRoom();
-            ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentDocument = coolsimDoc;
-            ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument = coolsimDoc;
+            args.Context.CurrentApplication.Session.CurrentContext.CurrentDocument = coolsimDoc;
+            args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument = coolsimDoc;
             // The session context, the call context and the package's own context are each set
             // separately. Anything that reads from only one of them would otherwise still see the
             // old document.
             args.Context.CurrentDocument = coolsimDoc;
             args.Context.CurrentPackage = coolsimPackage;
             args.Context.CurrentRootDocument = coolsimDoc;
-            ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument = coolsimDoc;
-            ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentPackage = coolsimPackage;
-            ((ICommBase)((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentPackage).CurrentContext.CurrentRootDocument = coolsimDoc;
-            ((ICommBase)((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentPackage).CurrentContext.CurrentDocument = coolsimDoc;
+            args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument = coolsimDoc;
+            args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage = coolsimPackage;
+            args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage.CurrentContext.CurrentRootDocument = coolsimDoc;
+            args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage.CurrentContext.CurrentDocument = coolsimDoc;
             // Geometry is refreshed only after every context points at the new document.
             coolsimDoc.RefreshGeometry();
             // Snapshots from the previous model are cleared so nothing can be restored into the

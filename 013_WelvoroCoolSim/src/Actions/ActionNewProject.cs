@@ -102,7 +102,7 @@ namespace Welvoro.CoolSim.Actions
                     // where to save it.
                     if (item is SavePackageCommand sv)
                     {
-			            ((SaveCommand)(item as SavePackageCommand)).FileName = null;
+			            (item as SavePackageCommand).FileName = null;
                     }
                 }
 
@@ -111,8 +111,8 @@ namespace Welvoro.CoolSim.Actions
 		// The reports browser is swapped for a new instance so reports from the old project no
 		// longer show.
 		WebBrowserViewSpec rptBrowserSpec = (WebBrowserViewSpec)((ContainerComm)pageSpec)["Reports Browser"];
-		((ContainerComm)pageSpec).Remove(rptBrowserSpec);
-		((ContainerComm)pageSpec).Add(CoolSimApplication.NewReportsBrowser());
+		pageSpec.Remove(rptBrowserSpec);
+		pageSpec.Add(CoolSimApplication.NewReportsBrowser());
 		pageSpec.RedoAll(args.Context, true);
                     //////end reports
                     IPackageComm packageBeingExited = args.Context.CurrentPackage;
@@ -143,16 +143,16 @@ namespace Welvoro.CoolSim.Actions
 
                 coolsimDoc.GetRoom();			
 		
-                ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentDocument = coolsimDoc;
-                ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument = coolsimDoc;
+                args.Context.CurrentApplication.Session.CurrentContext.CurrentDocument = coolsimDoc;
+                args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument = coolsimDoc;
                 args.Context.CurrentDocument = coolsimDoc;
                 args.Context.CurrentPackage = coolsimPackage;
                 args.Context.CurrentRootDocument = coolsimDoc;
-                ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument = coolsimDoc;
+                args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument = coolsimDoc;
 
-                ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentPackage = coolsimPackage;
-                ((ICommBase)((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentPackage).CurrentContext.CurrentRootDocument = coolsimDoc;
-                ((ICommBase)((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentPackage).CurrentContext.CurrentDocument = coolsimDoc;
+                args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage = coolsimPackage;
+                args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage.CurrentContext.CurrentRootDocument = coolsimDoc;
+                args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage.CurrentContext.CurrentDocument = coolsimDoc;
 
                 coolsimDoc.RefreshGeometry();
 

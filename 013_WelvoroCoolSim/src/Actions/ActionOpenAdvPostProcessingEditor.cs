@@ -46,11 +46,11 @@ namespace Welvoro.CoolSim.Actions
 			string viewSpecObjectId = this.ViewSpecObjectId;
 
 			Welvoro.Comm.Containers.IApplicationComm currentApplication = args.Context.CurrentApplication;
-			IRootDocumentComm parentDoc = ((ICommBase)currentApplication.Session).CurrentContext.CurrentRootDocument;
+			IRootDocumentComm parentDoc = currentApplication.Session.CurrentContext.CurrentRootDocument;
 
-			IViewSpec activeSpec = (IViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec;
+			IViewSpec activeSpec = (IViewSpec)args.Context.CurrentMainApplication.AppSpec;
 
-            CoolSimPackage currentPackage = (CoolSimPackage)((ICommBase)currentApplication).CurrentContext.CurrentPackage;
+            CoolSimPackage currentPackage = (CoolSimPackage)currentApplication.CurrentContext.CurrentPackage;
 
             // The modified flag is parked in IsModelModified while the editor is open, so that
             // changes made by the editor can be told apart from earlier model edits. FinishUp
@@ -81,7 +81,7 @@ namespace Welvoro.CoolSim.Actions
 			// These are written to the stored properties, so they persist for the next call unless
 			// event data overrides them.
 			EditingObjectId = m_advpostInfo.GUID;
-			ViewSpecObjectId = ((IGuidComm)activeSpec).GUID;
+			ViewSpecObjectId = activeSpec.GUID;
 			base.run(caller, args);
 		}
 

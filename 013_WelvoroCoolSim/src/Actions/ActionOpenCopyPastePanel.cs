@@ -24,7 +24,7 @@ namespace Welvoro.CoolSim.Actions
         protected override void doAction(string objectId, string viewSpecId, ICommBase caller, CommandEventArgs args)
         {
             // The cast throws unless the current application is a CoolSimApplication.
-            var appspec = (ApplicationViewSpec)((ApplicationComm)(((CoolSimApplication)args.Context.CurrentApplication))).AppSpec;  //Assumes we are in App GUI
+            var appspec = (ApplicationViewSpec)((((CoolSimApplication)args.Context.CurrentApplication))).AppSpec;  //Assumes we are in App GUI
 
             Dictionary<string, List<IDocumentComm>> selections = args.Context.CurrentRootDocument.GetSelections("Graphics", this.CurrentContext);// geometries
 

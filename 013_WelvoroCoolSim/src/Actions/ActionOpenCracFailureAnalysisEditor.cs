@@ -43,9 +43,9 @@ namespace Welvoro.CoolSim.Actions
 			string editingObjectId = this.EditingObjectId;
 			string viewSpecObjectId = this.ViewSpecObjectId;
 
-			IRootDocumentComm parentDoc = ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument;
+			IRootDocumentComm parentDoc = args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
 
-			IViewSpec activeSpec = (IViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec;
+			IViewSpec activeSpec = (IViewSpec)args.Context.CurrentMainApplication.AppSpec;
 
 			// An existing "CRAC Parameter Variation" child is reused. If there is none, a new
 			// object is created that is not added anywhere.
@@ -62,7 +62,7 @@ namespace Welvoro.CoolSim.Actions
 
 			// Persists as the stored ids for later calls.
 			EditingObjectId = m_cfaInfo.GUID;
-			ViewSpecObjectId = ((IGuidComm)activeSpec).GUID;
+			ViewSpecObjectId = activeSpec.GUID;
 
 			base.run(caller, args);
 		}

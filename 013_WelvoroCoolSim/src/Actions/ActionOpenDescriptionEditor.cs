@@ -38,13 +38,13 @@ namespace Welvoro.CoolSim.Actions
             string editingObjectId = this.EditingObjectId;
             string viewSpecObjectId = this.ViewSpecObjectId;
 
-            IRootDocumentComm parentDoc = ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument;
+            IRootDocumentComm parentDoc = args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
 
-            IViewSpec activeSpec = (IViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec;
+            IViewSpec activeSpec = (IViewSpec)args.Context.CurrentMainApplication.AppSpec;
                         
             // The editor always edits the current root document, whatever id is stored.
-            EditingObjectId = ((IGuidComm)parentDoc).GUID;
-            ViewSpecObjectId = ((IGuidComm)activeSpec).GUID;
+            EditingObjectId = parentDoc.GUID;
+            ViewSpecObjectId = activeSpec.GUID;
             
             base.run(caller, args);
         }

@@ -380,14 +380,14 @@ namespace Welvoro.CoolSim.Actions
                 if (this.m_cannotBeDocked || !preferences.GetPreferenceAsBool("General", "Dock Editors", args.Context))
                 {
                     dialogEditor = editor = this.getNewEditorViewSpec(args.Context);
-                    ownerEditorsDialogs.Add((ICommBase)editor);
+                    ownerEditorsDialogs.Add(editor);
                 }
                 else
                 {
                     DockableEditorViewSpec dockableEditor = new DockableEditorViewSpec();
                     dialogEditor = dockableEditor;
                     editor = dockableEditor.GetEditor(args.Context);
-                    ownerEditorsDialogs.Add((ICommBase)dockableEditor);
+                    ownerEditorsDialogs.Add(dockableEditor);
                 }
 
                 editor.Name = obj.Type + " Editor";

@@ -64,7 +64,7 @@ namespace Welvoro.CoolSim.Actions
 			dialog.FormButtonType = StandardFormButtonType.YesNo;
 			// The answer is read from the "DialogClosingResults" atom; only the exact string "Yes"
 			// counts as consent.
-			bool ok = ((AtomComm<string>)((ApplicationViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec).OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";
+			bool ok = ((AtomComm<string>)((ApplicationViewSpec)args.Context.CurrentMainApplication.AppSpec).OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";
 		}
 	}
 }

@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Actions
 			var showingObject = FindObject<IViewSpec>(viewSpecId, args.Context);
 			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove \"" + targetObject.Name + "\"?", "Confirm Remove Object", StandardFormType.Question, StandardFormSizeType.Medium, StandardFormPositionType.BeneathCursor, "");
 			dialog.FormButtonType = StandardFormButtonType.YesNo;
-			bool ok = ((AtomComm<string>)((ApplicationViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec).OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";
+			bool ok = ((AtomComm<string>)((ApplicationViewSpec)args.Context.CurrentMainApplication.AppSpec).OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";
 			if (!ok)
 				return;
 
@@ -60,28 +60,28 @@ namespace Welvoro.CoolSim.Actions
 			// originalParent is never assigned here, so the parent path sent with the event is
 			// always empty.
 			if (originalParent != null)
-				removeData["RemovedObjectParent"] = (object)new GuidPath((ICommBase)originalParent).GetPathFromLastGuid();
+				removeData["RemovedObjectParent"] = new GuidPath(originalParent).GetPathFromLastGuid();
 			else
 				removeData["RemovedObjectParent"] = (object)"";
-			removeData["RemovedObjectType"] = (object)targetObject.Type;
-			removeData["RemovedObjectName"] = (object)targetObject.Name;
+			removeData["RemovedObjectType"] = targetObject.Type;
+			removeData["RemovedObjectName"] = targetObject.Name;
 			// Only document objects get a GUID, snapshots and detaching; others are merely
 			// reported with an empty GUID.
 			if (targetObject as IDocumentComm != null)
 			{
-				removeData["RemovedObjectGuid"] = (object)((IDocumentComm)targetObject).GUID;
+				removeData["RemovedObjectGuid"] = ((IDocumentComm)targetObject).GUID;
 				if (targetObject as IGeometryComm != null)
 				{
 					IGeometryComm parent = ((IGeometryComm)targetObject).GetGeometryParent(args.Context);
 					// Geometry objects get an extra removal snapshot that records their geometry
 					// parent, followed by the parent-less one below.
-					args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)parent, true, new Dictionary<string, object>(), args.Context);
+					args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove(args.Context.CurrentRootDocument, (IDocumentComm)targetObject, parent, true, new Dictionary<string, object>(), args.Context);
 				}
 				// Snapshots are taken before DetachObject and CloseOut so the recycle library
 				// captures the object while it is still attached.
-				args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)null, true, new Dictionary<string, object>(), args.Context);
+				args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove(args.Context.CurrentRootDocument, (IDocumentComm)targetObject, null, true, new Dictionary<string, object>(), args.Context);
 				((IDocumentComm)targetObject).DetachObject(true, args.Context);
-				((ICommBase)targetObject).CloseOut(args.Context);
+				targetObject.CloseOut(args.Context);
 
 			}
 			else

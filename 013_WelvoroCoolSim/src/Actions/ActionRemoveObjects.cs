@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Actions
 			var showingObject = FindObject<IViewSpec>(viewSpecId, args.Context);
 			IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("Remove \"" + targetObject.Name + "\"?", "Confirm Remove Object", StandardFormType.Question, StandardFormSizeType.Medium, StandardFormPositionType.ScreenCentered, "");
 			dialog.FormButtonType = StandardFormButtonType.YesNo;
-			ApplicationViewSpec appSpec = ((ApplicationViewSpec)((IApplicationComm)args.Context.CurrentMainApplication).AppSpec);
+			ApplicationViewSpec appSpec = ((ApplicationViewSpec)args.Context.CurrentMainApplication.AppSpec);
 			bool ok = ((AtomComm<string>)appSpec.OpenDialog(dialog, args.Context)["DialogClosingResults"]).Value == "Yes";
 			if (!ok)
 				return;
@@ -55,21 +55,21 @@ namespace Welvoro.CoolSim.Actions
 
 			var data = new Dictionary<string, Object>();
 			if (parent != null)
-				data["RemovedObjectParent"] = (object)new GuidPath(parent).GetPathFromLastGuid();
+				data["RemovedObjectParent"] = new GuidPath(parent).GetPathFromLastGuid();
 			else
 				data["RemovedObjectParent"] = (object)"";
-			data["RemovedObjectType"] = (object)targetObject.Type;
-			data["RemovedObjectName"] = (object)targetObject.Name;
+			data["RemovedObjectType"] = targetObject.Type;
+			data["RemovedObjectName"] = targetObject.Name;
 			// Any GUID-bearing object is cast to IDocumentComm below, so it must also implement
 			// that interface or the cast throws.
 			if (targetObject is IGuidComm)
 			{
-				data["RemovedObjectGuid"] = (object)((IGuidComm)targetObject).GUID;
+				data["RemovedObjectGuid"] = ((IGuidComm)targetObject).GUID;
 
 				if (targetObject as IGeometryComm != null)
-					args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotAdd((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)((IGeometryComm)targetObject).GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
+					args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotAdd(args.Context.CurrentRootDocument, (IDocumentComm)targetObject, ((IGeometryComm)targetObject).GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
 
-				args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)targetObject, (IDocumentComm)null, true, new Dictionary<string, object>(), args.Context);
+				args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove(args.Context.CurrentRootDocument, (IDocumentComm)targetObject, null, true, new Dictionary<string, object>(), args.Context);
 				((IDocumentComm)targetObject).DetachObject(true, args.Context);
 				((IGuidComm)targetObject).CloseOut(args.Context);
 

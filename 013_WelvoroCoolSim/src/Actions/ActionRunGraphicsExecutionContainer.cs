@@ -26,7 +26,7 @@ namespace Welvoro.CoolSim.Actions
 		public override void Run(ICommBase sender, CommandEventArgs args)
 		{
 			// The event data must be a dictionary holding a string "ObjectId", or the casts throw.
-			string objectId = (string)((Dictionary<string, object>)args.Data)["ObjectId"];
+			string objectId = (string)args.Data["ObjectId"];
 			var target = (IViewSpec)sender;
 			List<GraphicsObjectActionSystem> systems = args.Context.CurrentApplication.GetExecutionContainerSystems<Welvoro.CoolSim.Extensions.GraphicsObjectActionSystem>();
 			if (systems.Count <= 0)

@@ -25,7 +25,7 @@ namespace Welvoro.CoolSim.Actions
 	{
 		public override void Run(ICommBase sender, CommandEventArgs args)
 		{
-			string objectId = (string)((Dictionary<string, object>)args.Data)["ObjectId"];
+			string objectId = (string)args.Data["ObjectId"];
 			var target = (IViewSpec)sender;
 			List<SystemObjectsActionSystem> systems = args.Context.CurrentApplication.GetExecutionContainerSystems<SystemObjectsActionSystem>();
 			if (systems.Count <= 0)

@@ -33,15 +33,15 @@ namespace Welvoro.CoolSim.Actions
 
 		public override void Run(ICommBase sender, CommandEventArgs args)
 		{
-			string objectId = (string)((Dictionary<string, object>)args.Data)["ObjectId"];
+			string objectId = (string)args.Data["ObjectId"];
 			var target = (IViewSpec)args.ResolveTarget();
 			// Publishes the target and all "Originating*" data items in the context before any
 			// system plays, so builders can read them.
 			args.Context.AddObjectItem("ViewSpecId", target);
-			foreach (string itemKey in ((Dictionary<string, object>)args.Data).Keys)
+			foreach (string itemKey in args.Data.Keys)
 			{
 				if (itemKey.StartsWith("Originating"))
-					args.Context.AddDataItem(itemKey, ((Dictionary<string, object>)args.Data)[itemKey]);
+					args.Context.AddDataItem(itemKey, args.Data[itemKey]);
 			}
 
 			List<ViewSpecBuilderActionSystem> systems = args.Context.CurrentApplication.GetExecutionContainerSystems<ViewSpecBuilderActionSystem>();
@@ -71,7 +71,7 @@ namespace Welvoro.CoolSim.Actions
 			if (results == null || results.Count <= 0)
 				return;
 
-			args.Context.AddObjectItem("ViewSpecRootBuilder", (ICommBase)builder);
+			args.Context.AddObjectItem("ViewSpecRootBuilder", builder);
 			ICommandBase view = (ICommandBase)results[0];
 			IViewSpec viewSpec = args.Context.CurrentApplication.FindObject<IViewSpec>(view.ResultData, args.Context);
 			// currentRun is re-read here because it may have been null before the container system
@@ -83,10 +83,10 @@ namespace Welvoro.CoolSim.Actions
 
 			// When X is present, Y is assumed present too, and both must be boxed doubles; for
 			// example 120.7 becomes a position of 120.
-			if (((Dictionary<string, object>)args.Data).ContainsKey("OriginatingPositionX"))
+			if (args.Data.ContainsKey("OriginatingPositionX"))
 			{
-				((IGuiSpec)viewSpec).LeftPosition = (int)(double)((Dictionary<string, object>)args.Data)["OriginatingPositionX"];
-				((IGuiSpec)viewSpec).TopPosition = (int)(double)((Dictionary<string, object>)args.Data)["OriginatingPositionY"];
+				viewSpec.LeftPosition = (int)(double)args.Data["OriginatingPositionX"];
+				viewSpec.TopPosition = (int)(double)args.Data["OriginatingPositionY"];
 			}
 
 			args.Context.AddObjectItem("ViewSpecObjectId", target);
@@ -101,7 +101,7 @@ namespace Welvoro.CoolSim.Actions
 				string cacheKey = "Auto Direct";
 				if (args.Context.HasDataItem("CacheKey"))
 					cacheKey = (string)args.Context.GetDataItem("CacheKey");
-				args.Context.AddDataItem("CacheKey", (object)task.GetCacheKey(args.Context));
+				args.Context.AddDataItem("CacheKey", task.GetCacheKey(args.Context));
 
 				foreach (ViewSpecBuilderActionSystem system in systems)
 				{
@@ -112,7 +112,7 @@ namespace Welvoro.CoolSim.Actions
 				args.Context.RemoveDataItem("CacheKey");
 				// An empty saved key is dropped rather than restored.
 				if (!string.IsNullOrEmpty(cacheKey))
-					args.Context.AddDataItem("CacheKey", (object)cacheKey);
+					args.Context.AddDataItem("CacheKey", cacheKey);
 			}
 
 			// These steps run in order: the spec is built and initialised before its control is

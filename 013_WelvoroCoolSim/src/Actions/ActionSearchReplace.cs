@@ -155,7 +155,7 @@ namespace Welvoro.CoolSim.Actions
             // unchanged.
             get
             {
-                return (ParseTypes)m_replaceParseType;
+                return m_replaceParseType;
             }
             set
             {
@@ -179,7 +179,7 @@ namespace Welvoro.CoolSim.Actions
         {
             get
             {
-                return (ParseTypes)m_searchParseType;
+                return m_searchParseType;
             }
             set
             {

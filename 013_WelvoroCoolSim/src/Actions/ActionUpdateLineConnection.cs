@@ -90,7 +90,7 @@ namespace Welvoro.CoolSim.Actions
             document.RemoveSelections("Graphics", CurrentContext);
             // The cast chain needs the root document to be a CoolSimDoc and its room a
             // GeometryComm, or it throws InvalidCastException.
-            var ct = ((GeometryComm)((CoolSimDoc)((CommBase)application).CurrentContext.CurrentRootDocument).GetRoom()).GetAllGeometryChildren(args.Context);
+            var ct = ((CoolSimDoc)application.CurrentContext.CurrentRootDocument).GetRoom().GetAllGeometryChildren(args.Context);
 
         }
         #endregion

@@ -150,7 +150,7 @@ namespace Welvoro.CoolSim.Actions
             if (args.CommandName == "ViewList" && args.Handled == false)
             {
                 // Match the required arguments in the data
-                if (checkArgs((Dictionary<string, object>)args.Data, new List<string>()))
+                if (checkArgs(args.Data, new List<string>()))
                 {
                     // Matches only unhandled "ViewList" commands, and args.Data must be a
                     // Dictionary<string, object> or the cast throws. An empty list of required

@@ -45,7 +45,7 @@ namespace Welvoro.CoolSim.Actions
         protected override void run(ICommBase sender, CommandEventArgs args)
         {
             // The document is taken from the session's context, not directly from args.Context.
-            var document = ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument;
+            var document = args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
             var result = new List<string>();
             var selections = document.GetSelections("Graphics", args.Context);
             // Expects at least one GeometryGroupContainer child; with none, indexing [0] throws.

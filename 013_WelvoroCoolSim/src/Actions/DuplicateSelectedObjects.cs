@@ -86,7 +86,7 @@ namespace Welvoro.CoolSim.Actions
 
         protected override void run(ICommBase sender, CommandEventArgs args)
         {
-            var document = ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument;
+            var document = args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
             var selected = new List<string>();
             var selections = document.GetSelections("Graphics", args.Context);
             foreach (var key in selections.Keys)

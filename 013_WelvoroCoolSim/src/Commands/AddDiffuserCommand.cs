@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Commands
         {
             // The object is resolved from the root document using DataPath, which the
             // "TargetPaths" argument supplies.
-            Welvoro.Comm.Base.ICommBase tempObj = ((Welvoro.Comm.Base.ICommBase)args.Context.CurrentRootDocument).FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, args.Context);
+            Welvoro.Comm.Base.ICommBase tempObj = args.Context.CurrentRootDocument.FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, args.Context);
             // If the path resolves to nothing, or to anything other than a NewDuct, the command
             // does nothing and reports nothing.
             if (tempObj != null && tempObj is NewDuct)

@@ -34,7 +34,7 @@ namespace Welvoro.CoolSim.Commands
         {
             // Resolved from the root document; paths that are null or not a NewDuct are ignored
             // without any message.
-            Welvoro.Comm.Base.ICommBase tempObj = ((Welvoro.Comm.Base.ICommBase)args.Context.CurrentRootDocument).FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, args.Context);
+            Welvoro.Comm.Base.ICommBase tempObj = args.Context.CurrentRootDocument.FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, args.Context);
             if (tempObj != null && tempObj is NewDuct)
             {
                 // The "Object" data item has to be present before DuctSystemManager reads the

@@ -35,7 +35,7 @@ namespace Welvoro.CoolSim.Commands
             Welvoro.Comm.Base.ICommBase rootDoc = args.Context.CurrentRootDocument;
             // The search starts at CurrentDocument rather than the root document, and it runs with
             // this.CurrentContext instead of args.Context.
-            var tempObj = ((Welvoro.Comm.Base.ICommBase)args.Context.CurrentDocument).FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, this.CurrentContext);
+            var tempObj = args.Context.CurrentDocument.FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, this.CurrentContext);
             // The result goes into the context without a null check, so the form can receive null.
             args.Context.AddDataItem("Object", tempObj);
             var ff = new Welvoro.CoolSim.Forms.AddToLibrary(args.Context);

@@ -65,7 +65,7 @@ namespace Welvoro.CoolSim.Commands
             var selection = context.CurrentRootDocument?.GetSelection("Graphics", true, context);
             if (selection == null)
                 return false;
-            var sel = ((IContainerComm)selection).GetCommChildren<ISelectionComm>(false);
+            var sel = selection.GetCommChildren<ISelectionComm>(false);
             // Aligning needs at least one object besides the reference.
             if (sel.Count < 2) return false;
 
@@ -100,7 +100,7 @@ namespace Welvoro.CoolSim.Commands
             }
             // The target is cast to IGeometryComm further down without a check, so the path has to
             // resolve to geometry.
-            targetObj =  ((Welvoro.Comm.Base.ICommBase)doc).FindObject<ICommBase>(dataPath, args.Context);
+            targetObj =  doc.FindObject<ICommBase>(dataPath, args.Context);
             var pos = new PositioningManager();
             if (m_operation == OperationType.Align)
             {

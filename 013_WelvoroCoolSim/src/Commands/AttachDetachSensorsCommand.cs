@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Commands
             Welvoro.Comm.Base.ICommBase rootDoc = args.Context.CurrentRootDocument;
             // This resolves against CurrentDocument using this.CurrentContext, the same way
             // AddToLibraryCommand does.
-            var tempObj = ((Welvoro.Comm.Base.ICommBase)args.Context.CurrentDocument).FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, this.CurrentContext);
+            var tempObj = args.Context.CurrentDocument.FindObject<Welvoro.Comm.Base.ICommBase>(this.DataPath, this.CurrentContext);
             // The editor reads the object from "SelectedCRAC", so that key has to match.
             args.Context.AddDataItem("SelectedCRAC", tempObj);
             var ff = new Welvoro.CoolSim.Forms.SensorConnectionEditor(args.Context);

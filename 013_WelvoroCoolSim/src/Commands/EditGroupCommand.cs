@@ -37,12 +37,12 @@ namespace Welvoro.CoolSim.Commands
             GeometryGroup selectedGroup = null;
             // On "OpenEditor" the group is looked up by its id (the Model Tree) or by name in
             // args.Data; otherwise it is the first group holding any selected geometry.
-            if (args.CommandName == "OpenEditor" && ((Dictionary<string, object>)args.Data).ContainsKey("Id"))
-                selectedGroup = rootDoc.FindObject<GeometryGroup>((string)((Dictionary<string, object>)args.Data)["Id"], args.Context);
+            if (args.CommandName == "OpenEditor" && args.Data.ContainsKey("Id"))
+                selectedGroup = rootDoc.FindObject<GeometryGroup>((string)args.Data["Id"], args.Context);
             else if (args.CommandName == "OpenEditor")
             {
                 List<GeometryGroup> groups = rootDoc.GetChildrenUnderRoot<GeometryGroup>(args.Context);
-                string selectedName = ((Dictionary<string, object>)args.Data)["SelectedObjectName"].ToString();
+                string selectedName = args.Data["SelectedObjectName"].ToString();
                 var groupNames = new List<string>();
                 for (int i = 0; i < groups.Count; i++)
                 {
@@ -71,7 +71,7 @@ namespace Welvoro.CoolSim.Commands
                             {
                                 // Containers and groups are searched in order, and the first group
                                 // that contains the item is the one chosen.
-                                if (group.ContainsItem(((IGuidComm)geometry).GUID))
+                                if (group.ContainsItem(geometry.GUID))
                                 {
                                     selectedGroup = group;
                                     found = true;

@@ -47,7 +47,7 @@ namespace Welvoro.CoolSim.Commands
                 return;
             }
 
-            ICommBase obj = ((ICommBase)args.Context.CurrentRootDocument).FindObject<ICommBase>(DataPath, args.Context);
+            ICommBase obj = args.Context.CurrentRootDocument.FindObject<ICommBase>(DataPath, args.Context);
 
             // Only geometry objects have editors; anything else found at the path is ignored.
             if ((obj == null) || !(obj is IGeometryComm))
@@ -62,7 +62,7 @@ namespace Welvoro.CoolSim.Commands
                 // the object it edits.
                 IViewSpec dialogsFolder = (IViewSpec)((IContainerComm)(IViewSpec)((IContainerComm)(IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Dialogs"])[0])["DirectEditDialogs"];
 
-                List<ICommBase> childComms = ((IContainerComm)dialogsFolder).GetCommChildren<ICommBase>(true);
+                List<ICommBase> childComms = dialogsFolder.GetCommChildren<ICommBase>(true);
                 ICommBase editorComm = null;
                 bool isNewEditor = true;
 
@@ -167,7 +167,7 @@ namespace Welvoro.CoolSim.Commands
                 // for unknown types, and then nothing is added.
                 if (editorComm != null)
                 {
-                    ((IContainerComm)dialogsFolder).Add(editorComm);
+                    dialogsFolder.Add(editorComm);
                     editorComm.Invalidate();
 
                 }
@@ -380,7 +380,7 @@ namespace Welvoro.CoolSim.Commands
         {
             //get open dialogs
             IViewSpec dialogsFolder = (IViewSpec)((IContainerComm)(IViewSpec)((IContainerComm)(IGuiSpecSystem)((IContainerComm)context.CurrentApplication)["Dialogs"])[0])["DirectEditDialogs"];
-            List<ICommBase> childComms = ((IContainerComm)dialogsFolder).GetCommChildren<ICommBase>(true);
+            List<ICommBase> childComms = dialogsFolder.GetCommChildren<ICommBase>(true);
 
             CoolSimDoc doc = (CoolSimDoc)this.CurrentContext.CurrentRootDocument;
             Room dumpRoom = doc.GetRoom();
@@ -388,7 +388,7 @@ namespace Welvoro.CoolSim.Commands
             List<IGeometryComm> targetCommList = new List<IGeometryComm>();
             if (geomComm is NewDuct)
             {
-                targetCommList = ((GeometryComm)(geomComm as NewDuct).GetRootDuct(geomComm as NewDuct, context)).GetAllGeometryChildren(context);
+                targetCommList = (geomComm as NewDuct).GetRootDuct(geomComm as NewDuct, context).GetAllGeometryChildren(context);
             }
 
             else if (geomComm is Room)
@@ -398,7 +398,7 @@ namespace Welvoro.CoolSim.Commands
 
             else
             {
-                List<IGeometryComm> allInletsOutletsComms = ((GeometryComm)dumpRoom).GetAllGeometryChildren(context);
+                List<IGeometryComm> allInletsOutletsComms = dumpRoom.GetAllGeometryChildren(context);
                 for (int i = 0; i < allInletsOutletsComms.Count; i++)
                 {
                     // Matching is by type and name, not GUID, so every same-named object of that
@@ -420,7 +420,7 @@ namespace Welvoro.CoolSim.Commands
                     {
                         ICommBase taggedComm = tag as ICommBase;
 
-                        if ((taggedComm is IGuidComm) && (((IGuidComm)taggedComm).GUID == ((IGuidComm)comm).GUID))
+                        if ((taggedComm is IGuidComm) && (((IGuidComm)taggedComm).GUID == comm.GUID))
                         {
                             // Each object has at most one editor, so the search stops at the first
                             // match.
@@ -441,7 +441,7 @@ namespace Welvoro.CoolSim.Commands
         {
             //get open dialogs
             IViewSpec dialogsFolder = (IViewSpec)((IContainerComm)(IViewSpec)((IContainerComm)(IGuiSpecSystem)((IContainerComm)context.CurrentApplication)["Dialogs"])[0])["DirectEditDialogs"];
-            List<ICommBase> childComms = ((IContainerComm)dialogsFolder).GetCommChildren<ICommBase>(true);
+            List<ICommBase> childComms = dialogsFolder.GetCommChildren<ICommBase>(true);
 
             IGeometryComm targetComm = null;
             if (geomComm is NewDuct)
@@ -470,7 +470,7 @@ namespace Welvoro.CoolSim.Commands
                 {
                     ICommBase taggedComm = tag as ICommBase;
 
-                    if ((taggedComm is IGuidComm) && (((IGuidComm)taggedComm).GUID == ((IGuidComm)targetComm).GUID))
+                    if ((taggedComm is IGuidComm) && (((IGuidComm)taggedComm).GUID == targetComm.GUID))
                     {
                         childComm.CloseOut(context);
                         // At most one editor is tagged with the root duct, so the search ends

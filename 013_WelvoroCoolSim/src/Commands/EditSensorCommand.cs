@@ -39,7 +39,7 @@ namespace Welvoro.CoolSim.Commands
         {
             if (Name == "Open Sensor Editor")
             {
-                IGeometryComm editObject = ((ICommBase)args.Context.CurrentDocument).FindObject<IGeometryComm>(this.DataPath, args.Context);
+                IGeometryComm editObject = args.Context.CurrentDocument.FindObject<IGeometryComm>(this.DataPath, args.Context);
                 // The editor reads its target from the "SelectedSensor" data item, so this must be
                 // set before the editor is built.
                 args.Context.AddDataItem("SelectedSensor", editObject);

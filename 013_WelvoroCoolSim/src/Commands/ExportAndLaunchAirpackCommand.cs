@@ -54,9 +54,9 @@ namespace Welvoro.CoolSim.Commands
 
             if (coolapp != null)
             {
-                CoolSimPackage currentCsoPackage = (CoolSimPackage)(((CommBase)coolapp).CurrentContext.CurrentPackage);
+                CoolSimPackage currentCsoPackage = (CoolSimPackage)(coolapp.CurrentContext.CurrentPackage);
 
-                string sessionDir = ((ApplicationComm)coolapp).GetSessionDirectory(args.Context);
+                string sessionDir = coolapp.GetSessionDirectory(args.Context);
                 // A random folder name gives each export its own directory, so earlier exports are
                 // not overwritten.
                 string airpakDir = System.IO.Path.Combine(sessionDir, System.IO.Path.GetRandomFileName());

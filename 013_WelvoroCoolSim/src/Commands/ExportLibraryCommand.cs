@@ -217,7 +217,7 @@ namespace Welvoro.CoolSim.Commands
 				FileName = Filename,
 				Filter = "Comma Delimited File|*.csv"
 			};
-			((NodeViewSpec)obj).Activate(context, false);
+			obj.Activate(context, false);
 			// An empty or null name means the dialog was cancelled, and run stops before creating
 			// any file.
 			return obj.FileName;

@@ -72,7 +72,7 @@ namespace Welvoro.CoolSim.Commands
             if (m_context.CurrentApplication is CoolSimApplication)
             {
                 m_app = (CoolSimApplication)m_context.CurrentApplication;
-                ICommBase app = (ICommBase)m_app;
+                ICommBase app = m_app;
                 IRootDocumentComm doc = app.CurrentContext.CurrentRootDocument;
 
                 this.RaiseEvent(this, m_context);				
@@ -85,7 +85,7 @@ namespace Welvoro.CoolSim.Commands
                     "Get RSF Status", StandardFormSizeType.Small, StandardFormPositionType.ApplicationCentered, string.Empty);
                 m_rsfDialog.FormButtonType = StandardFormButtonType.CancelOnly;
                 m_rsfDialog.IsTopMost = true;
-                m_appSpec  = (ApplicationViewSpec)((ApplicationComm)m_app).AppSpec;               
+                m_appSpec  = (ApplicationViewSpec)m_app.AppSpec;               
                 m_appSpec.OpenDialog(m_rsfDialog, m_context);                
                 // The dialog is opened before the work is queued so it is already showing when the
                 // worker finishes and closes it.
@@ -205,7 +205,7 @@ namespace Welvoro.CoolSim.Commands
                     }
                 }
 
-                commandArgs = new CommandEventArgs("ShowRSFStatus", ((ApplicationComm)m_app).AppSpec, m_context, null);
+                commandArgs = new CommandEventArgs("ShowRSFStatus", m_app.AppSpec, m_context, null);
                 ((NodeViewSpec)m_sender).FireEvent(commandArgs, false);            
             }
 

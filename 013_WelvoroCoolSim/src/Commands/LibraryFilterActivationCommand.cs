@@ -15,8 +15,8 @@ namespace Welvoro.CoolSim.Commands
         {
             // args.Data must be a Dictionary<string, object> holding string values under
             // "DataPath" and "FileName", otherwise the cast or lookup throws.
-            string DataPath = (string)((Dictionary<string, object>)args.Data)["DataPath"];
-            string FileName = (string)((Dictionary<string, object>)args.Data)["FileName"];
+            string DataPath = (string)args.Data["DataPath"];
+            string FileName = (string)args.Data["FileName"];
 
             // Listeners are notified with the current context.
             this.RaiseEvent(this, args.Context);

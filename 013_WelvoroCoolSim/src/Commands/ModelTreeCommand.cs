@@ -56,7 +56,7 @@ namespace Welvoro.CoolSim.Commands
 
       // The looked-up object is not used below, so the model tree opens whether or not DataPath
       // resolves.
-      m_target = ((ICommBase)args.Context.CurrentDocument).FindObject<IGeometryComm>(DataPath, args.Context);
+      m_target = args.Context.CurrentDocument.FindObject<IGeometryComm>(DataPath, args.Context);
 
       // The cast assumes the application is a container with a "GraphicsEngine" child of type
       // GraphicsComm; otherwise it throws before the tree opens.

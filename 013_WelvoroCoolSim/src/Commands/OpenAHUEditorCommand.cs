@@ -47,7 +47,7 @@ namespace Welvoro.CoolSim.Commands
     {
       IGeometryComm m_target;
       // A null result is not checked here, so it is stored as is and reaches the editor.
-      m_target = ((ICommBase)args.Context.CurrentDocument).FindObject<IGeometryComm>(DataPath, args.Context);
+      m_target = args.Context.CurrentDocument.FindObject<IGeometryComm>(DataPath, args.Context);
       // Must be added before the editor is built, because the editor receives this context and the
       // unit is stored under "SelectedCRAC".
       args.Context.AddDataItem("SelectedCRAC", m_target);

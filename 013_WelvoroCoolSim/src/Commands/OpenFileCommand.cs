@@ -34,7 +34,7 @@ namespace Welvoro.CoolSim.Commands
     {
       CoolSimApplication currentApplication = (CoolSimApplication)args.Context.CurrentApplication;
 
-      ApplicationViewSpec currentApp = (ApplicationViewSpec)((ApplicationComm)currentApplication).AppSpec;
+      ApplicationViewSpec currentApp = (ApplicationViewSpec)currentApplication.AppSpec;
       FileGroupingComm reportGroup = (FileGroupingComm)((CoolSimPackage)((currentApplication).CurrentContext.CurrentPackage))?.GetChildByName("Report");
       // Suspended so the teardown and load below are not recorded as undo snapshots; every exit
       // must resume them.
@@ -71,7 +71,7 @@ namespace Welvoro.CoolSim.Commands
         // DataPath set...look it up...
         if (sender is IContainerComm)
         {
-          ICommBase sCommBase = (ICommBase)(sender as IContainerComm);
+          ICommBase sCommBase = (sender as IContainerComm);
           object dataPathObject = sCommBase.GetPropertyOrAtomValue("DataPath", false);
           if (dataPathObject is string)
           {
@@ -102,25 +102,25 @@ namespace Welvoro.CoolSim.Commands
         // The data dictionary only fills paths still empty, but Overwrite and IgnoreParentInXML
         // from data always override. The cast throws if args.Data is not a Dictionary<string,
         // object>.
-        if (String.IsNullOrEmpty(dataPath) && ((Dictionary<string, object>)args.Data).ContainsKey("DataPath"))
+        if (String.IsNullOrEmpty(dataPath) && args.Data.ContainsKey("DataPath"))
         {
-          dataPath = DataPath = (string)((Dictionary<string, object>)args.Data)["DataPath"];
+          dataPath = DataPath = (string)args.Data["DataPath"];
         }
 
-        if (String.IsNullOrEmpty(fileName) && ((Dictionary<string, object>)args.Data).ContainsKey("FileName"))
+        if (String.IsNullOrEmpty(fileName) && args.Data.ContainsKey("FileName"))
         {
-          fileName = FileName = (string)((Dictionary<string, object>)args.Data)["FileName"];
+          fileName = FileName = (string)args.Data["FileName"];
         }
 
-        if (((Dictionary<string, object>)args.Data).ContainsKey("Overwrite"))
+        if (args.Data.ContainsKey("Overwrite"))
         {
-          bool currentOverwrite = (bool)((Dictionary<string, object>)args.Data)["Overwrite"];
+          bool currentOverwrite = (bool)args.Data["Overwrite"];
           Overwrite = currentOverwrite;
         }
 
-        if (((Dictionary<string, object>)args.Data).ContainsKey("IgnoreParentInXML"))
+        if (args.Data.ContainsKey("IgnoreParentInXML"))
         {
-          bool currentIgnoreParentIsXML = (bool)((Dictionary<string, object>)args.Data)["IgnoreParentInXML"];
+          bool currentIgnoreParentIsXML = (bool)args.Data["IgnoreParentInXML"];
           IgnoreParentInXML = currentIgnoreParentIsXML;
         }
         // With no target or file name, the full Complete-then-Ready event pair still fires so
@@ -268,7 +268,7 @@ namespace Welvoro.CoolSim.Commands
               IRootDocumentComm currentDocument = null;
               // The most recently modified root document becomes current; with no documents, or
               // all at DateTime.MinValue, currentDocument stays null.
-              foreach (IRootDocumentComm document in ((IContainerComm)newPackage).GetCommChildren<IRootDocumentComm>(false))
+              foreach (IRootDocumentComm document in newPackage.GetCommChildren<IRootDocumentComm>(false))
               {
                 if (document.ModificationDate > latestModificationDate)
                 {
@@ -294,9 +294,9 @@ namespace Welvoro.CoolSim.Commands
                 newPackage.IsModified = true;
               }
 
-              ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentPackage = newPackage; // This technically should be for other contexts too...but since the context is about to be removed just setting it for the stored context
-              ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentDocument = currentDocument; // This technically should be for other contexts too...but since the context is about to be removed just setting it for the stored context
-              ((ICommBase)args.Context.CurrentApplication.Session).CurrentContext.CurrentRootDocument = currentDocument; // This technically should be for other contexts too...but since the context is about to be removed just setting it for the stored context
+              args.Context.CurrentApplication.Session.CurrentContext.CurrentPackage = newPackage; // This technically should be for other contexts too...but since the context is about to be removed just setting it for the stored context
+              args.Context.CurrentApplication.Session.CurrentContext.CurrentDocument = currentDocument; // This technically should be for other contexts too...but since the context is about to be removed just setting it for the stored context
+              args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument = currentDocument; // This technically should be for other contexts too...but since the context is about to be removed just setting it for the stored context
 
               args.Context.CurrentPackage = newPackage;
               args.Context.CurrentDocument = currentDocument;

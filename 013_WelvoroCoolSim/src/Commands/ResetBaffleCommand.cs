@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Commands
                 b.HighlightRotationEdge = false;
                 b.RotationEdge = BaffleEdge.Unknown_Edge;
                 b.Invalidate();
-                ((GeometryComm)b).RefreshObject(args.Context);
+                b.RefreshObject(args.Context);
 
             }
         }

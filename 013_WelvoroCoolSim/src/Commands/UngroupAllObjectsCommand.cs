@@ -39,7 +39,7 @@ namespace Welvoro.CoolSim.Commands
             graphicsEngine.UnGroupSelected();
             graphicsEngine.DeselectAll();
             IGeometryDocument geometryRoot = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
-            Welvoro.Comm.Containers.ISelectionComm selection = ((IRootDocumentComm)geometryRoot).GetSelection(selectionGroup, true, args.Context);
+            Welvoro.Comm.Containers.ISelectionComm selection = geometryRoot.GetSelection(selectionGroup, true, args.Context);
             if (selection != null)
             {
                 if (selection.Count>0)
@@ -140,7 +140,7 @@ namespace Welvoro.CoolSim.Commands
             
             // The undo snapshot must be taken while the group is still attached, before
             // DetachObject and CloseOut run.
-            context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)context.CurrentRootDocument, (IDocumentComm)group, (IDocumentComm)((IGeometryComm)group).GetGeometryParent(context), true, new Dictionary<string, object>(), context);
+            context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove(context.CurrentRootDocument, group, ((IGeometryComm)group).GetGeometryParent(context), true, new Dictionary<string, object>(), context);
             Dictionary<string, object> eventArgsData = new Dictionary<string, object>
             {
                 {"RemovedObjectType", group.Type},

@@ -37,7 +37,7 @@ namespace Welvoro.CoolSim.Commands
             graphicsEngine.UnGroupSelected();
             graphicsEngine.DeselectAll();
             IGeometryDocument geometryRoot = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
-            Welvoro.Comm.Containers.ISelectionComm selection = ((IRootDocumentComm)geometryRoot).GetSelection(selectionGroup, true, args.Context);
+            Welvoro.Comm.Containers.ISelectionComm selection = geometryRoot.GetSelection(selectionGroup, true, args.Context);
             if (selection != null)
             {
                 if (selection.Count > 0)
@@ -114,15 +114,15 @@ namespace Welvoro.CoolSim.Commands
                         var items = group.GetAllItems();
                         foreach (GeometryGroup itemGroup in items)
                         {
-                            ICommBase unGroupedChildItem = geometryRoot.FindObject<ICommBase>(((AtomComm<string>)itemGroup.DataPath).Value, this.CurrentContext);
+                            ICommBase unGroupedChildItem = geometryRoot.FindObject<ICommBase>(itemGroup.DataPath.Value, this.CurrentContext);
                             // The names of VelocityIO devices inside the group are collected
                             // so their engine state can be refreshed after ungrouping.
                             if (unGroupedChildItem is VelocityIO)
                             {
-                                deviceNames.Add(((ICommBase)unGroupedChildItem).Name);
+                                deviceNames.Add(unGroupedChildItem.Name);
                             }
                         }
-                        args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove((IDocumentComm)args.Context.CurrentRootDocument, (IDocumentComm)groupObj, (IDocumentComm)groupObj.GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
+                        args.Context.CurrentApplication.GetRecycleLibrary().TakeSnapShotRemove(args.Context.CurrentRootDocument, groupObj, groupObj.GetGeometryParent(args.Context), true, new Dictionary<string, object>(), args.Context);
                         Dictionary<string, object> eventArgsData = new Dictionary<string, object>
                                                                             {
                                                                                 {"RemovedObjectType", groupObj.Type},
@@ -138,7 +138,7 @@ namespace Welvoro.CoolSim.Commands
                         groupObj.CloseOut(args.Context);
                         // Takes the first VelocityIOContainer in the tree; one must exist, or the
                         // indexer throws.
-                        VelocityIOContainer velocityIOContainer = (VelocityIOContainer)((IContainerComm)geometryRoot).GetCommChildrenByType("VelocityIOContainer", true)[0];
+                        VelocityIOContainer velocityIOContainer = (VelocityIOContainer)geometryRoot.GetCommChildrenByType("VelocityIOContainer", true)[0];
 
                         if (velocityIOContainer.Count > 0)
                         {
