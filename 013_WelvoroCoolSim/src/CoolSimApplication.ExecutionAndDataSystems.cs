@@ -26,7 +26,7 @@ namespace Welvoro.CoolSim
 			GraphicsObjectActionSystem rv_ = new GraphicsObjectActionSystem() { Name = "GeometryTasks" };
 			// This editor action is configured but never added to any container in this method.
 			ActionOpenEditor actionOpenEditor = new ActionOpenEditor();
-			((CommBase)actionOpenEditor).Name = "OpenEditor";
+			actionOpenEditor.Name = "OpenEditor";
 			actionOpenEditor.EditingObjectId = "$(DataPath)";
 			actionOpenEditor.FriendlyLabel = "Edit $(ObjectName)";
 			actionOpenEditor.PriorityWeight = 100;
@@ -48,10 +48,10 @@ namespace Welvoro.CoolSim
 				Rules = "FinishedRun",
 				RuleKeys = "Room"
 			};
-			((ContainerComm)rv_).Add((ICommBase)roomContainer);
+			rv_.Add(roomContainer);
 			// The room gets an editor but no delete action, so rooms cannot be removed through
 			// this menu. It is also the only container with RuleKeys set.
-			roomContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			roomContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -69,8 +69,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Baffle",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)baffleContainer);
-			baffleContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(baffleContainer);
+			baffleContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -89,13 +89,13 @@ namespace Welvoro.CoolSim
 			// Inlets/outlets get only an editor with no rule paths and no delete action, like the
 			// diffuser, sensor, velocity, chiller, pump and duct containers below.
 			GraphicsObjectExecutionContainer inletsOutletsContainer;
-			((ContainerComm)rv_).Add((ICommBase)(inletsOutletsContainer = new GraphicsObjectExecutionContainer
+			rv_.Add((ICommBase)(inletsOutletsContainer = new GraphicsObjectExecutionContainer
 			{
 				Name = "InletsOutLets",
 				ForObjectType = "Welvoro.CoolSim.Comms.InletsOutlets",
 				Rules = "FinishedRun"
 			}));
-			inletsOutletsContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			inletsOutletsContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -108,8 +108,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.PDU",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)pduContainer);
-			pduContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(pduContainer);
+			pduContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -129,8 +129,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.TileRow",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)tileRowContainer);
-			tileRowContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(tileRowContainer);
+			tileRowContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -150,8 +150,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Tile",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)tileContainer);
-			tileContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(tileContainer);
+			tileContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -171,8 +171,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Grill",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)grillContainer);
-			grillContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(grillContainer);
+			grillContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -192,8 +192,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Cutout",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)cutoutContainer);
-			cutoutContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(cutoutContainer);
+			cutoutContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -213,8 +213,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Diffuser",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)diffuserContainer);
-			diffuserContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(diffuserContainer);
+			diffuserContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				FriendlyLabel = "Edit $(ObjectName)",
@@ -231,8 +231,8 @@ namespace Welvoro.CoolSim
 				Rules = "FinishedRun",
 				ExcludeObjectTypes = "Welvoro.CoolSim.Comms.PDU"
 			};
-			((ContainerComm)rv_).Add((ICommBase)blockContainer);
-			blockContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(blockContainer);
+			blockContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				// Of all the editors, only the block editor sets a before-commit rule.
 				Name = "OpenEditor",
@@ -254,8 +254,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Crac",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)cracContainer);
-			cracContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(cracContainer);
+			cracContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -275,8 +275,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Sensor",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)sensorContainer);
-			sensorContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(sensorContainer);
+			sensorContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -289,8 +289,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.VelocityIO",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)velocityIOContainer);
-			velocityIOContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(velocityIOContainer);
+			velocityIOContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -303,15 +303,15 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Chiller",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)chillerContainer);
-			chillerContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(chillerContainer);
+			chillerContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
 				FriendlyLabel = "Edit $(ObjectName)",
 				PriorityWeight = 100
 			});
-			((ContainerComm)rv_).Add((ICommBase)new GraphicsObjectExecutionContainer
+			rv_.Add(new GraphicsObjectExecutionContainer
 			{
 				// Cooling towers get a container with no actions added.
 				Name = "CoolingTower",
@@ -324,8 +324,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Pump",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)pumpContainer);
-			pumpContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(pumpContainer);
+			pumpContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -340,8 +340,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.RackRow",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)rackRowContainer);
-			rackRowContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(rackRowContainer);
+			rackRowContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -361,8 +361,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.Rack",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)rackContainer);
-			rackContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(rackContainer);
+			rackContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -382,8 +382,8 @@ namespace Welvoro.CoolSim
 				ForObjectType = "Welvoro.CoolSim.Comms.SupplementalCooler",
 				Rules = "FinishedRun"
 			};
-			((ContainerComm)rv_).Add((ICommBase)supplementalCoolerContainer);
-			supplementalCoolerContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			rv_.Add(supplementalCoolerContainer);
+			supplementalCoolerContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				EditingObjectId = "$(DataPath)",
@@ -397,27 +397,27 @@ namespace Welvoro.CoolSim
 			});
 			action.ForObjectType = supplementalCoolerContainer.ForObjectType;
 			supplementalCoolerContainer.PassedActions.Add(action.Duplicate(action.Name));
-			((ContainerComm)rv_).Add((ICommBase)new GraphicsObjectExecutionContainer
+			rv_.Add(new GraphicsObjectExecutionContainer
 			{
 				// Groups and multi-selections get containers with no actions added here.
 				Name = "Group",
 				ForObjectType = "Welvoro.CoolSim.Comms.GeometryGroup",
 				Rules = "FinishedRun"
 			});
-			((ContainerComm)rv_).Add((ICommBase)new GraphicsObjectExecutionContainer
+			rv_.Add(new GraphicsObjectExecutionContainer
 			{
 				Name = "MultiSelection",
 				ForObjectType = "Welvoro.Comm.Graphics.Setup.MultiselectionComm",
 				Rules = "FinishedRun"
 			});
 			GraphicsObjectExecutionContainer newDuctContainer;
-			((ContainerComm)rv_).Add((ICommBase)(newDuctContainer = new GraphicsObjectExecutionContainer
+			rv_.Add((ICommBase)(newDuctContainer = new GraphicsObjectExecutionContainer
 			{
 				Name = "NewDuct",
 				ForObjectType = "Welvoro.CoolSim.Comms.NewDuct",
 				Rules = "FinishedRun"
 			}));
-			newDuctContainer.PassedActions.Add((ICommBase)new ActionOpenEditor
+			newDuctContainer.PassedActions.Add(new ActionOpenEditor
 			{
 				Name = "OpenEditor",
 				FriendlyLabel = "Edit $(ObjectName)",
@@ -435,12 +435,12 @@ namespace Welvoro.CoolSim
 		{
 			var rv_ = new SystemObjectsActionSystem() { Name = "SystemTasks" };
 			SystemObjectsExecutionContainer systemObjectsExecutionContainer;
-			((ContainerComm)rv_).Add((ICommBase)(systemObjectsExecutionContainer = new SystemObjectsExecutionContainer
+			rv_.Add((ICommBase)(systemObjectsExecutionContainer = new SystemObjectsExecutionContainer
 			{
 				Name = "MessageObjectActions",
 				ForObjectType = "Welvoro.Comm.Extensions.IMessageComm"
 			}));
-			systemObjectsExecutionContainer.PassedActions.Add((ICommBase)new ActionViewMessage
+			systemObjectsExecutionContainer.PassedActions.Add(new ActionViewMessage
 			{
 				Name = "OpenMessage",
 				DataPath = "$(DataPath)",
@@ -448,7 +448,7 @@ namespace Welvoro.CoolSim
 				PriorityWeight = 100,
 				ForObjectType = systemObjectsExecutionContainer.ForObjectType
 			});
-			systemObjectsExecutionContainer.PassedActions.Add((ICommBase)new ActionRemoveObject
+			systemObjectsExecutionContainer.PassedActions.Add(new ActionRemoveObject
 			{
 				Name = "DeleteMessage",
 				DataPath = "$(DataPath)",
@@ -456,7 +456,7 @@ namespace Welvoro.CoolSim
 				PriorityWeight = 100,
 				ForObjectType = systemObjectsExecutionContainer.ForObjectType
 			});
-			systemObjectsExecutionContainer.PassedActions.Add((ICommBase)new ActionMarkMessagesAsRead
+			systemObjectsExecutionContainer.PassedActions.Add(new ActionMarkMessagesAsRead
 			{
 				// The label says "Clear All Messages", but the action type marks messages as read.
 				Name = "MarkAsRead",
@@ -479,7 +479,7 @@ namespace Welvoro.CoolSim
 			{
 				Name = "Macros"
 			};
-			((IContainerComm)obj).Add((ICommBase)item);
+			obj.Add(item);
 			return item;
 		}
 
@@ -526,7 +526,7 @@ namespace Welvoro.CoolSim
 			{
 				Name = "DataStore"
 			};
-			((IContainerComm)obj).Add((ICommBase)item);
+			obj.Add(item);
 			return item;
 		}
 
@@ -538,28 +538,28 @@ namespace Welvoro.CoolSim
 		{
 			IApplicationComm obj = context.CurrentApplication;
 			IShellSystem rv_ = new ShellSystem();
-			((ICommBase)rv_).Name = "Shells";
-			((IContainerComm)rv_).Add((ICommBase)(new ScriptEngineGroup
+			rv_.Name = "Shells";
+			rv_.Add((ICommBase)(new ScriptEngineGroup
 			{
 				Name = "Interactive"
 			}));
-			((IContainerComm)rv_).Add((ICommBase)(new ScriptEngineGroup
+			rv_.Add((ICommBase)(new ScriptEngineGroup
 			{
 				Name = "Fast"
 			}));
-			((IContainerComm)rv_).Add((ICommBase)(new ScriptEngineGroup
+			rv_.Add((ICommBase)(new ScriptEngineGroup
 			{
 				Name = "Common"
 			}));
-			((IContainerComm)rv_).Add((ICommBase)(new ScriptEngineGroup
+			rv_.Add((ICommBase)(new ScriptEngineGroup
 			{
 				Name = "GUI"
 			}));
-			((IContainerComm)rv_).Add((ICommBase)(new ScriptEngineGroup
+			rv_.Add((ICommBase)(new ScriptEngineGroup
 			{
 				Name = "RSF"
 			}));
-			((IContainerComm)obj).Add((ICommBase)rv_);
+			obj.Add(rv_);
 			return rv_;
 		}
 

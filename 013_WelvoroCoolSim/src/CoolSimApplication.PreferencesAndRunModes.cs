@@ -463,7 +463,7 @@ namespace Welvoro.CoolSim
                 m_appSpec.StorePreferences(context);
                 Dictionary<string, object> data = new Dictionary<string, object>();
                 CommandEventArgs args = new CommandEventArgs("Application.Shutdown", CommUtilities.BuildTarget(this, "Application.Shutdown", this.Session.CurrentContext), m_appGuiSystem.CurrentContext, data, "", CommandMode.Targeted);
-                ((Welvoro.Comm.Commands.IBasicCommandHandler)m_appGuiSystem).RaiseEvent(this, args);
+                m_appGuiSystem.RaiseEvent(this, args);
                 // The handler is detached before subsystems close so that nothing removed or added
                 // during shutdown calls back into the container handler.
                 AddChild -= new AddChildHandler(container_AddChild);

@@ -56,7 +56,7 @@ public partial class CoolSimApplication
         linkRoot.Add(messageTableView);
 
 
-        ((IContainerComm)app).Add(messageSystem);
+        app.Add(messageSystem);
 
 
         return messageSystem;
@@ -72,7 +72,7 @@ public partial class CoolSimApplication
             Name = "Reports"
         };
 
-        ((IContainerComm)app).Add(guiSpecSystem);
+        app.Add(guiSpecSystem);
 
         LinkRootViewSpec linkRoot = new LinkRootViewSpec();
         guiSpecSystem.Root.Add("ReportsLink", linkRoot);
@@ -122,7 +122,7 @@ public partial class CoolSimApplication
             Name = "Resources"
         };
 
-        ((IContainerComm)app).Add(resourceSystem);
+        app.Add(resourceSystem);
         return resourceSystem;
     }
     #endregion
@@ -139,7 +139,7 @@ public partial class CoolSimApplication
 
         createDefaultWorkflows(workflowSystem, context);
 
-        ((IContainerComm)app).Add(workflowSystem);
+        app.Add(workflowSystem);
         return workflowSystem;
     }
 
@@ -148,10 +148,10 @@ public partial class CoolSimApplication
         // Each workflow reads its inputs from the Args of the matching command under
         // CommonCommands. The path is passed in so overrides can point a workflow at other data.
         IWorkflowRootComm importWorkflow = createImportWorkflow("$(CurrentApplication)/Commands/[0]/CommonCommands/ImportWorkflow/Args", context);
-        ((IContainerComm)system).Add(importWorkflow);
+        system.Add(importWorkflow);
 
         IWorkflowRootComm openWorkflow = createOpenWorkflow("$(CurrentApplication)/Commands/[0]/CommonCommands/OpenWorkflow/Args", context);
-        ((IContainerComm)system).Add(openWorkflow);
+        system.Add(openWorkflow);
     }
 
     /// <summary>

@@ -1107,7 +1107,7 @@ namespace Welvoro.CoolSim
             stateAppliers.Add(actions);
 
 
-            ((IContainerComm)app).Add(stateAppliers);
+            app.Add(stateAppliers);
 
             return stateAppliers;
         }

@@ -468,7 +468,7 @@ namespace Welvoro.CoolSim
                 // A fresh object, or a copy that is a reference, is set down on the floor. Its
                 // centre goes half its height above the lower Y bound of the room. For example, a
                 // floor at 0 with a height of 2 gives Y = 1. A plain copy keeps its own Y.
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     geom.Transform.Translation.Y.Value = GetRoom().GetRoomBounds(context).First.Y + (geom.Size.Y.Value * 0.5);
                 }
@@ -517,7 +517,7 @@ namespace Welvoro.CoolSim
                     Add(sensorContainer);
                 }
 
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     // A sensor goes halfway down into the supply plenum, at minus half the plenum
                     // height, so a plenum of 0.6 gives Y = -0.3. With no plenum, it goes to a
@@ -528,7 +528,7 @@ namespace Welvoro.CoolSim
                     }
                     else
                     {
-                        geom.Transform.Translation.Y.Value = (((GeometryComm)GetRoom()).Size.Y.Value * 0.1);
+                        geom.Transform.Translation.Y.Value = (GetRoom().Size.Y.Value * 0.1);
                     }
                 }
 
@@ -551,7 +551,7 @@ namespace Welvoro.CoolSim
                     Add(chillerContainer);
                 }
 
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     geom.Transform.Translation.Y.Value = GetRoom().GetRoomBounds(context).First.Y + (geom.Size.Y.Value * 0.5);
                 }
@@ -574,7 +574,7 @@ namespace Welvoro.CoolSim
                     Add(inletOutletContainer);
                 }
 
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     geom.Transform.Translation.Y.Value = GetRoom().GetRoomBounds(context).First.Y + (geom.Size.Y.Value * 0.5);
                 }
@@ -598,7 +598,7 @@ namespace Welvoro.CoolSim
                     Add(velocityIOContainer);
                 }
 
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     geom.Transform.Translation.Y.Value = GetRoom().GetRoomBounds(context).First.Y + (geom.Size.Y.Value * 0.5);
                 }
@@ -677,7 +677,7 @@ namespace Welvoro.CoolSim
                     Add(coolingTowerContainer);
                 }
 
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     geom.Transform.Translation.Y.Value = GetRoom().GetRoomBounds(context).First.Y + (geom.Size.Y.Value * 0.5);
                 }
@@ -701,7 +701,7 @@ namespace Welvoro.CoolSim
                     Add(pumpContainer);
                 }
 
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     geom.Transform.Translation.Y.Value = GetRoom().GetRoomBounds(context).First.Y + (geom.Size.Y.Value * 0.5);
                 }
@@ -724,7 +724,7 @@ namespace Welvoro.CoolSim
                     Add(csLineContainer);
                 }
 
-                if (!isCopy || ((IGuidComm)geom).IsReference)
+                if (!isCopy || geom.IsReference)
                 {
                     geom.Transform.Translation.Y.Value = GetRoom().GetRoomBounds(context).First.Y + (geom.Size.Y.Value * 0.5);
                 }
@@ -835,23 +835,23 @@ namespace Welvoro.CoolSim
                 {
                     // The position is saved before a paired cooler may be added. Whatever shift
                     // that brings is then taken back off.
-                    double xPos = ((GeometryComm)supCooler).Transform.Translation.X.Value;
-                    double yPos = ((GeometryComm)supCooler).Transform.Translation.Y.Value;
-                    double zPos = ((GeometryComm)supCooler).Transform.Translation.Z.Value;
+                    double xPos = supCooler.Transform.Translation.X.Value;
+                    double yPos = supCooler.Transform.Translation.Y.Value;
+                    double zPos = supCooler.Transform.Translation.Z.Value;
                     // The paired cooler is made only for a cooler that has no geometry parent,
                     // which keeps a paired cooler from making another.
-                    if (((GeometryComm)supCooler).GeometryParent == null)
+                    if (supCooler.GeometryParent == null)
                     {
                         SupplementalCooler wtrClr = supCooler.AddSupCooler(context, geom);
                         supCoolingContainer.Add(wtrClr.Name, wtrClr);
                     }
                     double diffX, diffY, diffZ;
-                    diffX = ((GeometryComm)supCooler).Transform.Translation.X.Value - xPos;
-                    diffY = ((GeometryComm)supCooler).Transform.Translation.Y.Value - yPos;
-                    diffZ = ((GeometryComm)supCooler).Transform.Translation.Z.Value - zPos;
-                    ((GeometryComm)supCooler).Transform.Translation.X.Value -= diffX;
-                    ((GeometryComm)supCooler).Transform.Translation.Y.Value -= diffY;
-                    ((GeometryComm)supCooler).Transform.Translation.Z.Value -= diffZ;
+                    diffX = supCooler.Transform.Translation.X.Value - xPos;
+                    diffY = supCooler.Transform.Translation.Y.Value - yPos;
+                    diffZ = supCooler.Transform.Translation.Z.Value - zPos;
+                    supCooler.Transform.Translation.X.Value -= diffX;
+                    supCooler.Transform.Translation.Y.Value -= diffY;
+                    supCooler.Transform.Translation.Z.Value -= diffZ;
                 }
             }
             else if (geom is Grill)
@@ -1246,7 +1246,7 @@ namespace Welvoro.CoolSim
         [LaunchableMethod("Graphics")]
         public override void RepairDocument(ICommContext context)
         {
-            GeometryComm room = (GeometryComm)GetRoom();
+            GeometryComm room = GetRoom();
             room.Repair(new Dictionary<string, object>(), context);
             room.RefreshObject(context);
         }
@@ -1418,7 +1418,7 @@ namespace Welvoro.CoolSim
         public IDataAssessmentGroup DataAssessmentRoot
         {
             get { return (IDataAssessmentGroup)this["DataAssessmentRoot"]; }
-            set { this["DataAssessmentRoot"] = (ICommBase)value; }
+            set { this["DataAssessmentRoot"] = value; }
         }
 
         #endregion
@@ -1490,7 +1490,7 @@ namespace Welvoro.CoolSim
             foreach (IGeometryComm roomChild in children)
             {
                 // The document itself is skipped in case it shows up among the children.
-                if ((object)roomChild == this)
+                if (roomChild == this)
                     continue;
                 // Inactive children are left out of ChildGeometries and keep their old parent, but
                 // the recursion below still walks them.
@@ -1571,7 +1571,7 @@ namespace Welvoro.CoolSim
                     // own position. Its racks or tiles are then tied back to the group.
                     IGeometryComm commTemp = comm.Duplicate(comm.Name) as IGeometryComm;
                     this.AddGeometryObject(commTemp, addToRoom: true, autoFix: false, isCopy: true, context: context);
-                    foreach (Welvoro.CoolSim.Comms.Rack rack in (DocumentComm)((Welvoro.CoolSim.Comms.RackRow)(commTemp as Welvoro.CoolSim.Comms.RackRow)).Racks)
+                    foreach (Welvoro.CoolSim.Comms.Rack rack in (DocumentComm)((commTemp as Welvoro.CoolSim.Comms.RackRow)).Racks)
                     {
                         getGroupRelation(rack, groupComm);
                     }
@@ -1580,7 +1580,7 @@ namespace Welvoro.CoolSim
                 {
                     IGeometryComm commTemp = comm.Duplicate(comm.Name) as IGeometryComm;
                     this.AddGeometryObject(commTemp, addToRoom: true, autoFix: false, isCopy: true, context: context);
-                    foreach (Welvoro.CoolSim.Comms.Tile tile in (DocumentComm)((Welvoro.CoolSim.Comms.TileRow)(commTemp as Welvoro.CoolSim.Comms.TileRow)).Tiles)
+                    foreach (Welvoro.CoolSim.Comms.Tile tile in (DocumentComm)((commTemp as Welvoro.CoolSim.Comms.TileRow)).Tiles)
                     {
                         getGroupRelation(tile, groupComm);
                     }
@@ -1601,7 +1601,7 @@ namespace Welvoro.CoolSim
                     getGroupRelation(temp, groupComm);
                 }
 
-                ((IContainerComm)comm).ClearAll();
+                comm.ClearAll();
             }
 
             // Children are taken out of the group only after every duplicate has been made, so the

@@ -288,7 +288,7 @@ namespace Welvoro.CoolSim.DataComms
             bool Visible = false;
             for (int i = 0; i < TemparatureContourData.Count; i++)
             {
-                AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
+                AdvPostData slice = GetContourData("Temprature", i, context);
                 Dictionary<string, object> keyValue = new Dictionary<string, object>();
                 keyValue.Add("Row", i);
                 keyValue.Add("Maximum_Rows", TemparatureContourData.Count);
@@ -302,7 +302,7 @@ namespace Welvoro.CoolSim.DataComms
             }
             for (int i = 0; i < PressureContourData.Count; i++)
             {
-                AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
+                AdvPostData slice = GetContourData("Pressure", i, context);
                 Dictionary<string, object> keyValue = new Dictionary<string, object>();
                 keyValue.Add("Row", i);
                 keyValue.Add("Maximum_Rows", PressureContourData.Count);
@@ -314,7 +314,7 @@ namespace Welvoro.CoolSim.DataComms
             }
             for (int i = 0; i < AirVelocityContourData.Count; i++)
             {
-                AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
+                AdvPostData slice = GetContourData("Velocity", i, context);
                 Dictionary<string, object> keyValue = new Dictionary<string, object>();
                 keyValue.Add("Row", i);
                 keyValue.Add("Maximum_Rows", AirVelocityContourData.Count);
@@ -477,7 +477,7 @@ namespace Welvoro.CoolSim.DataComms
                 // index past the container count gets null from GetContourData and is skipped.
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
+                    AdvPostData slice = GetContourData("Temprature", i, context);
                     if (slice != null && slice.Axis.Value == "X")
                     {
                         // Slice positions are written in feet and rounded to four decimal places,
@@ -501,7 +501,7 @@ namespace Welvoro.CoolSim.DataComms
                 TempratureSliceData[0] = "CS_temp_y_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
+                    AdvPostData slice = GetContourData("Temprature", i, context);
                     if (slice != null && slice.Axis.Value == "Y")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
@@ -517,7 +517,7 @@ namespace Welvoro.CoolSim.DataComms
                 TempratureSliceData[0] = "CS_temp_z_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberTemperature.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Temprature", i, context);
+                    AdvPostData slice = GetContourData("Temprature", i, context);
                     if (slice != null && slice.Axis.Value == "Z")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
@@ -561,7 +561,7 @@ namespace Welvoro.CoolSim.DataComms
                 // skipped.
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
+                    AdvPostData slice = GetContourData("Pressure", i, context);
                     if (slice != null && slice.Axis.Value == "X")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
@@ -577,7 +577,7 @@ namespace Welvoro.CoolSim.DataComms
                 PressureSliceData[0] = "CS_pres_y_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
+                    AdvPostData slice = GetContourData("Pressure", i, context);
                     if (slice != null && slice.Axis.Value == "Y")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
@@ -593,7 +593,7 @@ namespace Welvoro.CoolSim.DataComms
                 PressureSliceData[0] = "CS_pres_z_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberPressure.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Pressure", i, context);
+                    AdvPostData slice = GetContourData("Pressure", i, context);
                     if (slice != null && slice.Axis.Value == "Z")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
@@ -634,7 +634,7 @@ namespace Welvoro.CoolSim.DataComms
                 // skipped.
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
+                    AdvPostData slice = GetContourData("Velocity", i, context);
                     if (slice != null && slice.Axis.Value == "X")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
@@ -650,7 +650,7 @@ namespace Welvoro.CoolSim.DataComms
                 VelocitySliceData[0] = "CS_velocity_y_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
+                    AdvPostData slice = GetContourData("Velocity", i, context);
                     if (slice != null && slice.Axis.Value == "Y")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);
@@ -666,7 +666,7 @@ namespace Welvoro.CoolSim.DataComms
                 VelocitySliceData[0] = "CS_velocity_z_slices_count =" + Count.ToString();
                 for (int i = 0; i < NumberVelocity.Value; i++)
                 {
-                    AdvPostData slice = (AdvPostData)GetContourData("Velocity", i, context);
+                    AdvPostData slice = GetContourData("Velocity", i, context);
                     if (slice != null && slice.Axis.Value == "Z")
                     {
                         SliceValue = Math.Round(slice.SliceValue.GetValueInUnits("ft"), 4);

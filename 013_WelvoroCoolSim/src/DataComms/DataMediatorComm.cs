@@ -27,8 +27,8 @@ namespace Welvoro.CoolSim.DataComms
         /// </summary>
         public Rectangle getRoomObject()
         {
-            GeometryComm room = (GeometryComm)((CoolSimDoc)ApplicationManager.Instance.CurrentApplication.Session.CurrentContext.CurrentDocument).GetRoom();
-            double height = ((AtomComm<double>)room.Size.Z).Value, width = ((AtomComm<double>)room.Size.X).Value;
+            GeometryComm room = ((CoolSimDoc)ApplicationManager.Instance.CurrentApplication.Session.CurrentContext.CurrentDocument).GetRoom();
+            double height = room.Size.Z.Value, width = room.Size.X.Value;
             return new Rectangle() { Width = Convert.ToInt32(width), Height = Convert.ToInt32(height) };
         }
 

@@ -60,7 +60,7 @@ namespace Welvoro.CoolSim.Extensions
             {
                 // args.Data must be a Dictionary<string, object> holding an "Ids" string. Any
                 // other shape throws a cast or key exception here.
-                List<ICommBase> objects = PathComm.FindObjects((string)((Dictionary<string, object>)args.Data)["Ids"], args.Context);
+                List<ICommBase> objects = PathComm.FindObjects((string)args.Data["Ids"], args.Context);
 
                 // These flags stay true while every moved rack shares one RackRow and every moved
                 // tile shares one TileRow. A second parent clears the flag and stops the scan.
@@ -91,7 +91,7 @@ namespace Welvoro.CoolSim.Extensions
 
                 // This assumes the root document holds at least one GeometryGroupContainer.
                 // Without one, indexing [0] throws.
-                GeometryGroupContainer geomsContainer = (GeometryGroupContainer)((IContainerComm)args.Context.CurrentRootDocument).GetCommChildrenByType("GeometryGroupContainer", false)[0];
+                GeometryGroupContainer geomsContainer = (GeometryGroupContainer)args.Context.CurrentRootDocument.GetCommChildrenByType("GeometryGroupContainer", false)[0];
                 // canSnap turns true if any moved object belongs to a GeometryGroup. Rows then
                 // skip Repair and RefreshObject so the grouped layout is kept.
                 bool canSnap = false;
@@ -178,7 +178,7 @@ namespace Welvoro.CoolSim.Extensions
                         {
                             // Repair realigns the row's children from the move data. It is skipped
                             // for grouped objects so their group positions stay.
-                            tileParent.Repair(((Dictionary<string, object>)args.Data), args.Context);
+                            tileParent.Repair(args.Data, args.Context);
                         }
 
                         // This runs before the editor sync, so the child locations that are
@@ -233,7 +233,7 @@ namespace Welvoro.CoolSim.Extensions
 
                     if (!canSnap)
                     {
-                        rackParent.Repair(((Dictionary<string, object>)args.Data), args.Context);
+                        rackParent.Repair(args.Data, args.Context);
                     }
 
                     rackParent.InvalidateLocalChildGeometry(args.Context);
@@ -283,7 +283,7 @@ namespace Welvoro.CoolSim.Extensions
             {
                 // Without a "DataPath" entry there is nothing to hide, and the command is dropped
                 // silently.
-                if (!((Dictionary<string, object>)args.Data).ContainsKey("DataPath"))
+                if (!args.Data.ContainsKey("DataPath"))
                 {
                     return;
                 }
@@ -291,11 +291,11 @@ namespace Welvoro.CoolSim.Extensions
 
                 IGeometryDocument doc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
 
-                string path = (string)((Dictionary<string, object>)args.Data)["DataPath"];
+                string path = (string)args.Data["DataPath"];
 
                 // The lookup uses the CurrentContext property and not args.Context. A path that
                 // does not resolve ends the command.
-                IGeometryComm geom = (IGeometryComm)((ICommBase)args.Context.CurrentDocument).FindObject<ICommBase>(path, CurrentContext);
+                IGeometryComm geom = (IGeometryComm)args.Context.CurrentDocument.FindObject<ICommBase>(path, CurrentContext);
                 if (geom == null)
                 {
                     return;
@@ -307,8 +307,8 @@ namespace Welvoro.CoolSim.Extensions
                 {
                     foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                     {
-                        ((AtomComm<double>)eech.Color.A).Value = 0;
-                        ((AtomComm<double>)eech.LineColor.A).Value = 0;
+                        eech.Color.A.Value = 0;
+                        eech.LineColor.A.Value = 0;
                         eech.IsGeometryVisible = false;
                         eech.RefreshObject(args.Context);
                         if (eech is Rack)
@@ -317,9 +317,9 @@ namespace Welvoro.CoolSim.Extensions
                             {
                                 foreach (ICommBase server in ((Rack)eech).Servers)
                                 {
-                                    GeometryComm sergeom = (GeometryComm)((ServerBase)server);
-                                    ((AtomComm<double>)sergeom.Color.A).Value = 0;
-                                    ((AtomComm<double>)sergeom.LineColor.A).Value = 0;
+                                    GeometryComm sergeom = ((ServerBase)server);
+                                    sergeom.Color.A.Value = 0;
+                                    sergeom.LineColor.A.Value = 0;
                                     sergeom.IsGeometryVisible = false;
                                 }
                             }
@@ -334,13 +334,13 @@ namespace Welvoro.CoolSim.Extensions
 
                     foreach (IGeometryComm eech in easyParent.GetAllGeometryChildren(args.Context))
                     {
-                        ((AtomComm<double>)eech.Color.A).Value = 0;
-                        ((AtomComm<double>)eech.LineColor.A).Value = 0;
+                        eech.Color.A.Value = 0;
+                        eech.LineColor.A.Value = 0;
                         eech.IsGeometryVisible = false;
                         eech.RefreshObject(args.Context);
                     }
-                    ((AtomComm<double>)easyParent.Color.A).Value = 0;
-                    ((AtomComm<double>)easyParent.LineColor.A).Value = 0;
+                    easyParent.Color.A.Value = 0;
+                    easyParent.LineColor.A.Value = 0;
                     easyParent.IsGeometryVisible = false;
                     easyParent.RefreshObject(args.Context);
                 }
@@ -349,7 +349,7 @@ namespace Welvoro.CoolSim.Extensions
                     // Other objects get fill alpha 0 only. Their line colour alpha is left
                     // unchanged.
                     geom.IsGeometryVisible = false;
-                    ((AtomComm<double>)geom.Color.A).Value = 0;
+                    geom.Color.A.Value = 0;
                 }
 
                 geom.RefreshObject(args.Context);
@@ -363,11 +363,11 @@ namespace Welvoro.CoolSim.Extensions
             //Pull info from the command
             if (args.CommandName == "HideGraphicsObjects")
             {
-                ((Welvoro.Graphics.Interfaces.IGraphicsEngine)m_engine).DeselectAll();
+                m_engine.DeselectAll();
 
                 // "ForObjectType" is required. A missing key throws. CommFactory.IsOfType matches
                 // each object's runtime type against this name.
-                string forObjType = (string)((Dictionary<string, object>)args.Data)["ForObjectType"];
+                string forObjType = (string)args.Data["ForObjectType"];
 
                 IGeometryDocument doc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
 
@@ -384,14 +384,14 @@ namespace Welvoro.CoolSim.Extensions
                     {
                         // Null children are skipped before the type test to avoid a null GetType
                         // call.
-                        if (CommFactory.IsOfType(((object)geom).GetType(), forObjType))
+                        if (CommFactory.IsOfType(geom.GetType(), forObjType))
                         {
                                 if (geom is RackRow || geom is TileRow)
                                 {
                                     foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                                     {
-                                        ((AtomComm<double>)eech.Color.A).Value = 0;
-                                        ((AtomComm<double>)eech.LineColor.A).Value = 0;
+                                        eech.Color.A.Value = 0;
+                                        eech.LineColor.A.Value = 0;
                                         eech.IsGeometryVisible = false;
                                         eech.RefreshObject(args.Context);
                                         if (eech is Rack)
@@ -400,9 +400,9 @@ namespace Welvoro.CoolSim.Extensions
                                             {
                                                 foreach (ICommBase server in ((Rack)eech).Servers)
                                                 {
-                                                    GeometryComm sergeom = (GeometryComm)((ServerBase)server);
-                                                    ((AtomComm<double>)sergeom.Color.A).Value = 0;
-                                                    ((AtomComm<double>)sergeom.LineColor.A).Value = 0;
+                                                    GeometryComm sergeom = ((ServerBase)server);
+                                                    sergeom.Color.A.Value = 0;
+                                                    sergeom.LineColor.A.Value = 0;
                                                     sergeom.IsGeometryVisible = false;
                                                 }
                                             }
@@ -413,20 +413,20 @@ namespace Welvoro.CoolSim.Extensions
                                 {
                                     foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                                     {
-                                        ((AtomComm<double>)eech.Color.A).Value = 0;
-                                        ((AtomComm<double>)eech.LineColor.A).Value = 0;
+                                        eech.Color.A.Value = 0;
+                                        eech.LineColor.A.Value = 0;
                                         eech.IsGeometryVisible = false;
                                         eech.RefreshObject(args.Context);
                                     }
-                                    ((AtomComm<double>)geom.Color.A).Value = 0;
-                                    ((AtomComm<double>)geom.LineColor.A).Value = 0;
+                                    geom.Color.A.Value = 0;
+                                    geom.LineColor.A.Value = 0;
                                     geom.IsGeometryVisible = false;
                                     geom.RefreshObject(args.Context);
                                 }
                                 else
                                 {
                                     geom.IsGeometryVisible = false;
-                                    ((AtomComm<double>)geom.Color.A).Value = 0;
+                                    geom.Color.A.Value = 0;
                                 }
 
                                 geom.RefreshObject(args.Context);
@@ -448,16 +448,16 @@ namespace Welvoro.CoolSim.Extensions
             {
                 // This fades the picked object instead of hiding it: alpha 0.2 for rows and single
                 // objects, and 0.3 for ducts. It stays visible and can be selected.
-                if (!((Dictionary<string, object>)args.Data).ContainsKey("DataPath"))
+                if (!args.Data.ContainsKey("DataPath"))
                 {
                     return;
                 }
 
                 IGeometryDocument doc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
 
-                string path = (string)((Dictionary<string, object>)args.Data)["DataPath"];
+                string path = (string)args.Data["DataPath"];
 
-                IGeometryComm geom = (IGeometryComm)((ICommBase)args.Context.CurrentDocument).FindObject<ICommBase>(path, CurrentContext);
+                IGeometryComm geom = (IGeometryComm)args.Context.CurrentDocument.FindObject<ICommBase>(path, CurrentContext);
                 if (geom == null)
                 {
                     return;
@@ -468,8 +468,8 @@ namespace Welvoro.CoolSim.Extensions
 
                     foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                     {
-                        ((AtomComm<double>)eech.Color.A).Value = .2;
-                        ((AtomComm<double>)eech.LineColor.A).Value = .2;
+                        eech.Color.A.Value = .2;
+                        eech.LineColor.A.Value = .2;
                         eech.IsGeometryVisible = true;
                         eech.RefreshObject(args.Context);
                         if (eech is Rack)
@@ -478,9 +478,9 @@ namespace Welvoro.CoolSim.Extensions
                             {
                                 foreach (ICommBase server in ((Rack)eech).Servers)
                                 {
-                                    GeometryComm sergeom = (GeometryComm)((ServerBase)server);
-                                    ((AtomComm<double>)sergeom.Color.A).Value = .2;
-                                    ((AtomComm<double>)sergeom.LineColor.A).Value = .2;
+                                    GeometryComm sergeom = ((ServerBase)server);
+                                    sergeom.Color.A.Value = .2;
+                                    sergeom.LineColor.A.Value = .2;
                                     sergeom.IsGeometryVisible = true;
                                 }
                             }
@@ -494,19 +494,19 @@ namespace Welvoro.CoolSim.Extensions
                     // root duct, so parent segments keep their alpha.
                     foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                     {
-                        ((AtomComm<double>)eech.Color.A).Value = .3;
-                        ((AtomComm<double>)eech.LineColor.A).Value = .3;
+                        eech.Color.A.Value = .3;
+                        eech.LineColor.A.Value = .3;
                         eech.IsGeometryVisible = true;
                         eech.RefreshObject(args.Context);
                     }
-                    ((AtomComm<double>)geom.Color.A).Value = .3;
-                    ((AtomComm<double>)geom.LineColor.A).Value = .3;
+                    geom.Color.A.Value = .3;
+                    geom.LineColor.A.Value = .3;
                     geom.IsGeometryVisible = true;
                     geom.RefreshObject(args.Context);
                 }
                 else
                 {
-                    ((AtomComm<double>)geom.Color.A).Value = .2;
+                    geom.Color.A.Value = .2;
                     geom.IsGeometryVisible = true;
                 }
 
@@ -523,11 +523,11 @@ namespace Welvoro.CoolSim.Extensions
             //Pull info from the command
             if (args.CommandName == "NearlyHideGraphicsObjects")
             {
-                ((Welvoro.Graphics.Interfaces.IGraphicsEngine)m_engine).DeselectAll();
+                m_engine.DeselectAll();
 
                 // This is the bulk form of the fade: same alphas as above, applied to every object
                 // of "ForObjectType", with one document snapshot.
-                string forObjType = (string)((Dictionary<string, object>)args.Data)["ForObjectType"];
+                string forObjType = (string)args.Data["ForObjectType"];
 
                 IGeometryDocument doc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
 
@@ -540,14 +540,14 @@ namespace Welvoro.CoolSim.Extensions
                 {
                     if (geom != null)
                     {
-                        if (CommFactory.IsOfType(((object)geom).GetType(), forObjType))
+                        if (CommFactory.IsOfType(geom.GetType(), forObjType))
                         {
                             if (geom is RackRow || geom is TileRow)
                             {
                                 foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                                 {
-                                    ((AtomComm<double>)eech.Color.A).Value = .2;
-                                    ((AtomComm<double>)eech.LineColor.A).Value = .2;
+                                    eech.Color.A.Value = .2;
+                                    eech.LineColor.A.Value = .2;
                                     eech.IsGeometryVisible = true;
                                     eech.RefreshObject(args.Context);
                                     if (eech is Rack)
@@ -556,9 +556,9 @@ namespace Welvoro.CoolSim.Extensions
                                         {
                                             foreach (ICommBase server in ((Rack)eech).Servers)
                                             {
-                                                GeometryComm sergeom = (GeometryComm)((ServerBase)server);
-                                                ((AtomComm<double>)sergeom.Color.A).Value = .2;
-                                                ((AtomComm<double>)sergeom.LineColor.A).Value = .2;
+                                                GeometryComm sergeom = ((ServerBase)server);
+                                                sergeom.Color.A.Value = .2;
+                                                sergeom.LineColor.A.Value = .2;
                                                 sergeom.IsGeometryVisible = true;
                                             }
                                         }
@@ -575,19 +575,19 @@ namespace Welvoro.CoolSim.Extensions
                                 // same 0.3 alpha even if the matched segment is deeper.
                                 foreach (IGeometryComm eech in easyParent.GetAllGeometryChildren(args.Context))
                                 {
-                                    ((AtomComm<double>)eech.Color.A).Value = .3;
-                                    ((AtomComm<double>)eech.LineColor.A).Value = .3;
+                                    eech.Color.A.Value = .3;
+                                    eech.LineColor.A.Value = .3;
                                     eech.IsGeometryVisible = true;
                                     eech.RefreshObject(args.Context);
                                 }
-                                ((AtomComm<double>)easyParent.Color.A).Value = .3;
-                                ((AtomComm<double>)easyParent.LineColor.A).Value = .3;
+                                easyParent.Color.A.Value = .3;
+                                easyParent.LineColor.A.Value = .3;
                                 easyParent.IsGeometryVisible = true;
                                 easyParent.RefreshObject(args.Context);
                             }
                             else
                             {
-                                ((AtomComm<double>)geom.Color.A).Value = .2;
+                                geom.Color.A.Value = .2;
                                 geom.IsGeometryVisible = true;
                             }
 
@@ -608,7 +608,7 @@ namespace Welvoro.CoolSim.Extensions
             {
                 // Showing brings back full alpha 1. Ducts get the fill alpha of the "Duct" entry
                 // in CoolSimColors, so their usual see-through fill comes back.
-                string forObjType = (string)((Dictionary<string, object>)args.Data)["ForObjectType"];
+                string forObjType = (string)args.Data["ForObjectType"];
 
                 IGeometryDocument doc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
 
@@ -621,14 +621,14 @@ namespace Welvoro.CoolSim.Extensions
                 {
 
                     if (geom != null)
-                        if (CommFactory.IsOfType(((object)geom).GetType(), forObjType))
+                        if (CommFactory.IsOfType(geom.GetType(), forObjType))
                         {
                             if (geom is RackRow || geom is TileRow)
                             {
                                 foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                                 {
-                                    ((AtomComm<double>)eech.Color.A).Value = 1;
-                                    ((AtomComm<double>)eech.LineColor.A).Value = 1;
+                                    eech.Color.A.Value = 1;
+                                    eech.LineColor.A.Value = 1;
                                     eech.IsGeometryVisible = true;
                                     eech.RefreshObject(args.Context);
                                     allAffectedComms.Add(eech);
@@ -638,9 +638,9 @@ namespace Welvoro.CoolSim.Extensions
                                         {
                                             foreach (ICommBase server in ((Rack)eech).Servers)
                                             {
-                                                GeometryComm sergeom = (GeometryComm)((ServerBase)server);
-                                                ((AtomComm<double>)sergeom.Color.A).Value = 1;
-                                                ((AtomComm<double>)sergeom.LineColor.A).Value = 1;
+                                                GeometryComm sergeom = ((ServerBase)server);
+                                                sergeom.Color.A.Value = 1;
+                                                sergeom.LineColor.A.Value = 1;
                                                 sergeom.IsGeometryVisible = true;
                                             }
                                         }
@@ -651,19 +651,19 @@ namespace Welvoro.CoolSim.Extensions
                             {
                                 foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                                 {
-                                    ((AtomComm<double>)eech.Color.A).Value = ((AtomComm<double>)((ColorComm)CoolSimColors.Instance["Duct"]).A).Value;
-                                    ((AtomComm<double>)eech.LineColor.A).Value = 1;
+                                    eech.Color.A.Value = (CoolSimColors.Instance["Duct"]).A.Value;
+                                    eech.LineColor.A.Value = 1;
                                     eech.IsGeometryVisible = true;
                                     eech.RefreshObject(args.Context);
                                 }
-                                ((AtomComm<double>)geom.Color.A).Value = ((AtomComm<double>)((ColorComm)CoolSimColors.Instance["Duct"]).A).Value;
-                                ((AtomComm<double>)geom.LineColor.A).Value = 1;
+                                geom.Color.A.Value = (CoolSimColors.Instance["Duct"]).A.Value;
+                                geom.LineColor.A.Value = 1;
                                 geom.IsGeometryVisible = true;
                                 geom.RefreshObject(args.Context);
                             }
                             else
                             {
-                                ((AtomComm<double>)geom.Color.A).Value = 1;
+                                geom.Color.A.Value = 1;
                                 geom.IsGeometryVisible = true;
                                 allAffectedComms.Add(geom);
                             }
@@ -682,7 +682,7 @@ namespace Welvoro.CoolSim.Extensions
             if (args.CommandName == "ShowAllObjects")
             {
 
-                ((Welvoro.Graphics.Interfaces.IGraphicsEngine)m_engine).DeselectAll();
+                m_engine.DeselectAll();
 
                 IGeometryDocument doc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
 
@@ -697,8 +697,8 @@ namespace Welvoro.CoolSim.Extensions
                         {
                             foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                             {
-                                ((AtomComm<double>)eech.Color.A).Value = 1;
-                                ((AtomComm<double>)eech.LineColor.A).Value = 1;
+                                eech.Color.A.Value = 1;
+                                eech.LineColor.A.Value = 1;
                                 eech.IsGeometryVisible = true;
                                 eech.RefreshObject(args.Context);
                                 if (eech is Rack)
@@ -707,9 +707,9 @@ namespace Welvoro.CoolSim.Extensions
                                     {
                                         foreach (ICommBase server in ((Rack)eech).Servers)
                                         {
-                                            GeometryComm sergeom = (GeometryComm)((ServerBase)server);
-                                            ((AtomComm<double>)sergeom.Color.A).Value = 1;
-                                            ((AtomComm<double>)sergeom.LineColor.A).Value = 1;
+                                            GeometryComm sergeom = ((ServerBase)server);
+                                            sergeom.Color.A.Value = 1;
+                                            sergeom.LineColor.A.Value = 1;
                                             sergeom.IsGeometryVisible = true;
                                         }
                                     }
@@ -720,19 +720,19 @@ namespace Welvoro.CoolSim.Extensions
                         {
                             foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                             {
-                                ((AtomComm<double>)eech.Color.A).Value = ((AtomComm<double>)((ColorComm)CoolSimColors.Instance["Duct"]).A).Value;
-                                ((AtomComm<double>)eech.LineColor.A).Value = 1;
+                                eech.Color.A.Value = (CoolSimColors.Instance["Duct"]).A.Value;
+                                eech.LineColor.A.Value = 1;
                                 eech.IsGeometryVisible = true;
                                 eech.RefreshObject(args.Context);
                             }
-                            ((AtomComm<double>)geom.Color.A).Value = ((AtomComm<double>)((ColorComm)CoolSimColors.Instance["Duct"]).A).Value;
-                            ((AtomComm<double>)geom.LineColor.A).Value = 1;
+                            geom.Color.A.Value = (CoolSimColors.Instance["Duct"]).A.Value;
+                            geom.LineColor.A.Value = 1;
                             geom.IsGeometryVisible = true;
                             geom.RefreshObject(args.Context);
                         }
                         else
                         {
-                            ((AtomComm<double>)geom.Color.A).Value = 1;
+                            geom.Color.A.Value = 1;
                             geom.IsGeometryVisible = true;
                         }
 
@@ -754,13 +754,13 @@ namespace Welvoro.CoolSim.Extensions
 
                 // Without "DataPath" the object step is skipped, but the view is still
                 // invalidated.
-                if (((Dictionary<string, object>)args.Data).ContainsKey("DataPath"))
+                if (args.Data.ContainsKey("DataPath"))
                 {
                     IGeometryDocument doc = ((IGeometryDocument)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument);
 
-                    string path = (string)((Dictionary<string, object>)args.Data)["DataPath"];
+                    string path = (string)args.Data["DataPath"];
 
-                    IGeometryComm geom = (IGeometryComm)((ICommBase)args.Context.CurrentDocument).FindObject<ICommBase>(path, CurrentContext);
+                    IGeometryComm geom = (IGeometryComm)args.Context.CurrentDocument.FindObject<ICommBase>(path, CurrentContext);
 
                     if (geom != null)
                         {
@@ -769,8 +769,8 @@ namespace Welvoro.CoolSim.Extensions
                             {
                                 foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                                 {
-                                    ((AtomComm<double>)eech.Color.A).Value = 1;
-                                    ((AtomComm<double>)eech.LineColor.A).Value = 1;
+                                    eech.Color.A.Value = 1;
+                                    eech.LineColor.A.Value = 1;
                                     eech.IsGeometryVisible = true;
                                     eech.RefreshObject(args.Context);
                                     if (eech is Rack)
@@ -779,9 +779,9 @@ namespace Welvoro.CoolSim.Extensions
                                         {
                                             foreach (ICommBase server in ((Rack)eech).Servers)
                                             {
-                                                GeometryComm sergeom = (GeometryComm)((ServerBase)server);
-                                                ((AtomComm<double>)sergeom.Color.A).Value = 1;
-                                                ((AtomComm<double>)sergeom.LineColor.A).Value = 1;
+                                                GeometryComm sergeom = ((ServerBase)server);
+                                                sergeom.Color.A.Value = 1;
+                                                sergeom.LineColor.A.Value = 1;
                                                 sergeom.IsGeometryVisible = true;
                                             }
                                         }
@@ -792,19 +792,19 @@ namespace Welvoro.CoolSim.Extensions
                             {
                                 foreach (IGeometryComm eech in geom.GetAllGeometryChildren(args.Context))
                                 {
-                                    ((AtomComm<double>)eech.Color.A).Value = ((AtomComm<double>)((ColorComm)CoolSimColors.Instance["Duct"]).A).Value;
-                                    ((AtomComm<double>)eech.LineColor.A).Value = 1;
+                                    eech.Color.A.Value = (CoolSimColors.Instance["Duct"]).A.Value;
+                                    eech.LineColor.A.Value = 1;
                                     eech.IsGeometryVisible = true;
                                     eech.RefreshObject(args.Context);
                                 }
-                                ((AtomComm<double>)geom.Color.A).Value = ((AtomComm<double>)((ColorComm)CoolSimColors.Instance["Duct"]).A).Value;
-                                ((AtomComm<double>)geom.LineColor.A).Value = 1;
+                                geom.Color.A.Value = (CoolSimColors.Instance["Duct"]).A.Value;
+                                geom.LineColor.A.Value = 1;
                                 geom.IsGeometryVisible = true;
                                 geom.RefreshObject(args.Context);
                             }
                             else
                             {
-                                ((AtomComm<double>)geom.Color.A).Value = 1;
+                                geom.Color.A.Value = 1;
                                 geom.IsGeometryVisible = true;
                             }
 
@@ -838,7 +838,7 @@ namespace Welvoro.CoolSim.Extensions
                     // Example: if the room's lower Y is 0 and the unit's Size.Y is 2,
                     // Translation.Y becomes 0 + 2 × 0.5 = 1, so the base rests on the floor.
                     CBTuple<DoubleTriple> roomBounds = ((CoolSimDoc)doc).GetRoom().GetRoomBounds(context);
-                    ((AtomComm<double>)translationY).Value = roomBounds.First.Y + (((AtomComm<double>)geom.Size.Y).Value * 0.5);
+                    translationY.Value = roomBounds.First.Y + (geom.Size.Y.Value * 0.5);
                 }
             }
         }
@@ -856,7 +856,7 @@ namespace Welvoro.CoolSim.Extensions
             // The action is found by walking GeometryTasks, then the type container, then
             // "PassedActions", then "OpenEditor". Any missing or wrongly typed step leaves the
             // action null and no editor opens.
-            ICommBase gameic = ((CommBase)((CoolSimApplication)theApplication)).GetChildByName("GeometryTasks");
+            ICommBase gameic = ((CoolSimApplication)theApplication).GetChildByName("GeometryTasks");
 
             if (gameic is GraphicsObjectActionSystem)
             {

@@ -480,7 +480,7 @@ namespace Welvoro.CoolSim.Extensions
 
             String guid = data["SelectedObject"] as string;
 
-            IGeometryComm g = ((ICommBase)m_geometryDocument).FindObject<IGeometryComm>(guid, m_context);
+            IGeometryComm g = m_geometryDocument.FindObject<IGeometryComm>(guid, m_context);
 
             if (g == null)
             {
@@ -531,7 +531,7 @@ namespace Welvoro.CoolSim.Extensions
         {
             try
             {
-                IGeometryComm geom = (IGeometryComm)m_selectedObject;
+                IGeometryComm geom = m_selectedObject;
                 IGeometryComm parentGeometryComm = geom.GetGeometryParent(m_context);
 
                 if (parentGeometryComm == null || !(parentGeometryComm is NewDuct))
@@ -603,7 +603,7 @@ namespace Welvoro.CoolSim.Extensions
         public void RefreshData() {
             String guid = m_viewData.SelectedObject;
 
-            IGeometryComm g = ((ICommBase)m_geometryDocument).FindObject<IGeometryComm>(guid, m_context);
+            IGeometryComm g = m_geometryDocument.FindObject<IGeometryComm>(guid, m_context);
 
             if (g == null)
             {
@@ -1236,7 +1236,7 @@ namespace Welvoro.CoolSim.Extensions
                         // its original is detached.
                         case DialogResult.No:
 
-                            List<ICommBase> ductContainers = ((IContainerComm)m_geometryDocument).GetCommChildrenByType("DuctContainer",false);
+                            List<ICommBase> ductContainers = m_geometryDocument.GetCommChildrenByType("DuctContainer",false);
                             // Throws when the document has no DuctContainer; the exception is
                             // rewrapped below as a removal failure.
                             if (ductContainers == null || ductContainers.Count == 0)
@@ -1796,7 +1796,7 @@ namespace Welvoro.CoolSim.Extensions
             
             if (geometry is NewDuct)
             {
-                IGeometryComm parentGeometry = ((ICommBase)m_geometryDocument).FindObject<IGeometryComm>(geometry.GeometryParent, m_context);
+                IGeometryComm parentGeometry = m_geometryDocument.FindObject<IGeometryComm>(geometry.GeometryParent, m_context);
                 geometryType = "MainDuct";
 
                 if (parentGeometry != null && parentGeometry is NewDuct)

@@ -245,7 +245,7 @@ namespace Welvoro.CoolSim.Legacy
                         break;
                 }
 
-                ((ICommBase)infoPacket.ParentComm).Name = type;
+                infoPacket.ParentComm.Name = type;
 
                 if (parentContainerCreated)
                 {
@@ -268,7 +268,7 @@ namespace Welvoro.CoolSim.Legacy
                     // Only newly created containers are added to the parent. A container found by
                     // name in the document is already in the tree, so adding it again is not done.
                     if (infoPacket.ParentPacket != null && infoPacket.ParentPacket.ParentComm != null)
-                        ((IContainerComm)infoPacket.ParentPacket.ParentComm).Add((ICommBase)(CommBase)infoPacket.ParentComm);
+                        infoPacket.ParentPacket.ParentComm.Add((ICommBase)(CommBase)infoPacket.ParentComm);
                 }
 
                 m_parseStatus.Push(infoPacket);
@@ -312,9 +312,9 @@ namespace Welvoro.CoolSim.Legacy
             infoPacket.ParentPacket = m_parseStatus.Peek();
             infoPacket.Status = infoPacket.ParentPacket.Status;
             infoPacket.ParentComm = new SimpleContainerComm();
-            ((ICommBase)infoPacket.ParentComm).Name = name;
-            ((ICommBase)infoPacket.ParentComm).Description = "Inserted";
-            ((IContainerComm)infoPacket.ParentPacket.ParentComm).Add((ICommBase)(CommBase)infoPacket.ParentComm);
+            infoPacket.ParentComm.Name = name;
+            infoPacket.ParentComm.Description = "Inserted";
+            infoPacket.ParentPacket.ParentComm.Add((ICommBase)(CommBase)infoPacket.ParentComm);
             m_parseStatus.Push(infoPacket);
 
             return m_parseStatus.Count;
@@ -330,7 +330,7 @@ namespace Welvoro.CoolSim.Legacy
             packet.Status = LocalAction.InsideArray;
             packet.ParentComm = new SimpleContainerComm();
             packet.ParentPacket = m_parseStatus.Peek();
-            ((IContainerComm)packet.ParentPacket.ParentComm).Add(name, (ICommBase)(CommBase)packet.ParentComm);
+            packet.ParentPacket.ParentComm.Add(name, (ICommBase)(CommBase)packet.ParentComm);
             packet.Count = numItems;
             packet.Pos = pos;
             m_parseStatus.Push(packet);

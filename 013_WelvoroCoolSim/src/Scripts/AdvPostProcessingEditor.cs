@@ -45,7 +45,7 @@ namespace Welvoro.CoolSim.Scripts
             IGuiSetupAid aid = target.GetGuiAid();
 
 
-            dynamic currentRoot = ((ICommBase)context.CurrentApplication.Session).CurrentContext.CurrentRootDocument;
+            dynamic currentRoot = context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
             currentRoot.GetRoom();
 
             // Only an advanced post-processing comm gets this editor

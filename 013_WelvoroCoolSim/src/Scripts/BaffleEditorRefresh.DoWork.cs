@@ -256,7 +256,7 @@ namespace Welvoro.CoolSim.Scripts
             if (target.Transform.Angle.Value != 0.0)
             {
                 UseEndPointsSpec.Visible = false;
-                ((Welvoro.Comm.Specs.IGuiSpec)editor.GetCachedViewSpec("Plane", context)).Enabled = false;
+                editor.GetCachedViewSpec("Plane", context).Enabled = false;
                 EndPointYSpec.Visible = false;
                 EndPointYSpec.Label = " ";
             }

@@ -681,7 +681,7 @@ namespace Welvoro.CoolSim.Scripts
             GridLayoutViewSpec vertLayoutTPos = new HorizontalLayoutViewSpec();
             vertLayoutTPos.Name = "ThermostatPositionHorizontalLayout";
             vertLayoutTPos.Width = -1;
-            ((GridLayoutViewSpec)vertLayoutTPos).NumCols = 4;
+            vertLayoutTPos.NumCols = 4;
             vertLayoutTPos.SetAutoSizeAtLayout = true;
             groupTPosLayout.Add(vertLayoutTPos);
 
@@ -820,7 +820,7 @@ namespace Welvoro.CoolSim.Scripts
             perfDataTable.Name = "PerformanceTable";
             // The table reads its cells from the editor aid's own GUID, which is how the named
             // performance temps are found.
-            perfDataTable.DataPath = ((IGuidComm)guiAid).GUID;
+            perfDataTable.DataPath = guiAid.GUID;
             perfDataTable.Height = -1;
             perfDataTable.Width = -1;
             perfDataTable.HasHeader = true;

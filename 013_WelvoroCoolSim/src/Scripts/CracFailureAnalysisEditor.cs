@@ -124,7 +124,7 @@ namespace Welvoro.CoolSim.Scripts
         Label = "General",
         ScrollType = ScrollTypes.Both
       };
-      ((dynamic)target).Add(generalGroup);
+      target.Add(generalGroup);
       aid.UpdateContainerViewSpec(generalGroup, context);
 
       var generalVertLayout = new VerticalLayoutViewSpec
@@ -194,8 +194,8 @@ namespace Welvoro.CoolSim.Scripts
           offCracs.Add(crac.Name);
       };
 
-      ((dynamic)EditorAid.Temp(aid, "tempFaultyCracCount", context)).Value = notSupplyCracs.Count;
-      ((dynamic)EditorAid.Temp(aid, "tempCracOffCount", context)).Value = offCracs.Count;
+      EditorAid.Temp(aid, "tempFaultyCracCount", context).Value = notSupplyCracs.Count;
+      EditorAid.Temp(aid, "tempCracOffCount", context).Value = offCracs.Count;
 
       if (notSupplyCracs.Count > 0)
         ((dynamic)generalVertLayout).Add(new NoteViewSpec

@@ -126,7 +126,7 @@ namespace Welvoro.CoolSim.Scripts
             bool own, off;
             // Flags can refuse the text held in temp; the object is then left as it is, and so is
             // an unreadable or missing mode.
-            if (!SnapPlan.Flags(((dynamic)EditorAid.Temp(aid, ModeName, context)).Value as string, gomObj.IsAutoSnap, out own, out off))
+            if (!SnapPlan.Flags(EditorAid.Temp(aid, ModeName, context).Value as string, gomObj.IsAutoSnap, out own, out off))
                 return;
             // Nothing is written, and no refresh from the copy is asked for, when both flags
             // already hold the chosen values.

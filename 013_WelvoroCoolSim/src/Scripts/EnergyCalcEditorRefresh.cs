@@ -48,8 +48,8 @@ namespace Welvoro.CoolSim.Scripts
 	dynamic noView = guiAid.GetCachedViewSpec("NoRadio", context); 
     yesView.Checked = use;
     noView.Checked = !use;
-    ((IGuiSpec)guiAid.GetContainerViewSpec("YesOnUseMeasured", context)).Visible = Py.Truth(use); 
-    ((IGuiSpec)guiAid.GetContainerViewSpec("NoOnUseMeasured", context)).Visible = !Py.Truth(use);
+    guiAid.GetContainerViewSpec("YesOnUseMeasured", context).Visible = Py.Truth(use); 
+    guiAid.GetContainerViewSpec("NoOnUseMeasured", context).Visible = !Py.Truth(use);
      // The reset comes after the radio and panel updates. The culture list is reloaded after the
      // reset.
      target.MinimalReset(context, true);    guiAid.GetCachedViewSpec("CultureName", context).RefreshValues(context, true);

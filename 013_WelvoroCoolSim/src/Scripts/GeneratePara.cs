@@ -79,7 +79,7 @@ namespace Welvoro.CoolSim.Scripts
                 // others.
                 if (cracSensors == null) continue;
                 foreach (StringComm item in cracSensors)
-                    cracAttached.Add(((CommBase)item).Name);
+                    cracAttached.Add(item.Name);
             }
             return cracAttached;
         }

@@ -47,11 +47,11 @@ namespace Welvoro.CoolSim.Scripts
 
             dynamic viewThatChangedName = viewThatChanged.Name;
             // Values used in balance equations:
-            double airDensity = ((AtomComm<double>)((CoolSimDoc)context.CurrentRootDocument).GetRoom().Density).Value;
+            double airDensity = ((CoolSimDoc)context.CurrentRootDocument).GetRoom().Density.Value;
             // Flow is heat load divided by this product of density, specific heat and
             // PDU.TemperatureConstant, so it assumes that constant as the temperature rise.
-            double temperatureHeatLoadConstant = airDensity * ((AtomComm<double>)CoolSimConstants.Instance.SpecificHeatConstanat).Value * PDU.TemperatureConstant;
-            double specificHeat = ((AtomComm<double>)CoolSimConstants.Instance.SpecificHeatConstanat).Value;
+            double temperatureHeatLoadConstant = airDensity * CoolSimConstants.Instance.SpecificHeatConstanat.Value * PDU.TemperatureConstant;
+            double specificHeat = CoolSimConstants.Instance.SpecificHeatConstanat.Value;
             if (Equals(viewThatChangedName, "DeltaT"))
             {
                 double heatLoad = EditorAid.Data(guiAid, "Heat Load", context).GetValueInUnits("W");

@@ -445,9 +445,9 @@ namespace Welvoro.CoolSim.Specs
                 IViewSpec tab = addNewTab(context);
                 if (tab != null)
                 {
-                    ((ISpecBase)tab).BuildSpec(context, true);
-                    ((ISpecBase)tab).InitializeSpec(context, true);
-                    ((ISpecBase)tab).UpdateSpec(context, true);
+                    tab.BuildSpec(context, true);
+                    tab.InitializeSpec(context, true);
+                    tab.UpdateSpec(context, true);
                     tab.Rebuild(context, true);
                     tab.InitializeControl(context, true);
                 }

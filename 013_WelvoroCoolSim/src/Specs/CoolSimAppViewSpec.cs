@@ -180,11 +180,11 @@ namespace Welvoro.CoolSim.Specs
             // Editors docked in a DockableEditorViewSpec are closed through their container so the
             // dock is prepared before it closes. Other editors are force-cancelled, which drops
             // their pending edits.
-            foreach (IEditorViewSpec child in ((IContainerComm)((IViewSpec)((IContainerComm)((IViewSpec)((IContainerComm)dialogs)[0]))["EditorDialogs"])).GetCommChildren<IEditorViewSpec>(true))
+            foreach (IEditorViewSpec child in ((IViewSpec)((IContainerComm)((IViewSpec)((IContainerComm)dialogs)[0]))["EditorDialogs"]).GetCommChildren<IEditorViewSpec>(true))
             {
-                if (((ICommBase)child).Parent is DockableEditorViewSpec)
+                if (child.Parent is DockableEditorViewSpec)
                 {
-                    DockableEditorViewSpec parent = (DockableEditorViewSpec)((ICommBase)child).Parent;
+                    DockableEditorViewSpec parent = (DockableEditorViewSpec)child.Parent;
                     parent.PrepareForCloseOut(context);
                     parent.CloseOut(context);
                 }
@@ -195,7 +195,7 @@ namespace Welvoro.CoolSim.Specs
             }
 
             // Direct edit dialogs are closed after the editor dialogs.
-            foreach (CommBase child in ((IContainerComm)((IViewSpec)((IContainerComm)((IViewSpec)((IContainerComm)dialogs)[0]))["DirectEditDialogs"])).GetCommChildren<CommBase>(true))
+            foreach (CommBase child in ((IViewSpec)((IContainerComm)((IViewSpec)((IContainerComm)dialogs)[0]))["DirectEditDialogs"]).GetCommChildren<CommBase>(true))
             {
                 child.CloseOut(context);
             }
@@ -351,7 +351,7 @@ namespace Welvoro.CoolSim.Specs
                     // span is fixed.
                     if (m_timerMark < System.DateTime.Now.Subtract(new TimeSpan(0, 0, 10, 0)))       // 10 min
                     {
-                        IContainerComm packages = ((IContainerComm)args.Context.CurrentApplication);
+                        IContainerComm packages = args.Context.CurrentApplication;
                         // Only direct package children of the application are backed up; false
                         // limits the search to that single level.
                         List<IPackageComm> packageList = packages.GetCommChildren<IPackageComm>(false);
@@ -377,12 +377,12 @@ namespace Welvoro.CoolSim.Specs
                     // The selection data must be a string-to-object dictionary. A request without
                     // SelectedId, or with an empty one, is dropped before any lookup.
                     CoolSimDoc rootDoc = (CoolSimDoc)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
-                    if (!((Dictionary<string, object>)args.Data).ContainsKey("SelectedId")) return;
-                    string selectedId = (string)((Dictionary<string, object>)args.Data)["SelectedId"];
+                    if (!args.Data.ContainsKey("SelectedId")) return;
+                    string selectedId = (string)args.Data["SelectedId"];
 
                     if (string.IsNullOrEmpty(selectedId)) return;
 
-                    IGeometryComm selObj = (IGeometryComm)args.Context.CurrentApplication.FindObject<IGeometryComm>((string)selectedId, args.Context);
+                    IGeometryComm selObj = args.Context.CurrentApplication.FindObject<IGeometryComm>(selectedId, args.Context);
                     // Objects that can be selected on their own are left to the normal selection
                     // path. Only objects that cannot be selected individually are redirected to a
                     // parent below.
@@ -393,15 +393,15 @@ namespace Welvoro.CoolSim.Specs
                     // Check improper requests.
                     if (selObj is Welvoro.CoolSim.Comms.Rack)
                     {
-                        ((Dictionary<string, object>)args.Data)["SelectedId"] = selObj.GeometryParent;
-                        ((Dictionary<string, object>)args.Data)["OriginalSelectedId"] = selectedId;
+                        args.Data["SelectedId"] = selObj.GeometryParent;
+                        args.Data["OriginalSelectedId"] = selectedId;
 
                         FireEvent(args, true);
                     }
                     else if (selObj is Welvoro.CoolSim.Comms.Tile)
                     {
-                        ((Dictionary<string, object>)args.Data)["SelectedId"] = selObj.GeometryParent;
-                        ((Dictionary<string, object>)args.Data)["OriginalSelectedId"] = selectedId;
+                        args.Data["SelectedId"] = selObj.GeometryParent;
+                        args.Data["OriginalSelectedId"] = selectedId;
 
                         FireEvent(args, true);
                     }
@@ -411,10 +411,10 @@ namespace Welvoro.CoolSim.Specs
                         // the whole run becomes the selection; a diffuser uses its geometry
                         // parent.
                         if (selObj is Welvoro.CoolSim.Comms.NewDuct)
-                            ((Dictionary<string, object>)args.Data)["SelectedId"] = ((Welvoro.CoolSim.Comms.NewDuct)selObj).GetRootDuct((Welvoro.CoolSim.Comms.NewDuct)selObj, args.Context).GUID;
+                            args.Data["SelectedId"] = ((Welvoro.CoolSim.Comms.NewDuct)selObj).GetRootDuct((Welvoro.CoolSim.Comms.NewDuct)selObj, args.Context).GUID;
                         else
-                            ((Dictionary<string, object>)args.Data)["SelectedId"] = selObj.GeometryParent;
-                        ((Dictionary<string, object>)args.Data)["OriginalSelectedId"] = selectedId;
+                            args.Data["SelectedId"] = selObj.GeometryParent;
+                        args.Data["OriginalSelectedId"] = selectedId;
                         FireEvent(args, true);
                     }
                     // Every selection request returns here, including redirected ones, so the base
@@ -434,7 +434,7 @@ namespace Welvoro.CoolSim.Specs
                     // apply animator listed item
                     this.Play(args.Context, true);
 
-                    if (((IContainerComm)args.Context.CurrentApplication).Contains("Graphics"))
+                    if (args.Context.CurrentApplication.Contains("Graphics"))
                     {
                         IGuiSpecSystem graphicsSpec = (IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Graphics"];
                         graphicsSpec.ApplyDefaults(args.Context);
@@ -451,7 +451,7 @@ namespace Welvoro.CoolSim.Specs
                 else if (args.CommandName == "SaveFile")
                 {
                     //1. check for open database:
-                    if (((Dictionary<string, object>)args.Data).ContainsKey("Status") && (SaveStatus)((Dictionary<string, object>)args.Data)["Status"] == SaveStatus.SaveFailed &&
+                    if (args.Data.ContainsKey("Status") && (SaveStatus)args.Data["Status"] == SaveStatus.SaveFailed &&
                         args.Context.CurrentPackage is CoolSimPackage)
                     {
                         CoolSimPackage thePackage = (CoolSimPackage)args.Context.CurrentPackage;
@@ -460,7 +460,7 @@ namespace Welvoro.CoolSim.Specs
 
 
                     // check if new packge or doesn't have a file path, then do a save as
-                    if (((Dictionary<string, object>)args.Data).ContainsKey("Status") && (SaveStatus)((Dictionary<string, object>)args.Data)["Status"] == SaveStatus.PromptForFilename)
+                    if (args.Data.ContainsKey("Status") && (SaveStatus)args.Data["Status"] == SaveStatus.PromptForFilename)
                     {
                         IPackageComm pkg = args.Context.CurrentPackage;
                         if (pkg is CoolSimPackage)
@@ -485,7 +485,7 @@ namespace Welvoro.CoolSim.Specs
                         }
                     }
 
-                    else if (((Dictionary<string, object>)args.Data).ContainsKey("Status") && (SaveStatus)((Dictionary<string, object>)args.Data)["Status"] == SaveStatus.SaveEnd)
+                    else if (args.Data.ContainsKey("Status") && (SaveStatus)args.Data["Status"] == SaveStatus.SaveEnd)
                     {
 
 
@@ -495,8 +495,8 @@ namespace Welvoro.CoolSim.Specs
 
 
                         // update recent list
-                        if (args.Context.CurrentApplication is CoolSimApplication && ((Dictionary<string, object>)args.Data).ContainsKey("FileName") && ((Dictionary<string, object>)args.Data)["FileName"] != null && (!String.IsNullOrEmpty((string)((Dictionary<string, object>)args.Data)["FileName"])))
-                            ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent List", (string)((Dictionary<string, object>)args.Data)["FileName"], args.Context);
+                        if (args.Context.CurrentApplication is CoolSimApplication && args.Data.ContainsKey("FileName") && args.Data["FileName"] != null && (!String.IsNullOrEmpty((string)args.Data["FileName"])))
+                            ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent List", (string)args.Data["FileName"], args.Context);
 
 
                         // refresh is needed to change name in the menu item
@@ -510,17 +510,17 @@ namespace Welvoro.CoolSim.Specs
                 // ObjectRecentlyAdded responses
                 else if (args.CommandName == "ObjectRecentlyAdded")
                 {
-                    if (((Dictionary<string, object>)args.Data).ContainsKey("Id"))
+                    if (args.Data.ContainsKey("Id"))
                     {
-                        string recentId = (string)((Dictionary<string, object>)args.Data)["Id"];
+                        string recentId = (string)args.Data["Id"];
                     }
                 }
 
                 else if (args.CommandName == "SelectDocument")
                 {
-                    if (((Dictionary<string, object>)args.Data).ContainsKey("SelectedDocument"))
+                    if (args.Data.ContainsKey("SelectedDocument"))
                     {
-                        string guid = (string)((Dictionary<string, object>)args.Data)["SelectedDocument"];
+                        string guid = (string)args.Data["SelectedDocument"];
                         FireSelectGraphicsObject(guid, true);
                     }
                 }
@@ -533,7 +533,7 @@ namespace Welvoro.CoolSim.Specs
                     ICommBase command = PathComm.FindObject("$(CurrentApplication)/Commands/[0]/CommonCommands/ClearReportData", args.Context);
                     if (command is Welvoro.CoolSim.Commands.ClearReportCommand)
                     {
-                        ((Welvoro.Comm.Commands.CommandBase)(Welvoro.CoolSim.Commands.ClearReportCommand)command).Run((ICommBase)this, args);
+                        ((Welvoro.Comm.Commands.CommandBase)(Welvoro.CoolSim.Commands.ClearReportCommand)command).Run(this, args);
                     }
                 }
 
@@ -544,7 +544,7 @@ namespace Welvoro.CoolSim.Specs
                 {
                     // Import data must carry Status; unlike Open, there is no ContainsKey guard,
                     // so a missing key throws.
-                    OpenStatus openStatus = (OpenStatus)((Dictionary<string, object>)args.Data)["Status"];
+                    OpenStatus openStatus = (OpenStatus)args.Data["Status"];
                     if (openStatus == OpenStatus.OpenStart)
                     {
                         // Editors are closed before the import starts, so no open dialog keeps
@@ -554,7 +554,7 @@ namespace Welvoro.CoolSim.Specs
                     else if (openStatus == OpenStatus.OpenEnd)
                     {
                         if (args.Context.CurrentApplication is CoolSimApplication)
-                            ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent Import List", (string)((Dictionary<string, object>)args.Data)["FileName"], args.Context);
+                            ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent Import List", (string)args.Data["FileName"], args.Context);
                     }
                     else if (openStatus == OpenStatus.OpenSuccess)
                     {
@@ -570,9 +570,9 @@ namespace Welvoro.CoolSim.Specs
                 // OpenFile
                 else if (args.CommandName == "Open")
                 {
-                    if (((Dictionary<string, object>)args.Data).ContainsKey("Status"))
+                    if (args.Data.ContainsKey("Status"))
                     {
-                        OpenStatus openStatus = (OpenStatus)((Dictionary<string, object>)args.Data)["Status"];
+                        OpenStatus openStatus = (OpenStatus)args.Data["Status"];
                         if (openStatus == OpenStatus.OpenStart)
                         {
                             this.CloseAllEditors(args.Context);
@@ -580,7 +580,7 @@ namespace Welvoro.CoolSim.Specs
                         else if (openStatus == OpenStatus.OpenEnd)
                         {
                             if (args.Context.CurrentApplication is CoolSimApplication)
-                                ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent List", (string)((Dictionary<string, object>)args.Data)["FileName"], args.Context);
+                                ((CoolSimApplication)args.Context.CurrentApplication).AddToRecentList(@"File/Recent List", (string)args.Data["FileName"], args.Context);
                             // switch to the report browser and load the new dynamic report if needed
 
                             TabViewSpec reportsPanel = (TabViewSpec)((Welvoro.Comm.Gui.ViewSpecs.LinkRootViewSpec)((ContainerComm)((IGuiSpecSystem)((IContainerComm)args.Context.CurrentApplication)["Reports"]).Root)["ReportsLink"])["Reports Panel"];
@@ -589,7 +589,7 @@ namespace Welvoro.CoolSim.Specs
                             string address = "about:blank";
 
                             // get avz server info from package (but just current one)
-                            List<IPackageComm> packages = ((IContainerComm)args.Context.CurrentMainApplication).GetCommChildren<IPackageComm>(false);
+                            List<IPackageComm> packages = args.Context.CurrentMainApplication.GetCommChildren<IPackageComm>(false);
                             // The last package child is taken as the one just opened, and it
                             // becomes the current package before its report state is read.
                             IPackageComm packageObj = packages[packages.Count - 1];
@@ -676,7 +676,7 @@ namespace Welvoro.CoolSim.Specs
                 else if (args.CommandName == "ToggleMessageView" || args.CommandName == "ToggleTasksView" || args.CommandName == "ToggleTreeView")
                 {
                     // Toggle data must carry a bool under Checked, or the cast throws.
-                    bool pushed = (bool)((Dictionary<string, object>)args.Data)["Checked"];
+                    bool pushed = (bool)args.Data["Checked"];
                     setPanelCollapsedBasedOnToggles(args.CommandName, pushed, args.Context);
                 }
 
@@ -685,10 +685,10 @@ namespace Welvoro.CoolSim.Specs
                     // The object to export is stored in the context under CurrentExportObject
                     // before the dialog opens, so the export dialog can find it. The default file
                     // name is the object's name with a .cso extension.
-                    IGuidComm guidComm = GuidComm.GetComm((string)((Dictionary<string, object>)args.Data)["DataCopy"], args.Context);
-                    args.Context.AddObjectItem("CurrentExportObject", (ICommBase)guidComm);
+                    IGuidComm guidComm = GuidComm.GetComm((string)args.Data["DataCopy"], args.Context);
+                    args.Context.AddObjectItem("CurrentExportObject", guidComm);
                     FileDialogViewSpec dialog = this.FindObject<FileDialogViewSpec>("$(CurrentApplication)/Dialogs/[0]/CommonDialogs/ExportDialog", args.Context);
-                    dialog.FileName = ((ICommBase)guidComm).Name + ".cso";
+                    dialog.FileName = guidComm.Name + ".cso";
                     dialog.Activate(args.Context, true);
                 }
             }

@@ -111,8 +111,8 @@ namespace Welvoro.CoolSim.Specs
 			Room room = doc.GetRoom();
 			if (room != null)
 			{
-				string labelX = room.GetXAxisLabel((double)((Dictionary<string, object>)args.Data)["PositionX"]);
-				string labelZ = room.GetZAxisLabel((double)((Dictionary<string, object>)args.Data)["PositionZ"]);
+				string labelX = room.GetXAxisLabel((double)args.Data["PositionX"]);
+				string labelZ = room.GetZAxisLabel((double)args.Data["PositionZ"]);
 				// The labels are stored even when fireEvent is false, so a later call with the
 				// same labels will not fire.
 				if (labelX != mPreviousLabelX || labelZ != mPreviousLabelZ)

@@ -57,7 +57,7 @@ namespace Welvoro.CoolSim.Specs
             {
                 // The event data must be a dictionary with a string "PackageId"; any other shape
                 // throws a cast or key exception here.
-                IPackageComm package = GuidComm.GetGuid<IPackageComm>((string)((Dictionary<string, object>)args.Data)["PackageId"], args.Context);
+                IPackageComm package = GuidComm.GetGuid<IPackageComm>((string)args.Data["PackageId"], args.Context);
                 // An unknown package id changes nothing, and the menu is not refreshed.
                 if (package != null)
                 {

@@ -879,7 +879,7 @@ namespace Welvoro.CoolSim.Specs
          { m_progressView.Visible = show; }
          // The stop button is looked up by name inside the progress container and only shown or
          // hidden when it is present, so it always follows the bar's visibility.
-         if(((ContainerComm)m_progressView).Contains("StopButton"))
+         if(m_progressView.Contains("StopButton"))
          {
             ButtonViewSpec abort = (ButtonViewSpec)((ContainerComm)m_progressView)["StopButton"];
             if(abort.Visible != show)

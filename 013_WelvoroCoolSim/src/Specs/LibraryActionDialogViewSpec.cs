@@ -74,7 +74,7 @@ namespace Welvoro.CoolSim.Specs
             // Acts only on its own close event with result "OK". Cancel or other closes go to the
             // base handler. args.Data must be a dictionary holding "DialogResults", or the cast or
             // lookup throws.
-            if (args.CommandName == "DialogClosingResults" && sender == this && ((Dictionary<string, object>)args.Data)["DialogResults"] as string == "OK")
+            if (args.CommandName == "DialogClosingResults" && sender == this && args.Data["DialogResults"] as string == "OK")
             {
                 int buttonindex = m_libItems.SelectedIndex;
                  

@@ -75,7 +75,7 @@ namespace Welvoro.CoolSim.Specs {
             FormType = StandardFormType.NoIcon;
             FormLayout = StandardFormLayout.Manual;
             FormButtonType = StandardFormButtonType.CloseOnly;
-            ((GuiSpec)this).Dock = AlignmentTypes.DockFill;
+            this.Dock = AlignmentTypes.DockFill;
             Label = "Library Browser";
             m_dontCheckTriggers = false;
         }
@@ -87,7 +87,7 @@ namespace Welvoro.CoolSim.Specs {
             // The spec is initialized, updated, built and its control created only once. Later
             // opens reuse the control.
             if (ControlProxy == null) {
-                ((SpecBase)this).InitializeSpec(context, true);
+                this.InitializeSpec(context, true);
                 UpdateSpec(context, true);
                 Rebuild(context, true);
                 InitializeControl(context, true);
@@ -108,7 +108,7 @@ namespace Welvoro.CoolSim.Specs {
             } else if (args.CommandName == "LibrarySelected" && sender is LibraryActionDialogViewSpec
                 && ((NodeViewSpec)sender).BuddyId == GUID) {
                 // Show the library picked in the buddy dialog.
-                CurrentLibraryName = (string)((Dictionary<string, object>)args.Data)["LibraryName"];
+                CurrentLibraryName = (string)args.Data["LibraryName"];
                 // Takes the library name from the dialog's "LibraryName" entry. If that library is
                 // missing, reload falls back.
                 reload(args.Context);
@@ -235,12 +235,12 @@ namespace Welvoro.CoolSim.Specs {
 
         private void view_LibraryPicked(string library) {
             CurrentLibraryName = library;
-            reload(((ICommBase)SpecSystem).CurrentContext);
+            reload(SpecSystem.CurrentContext);
         }
 
         private void view_CatalogPicked(string catalog) {
             CurrentTableName = catalog;
-            reload(((ICommBase)SpecSystem).CurrentContext);
+            reload(SpecSystem.CurrentContext);
         }
 
         // Drags started in the view are passed on as the spec's own drag events.
@@ -258,7 +258,7 @@ namespace Welvoro.CoolSim.Specs {
 
         /// <summary>The window owns the confirmation and the effect; the view reports.</summary>
         private void view_RemoveRequested(LibraryPart part) {
-            ICommContext context = ((ICommBase)SpecSystem).CurrentContext;
+            ICommContext context = SpecSystem.CurrentContext;
             ILibraryComm library = context.CurrentMainApplication.GetLibrary(CurrentLibraryName);
             string table = CurrentTableName;
             // Nothing is removed without a library, a table and an entry GUID.

@@ -85,7 +85,7 @@ namespace Welvoro.CoolSim.Specs
             List<string> shortNames = new List<string>();
             // WhereByColumnFields decides both which fields the model has and their order; a null
             // value means no fields and therefore no query.
-            string whereFields = ((IDocumentComm)table).WhereByColumnFields ?? string.Empty;
+            string whereFields = table.WhereByColumnFields ?? string.Empty;
             foreach (string raw in StringUtilities.SplitByComma(whereFields))
             {
                 string name = raw.Trim();
@@ -185,7 +185,7 @@ namespace Welvoro.CoolSim.Specs
                 catalogName,
                 fields,
                 parts,
-                StringUtilities.SplitByComma(((IDocumentComm)table).FilterFields ?? string.Empty),
+                StringUtilities.SplitByComma(table.FilterFields ?? string.Empty),
                 invariant);
         }
 

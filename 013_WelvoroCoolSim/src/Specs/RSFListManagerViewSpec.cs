@@ -85,9 +85,9 @@ namespace Welvoro.CoolSim.Specs
 				{
 					// The selection payload is cast to a string-keyed dictionary, so any other
 					// Data type throws InvalidCastException.
-					if (((Dictionary<string, object>)args.Data).ContainsKey("SelectedId"))
+					if (args.Data.ContainsKey("SelectedId"))
 					{
-						var selId = ((Dictionary<string, object>)args.Data)["SelectedId"].ToString();
+						var selId = args.Data["SelectedId"].ToString();
 						var items = getListData(args.Context);
 						// SelectedId only changes when the selected name matches a listed job; an
 						// unknown id leaves the previous selection in place.

@@ -21,7 +21,7 @@ namespace Welvoro.CoolSim.Utility
             var byRow = new Dictionary<string, List<RackRow>>(System.StringComparer.OrdinalIgnoreCase);
             var byRack = new Dictionary<string, List<Rack>>(System.StringComparer.OrdinalIgnoreCase);
             var rowOf = new Dictionary<Rack, RackRow>();
-            var containers = ((ContainerComm)doc).GetCommChildrenByType("RackRowContainer", true);
+            var containers = doc.GetCommChildrenByType("RackRowContainer", true);
             if (containers != null && containers.Count > 0)
                 foreach (var row in ((RackRowContainer)containers[0]).OfType<RackRow>())
                 {
