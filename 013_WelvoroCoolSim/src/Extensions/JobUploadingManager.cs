@@ -170,51 +170,51 @@ namespace Welvoro.CoolSim.Extensions
             // No warning unless CRAC failure analysis is present and switched on.
             if (p == null || !p.UseCracFailureAnalysis) return null;
             CoolSimDoc d = (CoolSimDoc)m_context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
-            List<string> t = new List<string>(), f = new List<string>();
+            List<string> notSupplyTemperature = new List<string>(), allOff = new List<string>();
             foreach (Crac c in d.GetActiveChildrenUnderRoot<Crac>(m_context))
             {
-                bool t2 = c.Method == CracCoolingMethod.SupplyTemperature;
+                bool supplyTemperature = c.Method == CracCoolingMethod.SupplyTemperature;
                 // A CRAC can land in both lists: one for not using supply-temperature control, one
                 // for having both fan and coil off.
-                if (RunWarningRules.BreaksVariation(t2, c.FanOn.Value, c.CoilOn.Value))
+                if (RunWarningRules.BreaksVariation(supplyTemperature, c.FanOn.Value, c.CoilOn.Value))
                 {
                     string s = string.IsNullOrWhiteSpace(c.Name) ? "an unnamed CRAC" : c.Name;
-                    if (!t2)
+                    if (!supplyTemperature)
                     {
-                        t.Add(s);
+                        notSupplyTemperature.Add(s);
                     }
                     if (!c.FanOn.Value && !c.CoilOn.Value)
                     {
-                        f.Add(s);
+                        allOff.Add(s);
                     }
                 }
             }
-            return RunWarningRules.VariationWarning(((IntegerComm)p["NumberOfTrials"]).Value, t, f);
+            return RunWarningRules.VariationWarning(((IntegerComm)p["NumberOfTrials"]).Value, notSupplyTemperature, allOff);
         }
 
         private string solidFloorTilesWarning()
         {
             CoolSimDoc d = (CoolSimDoc)m_context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
-            int t = 0;
-            List<string> s = new List<string>();
+            int tiles = 0;
+            List<string> rows = new List<string>();
             foreach (TileRow r in d.GetActiveChildrenUnderRoot<TileRow>(m_context))
             {
                 // Snapshot of the running total so a row is listed only if it added at least one
-                // active tile; t keeps the total across all rows.
-                int p = t;
-                foreach (Tile s2 in r.Tiles)
+                // active tile; tiles keeps the total across all rows.
+                int before = tiles;
+                foreach (Tile tile in r.Tiles)
                 {
-                    if (s2.IsGeometryActive)
+                    if (tile.IsGeometryActive)
                     {
-                        t++;
+                        tiles++;
                     }
                 }
-                if (t > p)
+                if (tiles > before)
                 {
-                    s.Add(string.IsNullOrWhiteSpace(r.Name) ? "an unnamed tile row" : r.Name);
+                    rows.Add(string.IsNullOrWhiteSpace(r.Name) ? "an unnamed tile row" : r.Name);
                 }
             }
-            return RunWarningRules.SolidFloorTilesWarning(d.GetRoom().RaisedFloor, t, s);
+            return RunWarningRules.SolidFloorTilesWarning(d.GetRoom().RaisedFloor, tiles, rows);
         }
 
         private string cutoutsOutsideWarning()
