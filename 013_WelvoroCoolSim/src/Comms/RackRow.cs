@@ -1632,7 +1632,7 @@ namespace Welvoro.CoolSim.Comms
                 foreach (Rack rack in RackRowEntryData.Racks)
                 {
                     GeometryComm geom = rack;
-                    double DesiredStep = 0.04445;
+                    double DesiredStep = CoolSimConstants.Instance.UHeight.Value;
                     double CurrentHeight = geom.Size.Y.Value;
                     // Rack heights are rounded to a whole number of 0.04445 steps. For example,
                     // 2.0 / 0.04445 gives 44.99, which rounds to 45 steps, or 2.00025.
