@@ -273,7 +273,7 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         void ExternalFlow(dynamic room)
         {
-            m_a = "0";
+            m_origin = "0";
             m_breadth = Py.Str(room.ExternalFlowRoomDimX.Value);
             m_height = Py.Str(room.ExternalFlowRoomDimY.Value);
             m_length = Py.Str(room.ExternalFlowRoomDimZ.Value);
@@ -283,7 +283,7 @@ namespace Welvoro.CoolSim.Scripts
             m_flowrateZYplane = Py.Str(velocity * room.ExternalFlowRoomDimZ.Value * room.ExternalFlowRoomDimY.Value);
             double angle = room.AirFlowDirection.Value % 360;
             if (angle < 0) angle += 360;
-            m_e = angle;
+            m_flowAngle = angle;
             if (angle == 0) ExternalAt0();
             else if (angle == 90) ExternalAt90();
             else if (angle == 180) ExternalAt180();
