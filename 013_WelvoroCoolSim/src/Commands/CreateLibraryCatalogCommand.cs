@@ -61,8 +61,7 @@ namespace Welvoro.CoolSim.Commands
         protected virtual List<Comm.Containers.IDocumentComm> getItems(Welvoro.Comm.Context.ICommContext context)
         {
             // Always returns an empty list, which subclasses may replace.
-            List<Comm.Containers.IDocumentComm> pagesList = new List<Comm.Containers.IDocumentComm>();
-            return pagesList;
+            return new List<Comm.Containers.IDocumentComm>();
         }
         #endregion
 

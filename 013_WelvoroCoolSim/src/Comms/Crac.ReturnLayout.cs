@@ -135,8 +135,7 @@ namespace Welvoro.CoolSim.Comms
             // The return normal is wrapped as a NormalVectorComm, keeping the same component
             // order.
             var nr = GetReturnNormal(context);
-            var nrv = new Welvoro.Comm.AtomLists.NormalVectorComm(nr.First, nr.Second, nr.Third);
-            return nrv;
+            return new Welvoro.Comm.AtomLists.NormalVectorComm(nr.First, nr.Second, nr.Third);
         }
 
         [LaunchableMethod("CRAC Supply")]
@@ -145,8 +144,7 @@ namespace Welvoro.CoolSim.Comms
             // The supply normal is wrapped as a NormalVectorComm, keeping the same component
             // order.
             var ns = GetSupplyNormal(context);
-            var nsv = new Welvoro.Comm.AtomLists.NormalVectorComm(ns.First, ns.Second, ns.Third);
-            return nsv;
+            return new Welvoro.Comm.AtomLists.NormalVectorComm(ns.First, ns.Second, ns.Third);
         }
 
         [LaunchableMethod("CRAC Supply")]

@@ -99,8 +99,7 @@ namespace Welvoro.CoolSim.Forms.Models
             string baseunitstring = s.GetQuantityBaseUnits(quantity);
             string curunitstring = CoolSimApplication.GetPreferredUnitsForQuantity(quantity, Context);
 
-           double outvalue = s.ConvertDouble(inValue, quantity, curunitstring, baseunitstring);
-           return outvalue;
+           return s.ConvertDouble(inValue, quantity, curunitstring, baseunitstring);
         }
 
         public string convertBaseValuetoPreffredValue(double inValue, string quantity)
