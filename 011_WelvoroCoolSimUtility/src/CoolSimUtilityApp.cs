@@ -804,7 +804,7 @@ namespace Welvoro.CoolSimUtility
 
             RuleSpecSystem rsys = new RuleSpecSystem();
             rsys.Name = "Rules";
-            IRuleSpecSystem retSys = ((IRuleSpecSystem)rsys);
+            IRuleSpecSystem retSys = rsys;
             RulesContainer cont = new RulesContainer();
             cont.Name = "Main";
             retSys.Add(cont);

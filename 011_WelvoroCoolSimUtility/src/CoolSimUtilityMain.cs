@@ -52,7 +52,7 @@ namespace Welvoro.CoolSimUtility
             if (app.ThreadHandler == null)
             {
                 app.ThreadHandler = new ThreadHandlerComm();
-                app.Add("ThreadHandler", (ICommBase)app.ThreadHandler);
+                app.Add("ThreadHandler", app.ThreadHandler);
             }
 
             app.PrepareToBuildSystems(context);
