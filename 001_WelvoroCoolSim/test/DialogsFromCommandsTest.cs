@@ -17,7 +17,7 @@ namespace Welvoro.CoolSim.Test
 {
     /// <summary>More of CoolSim's dialogs, each run from the command that opens it in the program.</summary>
     [TestClass]
-    public class DialogJobs3Test
+    public class DialogsFromCommandsTest
     {
         static IEnumerable<Control> All(Control c) => c.Controls.Cast<Control>().SelectMany(x => new[] { x }.Concat(All(x)));
 

@@ -17,7 +17,7 @@ namespace Welvoro.CoolSim.Test
 {
     /// <summary>Jobs of the object editors that run through more than one of their scripts.</summary>
     [TestClass]
-    public class EditorJobs2Test
+    public class EditorMultiScriptJobsTest
     {
         /// <summary>The editor of a new rack row, as the program opens it on the row.</summary>
         static EditorViewSpec RowEditor(out RackRow row)
