@@ -171,8 +171,7 @@ namespace Welvoro.CoolSim.Forms.Models
                                 StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
                         m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
-                        object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -250,8 +249,7 @@ namespace Welvoro.CoolSim.Forms.Models
                                 StandardFormSizeType.LargeMediumTall, StandardFormPositionType.ApplicationCentered, "");
                             m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
-                            object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                            StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                             int answerSave = 0;
                             // Yes passes 1 and No passes 0 to the save; both results 1 and -1 then
@@ -350,8 +348,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
-                        object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -366,8 +363,7 @@ namespace Welvoro.CoolSim.Forms.Models
                             m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
 
-                            object obj2 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults2 = (StringComm)((IContainerComm)obj2)["DialogClosingResults"];
+                            StringComm dialogClosingResults2 = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                             if (dialogClosingResults2.Value == "Yes")
                             {
@@ -388,8 +384,7 @@ namespace Welvoro.CoolSim.Forms.Models
                             m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
 
-                            object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                            StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                             if (dialogClosingResults.Value == "Yes")
                             {
@@ -411,8 +406,7 @@ namespace Welvoro.CoolSim.Forms.Models
                             m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                             m_rsfDialog.ButtonLabels = "Yes,No";
 
-                            object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                            StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                            StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
                             if (dialogClosingResults.Value == "Yes")
                             {
                                 m_package = (CoolSimPackage)Context.CurrentPackage;
@@ -539,8 +533,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
-                        object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -555,8 +548,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
-                        object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
@@ -573,8 +565,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         m_rsfDialog.FormButtonType = StandardFormButtonType.Button1Button2;
                         m_rsfDialog.ButtonLabels = "Yes,No";
 
-                        object obj1 = m_appSpec.OpenDialog(m_rsfDialog, m_context);
-                        StringComm dialogClosingResults = (StringComm)((IContainerComm)obj1)["DialogClosingResults"];
+                        StringComm dialogClosingResults = (StringComm)m_appSpec.OpenDialog(m_rsfDialog, m_context)["DialogClosingResults"];
 
                         if (dialogClosingResults.Value == "Yes")
                         {
