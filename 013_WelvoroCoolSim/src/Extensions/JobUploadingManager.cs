@@ -43,8 +43,7 @@ namespace Welvoro.CoolSim.Extensions
         {
             m_context = context;
 
-            object obj = m_context.GetDataItem("Senders");
-            m_senderButtons = (List<ButtonViewSpec>)obj;
+            m_senderButtons = (List<ButtonViewSpec>)m_context.GetDataItem("Senders");
             // Captured on the constructing thread so worker-thread results can be marshalled back
             // to it; the manager must be built on the UI thread.
             m_dispatcher = Dispatcher.CurrentDispatcher;

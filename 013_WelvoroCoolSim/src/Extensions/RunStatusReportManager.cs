@@ -82,8 +82,7 @@ namespace Welvoro.CoolSim.Extensions
 
             // The sender buttons are re-enabled when the dialog closes, so the context must hold
             // "Senders" as a List of ButtonViewSpec before construction.
-            object obj = m_context.GetDataItem("Senders");
-            m_senderButtons = (List<ButtonViewSpec>)obj;
+            m_senderButtons = (List<ButtonViewSpec>)m_context.GetDataItem("Senders");
 
             connect();
         }
