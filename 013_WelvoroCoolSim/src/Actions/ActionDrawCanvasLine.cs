@@ -79,8 +79,8 @@ namespace Welvoro.CoolSim.Actions
             
             doc.RemoveSelections("Graphics", CurrentContext);
 
-            // Assumes the root document is a CoolSimDoc whose room is a GeometryComm; otherwise
-            // the casts throw.
+            // Assumes the application is a CoolSimApplication and its root document a CoolSimDoc;
+            // otherwise the casts throw.
             var geoms = ((CoolSimDoc)((CoolSimApplication)args.Context.CurrentApplication).CurrentContext.CurrentRootDocument).GetRoom().GetAllGeometryChildren(args.Context);
             var clickedPoint = new TripletComm();
         }

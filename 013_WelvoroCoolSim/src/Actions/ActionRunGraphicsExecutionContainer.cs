@@ -25,7 +25,7 @@ namespace Welvoro.CoolSim.Actions
 	{
 		public override void Run(ICommBase sender, CommandEventArgs args)
 		{
-			// The event data must be a dictionary holding a string "ObjectId", or the casts throw.
+			// The event data must hold a string "ObjectId", or the cast throws.
 			string objectId = (string)args.Data["ObjectId"];
 			var target = (IViewSpec)sender;
 			List<GraphicsObjectActionSystem> systems = args.Context.CurrentApplication.GetExecutionContainerSystems<Welvoro.CoolSim.Extensions.GraphicsObjectActionSystem>();

@@ -151,8 +151,6 @@ namespace Welvoro.CoolSim.Actions
         [Description("The parsing method of the search.")]
         public virtual ParseTypes ReplaceParseType
         {
-            // The cast is to the field's own type, so the getter returns the stored value
-            // unchanged.
             get
             {
                 return m_replaceParseType;

@@ -88,8 +88,8 @@ namespace Welvoro.CoolSim.Actions
             document.GetSelections("Graphics", CurrentContext);
             // Selections are read before they are removed; the returned value is not kept.
             document.RemoveSelections("Graphics", CurrentContext);
-            // The cast chain needs the root document to be a CoolSimDoc and its room a
-            // GeometryComm, or it throws InvalidCastException.
+            // The cast needs the root document to be a CoolSimDoc, or it throws
+            // InvalidCastException.
             var ct = ((CoolSimDoc)application.CurrentContext.CurrentRootDocument).GetRoom().GetAllGeometryChildren(args.Context);
 
         }

@@ -152,9 +152,8 @@ namespace Welvoro.CoolSim.Actions
                 // Match the required arguments in the data
                 if (checkArgs(args.Data, new List<string>()))
                 {
-                    // Matches only unhandled "ViewList" commands, and args.Data must be a
-                    // Dictionary<string, object> or the cast throws. An empty list of required
-                    // keys is passed to checkArgs.
+                    // Matches only unhandled "ViewList" commands. An empty list of required keys is
+                    // passed to checkArgs.
                     return true;
                 }
             }

@@ -13,8 +13,8 @@ namespace Welvoro.CoolSim.Commands
 
         protected override void run(ICommBase sender, CommandEventArgs args)
         {
-            // args.Data must be a Dictionary<string, object> holding string values under
-            // "DataPath" and "FileName", otherwise the cast or lookup throws.
+            // args.Data must hold string values under "DataPath" and "FileName", otherwise the
+            // cast or lookup throws.
             string DataPath = (string)args.Data["DataPath"];
             string FileName = (string)args.Data["FileName"];
 

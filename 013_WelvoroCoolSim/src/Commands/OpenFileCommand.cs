@@ -100,8 +100,7 @@ namespace Welvoro.CoolSim.Commands
         }
 
         // The data dictionary only fills paths still empty, but Overwrite and IgnoreParentInXML
-        // from data always override. The cast throws if args.Data is not a Dictionary<string,
-        // object>.
+        // from data always override.
         if (String.IsNullOrEmpty(dataPath) && args.Data.ContainsKey("DataPath"))
         {
           dataPath = DataPath = (string)args.Data["DataPath"];

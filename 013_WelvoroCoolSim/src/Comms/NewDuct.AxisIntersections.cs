@@ -24,8 +24,8 @@ namespace Welvoro.CoolSim.Comms
         /// </summary>
         private void disconnectDuctFromConnectedObject(ACI.ICommContext context)
         {
-            // The parent is cast to IGeometryComm without a check, and getObjectStart reads its
-            // Transform and Size, so a duct with no geometry parent fails here.
+            // The parent is used without a check, and getObjectStart reads its Transform and
+            // Size, so a duct with no geometry parent fails here.
             var roomcomm = GetGeometryParent(context);
 
             // get room and duct start and end

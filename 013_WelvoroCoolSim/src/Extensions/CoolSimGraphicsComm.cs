@@ -58,8 +58,8 @@ namespace Welvoro.CoolSim.Extensions
         {
             if(args.CommandName == "GeometryTransformedEnd")
             {
-                // args.Data must be a Dictionary<string, object> holding an "Ids" string. Any
-                // other shape throws a cast or key exception here.
+                // args.Data must hold an "Ids" string. Any other shape throws a cast or key
+                // exception here.
                 List<ICommBase> objects = PathComm.FindObjects((string)args.Data["Ids"], args.Context);
 
                 // These flags stay true while every moved rack shares one RackRow and every moved

@@ -55,8 +55,8 @@ namespace Welvoro.CoolSim.Specs
         {
             if (args.CommandName == "Package.IsModified")
             {
-                // The event data must be a dictionary with a string "PackageId"; any other shape
-                // throws a cast or key exception here.
+                // The event data must hold a string "PackageId"; any other shape throws a cast or
+                // key exception here.
                 IPackageComm package = GuidComm.GetGuid<IPackageComm>((string)args.Data["PackageId"], args.Context);
                 // An unknown package id changes nothing, and the menu is not refreshed.
                 if (package != null)

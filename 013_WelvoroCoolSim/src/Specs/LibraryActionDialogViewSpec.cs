@@ -72,8 +72,7 @@ namespace Welvoro.CoolSim.Specs
         public override void HandleCommandEvent(ICommBase sender, CommandEventArgs args)
         {
             // Acts only on its own close event with result "OK". Cancel or other closes go to the
-            // base handler. args.Data must be a dictionary holding "DialogResults", or the cast or
-            // lookup throws.
+            // base handler. args.Data must hold "DialogResults", or the lookup throws.
             if (args.CommandName == "DialogClosingResults" && sender == this && args.Data["DialogResults"] as string == "OK")
             {
                 int buttonindex = m_libItems.SelectedIndex;

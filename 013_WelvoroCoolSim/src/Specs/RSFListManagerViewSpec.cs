@@ -83,8 +83,6 @@ namespace Welvoro.CoolSim.Specs
 				// Handle a row selection
 				if (args.CommandName == "Selected" && sender.Name == "Items")
 				{
-					// The selection payload is cast to a string-keyed dictionary, so any other
-					// Data type throws InvalidCastException.
 					if (args.Data.ContainsKey("SelectedId"))
 					{
 						var selId = args.Data["SelectedId"].ToString();

@@ -51,9 +51,6 @@ namespace Welvoro.CoolSim.Forms.Models
 
                     case "UpdateRotationAngle":
 
-                        // The cast throws if Data is not a string-to-object dictionary; the catch
-                        // below reports it through the message library rather than letting it
-                        // escape.
                         updateRotationAngle(args.Data);
 
                         break;

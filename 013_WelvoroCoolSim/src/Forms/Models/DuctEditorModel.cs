@@ -43,8 +43,6 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     case "UpdatePosition":
                         {
-                            // Every command reads args.Data as a Dictionary<string, object>; other
-                            // data ends in the catch with an invalid cast.
                             m_ductManager.UpdateObjectPosition(args.Data);
                             fireReloadDataEvent();
                             break;

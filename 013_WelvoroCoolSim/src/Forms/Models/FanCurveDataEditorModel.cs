@@ -84,8 +84,8 @@ namespace Welvoro.CoolSim.Forms.Models
         {
             try
             {
-                // Unknown command names are ignored. Any exception from a handler, including a bad
-                // cast of args.Data, is reported through the Messages service and not rethrown.
+                // Unknown command names are ignored. Any exception from a handler is reported
+                // through the Messages service and not rethrown.
                 if (args.CommandName == "UpdateRowCount")
                     this.updateRowCount(args.Data);
                 else if (args.CommandName == "UpdateData")

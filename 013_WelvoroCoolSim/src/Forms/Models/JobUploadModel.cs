@@ -55,8 +55,6 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "Solve":
-                        // args.Data must be a Dictionary<string, object>; any other type makes the
-                        // cast throw, and the catch below reports it.
                         solve(args.Data);
                         break;
                     case "PreSim":

@@ -52,8 +52,8 @@ namespace Welvoro.CoolSim.Forms.Models
         #region Method overrides
 
         /// <summary>
-        /// Unknown command names are ignored. Any exception, including a bad cast of args.Data, is
-        /// reported through the application messages and not rethrown.
+        /// Unknown command names are ignored. Any exception is reported through the application
+        /// messages and not rethrown.
         /// </summary>
         public override void HandleCommandEvent(IView sender, CommandEventArgs args)
         {

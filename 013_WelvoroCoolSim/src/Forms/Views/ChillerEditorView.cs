@@ -69,9 +69,7 @@ namespace Welvoro.CoolSim.Forms.Views
         /// <param name="args">The CommandEventArgs object or its subclass.</param>
 		public override void HandleCommandEvent(Controllers.IModel sender, Comm.Commands.CommandEventArgs args)
 		{
-            // Each case casts args.Data to a string-keyed dictionary except "Invalid", so any
-            // other payload type throws here before the handler's own key checks run. Unknown
-            // command names are ignored.
+            // Unknown command names are ignored.
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":

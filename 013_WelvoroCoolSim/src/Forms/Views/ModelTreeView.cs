@@ -54,9 +54,9 @@ namespace Welvoro.CoolSim.Forms.Views
 		{
 			if (args.CommandName == "UpdateAndShowDialog")
 			{
-				// The cast throws if Data is not a string-keyed dictionary. A missing or mistyped
-				// "SelectionData" entry is ignored quietly, and no dialog is shown.
-				updateAndShowDialog((args.Data));
+				// A missing or mistyped "SelectionData" entry is ignored quietly, and no dialog is
+				// shown.
+				updateAndShowDialog(args.Data);
 			}
 		}
 		#endregion

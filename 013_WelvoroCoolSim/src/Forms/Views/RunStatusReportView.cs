@@ -50,8 +50,8 @@ namespace Welvoro.CoolSim.Forms.Views
 
         public override void HandleCommandEvent(IModel sender, Welvoro.Comm.Commands.CommandEventArgs args)
         {
-            // Any failure in a handler, including a wrong cast of args.Data, is reported through
-            // the application's message library instead of being thrown.
+            // Any failure in a handler is reported through the application's message library
+            // instead of being thrown.
             try
             {
                 switch (args.CommandName)

@@ -41,8 +41,7 @@ namespace Welvoro.CoolSim.Forms.Views
         }
 
         /// <summary>
-        /// Unknown command names are ignored. Each handler casts args.Data to a dictionary, so any
-        /// other payload type throws an InvalidCastException here.
+        /// Unknown command names are ignored.
         /// </summary>
         public override void HandleCommandEvent(IModel sender, CommandEventArgs args)
         {

@@ -123,8 +123,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
     #region IView
     /// <summary>
-    /// Dispatches controller commands by name. Unknown names are ignored. Data must be a
-    /// Dictionary&lt;string, object&gt;, or the cast throws InvalidCastException.
+    /// Dispatches controller commands by name. Unknown names are ignored.
     /// </summary>
     public override void HandleCommandEvent(IModel sender, CommandEventArgs args)
     {
