@@ -443,7 +443,7 @@ namespace Welvoro.CoolSim
             // The startup system is closed before the main view is made fully opaque and
             // refreshed.
             m_appStartupSystem.CloseSystem(context);
-            var afSpec = m_appSpec as CoolSimAppViewSpec;
+            var afSpec = m_appSpec;
             afSpec.Opacity = 1;
             afSpec.RefreshValues(context, false);
             // Unread errors are displayed before unread notices.

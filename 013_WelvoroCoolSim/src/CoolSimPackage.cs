@@ -62,9 +62,9 @@ namespace Welvoro.CoolSim
             List<IGeometryDocument> foundDocs = GetCommChildren<IGeometryDocument>(false);
             if (foundDocs.Count > 0)
             {
-                context.CurrentRootDocument = (foundDocs[foundDocs.Count - 1] as IRootDocumentComm);
+                context.CurrentRootDocument = foundDocs[foundDocs.Count - 1];
                 // The found document is stored under this key.
-                context.AddObjectItem("CurrentCoolSimDocument", foundDocs[foundDocs.Count - 1] as ICommBase);
+                context.AddObjectItem("CurrentCoolSimDocument", foundDocs[foundDocs.Count - 1]);
             }
             else
             {

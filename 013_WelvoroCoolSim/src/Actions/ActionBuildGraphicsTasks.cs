@@ -19,7 +19,7 @@ namespace Welvoro.CoolSim.Actions
         /// </summary>
         protected override IExecutionContainer getTaskExecutionContainer(ICommContext context)
         {
-            IContainerComm app = context.CurrentApplication as IContainerComm;
+            IContainerComm app = context.CurrentApplication;
 
             // Returns null if the application is not a container or the entry is missing or of
             // another type.

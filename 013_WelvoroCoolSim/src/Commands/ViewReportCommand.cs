@@ -131,7 +131,7 @@ namespace Welvoro.CoolSim.Commands
                 // show message
                 IStandardFormView dialog = GuiSpecManager.Instance.GetNewMessageDialog("This model hasn't been simulated yet.\nChoose Simulation > Run Simulation to submit it.", "CoolSim", StandardFormType.NoIcon, StandardFormSizeType.Medium, StandardFormPositionType.ApplicationCentered, "");
                 dialog.FormButtonType = StandardFormButtonType.OKOnly;
-                ApplicationViewSpec appSpec = m_appSpec as ApplicationViewSpec;
+                ApplicationViewSpec appSpec = m_appSpec;
                 appSpec.OpenDialog(dialog, m_context);                                                                    
                 // Nothing is polled on this path, so the toolbar buttons stay enabled.
                 return;
@@ -145,7 +145,7 @@ namespace Welvoro.CoolSim.Commands
                 reportObj.ShowReport();                
                 // disable the run job and view report button so the user can't click this again until the job status comes back complete and they reshow the file
                 
-                var mainGraphics = (m_context.CurrentApplication as ICommBase).GetChildByName("Graphics");
+                var mainGraphics = m_context.CurrentApplication.GetChildByName("Graphics");
                 // The main graphics tab is found by walking named children; any missing or wrongly
                 // typed link leaves viewSpec null and throws below.
                 CoolSimGraphicsWinManViewSpec viewSpec = null;
@@ -232,7 +232,7 @@ namespace Welvoro.CoolSim.Commands
                 // This branch runs when there is no "Report" group; it disables the same buttons
                 // and starts polling exactly like the non-energy branch, but does not show a
                 // report.
-                var mainGraphics = (m_context.CurrentApplication as ICommBase).GetChildByName("Graphics");
+                var mainGraphics = m_context.CurrentApplication.GetChildByName("Graphics");
                 CoolSimGraphicsWinManViewSpec viewSpec = null;
                 if (mainGraphics is IGuiSpecSystem)
                 {

@@ -42,7 +42,7 @@ namespace Welvoro.CoolSim.Comms
             {
             // Duplicates are not rejected here; callers check NotContain first when they need each
             // baffle only once.
-            baffleList.Add(baffle as Baffle);
+            baffleList.Add(baffle);
             }
 
         //Return container count.

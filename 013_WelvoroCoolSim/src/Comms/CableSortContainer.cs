@@ -39,7 +39,7 @@ namespace Welvoro.CoolSim.Comms
             {
             // Duplicates are not rejected here; callers use NotContain to skip cutouts that are
             // already in the list.
-            CutOutList.Add(cutout as Cutout);
+            CutOutList.Add(cutout);
             }
 
         //Return container count.

@@ -118,7 +118,7 @@ namespace Welvoro.CoolSim.Comms
                     }
                     if (context.CurrentMainApplication.IsRunningInDebugMode(context))
                     {
-                        context.CurrentMainApplication.GetRecycleLibrary().RecycleObject(this as IGuidComm, context);
+                        context.CurrentMainApplication.GetRecycleLibrary().RecycleObject(this, context);
                     }
                     // The object is detached at this point, so none of the assignments below may
                     // run.

@@ -1706,7 +1706,7 @@ namespace Welvoro.CoolSim.Comms
                 CoolSimApplication app = (CoolSimApplication)m_context.CurrentApplication;
                 // Assumes the document holds at least one CracContainer; only the first one is
                 // updated.
-                CracContainer _container = (CracContainer)((CoolSimDoc)app.CurrentContext.CurrentRootDocument).GetCommChildrenByType("CracContainer", true)[0] as CracContainer;
+                CracContainer _container = (CracContainer)((CoolSimDoc)app.CurrentContext.CurrentRootDocument).GetCommChildrenByType("CracContainer", true)[0];
 
                 if (_container.Count != 0)
                 {

@@ -371,10 +371,10 @@ namespace Welvoro.CoolSim.Comms
                 }
                 outletObject.Name = go.Name + " Outlet";
             
-                ColorComm color = Singletons.CoolSimColors.Instance["CRAC Return"] as ColorComm;
+                ColorComm color = Singletons.CoolSimColors.Instance["CRAC Return"];
                 outletObject.Color.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
                 
-                color = Singletons.CoolSimColors.Instance["CRAC Return Outline"] as ColorComm;
+                color = Singletons.CoolSimColors.Instance["CRAC Return Outline"];
                 outletObject.LineColor.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
 
                 outletObject.Filled = false;
@@ -413,10 +413,10 @@ namespace Welvoro.CoolSim.Comms
                 }
                 inletObject.Name = go.Name + " Inlet";
 
-                ColorComm color = Singletons.CoolSimColors.Instance["CRAC Supply"] as ColorComm;
+                ColorComm color = Singletons.CoolSimColors.Instance["CRAC Supply"];
                 inletObject.Color.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
         
-                color = Singletons.CoolSimColors.Instance["CRAC Supply Outline"] as ColorComm;
+                color = Singletons.CoolSimColors.Instance["CRAC Supply Outline"];
                 inletObject.LineColor.Set(color.R.Value, color.G.Value, color.B.Value, color.A.Value);
 
                 inletObject.Filled = false;
@@ -536,7 +536,7 @@ namespace Welvoro.CoolSim.Comms
                 Color.G.Value = ((Legacy["SupCool Color"] as ColorComm).G.Value);
                 Color.B.Value = ((Legacy["SupCool Color"] as ColorComm).B.Value);
                 Color.A.Value = 0.75;
-                ColorComm et = Singletons.CoolSimColors.Instance["SupCool Outline"] as ColorComm;
+                ColorComm et = Singletons.CoolSimColors.Instance["SupCool Outline"];
 
                 OutlineColor.R.Value = (et.R.Value);
                 OutlineColor.G.Value = (et.G.Value);

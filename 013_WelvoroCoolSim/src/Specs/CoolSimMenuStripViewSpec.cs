@@ -154,7 +154,7 @@ namespace Welvoro.CoolSim.Specs
             };
             fileMenu.Add(recentMenu);
             separator(fileMenu, "SaveSeparator");
-            m_saveMenu = item(fileMenu, "SaveMenuItem", "&Save", "Ctrl+S", runCommand("CmdSave")) as MenuItemViewSpec;
+            m_saveMenu = item(fileMenu, "SaveMenuItem", "&Save", "Ctrl+S", runCommand("CmdSave"));
             // Disabled until the first "Package.IsModified" or "EndAllBusy" event enables it.
             m_saveMenu.Enabled = false;
             item(fileMenu, "SaveAsMenuItem", "Save &As...", null, activateDialog("SaveAsDialog"));
@@ -322,7 +322,7 @@ namespace Welvoro.CoolSim.Specs
             item(helpMenu, "WhatsNewDialogMenuItem", "&What's New", null, new ActionActivateSpec { TargetPaths = c_dialogs + "WelcomeDialog" });
             item(helpMenu, "AboutDialogMenuItem", "A&bout CoolSim", null, new ActionActivateSpec { TargetPaths = c_dialogs + "AboutDialog" });
             // Starts hidden; reset shows it only in debug mode.
-            m_debugMenu = item(helpMenu, "DebugDialogMenuItem", "&Debug", null, new ActionActivateSpec { TargetPaths = c_dialogs + "DebugDialog" }) as MenuItemViewSpec;
+            m_debugMenu = item(helpMenu, "DebugDialogMenuItem", "&Debug", null, new ActionActivateSpec { TargetPaths = c_dialogs + "DebugDialog" });
             m_debugMenu.Visible = false;
         }
         

@@ -88,42 +88,42 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     case "UpdateAirTempUnit":
                         {
-                            updateAirTemperatureUnit(args.Data as Dictionary<string, object>);
+                            updateAirTemperatureUnit(args.Data);
                             break;
                         }
                     case "UpdateVelocityUnit":
                         {
-                            updateVelocityUnit(args.Data as Dictionary<string, object>);
+                            updateVelocityUnit(args.Data);
                             break;
                         }
                     case "UpdatePressureUnit":
                         {
-                            updatePressureUnit(args.Data as Dictionary<string, object>);
+                            updatePressureUnit(args.Data);
                             break;
                         }
                     case "UpdateVelocity":
                         {
-                            updateVelocity(args.Data as Dictionary<string, object>);
+                            updateVelocity(args.Data);
                             break;
                         }
                     case "UpdateTemperature":
                         {
-                            updateTemperature(args.Data as Dictionary<string, object>);
+                            updateTemperature(args.Data);
                             break;
                         }
                     case "UpdatePressure":
                         {
-                            updatePressure(args.Data as Dictionary<string, object>);
+                            updatePressure(args.Data);
                             break;
                         }
                     case "UpdateFlowDirection":
                         {
-                            UpdateFlowDirection(args.Data as Dictionary<string, object>);
+                            UpdateFlowDirection(args.Data);
                             break;
                         }
                     case "UpdateExternalFlowStatus":
                         {
-                            updateExternalFlowStatus(args.Data as Dictionary<string, object>);
+                            updateExternalFlowStatus(args.Data);
                             break;
                         }
                 }
@@ -180,11 +180,11 @@ namespace Welvoro.CoolSim.Forms.Models
             string currentPunit = CoolSimApplication.GetPreferredUnitsForQuantity("Pressure", Context);
             this.m_punit = getPressureUnitEnum(currentPunit);
 
-            double currentPVal = (room.Pressure as DoubleComm).Value;
-            double currentTVal = (room.Temperature as DoubleComm).Value;
-            double currentVVal = (room.Velocity as DoubleComm).Value;
-            this.m_flowDirection = (room.AirFlowDirection as DoubleComm).Value;
-            this.m_northOffsetDirection = (room.NorthDirectionOffset as DoubleComm).Value;
+            double currentPVal = room.Pressure.Value;
+            double currentTVal = room.Temperature.Value;
+            double currentVVal = room.Velocity.Value;
+            this.m_flowDirection = room.AirFlowDirection.Value;
+            this.m_northOffsetDirection = room.NorthDirectionOffset.Value;
 
 
             // Stored room values are converted from base units to the preferred units for display.
@@ -506,7 +506,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         updatedValueInBaseUnits = updatedValue * 0.277;
                     else
                         updatedValueInBaseUnits = GetDisplayStringForUnits(updatedValue, "Velocity", getVelocityUnitString(m_vunit), getVelocityUnitString(VelocityUnit.M_S));
-                    (room.Velocity as DoubleComm).Value = updatedValueInBaseUnits;
+                    room.Velocity.Value = updatedValueInBaseUnits;
                     m_velocityVal = updatedValue;
                 }
             }
@@ -525,7 +525,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     double updatedValue = (double)data["TemperatureValue"];
                     double updatedValueInBaseUnits = GetDisplayStringForUnits(updatedValue, "Temperature", getTemperatureUnitString(m_tunit), getTemperatureUnitString(TemperatureUnit.K));
-                    (room.Temperature as DoubleComm).Value = updatedValueInBaseUnits;
+                    room.Temperature.Value = updatedValueInBaseUnits;
                     m_airTempVal = updatedValue;
                 }
             }
@@ -543,7 +543,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 {
                     double updatedValue = (double)data["PressureValue"];
                     double updatedValueInBaseUnits = GetDisplayStringForUnits(updatedValue, "Pressure", getPressureUnitString(m_punit), getPressureUnitString(PressureUnit.PA));
-                    (room.Pressure as DoubleComm).Value = updatedValueInBaseUnits;
+                    room.Pressure.Value = updatedValueInBaseUnits;
                     m_pressureVal = updatedValue;
                 }
             }
@@ -564,9 +564,9 @@ namespace Welvoro.CoolSim.Forms.Models
                     double flowDirection = 0 - (double)data["AirFlowdirectionValue"];
 
                     double northOffset = (double)data["NorthOffsetDirectionValue"];
-                    (room.AirFlowDirection as DoubleComm).Value = flowDirection;
-                    (room.NorthDirectionOffset as DoubleComm).Value = northOffset;
-                    (room.SetAirFlowDirection as BoolComm).Value = true;
+                    room.AirFlowDirection.Value = flowDirection;
+                    room.NorthDirectionOffset.Value = northOffset;
+                    room.SetAirFlowDirection.Value = true;
                     // Refreshes the external flow object once its direction values have been
                     // written, so it redraws with them.
                     room.ExternalFLow.RefreshObject(this.Context);

@@ -66,7 +66,7 @@ namespace Welvoro.CoolSim.Forms.Models
             Boolean isGrill = false;
             foreach (IGeometryGroup geoComp in selectedObjs)
             {
-                ICommBase obj = (this.Context.CurrentRootDocument as ICommBase).FindObject<ICommBase>(geoComp.DataPath.Value, Context);
+                ICommBase obj = this.Context.CurrentRootDocument.FindObject<ICommBase>(geoComp.DataPath.Value, Context);
                 if (obj is IGeometryComm)
                 {
                     if (obj.ObjectType == "Crac")
@@ -177,7 +177,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
             foreach (IGeometryGroup geoComp in selectedObjs)
             {
-                ICommBase obj = (rootContainer as ICommBase).FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
+                ICommBase obj = rootContainer.FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
                 if (obj is IGeometryComm)
                 {
                     IGeometryComm geo = (IGeometryComm)obj;
@@ -292,7 +292,7 @@ namespace Welvoro.CoolSim.Forms.Models
             // centre.
             foreach (IGeometryGroup geoComp in selectedObjs)
             {
-                ICommBase obj = (rootContainer as ICommBase).FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
+                ICommBase obj = rootContainer.FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
                 if (obj is IGeometryComm)
                 {
                     IGeometryComm geo = (IGeometryComm)obj;
@@ -301,7 +301,7 @@ namespace Welvoro.CoolSim.Forms.Models
                         Rack rack = (Rack)obj;
                         foreach (Cutout cutout in rack.Cutouts)
                         {
-                            IGeometryComm geometry = cutout as IGeometryComm;
+                            IGeometryComm geometry = cutout;
 
                             // Each cutout's X and Z sizes are exchanged, and its centre is turned
                             // about (0, 0) rather than about the group centre.
@@ -376,7 +376,7 @@ namespace Welvoro.CoolSim.Forms.Models
             // above, so a first rack in that same row causes no call.
             foreach (IGeometryGroup geoComp in selectedObjs)
             {
-                ICommBase obj = (rootContainer as ICommBase).FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
+                ICommBase obj = rootContainer.FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
                 if (obj is IGeometryComm)
                 {
                     IGeometryComm geo = (IGeometryComm)obj;
@@ -427,7 +427,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 IRootDocumentComm rootContainer = this.Context.CurrentRootDocument;
                 foreach (IGeometryGroup geoComp in selectedObjs)
                 {
-                    ICommBase obj = (rootContainer as ICommBase).FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
+                    ICommBase obj = rootContainer.FindObject<ICommBase>(geoComp.DataPath.Value, this.Context);
                     if (obj is IGeometryComm)
                     {
                         IGeometryComm geo = (IGeometryComm)obj;

@@ -32,7 +32,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
         public override void HandleCommandEvent(IModel sender, CommandEventArgs args)
         {
-            Dictionary<string, object> data = args.Data as Dictionary<string, object>;
+            Dictionary<string, object> data = args.Data;
             m_loading = true;
             try
             {

@@ -37,7 +37,7 @@ namespace Welvoro.CoolSim.Forms.Views
 
         public override void HandleCommandEvent(IModel sender, CommandEventArgs args)
         {
-            Dictionary<string, object> data = args.Data as Dictionary<string, object>;
+            Dictionary<string, object> data = args.Data;
             switch (args.CommandName)
             {
                 case "UpdateAndShowDialog":

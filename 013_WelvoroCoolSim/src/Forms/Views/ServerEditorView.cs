@@ -49,7 +49,7 @@ namespace Welvoro.CoolSim.Forms.Views
                 switch (args.CommandName)
                 {
                     case "LoadAndShowDialog":
-                        loadAndShowDialog(args.Data as Dictionary<string, object>);
+                        loadAndShowDialog(args.Data);
                         break;
                     case "Close":
                         closeView();             // Close the form.
@@ -58,7 +58,7 @@ namespace Welvoro.CoolSim.Forms.Views
                         invalid();             // Show the Invalid Message.
                         break;
                     case "RefreshData":
-                        refreshData(args.Data as Dictionary<string, object>);
+                        refreshData(args.Data);
                         break;
                 }
             }
