@@ -21,8 +21,7 @@ namespace Welvoro.CoolSim.Actions
         {
             IContainerComm app = context.CurrentApplication;
 
-            // Returns null if the application is not a container or the entry is missing or of
-            // another type.
+            // Returns null if the entry is missing or of another type.
             return app["GeometryTasks"] as IExecutionContainer;
             
         }
