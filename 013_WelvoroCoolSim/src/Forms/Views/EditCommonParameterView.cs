@@ -35,8 +35,7 @@ namespace Welvoro.CoolSim.Forms.Views
             switch (args.CommandName)
             {
                 case @"UploadAndShowDialog":
-                    // Data must be a Dictionary<string, object>. Any other type throws
-                    // InvalidCastException, and null reaches ContainsKey and throws there.
+                    // Null Data reaches ContainsKey and throws there.
                     updateAndShowDialog(args.Data);
                     break;
 
