@@ -374,8 +374,7 @@ namespace Welvoro.CoolSim.Specs
                     args.CommandName == "RequestToggleSelectObject")
                 {
 
-                    // The selection data must be a string-to-object dictionary. A request without
-                    // SelectedId, or with an empty one, is dropped before any lookup.
+                    // A request without SelectedId, or with an empty one, is dropped before any lookup.
                     CoolSimDoc rootDoc = (CoolSimDoc)args.Context.CurrentApplication.Session.CurrentContext.CurrentRootDocument;
                     if (!args.Data.ContainsKey("SelectedId")) return;
                     string selectedId = (string)args.Data["SelectedId"];

@@ -114,9 +114,8 @@ namespace Welvoro.CoolSim.Forms.Models
         }
 
         /// <summary>
-        /// Unknown command names are ignored. Any exception, including a cast failure when Data is
-        /// not a Dictionary&lt;string, object&gt;, goes to the message library instead of reaching
-        /// the view.
+        /// Unknown command names are ignored. Any exception goes to the message library instead of
+        /// reaching the view.
         /// </summary>
         public override void HandleCommandEvent(IView sender, CommandEventArgs args)
         {

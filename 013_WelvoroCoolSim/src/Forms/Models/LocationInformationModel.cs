@@ -48,8 +48,6 @@ namespace Welvoro.CoolSim.Forms.Models
                 switch (args.CommandName)
                 {
                     case "ApplyData":
-                        // The view's data must be a string-keyed dictionary; another type throws
-                        // and is reported as above.
                         applyData(args.Data);
                         break;
                     case "UpdateCountry":

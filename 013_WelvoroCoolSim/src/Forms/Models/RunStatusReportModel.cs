@@ -58,9 +58,8 @@ namespace Welvoro.CoolSim.Forms.Models
 
 
         /// <summary>
-        /// Commands with other names are ignored. args.Data must be a string-keyed dictionary, or
-        /// the cast throws. Any exception from a handler goes to the application's message library
-        /// instead of out to the view.
+        /// Commands with other names are ignored. Any exception from a handler goes to the
+        /// application's message library instead of out to the view.
         /// </summary>
         public override void HandleCommandEvent(IView sender, CommandEventArgs args)
         {

@@ -97,9 +97,8 @@ namespace Welvoro.CoolSim.Forms.Views
 		}
 
 		/// <summary>
-		/// Commands with any other name are ignored. Every case except Invalid and Refresh casts
-		/// args.Data to Dictionary&lt;string, object&gt;. If the data is null, the key checks in
-		/// the handler then throw; if it is another type, the cast throws InvalidCastException.
+		/// Commands with any other name are ignored. In every case except Invalid and Refresh, null
+		/// data makes the key checks in the handler throw.
 		/// </summary>
 		public override void HandleCommandEvent(IModel sender, CommandEventArgs args)
 		{

@@ -37,7 +37,7 @@ namespace Welvoro.CoolSim.Forms.Views
         #region HandleCommand
         /// <summary>
         /// Only "UpdateAndShow" and "ReloadData" are handled; any other command name is ignored.
-        /// args.Data must be a Dictionary&lt;string, object&gt; holding a "ViewData" entry. Any
+        /// args.Data must hold a "ViewData" entry. Any
         /// exception, including a failed cast, goes to the application's "Messages" library instead
         /// of reaching the sender.
         /// </summary>

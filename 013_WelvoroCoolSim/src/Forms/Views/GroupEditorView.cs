@@ -53,8 +53,7 @@ namespace Welvoro.CoolSim.Forms.Views
         }
 
         /// <summary>
-        /// Each command is expected to carry a Dictionary&lt;string,object&gt; payload. Any other
-        /// payload type makes the cast throw, and unknown command names are ignored.
+        /// Unknown command names are ignored.
         /// </summary>
         public override void HandleCommandEvent(IModel sender, CommandEventArgs args)
         {

@@ -93,8 +93,7 @@ namespace Welvoro.CoolSim.Forms.Views {
 
       switch (args.CommandName) {
         case "UpdateAndShowDialog":
-          // The data is assumed to be a Dictionary<string, object>. Any other type throws here. A
-          // missing or wrongly typed "Reading" leaves the dialog showing what it had, but it is
+          // A missing or wrongly typed "Reading" leaves the dialog showing what it had, but it is
           // still brought forward.
           if (args.Data.TryGetValue("Reading", out object pending)) {
             if (pending is SmartMeasureModel.Reading reading) {
