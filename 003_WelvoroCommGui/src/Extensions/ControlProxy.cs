@@ -91,7 +91,7 @@ namespace Welvoro.Comm.Gui.Extensions
             get 
             {
                 // try ILinkerViewSpec
-                ICommBase cbParent = ((ICommBase)ViewSpec).Parent;
+                ICommBase cbParent = ViewSpec.Parent;
                 IControlProxy p = null;
 
                 if (cbParent != null)
@@ -102,7 +102,7 @@ namespace Welvoro.Comm.Gui.Extensions
                     if (cbParent is ILinkerViewSpec)
                     {
                         ILinkerViewSpec linkerViewSpec = (ILinkerViewSpec)cbParent;
-                        return linkerViewSpec.GetUplink(((ICommBase)ViewSpec).CurrentContext);
+                        return linkerViewSpec.GetUplink(ViewSpec.CurrentContext);
                     }
                     else if (cbParent is IViewSpec)
                     {
@@ -123,7 +123,7 @@ namespace Welvoro.Comm.Gui.Extensions
                 // A new list is built on every read. Changes to the returned list never reach the
                 // spec tree.
                 List<IControlProxy> children = new List<IControlProxy>();
-                List<IViewSpec> childViewSpecs = ((IContainerComm)ViewSpec).GetCommChildren<IViewSpec>(false);
+                List<IViewSpec> childViewSpecs = ViewSpec.GetCommChildren<IViewSpec>(false);
 
                 foreach (IViewSpec childViewSpec in childViewSpecs)
                 {
@@ -131,7 +131,7 @@ namespace Welvoro.Comm.Gui.Extensions
                     if (childViewSpec is ILinkerViewSpec)
                     {
                         ILinkerViewSpec linkerViewSpec = (ILinkerViewSpec)childViewSpec;
-                        children.Add(linkerViewSpec.GetDownlink(((ICommBase)childViewSpec).CurrentContext));
+                        children.Add(linkerViewSpec.GetDownlink(childViewSpec.CurrentContext));
                     }
                     else
                     {
@@ -1704,7 +1704,7 @@ namespace Welvoro.Comm.Gui.Extensions
         public virtual void PullDownValuesOfVisible()
         {
             // spec can set Visible but programmatic scripts of proxies can set Visible also; this check gets Visible from ViewSpec
-            if (HasVisible && !m_hasSetVisible) Visible = ((IGuiSpec)ViewSpec).Visible;
+            if (HasVisible && !m_hasSetVisible) Visible = ViewSpec.Visible;
         }
 
         /// <summary>
@@ -1719,20 +1719,20 @@ namespace Welvoro.Comm.Gui.Extensions
         {
             // Enabled, Checked and the selection values respect the hasSet flags. TextColor,
             // BackColor and TextFont below are copied from the spec every time.
-            if (HasEnabled && !m_hasSetEnabled) Enabled = ((IGuiSpec)ViewSpec).Enabled;
+            if (HasEnabled && !m_hasSetEnabled) Enabled = ViewSpec.Enabled;
 
-            if (HasChecked && !m_hasSetChecked) Checked = ((IGuiSpec)ViewSpec).Checked;
+            if (HasChecked && !m_hasSetChecked) Checked = ViewSpec.Checked;
 
             if (HasSelected)
             {
-                if (!m_hasSetSelected) Selected = ((IGuiSpec)ViewSpec).Selected;
-                if (!m_hasSetSelectedIndex) SelectedIndex = ((IGuiSpec)ViewSpec).SelectedIndex;
-                if (!m_hasSetSelectedId) SelectedId = ((IGuiSpec)ViewSpec).SelectedId;
+                if (!m_hasSetSelected) Selected = ViewSpec.Selected;
+                if (!m_hasSetSelectedIndex) SelectedIndex = ViewSpec.SelectedIndex;
+                if (!m_hasSetSelectedId) SelectedId = ViewSpec.SelectedId;
             }
 
-            if (HasTextColor) TextColor = ((IGuiSpec)ViewSpec).TextColor;
-            if (HasBackColor) BackColor = ((IGuiSpec)ViewSpec).BackColor;
-            if (HasTextFont) TextFont = ((IGuiSpec)ViewSpec).TextFont;
+            if (HasTextColor) TextColor = ViewSpec.TextColor;
+            if (HasBackColor) BackColor = ViewSpec.BackColor;
+            if (HasTextFont) TextFont = ViewSpec.TextFont;
         }
 
         /// <summary>
@@ -1747,41 +1747,41 @@ namespace Welvoro.Comm.Gui.Extensions
         {
             if (HasPadding)
             {
-                if (!m_hasSetPaddingLeft) LeftPadding = ((IGuiSpec)ViewSpec).LeftPadding;
-                if (!m_hasSetPaddingRight) RightPadding = ((IGuiSpec)ViewSpec).RightPadding;
-                if (!m_hasSetPaddingTop) TopPadding = ((IGuiSpec)ViewSpec).TopPadding;
-                if (!m_hasSetPaddingBottom) BottomPadding = ((IGuiSpec)ViewSpec).BottomPadding;
+                if (!m_hasSetPaddingLeft) LeftPadding = ViewSpec.LeftPadding;
+                if (!m_hasSetPaddingRight) RightPadding = ViewSpec.RightPadding;
+                if (!m_hasSetPaddingTop) TopPadding = ViewSpec.TopPadding;
+                if (!m_hasSetPaddingBottom) BottomPadding = ViewSpec.BottomPadding;
             }
 
             if (HasMargins)
             {
-                if (!m_hasSetMarginLeft) LeftMargin = ((IGuiSpec)ViewSpec).LeftMargin;
-                if (!m_hasSetMarginRight) RightMargin = ((IGuiSpec)ViewSpec).RightMargin;
-                if (!m_hasSetMarginTop) TopMargin = ((IGuiSpec)ViewSpec).TopMargin;
-                if (!m_hasSetMarginBottom) BottomMargin = ((IGuiSpec)ViewSpec).BottomMargin;
+                if (!m_hasSetMarginLeft) LeftMargin = ViewSpec.LeftMargin;
+                if (!m_hasSetMarginRight) RightMargin = ViewSpec.RightMargin;
+                if (!m_hasSetMarginTop) TopMargin = ViewSpec.TopMargin;
+                if (!m_hasSetMarginBottom) BottomMargin = ViewSpec.BottomMargin;
             }
 
-            if (HasAlignment && !m_hasSetAlignment) Alignment = ((IGuiSpec)ViewSpec).Alignment;
+            if (HasAlignment && !m_hasSetAlignment) Alignment = ViewSpec.Alignment;
             // Dock, Expanded, location, size and Label are copied without checking their hasSet
             // flags, so any earlier local value is replaced.
-            if (HasDocking) Dock = ((IGuiSpec)ViewSpec).Dock;
-            if (HasExpanded) Expanded = ((IGuiSpec)ViewSpec).Expanded;
+            if (HasDocking) Dock = ViewSpec.Dock;
+            if (HasExpanded) Expanded = ViewSpec.Expanded;
 
             // proxy proxy can set these always (default -1) but specs cannot have HasLocation TRUE
             if (HasLocation)
             {
-                LeftPosition = ((IGuiSpec)ViewSpec).LeftPosition;
-                TopPosition = ((IGuiSpec)ViewSpec).TopPosition;
+                LeftPosition = ViewSpec.LeftPosition;
+                TopPosition = ViewSpec.TopPosition;
             }
             if (HasSize)
             {
                 // Sizes default to -1 and GetPreferredSize treats any value of 0 or less as unset.
-                Width = ((IGuiSpec)ViewSpec).Width;
-                Height = ((IGuiSpec)ViewSpec).Height;
-                MaximumWidth = ((IGuiSpec)ViewSpec).MaximumWidth;
-                MaximumHeight = ((IGuiSpec)ViewSpec).MaximumHeight;
-                MinimumWidth = ((IGuiSpec)ViewSpec).MinimumWidth;
-                MinimumHeight = ((IGuiSpec)ViewSpec).MinimumHeight;
+                Width = ViewSpec.Width;
+                Height = ViewSpec.Height;
+                MaximumWidth = ViewSpec.MaximumWidth;
+                MaximumHeight = ViewSpec.MaximumHeight;
+                MinimumWidth = ViewSpec.MinimumWidth;
+                MinimumHeight = ViewSpec.MinimumHeight;
             }
 
             if (CanHaveLabel) Label = ViewSpec.Label;

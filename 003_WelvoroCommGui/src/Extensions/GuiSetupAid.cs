@@ -878,7 +878,7 @@ namespace Welvoro.Comm.Gui.Extensions
     public virtual void UpdateObjectReference(ICommContext context)
     {
       UpdateContext(context);
-      IGuidComm copy = (IGuidComm)GetFrontCopy(context);
+      IGuidComm copy = GetFrontCopy(context);
       // Uses the id captured by the last reference-change check before the copy reloads its
       // reference.
       copy.ReferenceId = m_newReferenceId;
@@ -1248,7 +1248,7 @@ namespace Welvoro.Comm.Gui.Extensions
       if ((virtCopy != null) && (virtCopy.Count > 0))
       {
         context.CurrentDocument = (IDocumentComm)virtCopy[0];
-        retData = ((ICommBase)virtCopy[0]).FindObject<ICommBase>(path, context);
+        retData = virtCopy[0].FindObject<ICommBase>(path, context);
 
         if (retData == null)
         {
@@ -1281,7 +1281,7 @@ namespace Welvoro.Comm.Gui.Extensions
         // whenever this branch is taken.
         if (virtCopy[0] is IContainerComm)
         {
-          object oproperty = ((ICommBase)virtCopy[0]).GetPropertyOrAtomValue(path);
+          object oproperty = virtCopy[0].GetPropertyOrAtomValue(path);
           if (oproperty == null)
           {
             if (retData == null)
@@ -1394,7 +1394,7 @@ namespace Welvoro.Comm.Gui.Extensions
             IVirtualDataHandlerComm virtData = GetDataHandler(context);
             if (!virtData.Temporary.Contains(path))
             {
-              ((IContainerComm)virtData.Temporary).Add(data);
+              virtData.Temporary.Add(data);
             }
           }
         }
@@ -1476,11 +1476,11 @@ namespace Welvoro.Comm.Gui.Extensions
           args.Context.AddDataItem("ViewCommandName", args.CommandName);
           args.Context.AddDataItem("PathOfViewThatChanged", view.Path);
           args.Context.AddDataItem("DataPathOfViewThatChanged", view.DataPath);
-          args.Context.AddDataItem("ViewSelectionId", ((IGuiSpec)view).SelectedId);
-          args.Context.AddDataItem("ValueOfViewThatChanged", ((IGuiSpec)view).SelectedId);
+          args.Context.AddDataItem("ViewSelectionId", view.SelectedId);
+          args.Context.AddDataItem("ValueOfViewThatChanged", view.SelectedId);
           // The selected id is stored under the selection path recorded for this view, which is
           // empty for views registered without one.
-          SetData(m_viewSelectionPaths[view], ((IGuiSpec)view).SelectedId, args.Context);
+          SetData(m_viewSelectionPaths[view], view.SelectedId, args.Context);
           viewSpec.SuspendGuiUpdates(true, args.Context);
           viewSpec.ValidateValues(args.Context, true);
           bSuspended = true;

@@ -120,7 +120,7 @@ namespace Welvoro.Comm.Gui.Extensions
         /// </summary>
         public override void RunRule(IContainerComm target, string rule, string action, ICommContext context)
         {
-            context.AddObjectItem("Target", (ICommBase)target);
+            context.AddObjectItem("Target", target);
             bool handled = false;
             if (context.HasDataItem("RuleKeys"))
             {

@@ -1360,11 +1360,11 @@ namespace Welvoro.Comm.Gui.Extensions
 					}
 					// Drag start is attached to MouseDown alongside the regular mouse handler, so
 					// both run on a press.
-					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
+					if (this.CanInitiateDragAndDrop && this.ViewSpec.DragEnabled)
 					{
 						winControl.MouseDown += new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
-					if (this.CanHandleDragAndDrop && ((IGuiSpec)this.ViewSpec).DropEnabled)
+					if (this.CanHandleDragAndDrop && this.ViewSpec.DropEnabled)
 					{
 						winControl.DragDrop += new System.Windows.Forms.DragEventHandler(control_DragDrop);
 						winControl.DragOver += new System.Windows.Forms.DragEventHandler(control_DragOver);
@@ -1373,7 +1373,7 @@ namespace Welvoro.Comm.Gui.Extensions
 				if (control is System.Windows.Forms.ToolStripItem)
 				{
 					System.Windows.Forms.ToolStripItem toolStripItem = (System.Windows.Forms.ToolStripItem)control;
-					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
+					if (this.CanInitiateDragAndDrop && this.ViewSpec.DragEnabled)
 					{
 						toolStripItem.MouseDown += new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
@@ -1425,11 +1425,11 @@ namespace Welvoro.Comm.Gui.Extensions
 						winControl.KeyUp -= new System.Windows.Forms.KeyEventHandler(control_KeyUp);
 						winControl.KeyPress -= new System.Windows.Forms.KeyPressEventHandler(control_KeyPress);
 					}
-					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
+					if (this.CanInitiateDragAndDrop && this.ViewSpec.DragEnabled)
 					{
 						winControl.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
-					if (this.CanHandleDragAndDrop && ((IGuiSpec)this.ViewSpec).DropEnabled)
+					if (this.CanHandleDragAndDrop && this.ViewSpec.DropEnabled)
 					{
 						winControl.DragDrop -= new System.Windows.Forms.DragEventHandler(control_DragDrop);
 						winControl.DragOver -= new System.Windows.Forms.DragEventHandler(control_DragOver);
@@ -1438,7 +1438,7 @@ namespace Welvoro.Comm.Gui.Extensions
 				if (control is System.Windows.Forms.ToolStripItem)
 				{
 					System.Windows.Forms.ToolStripItem toolStripItem = (System.Windows.Forms.ToolStripItem)control;
-					if (this.CanInitiateDragAndDrop && ((IGuiSpec)this.ViewSpec).DragEnabled)
+					if (this.CanInitiateDragAndDrop && this.ViewSpec.DragEnabled)
 					{
 						toolStripItem.MouseDown -= new System.Windows.Forms.MouseEventHandler(control_StartDrag);
 					}
@@ -2591,7 +2591,7 @@ namespace Welvoro.Comm.Gui.Extensions
 			DockStyle style = System.Windows.Forms.DockStyle.None;
 			AnchorStyles astyle = AnchorStyles.None;
 			// The docking applied comes from the spec's Dock value, not from the align argument.
-			switch (((IGuiSpec)ViewSpec).Dock)
+			switch (ViewSpec.Dock)
 			{
 				// None reports success but docks as None without changing Anchor.
 				case AlignmentTypes.None:
@@ -2643,7 +2643,7 @@ namespace Welvoro.Comm.Gui.Extensions
 					if(style == DockStyle.None && astyle != AnchorStyles.None)
 						((Control) control).Anchor = astyle;
 					// AnchorFill fills the parent from where it is put, also one put into a parent already laid out.
-					if (((IGuiSpec)ViewSpec).Dock == AlignmentTypes.AnchorFill && ((Control)control).Parent != null)
+					if (ViewSpec.Dock == AlignmentTypes.AnchorFill && ((Control)control).Parent != null)
 						((Control)control).Bounds = ((Control)control).Parent.DisplayRectangle;
 					return true;
 				}
@@ -2677,15 +2677,15 @@ namespace Welvoro.Comm.Gui.Extensions
 			// A scrolled child reserves at least 20 pixels of right padding unless the parent
 			// scrolls only horizontally, and at least 20 pixels of bottom padding unless it
 			// scrolls only vertically. Values of exactly 20 are rewritten to 20.
-			if (ViewSpec.RightPadding <= 20 && ((IGuiSpec)parent.ViewSpec).ScrollType != ScrollTypes.Horizontal)
+			if (ViewSpec.RightPadding <= 20 && parent.ViewSpec.ScrollType != ScrollTypes.Horizontal)
 				ViewSpec.RightPadding = 20;
-			if (ViewSpec.BottomPadding <= 20 && ((IGuiSpec)parent.ViewSpec).ScrollType != ScrollTypes.Vertical)
+			if (ViewSpec.BottomPadding <= 20 && parent.ViewSpec.ScrollType != ScrollTypes.Vertical)
 				ViewSpec.BottomPadding = 20;
 			Size max = getChildrenMaxSize(addable);
 			int width = max.Width;
 			int height = max.Height;
 			Size accSize = new Size(0, 0);
-			if (((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.Horizontal)
+			if (ViewSpec.ScrollType != ScrollTypes.Horizontal)
 			{
 				// A positive spec height makes the scroll width come from the spec width, or 0 if
 				// the width is unset. A negative height uses the children's width only when the
@@ -2720,7 +2720,7 @@ namespace Welvoro.Comm.Gui.Extensions
 				IControlProxy parent = this.Parent;
 				// Scroll sizing runs only when the parent has scrolling enabled, exposes a
 				// ScrollableControl, and this view is not the editor root.
-				if (HasScroll && ((IGuiSpec)parent.ViewSpec).ScrollType != ScrollTypes.None &&
+				if (HasScroll && parent.ViewSpec.ScrollType != ScrollTypes.None &&
 					parent.GetScrollableObject() is ScrollableControl
 					 && !(EditorLayout.IsRoot(ViewSpec)))
 				{
