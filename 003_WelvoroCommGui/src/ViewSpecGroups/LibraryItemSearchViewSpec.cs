@@ -82,7 +82,7 @@ namespace Welvoro.Comm.Gui.ViewSpecGroups
                                 // descriptor file itself.
                                 library.LibraryPath = System.IO.Path.GetDirectoryName(path);
                                 context.CurrentMainApplication.AddLibrary(library);
-                                FireLibrarySelected((library as ICommBase).Name, true);
+                                FireLibrarySelected(library.Name, true);
                             }
                         }
                     }

@@ -85,11 +85,11 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 // The package is read from the session's current context, not from the context
                 // passed in.
-                IPackageComm pkg = ((ICommBase)context.CurrentApplication.Session).CurrentContext.CurrentPackage;
+                IPackageComm pkg = context.CurrentApplication.Session.CurrentContext.CurrentPackage;
                 if (pkg != null)
                 {
-                    ((IDocumentComm)pkg).UpdateDisplayName(context);
-                    newCurrentTitle = string.Format(this.Title, this.Label, ((IDocumentComm)pkg).DisplayName);
+                    pkg.UpdateDisplayName(context);
+                    newCurrentTitle = string.Format(this.Title, this.Label, pkg.DisplayName);
                 }
             }
 

@@ -122,7 +122,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 			//
 			foreach (ICommandBase trigger in this.Triggers)
 			{
-				Remove((ICommBase)trigger);
+				Remove(trigger);
 			}
 
 			ActionActivateSpec activateSpec = new ActionActivateSpec();
@@ -150,7 +150,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
 			foreach (IViewSpec view in GetCommChildren<IViewSpec>(false))
 			{
-				Remove((ICommBase)view);
+				Remove(view);
 			}
 
 			if (SelectedIndex < datas.Count && SelectedIndex >= 0)

@@ -50,7 +50,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		{
 			// get firstchild
 			ITemplateComm templateComm = null;
-			List<ITemplateComm> children = ((IContainerComm)action).GetCommChildren<ITemplateComm>(false);
+			List<ITemplateComm> children = action.GetCommChildren<ITemplateComm>(false);
 			if (children.Count > 0)
 			{
 				templateComm = children[0];

@@ -621,7 +621,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 IGuiSpecSystem dialogs = ( IGuiSpecSystem ) ( ( IContainerComm ) context.CurrentApplication )[ "Dialogs" ];
                 IViewSpec dialogsRoot = ( IViewSpec ) ( ( IContainerComm ) dialogs )[ 0 ];
                 IViewSpec commonDialogs = ( IViewSpec ) ( ( IContainerComm ) dialogsRoot )[ "CommonDialogs" ];
-                ( ( IContainerComm ) commonDialogs ).Add( this.m_contDialog );
+                commonDialogs.Add( this.m_contDialog );
 				
 			// Add the string that holds the result of doing an analysis.
                 this.m_strContView = new StringViewSpec();
@@ -669,7 +669,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 IGuiSpecSystem dialogs = ( IGuiSpecSystem ) ( ( IContainerComm ) context.CurrentApplication )[ "Dialogs" ];
                 IViewSpec dialogsRoot = ( IViewSpec ) ( ( IContainerComm ) dialogs )[ 0 ];
                 IViewSpec commonDialogs = ( IViewSpec ) ( ( IContainerComm ) dialogsRoot )[ "CommonDialogs" ];
-                ( ( IContainerComm ) commonDialogs ).Add( this.m_compDialog );
+                commonDialogs.Add( this.m_compDialog );
 
 			// Add the string that holds the result of doing an analysis.
                 this.m_strCompView = new StringViewSpec();

@@ -628,7 +628,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 {
                     // The snapshot is taken before anything changes, so an undo returns to the
                     // state the object had before this apply.
-                    context.CurrentApplication.GetRecycleLibrary().TakeSnapShot((IDocumentComm)context.CurrentRootDocument, (IDocumentComm)src, null, new Dictionary<string, object>(), context);
+                    context.CurrentApplication.GetRecycleLibrary().TakeSnapShot(context.CurrentRootDocument, (IDocumentComm)src, null, new Dictionary<string, object>(), context);
                 }
 
                 if (m_data != null)

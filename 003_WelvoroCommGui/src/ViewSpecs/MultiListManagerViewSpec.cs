@@ -31,11 +31,11 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             if (index < 0)
             {
-                ((IGuiSpec)parent).Visible = false;
+                parent.Visible = false;
                 return;
             }
-            ((IGuiSpec)parent).Visible = true;
-            List<Gui.Interfaces.IViewSpec> existingChildren = ((IContainerComm)parent).GetCommChildren<Gui.Interfaces.IViewSpec>(false);
+            parent.Visible = true;
+            List<Gui.Interfaces.IViewSpec> existingChildren = parent.GetCommChildren<Gui.Interfaces.IViewSpec>(false);
             Dictionary<string,Gui.Interfaces.IViewSpec> existingNames = new Dictionary<string, Gui.Interfaces.IViewSpec>();
             foreach (ICommBase item in existingChildren)
             {
@@ -57,17 +57,17 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 if (!existingNames.ContainsKey(item.Name))
                 {
-                    var viewSpec = ((Gui.Interfaces.IViewBuilder)parent).AddChildViewSpec(item, false);
+                    var viewSpec = parent.AddChildViewSpec(item, false);
                     // BuddyId ties the created input to this manager.
                     viewSpec.BuddyId = GUID;
-                    ((IGuiSpec)viewSpec).Height = 30;
-                    ((ISpecBase)viewSpec).Label = m_colFieldsDisplayNames[i++];
+                    viewSpec.Height = 30;
+                    viewSpec.Label = m_colFieldsDisplayNames[i++];
                     viewSpec.RedoAll(context, true);
                 }
                 else
                 {
                     var viewSpec = existingNames[item.Name];
-                    ((ISpecBase)viewSpec).DataPath = new GuidPath(item).GetPathFromLastGuid();
+                    viewSpec.DataPath = new GuidPath(item).GetPathFromLastGuid();
                     viewSpec.RefreshValues(context, true);
                 }
             }

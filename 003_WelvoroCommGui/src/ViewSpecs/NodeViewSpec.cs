@@ -1434,7 +1434,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     // from this spec are heard. CloseOut removes the handler along the same route.
                     if (Parent is ILinkerViewSpec)
                     {
-                        ((IViewSpec)((ICommBase)((ILinkerViewSpec)Parent).GetLinkedViewSpec(context)).Parent).AddEventHandler(this);
+                        ((IViewSpec)((ILinkerViewSpec)Parent).GetLinkedViewSpec(context).Parent).AddEventHandler(this);
                     }
                     else if (Parent is IViewSpec)
                     {
@@ -1442,7 +1442,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     }
                     else if (SpecSystem != null)
                     {
-                        ((ICommandHandler)SpecSystem).AddEventHandler(this);
+                        SpecSystem.AddEventHandler(this);
                     }
                 }
                 base.InitializeSpec(context, recurse);
@@ -1573,7 +1573,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     m_control.DestroyElement();
                 }
                 // Every rebuild replaces m_control, even with null when no control type matches.
-                m_control = GuiSpecManager.Instance.GetNewControl((IViewSpec)this);
+                m_control = GuiSpecManager.Instance.GetNewControl(this);
 
                 if (m_control != null)
                 {
@@ -2485,7 +2485,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
                 if (Parent is ILinkerViewSpec)
                 {
-                    ((IViewSpec)((ICommBase)((ILinkerViewSpec)Parent).GetLinkedViewSpec(context)).Parent).RemoveEventHandler(this);
+                    ((IViewSpec)((ILinkerViewSpec)Parent).GetLinkedViewSpec(context).Parent).RemoveEventHandler(this);
                 }
                 else if (Parent is IViewSpec)
                 {
@@ -2493,7 +2493,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 }
                 else if (SpecSystem != null)
                 {
-                    ((ICommandHandler)SpecSystem).RemoveEventHandler(this);
+                    SpecSystem.RemoveEventHandler(this);
                 }
                 runExecutors(context, "CloseOut", new Dictionary<string, object>());
                 // The control is destroyed between the CloseOut and PostCloseOut executors, so
@@ -2535,7 +2535,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 base.AddEventHandler(handler);
                 if (SpecSystem != null)
                 {
-                    ((ISpecSystem)SpecSystem).AddEventHandlerToCache(handler);
+                    SpecSystem.AddEventHandlerToCache(handler);
                 }
             }
         }
@@ -2552,7 +2552,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             base.RemoveEventHandler(handler);
             if (SpecSystem != null)
             {
-                ((ISpecSystem)SpecSystem).RemoveEventHandlerFromCache(handler);
+                SpecSystem.RemoveEventHandlerFromCache(handler);
             }
         }
         /// <summary>
@@ -2690,7 +2690,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 // of passing it up to the parent.
                 if (IsIsolated)
                 {
-                    ((IApplicationComm)args.Context.CurrentMainApplication).Session.Commands.RecordCommandEvent(sender, args, true);
+                    args.Context.CurrentMainApplication.Session.Commands.RecordCommandEvent(sender, args, true);
                     HandleCommandEvent(sender, args);
                 }
                 else
@@ -3212,7 +3212,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 
         protected virtual void runRules(string action, Welvoro.Comm.Context.ICommContext context)
         {
-            if (!String.IsNullOrEmpty(Rules) && ((Welvoro.Comm.Base.IContainerComm)context.CurrentApplication).Contains("Rules"))
+            if (!String.IsNullOrEmpty(Rules) && context.CurrentApplication.Contains("Rules"))
             {
                 string gds = string.Empty;
                 if (!string.IsNullOrEmpty(RuleKeys))
@@ -3233,7 +3233,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             // A single named rule still requires Rules to be non-empty and the application to have
             // a "Rules" container.
-            if (!String.IsNullOrEmpty(Rules) && ((Welvoro.Comm.Base.IContainerComm)context.CurrentApplication).Contains("Rules"))
+            if (!String.IsNullOrEmpty(Rules) && context.CurrentApplication.Contains("Rules"))
             {
                 string gds = string.Empty;
                 if (!string.IsNullOrEmpty(RuleKeys))
@@ -3527,11 +3527,11 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                         {
                             // A jump child hands over to the spec returned by GetNextToApply,
                             // which supplies the applier instead.
-                            iap = ((IStateApplierUser)((IViewBuilder)((IStateApplierJump)viewBuilder).GetNextToApply())).CreateStateApplier(context, recurse, includeEmpty);
+                            iap = ((IViewBuilder)((IStateApplierJump)viewBuilder).GetNextToApply()).CreateStateApplier(context, recurse, includeEmpty);
                         }
                         else
                         {
-                            iap = ((IStateApplierUser)viewBuilder).CreateStateApplier(context, recurse, includeEmpty);
+                            iap = viewBuilder.CreateStateApplier(context, recurse, includeEmpty);
                         }
                         if (iap != null)
                         {
@@ -3568,11 +3568,11 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                         IStateApplierContainer iap = null;
                         if (viewBuilder is IStateApplierJump)
                         {
-                            iap = ((IStateApplierUser)((IViewBuilder)((IStateApplierJump)viewBuilder).GetNextToApply())).CreateStateApplier(context, recurse, includeEmpty);
+                            iap = ((IViewBuilder)((IStateApplierJump)viewBuilder).GetNextToApply()).CreateStateApplier(context, recurse, includeEmpty);
                         }
                         else
                         {
-                            iap = ((IStateApplierUser)viewBuilder).CreateStateApplier(context, recurse, includeEmpty);
+                            iap = viewBuilder.CreateStateApplier(context, recurse, includeEmpty);
                         }
                         if (iap != null)
                         {

@@ -30,7 +30,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             // its own handler list, where every event not targeted would reach it again without end.
             if (SpecSystem != null)
             {
-                ((Welvoro.Comm.Containers.ISpecSystem)SpecSystem).AddEventHandlerToCache(this);
+                SpecSystem.AddEventHandlerToCache(this);
             }
 
             base.InitializeSpec(context, true);
