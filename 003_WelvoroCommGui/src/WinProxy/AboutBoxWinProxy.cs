@@ -67,9 +67,9 @@ namespace Welvoro.Comm.Gui.WinProxy
 
                     // Texts are updated after assembly, logo and description are set, so they
                     // reflect those values before InitForm and ShowDialog run.
-                    if (!string.IsNullOrEmpty(((IGuiSpec)ViewSpec).ResourceId))
+                    if (!string.IsNullOrEmpty(ViewSpec.ResourceId))
                     {
-                        ((AboutBox)m_control).SetLogo(((CommBase)aboutSpec).CurrentContext.CurrentApplication.GetResourceAsImage(((IGuiSpec)ViewSpec).ResourceId));
+                        ((AboutBox)m_control).SetLogo(aboutSpec.CurrentContext.CurrentApplication.GetResourceAsImage(ViewSpec.ResourceId));
                     }
 
                     ((AboutBox)m_control).SetDescription(aboutSpec.AboutDescription);

@@ -100,7 +100,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 var selectedIndex = ((ChoicePanelViewSpec)ViewSpec).SelectedIndex;
                 // SelectedIndex must be a valid index into the direct children, or the list
                 // indexer throws.
-                var child = ((IContainerComm)ViewSpec).GetCommChildren<Interfaces.IViewSpec>(false)[selectedIndex];
+                var child = ViewSpec.GetCommChildren<Interfaces.IViewSpec>(false)[selectedIndex];
                 var rawControl = child.ControlProxy.RawControl;
                 // All children share the panel area, so bringing one to the front is what makes it
                 // the visible choice.

@@ -55,7 +55,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 		public override void PostAddControlToParent(IControlProxy parent)
 		{
 			base.PostAddControlToParent(parent);
-			ICommBase parentCB = ((ICommBase)ViewSpec).Parent;
+			ICommBase parentCB = ViewSpec.Parent;
 			Control control = null;
 
 			if (parentCB is IViewSpec)
@@ -107,7 +107,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 		public override bool ActivateElement()
 		{
 			ContextMenu contextMenu = (ContextMenu)m_control;
-			ICommBase parentCB = ((ICommBase)ViewSpec).Parent;
+			ICommBase parentCB = ViewSpec.Parent;
 			Control control = null;
 
 

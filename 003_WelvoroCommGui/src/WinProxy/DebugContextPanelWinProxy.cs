@@ -159,7 +159,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 		/// </summary>
 		public override void Refresh()
 		{
-			List<ICommBase> selectedComm = ViewSpec.GetData(((ICommBase)ViewSpec).CurrentContext);
+			List<ICommBase> selectedComm = ViewSpec.GetData(ViewSpec.CurrentContext);
 			m_selectedComm = ViewSpec;
 			if (selectedComm.Count > 0)
 			{
@@ -312,7 +312,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 				saveContext();
 				ICommContext selectedContext = getSelectedContext();
 				if( selectedContext != null )
-					((ICommBase)ApplicationManager.Instance.CurrentApplication.Session).CurrentContext = selectedContext;
+					ApplicationManager.Instance.CurrentApplication.Session.CurrentContext = selectedContext;
 			
 				RefreshContextPanel();
 			}
@@ -398,7 +398,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 				if (type == "Object")
 				{
 					IGuidComm objComm = SearchManager.Instance.GetGuidById<IGuidComm>(path, selectedContext);
-					selectedContext.AddObjectItem(name, (ICommBase)objComm);
+					selectedContext.AddObjectItem(name, objComm);
 				}
 				else
 				{

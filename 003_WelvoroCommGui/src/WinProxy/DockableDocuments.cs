@@ -343,7 +343,7 @@ namespace Welvoro.Comm.Gui.WinProxy
     {
       // The editor panel comes from the first child proxy, so a child must already be added before
       // this runs.
-      m_doccontent.Controls.Add((Control)GetEditorPanel());
+      m_doccontent.Controls.Add(GetEditorPanel());
       m_doccontent.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
       m_doccontent.Dock = System.Windows.Forms.DockStyle.None;
       GetEditorPanel().Dock = DockStyle.Fill;

@@ -100,7 +100,7 @@ namespace Welvoro.Comm.Gui.WinProxy
       base.initializeControls();
       DockableStandardFormViewSpec spec = (DockableStandardFormViewSpec)ViewSpec;
       m_doccontent.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
-      m_doccontent.Controls.Add((Control)m_standardPanel);
+      m_doccontent.Controls.Add(m_standardPanel);
       m_standardPanel.Dock = DockStyle.Fill;
       m_standardPanel.Name = "StandardPanelinDockableStandard";
       m_doccontent.DockAreas = WeifenLuo.WinFormsUI.Docking.DockAreas.Float | WeifenLuo.WinFormsUI.Docking.DockAreas.DockLeft | WeifenLuo.WinFormsUI.Docking.DockAreas.DockRight;

@@ -539,18 +539,18 @@ namespace Welvoro.Comm.Gui.WinProxy
             // Icon order is: the view's own small icon, then the first data item's small icon made
             // into a 16 pixel icon, then the view's resource id, then the application title icon.
             // If none is set, the dialog keeps its current icon.
-            if (!String.IsNullOrEmpty(((IGuidComm)ViewSpec).SmallIconResource))
+            if (!String.IsNullOrEmpty(ViewSpec.SmallIconResource))
             {
-                m_editorDialog.Icon = new System.Drawing.Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(((IGuidComm)ViewSpec).SmallIconResource));
+                m_editorDialog.Icon = new System.Drawing.Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(ViewSpec.SmallIconResource));
             }
             else if (items.Count > 0 && items[0] is IGuidComm && !String.IsNullOrEmpty(((IGuidComm)items[0]).SmallIconResource))
             {
                 System.Drawing.Image image = ViewSpec.CurrentContext.CurrentApplication.GetResourceAsImage(((IGuidComm)items[0]).SmallIconResource);
                 m_editorDialog.Icon = ImageUtilities.MakeIcon(image, 16, true);
             }
-            else if (!String.IsNullOrEmpty(((IGuiSpec)ViewSpec).ResourceId))
+            else if (!String.IsNullOrEmpty(ViewSpec.ResourceId))
             {
-                m_editorDialog.Icon = new System.Drawing.Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(((IGuiSpec)ViewSpec).ResourceId));
+                m_editorDialog.Icon = new System.Drawing.Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(ViewSpec.ResourceId));
             }
             else
             {

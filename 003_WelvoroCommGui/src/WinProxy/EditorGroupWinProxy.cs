@@ -50,7 +50,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 tabPage.Layout += fitLabels;
 
             }
-            else if (((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.None)
+            else if (ViewSpec.ScrollType != ScrollTypes.None)
             {
                 tabPage.AutoScroll = true;
                 // Only vertical scrolling is shown for scrolled pages; horizontal scrolling stays

@@ -485,11 +485,11 @@ namespace Welvoro.Comm.Gui.WinProxy
                 // The spec's opacity overrides the 0 set during construction, so the form first
                 // becomes visible through a refresh.
                 frm.Opacity = (double)spec.Opacity;
-                if ((((IGuiSpec)ViewSpec).Visible) && (!frm.Visible))
+                if ((ViewSpec.Visible) && (!frm.Visible))
                 {
                     frm.Show();
                 }
-                else if ((!((IGuiSpec)ViewSpec).Visible) && (frm.Visible))
+                else if ((!ViewSpec.Visible) && (frm.Visible))
                 {
                     frm.Hide();
                 }
@@ -512,22 +512,22 @@ namespace Welvoro.Comm.Gui.WinProxy
             // unchanged.
             if (string.IsNullOrEmpty(((FormViewSpec)ViewSpec).TitleIconResourceId) == false)
             {
-                frm.Icon = new Icon(((ICommBase)ViewSpec).CurrentContext.CurrentApplication.GetResource(((FormViewSpec)ViewSpec).TitleIconResourceId));
+                frm.Icon = new Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(((FormViewSpec)ViewSpec).TitleIconResourceId));
             }
-            else if (string.IsNullOrEmpty(((IGuidComm)ViewSpec).SmallIconResource) == false)
+            else if (string.IsNullOrEmpty(ViewSpec.SmallIconResource) == false)
             {
-                frm.Icon = new Icon(((ICommBase)ViewSpec).CurrentContext.CurrentApplication.GetResource(((IGuidComm)ViewSpec).SmallIconResource));
+                frm.Icon = new Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(ViewSpec.SmallIconResource));
             }
-            else if (string.IsNullOrEmpty(((IGuiSpec)ViewSpec).ResourceId) == false)
+            else if (string.IsNullOrEmpty(ViewSpec.ResourceId) == false)
             {
-                frm.Icon = new Icon(((ICommBase)ViewSpec).CurrentContext.CurrentApplication.GetResource(((IGuiSpec)ViewSpec).ResourceId));
+                frm.Icon = new Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(ViewSpec.ResourceId));
             }
             else
             {
-                string appIcon = ((ApplicationViewSpec)((ICommBase)ViewSpec).CurrentContext.CurrentApplication.AppSpec).TitleIconResourceId;
+                string appIcon = ((ApplicationViewSpec)ViewSpec.CurrentContext.CurrentApplication.AppSpec).TitleIconResourceId;
                 if (string.IsNullOrEmpty(appIcon) == false)
                 {
-                    frm.Icon = new Icon(((ICommBase)ViewSpec).CurrentContext.CurrentApplication.GetResource(appIcon));
+                    frm.Icon = new Icon(ViewSpec.CurrentContext.CurrentApplication.GetResource(appIcon));
                 }
             }
         }

@@ -585,7 +585,7 @@ namespace Welvoro.Comm.Gui.WinProxy
         {
             // Pairs with the suspend in constructControls. Layout resumes before the base layout
             // runs.
-            ControlUtilities.MonitoredResumeLayout((Control)((ExtendedTableLayoutPanel)GetContainerObject()), m_suspendId);
+            ControlUtilities.MonitoredResumeLayout((ExtendedTableLayoutPanel)GetContainerObject(), m_suspendId);
             base.DoLayout();
         }
 

@@ -188,8 +188,8 @@ namespace Welvoro.Comm.Gui.WinProxy
             // the choice event fires.
             this.SelectedId = input.ViewSpec.GUID;
 
-            ((IGuiSpec)(this.ViewSpec)).SelectedIndex = this.SelectedIndex;
-            ((IGuiSpec)(this.ViewSpec)).SelectedId = this.SelectedId;
+            this.ViewSpec.SelectedIndex = this.SelectedIndex;
+            this.ViewSpec.SelectedId = this.SelectedId;
 
             GroupSelectorViewSpec spec = (GroupSelectorViewSpec)ViewSpec;
             spec.FireGroupChoiceSelection(this.SelectedId, true);

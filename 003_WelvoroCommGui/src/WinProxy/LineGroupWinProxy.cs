@@ -153,7 +153,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
             // 15 pixels are reserved at the right for a scroll bar when the spec scrolls; e.g.
             // bordered group box right padding becomes 5 + 15 = 20.
-            int scrollBarWidth = ((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.None ? 15 : 0;
+            int scrollBarWidth = ViewSpec.ScrollType != ScrollTypes.None ? 15 : 0;
 
             LineGroupViewSpec spec = (LineGroupViewSpec)ViewSpec;
             TableLayoutPanel table = (TableLayoutPanel)m_container;
@@ -164,7 +164,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             m_controls_line.Clear();
 
             #region Set Layout and Padding for AutoScrolling Containers
-            if (((IGuiSpec)ViewSpec).ScrollType != ScrollTypes.None)
+            if (ViewSpec.ScrollType != ScrollTypes.None)
             {
                 if (spec.ShowBorder)
                 {
@@ -172,10 +172,10 @@ namespace Welvoro.Comm.Gui.WinProxy
                     m_layout.AutoSizeMode = AutoSizeMode.GrowAndShrink;
                     // The inner panel scrolls when this spec asks for auto scroll or its parent
                     // scrolls; the table itself never scrolls, so only one scroll bar appears.
-                    m_layout.AutoScroll = ((IGuiSpec)ViewSpec).AutoScroll || ((IViewSpec)(((IGuiSpec)ViewSpec).Parent)).ScrollType != ScrollTypes.None;
+                    m_layout.AutoScroll = ViewSpec.AutoScroll || ((IViewSpec)(ViewSpec.Parent)).ScrollType != ScrollTypes.None;
                     table.AutoScroll = false;
 
-                    m_groupbox.Text = ((ISpecBase)ViewSpec).Label;
+                    m_groupbox.Text = ViewSpec.Label;
                     m_groupbox.FlatStyle = FlatStyle.Flat;
                     m_groupbox.Padding = new Padding(10, 5, 5 + scrollBarWidth, 5);
                     m_groupbox.Margin = new Padding(2, 1, 5 + scrollBarWidth, 1);
@@ -213,7 +213,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                     m_layout.Margin = new Padding(1, 1, 5, 1);
                     m_layout.Padding = new Padding(3, 2, 5, 5);
 
-                    m_groupbox.Text = ((ISpecBase)ViewSpec).Label;
+                    m_groupbox.Text = ViewSpec.Label;
                     m_groupbox.FlatStyle = FlatStyle.Flat;
                     // Without scrolling nothing in the group scrolls.
                     table.AutoScroll = false;
@@ -321,10 +321,10 @@ namespace Welvoro.Comm.Gui.WinProxy
         {
             // A button with a spec width is held to at most that width; 0 in MaximumSize height
             // means no height limit.
-            if (control is ButtonBase && ((IGuiSpec)child.ViewSpec).Width > 0)
+            if (control is ButtonBase && child.ViewSpec.Width > 0)
             {
                 ((ButtonBase)control).AutoSize = false;
-                ((ButtonBase)control).MaximumSize = new Size( ((IGuiSpec)child.ViewSpec).Width, 0 );
+                ((ButtonBase)control).MaximumSize = new Size( child.ViewSpec.Width, 0 );
             }
             m_inputs_line.Add(child);
             m_labels_line.Add(label);

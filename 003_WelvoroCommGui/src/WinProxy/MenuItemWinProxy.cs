@@ -135,12 +135,12 @@ namespace Welvoro.Comm.Gui.WinProxy {
 		/// </summary>
 		protected override void constructControls() {
 			MenuViewSpec parenet;
-			parenet = ((ICommBase)ViewSpec).GetCommParent<MenuViewSpec>();
+			parenet = ViewSpec.GetCommParent<MenuViewSpec>();
 
 		
 
 			ToolBarViewSpec parent;
-			parent = ((ICommBase)ViewSpec).GetCommParent<ToolBarViewSpec>();
+			parent = ViewSpec.GetCommParent<ToolBarViewSpec>();
 
 			//Response for toolbar menus
 			if (parent != null)
@@ -160,11 +160,11 @@ namespace Welvoro.Comm.Gui.WinProxy {
 				m_control = m_toolMenuItem;
 			}
 			//apply default styling if this should be a top separated menu
-			if (((ICommBase)ViewSpec).GetCommParent<ToolBarViewSpec>() == null)
+			if (ViewSpec.GetCommParent<ToolBarViewSpec>() == null)
 			{
 				// Items on a toolbar keep the toolbar's look; only menu items are styled, and
 				// those directly under a menu strip get the top-level style.
-				UtilityControls.DaylightMenuRenderer.StyleItem(m_toolMenuItem, ((ICommBase)ViewSpec).Parent is MenuStripViewSpec);
+				UtilityControls.DaylightMenuRenderer.StyleItem(m_toolMenuItem, ViewSpec.Parent is MenuStripViewSpec);
 			}
 
 			// Enabled and checked state are recomputed each time the owning drop-down opens, so

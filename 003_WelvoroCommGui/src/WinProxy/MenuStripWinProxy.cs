@@ -90,7 +90,7 @@ namespace Welvoro.Comm.Gui.WinProxy {
 			// Becomes the form's main menu strip only when the application spec's control is a
 			// Form; in any other host the strip is styled but not registered.
 			UtilityControls.DaylightMenuRenderer.Apply(m_menuStrip);
-			ViewSpecs.ApplicationViewSpec apSpec = (Welvoro.Comm.Gui.ViewSpecs.ApplicationViewSpec)((IApplicationComm)ViewSpec.CurrentContext.CurrentMainApplication).AppSpec;
+			ViewSpecs.ApplicationViewSpec apSpec = (Welvoro.Comm.Gui.ViewSpecs.ApplicationViewSpec)ViewSpec.CurrentContext.CurrentMainApplication.AppSpec;
 			if (apSpec.ControlProxy.RawControl is Form)
 			{
 				((Form)apSpec.ControlProxy.RawControl).MainMenuStrip = this.m_menuStrip;

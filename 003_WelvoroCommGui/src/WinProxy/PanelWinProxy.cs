@@ -218,7 +218,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
                     // A single drop-enabled child turns AllowDrop on for the whole panel. Nothing
                     // here turns it off again.
-                    if (((IGuiSpec)child.ViewSpec).DropEnabled)
+                    if (child.ViewSpec.DropEnabled)
                     {
                         ((Panel)m_container).AllowDrop = true;
                     }

@@ -183,7 +183,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             PathViewSpec viewSpec = (PathViewSpec)this.ViewSpec;
 
             // Collect the values
-            viewSpec.GetChoiceInfo(((CommBase)viewSpec).CurrentContext);
+            viewSpec.GetChoiceInfo(viewSpec.CurrentContext);
 
             // The browser is created once and reused, so it keeps its state between openings.
             if (m_curBrowser == null)
@@ -199,14 +199,14 @@ namespace Welvoro.Comm.Gui.WinProxy
 
                 foreach (String resource in StringUtilities.SplitByComma(viewSpec.ImageResources))
                 {
-                    list.Images.Add(((CommBase)viewSpec).CurrentContext.CurrentApplication.GetResourceAsImage(resource));
+                    list.Images.Add(viewSpec.CurrentContext.CurrentApplication.GetResourceAsImage(resource));
                 }
 
                 m_curBrowser.SetImageList(list);
             }
 
             // load initial selection
-            m_curBrowser.Roots = viewSpec.GetChoiceInfo(((CommBase)viewSpec).CurrentContext);
+            m_curBrowser.Roots = viewSpec.GetChoiceInfo(viewSpec.CurrentContext);
             // The remembered selection is applied after Roots is replaced, so it refers to the
             // current roots.
             if (m_curSelected != null)

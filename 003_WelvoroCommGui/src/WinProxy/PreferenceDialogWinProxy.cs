@@ -253,7 +253,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 {
                     ((PreferenceDialogViewSpec)this.ViewSpec).IsOpened = true;
 
-                    ApplicationViewSpec appSpec = (ApplicationViewSpec)((IApplicationComm)((ICommBase)ViewSpec).CurrentContext.CurrentMainApplication).AppSpec;
+                    ApplicationViewSpec appSpec = (ApplicationViewSpec)ViewSpec.CurrentContext.CurrentMainApplication.AppSpec;
 
                     if (appSpec.ControlProxy is IForm)
                     {
@@ -364,7 +364,7 @@ namespace Welvoro.Comm.Gui.WinProxy
         /// </summary>
         void prefs_OnApplyPreferences()
         {
-            ViewSpec.ApplyValues(((ICommBase)ViewSpec).CurrentContext, false);
+            ViewSpec.ApplyValues(ViewSpec.CurrentContext, false);
         }
 
         /// <summary>
@@ -383,9 +383,9 @@ namespace Welvoro.Comm.Gui.WinProxy
             // listeners see consistent state.
             this.SelectedIndex = index;
 
-            ((IGuiSpec)ViewSpec).SelectedIndex = this.SelectedIndex;
+            ViewSpec.SelectedIndex = this.SelectedIndex;
 
-            ((IGuiSpec)ViewSpec).Selected = true;
+            ViewSpec.Selected = true;
 
             this.Selected = true;
 

@@ -153,11 +153,11 @@ namespace Welvoro.Comm.Gui.WinProxy {
                 if (scrollType != ScrollTypes.Horizontal) {
                     // The description width wins when it is 0 or more; -1 means the panel's
                     // preferred width, and anything below -1 gives 0.
-                    width = ((Comm.Specs.IGuiSpec)this.ViewSpec).Width > -1 ? ((Comm.Specs.IGuiSpec)this.ViewSpec).Width : (((Comm.Specs.IGuiSpec)this.ViewSpec).Width == -1 ? size.Width : 0);
+                    width = this.ViewSpec.Width > -1 ? this.ViewSpec.Width : (this.ViewSpec.Width == -1 ? size.Width : 0);
                 }
 
                 if (scrollType != ScrollTypes.Vertical) {
-                    height = ((Comm.Specs.IGuiSpec)this.ViewSpec).Height > -1 ? ((Comm.Specs.IGuiSpec)this.ViewSpec).Height : (((Comm.Specs.IGuiSpec)this.ViewSpec).Height == -1 ? size.Height : 0);
+                    height = this.ViewSpec.Height > -1 ? this.ViewSpec.Height : (this.ViewSpec.Height == -1 ? size.Height : 0);
                 }
 
                 // AutoScrollMinSize makes the panel show scrollbars once it is smaller than this

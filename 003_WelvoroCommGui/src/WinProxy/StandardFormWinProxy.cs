@@ -135,7 +135,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             global::Welvoro.Comm.Gui.Forms.StandardForm win_form = (global::Welvoro.Comm.Gui.Forms.StandardForm)m_control;
             // The casts above already run before this check, so a wrong spec or control type
             // throws even for a form that is not visible.
-            if (((IGuiSpec)ViewSpec).Visible == false) return;
+            if (ViewSpec.Visible == false) return;
             ControlUtilities.MonitoredResumeLayout(win_form);
             win_form.LayoutCompleted(true);
             // The form is sized and shown once so that Layout works on real sizes before a modal
@@ -173,7 +173,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                 }
                 catch (Exception ex)
                 {
-                    ((ICommBase)this.ViewSpec).CurrentContext.CurrentApplication.GetMessageLibrary().AddException(ex, ((ICommBase)this.ViewSpec).CurrentContext);
+                    this.ViewSpec.CurrentContext.CurrentApplication.GetMessageLibrary().AddException(ex, this.ViewSpec.CurrentContext);
                 }
                 finally
                 {
@@ -374,8 +374,8 @@ namespace Welvoro.Comm.Gui.WinProxy
         }
 
         static bool isMessage(StandardFormViewSpec spec) =>
-            ((CommBase)spec).Name == "MessageDialog" ||
-            ((CommBase)spec).Name == "AlertDialog";
+            spec.Name == "MessageDialog" ||
+            spec.Name == "AlertDialog";
 
         /// <summary>
         /// Maps the form type to a message icon. Manual and any other type get None.

@@ -187,7 +187,7 @@ namespace Welvoro.Comm.Gui.WinProxy
                     Panel p = (Panel)m_container;
                     p.Controls.Add((System.Windows.Forms.Control)child.RawControl);
                 }
-                if (((IGuiSpec)child.ViewSpec).DropEnabled)
+                if (child.ViewSpec.DropEnabled)
                 {
                     Panel p = (Panel)m_container;
                     p.AllowDrop = true;
@@ -309,7 +309,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             #region Image
             if (!string.IsNullOrEmpty(msgIconImageName))
             {
-                System.Drawing.Image image = ((ICommBase)ViewSpec).CurrentContext.CurrentApplication.GetResourceAsImage(msgIconImageName);
+                System.Drawing.Image image = ViewSpec.CurrentContext.CurrentApplication.GetResourceAsImage(msgIconImageName);
                 pnl.SetImage(image);
             }
             else

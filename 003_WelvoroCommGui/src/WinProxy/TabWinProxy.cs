@@ -175,9 +175,9 @@ namespace Welvoro.Comm.Gui.WinProxy
         {
             // When the parent is a linker, the TabControl belongs to the parent of the linked spec
             // in the current context.
-            IViewSpec parent = (IViewSpec)((ICommBase)ViewSpec).Parent;
+            IViewSpec parent = (IViewSpec)ViewSpec.Parent;
             if (parent is ILinkerViewSpec)
-                parent = (IViewSpec)((ICommBase)((ILinkerViewSpec)parent).GetLinkedViewSpec(((ICommBase)ViewSpec).CurrentContext)).Parent;
+                parent = (IViewSpec)((ILinkerViewSpec)parent).GetLinkedViewSpec(ViewSpec.CurrentContext).Parent;
 
             return parent;
         }
@@ -209,7 +209,7 @@ namespace Welvoro.Comm.Gui.WinProxy
 
             // Detect the appropriate index within the tab control (filter out non TabPages).
             int insert = 0;
-            foreach (IViewSpec spec in ((IContainerComm)infoSpec).GetCommChildren<IViewSpec>(false))
+            foreach (IViewSpec spec in infoSpec.GetCommChildren<IViewSpec>(false))
             {
                 if (ViewSpec == spec)
                 {

@@ -101,18 +101,18 @@ namespace Welvoro.Comm.Gui.WinProxy
 
         protected override void initializeControls()
         {
-            var infoSpecs = ((IContainerComm)ViewSpec).GetCommChildren<ITreeNodeViewSpec>(false);
+            var infoSpecs = ViewSpec.GetCommChildren<ITreeNodeViewSpec>(false);
             if (infoSpecs.Count > 0 && m_doctree != null)
             {
                 // Each distinct icon resource gets the next index, in order of first appearance.
                 // Duplicates and empty names are skipped.
                 int imageIndex = 0;
-                foreach (var item in ((IContainerComm)ViewSpec).GetCommChildren<ITreeNodeViewSpec>(true))
+                foreach (var item in ViewSpec.GetCommChildren<ITreeNodeViewSpec>(true))
                 {
-                    if (!string.IsNullOrEmpty(((IGuidComm)item).SmallIconResource) && !m_imageNames.Contains(((IGuidComm)item).SmallIconResource))
+                    if (!string.IsNullOrEmpty(item.SmallIconResource) && !m_imageNames.Contains(item.SmallIconResource))
                     {
-                        m_imageNames.Add(((IGuidComm)item).SmallIconResource);
-                        m_doctree.AddImage(((IGuidComm)item).SmallIconResource, imageIndex++, ViewSpec.CurrentContext.CurrentApplication.GetResourceAsImage(((IGuidComm)item).SmallIconResource));
+                        m_imageNames.Add(item.SmallIconResource);
+                        m_doctree.AddImage(item.SmallIconResource, imageIndex++, ViewSpec.CurrentContext.CurrentApplication.GetResourceAsImage(item.SmallIconResource));
                     }
                 }
 
@@ -170,11 +170,11 @@ namespace Welvoro.Comm.Gui.WinProxy
             bool hasNew = false;
             // Only names not seen before are appended, so the indexes already given stay
             // unchanged.
-            foreach (var item in ((IContainerComm)ViewSpec).GetCommChildren<TreeItemViewSpec>(true))
+            foreach (var item in ViewSpec.GetCommChildren<TreeItemViewSpec>(true))
             {
-                if (!string.IsNullOrEmpty(((GuidComm)item).SmallIconResource) && !m_imageNames.Contains(((GuidComm)item).SmallIconResource))
+                if (!string.IsNullOrEmpty(item.SmallIconResource) && !m_imageNames.Contains(item.SmallIconResource))
                 {
-                    m_imageNames.Add(((GuidComm)item).SmallIconResource);
+                    m_imageNames.Add(item.SmallIconResource);
                     hasNew = true;
                 }
             }
@@ -207,7 +207,7 @@ namespace Welvoro.Comm.Gui.WinProxy
             // Each node's Tag must hold its view spec.
             var infoSpec = (IViewSpec)((TreeNode)sender).Tag;
 
-            SelectedId = ((IGuidComm)infoSpec).GUID;
+            SelectedId = infoSpec.GUID;
             Selected = true;
 
             ViewSpec.FireDoubleClicked(true);
