@@ -41,9 +41,9 @@ namespace Welvoro.Comm.Gui.Actions {
             // an empty key code list throws here.
             KeyCode = m_keyCodes[m_keyPressIndex];
 
-            if ( args.CommandName == "KeyStrokeAction" && args.Data is Dictionary<string, object> && ((Dictionary<string, object>)args.Data).ContainsKey("KeyStrokeActionType") &&
-				( ( KeyStrokeActions)((Dictionary<string, object>)args.Data)["KeyStrokeActionType"] == KeyStrokeActionType ) ) {
-                if ( checkArgs( (Dictionary<string, object>)args.Data, new List<string>() ) == false ) {
+            if ( args.CommandName == "KeyStrokeAction" && args.Data is Dictionary<string, object> && args.Data.ContainsKey("KeyStrokeActionType") &&
+				( ( KeyStrokeActions)args.Data["KeyStrokeActionType"] == KeyStrokeActionType ) ) {
+                if ( checkArgs( args.Data, new List<string>() ) == false ) {
                     m_keyPressIndex = 0;
                     return false;
                 }

@@ -76,7 +76,7 @@ namespace Welvoro.Comm.Gui.Actions {
                 // A monitor inside a dockable document is controlled through that document, so
                 // build, layout and activation act on the wrapper.
                 controlView = ( monitor.Parent is DockableDocumentViewSpec ) ? ( IViewSpec ) monitor.Parent
-                                  : ( IViewSpec ) monitor;
+                                  : monitor;
 
                 notFound = false;
                 break;

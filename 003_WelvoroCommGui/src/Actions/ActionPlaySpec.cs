@@ -22,7 +22,7 @@ namespace Welvoro.Comm.Gui.Actions {
 			List<ICommBase> targets = new List<ICommBase>();
 
 			foreach( ICommandGroup group in args.Context.CurrentApplication.Session.Commands.GetCommandGroups() ) {
-				targets.AddRange( ( ( IDocumentComm ) group).PathSearch( TargetPaths ) );
+				targets.AddRange( group.PathSearch( TargetPaths ) );
 			}
 
 			return targets;

@@ -739,7 +739,7 @@ namespace Welvoro.Comm.Gui.UserControls
 
 
             SelectComm<IDocumentComm> selectComm = new SelectComm<IDocumentComm>();
-            List<IDocumentComm> list = ((IContainerComm)AppComm!.CurrentContext.CurrentPackage!).GetCommChildren<IDocumentComm>(false);
+            List<IDocumentComm> list = AppComm!.CurrentContext.CurrentPackage!.GetCommChildren<IDocumentComm>(false);
             int counter = 0;
             foreach (IDocumentComm comm in list)
             {

@@ -151,7 +151,7 @@ namespace Welvoro.Comm.Gui.UserControls
             {
                 // The analysis detail is a sequence of characters, not lines, so it is joined with
                 // new string rather than string.Join.
-                summary += new string(((IViewSpec)obj).GetAnalysisDetail(((ICommBase)(IViewSpec)obj).CurrentContext).ToArray());
+                summary += new string(((IViewSpec)obj).GetAnalysisDetail(((IViewSpec)obj).CurrentContext).ToArray());
             } else if (obj is Control)
             {
                 Control con = (Control)obj;

@@ -25,7 +25,7 @@ public class ExpressionViewer : System.Windows.Forms.UserControl
 				// The incoming expression is duplicated, so edits made here change this copy and
 				// not the caller's object. A null value is ignored and the previous expression
 				// stays.
-				m_expression = (IExpressionBase)((ICommBase)value).Duplicate("MyExpression");
+				m_expression = (IExpressionBase)value.Duplicate("MyExpression");
 				// The panel is rebuilt from the copy, so links clicked in it refer to nodes in
 				// m_expression.
 				expressionPanel1.Rebuild(m_expression);
@@ -194,7 +194,7 @@ public class ExpressionViewer : System.Windows.Forms.UserControl
 		}
 		else
 		{
-			((IContainerComm)this.CurrentExpression).Add( m_selectedPos, (ICommBase)newExp);
+			this.CurrentExpression.Add( m_selectedPos, newExp);
 		}
 		// The panel is rebuilt before the new node becomes current, so the display already
 		// contains it when the edit boxes are refreshed.

@@ -56,7 +56,7 @@ namespace Welvoro.Comm.Gui.Utils
                 IAtomComm atom = null;
                 // Each property is added only with its current value; the type and atom returned
                 // alongside it are not used here.
-                object value = (doc as ICommBase).GetPropertyOrAtomValue(name, false, out type, out atom);
+                object value = doc.GetPropertyOrAtomValue(name, false, out type, out atom);
                 Dictionary<string, object> extras = new Dictionary<string, object>();
                 AddDynamicPropertyValue(name, value, extras, context);
             }
@@ -66,7 +66,7 @@ namespace Welvoro.Comm.Gui.Utils
         {
             Type type = null;
             IAtomComm atom = null;
-            object value = (doc as ICommBase).GetPropertyOrAtomValue(name, false, out type, out atom);
+            object value = doc.GetPropertyOrAtomValue(name, false, out type, out atom);
             // ReadOnly must be a bool and Minimum and Maximum must already have the property's
             // exact type, or the casts below throw.
             bool readOnly = extras.ContainsKey("ReadOnly") && (bool)extras["ReadOnly"];

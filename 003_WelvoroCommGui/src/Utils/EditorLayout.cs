@@ -118,7 +118,7 @@ namespace Welvoro.Comm.Gui.Utils
         {
             // Throws InvalidCastException when spec is not an IContainerComm. Each child's own
             // settings are changed before its subtree is visited.
-            foreach (IViewSpec child in ((IContainerComm)spec).GetCommChildren<IViewSpec>(false))
+            foreach (IViewSpec child in spec.GetCommChildren<IViewSpec>(false))
             {
                 if (child is GridLayoutViewSpec || child is FlowLayoutViewSpec)
                 {
@@ -153,7 +153,7 @@ namespace Welvoro.Comm.Gui.Utils
                         child.LeftPadding = -1;
                 }
                 // A leaf control's maximum width is left to the layout.
-                else if (((IContainerComm)child).GetCommChildren<IViewSpec>(false).Count == 0)
+                else if (child.GetCommChildren<IViewSpec>(false).Count == 0)
                 {
                     child.MaximumWidth = -1;
                 }
