@@ -116,8 +116,7 @@ namespace Welvoro.Comm.Gui.Utils
         /// </summary>
         public static void Normalize(IViewSpec spec)
         {
-            // Throws InvalidCastException when spec is not an IContainerComm. Each child's own
-            // settings are changed before its subtree is visited.
+            // Each child's own settings are changed before its subtree is visited.
             foreach (IViewSpec child in spec.GetCommChildren<IViewSpec>(false))
             {
                 if (child is GridLayoutViewSpec || child is FlowLayoutViewSpec)
