@@ -46,14 +46,14 @@ namespace Welvoro.Comm.Gui.Test
             s_app.InitializeMessageLibrary(s_context);
             s_dir = Path.Combine(Path.GetTempPath(), "WelvoroGuiTest-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(s_dir);
-            if (!((IContainerComm)s_app).Contains("Preferences"))
+            if (!s_app.Contains("Preferences"))
             {
                 PreferencesComm prefs = new PreferencesComm();
                 prefs.PreferencePath = Path.Combine(s_dir, "Preferences.xml");
-                ((IContainerComm)s_app).Add("Preferences", prefs);
+                s_app.Add("Preferences", prefs);
             }
 
-            IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)s_app)["Preferences"];
+            IPreferencesComm preferences = (IPreferencesComm)s_app["Preferences"];
             preferences.AddGroup("General/Units", true, s_context);
             // A setting with acceptable values, as the applications' unit system is.
             StringComm unitSystem = new StringComm { Name = "Default Unit System" };
@@ -69,7 +69,7 @@ namespace Welvoro.Comm.Gui.Test
             s_width = new DoubleComm();
             room.Add("Width", s_width);
             s_width.Value = 3.5;
-            ((IContainerComm)s_app).Add("Room", room);
+            s_app.Add("Room", room);
 
             s_system = new GuiSpecSystem();
             s_system.Name = "Test Gui";
@@ -211,7 +211,7 @@ namespace Welvoro.Comm.Gui.Test
         [TestMethod]
         public void PreferencesDialogOpensAndSaves()
         {
-            IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)s_app)["Preferences"];
+            IPreferencesComm preferences = (IPreferencesComm)s_app["Preferences"];
             s_preferences.Activate(s_context, true);
             PreferencesDialog dialog = (PreferencesDialog)s_preferences.ControlProxy.RawControl;
             Application.DoEvents();
