@@ -565,7 +565,7 @@ namespace Welvoro.Comm.Gui.Extensions
     public virtual IDocumentComm CreateAndAddNewObject(string type, Dictionary<string, string> props, List<string> copyPropertiesOver, ICommContext context)
     {
       DefaultsStateApplier defaultApplier =
-        (DefaultsStateApplier)((IContainerComm)(IStateApplierSpecSystem)((IContainerComm)CurrentContext.CurrentApplication)["StateAppliers"])["Defaults"];
+        (DefaultsStateApplier)((IStateApplierSpecSystem)CurrentContext.CurrentApplication["StateAppliers"])["Defaults"];
 
       //Get the fully-qualified type name
       string fullType = DefaultsStateApplier.GetFullTypeFromId(type);
@@ -626,7 +626,7 @@ namespace Welvoro.Comm.Gui.Extensions
     public virtual void InitializeAnalyzer(Gui.ViewSpecs.EditorAnalyzerViewSpec analyzer, IViewSpec parent, ICommContext context)
     {
       // The analyzer is only attached in GUI debug mode.
-      if (((IPreferencesComm)((IContainerComm)context.CurrentMainApplication)["Preferences"]).GetPreferenceAsBool("Debug", "GUI Debug Mode", context))
+      if (((IPreferencesComm)context.CurrentMainApplication["Preferences"]).GetPreferenceAsBool("Debug", "GUI Debug Mode", context))
       {
         parent.Add(analyzer);
         IVirtualDataHandlerComm virtualData = GetDataHandler(context);
@@ -672,7 +672,7 @@ namespace Welvoro.Comm.Gui.Extensions
         return;
       }
 
-      IPreferencesComm prefs = (IPreferencesComm)((IContainerComm)context.CurrentMainApplication)["Preferences"];
+      IPreferencesComm prefs = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
       if (prefs != null)
       {
         // Units are forced only when the preference exists and is true.

@@ -856,7 +856,7 @@ namespace Welvoro.Comm.Gui.UserControls
                 // application the first time it is missing.
                 if (!Config.Instance.HasGlobalItem("Debug_Name"))
                     Config.Instance.SetGlobalItem("Debug_Name", "DebugData");
-                IPackageComm package = (IPackageComm)((IContainerComm)ApplicationManager.Instance.CurrentApplication!)[(string)Config.Instance.GetGlobalItem("Debug_Name")];
+                IPackageComm package = (IPackageComm)ApplicationManager.Instance.CurrentApplication![(string)Config.Instance.GetGlobalItem("Debug_Name")];
                 if (package == null)
                 {
                     package = new PackageComm();

@@ -618,9 +618,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 // The dialog is attached under Application, then "Dialogs", then the first child,
                 // then "CommonDialogs". Each step is a hard cast, so a missing or differently
                 // typed node throws here.
-                IGuiSpecSystem dialogs = ( IGuiSpecSystem ) ( ( IContainerComm ) context.CurrentApplication )[ "Dialogs" ];
-                IViewSpec dialogsRoot = ( IViewSpec ) ( ( IContainerComm ) dialogs )[ 0 ];
-                IViewSpec commonDialogs = ( IViewSpec ) ( ( IContainerComm ) dialogsRoot )[ "CommonDialogs" ];
+                IGuiSpecSystem dialogs = ( IGuiSpecSystem ) context.CurrentApplication[ "Dialogs" ];
+                IViewSpec dialogsRoot = ( IViewSpec ) dialogs[ 0 ];
+                IViewSpec commonDialogs = ( IViewSpec ) dialogsRoot[ "CommonDialogs" ];
                 commonDialogs.Add( this.m_contDialog );
 				
 			// Add the string that holds the result of doing an analysis.
@@ -666,9 +666,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 this.m_compDialog.Name = "GUI Component Detail";
                 this.m_compDialog.FormButtonType = StandardFormButtonType.OKOnly;
                 this.m_compDialog.FormSizeType = StandardFormSizeType.Large;
-                IGuiSpecSystem dialogs = ( IGuiSpecSystem ) ( ( IContainerComm ) context.CurrentApplication )[ "Dialogs" ];
-                IViewSpec dialogsRoot = ( IViewSpec ) ( ( IContainerComm ) dialogs )[ 0 ];
-                IViewSpec commonDialogs = ( IViewSpec ) ( ( IContainerComm ) dialogsRoot )[ "CommonDialogs" ];
+                IGuiSpecSystem dialogs = ( IGuiSpecSystem ) context.CurrentApplication[ "Dialogs" ];
+                IViewSpec dialogsRoot = ( IViewSpec ) dialogs[ 0 ];
+                IViewSpec commonDialogs = ( IViewSpec ) dialogsRoot[ "CommonDialogs" ];
                 commonDialogs.Add( this.m_compDialog );
 
 			// Add the string that holds the result of doing an analysis.

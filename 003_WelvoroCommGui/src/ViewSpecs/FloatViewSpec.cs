@@ -216,7 +216,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 updateAcceptableUnits(context);
                 CalculateWithoutOffset = doubleComm.CalculateWithoutOffset;
 
-                IPreferencesComm prefContainer = (IPreferencesComm)((IContainerComm)context.CurrentMainApplication)["Preferences"];
+                IPreferencesComm prefContainer = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
 
                 List<double> preferredValue = new List<double>();
                 preferredValue.Add(doubleComm.PreferredValue);
@@ -302,7 +302,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 // the values held by the triplet itself.
                 List<double> preferredValue = triplet.Values;
 
-                IPreferencesComm prefContainer = (IPreferencesComm)((IContainerComm)context.CurrentMainApplication)["Preferences"];
+                IPreferencesComm prefContainer = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
                 if (prefContainer != null && prefContainer.HasPreference(
                      "General/Units", "Force Default Units", context) && !m_dontUpdateUnits)
                 {

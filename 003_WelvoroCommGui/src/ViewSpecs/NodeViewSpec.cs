@@ -2832,7 +2832,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             }
             catch (Exception e)
             {
-                ((MessageLibrary)((IContainerComm)CurrentContext.CurrentApplication)["Messages"]).AddException(e, "FireEvent", CurrentContext );
+                ((MessageLibrary)CurrentContext.CurrentApplication["Messages"]).AddException(e, "FireEvent", CurrentContext );
             }
             finally
             {
@@ -3224,7 +3224,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 // RuleKeys is passed through the context data.
                 foreach (string ruleGuid in Rules.Split(new char[] { ',' }))
                 {
-                    ((IRuleSpecSystem)((Welvoro.Comm.Base.IContainerComm)context.CurrentApplication)["Rules"]).RunRule(this, ruleGuid, action, context);
+                    ((IRuleSpecSystem)context.CurrentApplication["Rules"]).RunRule(this, ruleGuid, action, context);
                 }
             }
         }
@@ -3241,7 +3241,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                     gds = RuleKeys;
                     context.AddDataItem("RuleKeys", RuleKeys);
                 }
-                ((IRuleSpecSystem)((Welvoro.Comm.Base.IContainerComm)context.CurrentApplication)["Rules"]).RunRule(this, rule, action, context);
+                ((IRuleSpecSystem)context.CurrentApplication["Rules"]).RunRule(this, rule, action, context);
             }
         }
 

@@ -244,7 +244,7 @@ namespace Welvoro.Comm.Gui.ViewSpecs
         {
             // The application must be a container with a "Preferences" child that implements
             // IPreferencesComm; otherwise this cast throws.
-            IPreferencesComm preferences = (IPreferencesComm)((IContainerComm)this.CurrentContext.CurrentApplication)["Preferences"];
+            IPreferencesComm preferences = (IPreferencesComm)this.CurrentContext.CurrentApplication["Preferences"];
             // The checkbox state is saved under "General/DialogAuxKeys", keyed by AuxCheckboxKey,
             // before the event fires, so it is stored even when fireEvent is false. A null key is
             // passed as it stands.
