@@ -13,7 +13,7 @@ Public Class AdjacentRoomsForm
     ''' The index order matches the addRoomUnit items. Example: 72 F gives 0.5556 * 40 + 273.15 =
     ''' 295.372 K.
     ''' </summary>
-    Public Function returntokelvin1(ByVal temp As Double, ByVal tu As Integer) As Double
+    Public Function returntokelvinAbsolute(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
             Case 0 ' F
                 temp = 0.5555555555555556 * (temp - 32) + 273.15
@@ -119,7 +119,7 @@ Public Class AdjacentRoomsForm
     Private Sub addRoomUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles addRoomUnit.SelectedIndexChanged
         ' Convert from the previously stored unit through kelvin to the new one, then record the
         ' new unit; updating AdroomTempUnit first would convert with the new unit on both sides.
-        AdroomTemp = returntempusingUnit1(returntokelvin1(AdroomTemp, AdroomTempUnit), addRoomUnit.SelectedIndex)
+        AdroomTemp = returntempusingUnit1(returntokelvinAbsolute(AdroomTemp, AdroomTempUnit), addRoomUnit.SelectedIndex)
         AdroomTempUnit = addRoomUnit.SelectedIndex
         addRoomTemp.Text = AdroomTemp
 

@@ -96,9 +96,9 @@ Partial Public Class MainWindow
                                 For k = 0 To crackObject(i).pCurve.num - 1
                                     ' Method 1 uses the largest absolute difference between the
                                     ' two temperature series at the same index. Both series are
-                                    ' converted with returntokelvin1 before the difference is
+                                    ' converted with returntokelvinAbsolute before the difference is
                                     ' taken.
-                                    slop = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.stu(0)) - returntokelvin1(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
+                                    slop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.stu(0)) - returntokelvinAbsolute(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 temp = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60.0 * 0.24
@@ -128,7 +128,7 @@ Partial Public Class MainWindow
                             ' appears both in the rise term and in the density temperature, which
                             ' starts from the converted supply temperature.
                             tempsum = 20.0
-                            temp = temp * (39.758 / (returntokelvin1(crackObject(i).supTemp, crackObject(i).supTempUnit) + tempsum + 460.0)) * tempsum / 12001.0591
+                            temp = temp * (39.758 / (returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit) + tempsum + 460.0)) * tempsum / 12001.0591
                             crackloadwatt = crackloadwatt + temp
                     End Select
                 End If
@@ -206,7 +206,7 @@ Partial Public Class MainWindow
                             End If
                             If SupCoolobject(i).pcurve.method = 1 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
-                                    slop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                    slop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 If SupCoolobject(i).inds Then
@@ -240,13 +240,13 @@ Partial Public Class MainWindow
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvin1(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j)) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             Else
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvin1(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             End If
                         End If
@@ -315,7 +315,7 @@ Partial Public Class MainWindow
                             End If
                             If SupCoolobject(i).pcurve.method = 1 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
-                                    slop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                    slop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                     If slop >= tempsum Then tempsum = slop
                                 Next
                                 If SupCoolobject(i).inds Then
@@ -349,13 +349,13 @@ Partial Public Class MainWindow
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvin1(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j)) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             Else
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvin1(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             End If
                         End If

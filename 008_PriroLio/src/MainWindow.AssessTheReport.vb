@@ -128,7 +128,7 @@ Partial Public Class MainWindow
                             ' (tempu, retu), so the order within a pair does not matter.
                             If crackObject(checkIntFun).pCurve.method = 1 Then
                                 For k As Integer = 0 To crackObject(checkIntFun).pCurve.num - 1
-                                    Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(checkIntFun).pCurve.data2(k), crackObject(checkIntFun).pCurve.tempu) - returntokelvin1(crackObject(checkIntFun).pCurve.data1(k), crackObject(checkIntFun).pCurve.retu)))
+                                    Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(crackObject(checkIntFun).pCurve.data2(k), crackObject(checkIntFun).pCurve.tempu) - returntokelvinAbsolute(crackObject(checkIntFun).pCurve.data1(k), crackObject(checkIntFun).pCurve.retu)))
                                     If (Heat_crac1 >= chAir) Then
                                         chAir = Heat_crac1
                                     End If
@@ -314,7 +314,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -364,7 +364,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -559,7 +559,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If
@@ -610,7 +610,7 @@ Partial Public Class MainWindow
                                         End If
                                         If SupCoolobject(checkIntFun).pcurve.method = 1 Then
                                             For k As Integer = 0 To SupCoolobject(checkIntFun).pcurve.num - 1
-                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvin1(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
+                                                Heat_crac1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data2(k), SupCoolobject(checkIntFun).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(checkIntFun).pcurve.data1(k), SupCoolobject(checkIntFun).pcurve.retu)))
                                                 If (Heat_crac1 >= chAir) Then
                                                     chAir = Heat_crac1
                                                 End If

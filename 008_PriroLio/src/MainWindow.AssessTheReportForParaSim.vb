@@ -159,7 +159,7 @@ Partial Public Class MainWindow
                                                     ' data1 (retu) to kelvin and takes the absolute gap
                                                     ' in °F. The largest gap becomes ΔT in the
                                                     ' sensible-heat formula.
-                                                    stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
+                                                    stemp_var1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.tempu) - returntokelvinAbsolute(crackObject(i).pCurve.data1(k), crackObject(i).pCurve.retu)))
                                                     If (stemp_var1 >= max_heat_rejec) Then
                                                         max_heat_rejec = stemp_var1
                                                     End If
@@ -345,7 +345,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -398,7 +398,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -588,7 +588,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If
@@ -639,7 +639,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 1) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
+                                                stemp_var1 = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(k), SupCoolobject(i).pcurve.retu)))
                                                 If (stemp_var1 >= max_heat_rejec) Then
                                                     max_heat_rejec = stemp_var1
                                                 End If

@@ -405,7 +405,7 @@ Partial Public Class MainWindow
                                                     ' between data2 (unit tempu) and data1 (unit retu)
                                                     ' over all curve points, and uses it as the
                                                     ' temperature drop in the airflow formula.
-                                                    tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
+                                                    tempDrop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvinAbsolute(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
                                                     If tempDrop >= value1 Then
                                                         value1 = tempDrop
                                                     End If
@@ -606,7 +606,7 @@ Partial Public Class MainWindow
 
                                     If crackObject(i).pCurve.method = 1 Then
                                         For iind As Integer = 0 To crackObject(i).pCurve.num - 1
-                                            tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
+                                            tempDrop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(crackObject(i).pCurve.data2(iind), crackObject(i).pCurve.tempu) - returntokelvinAbsolute(crackObject(i).pCurve.data1(iind), crackObject(i).pCurve.retu)))
                                             If tempDrop >= value1 Then
                                                 value1 = tempDrop
                                             End If
@@ -859,7 +859,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -915,7 +915,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -1126,7 +1126,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -1180,7 +1180,7 @@ Partial Public Class MainWindow
 
                                         If SupCoolobject(i).pcurve.method = 1 Then
                                             For iind As Integer = 0 To SupCoolobject(i).pcurve.num - 1
-                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
+                                                tempDrop = Math.Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(iind), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(iind), SupCoolobject(i).pcurve.retu)))
                                                 If tempDrop >= value1 Then
                                                     value1 = tempDrop
                                                 End If
@@ -2731,13 +2731,13 @@ Partial Public Class MainWindow
             item.Text = "Estimated average temperature of hot air"
             ' 60 in unit 0 is the fixed supply temperature. The average hot-air temperature is
             ' that value plus the rise.
-            str = Math.Round(returntempusingUnit1(returntokelvin1(60 + totalvolumeSupply, 0), tmUnit), 2).ToString & " " & tmUnitStr
+            str = Math.Round(returntempusingUnit1(returntokelvinAbsolute(60 + totalvolumeSupply, 0), tmUnit), 2).ToString & " " & tmUnitStr
 
             item.SubItems.Add(str)
 
             frm26.intersectList.Items.Add(item)
             item = New System.Windows.Forms.ListViewItem
-            item.Text = "(for " & CStr(returntempusingUnit1(returntokelvin1(60, 0), tmUnit)) & " " & tmUnitStr & " supply air temperature)"
+            item.Text = "(for " & CStr(returntempusingUnit1(returntokelvinAbsolute(60, 0), tmUnit)) & " " & tmUnitStr & " supply air temperature)"
             str = ""
 
             item.SubItems.Add(str)

@@ -284,7 +284,7 @@ Partial Public Class MainWindow
                                 ' difference which column is the higher one.
                                 If crackObject(i).pCurve.method = 1 Then
                                     For i7 = 0 To crackObject(i).pCurve.num - 1
-                                        Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(crackObject(i).pCurve.data2(i7), crackObject(i).pCurve.tempu) - returntokelvin1(crackObject(i).pCurve.data1(i7), crackObject(i).pCurve.retu)))
+                                        Pcurvemaxheat = Abs(returntoFahDiff(returntokelvinAbsolute(crackObject(i).pCurve.data2(i7), crackObject(i).pCurve.tempu) - returntokelvinAbsolute(crackObject(i).pCurve.data1(i7), crackObject(i).pCurve.retu)))
                                         If Pcurvemaxheat >= MaxpHeatCap Then
                                             MaxpHeatCap = Pcurvemaxheat
                                         End If
@@ -487,7 +487,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -545,7 +545,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -743,7 +743,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If
@@ -801,7 +801,7 @@ Partial Public Class MainWindow
                                         If SupCoolobject(i).pcurve.method = 1 Then 'heat capacity difference.
                                             For i7 = 0 To SupCoolobject(i).pcurve.num - 1
 
-                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvin1(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvin1(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
+                                                Pcurvemaxheat = Abs(returntoFahDiff(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(i7), SupCoolobject(i).pcurve.tempu) - returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(i7), SupCoolobject(i).pcurve.retu)))
                                                 If Pcurvemaxheat >= MaxpHeatCap Then
                                                     MaxpHeatCap = Pcurvemaxheat
                                                 End If

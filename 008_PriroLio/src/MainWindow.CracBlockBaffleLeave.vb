@@ -141,8 +141,8 @@ Partial Public Class MainWindow
                                             ' The stored duct temperature is in kelvin, converted
                                             ' from the value and the unit chosen in
                                             ' editCrackSupTempUnit. Changing the unit list order
-                                            ' changes what SelectedIndex means to returntokelvin1.
-                                            crackInfo.Temprature = returntokelvin1(CDbl(editCrackSupTempInput.Text), editCrackSupTempUnit.SelectedIndex)
+                                            ' changes what SelectedIndex means to returntokelvinAbsolute.
+                                            crackInfo.Temprature = returntokelvinAbsolute(CDbl(editCrackSupTempInput.Text), editCrackSupTempUnit.SelectedIndex)
                                             ' Only the first inline entry whose CrackName matches
                                             ' is updated, across all ducts. Any later entry with
                                             ' the same name keeps its old temperature.

@@ -44,7 +44,7 @@ Partial Public Class MainWindow
                             ' Capacity comes from mass rate times cp times the return-minus-supply
                             ' difference. For example, a mass rate of 2, cp of 1005 and a
                             ' 10-degree difference give 20100 before returntoTon.
-                            clipdata(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)))
+                            clipdata(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)))
                         End If
 
                 End Select
@@ -71,7 +71,7 @@ Partial Public Class MainWindow
                         legtext.Text = "Average CRAC Return Temperature (" & minCracUnit.Text & ")"
                         ' The reading passes through the tmUnit conversion so it is compared in
                         ' the same unit as the range boxes and the label.
-                        temppoint = returntempusingUnit1(returntokelvin1(crackObject(i).rtTemp, 0), tmUnit)
+                        temppoint = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
                         ' The upper test must use upperBound, not maxcrack, because maxcrack now holds
                         ' the span. In range gives a fraction from 0 to 1; below gives the
                         ' sentinel -1 and above gives 2.
@@ -89,7 +89,7 @@ Partial Public Class MainWindow
                     Case 1
                         cracLbText.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
-                        temppoint = returntempusingUnit1(returntokelvin1(crackObject(i).spTemp, 0), tmUnit)
+                        temppoint = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                         If temppoint >= mincrack And temppoint <= upperBound Then
                             clipdata(i) = (temppoint - mincrack) / maxcrack
                         Else
@@ -122,7 +122,7 @@ Partial Public Class MainWindow
                                 End If
                             End If
                         Else
-                            temppoint = Math.Round(returnCCapUsingUnit(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)), cpUnit), 2)
+                            temppoint = Math.Round(returnCCapUsingUnit(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)), cpUnit), 2)
                             If temppoint >= mincrack And temppoint <= upperBound Then
                                 clipdata(i) = Math.Round((temppoint - mincrack) / maxcrack, 2)
                             Else

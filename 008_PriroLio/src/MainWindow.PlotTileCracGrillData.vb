@@ -203,12 +203,12 @@ Partial Public Class MainWindow
                     Case 2
                         ' Capacity comes from the stated heat rejection when ccSpec is 0.
                         ' Otherwise it is mass_rate * cp * (return - supply), with both
-                        ' temperatures taken through returntokelvin1 first. Example: mass_rate 2,
+                        ' temperatures taken through returntokelvinAbsolute first. Example: mass_rate 2,
                         ' cp 1005 and a 10 K difference give 20100 before returntoTon.
                         If crackObject(i).ccSpec = 0 Then
                             cdata(i) = returntoTon(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit))
                         Else
-                            cdata(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)))
+                            cdata(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)))
                         End If
                 End Select
             End If
@@ -259,7 +259,7 @@ Partial Public Class MainWindow
                         If crackObject(i).ccSpec = 0 Then
                             cdata(i) = (returntoTon(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit)) - mintemp) / (temp1)
                         Else
-                            cdata(i) = (returntoTon(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0))) - mintemp) / temp1
+                            cdata(i) = (returntoTon(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0))) - mintemp) / temp1
                         End If
                 End Select
                 x = crackObject(i).crackGraphicObject.X
@@ -334,12 +334,12 @@ Partial Public Class MainWindow
         Select Case j
             Case 0
 
-                mintemp = returntempusingUnit1(returntokelvin1(mintemp, 0), tmUnit)
-                maxtemp = returntempusingUnit1(returntokelvin1(maxtemp, 0), tmUnit)
+                mintemp = returntempusingUnit1(returntokelvinAbsolute(mintemp, 0), tmUnit)
+                maxtemp = returntempusingUnit1(returntokelvinAbsolute(maxtemp, 0), tmUnit)
             Case 1
 
-                mintemp = returntempusingUnit1(returntokelvin1(mintemp, 0), tmUnit)
-                maxtemp = returntempusingUnit1(returntokelvin1(maxtemp, 0), tmUnit)
+                mintemp = returntempusingUnit1(returntokelvinAbsolute(mintemp, 0), tmUnit)
+                maxtemp = returntempusingUnit1(returntokelvinAbsolute(maxtemp, 0), tmUnit)
             Case 2
 
 
@@ -449,7 +449,7 @@ Partial Public Class MainWindow
                         If crackObject(i).ccSpec = 0 Then
                             cdata(i) = returntoTon(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit))
                         Else
-                            cdata(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)))
+                            cdata(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)))
                         End If
 
                 End Select
@@ -474,7 +474,7 @@ Partial Public Class MainWindow
                         cracLbText.Text = "Average CRAC Return Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "Average CRAC Return Temperature (" & minCracUnit.Text & ")"
 
-                        flowdata = returntempusingUnit1(returntokelvin1(crackObject(i).rtTemp, 0), tmUnit)
+                        flowdata = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
                         If flowdata >= mintemp And flowdata <= upperBound Then
                             cdata(i) = (flowdata - mintemp) / (maxtemp)
                         End If
@@ -487,7 +487,7 @@ Partial Public Class MainWindow
                     Case 1
                         cracLbText.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
-                        flowdata1 = returntempusingUnit1(returntokelvin1(crackObject(i).spTemp, 0), tmUnit)
+                        flowdata1 = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                         If flowdata1 >= mintemp And flowdata1 <= upperBound Then
                             cdata(i) = (flowdata1 - mintemp) / (maxtemp)
                         End If
@@ -514,7 +514,7 @@ Partial Public Class MainWindow
                             End If
                         Else
                             Dim flowdata2 As Double
-                            flowdata2 = returnCCapUsingUnit((crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0))), cpUnit)
+                            flowdata2 = returnCCapUsingUnit((crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0))), cpUnit)
                             If flowdata2 >= mintemp And flowdata2 <= upperBound Then
                                 ' Only this branch rounds the ratio, to two places.
                                 cdata(i) = Math.Round(((flowdata2 - mintemp) / (maxtemp)), 2)

@@ -516,7 +516,7 @@ Partial Public Class MainWindow
                                 ' The flow in SI units is scaled by 1.2185. For example, 2 becomes
                                 ' 2.437.
                                 InlineCrackDummyObject.FlowRate = 1.2185 * returnFlowtoSi(crackObject(i).airFlow, crackObject(i).airFlowUnit)
-                                InlineCrackDummyObject.Temprature = returntokelvin1(crackObject(i).supTemp, crackObject(i).supTempUnit)
+                                InlineCrackDummyObject.Temprature = returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit)
                                 frmForDuctConfig.ArrAllTFCrackInfo.Add(InlineCrackDummyObject)
 
                             End If

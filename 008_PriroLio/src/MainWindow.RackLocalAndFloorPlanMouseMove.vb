@@ -63,7 +63,7 @@ Partial Public Class MainWindow
                     ' then picks 22 as the minimum, and lolc(num) gives 25 as the maximum.
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvin1(rackObject(i).min_itemp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).min_itemp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -94,7 +94,7 @@ Partial Public Class MainWindow
                 If rackObject(i).flag = True Then
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvin1(rackObject(i).max_itemp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).max_itemp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -122,7 +122,7 @@ Partial Public Class MainWindow
                 If rackObject(i).flag = True Then
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvin1(rackObject(i).ave_itemp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).ave_itemp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -150,7 +150,7 @@ Partial Public Class MainWindow
                 If rackObject(i).flag = True Then
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvin1(rackObject(i).outlet_temp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).outlet_temp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -255,8 +255,8 @@ Partial Public Class MainWindow
 
             For i As Integer = 0 To crack_count - 1
                 If crackObject(i).flag = True Then
-                    rttemp(i) = returntempusingUnit1(returntokelvin1(crackObject(i).rtTemp, 0), tmUnit)
-                    sptemp(i) = returntempusingUnit1(returntokelvin1(crackObject(i).spTemp, 0), tmUnit)
+                    rttemp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
+                    sptemp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                     ' With ccSpec 0, the stated heatRejec is converted from heatRejecUnit to watts
                     ' before the cpUnit conversion.
                     If crackObject(i).ccSpec = 0 Then
@@ -265,7 +265,7 @@ Partial Public Class MainWindow
                         ' Without a stated capacity, this is mass_rate * cp * (return minus supply
                         ' in kelvin). For mass_rate 2, cp 1005, and 300 K against 290 K, that is
                         ' 20100 before conversion to cpUnit.
-                        heatrejec(i) = returnCCapUsingUnit(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)), cpUnit)
+                        heatrejec(i) = returnCCapUsingUnit(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)), cpUnit)
                     End If
 
                 End If

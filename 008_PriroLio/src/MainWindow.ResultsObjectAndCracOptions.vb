@@ -502,7 +502,7 @@ Partial Public Class MainWindow
                 ReDim tmp(crack_count)
                 For i = 0 To crack_count - 1
                     If crackObject(i).flag = True Then
-                        tmp(i) = returntempusingUnit1(returntokelvin1(crackObject(i).rtTemp, 0), tmUnit)
+                        tmp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
                     End If
                 Next i
                 ' After the ascending sort, the first non-zero entry is the minimum and the last
@@ -549,7 +549,7 @@ Partial Public Class MainWindow
                 ReDim tmp(crack_count)
                 For i = 0 To crack_count - 1
                     If crackObject(i).flag = True Then
-                        tmp(i) = returntempusingUnit1(returntokelvin1(crackObject(i).spTemp, 0), tmUnit)
+                        tmp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                     End If
                 Next i
                 Array.Sort(tmp)
@@ -597,7 +597,7 @@ Partial Public Class MainWindow
                         If crackObject(i).ccSpec = 0 Then
                             tmp(i) = returnCCapUsingUnit(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit), cpUnit)
                         Else
-                            tmp(i) = returnCCapUsingUnit(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)), cpUnit)
+                            tmp(i) = returnCCapUsingUnit(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)), cpUnit)
                         End If
                     End If
                 Next i
@@ -665,7 +665,7 @@ Partial Public Class MainWindow
                         cc(i) = returntoTon(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit))
                     Else
 
-                        cc(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)))
+                        cc(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)))
                     End If
 
                 End If
@@ -796,7 +796,7 @@ Partial Public Class MainWindow
                         cc(i) = returntoTon(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit))
                     Else
 
-                        cc(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvin1(crackObject(i).rtTemp, 0) - returntokelvin1(crackObject(i).spTemp, 0)))
+                        cc(i) = returntoTon(crackObject(i).mass_rate * cp * (returntokelvinAbsolute(crackObject(i).rtTemp, 0) - returntokelvinAbsolute(crackObject(i).spTemp, 0)))
                     End If
 
                 End If

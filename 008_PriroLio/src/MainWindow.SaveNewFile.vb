@@ -142,7 +142,7 @@ Partial Public Class MainWindow
             roomdens = returnTheDensity(returntoKm(density.height, density.hghunit))
         End If
         roomdens = Math.Round(roomdens, 3)
-        roomtemp = returntokelvin1(AdroomTemp, AdroomTempUnit)
+        roomtemp = returntokelvinAbsolute(AdroomTemp, AdroomTempUnit)
         rmresi = 1 / returntoWSI(WallRes, wallResUnit)
         sw.WriteLine("CS_room_temp = " & roomtemp)
         sw.WriteLine("CS_wall_coeff = " & rmresi)
@@ -440,18 +440,18 @@ Partial Public Class MainWindow
                         End If
                         sw.WriteLine("CS_crac_heat_spn_method[" & n & "] = " & """" & fanpwr & """")
                         If (crackObject(ijk).ccSpec <> 2) Then
-                            tstat = returntokelvin1(crackObject(ijk).thermoStat, crackObject(ijk).thermoStatUnit)
+                            tstat = returntokelvinAbsolute(crackObject(ijk).thermoStat, crackObject(ijk).thermoStatUnit)
                             low = crackObject(ijk).thermoStat - 5
                             high = crackObject(ijk).thermoStat + 5
-                            low = Math.Round(returntokelvin1(low, crackObject(ijk).thermoStatUnit), 2)
-                            high = Math.Round(returntokelvin1(high, crackObject(ijk).thermoStatUnit), 2)
+                            low = Math.Round(returntokelvinAbsolute(low, crackObject(ijk).thermoStatUnit), 2)
+                            high = Math.Round(returntokelvinAbsolute(high, crackObject(ijk).thermoStatUnit), 2)
 
                         Else
-                            tstat = returntokelvin1(crackObject(ijk).pCurve.tstat, crackObject(ijk).pCurve.tstatu)
+                            tstat = returntokelvinAbsolute(crackObject(ijk).pCurve.tstat, crackObject(ijk).pCurve.tstatu)
                             low = crackObject(ijk).thermoStat - 5
                             high = crackObject(ijk).thermoStat + 5
-                            low = Math.Round(returntokelvin1(low, crackObject(ijk).thermoStatUnit), 2)
-                            high = Math.Round(returntokelvin1(high, crackObject(ijk).thermoStatUnit), 2)
+                            low = Math.Round(returntokelvinAbsolute(low, crackObject(ijk).thermoStatUnit), 2)
+                            high = Math.Round(returntokelvinAbsolute(high, crackObject(ijk).thermoStatUnit), 2)
                         End If
                         sw.WriteLine("CS_crac_thermo_stat[" & n & "] = " & tstat)
                         sw.WriteLine("CS_crac_thermo_low[" & n & "] = " & low)
@@ -491,7 +491,7 @@ Partial Public Class MainWindow
                         If crackObject(ijk).ccSpec = 3 Then
                             sw.WriteLine("CS_crac_heat_source[" & n & "] = " & CDbl(0))
                             sw.WriteLine("CS_crac_temp_drop[" & n & "] = " & CDbl(0))
-                            tDroporsupTemp = returntokelvin1(crackObject(ijk).supTemp, crackObject(ijk).supTempUnit)
+                            tDroporsupTemp = returntokelvinAbsolute(crackObject(ijk).supTemp, crackObject(ijk).supTempUnit)
                             sw.WriteLine("CS_crac_flow_out_temp[" & n & "] = " & tDroporsupTemp)
                             If (crackObject(ijk).Ductflag = 1) Then
                                 sw.WriteLine("CS_crac_duct[" & n & "] =""yes""")
@@ -514,13 +514,13 @@ Partial Public Class MainWindow
                             End If
                             sw.WriteLine("CS_crac_perf_curve_heat_spn_method[" & n & "] = " & """" & fanpwr & """")
                             For j = 0 To crackObject(ijk).pCurve.num - 1
-                                tDroporsupTemp = returntokelvin1(crackObject(ijk).pCurve.data1(j), crackObject(ijk).pCurve.retu)
+                                tDroporsupTemp = returntokelvinAbsolute(crackObject(ijk).pCurve.data1(j), crackObject(ijk).pCurve.retu)
                                 sw.WriteLine("CS_crac_perf_curve_temp_at_in[" & n & "][" & j + 1 & "] = " & tDroporsupTemp)
                             Next
 
                             For j = 0 To crackObject(ijk).pCurve.num - 1
                                 If crackObject(ijk).pCurve.method = 1 Then
-                                    tDroporsupTemp = returntokelvin1(crackObject(ijk).pCurve.data2(j), crackObject(ijk).pCurve.tempu)
+                                    tDroporsupTemp = returntokelvinAbsolute(crackObject(ijk).pCurve.data2(j), crackObject(ijk).pCurve.tempu)
                                     sw.WriteLine("CS_crac_perf_curve_out_temp[" & n & "][" & j + 1 & "] = " & tDroporsupTemp)
 
                                 End If
@@ -682,18 +682,18 @@ Partial Public Class MainWindow
                     End If
                     sw.WriteLine("CS_crac_heat_spn_method[" & n & "] = " & """" & fanpwr & """")
                     If (crackObject(ijk).ccSpec <> 2) Then
-                        tstat = returntokelvin1(crackObject(ijk).thermoStat, crackObject(ijk).thermoStatUnit)
+                        tstat = returntokelvinAbsolute(crackObject(ijk).thermoStat, crackObject(ijk).thermoStatUnit)
                         low = crackObject(ijk).thermoStat - 5
                         high = crackObject(ijk).thermoStat + 5
-                        low = Math.Round(returntokelvin1(low, crackObject(ijk).thermoStatUnit), 2)
-                        high = Math.Round(returntokelvin1(high, crackObject(ijk).thermoStatUnit), 2)
+                        low = Math.Round(returntokelvinAbsolute(low, crackObject(ijk).thermoStatUnit), 2)
+                        high = Math.Round(returntokelvinAbsolute(high, crackObject(ijk).thermoStatUnit), 2)
 
                     Else
-                        tstat = returntokelvin1(crackObject(ijk).pCurve.tstat, crackObject(ijk).pCurve.tstatu)
+                        tstat = returntokelvinAbsolute(crackObject(ijk).pCurve.tstat, crackObject(ijk).pCurve.tstatu)
                         low = crackObject(ijk).thermoStat - 5
                         high = crackObject(ijk).thermoStat + 5
-                        low = Math.Round(returntokelvin1(low, crackObject(ijk).thermoStatUnit), 2)
-                        high = Math.Round(returntokelvin1(high, crackObject(ijk).thermoStatUnit), 2)
+                        low = Math.Round(returntokelvinAbsolute(low, crackObject(ijk).thermoStatUnit), 2)
+                        high = Math.Round(returntokelvinAbsolute(high, crackObject(ijk).thermoStatUnit), 2)
                     End If
                     sw.WriteLine("CS_crac_thermo_stat[" & n & "] = " & tstat)
                     sw.WriteLine("CS_crac_thermo_low[" & n & "] = " & low)
@@ -733,7 +733,7 @@ Partial Public Class MainWindow
                     If crackObject(ijk).ccSpec = 3 Then
                         sw.WriteLine("CS_crac_heat_source[" & n & "] = " & CDbl(0))
                         sw.WriteLine("CS_crac_temp_drop[" & n & "] = " & CDbl(0))
-                        tDroporsupTemp = returntokelvin1(crackObject(ijk).supTemp, crackObject(ijk).supTempUnit)
+                        tDroporsupTemp = returntokelvinAbsolute(crackObject(ijk).supTemp, crackObject(ijk).supTempUnit)
                         sw.WriteLine("CS_crac_flow_out_temp[" & n & "] = " & tDroporsupTemp)
                         If (crackObject(ijk).Ductflag = 1) Then
                             sw.WriteLine("CS_crac_duct[" & n & "] =""yes""")
@@ -756,13 +756,13 @@ Partial Public Class MainWindow
                         End If
                         sw.WriteLine("CS_crac_perf_curve_heat_spn_method[" & n & "] = " & """" & fanpwr & """")
                         For j = 0 To crackObject(ijk).pCurve.num - 1
-                            tDroporsupTemp = returntokelvin1(crackObject(ijk).pCurve.data1(j), crackObject(ijk).pCurve.retu)
+                            tDroporsupTemp = returntokelvinAbsolute(crackObject(ijk).pCurve.data1(j), crackObject(ijk).pCurve.retu)
                             sw.WriteLine("CS_crac_perf_curve_temp_at_in[" & n & "][" & j + 1 & "] = " & tDroporsupTemp)
                         Next
 
                         For j = 0 To crackObject(ijk).pCurve.num - 1
                             If crackObject(ijk).pCurve.method = 1 Then
-                                tDroporsupTemp = returntokelvin1(crackObject(ijk).pCurve.data2(j), crackObject(ijk).pCurve.tempu)
+                                tDroporsupTemp = returntokelvinAbsolute(crackObject(ijk).pCurve.data2(j), crackObject(ijk).pCurve.tempu)
                                 sw.WriteLine("CS_crac_perf_curve_out_temp[" & n & "][" & j + 1 & "] = " & tDroporsupTemp)
 
                             End If
@@ -1893,9 +1893,9 @@ Partial Public Class MainWindow
                         End If
                         sw.WriteLine("CS_supcoolrow_coolspec_method[" & n & "]" & " = " & """" & mactivity & """") 'changed the export to scalar
                         If SupCoolobject(ijk).coolSpec <> 2 Then
-                            supplytemp = returntokelvin1(75, 0)
+                            supplytemp = returntokelvinAbsolute(75, 0)
                         Else
-                            supplytemp = returntokelvin1(SupCoolobject(ijk).pcurve.tstat, SupCoolobject(ijk).pcurve.tstatu)
+                            supplytemp = returntokelvinAbsolute(SupCoolobject(ijk).pcurve.tstat, SupCoolobject(ijk).pcurve.tstatu)
                         End If
                         sw.WriteLine("CS_supcoolrow_thermo_stat[" & n & "] = " & supplytemp) 'matches with the thermostat value of the selected AHU
                         If SupCoolobject(ijk).coolSpec = 1 Then
@@ -1924,10 +1924,10 @@ Partial Public Class MainWindow
                         If SupCoolobject(ijk).coolSpec = 3 Then
                             For m = 0 To SupCoolobject(ijk).num - 1
                                 If SupCoolobject(ijk).inds = True Then
-                                    currpow = returntokelvin1(SupCoolobject(ijk).supTemp(m), SupCoolobject(ijk).supTempUnit(m))
+                                    currpow = returntokelvinAbsolute(SupCoolobject(ijk).supTemp(m), SupCoolobject(ijk).supTempUnit(m))
                                     sw.WriteLine("CS_supcoolrow_sup_temp" & "[" & n & "]" & "[" & m + 1 & "] = " & currpow)
                                 Else
-                                    currpow = returntokelvin1(SupCoolobject(ijk).supTemp(0), SupCoolobject(ijk).supTempUnit(0))
+                                    currpow = returntokelvinAbsolute(SupCoolobject(ijk).supTemp(0), SupCoolobject(ijk).supTempUnit(0))
                                     sw.WriteLine("CS_supcoolrow_sup_temp" & "[" & n & "]" & "[" & m + 1 & "] = " & currpow)
                                 End If
                             Next
@@ -1945,13 +1945,13 @@ Partial Public Class MainWindow
                             End If
                             sw.WriteLine("CS_supcoolrow_perf_curve_heat_spn_method[" & n & "] = " & """" & perfspec & """")
                             For m = 0 To SupCoolobject(ijk).pcurve.num - 1
-                                currpow = returntokelvin1(SupCoolobject(ijk).pcurve.data1(m), SupCoolobject(ijk).pcurve.retu)
+                                currpow = returntokelvinAbsolute(SupCoolobject(ijk).pcurve.data1(m), SupCoolobject(ijk).pcurve.retu)
                                 sw.WriteLine("CS_supcoolrow_perf_curve_temp_at_in[" & n & "][" & m + 1 & "] = " & currpow)
                             Next
 
                             For m = 0 To SupCoolobject(ijk).pcurve.num - 1
                                 If SupCoolobject(ijk).pcurve.method = 1 Then
-                                    currpow = returntokelvin1(SupCoolobject(ijk).pcurve.data2(m), SupCoolobject(ijk).pcurve.tempu)
+                                    currpow = returntokelvinAbsolute(SupCoolobject(ijk).pcurve.data2(m), SupCoolobject(ijk).pcurve.tempu)
                                     sw.WriteLine("CS_supcoolrow_perf_curve_out_temp[" & n & "][" & m + 1 & "] = " & currpow)
 
                                 End If
@@ -2149,9 +2149,9 @@ Partial Public Class MainWindow
                     End If
                     sw.WriteLine("CS_supcoolrow_coolspec_method[" & n & "]" & " = " & """" & mactivity & """") 'changed the export to scalar
                     If SupCoolobject(ijk).coolSpec <> 2 Then
-                        supplytemp = returntokelvin1(75, 0)
+                        supplytemp = returntokelvinAbsolute(75, 0)
                     Else
-                        supplytemp = returntokelvin1(SupCoolobject(ijk).pcurve.tstat, SupCoolobject(ijk).pcurve.tstatu)
+                        supplytemp = returntokelvinAbsolute(SupCoolobject(ijk).pcurve.tstat, SupCoolobject(ijk).pcurve.tstatu)
                     End If
                     sw.WriteLine("CS_supcoolrow_thermo_stat[" & n & "] = " & supplytemp) 'matches with the thermostat value of the selected AHU
                     If SupCoolobject(ijk).coolSpec = 1 Then
@@ -2180,10 +2180,10 @@ Partial Public Class MainWindow
                     If SupCoolobject(ijk).coolSpec = 3 Then
                         For m = 0 To SupCoolobject(ijk).num - 1
                             If SupCoolobject(ijk).inds = True Then
-                                currpow = returntokelvin1(SupCoolobject(ijk).supTemp(m), SupCoolobject(ijk).supTempUnit(m))
+                                currpow = returntokelvinAbsolute(SupCoolobject(ijk).supTemp(m), SupCoolobject(ijk).supTempUnit(m))
                                 sw.WriteLine("CS_supcoolrow_sup_temp" & "[" & n & "]" & "[" & m + 1 & "] = " & currpow)
                             Else
-                                currpow = returntokelvin1(SupCoolobject(ijk).supTemp(0), SupCoolobject(ijk).supTempUnit(0))
+                                currpow = returntokelvinAbsolute(SupCoolobject(ijk).supTemp(0), SupCoolobject(ijk).supTempUnit(0))
                                 sw.WriteLine("CS_supcoolrow_sup_temp" & "[" & n & "]" & "[" & m + 1 & "] = " & currpow)
                             End If
                         Next
@@ -2202,13 +2202,13 @@ Partial Public Class MainWindow
                         sw.WriteLine("CS_supcoolrow_perf_curve_heat_spn_method[" & n & "] = " & """" & perfspec & """")
 
                         For m = 0 To SupCoolobject(ijk).pcurve.num - 1
-                            currpow = returntokelvin1(SupCoolobject(ijk).pcurve.data1(m), SupCoolobject(ijk).pcurve.retu)
+                            currpow = returntokelvinAbsolute(SupCoolobject(ijk).pcurve.data1(m), SupCoolobject(ijk).pcurve.retu)
                             sw.WriteLine("CS_supcoolrow_perf_curve_temp_at_in[" & n & "][" & m + 1 & "] = " & currpow)
                         Next
 
                         For m = 0 To SupCoolobject(ijk).pcurve.num - 1
                             If SupCoolobject(ijk).pcurve.method = 1 Then
-                                currpow = returntokelvin1(SupCoolobject(ijk).pcurve.data2(m), SupCoolobject(ijk).pcurve.tempu)
+                                currpow = returntokelvinAbsolute(SupCoolobject(ijk).pcurve.data2(m), SupCoolobject(ijk).pcurve.tempu)
                                 sw.WriteLine("CS_supcoolrow_perf_curve_out_temp[" & n & "][" & m + 1 & "] = " & currpow)
 
                             End If

@@ -116,7 +116,7 @@ Partial Public Class MainWindow
             Else
                 If (rackObject(Rack_id).inds) Then
                     ' Rise and drop values go through returntoKelvin and returntoFahDiff. Absolute
-                    ' temperatures such as the thermostat and supply go through returntokelvin1
+                    ' temperatures such as the thermostat and supply go through returntokelvinAbsolute
                     ' and returntoFah. Keep each pair together.
                     drackinfo += "Temp Rise(F): " + Round(returntoFahDiff(returntoKelvin(rackObject(Rack_id).tempRise(id), rackObject(Rack_id).tempRiseunit(id))), 2).ToString() + vbCrLf
                 Else
@@ -217,12 +217,12 @@ Partial Public Class MainWindow
                 crackinfo += "Performance Data" + vbCrLf
             End If
             If crackObject(Crac_id).ccSpec = 3 Then
-                crackinfo += "Supply Temp(F): " + Round(returntoFah(returntokelvin1(crackObject(Crac_id).supTemp, crackObject(Crac_id).supTempUnit)), 2).ToString() + vbCrLf
+                crackinfo += "Supply Temp(F): " + Round(returntoFah(returntokelvinAbsolute(crackObject(Crac_id).supTemp, crackObject(Crac_id).supTempUnit)), 2).ToString() + vbCrLf
             End If
             ' The thermostat setting is listed only for modes 0 and 1, because modes 2 and 3 do
             ' not control to a thermostat here.
             If crackObject(Crac_id).ccSpec <> 2 And crackObject(Crac_id).ccSpec <> 3 Then
-                crackinfo += "Thermostat Temp:" + Round(returntoFah(returntokelvin1(crackObject(Crac_id).thermoStat, crackObject(Crac_id).thermoStatUnit)), 2).ToString() + vbCrLf
+                crackinfo += "Thermostat Temp:" + Round(returntoFah(returntokelvinAbsolute(crackObject(Crac_id).thermoStat, crackObject(Crac_id).thermoStatUnit)), 2).ToString() + vbCrLf
             End If
             If checkforResultsFile() Then
                 crackinfo += "-----------" + vbCrLf
@@ -235,7 +235,7 @@ Partial Public Class MainWindow
                     ' supply), with both temperatures read using unit 0 before the difference is
                     ' taken. For example, mass_rate 2 with cp 1005 and a 10 K difference passes
                     ' 20100 to returntoTon. When cp is still zero the line shows 0.
-                    crackinfo += "Cool Capacity(Tons):" + Round(returntoTon(crackObject(Crac_id).mass_rate * cp * (returntokelvin1(crackObject(Crac_id).rtTemp, 0) - returntokelvin1(crackObject(Crac_id).spTemp, 0))), 2).ToString() + vbCrLf
+                    crackinfo += "Cool Capacity(Tons):" + Round(returntoTon(crackObject(Crac_id).mass_rate * cp * (returntokelvinAbsolute(crackObject(Crac_id).rtTemp, 0) - returntokelvinAbsolute(crackObject(Crac_id).spTemp, 0))), 2).ToString() + vbCrLf
                 End If
             End If
             tsk.SetToolTip(DesignSurface1, crackinfo)
@@ -286,17 +286,17 @@ Partial Public Class MainWindow
                 crackinfo += "Performance Data" + vbCrLf
             End If
             If crackObject(Crac_id).ccSpec = 3 Then
-                crackinfo += "Supply Temp(F): " + Round(returntoFah(returntokelvin1(crackObject(Crac_id).supTemp, crackObject(Crac_id).supTempUnit)), 2).ToString() + vbCrLf
+                crackinfo += "Supply Temp(F): " + Round(returntoFah(returntokelvinAbsolute(crackObject(Crac_id).supTemp, crackObject(Crac_id).supTempUnit)), 2).ToString() + vbCrLf
             End If
             If crackObject(Crac_id).ccSpec <> 2 And crackObject(Crac_id).ccSpec <> 3 Then
-                crackinfo += "Thermostat Temp:" + Round(returntoFah(returntokelvin1(crackObject(Crac_id).thermoStat, crackObject(Crac_id).thermoStatUnit)), 2).ToString() + vbCrLf
+                crackinfo += "Thermostat Temp:" + Round(returntoFah(returntokelvinAbsolute(crackObject(Crac_id).thermoStat, crackObject(Crac_id).thermoStatUnit)), 2).ToString() + vbCrLf
             End If
             If checkforResultsFile() Then
                 crackinfo += "-----------" + vbCrLf
                 crackinfo += "Return Temp(F):" + Round(crackObject(Crac_id).rtTemp, 2).ToString() + vbCrLf
                 crackinfo += "Supply Temp(F):" + Round(crackObject(Crac_id).spTemp, 2).ToString() + vbCrLf
                 If crackObject(Crac_id).ccSpec <> 0 Then
-                    crackinfo += "Cool Capacity(Tons):" + Round(returntoTon(crackObject(Crac_id).mass_rate * cp * (returntokelvin1(crackObject(Crac_id).rtTemp, 0) - returntokelvin1(crackObject(Crac_id).spTemp, 0))), 2).ToString() + vbCrLf
+                    crackinfo += "Cool Capacity(Tons):" + Round(returntoTon(crackObject(Crac_id).mass_rate * cp * (returntokelvinAbsolute(crackObject(Crac_id).rtTemp, 0) - returntokelvinAbsolute(crackObject(Crac_id).spTemp, 0))), 2).ToString() + vbCrLf
                 End If
             End If
             tsk.SetToolTip(DesignSurface2, crackinfo)

@@ -62,7 +62,7 @@ Partial Public Class MainWindow
     ''' Converts an absolute temperature to kelvin. tu 0 turns 212 into 373.15, tu 2 adds 273.15,
     ''' and tu 3 scales by 5/4 before adding 273.15. Unknown codes return the input unchanged.
     ''' </summary>
-    Public Function returntokelvin1(ByVal temp As Double, ByVal tu As Integer) As Double
+    Public Function returntokelvinAbsolute(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
             Case 0
                 temp = ((temp - 32) * (5 / 9)) + 273.15
@@ -76,7 +76,7 @@ Partial Public Class MainWindow
         Return temp
     End Function
     ''' <summary>
-    ''' Inverse of returntokelvin1, rounded to 3 places, so 373.15 with id 0 gives 212. With no As
+    ''' Inverse of returntokelvinAbsolute, rounded to 3 places, so 373.15 with id 0 gives 212. With no As
     ''' clause the result is an Object, and an id outside 0 to 3 returns Nothing.
     ''' </summary>
     Public Function returntempusingUnit1(ByVal temp As Double, ByVal id As Integer)

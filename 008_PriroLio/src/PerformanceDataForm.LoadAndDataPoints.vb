@@ -6,7 +6,7 @@ Partial Public Class PerformanceDataForm
     ''' <summary>
     ''' Absolute temperature to kelvin, rounded to 5 decimals, as in CRACPerformDataForm.
     ''' </summary>
-    Public Function returntokelvin1(ByVal temp As Double, ByVal tu As Integer) As Double
+    Public Function returntokelvinAbsolute(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
             Case 0 'F
                 temp = ((5 / 9) * (temp - 32)) + 273.15
