@@ -31,7 +31,7 @@ Public Class AdjacentRoomsForm
         End Select
         Return temp
     End Function
-    Public Function returntempusingUnit1(ByVal temp As Double, ByVal id As Integer)
+    Public Function returntempusingUnitAbsolute(ByVal temp As Double, ByVal id As Integer)
         Select Case id
             Case 0 ' F
                 Return Math.Round(32 + 1.8 * (temp - 273.15), 3)
@@ -119,7 +119,7 @@ Public Class AdjacentRoomsForm
     Private Sub addRoomUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles addRoomUnit.SelectedIndexChanged
         ' Convert from the previously stored unit through kelvin to the new one, then record the
         ' new unit; updating AdroomTempUnit first would convert with the new unit on both sides.
-        AdroomTemp = returntempusingUnit1(returntokelvinAbsolute(AdroomTemp, AdroomTempUnit), addRoomUnit.SelectedIndex)
+        AdroomTemp = returntempusingUnitAbsolute(returntokelvinAbsolute(AdroomTemp, AdroomTempUnit), addRoomUnit.SelectedIndex)
         AdroomTempUnit = addRoomUnit.SelectedIndex
         addRoomTemp.Text = AdroomTemp
 

@@ -10,7 +10,7 @@ Partial Public Class CRACPerformDataForm
         Return temp
     End Function
 
-    Public Function returnTempusingUnit1(ByVal temp As Double, ByVal id1 As Integer, ByVal id2 As Integer) As Double
+    Public Function returnTempusingUnitAbsolute(ByVal temp As Double, ByVal id1 As Integer, ByVal id2 As Integer) As Double
         Return temp
 
     End Function
@@ -214,7 +214,7 @@ Partial Public Class CRACPerformDataForm
     ''' Inverse of returntokelvinAbsolute: 293.15 gives 68 at index 0, 20 at index 2 and 16 at index 3. An
     ''' index outside 0 to 3 returns 0, not the input.
     ''' </summary>
-    Public Function returnTempusingUnit1(ByVal temp As Double, ByVal id As Integer) As Double
+    Public Function returnTempusingUnitAbsolute(ByVal temp As Double, ByVal id As Integer) As Double
         Dim out As Double
         Select Case id
             Case 0 'F
@@ -305,7 +305,7 @@ Partial Public Class CRACPerformDataForm
     Private Sub retU_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles retU.SelectedIndexChanged
         Dim i As Integer
         For i = 0 To CracSpeciModule.num - 1
-            data1(i) = returnTempusingUnit1(returntokelvinAbsolute(data1(i), CracSpeciModule.retu), retU.SelectedIndex)
+            data1(i) = returnTempusingUnitAbsolute(returntokelvinAbsolute(data1(i), CracSpeciModule.retu), retU.SelectedIndex)
             atu(i) = retU.SelectedIndex
         Next
         CracSpeciModule.retu = retU.SelectedIndex
@@ -320,12 +320,12 @@ Partial Public Class CRACPerformDataForm
     ''' </summary>
     Public Sub SetPcurveforCRAC1()
         ' tstat must be converted before tstatu is replaced.
-        tstat = returnTempusingUnit1(returntokelvinAbsolute(tstat, tstatu), UnitModule.tmUnit)
+        tstat = returnTempusingUnitAbsolute(returntokelvinAbsolute(tstat, tstatu), UnitModule.tmUnit)
         tstatu = UnitModule.tmUnit
 
         Dim i As Integer
         For i = 0 To CracSpeciModule.num - 1
-            data1(i) = returnTempusingUnit1(returntokelvinAbsolute(data1(i), CracSpeciModule.retu), UnitModule.tmUnit)
+            data1(i) = returnTempusingUnitAbsolute(returntokelvinAbsolute(data1(i), CracSpeciModule.retu), UnitModule.tmUnit)
             atu(i) = UnitModule.tmUnit
 
             ' data2 is converted as capacity when method is 0, as an absolute temperature when 1,
@@ -335,20 +335,20 @@ Partial Public Class CRACPerformDataForm
             End If
 
             If CracSpeciModule.method = 1 Then '1
-                data2(i) = returnTempusingUnit1(returntokelvinAbsolute(data2(i), CracSpeciModule.tempu), UnitModule.tmUnit)
+                data2(i) = returnTempusingUnitAbsolute(returntokelvinAbsolute(data2(i), CracSpeciModule.tempu), UnitModule.tmUnit)
             End If
 
             If CracSpeciModule.method = 2 Then '0
                 data2(i) = returnTempusingUnit(returntoKelvin(data2(i), dropu), UnitModule.tmUnit)
 
             End If
-            CracSpeciModule.data3(i) = returnTempusingUnit1(returntokelvinAbsolute(CracSpeciModule.data3(i), CracSpeciModule.tempu), UnitModule.tmUnit)
+            CracSpeciModule.data3(i) = returnTempusingUnitAbsolute(returntokelvinAbsolute(CracSpeciModule.data3(i), CracSpeciModule.tempu), UnitModule.tmUnit)
             CracSpeciModule.data4(i) = returnCCapUsingUnit(returntoWatt(CracSpeciModule.data4(i), CracSpeciModule.heatu), UnitModule.cpUnit)
             CracSpeciModule.data5(i) = returnTempusingUnit(returntoKelvin(CracSpeciModule.data5(i), dropu), UnitModule.tmUnit)
 
             ' The CracDataModule arrays are converted with the same source units as the
             ' CracSpeciModule ones, because both share tempu, heatu and dropu.
-            CracDataModule.data3(i) = returnTempusingUnit1(returntokelvinAbsolute(CracDataModule.data3(i), CracSpeciModule.tempu), UnitModule.tmUnit)
+            CracDataModule.data3(i) = returnTempusingUnitAbsolute(returntokelvinAbsolute(CracDataModule.data3(i), CracSpeciModule.tempu), UnitModule.tmUnit)
             CracDataModule.data4(i) = returnCCapUsingUnit(returntoWatt(CracDataModule.data4(i), CracSpeciModule.heatu), UnitModule.cpUnit)
             CracDataModule.data5(i) = returnTempusingUnit(returntoKelvin(CracDataModule.data5(i), dropu), UnitModule.tmUnit)
 
@@ -375,8 +375,8 @@ Partial Public Class CRACPerformDataForm
             Case 1 '1
                 Dim i As Integer
                 For i = 0 To CracSpeciModule.num - 1
-                    data2(i) = Math.Round((returnTempusingUnit1(returntokelvinAbsolute(data2(i), CracSpeciModule.tempu), tempU.SelectedIndex)), 3)
-                    CracSpeciModule.data3(i) = Math.Round((returnTempusingUnit1(returntokelvinAbsolute(CracSpeciModule.data3(i), CracSpeciModule.tempu), tempU.SelectedIndex)), 3)
+                    data2(i) = Math.Round((returnTempusingUnitAbsolute(returntokelvinAbsolute(data2(i), CracSpeciModule.tempu), tempU.SelectedIndex)), 3)
+                    CracSpeciModule.data3(i) = Math.Round((returnTempusingUnitAbsolute(returntokelvinAbsolute(CracSpeciModule.data3(i), CracSpeciModule.tempu), tempU.SelectedIndex)), 3)
                     stu(i) = tempU.SelectedIndex
                 Next
                 CracSpeciModule.tempu = tempU.SelectedIndex
@@ -402,7 +402,7 @@ Partial Public Class CRACPerformDataForm
     ''' </summary>
     Private Sub editthermotempUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editthermotempUnit.SelectedIndexChanged
 
-        editthermotemp.Text = returnTempusingUnit1(returntokelvinAbsolute(tstat, tstatu), editthermotempUnit.SelectedIndex)
+        editthermotemp.Text = returnTempusingUnitAbsolute(returntokelvinAbsolute(tstat, tstatu), editthermotempUnit.SelectedIndex)
         tstat = editthermotemp.Text
         tstatu = editthermotempUnit.SelectedIndex
     End Sub

@@ -286,22 +286,22 @@ Public Class DefaultUnitsForm
         Dim sclass As New MainWindow
         Select Case DefaultUnit
             Case 0
-                AdvPostProModule.MinTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
-                AdvPostProModule.MaxTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MinTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MaxTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
                 AdvPostProModule.TempUnit = 0
 
             Case 1
-                AdvPostProModule.MinTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
-                AdvPostProModule.MaxTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MinTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MaxTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
                 AdvPostProModule.TempUnit = 1
             Case 2
-                AdvPostProModule.MinTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
-                AdvPostProModule.MaxTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MinTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MaxTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
                 AdvPostProModule.TempUnit = 2
             Case 3
 
-                AdvPostProModule.MinTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
-                AdvPostProModule.MaxTemprature = sclass.returntempusingUnit1(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MinTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MinTemprature, AdvPostProModule.TempUnit), DefaultUnit)
+                AdvPostProModule.MaxTemprature = sclass.returntempusingUnitAbsolute(sclass.returntokelvinAbsolute(AdvPostProModule.MaxTemprature, AdvPostProModule.TempUnit), DefaultUnit)
                 AdvPostProModule.TempUnit = 3
         End Select
 

@@ -53,24 +53,24 @@ Partial Public Class MainWindow
             crackObject(i).hghUnit = ldUnit
 
             pos = UnitModule.tmUnit
-            crackObject(i).supTemp = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit), pos)
+            crackObject(i).supTemp = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit), pos)
             crackObject(i).supTempUnit = pos
             ' Drops use returntoKelvin/returntempusingUnit, while absolute readings use the "1"
             ' pair. Keep each value on its own pair.
             crackObject(i).tempDrop = returntempusingUnit(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit), pos)
             crackObject(i).tempDropUnit = pos
-            crackObject(i).thermoStat = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).thermoStat, crackObject(i).thermoStatUnit), tmUnit)
+            crackObject(i).thermoStat = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).thermoStat, crackObject(i).thermoStatUnit), tmUnit)
             crackObject(i).thermoStatUnit = tmUnit
-            crackObject(i).pCurve.tstat = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.tstat, crackObject(i).pCurve.tstatu), tmUnit)
+            crackObject(i).pCurve.tstat = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.tstat, crackObject(i).pCurve.tstatu), tmUnit)
             crackObject(i).pCurve.tstatu = tmUnit
             ' What data2 holds depends on method: 1 is a temperature in tempu, 2 is a drop in
             ' dropu, and 0 is heat in heatu (converted below). Any other method leaves data2
             ' unconverted.
             For j = 0 To crackObject(i).pCurve.num - 1
-                crackObject(i).pCurve.data1(j) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.data1(j), crackObject(i).pCurve.retu), tmUnit)
-                If crackObject(i).pCurve.method = 1 Then crackObject(i).pCurve.data2(j) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.data2(j), crackObject(i).pCurve.tempu), tmUnit)
+                crackObject(i).pCurve.data1(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.data1(j), crackObject(i).pCurve.retu), tmUnit)
+                If crackObject(i).pCurve.method = 1 Then crackObject(i).pCurve.data2(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.data2(j), crackObject(i).pCurve.tempu), tmUnit)
                 If crackObject(i).pCurve.method = 2 Then crackObject(i).pCurve.data2(j) = returntempusingUnit(returntoKelvin(crackObject(i).pCurve.data2(j), crackObject(i).pCurve.dropu), tmUnit)
-                crackObject(i).pCurve.data3(j) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.data3(j), crackObject(i).pCurve.tempu), tmUnit)
+                crackObject(i).pCurve.data3(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.data3(j), crackObject(i).pCurve.tempu), tmUnit)
                 crackObject(i).pCurve.data5(j) = returntempusingUnit(returntoKelvin(crackObject(i).pCurve.data5(j), crackObject(i).pCurve.dropu), tmUnit)
 
             Next j

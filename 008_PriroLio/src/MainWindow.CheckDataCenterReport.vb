@@ -2731,13 +2731,13 @@ Partial Public Class MainWindow
             item.Text = "Estimated average temperature of hot air"
             ' 60 in unit 0 is the fixed supply temperature. The average hot-air temperature is
             ' that value plus the rise.
-            str = Math.Round(returntempusingUnit1(returntokelvinAbsolute(60 + totalvolumeSupply, 0), tmUnit), 2).ToString & " " & tmUnitStr
+            str = Math.Round(returntempusingUnitAbsolute(returntokelvinAbsolute(60 + totalvolumeSupply, 0), tmUnit), 2).ToString & " " & tmUnitStr
 
             item.SubItems.Add(str)
 
             frm26.intersectList.Items.Add(item)
             item = New System.Windows.Forms.ListViewItem
-            item.Text = "(for " & CStr(returntempusingUnit1(returntokelvinAbsolute(60, 0), tmUnit)) & " " & tmUnitStr & " supply air temperature)"
+            item.Text = "(for " & CStr(returntempusingUnitAbsolute(returntokelvinAbsolute(60, 0), tmUnit)) & " " & tmUnitStr & " supply air temperature)"
             str = ""
 
             item.SubItems.Add(str)

@@ -328,44 +328,44 @@ Partial Public Class MainWindow
         ' Two target units are used. id covers supply temperatures and drops of CRAC units,
         ' supplemental coolers and the create fields for them. tmUnit covers thermostats,
         ' performance curves, rack rises and room temperature. Absolute values go through
-        ' returntokelvinAbsolute and returntempusingUnit1, while drops and rises go through
+        ' returntokelvinAbsolute and returntempusingUnitAbsolute, while drops and rises go through
         ' returntoKelvin and returntempusingUnit. Each field must keep its pair.
-        supTempInput.Text = returntempusingUnit1(returntokelvinAbsolute(supTempInput.Text, supTempUnit.SelectedIndex), id)
+        supTempInput.Text = returntempusingUnitAbsolute(returntokelvinAbsolute(supTempInput.Text, supTempUnit.SelectedIndex), id)
         temdropInput.Text = returntempusingUnit(returntoKelvin(temdropInput.Text, tempdropUnit.SelectedIndex), id)
         tempdropUnit.SelectedIndex = id
         supTempUnit.SelectedIndex = id
 
 
-        editthermotemp.Text = returntempusingUnit1(returntokelvinAbsolute(editthermotemp.Text, editthermotempUnit.SelectedIndex), tmUnit)
+        editthermotemp.Text = returntempusingUnitAbsolute(returntokelvinAbsolute(editthermotemp.Text, editthermotempUnit.SelectedIndex), tmUnit)
         editthermotempUnit.SelectedIndex = tmUnit
 
-        createthermotemp.Text = returntempusingUnit1(returntokelvinAbsolute(createthermotemp.Text, createthermotempUnit.SelectedIndex), tmUnit)
+        createthermotemp.Text = returntempusingUnitAbsolute(returntokelvinAbsolute(createthermotemp.Text, createthermotempUnit.SelectedIndex), tmUnit)
         createthermotempUnit.SelectedIndex = tmUnit
         Dim i As Integer
         Dim j As Integer
 
         For i = 0 To crack_count - 1
             If crackObject(i).flag = True Then
-                crackObject(i).supTemp = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit), id)
+                crackObject(i).supTemp = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit), id)
                 crackObject(i).supTempUnit = id
                 crackObject(i).tempDrop = returntempusingUnit(returntoKelvin(crackObject(i).tempDrop, crackObject(i).tempDropUnit), id)
                 crackObject(i).tempDropUnit = id
-                crackObject(i).thermoStat = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).thermoStat, crackObject(i).thermoStatUnit), tmUnit)
+                crackObject(i).thermoStat = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).thermoStat, crackObject(i).thermoStatUnit), tmUnit)
                 crackObject(i).thermoStatUnit = tmUnit
-                crackObject(i).pCurve.tstat = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.tstat, crackObject(i).pCurve.tstatu), tmUnit)
+                crackObject(i).pCurve.tstat = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.tstat, crackObject(i).pCurve.tstatu), tmUnit)
                 crackObject(i).pCurve.tstatu = tmUnit
                 ' data2 takes the absolute pair with tempu when method is 1 and the drop pair with
                 ' dropu when method is 2. When method is 0 it holds a capacity and is left to
                 ' changetheCCapUnit.
                 For j = 0 To crackObject(i).pCurve.num - 1
-                    crackObject(i).pCurve.data1(j) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.data1(j), crackObject(i).pCurve.retu), tmUnit)
+                    crackObject(i).pCurve.data1(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.data1(j), crackObject(i).pCurve.retu), tmUnit)
                     If crackObject(i).pCurve.method = 1 Then
-                        crackObject(i).pCurve.data2(j) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.data2(j), crackObject(i).pCurve.tempu), tmUnit)
+                        crackObject(i).pCurve.data2(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.data2(j), crackObject(i).pCurve.tempu), tmUnit)
                     End If
                     If crackObject(i).pCurve.method = 2 Then
                         crackObject(i).pCurve.data2(j) = returntempusingUnit(returntoKelvin(crackObject(i).pCurve.data2(j), crackObject(i).pCurve.dropu), tmUnit)
                     End If
-                    crackObject(i).pCurve.data3(j) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).pCurve.data3(j), crackObject(i).pCurve.tempu), tmUnit)
+                    crackObject(i).pCurve.data3(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).pCurve.data3(j), crackObject(i).pCurve.tempu), tmUnit)
                     crackObject(i).pCurve.data5(j) = returntempusingUnit(returntoKelvin(crackObject(i).pCurve.data5(j), crackObject(i).pCurve.dropu), tmUnit)
                 Next
                 ' tempu, dropu and retu change only after all points are converted, since every
@@ -399,7 +399,7 @@ Partial Public Class MainWindow
             End If
         Next
         ' These create fields follow id, like the CRAC supply fields, not tmUnit.
-        createSupSupTemp.Text = returntempusingUnit1(returntokelvinAbsolute(createSupSupTemp.Text, createSupSupTempUnit.SelectedIndex), id)
+        createSupSupTemp.Text = returntempusingUnitAbsolute(returntokelvinAbsolute(createSupSupTemp.Text, createSupSupTempUnit.SelectedIndex), id)
         createSupSupTempUnit.SelectedIndex = id
         createSupTempDrop.Text = returntempusingUnit(returntoKelvin(createSupTempDrop.Text, createSupTempDropUnit.SelectedIndex), id)
         createSupTempDropUnit.SelectedIndex = id
@@ -409,12 +409,12 @@ Partial Public Class MainWindow
                 Dim k As Integer
                 For k = 0 To SupCoolobject(i).num - 1
                     If SupCoolobject(i).inds = True Then
-                        SupCoolobject(i).supTemp(k) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).supTemp(k), SupCoolobject(i).supTempUnit(k)), id)
+                        SupCoolobject(i).supTemp(k) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).supTemp(k), SupCoolobject(i).supTempUnit(k)), id)
                         SupCoolobject(i).supTempUnit(k) = id
                         SupCoolobject(i).tempDrop(k) = returntempusingUnit(returntoKelvin(SupCoolobject(i).tempDrop(k), SupCoolobject(i).tempDropUnit(k)), id)
                         SupCoolobject(i).tempDropUnit(k) = id
                     Else
-                        SupCoolobject(i).supTemp(0) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)), id)
+                        SupCoolobject(i).supTemp(0) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)), id)
                         SupCoolobject(i).supTempUnit(0) = id
                         SupCoolobject(i).tempDrop(0) = returntempusingUnit(returntoKelvin(SupCoolobject(i).tempDrop(0), SupCoolobject(i).tempDropUnit(0)), id)
                         SupCoolobject(i).tempDropUnit(0) = id
@@ -422,18 +422,18 @@ Partial Public Class MainWindow
                 Next
                 ' The curve uses the same method rules and the same unit ordering as the CRAC
                 ' curves above.
-                SupCoolobject(i).pcurve.tstat = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).pcurve.tstat, SupCoolobject(i).pcurve.tstatu), tmUnit)
+                SupCoolobject(i).pcurve.tstat = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).pcurve.tstat, SupCoolobject(i).pcurve.tstatu), tmUnit)
                 SupCoolobject(i).pcurve.tstatu = tmUnit
                 Dim pc As Integer
                 For pc = 0 To SupCoolobject(i).pcurve.num - 1
-                    SupCoolobject(i).pcurve.data1(pc) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(pc), SupCoolobject(i).pcurve.retu), tmUnit)
+                    SupCoolobject(i).pcurve.data1(pc) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).pcurve.data1(pc), SupCoolobject(i).pcurve.retu), tmUnit)
                     If SupCoolobject(i).pcurve.method = 1 Then
-                        SupCoolobject(i).pcurve.data2(pc) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(pc), SupCoolobject(i).pcurve.tempu), tmUnit)
+                        SupCoolobject(i).pcurve.data2(pc) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).pcurve.data2(pc), SupCoolobject(i).pcurve.tempu), tmUnit)
                     End If
                     If SupCoolobject(i).pcurve.method = 2 Then
                         SupCoolobject(i).pcurve.data2(pc) = returntempusingUnit(returntoKelvin(SupCoolobject(i).pcurve.data2(pc), SupCoolobject(i).pcurve.dropu), tmUnit)
                     End If
-                    SupCoolobject(i).pcurve.data3(pc) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).pcurve.data3(pc), SupCoolobject(i).pcurve.tempu), tmUnit)
+                    SupCoolobject(i).pcurve.data3(pc) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).pcurve.data3(pc), SupCoolobject(i).pcurve.tempu), tmUnit)
                     SupCoolobject(i).pcurve.data5(pc) = returntempusingUnit(returntoKelvin(SupCoolobject(i).pcurve.data5(pc), SupCoolobject(i).pcurve.dropu), tmUnit)
                 Next
                 SupCoolobject(i).pcurve.tempu = tmUnit
@@ -443,7 +443,7 @@ Partial Public Class MainWindow
         Next
         ' The stored room temperature unit is updated after the value, so the next change reads it
         ' as the source.
-        AdroomTemp = returntempusingUnit1(returntokelvinAbsolute(AdroomTemp, AdroomTempUnit), tmUnit)
+        AdroomTemp = returntempusingUnitAbsolute(returntokelvinAbsolute(AdroomTemp, AdroomTempUnit), tmUnit)
         AdroomTempUnit = tmUnit
     End Function
 

@@ -53,7 +53,7 @@ Partial Public Class MainWindow
     Private Sub editCrackSupTempUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editCrackSupTempUnit.SelectedIndexChanged
         If DesignSurface1.SelectedObject Is Nothing = False Then
             If DesignSurface1.SelectedObject.Type = "CRAC" Then
-                crackObject(Crac_id).supTemp = returntempusingUnit1(returntokelvinAbsolute(crackObject(Crac_id).supTemp, crackObject(Crac_id).supTempUnit), editCrackSupTempUnit.SelectedIndex)
+                crackObject(Crac_id).supTemp = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(Crac_id).supTemp, crackObject(Crac_id).supTempUnit), editCrackSupTempUnit.SelectedIndex)
                 crackObject(Crac_id).supTempUnit = editCrackSupTempUnit.SelectedIndex
                 ' Temperatures are shown to two decimals, while the stored value stays unrounded.
                 editCrackSupTempInput.Text = Math.Round(crackObject(Crac_id).supTemp, 2)

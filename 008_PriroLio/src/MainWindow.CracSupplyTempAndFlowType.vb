@@ -528,7 +528,7 @@ Partial Public Class MainWindow
                             ' Inputs to returntokelvinAbsolute and returntoWatt use unit code 0. The
                             ' stored results are in the current tmUnit and cpUnit, which are also
                             ' written to tstatu, retu and heatu.
-                            crackObject(Crac_id).pCurve.tstat = returntempusingUnit1(returntokelvinAbsolute(75, 0), tmUnit)
+                            crackObject(Crac_id).pCurve.tstat = returntempusingUnitAbsolute(returntokelvinAbsolute(75, 0), tmUnit)
                             crackObject(Crac_id).pCurve.tstatu = tmUnit
                             crackObject(Crac_id).pCurve.retu = tmUnit
                             crackObject(Crac_id).pCurve.heatu = cpUnit
@@ -565,31 +565,31 @@ Partial Public Class MainWindow
                             ' Thirteen points, with temperatures rising from 85 to 110 at index 0
                             ' to 12. Capacity rises with them and stays at 34.4 from index 9 to
                             ' 12. Changing num means changing this table to the same length.
-                            crackObject(Crac_id).pCurve.data1(0) = (returntempusingUnit1(returntokelvinAbsolute(85, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(0) = (returntempusingUnitAbsolute(returntokelvinAbsolute(85, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(0) = (returnCCapUsingUnit(returntoWatt(19.837, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(1) = (returntempusingUnit1(returntokelvinAbsolute(86, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(1) = (returntempusingUnitAbsolute(returntokelvinAbsolute(86, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(1) = (returnCCapUsingUnit(returntoWatt(20.5652, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(2) = (returntempusingUnit1(returntokelvinAbsolute(90, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(2) = (returntempusingUnitAbsolute(returntokelvinAbsolute(90, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(2) = (returnCCapUsingUnit(returntoWatt(23.478, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(3) = (returntempusingUnit1(returntokelvinAbsolute(92, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(3) = (returntempusingUnitAbsolute(returntokelvinAbsolute(92, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(3) = (returnCCapUsingUnit(returntoWatt(24.9344, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(4) = (returntempusingUnit1(returntokelvinAbsolute(95, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(4) = (returntempusingUnitAbsolute(returntokelvinAbsolute(95, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(4) = (returnCCapUsingUnit(returntoWatt(27.119, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(5) = (returntempusingUnit1(returntokelvinAbsolute(98, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(5) = (returntempusingUnitAbsolute(returntokelvinAbsolute(98, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(5) = (returnCCapUsingUnit(returntoWatt(29.3036, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(6) = (returntempusingUnit1(returntokelvinAbsolute(100, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(6) = (returntempusingUnitAbsolute(returntokelvinAbsolute(100, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(6) = (returnCCapUsingUnit(returntoWatt(30.76, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(7) = (returntempusingUnit1(returntokelvinAbsolute(103, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(7) = (returntempusingUnitAbsolute(returntokelvinAbsolute(103, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(7) = (returnCCapUsingUnit(returntoWatt(32.9446, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(8) = (returntempusingUnit1(returntokelvinAbsolute(104, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(8) = (returntempusingUnitAbsolute(returntokelvinAbsolute(104, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(8) = (returnCCapUsingUnit(returntoWatt(33.6728, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(9) = (returntempusingUnit1(returntokelvinAbsolute(105, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(9) = (returntempusingUnitAbsolute(returntokelvinAbsolute(105, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(9) = (returnCCapUsingUnit(returntoWatt(34.4, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(10) = (returntempusingUnit1(returntokelvinAbsolute(106, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(10) = (returntempusingUnitAbsolute(returntokelvinAbsolute(106, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(10) = (returnCCapUsingUnit(returntoWatt(34.4, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(11) = (returntempusingUnit1(returntokelvinAbsolute(108, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(11) = (returntempusingUnitAbsolute(returntokelvinAbsolute(108, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(11) = (returnCCapUsingUnit(returntoWatt(34.4, 0), cpUnit))
-                            crackObject(Crac_id).pCurve.data1(12) = (returntempusingUnit1(returntokelvinAbsolute(110, 0), tmUnit))
+                            crackObject(Crac_id).pCurve.data1(12) = (returntempusingUnitAbsolute(returntokelvinAbsolute(110, 0), tmUnit))
                             crackObject(Crac_id).pCurve.data2(12) = (returnCCapUsingUnit(returntoWatt(34.4, 0), cpUnit))
 
                             editCrackUpdate()

@@ -171,9 +171,9 @@ Partial Public Class MainWindow
     Private Sub editthermotempUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editthermotempUnit.SelectedIndexChanged
         If Not (DesignSurface1.SelectedObject Is Nothing) Then
             If DesignSurface1.SelectedObject.Type = "CRAC" Then
-                ' The thermostat uses the returntokelvinAbsolute and returntempusingUnit1 pair. The old
+                ' The thermostat uses the returntokelvinAbsolute and returntempusingUnitAbsolute pair. The old
                 ' unit is still stored when this line reads it.
-                crackObject(Crac_id).thermoStat = returntempusingUnit1(returntokelvinAbsolute(crackObject(Crac_id).thermoStat, crackObject(Crac_id).thermoStatUnit), editthermotempUnit.SelectedIndex)
+                crackObject(Crac_id).thermoStat = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(Crac_id).thermoStat, crackObject(Crac_id).thermoStatUnit), editthermotempUnit.SelectedIndex)
                 crackObject(Crac_id).thermoStatUnit = editthermotempUnit.SelectedIndex
                 ' The thermostat is shown to 2 decimal places. The stored value is not rounded.
                 editthermotemp.Text = Math.Round(crackObject(Crac_id).thermoStat, 2)
@@ -217,7 +217,7 @@ Partial Public Class MainWindow
                 End If
                 ' Converts the stored value to the base value from returntokelvinAbsolute, then into the
                 ' new unit. The old unit is read before it is replaced.
-                SupCoolobject(SupCool_id).supTemp(defindex) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(SupCool_id).supTemp(defindex), SupCoolobject(SupCool_id).supTempUnit(defindex)), editSupSupTempUnit.SelectedIndex)
+                SupCoolobject(SupCool_id).supTemp(defindex) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(SupCool_id).supTemp(defindex), SupCoolobject(SupCool_id).supTempUnit(defindex)), editSupSupTempUnit.SelectedIndex)
                 SupCoolobject(SupCool_id).supTempUnit(defindex) = editSupSupTempUnit.SelectedIndex
                 editSupSupTemp.Text = Math.Round(SupCoolobject(SupCool_id).supTemp(defindex), 3)
             End If
@@ -234,7 +234,7 @@ Partial Public Class MainWindow
                     defindex = 0
                 End If
                 ' Temperature drop uses returntoKelvin and returntempusingUnit. Supply temperature
-                ' uses returntokelvinAbsolute and returntempusingUnit1. Keep each value with its own pair
+                ' uses returntokelvinAbsolute and returntempusingUnitAbsolute. Keep each value with its own pair
                 ' of converters.
                 SupCoolobject(SupCool_id).tempDrop(defindex) = returntempusingUnit(returntoKelvin(SupCoolobject(SupCool_id).tempDrop(defindex), SupCoolobject(SupCool_id).tempDropUnit(defindex)), editSupTempDropUnit.SelectedIndex)
                 SupCoolobject(SupCool_id).tempDropUnit(defindex) = editSupTempDropUnit.SelectedIndex

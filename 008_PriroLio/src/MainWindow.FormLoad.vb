@@ -377,7 +377,7 @@ Partial Public Class MainWindow
         ' Both are still 0 at this point, so the values stay in unit index 0.
         LoadCurve.flowRate = returnFlowUsingUnit(returnFlowtoSi(80, 0), frUnit)
         LoadCurve.flowRateUnit = frUnit
-        LoadCurve.tstat = (returntempusingUnit1(returntokelvinAbsolute(75, 0), tmUnit))
+        LoadCurve.tstat = (returntempusingUnitAbsolute(returntokelvinAbsolute(75, 0), tmUnit))
         LoadCurve.tstatu = tmUnit
         LoadCurve.retu = tmUnit
         LoadCurve.tempu = tmUnit
@@ -397,19 +397,19 @@ Partial Public Class MainWindow
         ' LoadCurve.method was just set to 1, so only the method-1 branch runs here. That branch
         ' fills stu and data2 to data5 and leaves hru and tdu at their defaults.
         For i As Integer = 0 To LoadCurve.num - 1
-            LoadCurve.data1(i) = (returntempusingUnit1(returntokelvinAbsolute(80, 0), tmUnit))
+            LoadCurve.data1(i) = (returntempusingUnitAbsolute(returntokelvinAbsolute(80, 0), tmUnit))
             LoadCurve.atu(i) = tmUnit
             If (LoadCurve.method = 0) Then
                 LoadCurve.hru(i) = cpUnit
                 LoadCurve.data2(i) = returnCCapUsingUnit(returntoWatt(5, 6), cpUnit)
-                LoadCurve.data3(i) = (returntempusingUnit1(returntokelvinAbsolute(60, 0), tmUnit))
+                LoadCurve.data3(i) = (returntempusingUnitAbsolute(returntokelvinAbsolute(60, 0), tmUnit))
                 LoadCurve.data4(i) = returnCCapUsingUnit(returntoWatt(5, 6), cpUnit)
                 LoadCurve.data5(i) = returntempusingUnit(returntoKelvin(20, 0), tmUnit)
             End If
             If (LoadCurve.method = 1) Then
                 LoadCurve.stu(i) = tmUnit
-                LoadCurve.data2(i) = (returntempusingUnit1(returntokelvinAbsolute(60, 0), tmUnit))
-                LoadCurve.data3(i) = (returntempusingUnit1(returntokelvinAbsolute(60, 0), tmUnit))
+                LoadCurve.data2(i) = (returntempusingUnitAbsolute(returntokelvinAbsolute(60, 0), tmUnit))
+                LoadCurve.data3(i) = (returntempusingUnitAbsolute(returntokelvinAbsolute(60, 0), tmUnit))
                 LoadCurve.data4(i) = returnCCapUsingUnit(returntoWatt(5, 6), cpUnit)
                 LoadCurve.data5(i) = returntempusingUnit(returntoKelvin(20, 0), tmUnit)
 
@@ -418,7 +418,7 @@ Partial Public Class MainWindow
             If (LoadCurve.method = 2) Then
                 LoadCurve.tdu(i) = tmUnit
                 LoadCurve.data2(i) = returntempusingUnit(returntoKelvin(20, 0), tmUnit)
-                LoadCurve.data3(i) = (returntempusingUnit1(returntokelvinAbsolute(60, 0), tmUnit))
+                LoadCurve.data3(i) = (returntempusingUnitAbsolute(returntokelvinAbsolute(60, 0), tmUnit))
                 LoadCurve.data4(i) = returnCCapUsingUnit(returntoWatt(5, 6), cpUnit)
                 LoadCurve.data5(i) = returntempusingUnit(returntoKelvin(20, 0), tmUnit)
             End If

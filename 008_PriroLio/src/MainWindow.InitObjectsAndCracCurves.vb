@@ -287,11 +287,11 @@ Partial Public Class MainWindow
         'pcurve initializations
         LoadCurve.flowRate = returnFlowUsingUnit(returnFlowtoSi(LoadCurve.flowRate, LoadCurve.flowRateUnit), frUnit)
         LoadCurve.flowRateUnit = frUnit
-        LoadCurve.tstat = returntempusingUnit1(returntokelvinAbsolute(LoadCurve.tstat, LoadCurve.tstatu), tmUnit)
+        LoadCurve.tstat = returntempusingUnitAbsolute(returntokelvinAbsolute(LoadCurve.tstat, LoadCurve.tstatu), tmUnit)
         LoadCurve.tstatu = tmUnit
         Dim i As Integer
         For i = 0 To LoadCurve.num - 1
-            LoadCurve.data1(i) = returntempusingUnit1(returntokelvinAbsolute(LoadCurve.data1(i), LoadCurve.retu), tmUnit)
+            LoadCurve.data1(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(LoadCurve.data1(i), LoadCurve.retu), tmUnit)
             LoadCurve.atu(i) = tmUnit
             ' data2 holds a different quantity for each method: a capacity for 0, a temperature
             ' for 1 and a drop for 2. Each case uses the matching source unit and conversion. Any
@@ -300,12 +300,12 @@ Partial Public Class MainWindow
                 LoadCurve.data2(i) = returnCCapUsingUnit(returntoWatt(LoadCurve.data2(i), LoadCurve.heatu), cpUnit)
             End If
             If LoadCurve.method = 1 Then
-                LoadCurve.data2(i) = returntempusingUnit1(returntokelvinAbsolute(LoadCurve.data2(i), LoadCurve.tempu), tmUnit)
+                LoadCurve.data2(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(LoadCurve.data2(i), LoadCurve.tempu), tmUnit)
             End If
             If LoadCurve.method = 2 Then
                 LoadCurve.data2(i) = returntempusingUnit(returntoKelvin(LoadCurve.data2(i), LoadCurve.dropu), tmUnit)
             End If
-            LoadCurve.data3(i) = returntempusingUnit1(returntokelvinAbsolute(LoadCurve.data3(i), LoadCurve.tempu), tmUnit)
+            LoadCurve.data3(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(LoadCurve.data3(i), LoadCurve.tempu), tmUnit)
             LoadCurve.data4(i) = returnCCapUsingUnit(returntoWatt(LoadCurve.data4(i), LoadCurve.heatu), cpUnit)
             LoadCurve.data5(i) = returntempusingUnit(returntoKelvin(LoadCurve.data5(i), LoadCurve.dropu), tmUnit)
             LoadCurve.hru(i) = cpUnit
@@ -325,29 +325,29 @@ Partial Public Class MainWindow
         'pcurve initializations
         CracSpeciModule.flowRate = returnFlowUsingUnit(returnFlowtoSi(CracSpeciModule.flowRate, CracSpeciModule.flowRateUnit), frUnit)
         CracSpeciModule.flowRateUnit = frUnit
-        CracSpeciModule.tstat = returntempusingUnit1(returntokelvinAbsolute(CracSpeciModule.tstat, CracSpeciModule.tstatu), tmUnit)
+        CracSpeciModule.tstat = returntempusingUnitAbsolute(returntokelvinAbsolute(CracSpeciModule.tstat, CracSpeciModule.tstatu), tmUnit)
         CracSpeciModule.tstatu = tmUnit
         Dim i As Integer
         For i = 0 To CracSpeciModule.num - 1
-            CracSpeciModule.data1(i) = returntempusingUnit1(returntokelvinAbsolute(CracSpeciModule.data1(i), CracSpeciModule.retu), tmUnit)
+            CracSpeciModule.data1(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(CracSpeciModule.data1(i), CracSpeciModule.retu), tmUnit)
             CracSpeciModule.atu(i) = tmUnit
             If CracSpeciModule.method = 0 Then
                 ' Only the capacity case is rounded to 3 places, unlike SetPcurveforCRAC.
                 CracSpeciModule.data2(i) = Math.Round(returnCCapUsingUnit(returntoWatt(CracSpeciModule.data2(i), CracSpeciModule.heatu), cpUnit), 3)
             End If
             If CracSpeciModule.method = 1 Then
-                CracSpeciModule.data2(i) = returntempusingUnit1(returntokelvinAbsolute(CracSpeciModule.data2(i), CracSpeciModule.tempu), tmUnit)
+                CracSpeciModule.data2(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(CracSpeciModule.data2(i), CracSpeciModule.tempu), tmUnit)
             End If
             If CracSpeciModule.method = 2 Then
                 CracSpeciModule.data2(i) = returntempusingUnit(returntoKelvin(CracSpeciModule.data2(i), CracSpeciModule.dropu), tmUnit)
             End If
-            CracSpeciModule.data3(i) = returntempusingUnit1(returntokelvinAbsolute(CracSpeciModule.data3(i), CracSpeciModule.tempu), tmUnit)
+            CracSpeciModule.data3(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(CracSpeciModule.data3(i), CracSpeciModule.tempu), tmUnit)
             CracSpeciModule.data4(i) = returnCCapUsingUnit(returntoWatt(CracSpeciModule.data4(i), CracSpeciModule.heatu), cpUnit)
             CracSpeciModule.data5(i) = returntempusingUnit(returntoKelvin(CracSpeciModule.data5(i), CracSpeciModule.dropu), tmUnit)
             ' CracDataModule rows are converted with CracSpeciModule's source units, so this must
             ' stay inside the loop before those units are overwritten below. Its row count is
             ' taken from CracSpeciModule.num.
-            CracDataModule.data3(i) = returntempusingUnit1(returntokelvinAbsolute(CracDataModule.data3(i), CracSpeciModule.tempu), tmUnit)
+            CracDataModule.data3(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(CracDataModule.data3(i), CracSpeciModule.tempu), tmUnit)
             CracDataModule.data4(i) = returnCCapUsingUnit(returntoWatt(CracDataModule.data4(i), CracSpeciModule.heatu), cpUnit)
             CracDataModule.data5(i) = returntempusingUnit(returntoKelvin(CracDataModule.data5(i), CracSpeciModule.dropu), tmUnit)
             CracSpeciModule.hru(i) = cpUnit
@@ -364,22 +364,22 @@ Partial Public Class MainWindow
         'pcurve initializations
         SupCoolSpeciModule.supflowRate = returnFlowUsingUnit(returnFlowtoSi(SupCoolSpeciModule.supflowRate, SupCoolSpeciModule.supflowRateUnit), frUnit)
         SupCoolSpeciModule.supflowRateUnit = frUnit
-        SupCoolSpeciModule.suptstat = returntempusingUnit1(returntokelvinAbsolute(SupCoolSpeciModule.suptstat, SupCoolSpeciModule.suptstatu), tmUnit)
+        SupCoolSpeciModule.suptstat = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolSpeciModule.suptstat, SupCoolSpeciModule.suptstatu), tmUnit)
         SupCoolSpeciModule.suptstatu = tmUnit
         Dim i As Integer
         For i = 0 To SupCoolSpeciModule.supdatanum - 1
-            SupCoolSpeciModule.supdata1(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolSpeciModule.supdata1(i), SupCoolSpeciModule.supretu), tmUnit)
+            SupCoolSpeciModule.supdata1(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolSpeciModule.supdata1(i), SupCoolSpeciModule.supretu), tmUnit)
             SupCoolSpeciModule.supatu(i) = tmUnit
             If SupCoolSpeciModule.supmethod = 0 Then
                 SupCoolSpeciModule.supdata2(i) = Math.Round(returnCCapUsingUnit(returntoWatt(SupCoolSpeciModule.supdata2(i), SupCoolSpeciModule.supheatu), cpUnit), 3)
             End If
             If SupCoolSpeciModule.supmethod = 1 Then
-                SupCoolSpeciModule.supdata2(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolSpeciModule.supdata2(i), SupCoolSpeciModule.suptempu), tmUnit)
+                SupCoolSpeciModule.supdata2(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolSpeciModule.supdata2(i), SupCoolSpeciModule.suptempu), tmUnit)
             End If
             If SupCoolSpeciModule.supmethod = 2 Then
                 SupCoolSpeciModule.supdata2(i) = returntempusingUnit(returntoKelvin(SupCoolSpeciModule.supdata2(i), SupCoolSpeciModule.supdropu), tmUnit)
             End If
-            SupCoolSpeciModule.supdata3(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolSpeciModule.supdata3(i), SupCoolSpeciModule.suptempu), tmUnit)
+            SupCoolSpeciModule.supdata3(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolSpeciModule.supdata3(i), SupCoolSpeciModule.suptempu), tmUnit)
             SupCoolSpeciModule.supdata4(i) = returnCCapUsingUnit(returntoWatt(SupCoolSpeciModule.supdata4(i), SupCoolSpeciModule.supheatu), cpUnit)
             SupCoolSpeciModule.supdata5(i) = returntempusingUnit(returntoKelvin(SupCoolSpeciModule.supdata5(i), SupCoolSpeciModule.supdropu), tmUnit)
             SupCoolSpeciModule.suphru(i) = cpUnit

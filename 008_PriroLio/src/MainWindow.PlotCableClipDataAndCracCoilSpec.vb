@@ -335,7 +335,7 @@ Partial Public Class MainWindow
 
                         If (crackObject(i).coilstat) Then
                             crackObject(i).ccSpec = 3
-                            crackObject(i).supTemp = Math.Round(returntempusingUnit1(returntokelvinAbsolute(60.0, 0), UnitModule.tmUnit), 2)
+                            crackObject(i).supTemp = Math.Round(returntempusingUnitAbsolute(returntokelvinAbsolute(60.0, 0), UnitModule.tmUnit), 2)
                             ' The editor controls are overwritten for each matching unit, so they
                             ' end up showing the last one. Index 3 needs the combo box to hold at
                             ' least four items.
@@ -355,7 +355,7 @@ Partial Public Class MainWindow
 
                         If (crackObject(i).coilstat) Then
                             crackObject(i).ccSpec = 3
-                            crackObject(i).supTemp = Math.Round(returntempusingUnit1(returntokelvinAbsolute(60.0, 0), UnitModule.tmUnit), 2)
+                            crackObject(i).supTemp = Math.Round(returntempusingUnitAbsolute(returntokelvinAbsolute(60.0, 0), UnitModule.tmUnit), 2)
                             editCrackCCspec.SelectedIndex = crackObject(i).ccSpec
                             editCrackSupTempInput.Text = crackObject(i).supTemp
                         End If
@@ -373,7 +373,7 @@ Partial Public Class MainWindow
 
                             crackObject(i).ccSpec = 3
 
-                            crackObject(i).supTemp = Math.Round(returntempusingUnit1(returntokelvinAbsolute(60.0, 0), UnitModule.tmUnit), 2)
+                            crackObject(i).supTemp = Math.Round(returntempusingUnitAbsolute(returntokelvinAbsolute(60.0, 0), UnitModule.tmUnit), 2)
 
                             editCrackCCspec.SelectedIndex = crackObject(i).ccSpec
 

@@ -71,7 +71,7 @@ Partial Public Class MainWindow
                         legtext.Text = "Average CRAC Return Temperature (" & minCracUnit.Text & ")"
                         ' The reading passes through the tmUnit conversion so it is compared in
                         ' the same unit as the range boxes and the label.
-                        temppoint = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
+                        temppoint = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
                         ' The upper test must use upperBound, not maxcrack, because maxcrack now holds
                         ' the span. In range gives a fraction from 0 to 1; below gives the
                         ' sentinel -1 and above gives 2.
@@ -89,7 +89,7 @@ Partial Public Class MainWindow
                     Case 1
                         cracLbText.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
-                        temppoint = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
+                        temppoint = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                         If temppoint >= mincrack And temppoint <= upperBound Then
                             clipdata(i) = (temppoint - mincrack) / maxcrack
                         Else

@@ -303,8 +303,8 @@ Partial Public Class MainWindow
             select_min = returnCCapUsingUnit(select_min * 1000, pwUnit)
             toplt_temp = returnCCapUsingUnit(toplt_temp * 1000, pwUnit)
         Else
-            select_min = returntempusingUnit1(returntokelvinAbsolute(select_min, 0), tmUnit)
-            toplt_temp = returntempusingUnit1(returntokelvinAbsolute(toplt_temp, 0), tmUnit)
+            select_min = returntempusingUnitAbsolute(returntokelvinAbsolute(select_min, 0), tmUnit)
+            toplt_temp = returntempusingUnitAbsolute(returntokelvinAbsolute(toplt_temp, 0), tmUnit)
         End If
 
         ' The legend receives the minimum and the real maximum, not the span now held in
@@ -599,8 +599,8 @@ Partial Public Class MainWindow
             select_min = returnCCapUsingUnit(select_min * 1000, cpUnit)
             toplt_temp = returnCCapUsingUnit(toplt_temp * 1000, cpUnit)
         Else
-            select_min = returntempusingUnit1(returntokelvinAbsolute(select_min, 0), tmUnit)
-            toplt_temp = returntempusingUnit1(returntokelvinAbsolute(toplt_temp, 0), tmUnit)
+            select_min = returntempusingUnitAbsolute(returntokelvinAbsolute(select_min, 0), tmUnit)
+            toplt_temp = returntempusingUnitAbsolute(returntokelvinAbsolute(toplt_temp, 0), tmUnit)
         End If
 
         Call putthelabel(select_min, toplt_temp)

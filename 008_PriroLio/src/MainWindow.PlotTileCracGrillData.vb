@@ -334,12 +334,12 @@ Partial Public Class MainWindow
         Select Case j
             Case 0
 
-                mintemp = returntempusingUnit1(returntokelvinAbsolute(mintemp, 0), tmUnit)
-                maxtemp = returntempusingUnit1(returntokelvinAbsolute(maxtemp, 0), tmUnit)
+                mintemp = returntempusingUnitAbsolute(returntokelvinAbsolute(mintemp, 0), tmUnit)
+                maxtemp = returntempusingUnitAbsolute(returntokelvinAbsolute(maxtemp, 0), tmUnit)
             Case 1
 
-                mintemp = returntempusingUnit1(returntokelvinAbsolute(mintemp, 0), tmUnit)
-                maxtemp = returntempusingUnit1(returntokelvinAbsolute(maxtemp, 0), tmUnit)
+                mintemp = returntempusingUnitAbsolute(returntokelvinAbsolute(mintemp, 0), tmUnit)
+                maxtemp = returntempusingUnitAbsolute(returntokelvinAbsolute(maxtemp, 0), tmUnit)
             Case 2
 
 
@@ -474,7 +474,7 @@ Partial Public Class MainWindow
                         cracLbText.Text = "Average CRAC Return Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "Average CRAC Return Temperature (" & minCracUnit.Text & ")"
 
-                        flowdata = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
+                        flowdata = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
                         If flowdata >= mintemp And flowdata <= upperBound Then
                             cdata(i) = (flowdata - mintemp) / (maxtemp)
                         End If
@@ -487,7 +487,7 @@ Partial Public Class MainWindow
                     Case 1
                         cracLbText.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
                         legtext.Text = "CRAC Supply Temperature (" & minCracUnit.Text & ")"
-                        flowdata1 = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
+                        flowdata1 = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                         If flowdata1 >= mintemp And flowdata1 <= upperBound Then
                             cdata(i) = (flowdata1 - mintemp) / (maxtemp)
                         End If

@@ -300,14 +300,14 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
         Next supIdx
 
         ' Capacity is multiplied by 1000 before conversion, and temperatures pass through
-        ' returntokelvinAbsolute with 0 before returntempusingUnit1. This is the same path the per-cell
+        ' returntokelvinAbsolute with 0 before returntempusingUnitAbsolute. This is the same path the per-cell
         ' values take in the local plots.
         If postEntityXDO.SelectedIndex = 2 Then
             global_min = returnCCapUsingUnit(global_min * 1000, cpUnit)
             global_value = returnCCapUsingUnit(global_value * 1000, cpUnit)
         Else
-            global_min = returntempusingUnit1(returntokelvinAbsolute(global_min, 0), tmUnit)
-            global_value = returntempusingUnit1(returntokelvinAbsolute(global_value, 0), tmUnit)
+            global_min = returntempusingUnitAbsolute(returntokelvinAbsolute(global_min, 0), tmUnit)
+            global_value = returntempusingUnitAbsolute(returntokelvinAbsolute(global_value, 0), tmUnit)
         End If
         ' The legend receives the lower limit and the full upper value, not the span used as
         ' divisor.
@@ -466,13 +466,13 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
                                 disXDVtempunit(tmUnit)
                                 ' The limits are typed in the display unit, so each raw reading is
                                 ' converted to tmUnit before it is compared with them.
-                                Dim returntemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(supIdx).XDV.rtTemp(ic), 0), tmUnit)
+                                Dim returntemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(supIdx).XDV.rtTemp(ic), 0), tmUnit)
                                 supCoolArr(ic) = (returntemp - global_min) / global_max
                                 cracLbText.Text = ("XDV Average Return Temperature" & " (" & minXDVunit.Text & ")")
                                 legtext.Text = ("XDV Average Return Temperature" & " (" & minXDVunit.Text & ")")
                             Case 1
                                 disXDVtempunit(tmUnit)
-                                Dim returntemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(supIdx).XDV.spTemp(ic), 0), tmUnit)
+                                Dim returntemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(supIdx).XDV.spTemp(ic), 0), tmUnit)
                                 supCoolArr(ic) = (returntemp - global_min) / global_max
                                 cracLbText.Text = ("XDV Average Supply Temperature" & " (" & minXDVunit.Text & ")")
                                 legtext.Text = ("XDV Average Supply Temperature" & " (" & minXDVunit.Text & ")")
@@ -687,13 +687,13 @@ skip3:              maxValuecompare = supCoolArr(SupCoolobject(supIdx).num)
                                 disXDOtempunit(tmUnit)
                                 ' The reading is converted to the display unit first, because the
                                 ' typed limits are in that unit.
-                                Dim returntemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(supIdx).XDO.rtTemp(ic), 0), tmUnit)
+                                Dim returntemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(supIdx).XDO.rtTemp(ic), 0), tmUnit)
                                 supCoolArr(ic) = (returntemp - global_min) / global_max
                                 cracLbText.Text = ("XDO Average Return Temperature" & " (" & minXDOunit.Text & ")")
                                 legtext.Text = ("XDO Average Return Temperature" & " (" & minXDOunit.Text & ")")
                             Case 1
                                 disXDOtempunit(tmUnit)
-                                Dim returntemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(supIdx).XDO.spTemp(ic), 0), tmUnit)
+                                Dim returntemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(supIdx).XDO.spTemp(ic), 0), tmUnit)
                                 supCoolArr(ic) = (returntemp - global_min) / global_max
                                 cracLbText.Text = ("XDO Average Supply Temperature" & " (" & minXDOunit.Text & ")")
                                 legtext.Text = ("XDO Average Supply Temperature" & " (" & minXDOunit.Text & ")")

@@ -68,9 +68,9 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                             Case 0
                                 DisXDVTempUnit(tmUnit) 'Temperature
                                 ' The stored value passes through returntokelvinAbsolute with code 0 and
-                                ' then returntempusingUnit1 with tmUnit, so the comparison uses
+                                ' then returntempusingUnitAbsolute with tmUnit, so the comparison uses
                                 ' the converted value, not the stored one.
-                                Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
+                                Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
                                 ' Both bounds are inclusive: a value equal to minvalue gives 0 and
                                 ' one equal to minvaluec gives 1. Values outside get the sentinel
                                 ' -1, which the test below turns into a white segment.
@@ -83,7 +83,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                                 legtext.Text = "XDV Average Return Temperature" + " (" + minXDVunit.Text + ")"
                             Case 1
                                 DisXDVTempUnit(tmUnit) 'Temperature
-                                Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
+                                Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
                                 If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                                 If itemp < minvalue Then temp(j) = -1 'Value lesser than minimum
                                 If itemp > minvaluec Then temp(j) = -1 'Value greater than maximum
@@ -253,7 +253,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                         Select Case k 'Select Parameter
                             Case 0
                                 DisXDOTempUnit(tmUnit) 'Temperature
-                                Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDO.rtTemp(j), 0), tmUnit)
+                                Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDO.rtTemp(j), 0), tmUnit)
                                 If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                                 If itemp < minvalue Then temp(j) = -1 'Value lesser than minimum
                                 If itemp > minvaluec Then temp(j) = -1 'Value greater than maximum
@@ -261,7 +261,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                                 legtext.Text = "XDO Average Return Temperature" + " (" + minXDOunit.Text + ")"
                             Case 1
                                 DisXDOTempUnit(tmUnit) 'Temperature
-                                Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDO.spTemp(j), 0), tmUnit)
+                                Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDO.spTemp(j), 0), tmUnit)
                                 If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                                 If itemp < minvalue Then temp(j) = -1 'Value lesser than minimum
                                 If itemp > minvaluec Then temp(j) = -1 'Value greater than maximum
@@ -405,7 +405,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                 For j = 0 To rackObject(i).num - 1
                     Select Case k 'Select Parameter
                         Case 0
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).min_itemp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).min_itemp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             ' Below-range values clamp to 0 and above-range values to 1. They
                             ' share the end colours and cannot be told apart from values exactly
@@ -415,21 +415,21 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                             cracLbText.Text = "Minimum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                             legtext.Text = "Minimum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                         Case 1
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).max_itemp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).max_itemp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             If itemp < minvalue Then temp(j) = 0 'Value lesser than minimum
                             If itemp > minvaluec Then temp(j) = 1 'Value greater than maximum
                             cracLbText.Text = "Maximum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                             legtext.Text = "Maximum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                         Case 2
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).ave_itemp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).ave_itemp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             If itemp < minvalue Then temp(j) = 0 'Value lesser than minimum
                             If itemp > minvaluec Then temp(j) = 1 'Value greater than maximum
                             cracLbText.Text = "Average Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                             legtext.Text = "Average Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                         Case 3
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).outlet_temp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).outlet_temp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             If itemp < minvalue Then temp(j) = 0 'Value lesser than minimum
                             If itemp > minvaluec Then temp(j) = 1 'Value greater than maximum
@@ -503,28 +503,28 @@ Partial Public Class MainWindow : Inherits System.Windows.Forms.Form
                 For j = 0 To rackObject(i).num - 1
                     Select Case k 'Select Parameter
                         Case 0
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).min_itemp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).min_itemp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             If itemp < minvalue Then temp(j) = -1 'Value lesser than minimum
                             If itemp > minvaluec Then temp(j) = -1 'Value greater than maximum
                             cracLbText.Text = "Minimum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                             legtext.Text = "Minimum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                         Case 1
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).max_itemp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).max_itemp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             If itemp < minvalue Then temp(j) = -1 'Value lesser than minimum
                             If itemp > minvaluec Then temp(j) = -1 'Value greater than maximum
                             cracLbText.Text = "Maximum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                             legtext.Text = "Maximum Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                         Case 2
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).ave_itemp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).ave_itemp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             If itemp < minvalue Then temp(j) = -1 'Value lesser than minimum
                             If itemp > minvaluec Then temp(j) = -1 'Value greater than maximum
                             cracLbText.Text = "Average Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                             legtext.Text = "Average Rack Inlet Temperature" + " (" + minRackUnit.Text + ")"
                         Case 3
-                            Dim itemp As Double = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).outlet_temp(j), 0), tmUnit)
+                            Dim itemp As Double = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).outlet_temp(j), 0), tmUnit)
                             If itemp >= minvalue And itemp <= minvaluec Then temp(j) = (itemp - minvalue) / maxvalue 'Value within Range
                             If itemp < minvalue Then temp(j) = -1 'Value lesser than minimum
                             If itemp > minvaluec Then temp(j) = -1 'Value greater than maximum

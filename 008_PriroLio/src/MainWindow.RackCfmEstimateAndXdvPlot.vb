@@ -126,7 +126,7 @@ Partial Public Class MainWindow
                                 ' The stored return temperature goes to kelvin with unit index 0
                                 ' and then into tmUnit, so the range is in the unit shown on the
                                 ' plot.
-                                tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
+                                tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
                             Next
                             ' After an ascending sort the lowest value sits at index 0 and the
                             ' highest at index num. The two lookups below depend on that order.
@@ -179,7 +179,7 @@ Partial Public Class MainWindow
                             ReDim tempxy(SupCoolobject(i).num)
                             For j = 0 To SupCoolobject(i).num - 1
 
-                                tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
+                                tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
                             Next
                             Array.Sort(tempxy)
                             For j = 0 To SupCoolobject(i).num
@@ -297,7 +297,7 @@ Partial Public Class MainWindow
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
-                            tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
+                            tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
                         Next
                         Array.Sort(tempxy)
                         For j = 0 To SupCoolobject(i).num
@@ -319,7 +319,7 @@ Partial Public Class MainWindow
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
-                            tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
+                            tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
                         Next
                         Array.Sort(tempxy)
                         For j = 0 To SupCoolobject(i).num
@@ -410,7 +410,7 @@ Partial Public Class MainWindow
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
-                            tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
+                            tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
                         Next
                         Array.Sort(tempxy)
                         For j = 0 To SupCoolobject(i).num
@@ -431,7 +431,7 @@ Partial Public Class MainWindow
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
-                            tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
+                            tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
                         Next
                         Array.Sort(tempxy)
                         For j = 0 To SupCoolobject(i).num
@@ -516,7 +516,7 @@ Partial Public Class MainWindow
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
-                            tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
+                            tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.rtTemp(j), 0), tmUnit)
                         Next
                         Array.Sort(tempxy)
                         For j = 0 To SupCoolobject(i).num
@@ -537,7 +537,7 @@ Partial Public Class MainWindow
                         ReDim tempxy(SupCoolobject(i).num)
                         For j = 0 To SupCoolobject(i).num - 1
 
-                            tempxy(j) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
+                            tempxy(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(i).XDV.spTemp(j), 0), tmUnit)
                         Next
                         Array.Sort(tempxy)
                         For j = 0 To SupCoolobject(i).num

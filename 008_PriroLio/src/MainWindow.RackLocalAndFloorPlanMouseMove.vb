@@ -63,7 +63,7 @@ Partial Public Class MainWindow
                     ' then picks 22 as the minimum, and lolc(num) gives 25 as the maximum.
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).min_itemp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).min_itemp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -94,7 +94,7 @@ Partial Public Class MainWindow
                 If rackObject(i).flag = True Then
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).max_itemp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).max_itemp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -122,7 +122,7 @@ Partial Public Class MainWindow
                 If rackObject(i).flag = True Then
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).ave_itemp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).ave_itemp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -150,7 +150,7 @@ Partial Public Class MainWindow
                 If rackObject(i).flag = True Then
                     ReDim lolc(rackObject(i).num)
                     For j As Integer = 0 To rackObject(i).num - 1
-                        lolc(j) = returntempusingUnit1(returntokelvinAbsolute(rackObject(i).outlet_temp(j), 0), tmUnit)
+                        lolc(j) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(i).outlet_temp(j), 0), tmUnit)
                     Next
                     Array.Sort(lolc)
 
@@ -255,8 +255,8 @@ Partial Public Class MainWindow
 
             For i As Integer = 0 To crack_count - 1
                 If crackObject(i).flag = True Then
-                    rttemp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
-                    sptemp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
+                    rttemp(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
+                    sptemp(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                     ' With ccSpec 0, the stated heatRejec is converted from heatRejecUnit to watts
                     ' before the cpUnit conversion.
                     If crackObject(i).ccSpec = 0 Then

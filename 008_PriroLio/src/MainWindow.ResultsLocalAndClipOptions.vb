@@ -346,8 +346,8 @@ Partial Public Class MainWindow
 
             For i = 0 To crack_count - 1
                 If crackObject(i).flag Then
-                    itemp(i) = returntempusingUnit1(returntokelvinAbsolute((crackObject(i).rtTemp), 0), tmUnit)
-                    cracsptem(i) = returntempusingUnit1(returntokelvinAbsolute((crackObject(i).spTemp), 0), tmUnit)
+                    itemp(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((crackObject(i).rtTemp), 0), tmUnit)
+                    cracsptem(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((crackObject(i).spTemp), 0), tmUnit)
                     ' With ccSpec 0 the unit's heatRejec is converted with returntoWatt using its
                     ' own heatRejecUnit. Otherwise capacity is mass_rate * cp * (return - supply).
                     ' Both temperatures pass through returntokelvinAbsolute the same way, so they are
@@ -450,8 +450,8 @@ Partial Public Class MainWindow
 
             For i = 0 To crack_count - 1
                 If crackObject(i).flag Then
-                    itemp(i) = returntempusingUnit1(returntokelvinAbsolute((crackObject(i).rtTemp), 0), tmUnit)
-                    cracsptem(i) = returntempusingUnit1(returntokelvinAbsolute((crackObject(i).spTemp), 0), tmUnit)
+                    itemp(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((crackObject(i).rtTemp), 0), tmUnit)
+                    cracsptem(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((crackObject(i).spTemp), 0), tmUnit)
                     If crackObject(i).ccSpec = 0 Then
                         didt(i) = (returnCCapUsingUnit(returntoWatt(crackObject(i).heatRejec, crackObject(i).heatRejecUnit), cpUnit))
                     Else
@@ -567,7 +567,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).min_itemp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).min_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = intakemintemrack
@@ -589,7 +589,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).max_itemp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).max_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = maxexhaustmintemrack
@@ -609,7 +609,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).ave_itemp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).ave_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = interfaceMin
@@ -629,7 +629,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).outlet_temp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).outlet_temp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = minExitTemp
@@ -728,7 +728,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).min_itemp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).min_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = intakemintemrack
@@ -749,7 +749,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).max_itemp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).max_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = maxexhaustmintemrack
@@ -769,7 +769,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).ave_itemp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).ave_itemp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = interfaceMin
@@ -789,7 +789,7 @@ Partial Public Class MainWindow
                 If rackObject(j).flag Then
                     ReDim holder(rackObject(j).num)
                     For i = 0 To rackObject(j).num - 1
-                        holder(i) = returntempusingUnit1(returntokelvinAbsolute((rackObject(j).outlet_temp(i)), 0), tmUnit)
+                        holder(i) = returntempusingUnitAbsolute(returntokelvinAbsolute((rackObject(j).outlet_temp(i)), 0), tmUnit)
                     Next
                     Array.Sort(holder)
                     _tempresult = minExitTemp

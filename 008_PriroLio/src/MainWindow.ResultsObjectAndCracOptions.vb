@@ -502,7 +502,7 @@ Partial Public Class MainWindow
                 ReDim tmp(crack_count)
                 For i = 0 To crack_count - 1
                     If crackObject(i).flag = True Then
-                        tmp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
+                        tmp(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).rtTemp, 0), tmUnit)
                     End If
                 Next i
                 ' After the ascending sort, the first non-zero entry is the minimum and the last
@@ -549,7 +549,7 @@ Partial Public Class MainWindow
                 ReDim tmp(crack_count)
                 For i = 0 To crack_count - 1
                     If crackObject(i).flag = True Then
-                        tmp(i) = returntempusingUnit1(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
+                        tmp(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(crackObject(i).spTemp, 0), tmUnit)
                     End If
                 Next i
                 Array.Sort(tmp)

@@ -35,9 +35,9 @@ Partial Public Class MainWindow
                         For n = 0 To rackObject(jj).num - 1
 
                             ' Each sample goes through returntokelvinAbsolute and then
-                            ' returntempusingUnit1, so the limits come out in tmUnit rather than
+                            ' returntempusingUnitAbsolute, so the limits come out in tmUnit rather than
                             ' in the stored unit.
-                            sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).min_itemp(n), 0), tmUnit)
+                            sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).min_itemp(n), 0), tmUnit)
 
                         Next
 
@@ -107,7 +107,7 @@ Partial Public Class MainWindow
                         ReDim sortpres(rackObject(jj).num)
                         For n = 0 To rackObject(jj).num - 1
 
-                            sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).max_itemp(n), 0), tmUnit)
+                            sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).max_itemp(n), 0), tmUnit)
 
                         Next
 
@@ -160,7 +160,7 @@ Partial Public Class MainWindow
                         ReDim sortpres(rackObject(jj).num)
                         For n = 0 To rackObject(jj).num - 1
 
-                            sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).ave_itemp(n), 0), tmUnit)
+                            sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).ave_itemp(n), 0), tmUnit)
 
                         Next
 
@@ -213,7 +213,7 @@ Partial Public Class MainWindow
                         ReDim sortpres(rackObject(jj).num)
                         For n = 0 To rackObject(jj).num - 1
 
-                            sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).outlet_temp(n), 0), tmUnit)
+                            sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).outlet_temp(n), 0), tmUnit)
 
                         Next
 
@@ -373,7 +373,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).min_itemp(n), 0), tmUnit)
+                        sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).min_itemp(n), 0), tmUnit)
 
                     Next
 
@@ -399,7 +399,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).max_itemp(n), 0), tmUnit)
+                        sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).max_itemp(n), 0), tmUnit)
 
                     Next
 
@@ -425,7 +425,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).ave_itemp(n), 0), tmUnit)
+                        sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).ave_itemp(n), 0), tmUnit)
 
                     Next
 
@@ -451,7 +451,7 @@ Partial Public Class MainWindow
                     ReDim sortpres(rackObject(jj).num)
                     For n = 0 To rackObject(jj).num - 1
 
-                        sortpres(n) = returntempusingUnit1(returntokelvinAbsolute(rackObject(jj).outlet_temp(n), 0), tmUnit)
+                        sortpres(n) = returntempusingUnitAbsolute(returntokelvinAbsolute(rackObject(jj).outlet_temp(n), 0), tmUnit)
 
                     Next
 

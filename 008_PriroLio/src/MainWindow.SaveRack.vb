@@ -171,7 +171,7 @@ Partial Public Class MainWindow
                     Else
                         ' Files up to 2.03 have no expected rise. It defaults to 20.0 in unit 0,
                         ' converted to tmUnit.
-                        rackObject(CntRackTmp).expectrise(x) = returntempusingUnit1(returntokelvinAbsolute(20.0, 0), tmUnit)
+                        rackObject(CntRackTmp).expectrise(x) = returntempusingUnitAbsolute(returntokelvinAbsolute(20.0, 0), tmUnit)
                         rackObject(CntRackTmp).expectriseunit(x) = tmUnit
                     End If
                 End If

@@ -414,7 +414,7 @@ Partial Public Class MainWindow
                         Rack(objunit).expectrise(iIndexNo) = Convert.ToDouble(mystreamreader.ReadLine(), NumberFormat)
                         Rack(objunit).expectriseunit(iIndexNo) = mystreamreader.ReadLine()
                     Else
-                        Rack(objunit).expectrise(iIndexNo) = returntempusingUnit1(returntokelvinAbsolute(20, 0), UnitModule.tmUnit)
+                        Rack(objunit).expectrise(iIndexNo) = returntempusingUnitAbsolute(returntokelvinAbsolute(20, 0), UnitModule.tmUnit)
                         Rack(objunit).expectriseunit(iIndexNo) = UnitModule.tmUnit
 
                     End If

@@ -130,8 +130,8 @@ Partial Public Class MainWindow
                 g = DesignSurface1.SelectedObject
                 DesignSurface1.SelectedObject = Nothing
                 ' This is the same pattern as the temperature drop, with a default of 55 in unit
-                ' index 0. It goes through the returntokelvinAbsolute and returntempusingUnit1 variants.
-                editSupSupTemp.Text = returntempusingUnit1(returntokelvinAbsolute(55, 0), tmUnit)
+                ' index 0. It goes through the returntokelvinAbsolute and returntempusingUnitAbsolute variants.
+                editSupSupTemp.Text = returntempusingUnitAbsolute(returntokelvinAbsolute(55, 0), tmUnit)
                 editSupSupTempUnit.SelectedIndex = tmUnit
                 DesignSurface1.SelectedObject = g
                 If Not DesignSurface1.SelectedObject Is Nothing Then

@@ -79,7 +79,7 @@ Partial Public Class MainWindow
     ''' Inverse of returntokelvinAbsolute, rounded to 3 places, so 373.15 with id 0 gives 212. With no As
     ''' clause the result is an Object, and an id outside 0 to 3 returns Nothing.
     ''' </summary>
-    Public Function returntempusingUnit1(ByVal temp As Double, ByVal id As Integer)
+    Public Function returntempusingUnitAbsolute(ByVal temp As Double, ByVal id As Integer)
         Select Case id
             Case 0
                 'kelvin to fahrenheit
@@ -94,7 +94,7 @@ Partial Public Class MainWindow
         End Select
     End Function
     ''' <summary>
-    ''' Difference version of returntempusingUnit1 with no offsets, so 5 K with id 0 gives 9. It has
+    ''' Difference version of returntempusingUnitAbsolute with no offsets, so 5 K with id 0 gives 9. It has
     ''' the same Object result and returns Nothing for other ids.
     ''' </summary>
     Public Function returntempusingUnit(ByVal temp As Double, ByVal id As Integer)

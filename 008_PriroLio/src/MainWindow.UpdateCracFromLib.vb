@@ -263,17 +263,17 @@ Partial Public Class MainWindow
                 editCrackSupTempInput.Text = Convert.ToDouble(textRead.ReadLine(), frm) 'supply temp
                 editCrackSupTempUnit.SelectedIndex = CInt(textRead.ReadLine()) 'supply temp unit
 
-                ' Absolute temperatures use the returntokelvinAbsolute/returntempusingUnit1 pair, while
+                ' Absolute temperatures use the returntokelvinAbsolute/returntempusingUnitAbsolute pair, while
                 ' temperature drops use returntoKelvin/returntempusingUnit. Keep each value on its
                 ' own pair.
-                editCrackSupTempInput.Text = returntempusingUnit1(returntokelvinAbsolute(CDbl(editCrackSupTempInput.Text), editCrackSupTempUnit.SelectedIndex), tmUnit)
+                editCrackSupTempInput.Text = returntempusingUnitAbsolute(returntokelvinAbsolute(CDbl(editCrackSupTempInput.Text), editCrackSupTempUnit.SelectedIndex), tmUnit)
                 editCrackSupTempUnit.SelectedIndex = tmUnit
 
 
                 editthermotemp.Text = Convert.ToDouble(textRead.ReadLine(), frm) 'Temp return
                 editthermotempUnit.SelectedIndex = CInt(textRead.ReadLine()) 'Temp return Units
 
-                editthermotemp.Text = returntempusingUnit1(returntokelvinAbsolute(CDbl(editthermotemp.Text), editthermotempUnit.SelectedIndex), tmUnit)
+                editthermotemp.Text = returntempusingUnitAbsolute(returntokelvinAbsolute(CDbl(editthermotemp.Text), editthermotempUnit.SelectedIndex), tmUnit)
                 editthermotempUnit.SelectedIndex = tmUnit
 
 
@@ -335,11 +335,11 @@ Partial Public Class MainWindow
                 ' For method 0 it is heat capacity and stays as read.
                 For i3 = 0 To CracSpeciModule.num - 1
 
-                    CracSpeciModule.data3(i3) = returntempusingUnit1(returntokelvinAbsolute(CracSpeciModule.data3(i3), tempu), tmUnit)
+                    CracSpeciModule.data3(i3) = returntempusingUnitAbsolute(returntokelvinAbsolute(CracSpeciModule.data3(i3), tempu), tmUnit)
                     CracSpeciModule.data5(i3) = returntempusingUnit(returntoKelvin(CracSpeciModule.data5(i3), dropu), tmUnit)
 
                     If (CracSpeciModule.method = 1) Then
-                        data2(i3) = returntempusingUnit1(returntokelvinAbsolute(data2(i3), tempu), tmUnit)
+                        data2(i3) = returntempusingUnitAbsolute(returntokelvinAbsolute(data2(i3), tempu), tmUnit)
                     End If
 
                     If (CracSpeciModule.method = 2) Then
@@ -381,7 +381,7 @@ Partial Public Class MainWindow
                     ' data1 is taken as being in unit index 0 whatever retu the file gave. It is
                     ' then shown in retu, which is tmUnit once there are points, and rounded to 3
                     ' decimals.
-                    crackObject(Crac_id).pCurve.data1(j1) = Math.Round(returntempusingUnit1(returntokelvinAbsolute(data1(j1), 0), retu), 3)
+                    crackObject(Crac_id).pCurve.data1(j1) = Math.Round(returntempusingUnitAbsolute(returntokelvinAbsolute(data1(j1), 0), retu), 3)
                     crackObject(Crac_id).pCurve.data2(j1) = data2(j1)
                     crackObject(Crac_id).pCurve.data3(j1) = CracSpeciModule.data3(j1)
                     crackObject(Crac_id).pCurve.data4(j1) = CracSpeciModule.data4(j1)

@@ -41,7 +41,7 @@ Partial Public Class MainWindow
                             ReDim b(SupCoolobject(c).num)
 
                             For i = 0 To SupCoolobject(c).num - 1
-                                b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
+                                b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
                             Next
                             Array.Sort(b)
 
@@ -104,7 +104,7 @@ Partial Public Class MainWindow
                             ReDim b(SupCoolobject(c).num)
 
                             For i = 0 To SupCoolobject(c).num - 1
-                                b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
+                                b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
                             Next
                             Array.Sort(b)
 
@@ -239,7 +239,7 @@ Partial Public Class MainWindow
                     If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
-                            b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
+                            b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
                         Next
                         Array.Sort(b)
 
@@ -269,7 +269,7 @@ Partial Public Class MainWindow
                     If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
-                            b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
+                            b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
                         Next
                         Array.Sort(b)
 
@@ -373,7 +373,7 @@ Partial Public Class MainWindow
                     If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
-                            b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
+                            b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
                         Next
                         Array.Sort(b)
 
@@ -402,7 +402,7 @@ Partial Public Class MainWindow
                     If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
-                            b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
+                            b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
                         Next
                         Array.Sort(b)
 
@@ -501,7 +501,7 @@ Partial Public Class MainWindow
                     If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
-                            b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
+                            b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.rtTemp(i), 0), tmUnit)
                         Next
                         Array.Sort(b)
 
@@ -530,7 +530,7 @@ Partial Public Class MainWindow
                     If SupCoolobject(c).make = SupCoolList.XDO Then
                         ReDim b(SupCoolobject(c).num)
                         For i = 0 To SupCoolobject(c).num - 1
-                            b(i) = returntempusingUnit1(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
+                            b(i) = returntempusingUnitAbsolute(returntokelvinAbsolute(SupCoolobject(c).XDO.spTemp(i), 0), tmUnit)
                         Next
                         Array.Sort(b)
 

@@ -46,7 +46,7 @@ Partial Public Class RackBuilderForm
     ''' for index 0 and 26.85 for index 2. Any other index returns 0 because converted keeps its
     ''' default.
     ''' </summary>
-    Public Function returntempusingUnit1(ByVal temp As Double, ByVal id As Integer) As Double
+    Public Function returntempusingUnitAbsolute(ByVal temp As Double, ByVal id As Integer) As Double
         Dim converted As Double
         Select Case id
             Case 0  'degF
