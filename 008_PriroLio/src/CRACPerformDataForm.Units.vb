@@ -318,7 +318,7 @@ Partial Public Class CRACPerformDataForm
     ''' unit variables, so the unit assignments after the loop must stay after it. Moving them
     ''' earlier would convert from the target unit to itself.
     ''' </summary>
-    Public Sub SetPcurveforCRAC1()
+    Public Sub SetPcurveforCracSpeci()
         ' tstat must be converted before tstatu is replaced.
         tstat = returnTempusingUnitAbsolute(returntokelvinAbsolute(tstat, tstatu), UnitModule.tmUnit)
         tstatu = UnitModule.tmUnit

@@ -88,9 +88,9 @@ Partial Public Class MainWindow
                     CracSpeciModule.tdu(i) = crackObject(Crac_id).pCurve.tdu(i)
                 End If
             Next
-            ' With num = 0 the loop copies nothing, and SetPcurveforCRAC1 fills the curve instead.
+            ' With num = 0 the loop copies nothing, and SetPcurveforCracSpeci fills the curve instead.
             If CracSpeciModule.num = 0 Then
-                SetPcurveforCRAC1()
+                SetPcurveforCracSpeci()
             End If
             ' The library name and type are taken from the unit only when libperform is set;
             ' otherwise the editor is told the curve is "New".

@@ -321,7 +321,7 @@ Partial Public Class MainWindow
         LoadCurve.heatu = cpUnit
     End Sub
 
-    Public Sub SetPcurveforCRAC1()
+    Public Sub SetPcurveforCracSpeci()
         'pcurve initializations
         CracSpeciModule.flowRate = returnFlowUsingUnit(returnFlowtoSi(CracSpeciModule.flowRate, CracSpeciModule.flowRateUnit), frUnit)
         CracSpeciModule.flowRateUnit = frUnit
