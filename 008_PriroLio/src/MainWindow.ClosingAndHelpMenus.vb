@@ -218,8 +218,8 @@ Partial Public Class MainWindow
     End Sub
 
     Private Sub Contact_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Contact.Click
-        Dim form23 As New ContactInfoForm
-        form23.ShowDialog()
+        Dim contactform As New ContactInfoForm
+        contactform.ShowDialog()
     End Sub
     Private Sub about_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles about.Click
         Dim formabout As New AboutForm

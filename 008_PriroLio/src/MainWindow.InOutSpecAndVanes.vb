@@ -20,7 +20,7 @@ Partial Public Class MainWindow
         If DesignSurface1.SelectedObject Is Nothing Then
             Exit Sub
         Else
-            Using zz As New CracRSDimXZForm, xyform As New CracRSDimXYForm, yzform As New CracRSDimYZForm, tfform As New TFCrackRSDimForm
+            Using xzform As New CracRSDimXZForm, xyform As New CracRSDimXYForm, yzform As New CracRSDimYZForm, tfform As New TFCrackRSDimForm
             CracInletSpeciModule.crx = crackObject(Crac_id).XPos
             CracInletSpeciModule.cry = crackObject(Crac_id).YPos
             'set in/out flow cross- section based on flow direction
@@ -106,7 +106,7 @@ Partial Public Class MainWindow
             ' checkinoutdiff reports a change; if it reports none, nothing is applied. With
             ' dis_mode1 = 1 the values are applied without asking.
             If crackObject(Crac_id).FlowType = 0 Then 'cplate
-                If zz.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                If xzform.ShowDialog() = Windows.Forms.DialogResult.OK Then
                     If dis_mode1 = 0 Then 'create new model
                         If dis_mode2 = 0 Then 'new model
                             specinout()
