@@ -9,7 +9,7 @@ Partial Public Class MainWindow
 	''' next line whose text before the first underscore is Baffle, or at CABLE. Named blocks are
 	''' validated and saved; unnamed ones are skipped.
 	''' </summary>
-	Public Sub ReadBaffle11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+	Public Sub ReadBaffleByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim buff_counter As Integer
 		Dim sLine As String = ""
         Dim baffle_col As Boolean = False
@@ -298,7 +298,7 @@ Partial Public Class MainWindow
 	''' underscore is Cable. Caption numbers need not be consecutive, but a detail line starting
 	''' with Cable_ would also end the block.
 	''' </summary>
-	Public Sub ReadCable11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+	Public Sub ReadCableByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
 		Dim cable_counter As Integer
 		Dim sLine As String = ""
         Dim cable_col As Boolean = False
@@ -542,10 +542,10 @@ Partial Public Class MainWindow
 	End Sub
 
 	''' <summary>
-	''' Same scheme as ReadCable11, matching TileRow before the first underscore instead of an exact
+	''' Same scheme as ReadCableByPrefix, matching TileRow before the first underscore instead of an exact
 	''' numbered caption.
 	''' </summary>
-	Public Sub ReadTile11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+	Public Sub ReadTileByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim tile_counter As Integer
         Dim sLine As String = ""
         Dim tile_col As Boolean = False
@@ -808,7 +808,7 @@ Partial Public Class MainWindow
     ''' Same as ReadGrill, but a caption is any line longer than 6 characters whose text before the
     ''' first underscore is Grill.
     ''' </summary>
-    Public Sub ReadGrill11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+    Public Sub ReadGrillByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim i As Integer
         Dim sLine As String = ""
         Dim gril_col As Boolean = False

@@ -104,7 +104,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadCRAC11(rtbTemp, ver_num)
+                ReadCRACByPrefix(rtbTemp, ver_num)
                 errmsgs = ""
 
                 If dtcheadtag = "RACK" Then
@@ -120,7 +120,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadRack11(rtbTemp, ver_num)
+                ReadRackByPrefix(rtbTemp, ver_num)
                 errmsgs = ""
 
                 If dtcheadtag = "TILE" Then
@@ -136,7 +136,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadTile11(rtbTemp, ver_num)
+                ReadTileByPrefix(rtbTemp, ver_num)
 
                 errmsgs = ""
 
@@ -153,7 +153,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadBlock11(rtbTemp, ver_num)
+                ReadBlockByPrefix(rtbTemp, ver_num)
                 errmsgs = ""
 
                 If dtcheadtag = "BAFFLE" Then
@@ -169,7 +169,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadBaffle11(rtbTemp, ver_num)
+                ReadBaffleByPrefix(rtbTemp, ver_num)
                 errmsgs = ""
 
                 If dtcheadtag = "CABLE" Then
@@ -185,7 +185,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadCable11(rtbTemp, ver_num)
+                ReadCableByPrefix(rtbTemp, ver_num)
                 errmsgs = ""
 
                 If dtcheadtag = "GRILL" Then
@@ -201,7 +201,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadGrill11(rtbTemp, ver_num)
+                ReadGrillByPrefix(rtbTemp, ver_num)
                 errmsgs = ""
 
                 If dtcheadtag = "Supplemental Cooling" Then
@@ -217,7 +217,7 @@ Partial Public Class MainWindow
                         errmsgs = errmsgs & " | " & dtcheadtag
                     Loop
                 End If
-                ReadSupCool11(rtbTemp, ver_num)
+                ReadSupCoolByPrefix(rtbTemp, ver_num)
                 errmsgs = ""
 
                 If dtcheadtag = "Density Specifications" Then

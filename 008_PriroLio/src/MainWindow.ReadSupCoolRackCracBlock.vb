@@ -30,7 +30,7 @@ Partial Public Class MainWindow
     ''' runs until a blank line, a header or the "Density Specifications" line. Valid records are
     ''' stored in order, and the stored total replaces SupCool_count.
     ''' </summary>
-    Public Sub ReadSupCool11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+    Public Sub ReadSupCoolByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim iCount As Integer
         Dim sLine As String = ""
         Dim isSupcoolValid As Boolean = False
@@ -276,12 +276,12 @@ Partial Public Class MainWindow
         End Try
     End Sub
 #End Region
-#Region "Ver 1.10 READ FILE RACK11"
+#Region "Ver 1.10 READ FILE RACK BY PREFIX"
     ''' <summary>
     ''' Same section layout as ReadRack, but a header is any line whose text before the first
     ''' underscore is "RackRow". Its number need not follow in sequence.
     ''' </summary>
-    Public Sub ReadRack11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+    Public Sub ReadRackByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim iCount As Integer
         Dim sLine As String = ""
         Dim isRackValid As Boolean = False
@@ -500,12 +500,12 @@ Partial Public Class MainWindow
         End Try
     End Sub
 #End Region
-#Region "Ver 1.10 READ FILE CRAC11"
+#Region "Ver 1.10 READ FILE CRAC BY PREFIX"
     ''' <summary>
     ''' Same layout as ReadCRAC, but a header is any line whose text before the first underscore is
     ''' "CRAC".
     ''' </summary>
-    Public Sub ReadCRAC11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+    Public Sub ReadCRACByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim iCount As Integer
         Dim sLine As String = ""
         Dim isCRACValid As Boolean = False
@@ -715,12 +715,12 @@ Partial Public Class MainWindow
         End Try
     End Sub
 #End Region
-#Region "Ver 1.14 READ FILE BLOCK11"
+#Region "Ver 1.14 READ FILE BLOCK BY PREFIX"
     ''' <summary>
     ''' Same layout as ReadBlock, but a header is any line whose text before the first underscore is
     ''' "Block".
     ''' </summary>
-    Public Sub ReadBlock11(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
+    Public Sub ReadBlockByPrefix(ByVal rtbTemp As System.Windows.Forms.RichTextBox, ByVal ver_num As Double)
         Dim iCount As Integer
         Dim sLine As String = ""
         Dim isBlockValid As Boolean = False
