@@ -238,7 +238,7 @@ Partial Public Class MainWindow
 #Region "generating parametric folders for Analyzer 11.0"
     ''' <summary>
     ''' Same sort as GenrateParaFolders, but it reads from Selectedpath and filters with
-    ''' checkName11. It also moves coolsimpara.log and list_of_files.txt up to the study folder.
+    ''' checkNameParametricOut. It also moves coolsimpara.log and list_of_files.txt up to the study folder.
     ''' </summary>
     Private Function GenrateParaFoldersForManualRPTView(ByVal Selectedpath As String) As Integer
         Dim i As Integer = 0
@@ -263,7 +263,7 @@ Partial Public Class MainWindow
                         Dim textToCheck As String
                         textToCheck = fi.Name
                         Dim num_file As Integer
-                        num_file = checkName11(textToCheck)
+                        num_file = checkNameParametricOut(textToCheck)
                         If (num_file = 0) Then
 
                             Dim datastr As String

@@ -59,7 +59,7 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Same test as checkName, but for parametric.out alone.
     ''' </summary>
-    Function checkName11(ByVal name As String) As Integer
+    Function checkNameParametricOut(ByVal name As String) As Integer
         If name.ToLower = "parametric.out" Then
             Return 1
         Else
