@@ -114,7 +114,7 @@ Partial Public Class MainWindow
     Private Sub editRackChatDepthUnit_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles editRackChatDepthUnit.SelectedIndexChanged
         If Not DesignSurface1.SelectedObject Is Nothing Then
             ' Captured before Items.Clear, which loses the selection.
-            Dim zz As Integer = editRackChatDepth.SelectedIndex
+            Dim savedDepthIndex As Integer = editRackChatDepth.SelectedIndex
             If editRackModel.SelectedIndex = 0 Then
                 ' Each list holds the same depths in a different unit. Index 2 entries are index 4
                 ' divided by 1000, index 3 are divided by 10, and index 1 is about twelve times
@@ -187,7 +187,7 @@ Partial Public Class MainWindow
             DesignSurface1.SelectedObject = Nothing
             ' The old position is valid only because every unit's list for the same model has the
             ' same length: six entries for model 0, one otherwise.
-            editRackChatDepth.SelectedIndex = zz
+            editRackChatDepth.SelectedIndex = savedDepthIndex
             DesignSurface1.SelectedObject = tempGraphicObject
         End If
     End Sub

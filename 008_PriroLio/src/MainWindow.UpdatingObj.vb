@@ -1949,14 +1949,14 @@ Partial Public Class MainWindow
                     End If
 
                     Dim xs As Double
-                    Dim zz As Double
+                    Dim ys As Double
                     xs = SupCoolobject(SupCool_id).SupCoolGraphicobject.Width
 
-                    zz = SupCoolobject(SupCool_id).SupCoolGraphicobject.Height
+                    ys = SupCoolobject(SupCool_id).SupCoolGraphicobject.Height
                     vm = SupCoolobject(SupCool_id).num
                     Dim x_obj1 As RectangleGraphic
                     ' The test rectangle sits at the new start with the current graphic size.
-                    x_obj1 = New RectangleGraphic(spnewx, spnewy, xs, zz)
+                    x_obj1 = New RectangleGraphic(spnewx, spnewy, xs, ys)
                     x_obj1.LineWidth = line_width / 5
                     x_obj1.LineColor = System.Drawing.Color.Black
 
@@ -2104,9 +2104,9 @@ Partial Public Class MainWindow
                             Next
 
                             xs = SupCoolobject(SupCool_id).SupCoolGraphicobject.Width
-                            zz = SupCoolobject(SupCool_id).SupCoolGraphicobject.Height
+                            ys = SupCoolobject(SupCool_id).SupCoolGraphicobject.Height
 
-                            x_obj1 = New RectangleGraphic(spnewx, spnewy, xs, zz)
+                            x_obj1 = New RectangleGraphic(spnewx, spnewy, xs, ys)
                             x_obj1.LineColor = System.Drawing.Color.Black
                             x_obj1.LineWidth = line_width / 5
                         End If
