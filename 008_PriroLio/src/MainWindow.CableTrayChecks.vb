@@ -40,7 +40,7 @@ Partial Public Class MainWindow
         ' throws InvalidCastException.
         cur_rack = CInt(rack_id)
         Dim n As Integer
-        Dim ff As Boolean = False
+        Dim anyBlocked As Boolean = False
         Dim ii As Integer
         Dim xt1, xt2, yt1, yt2 As Double
         ii = 0
@@ -134,7 +134,7 @@ Partial Public Class MainWindow
                         End If
                         If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                             rackObject(cur_rack).cable.ctray(ii) = True
-                            ff = True
+                            anyBlocked = True
                         Else
                             rackObject(cur_rack).cable.ctray(ii) = False
                         End If
@@ -165,7 +165,7 @@ Partial Public Class MainWindow
                                 End If
                                 If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                     rackObject(cur_rack).cable.ctray(ii) = True
-                                    ff = True
+                                    anyBlocked = True
                                 Else
                                     rackObject(cur_rack).cable.ctray(ii) = False
                                 End If
@@ -186,7 +186,7 @@ Partial Public Class MainWindow
                                 xlength = xStart + (2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit))
                                 If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                     rackObject(cur_rack).cable.ctray(ii) = True
-                                    ff = True
+                                    anyBlocked = True
                                 Else
                                     rackObject(cur_rack).cable.ctray(ii) = False
                                 End If
@@ -212,7 +212,7 @@ Partial Public Class MainWindow
                             xlength = xStart + returntofeetindex(blockObject(i).poly.reg.length, blockObject(i).poly.reg.lUnit)
                             If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, zEnd)) Then
                                 rackObject(cur_rack).cable.ctray(ii) = True
-                                ff = True
+                                anyBlocked = True
                             Else
                                 rackObject(cur_rack).cable.ctray(ii) = False
                             End If
@@ -232,7 +232,7 @@ Partial Public Class MainWindow
             End If
         Next
         ' True if at least one cutout of this rack is covered by this block.
-        If ff = True Then
+        If anyBlocked = True Then
             checkforrackcabletray = True
         Else : checkforrackcabletray = False
         End If
@@ -247,7 +247,7 @@ Partial Public Class MainWindow
     Public Function checkforcablecabletray(ByVal cable_id As Object, ByVal block_id As Object)
         Dim cur_cable As Integer
         cur_cable = CInt(cable_id)
-        Dim ff As Boolean = False
+        Dim anyBlocked As Boolean = False
         Dim ii As Integer
         ii = 0
         Dim svx, svz, evx, evz As Double
@@ -278,7 +278,7 @@ Partial Public Class MainWindow
                     End If
                     If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                         cableObject(cur_cable).ctray = True
-                        ff = True
+                        anyBlocked = True
                     Else
                         cableObject(cur_cable).ctray = False
                     End If
@@ -310,7 +310,7 @@ Partial Public Class MainWindow
                             End If
                             If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                 cableObject(cur_cable).ctray = True
-                                ff = True
+                                anyBlocked = True
                             Else
                                 cableObject(cur_cable).ctray = False
                             End If
@@ -328,7 +328,7 @@ Partial Public Class MainWindow
                             xlength = xStart + (2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit))
                             If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                 cableObject(cur_cable).ctray = True
-                                ff = True
+                                anyBlocked = True
                             Else
                                 cableObject(cur_cable).ctray = False
                             End If
@@ -353,7 +353,7 @@ Partial Public Class MainWindow
                         xlength = xStart + returntofeetindex(blockObject(i).poly.reg.length, blockObject(i).poly.reg.lUnit)
                         If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, zEnd)) Then
                             cableObject(cur_cable).ctray = True
-                            ff = True
+                            anyBlocked = True
                         Else
                             cableObject(cur_cable).ctray = False
                         End If
@@ -362,7 +362,7 @@ Partial Public Class MainWindow
             End If
         End If
         ' True when this block covers the opening.
-        If ff = True Then
+        If anyBlocked = True Then
             checkforcablecabletray = True
         Else : checkforcablecabletray = False
         End If
@@ -382,7 +382,7 @@ Partial Public Class MainWindow
         Dim cur_rack As Integer
         Dim cur_cable As Integer
         Dim n As Integer
-        Dim ff As Boolean = False
+        Dim anyBlocked As Boolean = False
         Dim ii As Integer
         Dim xt1, xt2, yt1, yt2 As Double
         ii = 0
@@ -451,7 +451,7 @@ Partial Public Class MainWindow
                         End If
                     End If
                     Dim i As Integer
-                    ' ff latches: once any block covers any opening it stays True for the rest of
+                    ' anyBlocked latches: once any block covers any opening it stays True for the rest of
                     ' the method.
                     For i = 0 To block_count - 1
                         If blockObject(i).flag = True Then
@@ -471,7 +471,7 @@ Partial Public Class MainWindow
                                     End If
                                     If fg = 0 And (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                         rackObject(cur_rack).cable.ctray(ii) = True
-                                        ff = True
+                                        anyBlocked = True
                                     End If
                                 End If
                             End If
@@ -495,7 +495,7 @@ Partial Public Class MainWindow
                                             End If
                                             If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                                 rackObject(cur_rack).cable.ctray(ii) = True
-                                                ff = True
+                                                anyBlocked = True
                                             End If
                                         End If
                                     Else
@@ -510,7 +510,7 @@ Partial Public Class MainWindow
                                             xlength = xStart + (2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit))
                                             If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, yWidth)) Then
                                                 rackObject(cur_rack).cable.ctray(ii) = True
-                                                ff = True
+                                                anyBlocked = True
                                             End If
                                         End If
                                     End If
@@ -530,7 +530,7 @@ Partial Public Class MainWindow
                                         xlength = xStart + returntofeetindex(blockObject(i).poly.reg.length, blockObject(i).poly.reg.lUnit)
                                         If (newycheckIntersect(xt1, xt2, xStart, xlength)) And (newycheckIntersect(yt1, yt2, zStart, zEnd)) Then
                                             rackObject(cur_rack).cable.ctray(ii) = True
-                                            ff = True
+                                            anyBlocked = True
                                         End If
                                     End If
                                 End If
@@ -573,7 +573,7 @@ Partial Public Class MainWindow
                                 End If
                                 If fg = 0 And (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                     cableObject(cur_cable).ctray = True
-                                    ff = True
+                                    anyBlocked = True
                                 End If
                             End If
                         End If
@@ -597,7 +597,7 @@ Partial Public Class MainWindow
                                         End If
                                         If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                             cableObject(cur_cable).ctray = True
-                                            ff = True
+                                            anyBlocked = True
                                         End If
                                     End If
 
@@ -613,7 +613,7 @@ Partial Public Class MainWindow
                                         xlength = xStart + (2 * returntofeetindex(blockObject(i).cyl.Rad, blockObject(i).cyl.rUnit))
                                         If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, yWidth)) Then
                                             cableObject(cur_cable).ctray = True
-                                            ff = True
+                                            anyBlocked = True
                                         End If
                                     End If
 
@@ -634,7 +634,7 @@ Partial Public Class MainWindow
                                     xlength = xStart + returntofeetindex(blockObject(i).poly.reg.length, blockObject(i).poly.reg.lUnit)
                                     If (newycheckIntersect(svx, evx, xStart, xlength)) And (newycheckIntersect(svz, evz, zStart, zEnd)) Then
                                         cableObject(cur_cable).ctray = True
-                                        ff = True
+                                        anyBlocked = True
                                     End If
                                 End If
                             End If
@@ -645,7 +645,7 @@ Partial Public Class MainWindow
         Next
         ' One summary message covers every blocked opening. The method itself only sets the ctray
         ' flags and shows this message.
-        If ff = True Then
+        If anyBlocked = True Then
             Dim var As String
             ' Same characters as the built-in vbCrLf, which this local name hides inside the
             ' method.
