@@ -353,7 +353,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Private Sub addVert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles addVert.Click
 
-        Dim vv As Integer = irregList.Items.Count
+        Dim vertCount As Integer = irregList.Items.Count
 
 
         Dim i As Integer
@@ -365,7 +365,7 @@ Partial Public Class MainWindow
         Dim xou(), you(), zou() As Integer
         Dim xb, yb As Double
         ' The list may hold at most 25 entries. At 25 the add is refused before anything changes.
-        If vv > 24 Then
+        If vertCount > 24 Then
             MsgBox("Maximum Number of vertices can not exceed 25", MsgBoxStyle.Information, "CoolSim")
             Exit Sub
         End If
@@ -379,17 +379,17 @@ Partial Public Class MainWindow
         ixo = 0
 
 
-        ReDim xo(vv - 1)
-        ReDim yo(vv - 1)
-        ReDim zo(vv - 1)
-        ReDim xou(vv - 1)
-        ReDim you(vv - 1)
-        ReDim zou(vv - 1)
+        ReDim xo(vertCount - 1)
+        ReDim yo(vertCount - 1)
+        ReDim zo(vertCount - 1)
+        ReDim xou(vertCount - 1)
+        ReDim you(vertCount - 1)
+        ReDim zou(vertCount - 1)
 
 
         ' This assumes vert holds at least as many entries as irregList lists, since the list
         ' count sizes this copy.
-        For j2 = 0 To vv - 1
+        For j2 = 0 To vertCount - 1
             xo(j2) = Me.blockObject(Block_id).poly.irreg.vert(j2).x
             yo(j2) = Me.blockObject(Block_id).poly.irreg.vert(j2).y
             zo(j2) = Me.blockObject(Block_id).poly.irreg.vert(j2).z
@@ -399,12 +399,12 @@ Partial Public Class MainWindow
         Next j2
 
 
-        vv += 1
+        vertCount += 1
         ' ReDim without Preserve clears the array, which is why every vertex was copied out first.
-        ReDim Me.blockObject(Block_id).poly.irreg.vert(vv - 1)
+        ReDim Me.blockObject(Block_id).poly.irreg.vert(vertCount - 1)
 
 
-        For j2 = 0 To vv - 1
+        For j2 = 0 To vertCount - 1
             ' Slot i + 1 is left empty for the new vertex, and every other slot takes the next
             ' saved vertex in order. For 4 vertices and i = 1, slots 0, 1, 3 and 4 get old
             ' vertices 0, 1, 2 and 3.
@@ -432,7 +432,7 @@ Partial Public Class MainWindow
             Me.blockObject(Block_id).poly.irreg.vert(i + 1).xunit = Me.blockObject(Block_id).poly.irreg.vert(i).xunit
             Me.blockObject(Block_id).poly.irreg.vert(i + 1).yunit = Me.blockObject(Block_id).poly.irreg.vert(i).yunit
             Me.blockObject(Block_id).poly.irreg.vert(i + 1).zunit = Me.blockObject(Block_id).poly.irreg.vert(i).zunit
-            blockObject(Block_id).poly.irreg.num = vv
+            blockObject(Block_id).poly.irreg.num = vertCount
 
 
         Else
@@ -443,11 +443,11 @@ Partial Public Class MainWindow
             Me.blockObject(Block_id).poly.irreg.vert(i + 1).xunit = Me.blockObject(Block_id).poly.irreg.vert(i).xunit
             Me.blockObject(Block_id).poly.irreg.vert(i + 1).yunit = Me.blockObject(Block_id).poly.irreg.vert(i).yunit
             Me.blockObject(Block_id).poly.irreg.vert(i + 1).zunit = Me.blockObject(Block_id).poly.irreg.vert(i).zunit
-            blockObject(Block_id).poly.irreg.num = vv
+            blockObject(Block_id).poly.irreg.num = vertCount
         End If
         ' List entries are only sequential labels, so the new label goes at the end even though
         ' the data is inserted at i + 1.
-        vert = "Vertex-" & vv.ToString
+        vert = "Vertex-" & vertCount.ToString
 
         irregList.Items.Add(vert)
 
@@ -467,7 +467,7 @@ Partial Public Class MainWindow
     Private Sub removeVert_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles removeVert.Click
 
 
-        Dim vv As Integer = irregList.Items.Count
+        Dim vertCount As Integer = irregList.Items.Count
         Dim x As Integer
 
         Dim ixo, j2 As Integer
@@ -475,17 +475,17 @@ Partial Public Class MainWindow
         Dim xou(), you(), zou() As Integer
         If Not DesignSurface1.SelectedObject Is Nothing Then
             ' At 3 vertices the removal is refused, so a polygon never drops below three.
-            If vv > 3 Then
+            If vertCount > 3 Then
 
                 ixo = 0
                 j2 = irregList.SelectedIndex
 
-                ReDim xo(vv)
-                ReDim yo(vv)
-                ReDim zo(vv)
-                ReDim xou(vv)
-                ReDim you(vv)
-                ReDim zou(vv)
+                ReDim xo(vertCount)
+                ReDim yo(vertCount)
+                ReDim zo(vertCount)
+                ReDim xou(vertCount)
+                ReDim you(vertCount)
+                ReDim zou(vertCount)
 
 
                 ' The loop is bounded by poly.irreg.num, not by the list count, so the two must
