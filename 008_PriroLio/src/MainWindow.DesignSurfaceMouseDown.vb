@@ -165,13 +165,13 @@ Try
                         DesignSurface1.SelectedObject = Nothing
                         editPanel.Visible = False
                         ' The SELECT frame is rebuilt around all shift-selected items. Each item
-                        ' contributes its left (xx), top (tt), right (xx1) and bottom (tt1). When
+                        ' contributes its edges to lefts, tops, rights and bottoms. When
                         ' nothing is left selected, no new frame is made here.
                         If selectedObject.Count > 0 Then
-                            Dim xx(selectedObject.Count - 1) As Double
-                            Dim tt(selectedObject.Count - 1) As Double
-                            Dim xx1(selectedObject.Count - 1) As Double
-                            Dim tt1(selectedObject.Count - 1) As Double
+                            Dim lefts(selectedObject.Count - 1) As Double
+                            Dim tops(selectedObject.Count - 1) As Double
+                            Dim rights(selectedObject.Count - 1) As Double
+                            Dim bottoms(selectedObject.Count - 1) As Double
                             Dim sreg As New Region
                             For sr = 0 To selectedObject.Count - 1
                                 ' Polygon items are bounded by the smallest and largest of their
@@ -189,52 +189,52 @@ Try
                                     Next
                                     Array.Sort(xj)
                                     Array.Sort(xj1)
-                                    xx(sr) = xj(0)
-                                    tt(sr) = xj1(0)
-                                    xx1(sr) = xj(xj.Length - 1)
-                                    tt1(sr) = xj1(xj1.Length - 1)
+                                    lefts(sr) = xj(0)
+                                    tops(sr) = xj1(0)
+                                    rights(sr) = xj(xj.Length - 1)
+                                    bottoms(sr) = xj1(xj1.Length - 1)
                                 Else
                                     ' A line item with zero width or height would give a flat
                                     ' frame, so that side is widened to a quarter of
                                     ' convertGraphLength. With convertGraphLength 40, a vertical
                                     ' line gets a frame 10 drawing units wide.
                                     If selectedObject(sr).line = True Then
-                                        xx(sr) = selectedObject(sr).X
-                                        tt(sr) = selectedObject(sr).Y
+                                        lefts(sr) = selectedObject(sr).X
+                                        tops(sr) = selectedObject(sr).Y
                                         If selectedObject(sr).Width = 0 Then
-                                            xx1(sr) = selectedObject(sr).X + 0.25 * convertGraphLength
+                                            rights(sr) = selectedObject(sr).X + 0.25 * convertGraphLength
                                         Else
-                                            xx1(sr) = selectedObject(sr).X + selectedObject(sr).Width
+                                            rights(sr) = selectedObject(sr).X + selectedObject(sr).Width
                                         End If
                                         If selectedObject(sr).Height = 0 Then
-                                            tt1(sr) = selectedObject(sr).Y + 0.25 * convertGraphLength
+                                            bottoms(sr) = selectedObject(sr).Y + 0.25 * convertGraphLength
                                         Else
-                                            tt1(sr) = selectedObject(sr).Y + selectedObject(sr).Height
+                                            bottoms(sr) = selectedObject(sr).Y + selectedObject(sr).Height
                                         End If
                                     Else
-                                        xx(sr) = selectedObject(sr).X
-                                        tt(sr) = selectedObject(sr).Y
-                                        xx1(sr) = selectedObject(sr).X + selectedObject(sr).Width
-                                        tt1(sr) = selectedObject(sr).Y + selectedObject(sr).Height
+                                        lefts(sr) = selectedObject(sr).X
+                                        tops(sr) = selectedObject(sr).Y
+                                        rights(sr) = selectedObject(sr).X + selectedObject(sr).Width
+                                        bottoms(sr) = selectedObject(sr).Y + selectedObject(sr).Height
                                     End If
                                 End If
                             Next
                             ' Each array is sorted on its own, and the right and bottom arrays are
                             ' then reversed. Index 0 then holds the smallest left and top and the
                             ' largest right and bottom. Example: items at (0, 0, 10, 5) and (20,
-                            ' 3, 4, 4) give xx {0, 20}, tt {0, 3}, xx1 {24, 10} and tt1 {7, 5}, so
+                            ' 3, 4, 4) give lefts {0, 20}, tops {0, 3}, rights {24, 10} and bottoms {7, 5}, so
                             ' the frame is (0, 0, 24, 7).
-                            Array.Sort(xx)
-                            Array.Sort(tt)
-                            Array.Sort(xx1)
-                            Array.Sort(tt1)
-                            Array.Reverse(xx1)
-                            Array.Reverse(tt1)
+                            Array.Sort(lefts)
+                            Array.Sort(tops)
+                            Array.Sort(rights)
+                            Array.Sort(bottoms)
+                            Array.Reverse(rights)
+                            Array.Reverse(bottoms)
                             ' init_x and init_z keep the frame's top-left corner as built here;
                             ' Case 9 sets them again when the frame itself is pressed.
-                            init_x = xx(0)
-                            init_z = tt(0)
-                            Dim newselectRect As New RectangleGraphic(xx(0), tt(0), xx1(0) - xx(0), tt1(0) - tt(0))
+                            init_x = lefts(0)
+                            init_z = tops(0)
+                            Dim newselectRect As New RectangleGraphic(lefts(0), tops(0), rights(0) - lefts(0), bottoms(0) - tops(0))
                             newselectRect.LineColor = Color.DarkRed
                             newselectRect.Rotation = 360
                             newselectRect.LineWidth = line_width / DesignSurface1.Zoom
