@@ -119,8 +119,8 @@ Partial Public Class MainWindow
 
         ' Length and width are converted to feet and then to canvas units. For example, 2 ft at 20
         ' units per foot gives 40.
-        Dim ll As Double = returntofeetindex(rackObject(Rack_id).length, rackObject(Rack_id).lunit) * convertGraphLength
-        Dim ww As Double = returntofeetindex(rackObject(Rack_id).width, rackObject(Rack_id).wunit) * convertGraphLength
+        Dim len As Double = returntofeetindex(rackObject(Rack_id).length, rackObject(Rack_id).lunit) * convertGraphLength
+        Dim wid As Double = returntofeetindex(rackObject(Rack_id).width, rackObject(Rack_id).wunit) * convertGraphLength
 
         For i = 0 To rackObject(Rack_id).lineObject.Length - 2
             DesignSurface1.DeleteObject(rackObject(Rack_id).lineObject(i))
@@ -200,7 +200,7 @@ Partial Public Class MainWindow
         Next k
         ReDim rackObject(Rack_id).cableGraphicObject(rackObject(Rack_id).num - 1)
 
-        createRackObject(xStart, yStart, ll, ww, rackObject(Rack_id).num, rackObject(Rack_id).color, rackObject(Rack_id).name, Rack_id, rackObject(Rack_id).rackAlign, rackObject(Rack_id).type, rackObject(Rack_id).flowDir, rackObject(Rack_id).VED, cableAssign)
+        createRackObject(xStart, yStart, len, wid, rackObject(Rack_id).num, rackObject(Rack_id).color, rackObject(Rack_id).name, Rack_id, rackObject(Rack_id).rackAlign, rackObject(Rack_id).type, rackObject(Rack_id).flowDir, rackObject(Rack_id).VED, cableAssign)
 
         ' ---- update the cable assignment on the rack in case rack number change -----
         ReDim b(j)
