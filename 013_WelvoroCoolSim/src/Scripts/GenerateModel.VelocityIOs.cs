@@ -60,44 +60,44 @@ namespace Welvoro.CoolSim.Scripts
                         if (!io.IsNormalToSurface)
                         {
                             PrintIndented("dir_spec given");
-                            var dat = io.Get_Model_Data.X.Value;
-                            var dat1 = io.Get_Model_Data.Y.Value;
-                            var dat2 = io.Get_Model_Data.Z.Value;
+                            var dataX = io.Get_Model_Data.X.Value;
+                            var dataY = io.Get_Model_Data.Y.Value;
+                            var dataZ = io.Get_Model_Data.Z.Value;
 
                             if (swp == 0)
                             {
-                                PrintIndented("xvec "+ Py.Str(dat));
-                                PrintIndented("zvec "+ Py.Str(dat1));
-                                PrintIndented("yvec "+ Py.Str(dat2));
+                                PrintIndented("xvec "+ Py.Str(dataX));
+                                PrintIndented("zvec "+ Py.Str(dataY));
+                                PrintIndented("yvec "+ Py.Str(dataZ));
 
-                                PrintIndented("xangle "+ Py.Str(dat));
-                                PrintIndented("zangle "+ Py.Str(dat1));
-                                PrintIndented("yangle "+ Py.Str(dat2));
+                                PrintIndented("xangle "+ Py.Str(dataX));
+                                PrintIndented("zangle "+ Py.Str(dataY));
+                                PrintIndented("yangle "+ Py.Str(dataZ));
 
                                 PrintIndented("curvetype fixed");
                             }
                             else if (swp == 1)
                             {
-                                PrintIndented("xvec "+ Py.Str(dat));
-                                PrintIndented("yvec "+ Py.Str(dat1));
-                                PrintIndented("zvec "+ Py.Str(dat2));
+                                PrintIndented("xvec "+ Py.Str(dataX));
+                                PrintIndented("yvec "+ Py.Str(dataY));
+                                PrintIndented("zvec "+ Py.Str(dataZ));
 
-                                PrintIndented("xangle "+ Py.Str(dat));
-                                PrintIndented("yangle "+ Py.Str(dat1));
-                                PrintIndented("zangle "+ Py.Str(dat2));
+                                PrintIndented("xangle "+ Py.Str(dataX));
+                                PrintIndented("yangle "+ Py.Str(dataY));
+                                PrintIndented("zangle "+ Py.Str(dataZ));
 
                                 PrintIndented("curvetype fixed");
                             }
 
                             else if (swp == 2)
                             {
-                                PrintIndented("xvec "+ Py.Str(dat));
-                                PrintIndented("yvec "+ Py.Str(dat1));
-                                PrintIndented("zvec "+ Py.Str(dat2));
+                                PrintIndented("xvec "+ Py.Str(dataX));
+                                PrintIndented("yvec "+ Py.Str(dataY));
+                                PrintIndented("zvec "+ Py.Str(dataZ));
 
-                                PrintIndented("xangle "+ Py.Str(dat));
-                                PrintIndented("yangle "+ Py.Str(dat1));
-                                PrintIndented("zangle "+ Py.Str(dat2));
+                                PrintIndented("xangle "+ Py.Str(dataX));
+                                PrintIndented("yangle "+ Py.Str(dataY));
+                                PrintIndented("zangle "+ Py.Str(dataZ));
 
                                 PrintIndented("curvetype fixed");
                             }
