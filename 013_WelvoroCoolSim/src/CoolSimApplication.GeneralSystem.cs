@@ -102,10 +102,10 @@ namespace Welvoro.CoolSim
 
             var cmdOnlineHelp = new RunProcessDisconnectedCommand();
             cmdOnlineHelp.Name = "OpenOnlineHelp";
-            var youtube = "https://vendor-training.example/training-material/";
+            var trainingUrl = "https://vendor-training.example/training-material/";
             // A URL is passed as the process file name, which leaves the shell to open it in the
             // default browser.
-            cmdOnlineHelp.ProcessFileName = youtube;
+            cmdOnlineHelp.ProcessFileName = trainingUrl;
             commonCommandsPane.Add(cmdOnlineHelp);
 
             var cmdEmailSupport = new RunProcessDisconnectedCommand();

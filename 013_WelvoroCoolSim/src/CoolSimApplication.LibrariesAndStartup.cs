@@ -425,12 +425,12 @@ namespace Welvoro.CoolSim
                         brc.TargetPaths = "$(CurrentApplication)/Commands/[0]/CommonCommands/OpenWorkflow";
                         brc.CommandKey = "OpenFile";
 
-                        List<ICommandBase> belch = new List<ICommandBase>();
-                        belch.Add(brc);
+                        List<ICommandBase> runCommands = new List<ICommandBase>();
+                        runCommands.Add(brc);
 
                         ActionRunTrigger art = new ActionRunTrigger();
                         art.Name = "PlayTrigger";
-                        poke.AddTrigger(art, belch);
+                        poke.AddTrigger(art, runCommands);
 
                         // note that "-open" and its file pair are handled.
                         setArgHandled(count + 0, true, this.Session.CurrentContext);

@@ -36,7 +36,7 @@ namespace Welvoro.CoolSim.Actions
                 List<IDocumentComm> myList = selections[key];
                 foreach (IDocumentComm item in myList)
                 {
-                    if (item is IGeometryComm geopme)
+                    if (item is IGeometryComm geometry)
                     {
                         found = true;
                         break;

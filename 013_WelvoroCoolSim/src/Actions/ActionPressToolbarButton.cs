@@ -126,13 +126,13 @@ namespace Welvoro.CoolSim.Actions
 			if (string.IsNullOrEmpty(name) || winman == null)
 				return null;
 
-			var guys = winman.GetCommChildren<ButtonViewSpec>(true);
-			foreach (var guy in guys)
+			var buttons = winman.GetCommChildren<ButtonViewSpec>(true);
+			foreach (var button in buttons)
 			{
 				// Only buttons whose BuddyId is this window manager's GUID count, so same-named
 				// buttons belonging to nested windows are skipped.
-				if (guy.Name == name && guy.BuddyId == winman.GUID)
-					return guy;
+				if (button.Name == name && button.BuddyId == winman.GUID)
+					return button;
 			}
 			return null;
 		}

@@ -43,10 +43,10 @@ namespace Welvoro.CoolSim.Commands
                 // The editor reads its target from the "SelectedSensor" data item, so this must be
                 // set before the editor is built.
                 args.Context.AddDataItem("SelectedSensor", editObject);
-                SensorEditor dueDgnr = new SensorEditor(args.Context);
+                SensorEditor sensorEditor = new SensorEditor(args.Context);
                 // The editor is not added to the dialogs folder and gets no Tag, so
                 // EditObjectCommand cannot find it to reuse it or close it.
-                dueDgnr.Load();
+                sensorEditor.Load();
             }
         }
     }

@@ -554,10 +554,10 @@ namespace Welvoro.CoolSim.Comms
             flow.ValueFromString("4000 cfm");
             Add("Flow Rate", flow);
 
-            DoubleComm dole = new DoubleComm();
-            dole.Quantity = "Length";
-            dole.ValueFromString("0 in");
-            Add("Autodistribute Spacing", dole);
+            DoubleComm autoDistSpacing = new DoubleComm();
+            autoDistSpacing.Quantity = "Length";
+            autoDistSpacing.ValueFromString("0 in");
+            Add("Autodistribute Spacing", autoDistSpacing);
 
             // The 25 given to the constructor is replaced by the "75 F" parsed on the next lines.
             DoubleComm tempLevel = new DoubleComm(25);

@@ -856,11 +856,11 @@ namespace Welvoro.CoolSim.Extensions
             // The action is found by walking GeometryTasks, then the type container, then
             // "PassedActions", then "OpenEditor". Any missing or wrongly typed step leaves the
             // action null and no editor opens.
-            ICommBase gameic = ((CoolSimApplication)theApplication).GetChildByName("GeometryTasks");
+            ICommBase geometryTasks = ((CoolSimApplication)theApplication).GetChildByName("GeometryTasks");
 
-            if (gameic is GraphicsObjectActionSystem)
+            if (geometryTasks is GraphicsObjectActionSystem)
             {
-                GraphicsObjectActionSystem geomSys = (GraphicsObjectActionSystem)gameic;
+                GraphicsObjectActionSystem geomSys = (GraphicsObjectActionSystem)geometryTasks;
 
                 string geomType = geom.Type;
 

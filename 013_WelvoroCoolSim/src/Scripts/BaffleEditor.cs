@@ -207,8 +207,8 @@ namespace Welvoro.CoolSim.Scripts
 
             // The library tab is added after the optional Advanced tab, so it stays after the
             // geometry and air flow tabs whether or not beta mode is on.
-            var librarians = new EditorLibraryViewSpec();
-            targetDyn.Add(librarians);
+            var libraryView = new EditorLibraryViewSpec();
+            targetDyn.Add(libraryView);
 
             var analyzer = new EditorAnalyzerViewSpec();
             guiAid.InitializeAnalyzer(analyzer, targetDyn, context);

@@ -33,10 +33,10 @@ namespace Welvoro.CoolSim.Scripts
             if (!refresh)
             {
                 IGuiSetupAid aid = onTarget.GetGuiAid();
-                dynamic srie = aid.GetFrontCopy(context);
+                dynamic frontCopy = aid.GetFrontCopy(context);
                 // A PDU is rejected even when it is also an IBlock.
-                if (!CommFactory.IsOfType(srie.GetType(), "IBlock")
-                    || CommFactory.IsOfType(srie.GetType(), "PDU"))
+                if (!CommFactory.IsOfType(frontCopy.GetType(), "IBlock")
+                    || CommFactory.IsOfType(frontCopy.GetType(), "PDU"))
                 {
                     refresh= true;
                 }

@@ -376,15 +376,15 @@ namespace Welvoro.CoolSim.Scripts
                 FlowLayoutViewSpec flPerfLayout = new FlowLayoutViewSpec { Name = "Perf Buttons" };
                 lineTPC.Add(flPerfLayout);
 
-                ButtonViewSpec pbwd = new ButtonViewSpec();
-                pbwd.Name = "Performance Button";
-                pbwd.Label = "Edit Performance Data";
+                ButtonViewSpec performanceButton = new ButtonViewSpec();
+                performanceButton.Name = "Performance Button";
+                performanceButton.Label = "Edit Performance Data";
                 // The performance button starts disabled. Its Name is also its path, so anything
                 // that enables it must use "Performance Button".
-                pbwd.Enabled = false;
-                pbwd.Width = 140;
-                ga.UpdateViewSpecForPath("Performance Button", pbwd, context);
-                flPerfLayout.Add(pbwd);
+                performanceButton.Enabled = false;
+                performanceButton.Width = 140;
+                ga.UpdateViewSpecForPath("Performance Button", performanceButton, context);
+                flPerfLayout.Add(performanceButton);
 
                 LineGroupViewSpec statusGroup = new LineGroupViewSpec();
                 statusGroup.Name = "SupCoolStatus";
@@ -530,12 +530,12 @@ namespace Welvoro.CoolSim.Scripts
 
                 //Update Viewspecs
                 ga.UpdateContainerViewSpec(advancedPage, context);
-                VerticalLayoutViewSpec vlShh = new VerticalLayoutViewSpec();
-                vlShh.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
-                vlShh.Name = "AdvancedVertLayout";
-                advancedPage.Add(vlShh);
+                VerticalLayoutViewSpec advancedVertLayout = new VerticalLayoutViewSpec();
+                advancedVertLayout.Dock = Welvoro.Comm.Specs.AlignmentTypes.DockFill;
+                advancedVertLayout.Name = "AdvancedVertLayout";
+                advancedPage.Add(advancedVertLayout);
                 
-                ga.UpdateContainerViewSpec(vlShh, context);
+                ga.UpdateContainerViewSpec(advancedVertLayout, context);
                 // The analyzer is set up only when the application runs in debug mode, whether or
                 // not beta mode is on.
                 if (context.CurrentApplication.IsRunningInDebugMode(context) == true)
