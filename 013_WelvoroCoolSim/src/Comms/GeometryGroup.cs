@@ -811,9 +811,9 @@ namespace Welvoro.CoolSim.Comms
                                 // count.
                                 for (int i = 0; i < ductchilds.Count; i++)
                                 {
-                                    var itempa = ductchilds[i];
+                                    var ductChild = ductchilds[i];
                                     var dcomm = duplicateducts[i];
-                                    if (dcomm != null) addItemToGroup(groupItem, itempa, dcomm);
+                                    if (dcomm != null) addItemToGroup(groupItem, ductChild, dcomm);
                                 }
                                 doneItems.Add(ductparent.GUID);
                             }

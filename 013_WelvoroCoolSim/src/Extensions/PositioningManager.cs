@@ -356,9 +356,9 @@ namespace Welvoro.CoolSim.Extensions
                         //from maximum and minimum side of master object
                         else if (bounds.First.X < m_masterBound.MinCorner.X.Value)
                         {
-                            double per = Math.Abs(m_masterBound.MinCorner.X.Value - bounds.Second.X);
-                            double derr = Math.Abs(m_masterBound.MaxCorner.X.Value - bounds.First.X);
-                            if (per <= derr)
+                            double distToMin = Math.Abs(m_masterBound.MinCorner.X.Value - bounds.Second.X);
+                            double distToMax = Math.Abs(m_masterBound.MaxCorner.X.Value - bounds.First.X);
+                            if (distToMin <= distToMax)
                             {
                                 minSideObjects.Add(geo);
                             }

@@ -478,8 +478,8 @@ namespace Welvoro.CoolSim.Scripts
                 vlPerf.Add(linePerf);
                 ga.UpdateContainerViewSpec(linePerf, context);
                 // The spin field is narrowed to 100 for a two-digit count.
-                dynamic ptz = ga.GetViewSpecForPath("NumberOfPerformanceDataPoints", linePerf, true, context);
-                ptz.MaximumWidth = 100;
+                dynamic perfDataPointsEditor = ga.GetViewSpecForPath("NumberOfPerformanceDataPoints", linePerf, true, context);
+                perfDataPointsEditor.MaximumWidth = 100;
                 ga.GetViewSpecForPath("ThermostatSetting", linePerf, true, context);
                 ga.GetViewSpecForPath("PerformanceFlow", linePerf, true, context);
 

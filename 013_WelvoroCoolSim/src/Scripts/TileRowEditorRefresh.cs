@@ -27,9 +27,9 @@ namespace Welvoro.CoolSim.Scripts {
 
       if (!okay) {
         // Runs only after the type check, so the cast applies only to EditorViewSpec targets.
-        dynamic ncase = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+        dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
         if (!CommFactory.IsOfType(
-              ncase.GetType(), "TileRow"
+              frontCopy.GetType(), "TileRow"
             )
         ) {
           okay = true;

@@ -589,15 +589,15 @@ namespace Welvoro.CoolSim.Forms.Models
 
                     if (rootBase is RootNodeViewSpec)
                     {
-                        ICommBase transportingLink = ((CommBase)rootBase).GetChildByName("MainGraphicsLink");
+                        ICommBase mainLink = ((CommBase)rootBase).GetChildByName("MainGraphicsLink");
 
-                        if (transportingLink is LinkRootViewSpec)
+                        if (mainLink is LinkRootViewSpec)
                         {
-                            ICommBase boutonRoot = ((CommBase)transportingLink).GetChildByName("Design");
+                            ICommBase design = ((CommBase)mainLink).GetChildByName("Design");
 
-                            if (boutonRoot is TabViewSpec)
+                            if (design is TabViewSpec)
                             {
-                                ICommBase tabDesign = ((CommBase)boutonRoot).GetChildByName("Main Graphics");
+                                ICommBase tabDesign = ((CommBase)design).GetChildByName("Main Graphics");
 
                                 if (tabDesign is CoolSimGraphicsWinManViewSpec)
                                 {
