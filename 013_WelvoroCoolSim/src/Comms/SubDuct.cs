@@ -220,21 +220,21 @@ namespace Welvoro.CoolSim.Comms
 			foreach (Diffuser diff in Diffusers)
 			{
 				diff.DebugOut("UpdateEngine foreach diffuser: Name=" + diff.Name);
-				Welvoro.Graphics.Base.PlaneObject plu = new Welvoro.Graphics.Base.PlaneObject();
-				plu.Color.Set(Singletons.CoolSimColors.Instance["Diffuser"].R.Value,
+				Welvoro.Graphics.Base.PlaneObject diffuserObject = new Welvoro.Graphics.Base.PlaneObject();
+				diffuserObject.Color.Set(Singletons.CoolSimColors.Instance["Diffuser"].R.Value,
 					Singletons.CoolSimColors.Instance["Diffuser"].G.Value,
 					Singletons.CoolSimColors.Instance["Diffuser"].B.Value,
 					Singletons.CoolSimColors.Instance["Diffuser"].A.Value);
-				plu.SizeX = Convert.ToSingle(diff.Size.X.Value);
-				plu.SizeZ = Convert.ToSingle(diff.Size.Z.Value);
-				plu.Filled = true;
-				plu.Scribe = true;
-				plu.ScribeColor.Set(Singletons.CoolSimColors.Instance["Diffuser Outline"].R.Value,
+				diffuserObject.SizeX = Convert.ToSingle(diff.Size.X.Value);
+				diffuserObject.SizeZ = Convert.ToSingle(diff.Size.Z.Value);
+				diffuserObject.Filled = true;
+				diffuserObject.Scribe = true;
+				diffuserObject.ScribeColor.Set(Singletons.CoolSimColors.Instance["Diffuser Outline"].R.Value,
 					Singletons.CoolSimColors.Instance["Diffuser Outline"].G.Value,
 					Singletons.CoolSimColors.Instance["Diffuser Outline"].B.Value,
 					Singletons.CoolSimColors.Instance["Diffuser Outline"].A.Value);
-				plu.Translation.Set(diff.Transform.Translation.X.Value, diff.Transform.Translation.Y.Value, diff.Transform.Translation.Z.Value);
-				bo.AddChild(plu);
+				diffuserObject.Translation.Set(diff.Transform.Translation.X.Value, diff.Transform.Translation.Y.Value, diff.Transform.Translation.Z.Value);
+				bo.AddChild(diffuserObject);
 			}
 
 			this.CreateObject(bo);

@@ -36,9 +36,9 @@ namespace Welvoro.CoolSim.Scripts
 
         public override void DoWork(ICommContext context)
         {
-            dynamic thisx = context.CurrentApplication;
+            dynamic currentApp = context.CurrentApplication;
             var root = context.CurrentMainApplication;
-            dynamic Session = thisx.Session.CurrentContext.CurrentRootDocument;
+            dynamic Session = currentApp.Session.CurrentContext.CurrentRootDocument;
 
             dynamic Target = context.GetObject("Target");
             IGuiSetupAid d = Target.GetGuiAid();

@@ -328,9 +328,9 @@ namespace Welvoro.CoolSim.Specs {
             // Each menu item runs its command's PostActivate. updateExportCommands sets the
             // library and catalogue names on those commands first.
             checkActCmd.CommandKey = "PostActivate";
-            List<ICommandBase> mi1CheckCmds1 = new List<ICommandBase>();
-            mi1CheckCmds1.Add(checkActCmd);
-            exportItem.AddCheckedTrigger(mi1CheckCmds1);
+            List<ICommandBase> exportItemCmds = new List<ICommandBase>();
+            exportItemCmds.Add(checkActCmd);
+            exportItem.AddCheckedTrigger(exportItemCmds);
 
             MenuItemViewSpec exportCatItem = new MenuItemViewSpec();
             exportCatItem.Name = "ExportCurrentCatalog";
@@ -340,9 +340,9 @@ namespace Welvoro.CoolSim.Specs {
             checkActCmd = new Comm.Gui.Actions.ActionRunCommand();
             checkActCmd.TargetPaths = "$(CurrentApplication)/Commands/[0]/AdvancedCommands/CmdExpCurCat";
             checkActCmd.CommandKey = "PostActivate";
-            List<ICommandBase> mi1CheckCmds2 = new List<ICommandBase>();
-            mi1CheckCmds2.Add(checkActCmd);
-            exportCatItem.AddCheckedTrigger(mi1CheckCmds2);
+            List<ICommandBase> exportCatItemCmds = new List<ICommandBase>();
+            exportCatItemCmds.Add(checkActCmd);
+            exportCatItem.AddCheckedTrigger(exportCatItemCmds);
 
             MenuItemViewSpec exportCatRawItem = new MenuItemViewSpec();
             exportCatRawItem.Name = "ExportCurrentCatalogRaw";
@@ -352,9 +352,9 @@ namespace Welvoro.CoolSim.Specs {
             checkActCmd = new Comm.Gui.Actions.ActionRunCommand();
             checkActCmd.TargetPaths = "$(CurrentApplication)/Commands/[0]/AdvancedCommands/CmdExpCurCatRaw";
             checkActCmd.CommandKey = "PostActivate";
-            List<ICommandBase> mi1CheckCmds3 = new List<ICommandBase>();
-            mi1CheckCmds3.Add(checkActCmd);
-            exportCatRawItem.AddCheckedTrigger(mi1CheckCmds3);
+            List<ICommandBase> exportCatRawItemCmds = new List<ICommandBase>();
+            exportCatRawItemCmds.Add(checkActCmd);
+            exportCatRawItem.AddCheckedTrigger(exportCatRawItemCmds);
 
         }
     }
