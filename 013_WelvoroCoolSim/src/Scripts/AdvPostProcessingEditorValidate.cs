@@ -12,30 +12,30 @@ namespace Welvoro.CoolSim.Scripts
         {
             // Despite its name, this flag means the script should not run; any failed check sets
             // it, and CanRun returns its negation.
-            bool needsRefresh = false;
+            bool cannotRun = false;
             dynamic ruleAction = context.GetDataItem("RuleAction");
 
             if (!Equals(ruleAction, "ValidateValues"))
             {
-                needsRefresh = true;
+                cannotRun = true;
             }
 
             dynamic target = context.GetObject("Target");
-            if (!needsRefresh && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
+            if (!cannotRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
             {
-                needsRefresh = true;
+                cannotRun = true;
             }
 
             // The first data item is read even when an earlier check already failed, so target
             // must always support GetData.
             dynamic ff = target.GetData(context)[0];
 
-            if (!needsRefresh && !CommFactory.IsOfType(ff.GetType(), "AdvPostProcessingComm"))
+            if (!cannotRun && !CommFactory.IsOfType(ff.GetType(), "AdvPostProcessingComm"))
             {
-                needsRefresh = true;
+                cannotRun = true;
             }
 
-            return !needsRefresh;
+            return !cannotRun;
         }
 
         public override void DoWork(ICommContext context)

@@ -25,33 +25,33 @@ namespace Welvoro.CoolSim.Scripts
         {
             // Despite its name, this flag means only that one of the checks below failed. A true
             // value makes CanRun return false.
-            bool IsWindowDoubleClicked = false;
+            bool cannotRun = false;
             dynamic RuleAction = context.GetDataItem("RuleAction");
             // Equals is used rather than == so that a dynamic RuleAction that is null or not a
             // string compares as not equal instead of failing at runtime.
             if (!Equals(RuleAction, "BuildSpec"))
             {
-                IsWindowDoubleClicked = true;
+                cannotRun = true;
             }
             // The flag test comes first, so the type check is skipped once an earlier check has
             // failed.
             dynamic Target = context.GetObject("Target");
-            if (IsWindowDoubleClicked==false && !CommFactory.IsOfType(Target.GetType(), "EditorViewSpec"))
+            if (cannotRun==false && !CommFactory.IsOfType(Target.GetType(), "EditorViewSpec"))
             {
-                IsWindowDoubleClicked = true;
+                cannotRun = true;
             }
             // GetGuiAid and GetFrontCopy run only once the checks above have passed.
-            if (IsWindowDoubleClicked)
+            if (cannotRun)
             {
                 return false;
             }
             IGuiSetupAid GuiAid = Target.GetGuiAid();
             dynamic Guids = GuiAid.GetFrontCopy(context);
-            if (IsWindowDoubleClicked == false && CommFactory.IsOfType(Guids.GetType(), "PDU"))
+            if (cannotRun == false && CommFactory.IsOfType(Guids.GetType(), "PDU"))
             {
-                IsWindowDoubleClicked = true;
+                cannotRun = true;
             }
-            return !(IsWindowDoubleClicked);
+            return !(cannotRun);
         }
 
         /// <summary>

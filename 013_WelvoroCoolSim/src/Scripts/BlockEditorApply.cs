@@ -19,23 +19,23 @@ namespace Welvoro.CoolSim.Scripts
         {
             // Despite its name, a true value here means the action is refused; each check only
             // sets it, and CanRun returns its negation.
-            var applyValues = false;
+            var cannotRun = false;
             dynamic rule = context.GetDataItem("RuleAction");
             // A missing or null rule, or any value other than "ApplyValues", refuses the action.
-            if (!Equals(rule, "ApplyValues")) applyValues = true;
+            if (!Equals(rule, "ApplyValues")) cannotRun = true;
 
             dynamic filter = context.GetObject("Target");
 
-            if (!applyValues && !CommFactory.IsOfType(filter.GetType(),
-                "EditorViewSpec")) applyValues = true;
+            if (!cannotRun && !CommFactory.IsOfType(filter.GetType(),
+                "EditorViewSpec")) cannotRun = true;
 
             // This runs only for a target that passed the checks above.
-            dynamic gui = applyValues ? null : ((IGuiSetupAid)filter.GetGuiAid()).GetFrontCopy(context);
+            dynamic gui = cannotRun ? null : ((IGuiSetupAid)filter.GetGuiAid()).GetFrontCopy(context);
 
-            if (!applyValues && CommFactory.IsOfType(gui.GetType(),
-                "PDU")) applyValues = true;
+            if (!cannotRun && CommFactory.IsOfType(gui.GetType(),
+                "PDU")) cannotRun = true;
 
-            return !applyValues;
+            return !cannotRun;
         }
     }
 }

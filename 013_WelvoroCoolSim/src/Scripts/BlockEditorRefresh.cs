@@ -11,26 +11,26 @@ namespace Welvoro.CoolSim.Scripts
         public override bool CanRun(Welvoro.Comm.Context.ICommContext context)
         {
             //temporary to solve a problem that editor is invalidated unnecessarily after each mouse move
-            bool refresh = false;
+            bool cannotRun = false;
 
             // Any other action, or a missing one, stops the script from running.
             if (!Equals(context.GetDataItem("RuleAction"), "PostRefreshValues"))
             {
-                refresh = true;
+                cannotRun = true;
             }
 
 
             dynamic onTarget = context.GetObject("Target");
-            if (!refresh
+            if (!cannotRun
                 && !CommFactory.IsOfType(onTarget.GetType(), "EditorViewSpec"))
             {
-                refresh = true;
+                cannotRun = true;
             }
 
 
             // Reached only for an EditorViewSpec target after PostRefreshValues, so GetGuiAid is
             // never called on other targets.
-            if (!refresh)
+            if (!cannotRun)
             {
                 IGuiSetupAid aid = onTarget.GetGuiAid();
                 dynamic frontCopy = aid.GetFrontCopy(context);
@@ -38,12 +38,12 @@ namespace Welvoro.CoolSim.Scripts
                 if (!CommFactory.IsOfType(frontCopy.GetType(), "IBlock")
                     || CommFactory.IsOfType(frontCopy.GetType(), "PDU"))
                 {
-                    refresh= true;
+                    cannotRun= true;
                 }
             }
 
             // The flag marks a reason to skip, so the script runs only when no check set it.
-            return !refresh;
+            return !cannotRun;
         }
     }
 }

@@ -20,31 +20,31 @@ namespace Welvoro.CoolSim.Scripts
 		public override bool CanRun(ICommContext context)
 		{
 			// True here means a check has failed.
-			var state = false;
+			var cannotRun = false;
 			dynamic ruleAction = context.GetDataItem("RuleAction");
 			if(!Equals(ruleAction, "ApplyValues"))
 			{
-				state = true;
+				cannotRun = true;
 			}
 
 			dynamic target = context.GetObject("Target");
-			if(!state && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
+			if(!cannotRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
 			{
-				state = true;
+				cannotRun = true;
 			}
 
-			if(!state)
+			if(!cannotRun)
 			{
 				// Only reached for an EditorViewSpec target, so the cast to IGuiSetupAid follows
 				// that type check.
 				dynamic cracObject = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
 				if(!CommFactory.IsOfType(cracObject.GetType(), "Crac"))
 				{
-					state = true;
+					cannotRun = true;
 				}
 			}
 
-			return !state;
+			return !cannotRun;
 		}
 	}
 }

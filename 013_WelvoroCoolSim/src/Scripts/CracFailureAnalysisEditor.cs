@@ -28,21 +28,21 @@ namespace Welvoro.CoolSim.Scripts
     public const int MaxRuns = 4;
     public override bool CanRun(ICommContext context)
     {
-      var ruleAction = false;
+      var cannotRun = false;
       dynamic action = context.GetDataItem("RuleAction");
       // Only a BuildSpec action can run this; any other action value makes CanRun return false.
       if (!Equals(action, "BuildSpec")) {
-          ruleAction = true;
+          cannotRun = true;
           } 
 
       dynamic target = context.GetObject("Target");
       // Target's type is checked only when the action is BuildSpec, and it must be an
       // EditorViewSpec.
-      if (!ruleAction
+      if (!cannotRun
           && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
-          ruleAction = true;
+          cannotRun = true;
           } 
-      return !ruleAction;
+      return !cannotRun;
     }
 
     public override void DoWork(ICommContext context)

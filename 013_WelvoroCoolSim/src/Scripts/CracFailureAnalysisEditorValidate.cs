@@ -16,22 +16,22 @@ namespace Welvoro.CoolSim.Scripts
         {
             // Rule runs only when values are validated on an editor view spec.
             // Ignore other actions such as button click repaints.
-            bool valueChanged = false;
+            bool cannotRun = false;
 
             var action = context.GetDataItem("RuleAction");
             if (!Equals(action, "ValidateValues"))
             {
-                valueChanged = true;
+                cannotRun = true;
             }
 
             var target = context.GetObject("Target");     
             // The type check is skipped once the action has ruled the run out.
-            if (!valueChanged && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
+            if (!cannotRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
             {
-                valueChanged = true;
+                cannotRun = true;
             }
 
-            return !valueChanged;
+            return !cannotRun;
         }
 
         public override void DoWork(ICommContext context)

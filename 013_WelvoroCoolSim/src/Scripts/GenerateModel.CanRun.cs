@@ -11,32 +11,32 @@ namespace Welvoro.CoolSim.Scripts
 
         public override bool CanRun(ICommContext context)
         {
-            bool runProcessScript = false;
+            bool cannotRun = false;
             List<string> scriptInfo = new List<string>();
             dynamic ruleAction = context.GetDataItem("RuleAction");
             scriptInfo.Add("# Action = " + ruleAction);
 
             if (ruleAction != "Activate")
             {
-                runProcessScript = true;
+                cannotRun = true;
                 scriptInfo.Add("# --- NOT FOR ME - I ONLY WANT Activate ---");
             }            
 
             dynamic esdlInst = context.GetObject("Target");
             scriptInfo.Add("# " + Py.Str(esdlInst));
 
-            if (!runProcessScript && !(esdlInst is CoolSimPackage) && (esdlInst.Name != "Send To RSF"))
+            if (!cannotRun && !(esdlInst is CoolSimPackage) && (esdlInst.Name != "Send To RSF"))
             {
-                runProcessScript = true;
+                cannotRun = true;
                 scriptInfo.Add("# --- NOT FOR ME - I ONLY WANT 'Send To RSF' ---");
             }
 
-            if (runProcessScript)
+            if (cannotRun)
             {
                 Print(Py.Repr(scriptInfo));
             }
 
-            return !runProcessScript;
+            return !cannotRun;
         }
 
 

@@ -17,23 +17,23 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         public override bool CanRun(ICommContext context)
         {
-            bool showMainGui = false;
+            bool cannotRun = false;
 
             dynamic action = context.GetDataItem("RuleAction");
             if (!Equals(action, "BuildSpec"))
             {
-                showMainGui = true;
+                cannotRun = true;
             }
 
             // The type test is reached only once the action check has passed. With any other
             // action the && short-circuits and the target's type is never looked at.
             dynamic item = context.GetObject("Target");
-            if (!showMainGui && !CommFactory.IsOfType(item.GetType(), "EditorViewSpec"))
+            if (!cannotRun && !CommFactory.IsOfType(item.GetType(), "EditorViewSpec"))
             {
-                showMainGui = true;
+                cannotRun = true;
             }
 
-            return !showMainGui;
+            return !cannotRun;
         }
 
         public override void DoWork(ICommContext context)

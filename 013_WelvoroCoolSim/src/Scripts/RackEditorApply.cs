@@ -13,29 +13,29 @@ namespace Welvoro.CoolSim.Scripts
         {
             // Set once any condition fails and returned negated, so the result is true only when
             // all three checks pass.
-            bool canRun = false;
+            bool cannotRun = false;
             dynamic action = context.GetDataItem("RuleAction");
             
             if (!Equals(action, "ApplyValues")) {
-                canRun = true;
+                cannotRun = true;
             }
             
             dynamic target = context.GetObject("Target");
             // Short-circuits once the action check has failed, so the type test runs only for
             // "ApplyValues".
-            if (!canRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
-                canRun = true;
+            if (!cannotRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
+                cannotRun = true;
             }
 
             // GetGuiAid is reached only after the target was found to be an EditorViewSpec.
-            if (!canRun) {
+            if (!cannotRun) {
                 IGuiSetupAid guiAid = target.GetGuiAid();
                 dynamic editor = guiAid.GetFrontCopy(context);
                 if (!CommFactory.IsOfType(editor.GetType(), "RackRow")) {
-                    canRun = true;
+                    cannotRun = true;
                 }
             }
-            return !canRun;
+            return !cannotRun;
         }
         
     }

@@ -15,18 +15,18 @@ namespace Welvoro.CoolSim.Scripts
         public override bool CanRun(Welvoro.Comm.Context.ICommContext context)
         {
             // True means the check fails; the method returns its negation.
-            bool foundInspector = false;
+            bool cannotRun = false;
             dynamic rule = context.GetDataItem("RuleAction");
             // A null or different rule action also blocks the run.
             if (!Equals(rule, "ApplyValues"))
-                foundInspector = true;
+                cannotRun = true;
 
             dynamic target = context.GetObject("Target");
             // Short-circuits, so target's type is read only when the rule action matched.
-            if (false == foundInspector && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
-                foundInspector = true;
+            if (false == cannotRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
+                cannotRun = true;
 
-            return !foundInspector;
+            return !cannotRun;
         }
     }
 }

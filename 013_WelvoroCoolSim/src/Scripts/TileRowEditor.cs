@@ -21,22 +21,22 @@ namespace Welvoro.CoolSim.Scripts
 	{
 		/// <summary>
 		/// Returns true only when RuleAction equals "BuildSpec" and the target is an
-		/// EditorViewSpec. Here canRun is set to true to mean "reject", so the result is its
+		/// EditorViewSpec. cannotRun is set to true to reject, so the result is its
 		/// negation.
 		/// </summary>
 		public override bool CanRun( ICommContext context )
 		{
-			bool canRun = false;
+			bool cannotRun = false;
 
 			dynamic ruleAction = context.GetDataItem( "RuleAction" );
-			if ( !Equals( ruleAction, "BuildSpec" ) ) {canRun = true;}
+			if ( !Equals( ruleAction, "BuildSpec" ) ) {cannotRun = true;}
 
 			// The target is fetched and its type checked even when the rule action already
 			// rejected the run.
 			dynamic targetUnk = context.GetObject( "Target" );
-			if ( !canRun && !CommFactory.IsOfType( targetUnk.GetType(), "EditorViewSpec" ) ) { canRun = true; }
+			if ( !cannotRun && !CommFactory.IsOfType( targetUnk.GetType(), "EditorViewSpec" ) ) { cannotRun = true; }
 
-			return ( !canRun );
+			return ( !cannotRun );
 		}
 
 		public override void DoWork( ICommContext context )

@@ -13,30 +13,30 @@ namespace Welvoro.CoolSim.Scripts {
     /// PostRefreshValues, the target is an EditorViewSpec and its front copy is a TileRow.
     /// </summary>
     public override bool CanRun(ICommContext context) {
-      bool okay = false;
+      bool cannotRun = false;
       dynamic actionObj = context.GetDataItem("RuleAction");
 
       if (!Equals(actionObj, "PostRefreshValues")) {
-        okay = true;
+        cannotRun = true;
       }
 
       dynamic target = context.GetObject("Target");
-      if (!okay && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
-        okay = true;
+      if (!cannotRun && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) {
+        cannotRun = true;
       }
 
-      if (!okay) {
+      if (!cannotRun) {
         // Runs only after the type check, so the cast applies only to EditorViewSpec targets.
         dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
         if (!CommFactory.IsOfType(
               frontCopy.GetType(), "TileRow"
             )
         ) {
-          okay = true;
+          cannotRun = true;
         }
       }
 
-      return !okay;
+      return !cannotRun;
     }
 
     /// <summary>
