@@ -29,8 +29,8 @@ namespace Welvoro.CoolSim.Scripts
             {
                 // This is reached only for the post-refresh action on an editor view, so the cast
                 // and front-copy lookup run only in that case.
-                dynamic targetAid = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
-                if (!CommFactory.IsOfType(targetAid.GetType(), "AdvPostProcessingComm"))
+                dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+                if (!CommFactory.IsOfType(frontCopy.GetType(), "AdvPostProcessingComm"))
                 {
                     result = true;
                 }

@@ -46,8 +46,8 @@ namespace Welvoro.CoolSim.Scripts
                 return false;
             }
             IGuiSetupAid GuiAid = Target.GetGuiAid();
-            dynamic Guids = GuiAid.GetFrontCopy(context);
-            if (cannotRun == false && CommFactory.IsOfType(Guids.GetType(), "PDU"))
+            dynamic frontCopy = GuiAid.GetFrontCopy(context);
+            if (cannotRun == false && CommFactory.IsOfType(frontCopy.GetType(), "PDU"))
             {
                 cannotRun = true;
             }

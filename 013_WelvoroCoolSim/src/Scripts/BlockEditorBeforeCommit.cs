@@ -27,8 +27,8 @@ namespace Welvoro.CoolSim.Scripts {
 
       // Evaluated only while result is still false, so only an EditorViewSpec target is asked
       // for its GUI aid.
-      dynamic targetEntryGui = result ? null : ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
-      if (!result && CommFactory.IsOfType(targetEntryGui.GetType(), "PDU")) {
+      dynamic frontCopy = result ? null : ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+      if (!result && CommFactory.IsOfType(frontCopy.GetType(), "PDU")) {
         result = true;
       }
 
@@ -42,8 +42,8 @@ namespace Welvoro.CoolSim.Scripts {
 
       dynamic target = context.GetObject("Target");
       IGuiSetupAid guiAid = (IGuiSetupAid)target.GetGuiAid();
-      dynamic targetEntryGui = guiAid.GetFrontCopy(context);
-      if (CommFactory.IsOfType(targetEntryGui.GetType(), "IBlock")) {
+      dynamic frontCopy = guiAid.GetFrontCopy(context);
+      if (CommFactory.IsOfType(frontCopy.GetType(), "IBlock")) {
         dynamic dh = guiAid.GetDataHandler(context);
         var dhData = dh.DataCopy;
         var dhDefaults = dh.Defaults;

@@ -40,8 +40,8 @@ namespace Welvoro.CoolSim.Scripts {
             dynamic inst = context.GetObject("Target");
             IGuiSetupAid guiAid = (IGuiSetupAid)inst.GetGuiAid();
             object target = context.GetObject("MainView");
-            dynamic refGuiAid = guiAid.GetFrontCopy(context);
-            if (CommFactory.IsOfType(refGuiAid.GetType(), "IBlock")) {
+            dynamic frontCopy = guiAid.GetFrontCopy(context);
+            if (CommFactory.IsOfType(frontCopy.GetType(), "IBlock")) {
                 dynamic viewThatChanged = context.GetObject("ViewThatChanged");
                 dynamic valueOfViewThatChanged = context.GetDataItem("ValueOfViewThatChanged");
                 dynamic viewCommandName = context.GetDataItem("ViewCommandName");
@@ -75,7 +75,7 @@ namespace Welvoro.CoolSim.Scripts {
                     }
                     else {
                         if (Equals(viewName, "BlockType")) {
-                            dynamic currentBlockType = refGuiAid.BlockType.ToString();
+                            dynamic currentBlockType = frontCopy.BlockType.ToString();
                             dynamic refViewValue = valueOfViewThatChanged;
                             Dictionary<string, string> typePropValues = new Dictionary<string, string>();
                             List<string> propertyNames = new List<string>();
@@ -191,18 +191,18 @@ namespace Welvoro.CoolSim.Scripts {
                         else if (Equals(viewName, "Rotate Clockwise")) {
                             // A turn about the vertical (Y) axis. 270 degrees is a quarter turn
                             // opposite to the 90 used for counter clockwise.
-                            refGuiAid.RotateObject(new CBTriple<double>(0, 1, 0), 270.0, context);
+                            frontCopy.RotateObject(new CBTriple<double>(0, 1, 0), 270.0, context);
                             guiAid.IsSynching(context);
                             guiAid.ScriptRequestsRefreshFromCopy = true;
                         }
                         else if (Equals(viewName, "Rotate Counter Clockwise")) {
-                            refGuiAid.RotateObject(new CBTriple<double>(0, 1, 0), 90.0, context);
+                            frontCopy.RotateObject(new CBTriple<double>(0, 1, 0), 90.0, context);
                             guiAid.IsSynching(context);
                             guiAid.ScriptRequestsRefreshFromCopy = true;
                         }
                         else if (Equals(viewName, "Rotate 180")) {
                             // A half turn about Y. The result is the same in either direction.
-                            refGuiAid.RotateObject(new CBTriple<double>(0, 1, 0), 180.0, context);
+                            frontCopy.RotateObject(new CBTriple<double>(0, 1, 0), 180.0, context);
                             guiAid.IsSynching(context);
                             guiAid.ScriptRequestsRefreshFromCopy = true;
                         }

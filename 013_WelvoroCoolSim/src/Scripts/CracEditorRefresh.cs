@@ -34,10 +34,10 @@ namespace Welvoro.CoolSim.Scripts
             if (!gdisable)
             {
                 IGuiSetupAid aid = tgt.GetGuiAid();
-                dynamic guiaid = aid.GetFrontCopy(context);
+                dynamic frontCopy = aid.GetFrontCopy(context);
 
                 // Tests the front copy returned for this context, not the aid itself.
-                if (!CommFactory.IsOfType(guiaid.GetType(), "Crac"))
+                if (!CommFactory.IsOfType(frontCopy.GetType(), "Crac"))
                 {
                     gdisable = true;
                 }

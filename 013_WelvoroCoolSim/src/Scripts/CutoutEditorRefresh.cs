@@ -32,8 +32,8 @@ namespace Welvoro.CoolSim.Scripts
             {
                 // Checked on the front copy, not the target itself, because that copy holds the
                 // object being edited.
-                dynamic guiAid = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
-                if(!CommFactory.IsOfType(guiAid.GetType(), "Cutout"))
+                dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+                if(!CommFactory.IsOfType(frontCopy.GetType(), "Cutout"))
                 {
                     result = true;
                 }

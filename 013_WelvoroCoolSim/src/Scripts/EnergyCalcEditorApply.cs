@@ -46,15 +46,15 @@ namespace Welvoro.CoolSim.Scripts
         {
             dynamic objContainer = context.GetObject("Target");
             IGuiSetupAid guideAid = objContainer.GetGuiAid();
-            dynamic guide = guideAid.GetFrontCopy(context);
+            dynamic frontCopy = guideAid.GetFrontCopy(context);
             // The check is repeated here because DoWork does not rely on CanRun having passed
             // first.
-            if (!CommFactory.IsOfType(guide.GetType(), "EnergyResultsComm"))
+            if (!CommFactory.IsOfType(frontCopy.GetType(), "EnergyResultsComm"))
             {
                 return;
             }
             var value = EditorAid.Temp(guideAid, "YesRadio", context).Value;
-            guide["Use Measured Values"].Value = value;
+            frontCopy["Use Measured Values"].Value = value;
             // Refresh is asked for from the front copy only, so the plain refresh flag is cleared.
             guideAid.ScriptRequestsRefresh = false;
             guideAid.ScriptRequestsRefreshFromCopy = true;

@@ -25,8 +25,8 @@ namespace Welvoro.CoolSim.Scripts
             if(!flag && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec")) { flag = true; }
             if(!flag)
             {   
-                dynamic guiAid = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
-                if(!CommFactory.IsOfType(guiAid.GetType(), "EnergyResultsComm")) { flag = true; }
+                dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+                if(!CommFactory.IsOfType(frontCopy.GetType(), "EnergyResultsComm")) { flag = true; }
             }
 
             return !flag;

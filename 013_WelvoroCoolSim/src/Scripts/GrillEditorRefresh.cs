@@ -30,8 +30,8 @@ namespace Welvoro.CoolSim.Scripts
             {
                 // The type test uses the front copy from the editor's GUI aid, not the target
                 // itself.
-                dynamic targAid = ((IGuiSetupAid)targ.GetGuiAid()).GetFrontCopy(context);
-                if (!CommFactory.IsOfType(targAid.GetType(), "Grill"))
+                dynamic frontCopy = ((IGuiSetupAid)targ.GetGuiAid()).GetFrontCopy(context);
+                if (!CommFactory.IsOfType(frontCopy.GetType(), "Grill"))
                 {
                     result = true;
                 }

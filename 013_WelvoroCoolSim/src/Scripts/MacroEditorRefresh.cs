@@ -44,10 +44,10 @@ namespace Welvoro.CoolSim.Scripts
 			dynamic Target = context.GetObject("Target");
 
 			IGuiSetupAid setupAid = Target.GetGuiAid();
-			dynamic adhocSetupAid = setupAid.GetFrontCopy(context);
+			dynamic frontCopy = setupAid.GetFrontCopy(context);
 			// The front copy is checked again because DoWork does not rely on CanRun having
 			// passed; it returns quietly for anything that is not a macro.
-			if ( !CommFactory.IsOfType(adhocSetupAid.GetType(), "IMacroComm") )
+			if ( !CommFactory.IsOfType(frontCopy.GetType(), "IMacroComm") )
 				return;
 			
 			// Each panel is reset, then refreshed, then laid out, so layout works on fresh values.

@@ -41,11 +41,11 @@ namespace Welvoro.CoolSim.Scripts
             dynamic item = context.GetObject("Target");
             IGuiSetupAid myAid = item.GetGuiAid();
 
-            dynamic myEditorSpec = myAid.GetFrontCopy(context);
+            dynamic frontCopy = myAid.GetFrontCopy(context);
 
             // The layout applies only when the front copy being edited is a PDU; any other type
             // leaves the editor untouched.
-            if (!CommFactory.IsOfType(myEditorSpec.GetType(), "PDU"))
+            if (!CommFactory.IsOfType(frontCopy.GetType(), "PDU"))
             {
                 return;
             }

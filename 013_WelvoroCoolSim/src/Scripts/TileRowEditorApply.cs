@@ -28,8 +28,8 @@ if ( !cancel && !( CommFactory.IsOfType( target.GetType(), "EditorViewSpec" ) ) 
 {
             cancel = true;
         }
-        dynamic dataItem = cancel ? null : ( ( IGuiSetupAid )( target.GetGuiAid() ) ).GetFrontCopy( context );
-if ( !cancel && !( CommFactory.IsOfType( dataItem.GetType(), "TileRow" ) ) )
+        dynamic frontCopy = cancel ? null : ( ( IGuiSetupAid )( target.GetGuiAid() ) ).GetFrontCopy( context );
+if ( !cancel && !( CommFactory.IsOfType( frontCopy.GetType(), "TileRow" ) ) )
 {
             cancel = true;
         }
