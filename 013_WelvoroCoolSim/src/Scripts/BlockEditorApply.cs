@@ -24,15 +24,15 @@ namespace Welvoro.CoolSim.Scripts
             // A missing or null rule, or any value other than "ApplyValues", refuses the action.
             if (!Equals(rule, "ApplyValues")) cannotRun = true;
 
-            dynamic filter = context.GetObject("Target");
+            dynamic target = context.GetObject("Target");
 
-            if (!cannotRun && !CommFactory.IsOfType(filter.GetType(),
+            if (!cannotRun && !CommFactory.IsOfType(target.GetType(),
                 "EditorViewSpec")) cannotRun = true;
 
             // This runs only for a target that passed the checks above.
-            dynamic gui = cannotRun ? null : ((IGuiSetupAid)filter.GetGuiAid()).GetFrontCopy(context);
+            dynamic frontCopy = cannotRun ? null : ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
 
-            if (!cannotRun && CommFactory.IsOfType(gui.GetType(),
+            if (!cannotRun && CommFactory.IsOfType(frontCopy.GetType(),
                 "PDU")) cannotRun = true;
 
             return !cannotRun;

@@ -24,8 +24,8 @@ namespace Welvoro.CoolSim.Scripts {
             }
             // Target is read even when the action check already failed, but is used only once
             // that check has passed.
-            dynamic parent = context.GetObject("Target");
-            if (hasError == false && !CommFactory.IsOfType(parent.GetType(), "EditorViewSpec"))
+            dynamic target = context.GetObject("Target");
+            if (hasError == false && !CommFactory.IsOfType(target.GetType(), "EditorViewSpec"))
             {
                 hasError = true;
             }
@@ -33,7 +33,7 @@ namespace Welvoro.CoolSim.Scripts {
             // The front copy is fetched only once the earlier checks have passed.
             if (hasError == false)
             {
-                IGuiSetupAid guiAid = parent.GetGuiAid();
+                IGuiSetupAid guiAid = target.GetGuiAid();
                 dynamic current = guiAid.GetFrontCopy(context);
                 if (!CommFactory.IsOfType(current.GetType(), "EnergyResultsComm"))
                 {

@@ -22,10 +22,10 @@ namespace Welvoro.CoolSim.Scripts
                 scriptInfo.Add("# --- NOT FOR ME - I ONLY WANT Activate ---");
             }            
 
-            dynamic esdlInst = context.GetObject("Target");
-            scriptInfo.Add("# " + Py.Str(esdlInst));
+            dynamic target = context.GetObject("Target");
+            scriptInfo.Add("# " + Py.Str(target));
 
-            if (!cannotRun && !(esdlInst is CoolSimPackage) && (esdlInst.Name != "Send To RSF"))
+            if (!cannotRun && !(target is CoolSimPackage) && (target.Name != "Send To RSF"))
             {
                 cannotRun = true;
                 scriptInfo.Add("# --- NOT FOR ME - I ONLY WANT 'Send To RSF' ---");

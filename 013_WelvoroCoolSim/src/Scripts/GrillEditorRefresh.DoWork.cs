@@ -18,8 +18,8 @@ namespace Welvoro.CoolSim.Scripts
         /// </summary>
         public override void DoWork(ICommContext context)
         {
-            dynamic editingAid = context.GetObject("Target");
-            IGuiSetupAid guiAid = editingAid.GetGuiAid();
+            dynamic target = context.GetObject("Target");
+            IGuiSetupAid guiAid = target.GetGuiAid();
             dynamic frontCopy = guiAid.GetFrontCopy( context);
 			//only grill objects are handled by this editor
             if (!CommFactory.IsOfType( frontCopy.GetType(), "Grill")) return;

@@ -25,8 +25,8 @@ namespace Welvoro.CoolSim.Scripts
             {
                 // Reached only when the target is an EditorViewSpec; the front copy, not the
                 // target, must be a PDU.
-                dynamic gui = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
-                if (!CommFactory.IsOfType(gui.GetType(), "PDU")) res = true;
+                dynamic frontCopy = ((IGuiSetupAid)target.GetGuiAid()).GetFrontCopy(context);
+                if (!CommFactory.IsOfType(frontCopy.GetType(), "PDU")) res = true;
             }
 
             return !res;
