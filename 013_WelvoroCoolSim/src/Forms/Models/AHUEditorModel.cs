@@ -379,7 +379,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
             // The dialog receives every value already converted to the preferred units, together
             // with the unit strings it should show.
-            var toolbox = new Dictionary<string, object>
+            var data = new Dictionary<string, object>
             {
                 { "AHUName", this.m_crac.Name },
                 { "AirFlowRateData", this.m_flowRate },
@@ -399,7 +399,7 @@ namespace Welvoro.CoolSim.Forms.Models
 
             // UpdateAndShowDialog is fired only after every value has been filled in, so the
             // dialog never shows half-loaded data.
-            var commandEventArgs = this.CreateCommandEventArgs("UpdateAndShowDialog", toolbox);
+            var commandEventArgs = this.CreateCommandEventArgs("UpdateAndShowDialog", data);
 
             this.FireModelPropertyChanged(this, commandEventArgs);
         }

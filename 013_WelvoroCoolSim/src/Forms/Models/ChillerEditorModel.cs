@@ -184,7 +184,7 @@ namespace Welvoro.CoolSim.Forms.Models
             this.m_ratedcapacityVal = GetDisplayStringForUnits(this.m_chiller.RatedCapacity.Value, "CoolingCapacity"
                                                                 , this.getCoolingCapacityUnitString(CoolingCapacityUnit.W), unitCC);
 
-            Dictionary<string, object> del = new Dictionary<string, object>()
+            Dictionary<string, object> data = new Dictionary<string, object>()
             {
                 { "ChillerName", m_chiller.Name },
                 { "WaterTemperatureData", this.m_waterTempVal },
@@ -199,7 +199,7 @@ namespace Welvoro.CoolSim.Forms.Models
                 { "ChillerOnModeData", m_chiller.ChillerOn }
             };
             // A single event carries every field, so the view fills the dialog in one pass.
-            var cea = this.CreateCommandEventArgs("UpdateAndShowDialog", del);
+            var cea = this.CreateCommandEventArgs("UpdateAndShowDialog", data);
             FireModelPropertyChanged(this, cea);
         }
 
