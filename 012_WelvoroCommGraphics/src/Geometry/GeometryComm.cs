@@ -1040,7 +1040,7 @@ namespace Welvoro.Comm.Graphics.Geometry
         [LaunchableMethod("Geometry")]
         public virtual CBTuple<DoubleTriple> GetBounds(ICommContext context)
         {
-            CBTuple<DoubleTriple> people = new CBTuple<DoubleTriple>();
+            CBTuple<DoubleTriple> bounds = new CBTuple<DoubleTriple>();
             DoubleTriple min = new DoubleTriple();
             min.X = Transform.Translation.X.Value - Size.X.Value * 0.5;
             min.Y = Transform.Translation.Y.Value - Size.Y.Value * 0.5;
@@ -1049,9 +1049,9 @@ namespace Welvoro.Comm.Graphics.Geometry
             max.X = min.X + Size.X.Value;
             max.Y = min.Y + Size.Y.Value;
             max.Z = min.Z + Size.Z.Value;
-            people.First = min;
-            people.Second = max;
-            return people;
+            bounds.First = min;
+            bounds.Second = max;
+            return bounds;
         }
         /// <summary>
         /// Counts descendants, not this object. Only the recursive path updates

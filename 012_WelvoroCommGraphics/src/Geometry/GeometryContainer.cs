@@ -90,25 +90,25 @@ namespace Welvoro.Comm.Graphics.Geometry {
     [LaunchableMethod("GeometryContainer")]
     public virtual void InitializeNaming(ICommContext context) {
       // With no "Preferences" entry, every naming setting stays as it was.
-      IPreferencesComm prefation = (IPreferencesComm)context.CurrentApplication["Preferences"];
-      if (prefation != null) {
-        bool custom = prefation.GetPreferenceAsBool(
+      IPreferencesComm prefs = (IPreferencesComm)context.CurrentApplication["Preferences"];
+      if (prefs != null) {
+        bool custom = prefs.GetPreferenceAsBool(
           "Graphics/Default Naming",
           "Use Custom Naming", context);
-        ChildrenNamingStartAtZero = prefation.GetPreferenceAsBool(
+        ChildrenNamingStartAtZero = prefs.GetPreferenceAsBool(
           "Graphics/Default Naming", "Start At Zero", context);
-        ChildrenNamingUppercase = prefation.GetPreferenceAsBool(
+        ChildrenNamingUppercase = prefs.GetPreferenceAsBool(
           "Graphics/Default Naming", "Force Upper Case", context);
-        ChildrenNamingRemoveSpaces = prefation.GetPreferenceAsBool(
+        ChildrenNamingRemoveSpaces = prefs.GetPreferenceAsBool(
           "Graphics/Default Naming", "RemoveSpaces", context);
         // The expression and format are read only when custom naming is on. When it is off, the
         // flag is cleared but the old expression and format are kept.
         if (custom) {
           UseChildrenNamingExpression = true;
-          ChildrenNamingExpression = prefation.GetPreferenceAsString(
+          ChildrenNamingExpression = prefs.GetPreferenceAsString(
             "Graphics/Default Naming",
           "Regular Expression Match", context);
-          ChildrenNamingStringFormat = prefation.GetPreferenceAsString(
+          ChildrenNamingStringFormat = prefs.GetPreferenceAsString(
             "Graphics/Default Naming",
           "Format", context);
         } else {
