@@ -200,14 +200,13 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             m_valuesTable.Add(value);
 
             // Columns
-            ColumnViewSpec remarks = new ColumnViewSpec();
-            // Named "Type" although the local is called remarks. Any lookup by column name must
-            // use "Type".
-            remarks.Name = "Type";
-            remarks.Label = "Type";
-            remarks.ColumnType = Welvoro.Comm.Base.ColumnSizeType.Percent;
-            remarks.ColumnSize = 33.33f;
-            m_valuesTable.Add(remarks);
+            ColumnViewSpec type = new ColumnViewSpec();
+            // Any lookup by column name must use "Type".
+            type.Name = "Type";
+            type.Label = "Type";
+            type.ColumnType = Welvoro.Comm.Base.ColumnSizeType.Percent;
+            type.ColumnSize = 33.33f;
+            m_valuesTable.Add(type);
 
             // Spacer
             parent.Add(new LabelViewSpec());
