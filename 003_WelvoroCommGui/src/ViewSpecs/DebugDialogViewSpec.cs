@@ -129,10 +129,10 @@ namespace Welvoro.Comm.Gui.ViewSpecs
 		/// </summary>
 		public override void ApplyValues(ICommContext context, bool recurse)
 		{
-			IDocumentComm applying = context.CurrentDocument;
+			IDocumentComm document = context.CurrentDocument;
 			IPackageComm package = context.CurrentPackage;
 
-			m_comms = applying.PathSearch(DataPath);
+			m_comms = document.PathSearch(DataPath);
 
             ControlProxy.UpdateValues();
 		}
