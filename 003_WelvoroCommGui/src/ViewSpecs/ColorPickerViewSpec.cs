@@ -49,8 +49,8 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             List<ICommBase> l = GetData(context);
             if ( l.Count > 0 && l[0] is ColorComm )
             {
-                ColorComm map = (ColorComm)l[0];
-                ( (IValue<List<double>>)ControlProxy ).Value = map.Values;
+                ColorComm color = (ColorComm)l[0];
+                ( (IValue<List<double>>)ControlProxy ).Value = color.Values;
             }
         }
 		#endregion
