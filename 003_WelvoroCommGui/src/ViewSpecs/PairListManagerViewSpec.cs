@@ -23,18 +23,18 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 // SelectedId must be in m_selMap, or the lookup throws.
                 int id = m_selMap[SelectedId];
 
-                int sliced = id + 1;
+                int next = id + 1;
 
                 // After the last pair the next one wraps to the first, so the list is treated as a
                 // closed loop.
-                if (sliced == data.RawList.Count)
-                    sliced = 0;
+                if (next == data.RawList.Count)
+                    next = 0;
 
                 double x1 = ((PairComm)data[id]).X.Value;
-                double x2 = ((PairComm)data[sliced]).X.Value;
+                double x2 = ((PairComm)data[next]).X.Value;
 
                 double y1 = ((PairComm)data[id]).Y.Value;
-                double y2 = ((PairComm)data[sliced]).Y.Value;
+                double y2 = ((PairComm)data[next]).Y.Value;
 
                 // Midpoint. For example, (0,0) and (4,2) give (2,1).
                 double x   = (x1 + x2)/2;
