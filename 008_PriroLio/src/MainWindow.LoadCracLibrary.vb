@@ -8,7 +8,6 @@ Partial Public Class MainWindow
     ''' per file found.
     ''' </summary>
     Public Sub loadCRACLibrary(ByVal type As String, ByVal library As Welvoro.Comm.Containers.ILibraryComm, ByVal path As String, ByVal Guids As List(Of String), ByVal dropLegacy As Boolean, ByRef Pos As Integer)
-        ' 04/02/2012 - COOL-287 - Break this out of the big GetLibraries function
         Dim numsep As New System.Globalization.NumberFormatInfo ' used to change number decimal separator.
         'Reset Decimal Point to .
         numsep.NumberDecimalSeparator = "."

@@ -51,7 +51,7 @@ namespace Welvoro.Comm.Graphics.Commands
 
                 List<string> deletedDocLaterals = new List<string>();
                 List<IGeometryComm> objects = new List<IGeometryComm>();
-                // HashSet is the most natural collection to guard against duplicates. (AGH-286)
+                // HashSet is the most natural collection to guard against duplicates.
                 var groupComms = new HashSet<IGeometryGroup>();
             IContainerComm groupContainer = null;
             List<ICommBase> groupCommss = doc.GetCommChildrenByType("GeometryGroupContainer",false);
