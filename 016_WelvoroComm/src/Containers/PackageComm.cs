@@ -702,14 +702,14 @@ namespace Welvoro.Comm.Containers
         {
             // Each entry is worth 1000 progress units. For example, with 4 entries and 2 finished,
             // entries done before is 2000 and the total is 4000.
-            long epochsTotal = totalEntries * 1000L;
-            long epochsDoneBefore = entriesDoneBefore * 1000L;
+            long progressTotal = totalEntries * 1000L;
+            long progressDoneBefore = entriesDoneBefore * 1000L;
             // Empty entries or an empty archive are skipped to avoid a division by zero.
-            if ((entryBytesTotal != 0L) && (epochsTotal != 0L))
+            if ((entryBytesTotal != 0L) && (progressTotal != 0L))
             {
-                long epochsValue = (long)NumericUtilities.Interpolate((double)entryBytesDone / entryBytesTotal, 0.0, (double)entryBytesTotal, (double)epochsDoneBefore, (double)epochsTotal);
+                long progressValue = (long)NumericUtilities.Interpolate((double)entryBytesDone / entryBytesTotal, 0.0, (double)entryBytesTotal, (double)progressDoneBefore, (double)progressTotal);
                 IReporter reporter = CurrentContext.CurrentReporter;
-                UpdateProgress(reporter, m_progressStartedAt, epochsValue, epochsTotal, CurrentContext);
+                UpdateProgress(reporter, m_progressStartedAt, progressValue, progressTotal, CurrentContext);
             }
         }
 
