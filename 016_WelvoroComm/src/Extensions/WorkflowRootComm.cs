@@ -234,10 +234,10 @@ namespace Welvoro.Comm.Extensions
 				// the current node where it is.
 				if (!String.IsNullOrEmpty(prevNode))
 				{
-					var sverComm = PathComm.FindObject(prevNode, context) as IWorkflowNodeComm;
-					if (sverComm != null)
+					var prevNodeComm = PathComm.FindObject(prevNode, context) as IWorkflowNodeComm;
+					if (prevNodeComm != null)
 					{
-						CurrentNode = sverComm;
+						CurrentNode = prevNodeComm;
 					}
 				}
 			}
