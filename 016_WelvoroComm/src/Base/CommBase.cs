@@ -692,29 +692,29 @@ namespace Welvoro.Comm.Base {
     }
 
     virtual public List<ICommBase> GetCommParentsByNameValue(string byName, object byVal) {
-      var supply = new List<ICommBase>();
+      var parents = new List<ICommBase>();
       var cur = this.Parent;
       while (cur != null) {
         PropertyInfo prop = PropertyLookup.GetPropertyCached(cur.GetType(), byName);
         if ((prop != null) && prop.CanRead &&
             object.Equals(prop.GetValue(cur, null), byVal)) {
-          supply.Add(cur);
+          parents.Add(cur);
         }
         cur = cur.Parent;
       }
-      return supply;
+      return parents;
     }
 
     [LaunchableMethod("Base")]
     virtual public List<ICommBase> GetCommParentsByType(string ofType) {
-      var supply = new List<ICommBase>();
+      var parents = new List<ICommBase>();
       var cur = this.Parent;
       while (cur != null) {
         if (cur.GetType().Name == ofType)
-          supply.Add(cur);
+          parents.Add(cur);
         cur = cur.Parent;
       }
-      return supply;
+      return parents;
     }
 
     public virtual string GetCurrentNamePath() {
