@@ -965,16 +965,16 @@ public abstract class GuidComm : VersionedComm, IGuidComm
             object value = this.GetPropertyOrAtomValue( field.FieldName, false );
             if ( value != null )
             {
-              string guess = value.ToString();
+              string valueAsString = value.ToString();
               // Values containing a newline or a quote are emitted as Base64 so they can be placed
               // inside a string literal. For example a value of 5 is written as "5".
-              if ( guess.Contains("\n") || guess.Contains("\"") )
+              if ( valueAsString.Contains("\n") || valueAsString.Contains("\"") )
               {
-                guess = Convert.ToBase64String(Encoding.UTF8.GetBytes(guess));
-                sb.AppendFormat( "{0}{1}.SetPropertyOrAtomValue(\"{2}\", System.Convert.FromBase64String(\"{3}\"));\n", linePrefix, myName, field.FieldName, guess );
+                valueAsString = Convert.ToBase64String(Encoding.UTF8.GetBytes(valueAsString));
+                sb.AppendFormat( "{0}{1}.SetPropertyOrAtomValue(\"{2}\", System.Convert.FromBase64String(\"{3}\"));\n", linePrefix, myName, field.FieldName, valueAsString );
               }
               else
-                sb.AppendFormat( "{0}{1}.SetPropertyOrAtomValue(\"{2}\", \"{3}\");\n", linePrefix, myName, field.FieldName, guess );
+                sb.AppendFormat( "{0}{1}.SetPropertyOrAtomValue(\"{2}\", \"{3}\");\n", linePrefix, myName, field.FieldName, valueAsString );
               
             }
           }
