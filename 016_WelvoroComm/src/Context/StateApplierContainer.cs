@@ -571,12 +571,12 @@ namespace Welvoro.Comm.Context {
 		protected override bool applyTests(ICommContext context, ICommBase obj) {
 			// Execute must return a boxed bool. Anything else, including null, throws when cast at
 			// the return.
-			object consequence = this.Test.Execute(context);
+			object result = this.Test.Execute(context);
 			// Every evaluation is pushed onto the history, and the latest result is also kept per
 			// object.
-			this.m_testStack.Push(new CBPair<ICommBase, object>(obj, consequence));
-			this.m_recentObjRun[obj] = consequence;
-			return (bool)consequence;
+			this.m_testStack.Push(new CBPair<ICommBase, object>(obj, result));
+			this.m_recentObjRun[obj] = result;
+			return (bool)result;
 		}
 	}
 
