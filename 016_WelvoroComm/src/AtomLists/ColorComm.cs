@@ -147,11 +147,11 @@ namespace Welvoro.Comm.AtomLists
         {
             // The list returned by RealColor is read in R, G, B, A order and must hold at least
             // four entries.
-            List<double> wrap = RealColor.GetFromSystemColor(color);
-            R.Value = wrap[0];
-            G.Value = wrap[1];
-            B.Value = wrap[2];
-            A.Value = wrap[3];
+            List<double> rgba = RealColor.GetFromSystemColor(color);
+            R.Value = rgba[0];
+            G.Value = rgba[1];
+            B.Value = rgba[2];
+            A.Value = rgba[3];
         }
 
         /// <summary>
