@@ -86,9 +86,9 @@ namespace Welvoro.Comm.Extensions
         {
             context.AddObjectItem("Target", target);
             List<IRulesContainerBase> rules = GetCommChildren<IRulesContainerBase>(false);
-            foreach (IRulesContainerBase ror in rules)
+            foreach (IRulesContainerBase rulesContainer in rules)
             {
-                ror.RunRule(rule, action, context);
+                rulesContainer.RunRule(rule, action, context);
             }
         }
 

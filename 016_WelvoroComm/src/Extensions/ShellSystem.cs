@@ -34,9 +34,9 @@ namespace Welvoro.Comm.Extensions
             // The target is stored in the context before the direct child rule containers run.
             context.AddObjectItem("Target", target);
             List<IRulesContainerBase> rules = GetCommChildren<IRulesContainerBase>(false);
-            foreach (IRulesContainerBase ror in rules)
+            foreach (IRulesContainerBase rulesContainer in rules)
             {
-                ror.RunRule(rule, action, context);
+                rulesContainer.RunRule(rule, action, context);
             }
         }
     }
