@@ -58,10 +58,10 @@ namespace Welvoro.Comm.Containers
             {
                 // The descendant list is taken before unhooking, so every container in the removed
                 // subtree stops reporting changes to this document.
-                List<IContainerComm> tops = ((IContainerComm)comm).GetCommChildren<IContainerComm>(true);
+                List<IContainerComm> descendants = ((IContainerComm)comm).GetCommChildren<IContainerComm>(true);
                 ((IContainerComm)comm).AddChild -= new AddChildHandler(RootDocumentComm_AddChild);
                 ((IContainerComm)comm).RemoveChild -= new RemoveChildHandler(RootDocumentComm_RemoveChild);
-                foreach (IContainerComm child in tops)
+                foreach (IContainerComm child in descendants)
                 {
                     child.AddChild -= new AddChildHandler(RootDocumentComm_AddChild);
                     child.RemoveChild -= new RemoveChildHandler(RootDocumentComm_RemoveChild);
