@@ -595,7 +595,7 @@ namespace Welvoro.Comm.Base
 			if( string.IsNullOrEmpty( name ) == true )
 				name = getCommonName();
 
-			int startingReplacercomment = 1;
+			int nextIndex = 1;
 			
 			string modname = name.Trim();
 			// A trailing number is stripped first, so "Item 2" is treated as base "Item".
@@ -618,19 +618,19 @@ namespace Welvoro.Comm.Base
 						int existingindex = 
 							int.Parse( existingIndexed.Match( existingname ).Groups[1].Captures[0].Value );
 						
-						if( existingindex >= startingReplacercomment )
-							startingReplacercomment = existingindex + 1;
+						if( existingindex >= nextIndex )
+							nextIndex = existingindex + 1;
 					}
 				}
 			}
 
 			string restuls = string.Format( "{0} {1}", modname.Trim(),
-									startingReplacercomment );
+									nextIndex );
 			// The final loop only checks current children, not m_allNames or reserved names.
 			while( m_dataMap.ContainsKey( restuls ) )
 			{
 				restuls = string.Format( "{0} {1}", modname.Trim(),
-										( ++startingReplacercomment ) );
+										( ++nextIndex ) );
 			}
 
 			return restuls;
@@ -646,7 +646,7 @@ namespace Welvoro.Comm.Base
 			if( string.IsNullOrEmpty( name ) == true )
 				name = getCommonName();
 
-			int startingReplacercomment = 1;
+			int nextIndex = 1;
 			
 			string modname = name.Trim();
 			Regex regexAlreadyNamed = new Regex("^(.+)\\s+(\\d+)$");
@@ -667,18 +667,18 @@ namespace Welvoro.Comm.Base
 						int existingindex = 
 							int.Parse( existingIndexed.Match( existingname ).Groups[1].Captures[0].Value );
 						
-						if( existingindex >= startingReplacercomment )
-							startingReplacercomment = existingindex + 1;
+						if( existingindex >= nextIndex )
+							nextIndex = existingindex + 1;
 					}
 				}
 			}
 
 			string restuls = string.Format( "{0} {1}", modname.Trim(),
-									startingReplacercomment );
+									nextIndex );
 			while( m_dataMap.ContainsKey( restuls ) )
 			{
 				restuls = string.Format( "{0} {1}", modname.Trim(),
-										( ++startingReplacercomment ) );
+										( ++nextIndex ) );
 			}
 
 			return restuls;
