@@ -20,13 +20,13 @@ namespace Welvoro.Comm.Context
             // Adding with an id that already exists replaces the old entry.
             main.Name = GetIdForTypeProps(type, testProperties);
             foreach (string key in properties.Keys) {
-                IStateApplierProperty similarityItem = new StateApplierProperty();
-                similarityItem.Name = key;
+                IStateApplierProperty prop = new StateApplierProperty();
+                prop.Name = key;
                 // Each key serves as both the child name and the property to set, so one entry
                 // exists per property.
-                similarityItem.PropertyName = key;
-                similarityItem.PropertyValue = properties[key];
-                main.Add(similarityItem);
+                prop.PropertyName = key;
+                prop.PropertyValue = properties[key];
+                main.Add(prop);
             }
 
             this[main.Name] = main;
@@ -115,11 +115,11 @@ namespace Welvoro.Comm.Context
             main.Name = GetIdForTypeProps(type, testProperties);
             foreach (string key in properties.Keys)
             {
-                IStateApplierProperty similarityItem = new StateApplierProperty();
-                similarityItem.Name = key;
-                similarityItem.PropertyName = key;
-                similarityItem.PropertyValue = properties[key];
-                main.Add(similarityItem);
+                IStateApplierProperty prop = new StateApplierProperty();
+                prop.Name = key;
+                prop.PropertyName = key;
+                prop.PropertyValue = properties[key];
+                main.Add(prop);
             }
             ((IPreferencesComm)context.CurrentMainApplication["Preferences"]).AddPreferenceObject(preferenceGroup,main,false, context);
         }
