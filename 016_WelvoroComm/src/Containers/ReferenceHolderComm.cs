@@ -17,7 +17,7 @@ namespace Welvoro.Comm.Containers
 
         private DateTime m_lastUpdated;
 
-        private string m_bestFriend;
+        private string m_buddyId;
 
         private string m_monitoringProperties;
 
@@ -56,16 +56,16 @@ namespace Welvoro.Comm.Containers
         }
 
         /// <summary>
-        /// BuddyId reads and writes the m_bestFriend field.
+        /// BuddyId reads and writes the m_buddyId field.
         /// </summary>
         [StateProperty(FieldTypes.String50)]
         [Category("ReferenceHolder")]
         [Description("")]
         public virtual string BuddyId
         {
-            get { return m_bestFriend; }
+            get { return m_buddyId; }
 
-            set { m_bestFriend = value; }
+            set { m_buddyId = value; }
         }
 
         [StateProperty(FieldTypes.String50)]
