@@ -431,13 +431,13 @@ namespace Welvoro.Comm.Singletons
 
             if (stream == null)
             {
-                var comp = System.Reflection.Assembly.GetExecutingAssembly();
-                var resNames = comp.GetManifestResourceNames();
+                var assembly = System.Reflection.Assembly.GetExecutingAssembly();
+                var resNames = assembly.GetManifestResourceNames();
                 foreach (var resName in resNames)
                 {
                     if (resName.EndsWith("UnitsConversions.xml"))
                     {
-                        stream = comp.GetManifestResourceStream(resName);
+                        stream = assembly.GetManifestResourceStream(resName);
                         break;
                     }
                 }
