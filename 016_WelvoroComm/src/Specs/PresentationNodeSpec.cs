@@ -23,7 +23,7 @@ namespace Welvoro.Comm.Specs
 		/// Child GUIDs in insertion order; the add methods keep them free of duplicates.
 		/// </summary>
 		private List<string> m_dependencies;
-		private string m_progenitor;
+		private string m_dependencyParent;
 
 		private PresentationSpecChangeType m_presentationSpecChange;
 		private PresentationSpecStateType m_presentationSpecState;
@@ -80,12 +80,12 @@ namespace Welvoro.Comm.Specs
 		[StateProperty(FieldTypes.String50)]
 		public string DependencyParent
 		{
-			get { return m_progenitor; }
+			get { return m_dependencyParent; }
 			set
 			{
-				string oldValue = m_progenitor;
-				m_progenitor = value;
-				invokePropertyChange("DependencyParent", oldValue, m_progenitor);
+				string oldValue = m_dependencyParent;
+				m_dependencyParent = value;
+				invokePropertyChange("DependencyParent", oldValue, m_dependencyParent);
 			}
 		}
 
@@ -146,9 +146,9 @@ namespace Welvoro.Comm.Specs
 		{
 			get
 			{
-				if (string.IsNullOrEmpty(m_progenitor))
+				if (string.IsNullOrEmpty(m_dependencyParent))
 					return null;
-				return SearchManager.Instance.GetGuidById<IPresentationNodeSpec>(m_progenitor, CurrentContext);
+				return SearchManager.Instance.GetGuidById<IPresentationNodeSpec>(m_dependencyParent, CurrentContext);
 			}
 			set { DependencyParent = value != null ? value.GUID : null; }
 		}
