@@ -11,7 +11,7 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Sub recentCrackUpdate(ByVal org_x As Double, ByVal org_y As Double)
         Dim selectedGraphic As GraphicObject = DesignSurface1.SelectedObject
-        Dim chotok As Integer
+        Dim textLen As Integer
         Dim fanName As String
 
         org_x = org_x * convertGraphLength + Origin_x
@@ -334,16 +334,16 @@ Partial Public Class MainWindow
         crack_count = crack_count - 1
 
         If raisedFloor.Checked = True Then
-            chotok = crackObject(Crac_id).cracLibType.Length
+            textLen = crackObject(Crac_id).cracLibType.Length
             fanName = crackObject(Crac_id).cracLibType
         Else
-            chotok = crackObject(Crac_id).cracLibType.Length
+            textLen = crackObject(Crac_id).cracLibType.Length
             fanName = "Top  Flow"
         End If
         ' Only FlowType 0 and 2 get a label. Non-raised floors always show a fixed flow name,
-        ' while chotok still takes the length of the library type.
+        ' while textLen still takes the length of the library type.
         If crackObject(Crac_id).FlowType = 0 Or crackObject(Crac_id).FlowType = 2 Then
-            crackObject(Crac_id).makeText = drawtext_crac(crackObject(Crac_id).XPos, crackObject(Crac_id).YPos, crackObject(Crac_id).Len, crackObject(Crac_id).Wid, Color.Black, 0, crackObject(Crac_id).loc, chotok, fanName)
+            crackObject(Crac_id).makeText = drawtext_crac(crackObject(Crac_id).XPos, crackObject(Crac_id).YPos, crackObject(Crac_id).Len, crackObject(Crac_id).Wid, Color.Black, 0, crackObject(Crac_id).loc, textLen, fanName)
         ElseIf crackObject(Crac_id).FlowType = 1 Then
             crackObject(Crac_id).makeText = Nothing
         End If
