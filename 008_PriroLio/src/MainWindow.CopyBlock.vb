@@ -292,7 +292,7 @@ Partial Public Class MainWindow
                     Dim npts As Integer
                     Dim reg_sortpts() As Double
                     Dim reg_obj As PointF()
-                    Dim braegeom() As PointF
+                    Dim lastCopyPts() As PointF
                     gr_x = blockObject(Block_id).poly.reg.startX * convertGraphLength
                     gr_z = blockObject(Block_id).poly.reg.startz * convertGraphLength
                     gr_l = blockObject(Block_id).poly.reg.length * convertGraphLength
@@ -308,7 +308,7 @@ Partial Public Class MainWindow
                     npts = CInt(blockObject(Block_id).poly.reg.num)
 
                     ReDim reg_obj(npts - 1)
-                    ReDim braegeom(npts - 1)
+                    ReDim lastCopyPts(npts - 1)
 
 
                     Dim regtemp As Double = Me.DesignSurface1.SelectedObject.pts(0).X
@@ -343,12 +343,12 @@ Partial Public Class MainWindow
                         ReDim reg_sortpts(0 To npts - 1)
 
                         ' When nothing is selected, the points saved on the previous pass
-                        ' (braegeom) are used. On the first pass braegeom holds npts points, all
+                        ' (lastCopyPts) are used. On the first pass lastCopyPts holds npts points, all
                         ' at (0, 0).
                         If Not Me.DesignSurface1.SelectedObject Is Nothing Then
                             reg_obj = Me.DesignSurface1.SelectedObject.pts
                         Else
-                            reg_obj = braegeom
+                            reg_obj = lastCopyPts
                         End If
                         For ptloop = 0 To npts - 1
                             reg_sortpts(ptloop) = reg_obj(ptloop).X
@@ -436,9 +436,9 @@ Partial Public Class MainWindow
                         htc = Round(returntofeetindex(blockObject(block_count).poly.reg.height, blockObject(block_count).poly.reg.hUnit) + yc, 3)
                         rc = returnToFeet(objRoom.RoomHeight, objRoom.RoomHUnit)
                         Dim reg As Region
-                        ' braegeom keeps this copy's outline, so the next pass still has points if
+                        ' lastCopyPts keeps this copy's outline, so the next pass still has points if
                         ' the selection is empty.
-                        braegeom = Me.DesignSurface1.SelectedObject.pts
+                        lastCopyPts = Me.DesignSurface1.SelectedObject.pts
                         Me.pat.Reset()
                         ' The overlap region is the copy's actual polygon, not its bounds.
                         Me.pat.AddPolygon(Me.DesignSurface1.SelectedObject.pts)
