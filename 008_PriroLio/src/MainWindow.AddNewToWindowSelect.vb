@@ -362,18 +362,18 @@ Partial Public Class MainWindow
                             End If
                         End If
                         If blockObject(hcnt).type = Conversions.DataTypeBlock.PolygonBlock Then
-                            ' pturr is a new array sized to pts, so its points are copies and the
+                            ' ptsCopy is a new array sized to pts, so its points are copies and the
                             ' block's own points stay untouched. An empty pts gives an empty
                             ' array.
-                            Dim pturr(blockObject(hcnt).blockgraphicobject.pts.Length - 1) As System.Drawing.PointF
+                            Dim ptsCopy(blockObject(hcnt).blockgraphicobject.pts.Length - 1) As System.Drawing.PointF
                             Dim pcnt As Integer
-                            For pcnt = 0 To pturr.Length - 1
-                                pturr(pcnt).X = blockObject(hcnt).blockgraphicobject.pts(pcnt).X
-                                pturr(pcnt).Y = blockObject(hcnt).blockgraphicobject.pts(pcnt).Y
+                            For pcnt = 0 To ptsCopy.Length - 1
+                                ptsCopy(pcnt).X = blockObject(hcnt).blockgraphicobject.pts(pcnt).X
+                                ptsCopy(pcnt).Y = blockObject(hcnt).blockgraphicobject.pts(pcnt).Y
                             Next
-                            Dim poby As New PolygonGraphic(Pens.Black, pturr)
-                            ' Both polygons are built from the same pturr array.
-                            Dim poby1 As New PolygonGraphic(Pens.Black, pturr)
+                            Dim poby As New PolygonGraphic(Pens.Black, ptsCopy)
+                            ' Both polygons are built from the same ptsCopy array.
+                            Dim poby1 As New PolygonGraphic(Pens.Black, ptsCopy)
                             poby.LineColor = System.Drawing.Color.Black
                             poby.Rotation = 360
                             poby.LineWidth = line_width / 5
