@@ -22,8 +22,8 @@ Partial Public Class MainWindow
             Dim x, CntRackTmp As Integer
             ' ASCII encoding turns any non-ASCII character in the text, such as in a name, into
             ' "?".
-            Dim egingen As New ASCIIEncoding()
-            Dim bytes() = egingen.GetBytes(rtbTemp.Text)
+            Dim encoding As New ASCIIEncoding()
+            Dim bytes() = encoding.GetBytes(rtbTemp.Text)
             Dim mStream As New MemoryStream(bytes)
             Dim rdr As New StreamReader(mStream)
 
