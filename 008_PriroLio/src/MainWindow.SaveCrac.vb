@@ -180,7 +180,7 @@ Partial Public Class MainWindow
                 Dim liblen As Integer
                 Dim _file As Boolean = False
                 Dim appDir As String
-                Dim entropyString As String()
+                Dim fileEntries As String()
                 Dim i_string As Integer
                 Dim temp_dir As String
                 cracLibType = reader.ReadLine
@@ -199,18 +199,18 @@ Partial Public Class MainWindow
                 ' This folder is listed before the library type is checked, so it must exist even
                 ' when the unit uses another library. Otherwise GetFiles throws and the whole read
                 ' returns False.
-                entropyString = Directory.GetFiles(temp_dir)
+                fileEntries = Directory.GetFiles(temp_dir)
                 If cracLibType = "Liebert" Then
-                    liblen = entropyString.Length - 1
+                    liblen = fileEntries.Length - 1
                     For i_string = 0 To liblen
                         ' Reduces each entry to its bare file name, e.g.
                         ' "...\CRAC_Lib\APC\ABC.txt" becomes "ABC".
-                        entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                        entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
+                        fileEntries(i_string) = fileEntries(i_string).Remove(0, fileEntries(i_string).LastIndexOf("\") + 1)
+                        fileEntries(i_string) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(i_string))
                         ' A saved name of "New" stops the search with _file still False, so the
                         ' unit is read as a new user-defined one without a message.
                         If cracname <> "New" Then
-                            If entropyString(i_string) <> cracname Then
+                            If fileEntries(i_string) <> cracname Then
                                 _file = False
                             Else
                                 _file = True
@@ -223,13 +223,13 @@ Partial Public Class MainWindow
                 End If
                 If cracLibType = "DataAire" Then
                     temp_dir = appDir + "\CoolSim_Files\CoolSim_Lib\CRAC_Lib\DataAire\"
-                    entropyString = Directory.GetFiles(temp_dir)
-                    liblen = entropyString.Length - 1
+                    fileEntries = Directory.GetFiles(temp_dir)
+                    liblen = fileEntries.Length - 1
                     For i_string = 0 To liblen
-                        entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                        entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
+                        fileEntries(i_string) = fileEntries(i_string).Remove(0, fileEntries(i_string).LastIndexOf("\") + 1)
+                        fileEntries(i_string) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(i_string))
                         If cracname <> "New" Then
-                            If entropyString(i_string) <> cracname Then
+                            If fileEntries(i_string) <> cracname Then
                                 _file = False
                             Else
                                 _file = True
@@ -242,13 +242,13 @@ Partial Public Class MainWindow
                 End If
                 If cracLibType = "APC" Then
                     temp_dir = appDir + "\CoolSim_Files\CoolSim_Lib\CRAC_Lib\APC\"
-                    entropyString = Directory.GetFiles(temp_dir)
-                    liblen = entropyString.Length - 1
+                    fileEntries = Directory.GetFiles(temp_dir)
+                    liblen = fileEntries.Length - 1
                     For i_string = 0 To liblen
-                        entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                        entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
+                        fileEntries(i_string) = fileEntries(i_string).Remove(0, fileEntries(i_string).LastIndexOf("\") + 1)
+                        fileEntries(i_string) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(i_string))
                         If cracname <> "New" Then
-                            If entropyString(i_string) <> cracname Then
+                            If fileEntries(i_string) <> cracname Then
                                 _file = False
                             Else
                                 _file = True
@@ -264,13 +264,13 @@ Partial Public Class MainWindow
                 If cracLibType = "User Defined" Then
                     temp_dir = getUserWorkingDir() + "\CoolSim_Files\User_Lib\CRAC_Lib\"
                     If Directory.Exists(temp_dir) Then
-                        entropyString = Directory.GetFiles(temp_dir)
-                        liblen = entropyString.Length - 1
+                        fileEntries = Directory.GetFiles(temp_dir)
+                        liblen = fileEntries.Length - 1
                         For i_string = 0 To liblen
-                            entropyString(i_string) = entropyString(i_string).Remove(0, entropyString(i_string).LastIndexOf("\") + 1)
-                            entropyString(i_string) = System.IO.Path.GetFileNameWithoutExtension(entropyString(i_string))
+                            fileEntries(i_string) = fileEntries(i_string).Remove(0, fileEntries(i_string).LastIndexOf("\") + 1)
+                            fileEntries(i_string) = System.IO.Path.GetFileNameWithoutExtension(fileEntries(i_string))
                             If cracname <> "New" Then
-                                If entropyString(i_string) <> cracname Then
+                                If fileEntries(i_string) <> cracname Then
                                     _file = False
 
                                 Else
