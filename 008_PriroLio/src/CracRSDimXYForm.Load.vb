@@ -65,7 +65,7 @@ Partial Public Class CracRSDimXYForm
         Dim listitem As New ListViewItem
         Dim myformat As New System.Globalization.NumberFormatInfo
         Dim kount As Integer
-        Dim tick As System.Windows.Forms.ListViewItem
+        Dim outletItem As System.Windows.Forms.ListViewItem
 
         myformat.NumberDecimalSeparator = "."
 
@@ -559,7 +559,7 @@ Partial Public Class CracRSDimXYForm
         End Select
 
         '''''''''outlet''''''''''''''''
-        tick = New ListViewItem
+        outletItem = New ListViewItem
         ' kount is reused here and now holds the outlet count instead of the inlet count.
         kount = outlet_num
         outletNum.Value = kount
