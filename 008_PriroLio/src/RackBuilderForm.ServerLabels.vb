@@ -616,7 +616,7 @@ Partial Public Class RackBuilderForm
         Dim i As Integer = 0
         ' Slot labels count down from MaxRackSize to 1, so slot 1 is at the bottom. With 48 slots
         ' the top label reads 48.
-        Dim ruan As Integer = MaxRackSize + 1
+        Dim ruNumber As Integer = MaxRackSize + 1
         For Each oldRu As Label In pnlOut.Controls.OfType(Of Label)().Where(Function(l) l IsNot lblStand1 AndAlso l IsNot lblStand2).ToArray()
             oldRu.Font.Dispose()
             oldRu.Dispose()
@@ -626,8 +626,8 @@ Partial Public Class RackBuilderForm
             Dim lblRu As New Label
             lblRu.Left = pnlBack.Left + pnlBack.Width
             lblRu.Top = top + pnlBack.Top + 6
-            ruan = ruan - 1
-            lblRu.Text = ruan
+            ruNumber = ruNumber - 1
+            lblRu.Text = ruNumber
             Dim font1 As New Font("Sans Serif", 6, FontStyle.Underline)
             lblRu.Font = font1
             lblRu.Height = 10
