@@ -532,19 +532,19 @@ Partial Public Class RackBuilderForm
                 Dim i As Integer
                 For i = 0 To ArrRackInfo.Count - 1
                     If ArrRackInfo(i) IsNot Nothing Then
-                        Dim dubRack0 As New RackBuilderVO
-                        dubRack0 = CType(ArrRackInfo(i), RackBuilderVO)
+                        Dim rackInfo As New RackBuilderVO
+                        rackInfo = CType(ArrRackInfo(i), RackBuilderVO)
                         ' The form-wide totals and units are copied onto every rack. TotSize must
                         ' have an entry for each rack index.
-                        dubRack0.TotServers = CInt(txtTotNoOfServers.Text)
-                        dubRack0.TotSizeofRack = TotSize(i)
-                        dubRack0.ThermalSpeciFlag = 0
-                        dubRack0.RackHeatLoadUnit = cmbColHeatLoadUnit.SelectedIndex
-                        dubRack0.RackFlowRateUnit = cmbColFlowRateUnit.SelectedIndex
+                        rackInfo.TotServers = CInt(txtTotNoOfServers.Text)
+                        rackInfo.TotSizeofRack = TotSize(i)
+                        rackInfo.ThermalSpeciFlag = 0
+                        rackInfo.RackHeatLoadUnit = cmbColHeatLoadUnit.SelectedIndex
+                        rackInfo.RackFlowRateUnit = cmbColFlowRateUnit.SelectedIndex
 
-                        dubRack0.RackRowHeatLoadUnit = cmbTotHeatLoadUnit.SelectedIndex
-                        dubRack0.RackRowFlowRateUnit = cmbTotFlowRateUnit.SelectedIndex
-                        ArrRackInfo(i) = dubRack0
+                        rackInfo.RackRowHeatLoadUnit = cmbTotHeatLoadUnit.SelectedIndex
+                        rackInfo.RackRowFlowRateUnit = cmbTotFlowRateUnit.SelectedIndex
+                        ArrRackInfo(i) = rackInfo
                     End If
                 Next
 
