@@ -350,16 +350,16 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             ' Inside this branch inds is already True, so the flow
                                             ' of fan j is used.
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
@@ -368,14 +368,14 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                     Else
                                         halon_sup_cool = halon_sup_cool + 0
@@ -403,16 +403,16 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             ' Inside this branch inds is False, so the flow at
                                             ' index 0 is used.
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
@@ -421,14 +421,14 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                     Else
                                         halon_sup_cool = halon_sup_cool + 0
@@ -593,14 +593,14 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
@@ -609,14 +609,14 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                     Else
                                         halon_sup_cool = halon_sup_cool + 0
@@ -644,14 +644,14 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                         If (Me.SupCoolobject(i).pcurve.method = 2) Then
                                             For k As Integer = 0 To SupCoolobject(i).pcurve.num - 1
@@ -660,14 +660,14 @@ Partial Public Class MainWindow
                                                     max_heat_rejec = stemp_var1
                                                 End If
                                             Next
-                                            Dim hauto2 As Double
+                                            Dim krate As Double
                                             If Me.SupCoolobject(i).inds = True Then
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60 * 0.24
                                             Else
-                                                hauto2 = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
+                                                krate = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60 * 0.24
                                             End If
-                                            hauto2 = hauto2 * dens * max_heat_rejec / 12001.0591
-                                            halon_sup_cool = halon_sup_cool + hauto2
+                                            krate = krate * dens * max_heat_rejec / 12001.0591
+                                            halon_sup_cool = halon_sup_cool + krate
                                         End If
                                     Else
                                         halon_sup_cool = halon_sup_cool + 0
