@@ -72,24 +72,24 @@ Partial Public Class MainWindow
                             krate = Math.Round(krate * denvalue * slop / 12001.0591, 3)
                             crackloadwatt = crackloadwatt + krate
                         Case 2
-                            Dim tempsum, temp, stan As Double
+                            Dim tempsum, temp, max_watts As Double
                             ' Each curve search starts from a floor of -20. With an empty curve
                             ' the floor is never replaced. Method 0 then adds -20/3517, about
                             ' -0.006 tons, and methods 1 and 2 feed -20 into the formula.
                             tempsum = -20
-                            stan = -20
+                            max_watts = -20
                             If crackObject(i).pCurve.method = 0 Then
                                 For k = 0 To crackObject(i).pCurve.num - 1
                                     ' Method 0 takes the largest capacity point on the curve and
                                     ' converts it to tons at 3517 W per ton. For example, 35170 W
                                     ' gives 10 tons.
                                     temp = returntoWatt(crackObject(i).pCurve.data2(k), crackObject(i).pCurve.hru(0))
-                                    If temp >= stan Then stan = temp
+                                    If temp >= max_watts Then max_watts = temp
                                 Next
-                                stan = stan / 3517.0
+                                max_watts = max_watts / 3517.0
                                 ' Math.Round is applied to the running total, so earlier terms are
                                 ' rounded again each time a unit is added.
-                                crackloadwatt = Math.Round(crackloadwatt + stan, 3)
+                                crackloadwatt = Math.Round(crackloadwatt + max_watts, 3)
 
                             End If
                             If crackObject(i).pCurve.method = 1 Then
@@ -192,16 +192,16 @@ Partial Public Class MainWindow
                             End If
                         End If
                         If SupCoolobject(i).coolSpec = 2 Then
-                            Dim tempsum, temp, stan As Double
+                            Dim tempsum, temp, max_watts As Double
                             tempsum = -20.0
-                            stan = -20
+                            max_watts = -20
                             If SupCoolobject(i).pcurve.method = 0 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
                                     temp = returntoWatt(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.heatu)
-                                    If temp >= stan Then stan = temp
+                                    If temp >= max_watts Then max_watts = temp
                                 Next
-                                stan = stan / 3517.0
-                                crackloadwatt = Math.Round(crackloadwatt + stan, 3)
+                                max_watts = max_watts / 3517.0
+                                crackloadwatt = Math.Round(crackloadwatt + max_watts, 3)
 
                             End If
                             If SupCoolobject(i).pcurve.method = 1 Then
@@ -301,16 +301,16 @@ Partial Public Class MainWindow
                             End If
                         End If
                         If SupCoolobject(i).coolSpec = 2 Then
-                            Dim tempsum, temp, stan As Double
+                            Dim tempsum, temp, max_watts As Double
                             tempsum = -20
-                            stan = -20.0
+                            max_watts = -20.0
                             If SupCoolobject(i).pcurve.method = 0 Then
                                 For k = 0 To SupCoolobject(i).pcurve.num - 1
                                     temp = returntoWatt(SupCoolobject(i).pcurve.data2(k), SupCoolobject(i).pcurve.heatu)
-                                    If temp >= stan Then stan = temp
+                                    If temp >= max_watts Then max_watts = temp
                                 Next
-                                stan = stan / 3517.0
-                                crackloadwatt = Math.Round(crackloadwatt + stan, 3)
+                                max_watts = max_watts / 3517.0
+                                crackloadwatt = Math.Round(crackloadwatt + max_watts, 3)
 
                             End If
                             If SupCoolobject(i).pcurve.method = 1 Then
