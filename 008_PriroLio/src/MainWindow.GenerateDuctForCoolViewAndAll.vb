@@ -30,7 +30,7 @@ Partial Public Class MainWindow
         Dim objSubDuct As New SubDuctVO
         Dim ArrSubDuct As ArrayList
         Dim objDifonMainDuct As New DiffuserVO
-        Dim gif As Object
+        Dim diffRect As Object
         Dim MainDuctStartX As Object
         Dim MainDuctStartY As Object
         Dim Width As Double
@@ -198,13 +198,13 @@ Partial Public Class MainWindow
                                 gs_px3 = MainDuctStartX + subDuctStrx + Width
                                 gs_py3 = (MainDuctStartY) - (diffstrX * convertGraphLength)
                             End If
-                            gif = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
-                            gif.Fill = True
+                            diffRect = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
+                            diffRect.Fill = True
 
-                            gif.FillColor = Color.LightGreen
-                            gif.LineWidth = line_width / 5
-                            gif.LineColor = Color.DarkGreen
-                            gObject = gif
+                            diffRect.FillColor = Color.LightGreen
+                            diffRect.LineWidth = line_width / 5
+                            diffRect.LineColor = Color.DarkGreen
+                            gObject = diffRect
                             gObject.Name = DuctName
                             gObject.Type = "DUCT"
 
@@ -278,13 +278,13 @@ Partial Public Class MainWindow
                                 gs_px3 = MainDuctStartX + subDuctStrx + Width
                                 gs_py3 = MainDuctStartY - (diffstrX * convertGraphLength) - (DiffWid * convertGraphLength)
                             End If
-                            gif = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
-                            gif.Fill = True
+                            diffRect = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
+                            diffRect.Fill = True
 
-                            gif.FillColor = Color.LightGreen
-                            gif.LineWidth = line_width / 5
-                            gif.LineColor = Color.DarkGreen
-                            gObject = gif
+                            diffRect.FillColor = Color.LightGreen
+                            diffRect.LineWidth = line_width / 5
+                            diffRect.LineColor = Color.DarkGreen
+                            gObject = diffRect
                             gObject.Name = DuctName
                             gObject.Type = "DUCT"
 
@@ -309,13 +309,13 @@ Partial Public Class MainWindow
                         gs_px3 = MainDuctStartX + diffstrX * convertGraphLength
                         gs_py3 = MainDuctStartY + Width
 
-                        gif = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
-                        gif.Fill = True
+                        diffRect = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
+                        diffRect.Fill = True
 
-                        gif.FillColor = Color.LightGreen
-                        gif.LineWidth = line_width / 5
-                        gif.LineColor = Color.DarkGreen
-                        gObject = gif
+                        diffRect.FillColor = Color.LightGreen
+                        diffRect.LineWidth = line_width / 5
+                        diffRect.LineColor = Color.DarkGreen
+                        gObject = diffRect
                         gObject.Name = DuctName
                         gObject.Type = "DUCT"
                         gObject.Count = 3 + J
@@ -396,13 +396,13 @@ Partial Public Class MainWindow
                             gs_px3 = (MainDuctStartX + ductWid + (diffstrX * convertGraphLength))
                             gs_py3 = (MainDuctStartY + subDuctStrx) + Width
 
-                            gif = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
-                            gif.Fill = True
+                            diffRect = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
+                            diffRect.Fill = True
 
-                            gif.FillColor = Color.LightGreen
-                            gif.LineWidth = line_width / 5
-                            gif.LineColor = Color.DarkGreen
-                            gObject = gif
+                            diffRect.FillColor = Color.LightGreen
+                            diffRect.LineWidth = line_width / 5
+                            diffRect.LineColor = Color.DarkGreen
+                            gObject = diffRect
                             gObject.Name = DuctName
                             gObject.Type = "DUCT"
 
@@ -471,13 +471,13 @@ Partial Public Class MainWindow
                             gs_px3 = MainDuctStartX - (diffstrX * convertGraphLength) - (DiffLen * convertGraphLength)
                             gs_py3 = (MainDuctStartY + subDuctStrx) + Width
 
-                            gif = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
-                            gif.Fill = True
+                            diffRect = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
+                            diffRect.Fill = True
 
-                            gif.FillColor = Color.LightGreen
-                            gif.LineWidth = line_width / 4
-                            gif.LineColor = Color.Black
-                            gObject = gif
+                            diffRect.FillColor = Color.LightGreen
+                            diffRect.LineWidth = line_width / 4
+                            diffRect.LineColor = Color.Black
+                            gObject = diffRect
                             gObject.Name = DuctName
                             gObject.Type = "DUCT"
 
@@ -503,13 +503,13 @@ Partial Public Class MainWindow
                     gs_px3 = MainDuctStartX + Width
                     gs_py3 = MainDuctStartY + (diffstrX * convertGraphLength)
 
-                    gif = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
-                    gif.Fill = True
+                    diffRect = New RectangleGraphic(gs_px3, gs_py3, DiffLen * convertGraphLength, DiffWid * convertGraphLength)
+                    diffRect.Fill = True
 
-                    gif.FillColor = Color.LightGreen
-                    gif.LineWidth = line_width / 4
-                    gif.LineColor = Color.Black
-                    gObject = gif
+                    diffRect.FillColor = Color.LightGreen
+                    diffRect.LineWidth = line_width / 4
+                    diffRect.LineColor = Color.Black
+                    gObject = diffRect
                     gObject.Name = DuctName
                     gObject.Type = "DUCT"
                     gObject.Count = 3 + J
