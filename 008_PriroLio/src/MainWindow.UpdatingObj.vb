@@ -2782,9 +2782,9 @@ Partial Public Class MainWindow
                                 Dim newy As Double
                                 newy = returntofeetindex(CDbl(editBlockYDistInput.Text), editBlockYDistUnit.SelectedIndex)
 
-                                Dim vio As Double
-                                vio = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                                newy = vio + newy
+                                Dim plenumheight As Double
+                                plenumheight = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
+                                newy = plenumheight + newy
                                 newy = returnUsingUnit(newy, editBlockYDistUnit.SelectedIndex)
                                 editBlockYDistInputNew.Text = newy
 
@@ -2924,9 +2924,9 @@ Partial Public Class MainWindow
                                 If editBlockLocation.SelectedIndex = 1 Then
                                     Dim newy As Double
                                     newy = returntofeetindex(CDbl(editBlockYcent.Text), editBlockYcentUnit.SelectedIndex)
-                                    Dim vio As Double
-                                    vio = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                                    newy = vio + newy
+                                    Dim plenumheight As Double
+                                    plenumheight = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
+                                    newy = plenumheight + newy
                                     newy = returnUsingUnit(newy, editBlockYcentUnit.SelectedIndex)
                                     editBlockYcentNew.Text = newy
                                 Else
@@ -3045,12 +3045,12 @@ Partial Public Class MainWindow
                                     If editBlockLocation.SelectedIndex = 1 Then
                                         Dim newy As Double
                                         newy = returntofeetindex(CDbl(editcylxyplaneyinput.Text), editcylxyplaneyunit.SelectedIndex)
-                                        Dim vio As Double
-                                        vio = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
+                                        Dim plenumheight As Double
+                                        plenumheight = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
                                         ' For location 1 the New field shows centre Y plus
                                         ' plenum height less the saved radius. With Y 3, a 2
                                         ' ft plenum and a 1 ft radius it shows 4.
-                                        newy = (vio + newy) - returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
+                                        newy = (plenumheight + newy) - returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
                                         newy = returnUsingUnit(newy, editcylxyplaneyunit.SelectedIndex)
                                         editcylxyplaneyinputNew.Text = newy
                                     Else
@@ -3157,9 +3157,9 @@ Partial Public Class MainWindow
                                     If editBlockLocation.SelectedIndex = 1 Then
                                         Dim newy As Double
                                         newy = returntofeetindex(CDbl(editcylyzplaneyinput.Text), editcylyzplaneyunit.SelectedIndex)
-                                        Dim vio As Double
-                                        vio = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                                        newy = (vio + newy) - returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
+                                        Dim plenumheight As Double
+                                        plenumheight = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
+                                        newy = (plenumheight + newy) - returntofeetindex(blockObject(Block_id).cyl.Rad, blockObject(Block_id).cyl.rUnit)
                                         newy = returnUsingUnit(newy, editcylyzplaneyunit.SelectedIndex)
                                         editcylyzplaneyinputNew.Text = newy
                                     Else
@@ -3284,9 +3284,9 @@ Partial Public Class MainWindow
                                 If editBlockLocation.SelectedIndex = 1 Then
                                     Dim newy As Double
                                     newy = returntofeetindex(CDbl(editBlockstartY.Text), editBlockSYUnit.SelectedIndex)
-                                    Dim vio As Double
-                                    vio = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                                    newy = vio + newy
+                                    Dim plenumheight As Double
+                                    plenumheight = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
+                                    newy = plenumheight + newy
                                     newy = returnUsingUnit(newy, editBlockSYUnit.SelectedIndex)
                                     editBlockstartYNew.Text = newy
                                 Else
@@ -3437,9 +3437,9 @@ Partial Public Class MainWindow
                                 If editBlockLocation.SelectedIndex = 1 Then
                                     Dim newy As Double
                                     newy = returntofeetindex(CDbl(editBlockIrregY.Text), editBlockIrregYUnit.SelectedIndex)
-                                    Dim vio As Double
-                                    vio = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
-                                    newy = vio + newy
+                                    Dim plenumheight As Double
+                                    plenumheight = returnToFeet(objRoom.PlenumHeight, objRoom.RoomPUnit)
+                                    newy = plenumheight + newy
                                     newy = returnUsingUnit(newy, editBlockIrregYUnit.SelectedIndex)
                                     editBlockIrregYNew.Text = newy
                                 Else
