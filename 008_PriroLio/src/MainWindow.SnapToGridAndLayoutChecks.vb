@@ -682,47 +682,31 @@ Partial Public Class MainWindow
         End If
         Dim c As Integer
         ' Counts were already compared above, so both inlet arrays are indexed over the same num.
-        ' In this loop and the outlet loop, a difference in an offset or its unit returns True
-        ' only when it is at the last index, c = num - 1.
+        ' In this loop and the outlet loop, a difference in an offset or its unit at any index
+        ' returns True.
         For c = 0 To crackObject(Crac_id).inl.num - 1
             If (Math.Abs(inlet_offx(c) - crackObject(Crac_id).inl.offx(c)) > 0.00001) Then
-                If (c = crackObject(Crac_id).inl.num - 1) Then
-                    Return True
-                End If
+                Return True
             ElseIf (inlet_offxu(c) <> crackObject(Crac_id).inl.offxu(c)) Then
-                If (c = crackObject(Crac_id).inl.num - 1) Then
-                    Return True
-                End If
+                Return True
 
             ElseIf (Math.Abs(inlet_offz(c) - crackObject(Crac_id).inl.offz(c)) > 0.00001) Then
-                If (c = crackObject(Crac_id).inl.num - 1) Then
-                    Return True
-                End If
+                Return True
             ElseIf (inlet_offzu(c) <> crackObject(Crac_id).inl.offzu(c)) Then
-                If (c = crackObject(Crac_id).inl.num - 1) Then
-                    Return True
-                End If
+                Return True
             End If
 
         Next
         For c = 0 To crackObject(Crac_id).out.num - 1
             If (Math.Abs(outlet_offx(c) - crackObject(Crac_id).out.offx(c)) > 0.00001) Then
-                If (c = crackObject(Crac_id).out.num - 1) Then
-                    Return True
-                End If
+                Return True
 
             ElseIf (outlet_offxu(c) <> crackObject(Crac_id).out.offxu(c)) Then
-                If (c = crackObject(Crac_id).out.num - 1) Then
-                    Return True
-                End If
+                Return True
             ElseIf (Math.Abs(outlet_offz(c) - crackObject(Crac_id).out.offz(c)) > 0.00001) Then
-                If (c = crackObject(Crac_id).out.num - 1) Then
-                    Return True
-                End If
+                Return True
             ElseIf (outlet_offzu(c) <> crackObject(Crac_id).out.offzu(c)) Then
-                If (c = crackObject(Crac_id).out.num - 1) Then
-                    Return True
-                End If
+                Return True
             End If
 
         Next

@@ -380,6 +380,18 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub AnEditedOffsetOfTheFirstOfTwoInletsCountsAsAChange()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editobjTypeInput.SelectedItem = "CRAC"
+        m.crackObject(0).inl.num = 2
+        ReDim m.crackObject(0).inl.offx(2), m.crackObject(0).inl.offxu(2), m.crackObject(0).inl.offz(2), m.crackObject(0).inl.offzu(2)
+        OnForm = Sub(f As Form) f.Close()
+        Run(m, "inOutSpecBttn_Click", Nothing, EventArgs.Empty)
+        CracInletSpeciModule.inlet_offx(0) = 1
+        Assert.IsTrue(CBool(Run(m, "checkinoutdiff")))
+    End Sub
+
+    <TestMethod>
     Public Sub SaveImageAsWritesThePlan()
         Dim image As String = Path.Combine(designs, "plan.png")
         File.Delete(image)
