@@ -245,6 +245,7 @@ Partial Public Class MainWindow
                             End If
                         End If
                     Catch ex1 As Exception
+                        convertGraphLength = currentGraphLength
                         MsgBox(ex1.Message)
                     End Try
                 Next
