@@ -25,7 +25,7 @@ Public Class AdjacentRoomsForm
                 temp = temp + 273.15
                 Exit Select
             Case 3 ' Ra
-                temp = 273.15 + 1.25 * (temp)
+                temp = 0.5555555555555556 * (temp)
                 Exit Select
 
         End Select
@@ -43,7 +43,7 @@ Public Class AdjacentRoomsForm
                 Return Math.Round(temp - 273.15, 3)
 
             Case 3  'ra
-                Return Math.Round(0.8 * (temp - 273.15), 3)
+                Return Math.Round(1.8 * temp, 3)
         End Select
 
 

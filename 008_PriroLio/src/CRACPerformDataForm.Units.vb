@@ -156,7 +156,7 @@ Partial Public Class CRACPerformDataForm
     End Sub
     ''' <summary>
     ''' Scales a temperature difference with no offset, rounded to 3 decimals. For example, 18 at
-    ''' index 0 and 8 at index 3 both give 10. Indexes 1 and 2 pass through.
+    ''' index 0 and at index 3 both give 10. Indexes 1 and 2 pass through.
     ''' </summary>
     Public Function returntoKelvin(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
@@ -167,14 +167,14 @@ Partial Public Class CRACPerformDataForm
             Case 2 'C
                 temp = temp
             Case 3 'K
-                temp = ((5 / 4)) * temp
+                temp = ((5 / 9)) * temp
 
         End Select
         temp = Math.Round(temp, 3)
         Return temp
     End Function
     ''' <summary>
-    ''' Index 0 passes through, indexes 1 and 2 multiply by 1.8, and index 3 by 2.25. For example,
+    ''' Indexes 0 and 3 pass through, and indexes 1 and 2 multiply by 1.8. For example,
     ''' 10 at index 2 gives 18.
     ''' </summary>
     Public Function returntoDeltaF(ByVal temp As Double, ByVal tu As Integer) As Double
@@ -185,7 +185,7 @@ Partial Public Class CRACPerformDataForm
             Case 2
                 temp = ((9 / 5)) * temp
             Case 3
-                temp = (9 / 4) * temp
+                temp = temp
         End Select
         temp = Math.Round(temp, 3)
         Return temp
@@ -193,7 +193,7 @@ Partial Public Class CRACPerformDataForm
 
     ''' <summary>
     ''' Absolute temperature to kelvin, rounded to 5 decimals. For example, 68 at index 0, 20 at
-    ''' index 2 and 16 at index 3 all give 293.15. Index 1 passes through unchanged.
+    ''' index 2 and 527.67 at index 3 all give 293.15. Index 1 passes through unchanged.
     ''' </summary>
     Public Function returntokelvinAbsolute(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
@@ -204,14 +204,14 @@ Partial Public Class CRACPerformDataForm
             Case 2 'C
                 temp = temp + 273.15
             Case 3 'K
-                temp = 273.15 + ((5 / 4)) * temp
+                temp = ((5 / 9)) * temp
 
         End Select
         temp = Math.Round(temp, 5)
         Return temp
     End Function
     ''' <summary>
-    ''' Inverse of returntokelvinAbsolute: 293.15 gives 68 at index 0, 20 at index 2 and 16 at index 3. An
+    ''' Inverse of returntokelvinAbsolute: 293.15 gives 68 at index 0, 20 at index 2 and 527.67 at index 3. An
     ''' index outside 0 to 3 returns 0, not the input.
     ''' </summary>
     Public Function returnTempusingUnitAbsolute(ByVal temp As Double, ByVal id As Integer) As Double
@@ -224,13 +224,13 @@ Partial Public Class CRACPerformDataForm
             Case 2 'C
                 out = Math.Round(temp - 273.15, 3)
             Case 3 'K
-                out = Math.Round(0.8 * (temp - 273.15), 3)
+                out = Math.Round(1.8 * temp, 3)
 
         End Select
         Return out
     End Function
     ''' <summary>
-    ''' Difference counterpart of returntoKelvin: 10 gives 18 at index 0 and 8 at index 3. An index
+    ''' Difference counterpart of returntoKelvin: 10 gives 18 at index 0 and at index 3. An index
     ''' outside 0 to 3 returns 0.
     ''' </summary>
     Public Function returnTempusingUnit(ByVal temp As Double, ByVal id As Integer) As Double
@@ -243,7 +243,7 @@ Partial Public Class CRACPerformDataForm
             Case 2 'C
                 out = Math.Round(temp, 3)
             Case 3 'K
-                out = Math.Round(0.8 * temp, 3)
+                out = Math.Round(1.8 * temp, 3)
 
         End Select
         Return out

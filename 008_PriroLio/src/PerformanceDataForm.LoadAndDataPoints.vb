@@ -15,7 +15,7 @@ Partial Public Class PerformanceDataForm
             Case 2 'C
                 temp = temp + 273.15
             Case 3 'K
-                temp = 273.15 + ((5 / 4)) * temp
+                temp = ((5 / 9)) * temp
 
         End Select
         temp = Math.Round(temp, 5)

@@ -885,7 +885,7 @@ Partial Public Class RackBuilderForm
             Case 2
                 temp = temp
             Case 3
-                temp = (5 / 4) * temp
+                temp = (5 / 9) * temp
         End Select
         Return temp
 

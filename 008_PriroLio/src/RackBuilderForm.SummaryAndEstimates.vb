@@ -60,8 +60,8 @@ Partial Public Class RackBuilderForm
     End Sub
     ''' <summary>
     ''' Converts a temperature rise to °F by scaling only, with no 32° offset, so it is valid for
-    ''' differences, not absolute temperatures. Index 0 passes through unchanged, 1 and 2 multiply
-    ''' by 1.8, 3 by 2.25, and any other index passes through. Example: 10 with index 1 gives 18.
+    ''' differences, not absolute temperatures. Indexes 0 and 3 pass through unchanged, 1 and 2
+    ''' multiply by 1.8, and any other index passes through. Example: 10 with index 1 gives 18.
     ''' The result is rounded to 3 decimals.
     ''' </summary>
     Function returntoDeltaF(ByVal temp As Double, ByVal tu As Integer) As Double
@@ -72,7 +72,7 @@ Partial Public Class RackBuilderForm
             Case 2
                 temp = 1.8 * temp
             Case 3
-                temp = 2.25 * temp
+                temp = temp
         End Select
         temp = Math.Round(temp, 3)
         Return temp

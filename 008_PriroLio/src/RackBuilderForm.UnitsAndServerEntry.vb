@@ -55,8 +55,8 @@ Partial Public Class RackBuilderForm
                 converted = Math.Round(temp, 3)
             Case 2  'Deg Cel
                 converted = Math.Round(temp - 273.15, 3)
-            Case 3  'Deg Reau
-                converted = Math.Round((4 / 5) * (temp - 273.15), 3)
+            Case 3  'Deg Rankine
+                converted = Math.Round((9 / 5) * (temp), 3)
         End Select
         Return converted
 
@@ -92,7 +92,7 @@ Partial Public Class RackBuilderForm
     End Function
     ''' <summary>
     ''' Converts a temperature difference from kelvin, so no offset applies and indices 1 and 2 give
-    ''' the same number. A rise of 20 becomes 36 for index 0 and 16 for index 3. Any other index
+    ''' the same number. A rise of 20 becomes 36 for index 0 and for index 3. Any other index
     ''' returns 0.
     ''' </summary>
     Public Function returntempusingUnit(ByVal temp As Double, ByVal id As Integer) As Double
@@ -104,8 +104,8 @@ Partial Public Class RackBuilderForm
                 converted = Math.Round(temp, 3)
             Case 2  'Deg Cel
                 converted = Math.Round(temp, 3)
-            Case 3  'Deg Reau
-                converted = Math.Round((4 / 5) * (temp), 3)
+            Case 3  'Deg Rankine
+                converted = Math.Round((9 / 5) * (temp), 3)
         End Select
         Return converted
 

@@ -124,6 +124,19 @@ Public Class JobsTest3
     End Sub
 
     <TestMethod>
+    Public Sub AnAdjacentRoomAt72FShowsAs531Point67R()
+        OnForm = Sub(f As Form)
+                     Dim a As AdjacentRoomsForm = f
+                     a.addRoomUnit.SelectedIndex = 3
+                     Messages.Add("shown " & a.addRoomTemp.Text)
+                     a.aaplyBttn.PerformClick()
+                 End Sub
+        m.adRoom.PerformClick()
+        CollectionAssert.Contains(Messages, "shown 531.67", String.Join(" | ", Messages))
+        Assert.AreEqual(3, RoomTempModule.AdroomTempUnit)
+    End Sub
+
+    <TestMethod>
     Public Sub AFrontflowCracsPerformanceDataShowsItsUnitAndAnUntouchedApplyKeepsTheCurve()
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
         m.CracFLowType.SelectedItem = "Frontflow"
