@@ -123,7 +123,7 @@ Public Class CableCutoutSpeciForm
                     lcu = cablelenunit.SelectedIndex
                     wcu = cablewidunit.SelectedIndex
                     cable(i) = True
-                    perflow(i) = CDbl(openPercentBoxes(i).Text)
+                    perflow(i) = If(openPercentBoxes(i).Text = "", 20, CDbl(openPercentBoxes(i).Text))
                 Else
                     cable(i) = False
                     ' A rack without a cutout resets to 20 percent open, the same default an empty
@@ -141,7 +141,7 @@ Public Class CableCutoutSpeciForm
                         Exit For
                     End If
                     cable(i) = True
-                    perflow(i) = CDbl(openPercentBoxes(0).Text)
+                    perflow(i) = If(openPercentBoxes(0).Text = "", 20, CDbl(openPercentBoxes(0).Text))
                     lofcab(i) = lengthBoxes(0).Text
                     wofcab(i) = widthBoxes(0).Text
                     lcu = cablelenunit.SelectedIndex
@@ -184,7 +184,7 @@ Public Class CableCutoutSpeciForm
                     lcu = cablelenunit.SelectedIndex
                     wcu = cablewidunit.SelectedIndex
                     cable(i) = True
-                    perflow(i) = CDbl(openPercentBoxes(i).Text)
+                    perflow(i) = If(openPercentBoxes(i).Text = "", 20, CDbl(openPercentBoxes(i).Text))
                 Else
                     cable(i) = False
                     perflow(i) = 20
@@ -199,7 +199,7 @@ Public Class CableCutoutSpeciForm
                         Exit Sub
                     End If
                     cable(i) = True
-                    perflow(i) = CDbl(openPercentBoxes(0).Text)
+                    perflow(i) = If(openPercentBoxes(0).Text = "", 20, CDbl(openPercentBoxes(0).Text))
                     lofcab(i) = lengthBoxes(0).Text
                     wofcab(i) = widthBoxes(0).Text
                     lcu = cablelenunit.SelectedIndex

@@ -578,6 +578,24 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub ACableCutoutOpeningClearedForBeingOver50IsAppliedAsTheDefault()
+        Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
+        m.editobjTypeInput.SelectedItem = "ROW OF RACK"
+        Run(m, "cableUnderRack_Click", m.cableUnderRack, EventArgs.Empty)
+        Dim c As CableCutoutSpeciForm = Field(m, "_rfrs")
+        ' Hidden, so the dialogs' answerer leaves it open while its message box is answered.
+        c.Hide()
+        c.Panel1.Controls.OfType(Of CheckBox)().First(Function(b) b.Name = "0").Checked = True
+        Dim box As TextBox = CType(Field(c, "openPercentBoxes"), TextBox())(0)
+        box.Text = "60"
+        Run(c, "OpeningPer_Leave", box, EventArgs.Empty)
+        Assert.AreEqual("", box.Text, String.Join(" | ", Messages))
+        Run(c, "applyBttn_Click", c.applyBttn, EventArgs.Empty)
+        Dim rack As Object = CType(Field(m, "rackObject"), Array).GetValue(0)
+        Assert.AreEqual(20.0, CDbl(rack.cable.perflow(0)), String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
     Public Sub ATemperatureRiseOfOnlyAPointIsRefusedWithAMessage()
         Drop(m, Slot(m, "rackObject", "rack_count"), 300, 300)
         OnForm = Sub(f As Form)
