@@ -68,8 +68,8 @@ Partial Public Class DuctForm
                     sub_count = objDuct.ArrSubDuct.Count
                 End If
                 If sub_count >= CInt(txtSubDUctCount.Text) Then
-                    For a = 0 To (sub_count - 1)
-                        If (sub_count - 1) > a Then
+                    For a = (sub_count - 1) To 0 Step -1
+                        If CInt(txtSubDUctCount.Text) > a Then
                         Else
                             objDuct.ArrSubDuct.RemoveAt(a)
                             cmbSubDuct.Items.RemoveAt(a)

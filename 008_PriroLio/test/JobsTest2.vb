@@ -59,6 +59,27 @@ Public Class JobsTest2
     End Sub
 
     <TestMethod>
+    Public Sub CreatingSubductsAgainKeepsAsManyAsAskedFor()
+        m.nonRaisedFloor.Checked = True
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Drop(m, Slot(m, "crackObject", "crack_count"), 400, 260)
+        Dim counts As New List(Of Integer)
+        OnForm = Sub(f As Form)
+                     Dim d As DuctForm = f
+                     JoinAllCracs(d, "X")
+                     d.tabDuct.SelectedIndex = 1
+                     For Each n As String In {"4", "4", "1"}
+                         d.txtSubDUctCount.Text = n
+                         d.btnCreateSubDuct.PerformClick()
+                         counts.Add(d.cmbSubDuct.Items.Count)
+                     Next
+                     If d.Visible Then d.Close()
+                 End Sub
+        Run(m, "btnDuct_Click_1", m.btnDuct, EventArgs.Empty)
+        CollectionAssert.AreEqual({4, 4, 1}, counts.ToArray(), String.Join(" | ", Messages))
+    End Sub
+
+    <TestMethod>
     Public Sub ASubductDirectionThatDoesNotFitGoesBackToTheOneBefore()
         m.nonRaisedFloor.Checked = True
         Drop(m, Slot(m, "crackObject", "crack_count"), 120, 200)
