@@ -26,7 +26,7 @@ Partial Public Class MainWindow
     End Function
     ''' <summary>
     ''' Converts a temperature difference, not an absolute temperature, so no offset is applied. tu
-    ''' 0 turns 9 into 5 and tu 3 turns 4 into 5. tu 1 and 2 already have kelvin-sized degrees.
+    ''' 0 and 3 turn 9 into 5. tu 1 and 2 already have kelvin-sized degrees.
     ''' </summary>
     Public Function returntoKelvin(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
@@ -37,13 +37,13 @@ Partial Public Class MainWindow
             Case 2
                 temp = temp
             Case 3
-                temp = temp * (5 / 4)
+                temp = temp * (5 / 9)
         End Select
         Return temp
     End Function
     ''' <summary>
-    ''' Inverse of returntoKelvin for differences, rounded to 3 places. For tu 1 or 2, 5 gives 9,
-    ''' and for tu 3, 4 gives 9. tu 0 is only rounded.
+    ''' Inverse of returntoKelvin for differences, rounded to 3 places. For tu 1 or 2, 5 gives 9.
+    ''' tu 0 and 3 are only rounded.
     ''' </summary>
     Public Function returntoDeltaF(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
@@ -53,14 +53,14 @@ Partial Public Class MainWindow
             Case 2
                 temp = temp * (9 / 5)
             Case 3
-                temp = temp * (9 / 4)
+                temp = temp
         End Select
         temp = Math.Round(temp, 3)
         Return temp
     End Function
     ''' <summary>
     ''' Converts an absolute temperature to kelvin. tu 0 turns 212 into 373.15, tu 2 adds 273.15,
-    ''' and tu 3 scales by 5/4 before adding 273.15. Unknown codes return the input unchanged.
+    ''' and tu 3 scales by 5/9. Unknown codes return the input unchanged.
     ''' </summary>
     Public Function returntokelvinAbsolute(ByVal temp As Double, ByVal tu As Integer) As Double
         Select Case tu
@@ -71,7 +71,7 @@ Partial Public Class MainWindow
             Case 2
                 temp = temp + 273.15
             Case 3
-                temp = 273.15 + (temp * (5 / 4))
+                temp = temp * (5 / 9)
         End Select
         Return temp
     End Function
@@ -89,8 +89,8 @@ Partial Public Class MainWindow
             Case 2
                 Return Math.Round(temp - 273.15, 3)
             Case 3
-                'kelvin to reaumer
-                Return Math.Round(0.8 * (temp - 273.15), 3)
+                'kelvin to rankine
+                Return Math.Round(1.8 * temp, 3)
         End Select
     End Function
     ''' <summary>
@@ -106,8 +106,8 @@ Partial Public Class MainWindow
             Case 2
                 Return Math.Round(temp, 3)
             Case 3
-                'kelvin to reaumer
-                Return Math.Round(0.8 * (temp), 3)
+                'kelvin to rankine
+                Return Math.Round(1.8 * (temp), 3)
         End Select
     End Function
     ''' <summary>

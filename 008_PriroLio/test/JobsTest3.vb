@@ -134,6 +134,7 @@ Public Class JobsTest3
         m.adRoom.PerformClick()
         CollectionAssert.Contains(Messages, "shown 531.67", String.Join(" | ", Messages))
         Assert.AreEqual(3, RoomTempModule.AdroomTempUnit)
+        Assert.AreEqual(295.372, m.returntokelvinAbsolute(RoomTempModule.AdroomTemp, 3), 0.001)
     End Sub
 
     <TestMethod>
