@@ -298,9 +298,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 updateAcceptableUnits(context);
 
                 string initialUnits = Units = triplet.PreferredUnits;
-                // The triplet's own list is converted in place, so forced unit conversion changes
-                // the values held by the triplet itself.
-                List<double> preferredValue = triplet.Values;
+                // The values in the stored units, as the DoubleComm branch reads them; the list is
+                // a copy, so forced unit conversion leaves the triplet's own values unchanged.
+                List<double> preferredValue = triplet.PreferredValue;
 
                 IPreferencesComm prefContainer = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
                 if (prefContainer != null && prefContainer.HasPreference(

@@ -222,8 +222,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
                 Units = item.PreferredUnits;
                 var u = Units;
 
-                // The list is converted in place, so the item's own Values change along with it.
-                var values = item.Values;
+                // The values in the item's units; the list is a copy, so converting it leaves the
+                // item's own values unchanged.
+                var values = item.PreferredValue;
 
                 IPreferencesComm prefs = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
                 if (prefs != null && prefs.HasPreference("General/Units",

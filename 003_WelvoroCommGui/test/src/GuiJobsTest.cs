@@ -4,6 +4,7 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.VisualStudio.TestTools.UnitTesting;
+using Welvoro.Comm.AtomLists;
 using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
@@ -195,6 +196,22 @@ namespace Welvoro.Comm.Gui.Test
             // Text that is no number is not taken.
             box.Text = "wide";
             Assert.AreEqual(4.25, s_width.Value);
+        }
+
+        [TestMethod]
+        public void TripletShowsAndKeepsItsValuesInItsUnits()
+        {
+            Welvoro.Comm.Singletons.UnitsManager.Instance.ReloadUnitsFromResource();
+            TripletComm offset = new TripletComm(0.3048, 0.6096, 0.9144) { Quantity = "Length", PreferredUnits = "ft" };
+            ((IContainerComm)s_app["Room"]).Add("Offset", offset);
+            TripletViewSpec spec = new TripletViewSpec { Name = "Offset", Label = "Offset", DataPath = "$(CurrentApplication)/Room/Offset" };
+            bringUp("Fields", spec);
+            spec.RefreshValues(s_context, false);
+            List<double> shown = control<FloatCtrl>("Fields/Offset").Values;
+            Assert.AreEqual(1.0, shown[0], 1e-9, "the value in ft");
+            Assert.AreEqual(3.0, shown[2], 1e-9, "the value in ft");
+            spec.ApplyValues(s_context, false);
+            Assert.AreEqual(0.3048, offset.X.Value, 1e-9, "the value in m");
         }
 
         [TestMethod]
