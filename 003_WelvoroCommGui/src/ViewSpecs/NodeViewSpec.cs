@@ -2444,14 +2444,9 @@ namespace Welvoro.Comm.Gui.ViewSpecs
             {
                 m_blockStack.Pop();
             }
-            // While outer blocks remain, neither this control nor the children are re-attached.
-            // Children are ended only once this stack empties, so they must have been started as
-            // often as this spec.
-            if (m_blockStack.Count != 0)
-            {
-                return;
-            }
-            if (ControlProxy != null)
+            // While outer blocks remain, this control is not re-attached. Children are ended on
+            // every call, as every start pushed on them too.
+            if (m_blockStack.Count == 0 && ControlProxy != null)
             {
                 // Re-attaches using the same StartBlockOperation key that was used to detach.
                 ControlProxy.AttachEvents(ControlProxyMethods.StartBlockOperation);

@@ -215,6 +215,18 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void FieldsTakeEditsAfterNestedBlocksEnd()
+        {
+            IViewSpec group = (IViewSpec)((IContainerComm)s_form)["Fields"];
+            group.StartBlockOperation(s_context, true);
+            group.StartBlockOperation(s_context, true);
+            group.EndBlockOperation(s_context, true);
+            group.EndBlockOperation(s_context, true);
+            control<TextBox>("Fields/Title").Text = "Hall";
+            Assert.AreEqual("Hall", s_title.Value);
+        }
+
+        [TestMethod]
         public void ScriptsPanelTakesAnEmptyList()
         {
             // An object with no scripts gives the scripts panel an empty list.
