@@ -1857,11 +1857,11 @@ namespace Welvoro.Comm.Gui.Extensions
 				return;
 			Dictionary<string, object> results = parseEventData(e);
 			m_mouseEnd = (Point)results["Location"];
-			// The hold and moved flags are cleared before the release is fired, so WasMoving is
-			// always false in release events even after a drag.
+			// The hold and moved flags are cleared before the release is fired; WasMoving keeps
+			// whether this press was dragged, so a drag's release does not look like a click.
 			m_holdingDown = false;
-			m_hasMoved = false;
 			results["WasMoving"] = m_hasMoved;
+			m_hasMoved = false;
 			switch (e.Button)
 			{
 				case System.Windows.Forms.MouseButtons.Left:

@@ -97,6 +97,7 @@ namespace Welvoro.Comm.Gui.Test
             fields.Add(new StringViewSpec { Name = "Title", Label = "Title", DataPath = "$(CurrentApplication)/Room/Title" });
             fields.Add(new FloatViewSpec { Name = "Width", Label = "Width", DataPath = "$(CurrentApplication)/Room/Width" });
             fields.Add(new TreeViewSpec { Name = "Tree" });
+            fields.Add(new ReleaseSpy { Name = "Dragged" });
             fields.Add(new TableViewSpec { Name = "Table" });
             fields.Add(new MessageTableViewSpec { Name = "Messages" });
             s_preferences = new PreferenceDialogViewSpec { Name = "Preferences" };
@@ -159,6 +160,34 @@ namespace Welvoro.Comm.Gui.Test
             CollectionAssert.AreEqual(new List<double> { 3.5 }, control<FloatCtrl>("Fields/Width").Values);
             control<DocumentTree>("Fields/Tree");
             control<DataGridView>("Fields/Table");
+        }
+
+        /// <summary>A tree spec that keeps whether each left release its control reports came after a move.</summary>
+        private class ReleaseSpy : TreeViewSpec
+        {
+            public List<bool> Moved = new List<bool>();
+            public override void FireMouseAction(MouseActions mouseType, Dictionary<string, object> data, bool fireEvent)
+            {
+                if (mouseType == MouseActions.LeftRelease)
+                    Moved.Add((bool)data["WasMoving"]);
+                base.FireMouseAction(mouseType, data, fireEvent);
+            }
+        }
+
+        [TestMethod]
+        public void ReleaseAfterADragIsNoClick()
+        {
+            ReleaseSpy spec = (ReleaseSpy)((IContainerComm)s_form).FindObject<ICommBase>("Fields/Dragged", s_context);
+            Control tree = (Control)spec.ControlProxy.RawControl;
+            Action<string, int> mouse = (e, x) => typeof(Control).GetMethod("OnMouse" + e, System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .Invoke(tree, new object[] { new MouseEventArgs(MouseButtons.Left, 1, x, 5, 0) });
+            // pressed, dragged and released; then clicked
+            mouse("Down", 5);
+            mouse("Move", 30);
+            mouse("Up", 30);
+            mouse("Down", 5);
+            mouse("Up", 5);
+            CollectionAssert.AreEqual(new[] { true, false }, spec.Moved);
         }
 
         [TestMethod]
