@@ -314,7 +314,7 @@ namespace Welvoro.Comm.Gui.UserControls
             Hide();
             if (!m_suppressEvents && OnButtonPressed != null)
             {
-                OnButtonPressed(m_button3.Text);
+                OnButtonPressed(m_button2.Text);
             }
         }
 
@@ -327,7 +327,7 @@ namespace Welvoro.Comm.Gui.UserControls
             this.Hide();
             if (!m_suppressEvents && OnButtonPressed != null)
             {
-                OnButtonPressed(m_button2.Text);
+                OnButtonPressed(m_button3.Text);
             }
         }
 

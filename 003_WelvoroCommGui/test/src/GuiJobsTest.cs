@@ -350,6 +350,24 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void PanelReportsThePressedButton()
+        {
+            using (Form form = new Form())
+            {
+                StandardFormPanel panel = new StandardFormPanel { FormType = StandardFormTypes.YesNo };
+                form.Controls.Add(panel);
+                form.Show();
+                List<string> pressed = new List<string>();
+                panel.OnButtonPressed += b => pressed.Add(b);
+                panel.Yes.PerformClick();
+                panel.Show();
+                panel.No.PerformClick();
+                CollectionAssert.AreEqual(new[] { "Yes", "No" }, pressed);
+                form.Close();
+            }
+        }
+
+        [TestMethod]
         public void DialogThemedBeforeShownClosesOnEscape()
         {
             // The theme is applied in the form's constructor, before the form is shown.
