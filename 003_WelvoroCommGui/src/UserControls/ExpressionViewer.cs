@@ -127,6 +127,9 @@ public class ExpressionViewer : System.Windows.Forms.UserControl
 			case "Equal":
 				newExp = new ExpressionEqual();
 				break;
+			case "NotEqual":
+				newExp = new ExpressionNotEqual();
+				break;
 			case "GreaterThan":
 				newExp = new ExpressionGreaterThan();
 				break;

@@ -9,6 +9,7 @@ using Welvoro.Comm.Atoms;
 using Welvoro.Comm.Base;
 using Welvoro.Comm.Containers;
 using Welvoro.Comm.Context;
+using Welvoro.Comm.Expressions;
 using Welvoro.Comm.Singletons;
 using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.Forms;
@@ -299,6 +300,19 @@ namespace Welvoro.Comm.Gui.Test
             spec.RefreshValues(s_context, false);
             Assert.AreEqual(3, combo.Items.Count);
             Assert.AreEqual(-1, combo.SelectedIndex, "the choice at the old index was selected");
+        }
+
+        [TestMethod]
+        public void NotEqualMenuItemInsertsANotEqualNode()
+        {
+            using (ExpressionViewer viewer = new ExpressionViewer())
+            {
+                ToolStrip strip = viewer.Controls.OfType<ToolStrip>().Single();
+                Func<ToolStripItemCollection, IEnumerable<ToolStripItem>> all = null;
+                all = items => items.Cast<ToolStripItem>().SelectMany(i => new[] { i }.Concat(i is ToolStripDropDownItem d ? all(d.DropDownItems) : Enumerable.Empty<ToolStripItem>()));
+                all(strip.Items).Single(i => i.Text == "Not Equal").PerformClick();
+                Assert.IsInstanceOfType(viewer.Expression, typeof(ExpressionNotEqual));
+            }
         }
 
         [TestMethod]
