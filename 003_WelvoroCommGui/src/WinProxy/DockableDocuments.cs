@@ -132,15 +132,15 @@ namespace Welvoro.Comm.Gui.WinProxy
 
     #region IDockableDocumentProxy Members
     /// <summary>
-    /// Returns false only when the form exists and has zero width. It returns true when the form is
+    /// Returns true only when the form exists and has zero width. It returns false when the form is
     /// null or has any other width.
     /// </summary>
     public virtual bool IsCollapsed()
     {
       if (m_doccontent != null && m_doccontent.Width == 0)
-        return false;
+        return true;
       else
-        return true;      
+        return false;      
     }
     #endregion
 

@@ -192,6 +192,14 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void DockedPanelIsNotCollapsed()
+        {
+            IViewSpec panel = (IViewSpec)((IContainerComm)s_form).FindObject<ICommBase>("Dock/Panel", s_context);
+            Assert.IsTrue(((Control)panel.ControlProxy.RawControl).Width > 0);
+            Assert.IsFalse(((IDockableDocumentProxy)panel.ControlProxy).IsCollapsed());
+        }
+
+        [TestMethod]
         public void ToolBarButtonsTakeTheirItemsOrNone()
         {
             // A plain button that holds items and a split button with none, added to the running
