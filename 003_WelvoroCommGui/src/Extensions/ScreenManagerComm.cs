@@ -221,6 +221,9 @@ namespace Welvoro.Comm.Gui.Extensions
 
                 ++screenIndex;
             }
+
+            // The screen comms were rebuilt, so listeners are told the configuration changed.
+            OnScreenManagerConfigurationChanged?.Invoke();
         }
     }
 }

@@ -200,6 +200,18 @@ namespace Welvoro.Comm.Gui.Test
         }
 
         [TestMethod]
+        public void ScreensRefreshedTellTheListeners()
+        {
+            Welvoro.Comm.Extensions.IScreenManagerComm screens = s_app.Session.ScreenManager;
+            int told = 0;
+            Welvoro.Comm.Extensions.ScreenManagerConfigurationChanged listener = () => told++;
+            screens.OnScreenManagerConfigurationChanged += listener;
+            screens.RefreshScreens(s_context);
+            screens.OnScreenManagerConfigurationChanged -= listener;
+            Assert.AreEqual(1, told);
+        }
+
+        [TestMethod]
         public void ToolBarButtonsTakeTheirItemsOrNone()
         {
             // A plain button that holds items and a split button with none, added to the running
