@@ -452,4 +452,15 @@ Public Class JobsTest
         Assert.AreEqual("ROOM CRAC ROW OF RACK VENT TILES BLOCKS BAFFLES", String.Join(" ", m.objTypesCreate.Items.Cast(Of String)))
     End Sub
 
+    <TestMethod>
+    Public Sub APipeBlockEditedAgainKeepsItsLocationAndTypeLocked()
+        Drop(m, Slot(m, "blockObject", "block_count"), 300, 300)
+        Edit("BLOCK")
+        m.editblocklocnew.SelectedItem = "Pipe"
+        Edit("ROOM")
+        Edit("BLOCK")
+        Assert.IsFalse(m.editBlockLocation.Enabled)
+        Assert.IsFalse(m.editBlockType.Enabled)
+    End Sub
+
 End Class
