@@ -119,8 +119,8 @@ Partial Public Class MainWindow
             blockObject(Block_id).cub.width = 0.0032808398950131233 * blockObject(Block_id).cub.width
         End Select
 
-        cubx = cubx1
-        cuby = cuby1
+        cubx = blockObject(Block_id).cub.Xdist
+        cuby = blockObject(Block_id).cub.Zdist
         cublen = blockObject(Block_id).cub.length
         cubwid = blockObject(Block_id).cub.width
 
