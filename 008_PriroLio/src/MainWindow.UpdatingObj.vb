@@ -101,9 +101,9 @@ Partial Public Class MainWindow
                     hgh = crackObject(Crac_id).Hgh
                     hunit_save = crackObject(Crac_id).hghUnit
 
-                    posx = crackObject(Crac_id).XPos
+                    posx = returntofeetindex(crackObject(Crac_id).XPos, crackObject(Crac_id).Xunit)
                     posxunit = crackObject(Crac_id).Xunit
-                    posz = crackObject(Crac_id).YPos
+                    posz = returntofeetindex(crackObject(Crac_id).YPos, crackObject(Crac_id).Yunit)
                     poszunit = crackObject(Crac_id).Yunit
 
                     ' lenval, widval and hgtval keep the pre-edit size in feet. The rebuild
@@ -733,7 +733,7 @@ Partial Public Class MainWindow
                             editCrackXUnit.SelectedIndex = posxunit
                             editCrackYUnit.SelectedIndex = poszunit
 
-                            ' len and wid were saved in feet. They are converted into the
+                            ' len, wid and the position were saved in feet. They are converted into the
                             ' restored display unit before being written back. For example, 4
                             ' ft shows as 48 when the saved unit is one with 12 to the foot.
                             len = returnUsingUnit(len, editCracklenUnit.SelectedIndex)

@@ -650,4 +650,17 @@ Public Class JobsTest2
         Assert.AreEqual(1, unit, String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub ACracTooTallForTheRoomStaysWhereItWasInInches()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editobjTypeInput.SelectedItem = "CRAC"
+        m.editCrackXUnit.SelectedItem = "inch"
+        Dim x As Double = CType(Field(m, "crackObject"), Array).GetValue(0).XPos
+        m.editCrackHghInput.Text = "30"
+        m.editupdatebttn.PerformClick()
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        CollectionAssert.Contains(Messages, "Object is either out of room or intersecting with other object, hence retaining the old configuration")
+        Assert.AreEqual(x, CDbl(crac.XPos), 0.001, String.Join(" | ", Messages))
+    End Sub
+
 End Class
