@@ -18,16 +18,27 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Toggles gobj in selectedObject, then scans each kind of item for the one whose graphic is
     ''' gobj and adds two overlays to the drawing surface: an outline (a) and a half-transparent
-    ''' filled copy (b). Items whose flag is False or that are hidden never get overlays. The scans
-    ''' run whether the toggle added gobj or removed it.
+    ''' filled copy (b). Items whose flag is False or that are hidden never get overlays. When the
+    ''' toggle removes gobj, its overlays are taken off instead and no scan runs.
     ''' </summary>
     Public Sub addToTheSelectCollection(ByVal gobj As GraphicObject)
         '***************************************************************
         '* Insert Select Object intoCollection
         '*
         If selectedObject.Contains(gobj) Then
-            ' gobj was already selected, so this call takes it out.
+            ' gobj was already selected, so this call takes it out, with its outline and fill
+            ' overlays, found by Name and Type as the shift-click removal finds them.
             selectedObject.Remove(gobj)
+            For Each overlays As GraphicObjectCollection In {selectobject2, selectobject3}
+                For k As Integer = overlays.Count - 1 To 0 Step -1
+                    If overlays(k).Name = gobj.Name And overlays(k).Type = gobj.Type Then
+                        DesignSurface1.DeleteObject(overlays(k))
+                        overlays.RemoveAt(k)
+                    End If
+                Next
+            Next
+            Me.DesignSurface1.Invalidate()
+            Exit Sub
         Else
             ' A second call with the same object removes it again, so each object appears at most
             ' once in selectedObject.

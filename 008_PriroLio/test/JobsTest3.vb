@@ -282,4 +282,14 @@ Public Class JobsTest3
         CollectionAssert.Contains(Messages, "Return intersects with other returns or is going out of CRAC.", String.Join(" | ", Messages))
     End Sub
 
+    <TestMethod>
+    Public Sub SelectingASelectedCracAgainTakesItsHighlightAway()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0).crackGraphicObject
+        m.addToTheSelectCollection(crac)
+        m.addToTheSelectCollection(crac)
+        Assert.AreEqual(0, Field(m, "selectedObject").Count)
+        Assert.AreEqual(0, m.DesignSurface1.drawingObjects.Cast(Of Object).Count(Function(g) g IsNot crac AndAlso g.Type = crac.Type AndAlso g.Name = crac.Name))
+    End Sub
+
 End Class
