@@ -402,22 +402,22 @@ Partial Public Class MainWindow
                             editsupcoolOn.Checked = SupCoolobject(ind).status(j)
 
                             ' The three spec panels overlap, and BringToFront shows the one for
-                            ' the spec: 0 supply temperature, 1 cooling capacity, 2 temperature
-                            ' drop.
-                            If editSupCoolSpec.SelectedIndex = 0 Then
+                            ' the spec: 0 cooling capacity, 1 temperature drop, 3 supply
+                            ' temperature.
+                            If editSupCoolSpec.SelectedIndex = 3 Then
                                 editSupSupTempPanel.BringToFront()
                                 editSupSupTemp.Text = (Math.Round(SupCoolobject(ind).supTemp(j), 3))
                                 editSupSupTempUnit.SelectedIndex = SupCoolobject(ind).supTempUnit(j)
                             End If
 
 
-                            If editSupCoolSpec.SelectedIndex = 1 Then
+                            If editSupCoolSpec.SelectedIndex = 0 Then
                                 editSupCoolCapPanel.BringToFront()
                                 editSupCoolCap.Text = (Math.Round(SupCoolobject(ind).coolCap(j), 3))
                                 editSupCoolCapUnit.SelectedIndex = SupCoolobject(ind).coolCapUnit(j)
 
                             End If
-                            If editSupCoolSpec.SelectedIndex = 2 Then
+                            If editSupCoolSpec.SelectedIndex = 1 Then
                                 editSupTempDropPanel.BringToFront()
                                 editSupTempDrop.Text = (Math.Round(SupCoolobject(ind).tempDrop(j), 3))
                                 editSupTempDropUnit.SelectedIndex = SupCoolobject(ind).tempDropUnit(j)
@@ -432,19 +432,19 @@ Partial Public Class MainWindow
                             editsupCoolFreq.SelectedIndex = SupCoolobject(SupCool_id).freq(0)
                             editsupcoolOn.Checked = SupCoolobject(ind).status(0)
 
-                            If editSupCoolSpec.SelectedIndex = 0 Then
+                            If editSupCoolSpec.SelectedIndex = 3 Then
                                 editSupSupTempPanel.BringToFront()
                                 editSupSupTemp.Text = (Math.Round(SupCoolobject(ind).supTemp(0), 3))
                                 editSupSupTempUnit.SelectedIndex = SupCoolobject(ind).supTempUnit(0)
                             End If
 
-                            If editSupCoolSpec.SelectedIndex = 1 Then
+                            If editSupCoolSpec.SelectedIndex = 0 Then
                                 editSupCoolCapPanel.BringToFront()
                                 editSupCoolCap.Text = (Math.Round(SupCoolobject(ind).coolCap(0), 3))
                                 editSupCoolCapUnit.SelectedIndex = SupCoolobject(ind).coolCapUnit(0)
                             End If
 
-                            If editSupCoolSpec.SelectedIndex = 2 Then
+                            If editSupCoolSpec.SelectedIndex = 1 Then
                                 editSupTempDropPanel.BringToFront()
                                 editSupTempDrop.Text = (Math.Round(SupCoolobject(ind).tempDrop(0), 3))
                                 editSupTempDropUnit.SelectedIndex = SupCoolobject(ind).tempDropUnit(0)

@@ -292,4 +292,20 @@ Public Class JobsTest3
         Assert.AreEqual(0, m.DesignSurface1.drawingObjects.Cast(Of Object).Count(Function(g) g IsNot crac AndAlso g.Type = crac.Type AndAlso g.Name = crac.Name))
     End Sub
 
+    <TestMethod>
+    Public Sub ACoolerPickedFromTheObjectsListShowsItsOwnCapacity()
+        m.editRoomSupplementalCooling.Checked = True
+        m.editSupMake.SelectedIndex = 2
+        m.createSupCoolSpec.SelectedItem = "Cooling Capacity"
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 300, 300)
+        Drop(m, Slot(m, "SupCoolobject", "SupCool_count"), 600, 420)
+        m.editSupCoolCap.Text = "5000"
+        Run(m, "editSupCoolCap_KeyDown", m.editSupCoolCap, New KeyEventArgs(Keys.Enter))
+        Dim first As Object = CType(Field(m, "SupCoolobject"), Array).GetValue(0)
+        m.editobjTypeInput.SelectedItem = "Supplemental Cooling"
+        m.editsubobjInput.SelectedItem = first.name
+        Assert.AreEqual(0, m.editSupCoolSpec.SelectedIndex)
+        Assert.AreEqual(CDbl(first.coolCap(0)), CDbl(m.editSupCoolCap.Text), String.Join(" | ", Messages))
+    End Sub
+
 End Class
