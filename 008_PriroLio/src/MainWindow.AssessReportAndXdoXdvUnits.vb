@@ -126,9 +126,9 @@ Partial Public Class MainWindow
                             temp = returntoCFM(crackObject(i).airFlow, crackObject(i).airFlowUnit) * 60.0 * 0.24
                             ' Case 3 has no stored drop, so a fixed difference of 20 is used. It
                             ' appears both in the rise term and in the density temperature, which
-                            ' starts from the converted supply temperature.
+                            ' starts from the supply temperature in °F.
                             tempsum = 20.0
-                            temp = temp * (39.758 / (returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit) + tempsum + 460.0)) * tempsum / 12001.0591
+                            temp = temp * (39.758 / (returntoFah(returntokelvinAbsolute(crackObject(i).supTemp, crackObject(i).supTempUnit)) + tempsum + 460.0)) * tempsum / 12001.0591
                             crackloadwatt = crackloadwatt + temp
                     End Select
                 End If
@@ -240,13 +240,13 @@ Partial Public Class MainWindow
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntoFah(returntokelvinAbsolute(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j))) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             Else
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntoFah(returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0))) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             End If
                         End If
@@ -349,13 +349,13 @@ Partial Public Class MainWindow
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(j), SupCoolobject(i).flowRateUnit(j)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntoFah(returntokelvinAbsolute(SupCoolobject(i).supTemp(j), SupCoolobject(i).supTempUnit(j))) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             Else
                                 Dim tempsum, temp As Double
                                 temp = returntoCFM(SupCoolobject(i).flowRate(0), SupCoolobject(i).flowRateUnit(0)) * 60.0 * 0.24
                                 tempsum = 20.0
-                                temp = temp * (39.758 / (returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0)) + tempsum + 460.0)) * tempsum / 12001.0591
+                                temp = temp * (39.758 / (returntoFah(returntokelvinAbsolute(SupCoolobject(i).supTemp(0), SupCoolobject(i).supTempUnit(0))) + tempsum + 460.0)) * tempsum / 12001.0591
                                 crackloadwatt = crackloadwatt + temp
                             End If
                         End If
