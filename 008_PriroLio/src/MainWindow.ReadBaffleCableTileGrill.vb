@@ -206,7 +206,7 @@ Partial Public Class MainWindow
 
 					'first : read cable details
 					Do While sLine <> "Cable_" & (i + 1).ToString
-						If Not sLine = "GRILL" Then
+						If Not (sLine Is Nothing OrElse sLine = "GRILL") Then
 							If sLine <> "" Then
 								rtbTemp1.AppendText(sLine)
 								rtbTemp1.AppendText(vbCrLf)
@@ -250,9 +250,9 @@ Partial Public Class MainWindow
                     Else
                         stop_col1 = 0
                     End If
-					' GRILL begins the next section, so the cable scan stops here even if fewer
-					' than cable_count blocks were read.
-					If sLine = "GRILL" Then
+					' GRILL begins the next section, and the end of the text ends this one, so the
+					' cable scan stops here even if fewer than cable_count blocks were read.
+					If sLine Is Nothing OrElse sLine = "GRILL" Then
 						Exit For
 					End If
 					'end first
@@ -462,7 +462,7 @@ Partial Public Class MainWindow
 				If sLine <> "" Then
 					'first : read tile detail
                     Do While sLine <> "TileRow_" & (i + 1).ToString
-                        If Not sLine = "BLOCKS" Then
+                        If Not (sLine Is Nothing OrElse sLine = "BLOCKS") Then
                             If sLine <> "" Then
                                 rtbTemp1.AppendText(sLine)
                                 rtbTemp1.AppendText(vbCrLf)
@@ -498,9 +498,9 @@ Partial Public Class MainWindow
                     Else
                         stop_col = 0
                     End If
-                    ' BLOCKS begins the next section, so the tile scan stops here even if fewer
-                    ' than tile_count blocks were read.
-                    If sLine = "BLOCKS" Then
+                    ' BLOCKS begins the next section, and the end of the text ends this one, so the
+                    ' tile scan stops here even if fewer than tile_count blocks were read.
+                    If sLine Is Nothing OrElse sLine = "BLOCKS" Then
                         Exit For
                     End If
                     'end first
@@ -713,7 +713,7 @@ Partial Public Class MainWindow
                     If sLine <> "" Then
                         'first: to read grill detail
                         Do While sLine <> "Grill_" & (countval + 1).ToString
-                            If Not sLine = "Supplemental Cooling" Then
+                            If Not (sLine Is Nothing OrElse sLine = "Supplemental Cooling") Then
                                 If sLine <> "" Then
                                     rtbTemp1.AppendText(sLine)
                                     rtbTemp1.AppendText(vbCrLf)
@@ -757,9 +757,10 @@ Partial Public Class MainWindow
                         Else
                             stop_col1 = 0
                         End If
-                        ' Supplemental Cooling begins the next section. Otherwise the caption that
-                        ' stopped the loop is already consumed and starts the next buffer.
-                        If sLine = "Supplemental Cooling" Then
+                        ' Supplemental Cooling begins the next section, and the end of the text ends
+                        ' this one. Otherwise the caption that stopped the loop is already consumed
+                        ' and starts the next buffer.
+                        If sLine Is Nothing OrElse sLine = "Supplemental Cooling" Then
                             Exit For
                         Else
                             rtbTemp1 = New System.Windows.Forms.RichTextBox

@@ -1,4 +1,4 @@
-''' <summary>The design window after a File > Import that was cancelled or failed.</summary>
+''' <summary>The design window after a File > Import that was cancelled or failed, and its readers of a design's text.</summary>
 <TestClass>
 Public Class ImportTest
     Inherits DesignWindowTest
@@ -37,5 +37,19 @@ Public Class ImportTest
         Assert.AreEqual("File Loaded Successfully", Messages.Last())
         Assert.AreEqual(1, CInt(Field(m, "crack_count")))
         Assert.AreEqual(1, CInt(Field(m, "rack_count")))
+    End Sub
+
+    <TestMethod>
+    Public Sub AGrillSectionThatEndsTheTextIsReadToItsEnd()
+        Dim text As New RichTextBox
+        text.Text = String.Join(vbCrLf, "GRILL", "Grill_0", "0", "0", "0", "0", "10", "12", "2", "2", "50", CStr(Color.Gray.ToArgb()), "True", "False")
+        m.GetType().GetField("gril_count", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(m, 1)
+        ' Read on a thread of its own, so that a read that never ends fails the test instead of holding the run.
+        Dim reader As New Threading.Thread(Sub() Run(m, "ReadGrill", text, 2.15))
+        reader.IsBackground = True
+        reader.Start()
+        Assert.IsTrue(reader.Join(10000), "ReadGrill did not end")
+        Assert.AreEqual(1, CInt(Field(m, "gril_count")))
+        Assert.AreEqual(12.0, CDbl(CType(Field(m, "grilobject"), Array).GetValue(0).zdist))
     End Sub
 End Class
