@@ -273,6 +273,10 @@ Partial Public Class MainWindow
     ''' with the next section's tag line, which is never reached here.
     ''' </summary>
     Sub ReadRoom(ByVal rtbTemp As RichTextBox, ByVal ver_num As Double)
+        ' The file's numbers are written with "." as the decimal separator, under any regional
+        ' setting, and are read back the same way.
+        Dim nfi As New System.Globalization.NumberFormatInfo
+        nfi.NumberDecimalSeparator = "."
         Try
             Dim bytes() As Byte
             Dim asciiEncoder As New ASCIIEncoding
@@ -285,17 +289,17 @@ Partial Public Class MainWindow
             ' Skips the section's own tag line, which ReadDTCFile puts first in every buffer.
             SReader.ReadLine()
             objRoom.RoomName = SReader.ReadLine
-            objRoom.RoomLength = SReader.ReadLine
-            objRoom.RoomWidth = SReader.ReadLine
-            objRoom.RoomHeight = SReader.ReadLine
-            objRoom.PlenumHeight = SReader.ReadLine
+            objRoom.RoomLength = Convert.ToDouble(SReader.ReadLine, nfi)
+            objRoom.RoomWidth = Convert.ToDouble(SReader.ReadLine, nfi)
+            objRoom.RoomHeight = Convert.ToDouble(SReader.ReadLine, nfi)
+            objRoom.PlenumHeight = Convert.ToDouble(SReader.ReadLine, nfi)
             ' Version tests use exact Double equality, so only these listed values read the floor
             ' and return-plenum lines. Any other version takes the defaults below, and the
             ' remaining lines are then read one position earlier.
             If (ver_num = 1.009 Or ver_num = 1.113 Or ver_num = 1.114 Or ver_num = 2 Or ver_num = 2.02 Or ver_num = 2.03 Or ver_num = 2.04 Or ver_num = 2.05 Or ver_num = 2.06 Or ver_num = 2.07 Or ver_num = 2.08 Or ver_num = 2.09 Or ver_num = 2.11 Or ver_num = 2.13 Or ver_num = 2.15) Then
                 objRoom.RaisedFloor = SReader.ReadLine
                 objRoom.Retplenum = SReader.ReadLine
-                objRoom.RetPlenumhtinput = SReader.ReadLine
+                objRoom.RetPlenumhtinput = Convert.ToDouble(SReader.ReadLine, nfi)
                 objRoom.RetPlenumhtunit = SReader.ReadLine
 
 
@@ -366,9 +370,9 @@ Partial Public Class MainWindow
                     MenuItem31.Checked = False
             End Select
             If (ver_num >= 2.15) Then
-                objRoom.Tileoffsetx = SReader.ReadLine
+                objRoom.Tileoffsetx = Convert.ToDouble(SReader.ReadLine, nfi)
                 objRoom.Tileoffsetxunit = SReader.ReadLine
-                objRoom.Tileoffsetz = SReader.ReadLine
+                objRoom.Tileoffsetz = Convert.ToDouble(SReader.ReadLine, nfi)
                 objRoom.Tileoffsetzunit = SReader.ReadLine
             End If
 
@@ -391,10 +395,10 @@ Partial Public Class MainWindow
                 velUnit = SReader.ReadLine
 
                 tileszId = SReader.ReadLine
-                TILE_SIZE = SReader.ReadLine
+                TILE_SIZE = Convert.ToDouble(SReader.ReadLine, nfi)
                 DO_TILE_SNAP = SReader.ReadLine
-                OFF_X = SReader.ReadLine
-                OFF_Z = SReader.ReadLine
+                OFF_X = Convert.ToDouble(SReader.ReadLine, nfi)
+                OFF_Z = Convert.ToDouble(SReader.ReadLine, nfi)
                 coarseMesh.Checked = SReader.ReadLine
                 medMesh.Checked = SReader.ReadLine
                 fineMesh.Checked = SReader.ReadLine
@@ -544,6 +548,8 @@ Partial Public Class MainWindow
     ''' ignored.
     ''' </summary>
     Sub ReadDesitySpeci(ByVal rtbTemp As RichTextBox, ByVal ver_num As Double)
+        Dim nfi As New System.Globalization.NumberFormatInfo
+        nfi.NumberDecimalSeparator = "."
         Try
             Dim bytes() As Byte
             Dim asciiEncoder As New ASCIIEncoding
@@ -552,9 +558,9 @@ Partial Public Class MainWindow
             Dim SReader As New StreamReader(mStream)
             SReader.ReadLine()
             density.method = SReader.ReadLine
-            density.density = SReader.ReadLine
+            density.density = Convert.ToDouble(SReader.ReadLine, nfi)
             density.denunit = SReader.ReadLine
-            density.height = SReader.ReadLine
+            density.height = Convert.ToDouble(SReader.ReadLine, nfi)
             density.hghunit = SReader.ReadLine
             ' DensityModule is only updated after all five fields have been read into density. A
             ' failure above leaves it unchanged.

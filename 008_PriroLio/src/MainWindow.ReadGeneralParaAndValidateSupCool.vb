@@ -256,7 +256,7 @@ Partial Public Class MainWindow
 
                 Dim strArr() As String
                 strArr = System.Text.RegularExpressions.Regex.Split(firstline, ",")
-                ver_num = Convert.ToDouble(strArr(1))
+                ver_num = Convert.ToDouble(strArr(1), nfi)
                 identifier = CStr(ver_num)
                 ' Only these versions carry ambient temperature and wall resistance lines. Any
                 ' other version, including a newer number not in this list, gets the defaults.

@@ -52,4 +52,18 @@ Public Class ImportTest
         Assert.AreEqual(1, CInt(Field(m, "gril_count")))
         Assert.AreEqual(12.0, CDbl(CType(Field(m, "grilobject"), Array).GetValue(0).zdist))
     End Sub
+
+    <TestMethod>
+    Public Sub ADesignVersionReadsAlikeWithACommaDecimalCulture()
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim text As New RichTextBox
+            text.Text = String.Join(vbCrLf, "Global Variables,2.15", "72", "0", "2", "0", "1", "3", "0", "0", "0", "0", "0", "0", "False", "0", "27", "28", "60.5", "176", "", "")
+            Assert.AreEqual(2.15, CDbl(Run(m, "ReadGeneralpara", text)))
+            Assert.AreEqual(3, CInt(Field(m, "crack_count")))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
 End Class
