@@ -112,7 +112,7 @@ Partial Public Class MainWindow
     Private Sub editCrackSupTempInput_Leave(sender As Object, e As EventArgs) Handles editCrackSupTempInput.Leave
         If DesignSurface1.SelectedObject Is Nothing Then Exit Sub
         Dim keyeventarg As New KeyEventArgs(Keys.Enter)
-        If (CDbl(editCrackSupTempInput.Text) = Math.Round((crackObject(Crac_id).supTemp), 2)) = False Then
+        If Not IsNumeric(editCrackSupTempInput.Text) OrElse (CDbl(editCrackSupTempInput.Text) = Math.Round((crackObject(Crac_id).supTemp), 2)) = False Then
             editcracksuptempInput_Keydown(sender, keyeventarg)
             ' Duct entries are refreshed only for units with Ductflag = 1, and only after the
             ' KeyDown commit. The copy therefore follows an accepted change, never an unchanged

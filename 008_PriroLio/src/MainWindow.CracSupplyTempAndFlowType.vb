@@ -39,9 +39,9 @@ Partial Public Class MainWindow
                         Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                         Dim temp17unit As Integer = crackObject(Crac_id).supTempUnit
 
-                        ' The text is converted to a number for this comparison, so text that is
-                        ' not numeric fails the conversion instead of showing the message.
-                        If editCrackSupTempInput.Text <= 0 Then
+                        ' Text that is not numeric is refused before the conversion, with the
+                        ' same message as a value not above 0.
+                        If Not IsNumeric(editCrackSupTempInput.Text) OrElse editCrackSupTempInput.Text <= 0 Then
                             MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackSupTempInput.Text = storedSupTemp
                             editCrackSupTempUnit.SelectedIndex = temp17unit
@@ -88,7 +88,7 @@ Partial Public Class MainWindow
                             Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                             Dim temp18unit As Integer = crackObject(Crac_id).supTempUnit
 
-                            If editCrackSupTempInput.Text <= 0 Then
+                            If Not IsNumeric(editCrackSupTempInput.Text) OrElse editCrackSupTempInput.Text <= 0 Then
                                 MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackSupTempInput.Text = storedSupTemp
                                 editCrackSupTempUnit.SelectedIndex = temp18unit
@@ -168,7 +168,7 @@ Partial Public Class MainWindow
                     Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                     Dim temp19unit As Integer = crackObject(Crac_id).supTempUnit
 
-                    If editCrackSupTempInput.Text <= 0 Then
+                    If Not IsNumeric(editCrackSupTempInput.Text) OrElse editCrackSupTempInput.Text <= 0 Then
                         MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackSupTempInput.Text = storedSupTemp
                         editCrackSupTempUnit.SelectedIndex = temp19unit
@@ -228,7 +228,7 @@ Partial Public Class MainWindow
                         Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                         Dim temp17unit As Integer = crackObject(Crac_id).supTempUnit
 
-                        If editCrackSupTempInput.Text <= 0 Then
+                        If Not IsNumeric(editCrackSupTempInput.Text) OrElse editCrackSupTempInput.Text <= 0 Then
                             MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                             editCrackSupTempInput.Text = storedSupTemp
                             editCrackSupTempUnit.SelectedIndex = temp17unit
@@ -271,7 +271,7 @@ Partial Public Class MainWindow
                             Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                             Dim temp18unit As Integer = crackObject(Crac_id).supTempUnit
 
-                            If editCrackSupTempInput.Text <= 0 Then
+                            If Not IsNumeric(editCrackSupTempInput.Text) OrElse editCrackSupTempInput.Text <= 0 Then
                                 MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                                 editCrackSupTempInput.Text = storedSupTemp
                                 editCrackSupTempUnit.SelectedIndex = temp18unit
@@ -337,7 +337,7 @@ Partial Public Class MainWindow
                     Dim storedSupTemp As Double = crackObject(Crac_id).supTemp
                     Dim temp19unit As Integer = crackObject(Crac_id).supTempUnit
 
-                    If editCrackSupTempInput.Text <= 0 Then
+                    If Not IsNumeric(editCrackSupTempInput.Text) OrElse editCrackSupTempInput.Text <= 0 Then
                         MsgBox("Supply Temperature of CRAC can not be less than or equal to 0.", MsgBoxStyle.Information, "CoolSim")
                         editCrackSupTempInput.Text = storedSupTemp
                         editCrackSupTempUnit.SelectedIndex = temp19unit

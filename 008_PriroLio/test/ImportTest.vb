@@ -1,4 +1,4 @@
-''' <summary>The design window after a File > Import that was cancelled or failed, and its readers of a design's text.</summary>
+''' <summary>The design window after a File > Import that was cancelled or failed, its readers of a design's text, and a refused CRAC entry.</summary>
 <TestClass>
 Public Class ImportTest
     Inherits DesignWindowTest
@@ -65,5 +65,16 @@ Public Class ImportTest
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
+    End Sub
+
+    <TestMethod>
+    Public Sub ATextCracSupplyTemperatureIsRefusedOnEnter()
+        Drop(m, Slot(m, "crackObject", "crack_count"), 120, 260)
+        m.editobjTypeInput.SelectedItem = "CRAC"
+        Dim crac As Object = CType(Field(m, "crackObject"), Array).GetValue(0)
+        m.editCrackSupTempInput.Text = "warm"
+        Run(m, "editcracksuptempInput_Keydown", m.editCrackSupTempInput, New KeyEventArgs(Keys.Enter))
+        CollectionAssert.Contains(Messages, "Supply Temperature of CRAC can not be less than or equal to 0.", String.Join(" | ", Messages))
+        Assert.AreEqual(CStr(crac.supTemp), m.editCrackSupTempInput.Text)
     End Sub
 End Class
