@@ -137,8 +137,7 @@ namespace Welvoro.Comm.Graphics.Commands
                     TripletComm newLocalOffset = targObj.LocalOffset;
                     IGeometryComm newObj = (IGeometryComm)targObj.Duplicate(targObj.Name);
                     newObjs.Add(newObj);
-                    // Individually selectable copies are added here and again in the loop below,
-                    // through parentOldNewMap.
+                    // Individually selectable copies are added here; the loop below skips them.
                     geomDoc.AddGeometryObject(newObj, true, false, true, args.Context);
                     parentOldNewMap[targObj] = newObj;
                 }
@@ -164,7 +163,9 @@ namespace Welvoro.Comm.Graphics.Commands
 
             foreach (IGeometryComm parObj in parentOldNewMap.Values)
             {
-                geomDoc.AddGeometryObject(parObj, true, false, true, args.Context);
+                // Copies of objects selectable on their own were added above already.
+                if (parObj.Parent == null)
+                    geomDoc.AddGeometryObject(parObj, true, false, true, args.Context);
             }
 
             IPreferencesComm prefsComm = (IPreferencesComm)context.CurrentMainApplication["Preferences"];
