@@ -139,6 +139,12 @@ namespace Welvoro.Comm.Graphics.Test
             return (WebViewGraphicsControl)panel.Controls["GraphicsViewport3D"];
         }
 
+        /// <summary>The mouse position the viewport keeps from the mouse moves in its view.</summary>
+        private int ViewMouseX()
+        {
+            return (int)typeof(GraphicsViewportViewSpec).GetField("m_mousePosX", Hidden).GetValue(m_view);
+        }
+
         /// <summary>The view's page reports the mouse moved to (x, y).</summary>
         private static void MouseMove(WebViewGraphicsControl control, double x, double y)
         {
@@ -188,6 +194,26 @@ namespace Welvoro.Comm.Graphics.Test
             Assert.AreEqual(6, copy.Transform.Translation.X.Value, 1e-6);
             Assert.AreEqual(6, copy.Transform.Translation.Z.Value, 1e-6);
             Assert.AreEqual(messages, m_app.GetMessageLibrary().GetCommChildren<ICommBase>(true).Count, "no error message");
+        }
+
+        /// <summary>When a second document's engine comes to the view, the mouse in the new view reaches the viewport and the old view, taken out, no longer does (its handlers stayed on it).</summary>
+        [TestMethod]
+        public void ANewDocumentsEngineTakesTheViewEventsOffTheOldView()
+        {
+            RoomDocument first = NewDocument();
+            m_graphics.FireSimpleEvent("GraphicsDocumentReady", first.GUID);
+            WebViewGraphicsControl oldView = ViewControl();
+            MouseMove(oldView, 10, 12);
+            Assert.AreEqual(10, ViewMouseX(), "the first view");
+
+            RoomDocument second = NewDocument();
+            m_graphics.FireSimpleEvent("GraphicsDocumentReady", second.GUID);
+            WebViewGraphicsControl newView = ViewControl();
+            Assert.AreNotSame(oldView, newView);
+            MouseMove(newView, 20, 22);
+            Assert.AreEqual(20, ViewMouseX(), "the new view");
+            MouseMove(oldView, 30, 32);
+            Assert.AreEqual(20, ViewMouseX(), "the old view still moves the viewport's mouse");
         }
     }
 }

@@ -408,6 +408,9 @@ namespace Welvoro.Comm.Graphics.WinProxy
             if (m_container is IGraphicsViewControl)
             {
                 var gv = (IGraphicsViewControl)m_container;
+                // The view's handlers leave with the old control; the attach after its removal
+                // finds no control, so the next attach puts them on the next engine's control.
+                this.DetachEvents(ControlProxyMethods.InitializeEngine);
                 // m_container is cleared first so property getters fall back to their stored
                 // fields while the control is being torn down.
                 this.m_container = null;
@@ -421,6 +424,7 @@ namespace Welvoro.Comm.Graphics.WinProxy
                 m_panel.Select();
                 m_panel.Controls.Remove(gv.BaseControl);
                 m_panel.PerformLayout();
+                this.AttachEvents(ControlProxyMethods.InitializeEngine);
                 // Resetting this flag lets a later engine assignment run InitializeEngine again.
                 this.m_hasEngineBeenInitialized = false;
             }
