@@ -17,6 +17,8 @@ using Welvoro.Comm.Gui.Extensions;
 using Welvoro.Comm.Gui.ViewSpecs;
 using Welvoro.Comm.Singletons;
 using Welvoro.Graphics.Web;
+// The document and its boxes are GeometryDocumentTest's.
+using static Welvoro.Comm.Graphics.Test.GeometryDocumentTest;
 
 namespace Welvoro.Comm.Graphics.Test
 {
@@ -29,35 +31,6 @@ namespace Welvoro.Comm.Graphics.Test
     [TestClass]
     public class CommandsJobsTest
     {
-        /// <summary>
-        /// The smallest document the program's own documents stand for: its geometric root is a
-        /// box holding the geometry added to it.
-        /// </summary>
-        private class RoomDocument : GeometryDocumentComm
-        {
-            public GeometryBrickComm Room;
-
-            public override IDocumentComm GetRoot(ICommContext context) { return GetGeometricRoot(context); }
-
-            public override IGeometryComm GetGeometricRoot(ICommContext context) { return Room; }
-
-            public override void AddGeometryObject(IGeometryComm geom, bool addToRoot, bool autoFix, bool isCopy, ICommContext context)
-            {
-                Add(geom);
-                Room.AddChildGeometry(geom.GUID);
-                geom.GeometryParent = Room.GUID;
-            }
-        }
-
-        /// <summary>
-        /// The document's container of geometry groups, looked up by its type name when a
-        /// selection is made.
-        /// </summary>
-        private class GeometryGroupContainer : GeometryContainer
-        {
-            public override System.Type GetGroupType() { return typeof(GeometryComm); }
-        }
-
         private static readonly BindingFlags Hidden = BindingFlags.NonPublic | BindingFlags.Instance;
 
         private IApplicationComm m_app;
@@ -124,12 +97,6 @@ namespace Welvoro.Comm.Graphics.Test
             m_context.CurrentPackage = m_package;
             doc.InitializeDocument(m_context);
             return doc;
-        }
-
-        private static void SetBox(IGeometryComm geom, double sx, double sy, double sz, double x, double y, double z)
-        {
-            geom.Size.X.Value = sx; geom.Size.Y.Value = sy; geom.Size.Z.Value = sz;
-            geom.Transform.Translation.X.Value = x; geom.Transform.Translation.Y.Value = y; geom.Transform.Translation.Z.Value = z;
         }
 
         /// <summary>The 3D view in the viewport's panel.</summary>

@@ -31,7 +31,7 @@ namespace Welvoro.Comm.Graphics.Test
         /// The smallest document the program's own documents stand for: its geometric root is a
         /// box holding the geometry added to it.
         /// </summary>
-        private class RoomDocument : GeometryDocumentComm
+        internal class RoomDocument : GeometryDocumentComm
         {
             public GeometryBrickComm Room;
 
@@ -51,7 +51,7 @@ namespace Welvoro.Comm.Graphics.Test
         /// The document's container of geometry groups, looked up by its type name when a
         /// selection is made.
         /// </summary>
-        private class GeometryGroupContainer : GeometryContainer
+        internal class GeometryGroupContainer : GeometryContainer
         {
             public override System.Type GetGroupType() { return typeof(GeometryComm); }
         }
@@ -102,7 +102,7 @@ namespace Welvoro.Comm.Graphics.Test
             m_doc.InitializeDocument(m_context);
         }
 
-        private static void SetBox(IGeometryComm geom, double sx, double sy, double sz, double x, double y, double z)
+        internal static void SetBox(IGeometryComm geom, double sx, double sy, double sz, double x, double y, double z)
         {
             geom.Size.X.Value = sx; geom.Size.Y.Value = sy; geom.Size.Z.Value = sz;
             geom.Transform.Translation.X.Value = x; geom.Transform.Translation.Y.Value = y; geom.Transform.Translation.Z.Value = z;
