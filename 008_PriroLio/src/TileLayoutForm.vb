@@ -68,9 +68,9 @@ Public Class TileLayoutForm
         If e.KeyValue = Keys.Enter Then
             Dim committedUnit As Integer = tilelayout_xoffsetunit
             If feetchecbox Then
-                ' 2 is the 2 ft tile width. Assigning the text to a Double parameter converts it,
-                ' and non-numeric text throws here.
-                If returntofeetindex(tileoffsetxdist.Text, tileoffsetxunit.SelectedIndex) >= 2 Then
+                ' 2 is the 2 ft tile width. Text that is not numeric, an empty field included, is
+                ' refused before the conversion, with the same message as an offset too large.
+                If Not IsNumeric(tileoffsetxdist.Text) OrElse returntofeetindex(tileoffsetxdist.Text, tileoffsetxunit.SelectedIndex) >= 2 Then
                     MsgBox(" Offset should be less than a Tile width", MsgBoxStyle.Information)
                     ' If the restored unit differs from the current one, its change handler then
                     ' replaces this 0 with the committed value in that unit.
@@ -84,7 +84,7 @@ Public Class TileLayoutForm
             If mmchecbox Then
                 ' 1.9685 is the 600 mm tile width in feet: 600 / 304.8 = 1.9685. An offset must
                 ' stay below one tile width.
-                If returntofeetindex(tileoffsetxdist.Text, tileoffsetxunit.SelectedIndex) >= 1.9685 Then
+                If Not IsNumeric(tileoffsetxdist.Text) OrElse returntofeetindex(tileoffsetxdist.Text, tileoffsetxunit.SelectedIndex) >= 1.9685 Then
                     MsgBox(" Offset should be less than a Tile width", MsgBoxStyle.Information)
                     tileoffsetxdist.Text = 0
                     tileoffsetxunit.SelectedIndex = committedUnit
@@ -106,7 +106,7 @@ Public Class TileLayoutForm
         If e.KeyValue = Keys.Enter Then
             Dim committedUnit As Integer = tilelayout_zoffsetunit
             If feetchecbox Then
-                If returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) >= 2 Then
+                If Not IsNumeric(tileoffsetzdist.Text) OrElse returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) >= 2 Then
                     MsgBox(" Offset should be less than a Tile width", MsgBoxStyle.Information)
                     tileoffsetzdist.Text = 0
                     tileoffsetzunit.SelectedIndex = committedUnit
@@ -116,7 +116,7 @@ Public Class TileLayoutForm
                 End If
             End If
             If mmchecbox Then
-                If returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) >= 1.9685 Then
+                If Not IsNumeric(tileoffsetzdist.Text) OrElse returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) >= 1.9685 Then
                     MsgBox(" Offset should be less than a Tile width", MsgBoxStyle.Information)
                     tileoffsetzdist.Text = 0
                     tileoffsetzunit.SelectedIndex = committedUnit
@@ -185,16 +185,16 @@ Public Class TileLayoutForm
     End Sub
 
     Private Sub tileoffsetxdist_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tileoffsetxdist.Leave
-        ' Differences below 0.00001 ft count as unchanged. Otherwise the field is validated as if
-        ' Enter had been pressed.
-        If (Math.Abs(returntofeetindex(tileoffsetxdist.Text, tileoffsetxunit.SelectedIndex) - templen)) >= 0.00001 Then
+        ' Differences below 0.00001 ft count as unchanged. Otherwise, or when the text is not
+        ' numeric, the field is validated as if Enter had been pressed.
+        If Not IsNumeric(tileoffsetxdist.Text) OrElse (Math.Abs(returntofeetindex(tileoffsetxdist.Text, tileoffsetxunit.SelectedIndex) - templen)) >= 0.00001 Then
             Dim args As KeyEventArgs = New KeyEventArgs(Keys.Enter)
             tileoffsetxdist_KeyDown(sender, args)
         End If
     End Sub
 
     Private Sub tileoffsetzdist_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tileoffsetzdist.Leave
-        If (Math.Abs(returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) - tempwid)) >= 0.00001 Then
+        If Not IsNumeric(tileoffsetzdist.Text) OrElse (Math.Abs(returntofeetindex(tileoffsetzdist.Text, tileoffsetzunit.SelectedIndex) - tempwid)) >= 0.00001 Then
             Dim args As KeyEventArgs = New KeyEventArgs(Keys.Enter)
             tileoffsetzdist_KeyDown(sender, args)
         End If
