@@ -86,11 +86,11 @@ Public Class RegularVO
         End Set
     End Property
 
-    Public Property sYUnit() As String
+    Public Property sYUnit() As Integer
         Get
             Return (m_sYUnit)
         End Get
-        Set(ByVal Value As String)
+        Set(ByVal Value As Integer)
             m_sYUnit = Value
         End Set
     End Property
