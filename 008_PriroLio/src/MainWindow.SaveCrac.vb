@@ -367,7 +367,7 @@ Partial Public Class MainWindow
                 crackObject(temp_enum).libsuptemp = CBool(reader.ReadLine())
                 crackObject(temp_enum).pCurve.libcool = CBool(reader.ReadLine())
                 crackObject(temp_enum).pCurve.libtempdrop = CBool(reader.ReadLine())
-                crackObject(temp_enum).pCurve.libtempdrop = CBool(reader.ReadLine())
+                crackObject(temp_enum).pCurve.libsuptemp = CBool(reader.ReadLine())
             End If
             ' The reader is closed only on this success path.
             reader.Close()
