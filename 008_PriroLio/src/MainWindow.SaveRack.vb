@@ -186,7 +186,7 @@ Partial Public Class MainWindow
             rdr.Close()
             mStream.Close()
             mStream.Dispose()
-
+            Return True
         Catch ex As Exception
             ' Fields read before the failure stay written to rackObject.
             MsgBox("Error is in SaveRack")
