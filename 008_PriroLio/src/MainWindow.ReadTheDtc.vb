@@ -431,7 +431,7 @@ Partial Public Class MainWindow
                 crackObject(i).libsuptemp = myfile.ReadLine()
                 crackObject(i).pCurve.libcool = myfile.ReadLine()
                 crackObject(i).pCurve.libtempdrop = myfile.ReadLine()
-                crackObject(i).pCurve.libtempdrop = myfile.ReadLine()
+                crackObject(i).pCurve.libsuptemp = myfile.ReadLine()
             End If
         Next
 
