@@ -49,24 +49,7 @@ namespace Welvoro.Comm.Graphics.Test
             m_app = ApplicationManager.Instance.CurrentApplication;
             m_context = m_app.Session.CurrentContext;
             m_app.InitializeMessageLibrary(m_context);
-            if (!m_app.Contains("GraphicsEngine"))
-            {
-                // The viewport reads its antialiasing and object-name preferences.
-                if (!m_app.Contains("Preferences"))
-                    m_app.Add(new PreferencesComm { Name = "Preferences", PreferencePath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "WelvoroCommGraphicsTest-Preferences.xml") });
-                GraphicsComm graphics = new GraphicsComm();
-                m_app.AddSystem(graphics);
-                graphics.InitializeSystem(m_context);
-                GuiSpecSystem views = new GuiSpecSystem { ManualSetup = true, Name = "Graphics" };
-                m_app.AddSystem(views);
-                views.Root.Add("Viewport", new GraphicsViewportViewSpec());
-                views.InitializeSystem(m_context);
-                // The editors open on geometry, which follow the moves made in the view.
-                GuiSpecSystem dialogs = new GuiSpecSystem { ManualSetup = true, Name = "Dialogs" };
-                m_app.AddSystem(dialogs);
-                dialogs.Root.Add("EditorDialogs", new NullProxyViewSpec());
-                dialogs.Root.Add("DirectEditDialogs", new NullProxyViewSpec());
-            }
+            AddGraphicsSystems(m_app, m_context);
             // A paste places its copies by the program's "Object Insert Position" preference,
             // which the program's start adds with the value Center.
             IPreferencesComm prefs = (IPreferencesComm)m_app["Preferences"];

@@ -68,24 +68,7 @@ namespace Welvoro.Comm.Graphics.Test
             IApplicationComm app = ApplicationManager.Instance.CurrentApplication;
             m_context = app.Session.CurrentContext;
             app.InitializeMessageLibrary(m_context);
-            if (!app.Contains("GraphicsEngine"))
-            {
-                // The viewport reads its antialiasing and object-name preferences.
-                if (!app.Contains("Preferences"))
-                    app.Add(new PreferencesComm { Name = "Preferences", PreferencePath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "WelvoroCommGraphicsTest-Preferences.xml") });
-                GraphicsComm graphics = new GraphicsComm();
-                app.AddSystem(graphics);
-                graphics.InitializeSystem(m_context);
-                GuiSpecSystem views = new GuiSpecSystem { ManualSetup = true, Name = "Graphics" };
-                app.AddSystem(views);
-                views.Root.Add("Viewport", new GraphicsViewportViewSpec());
-                views.InitializeSystem(m_context);
-                // The editors open on geometry, which follow the moves made in the view.
-                GuiSpecSystem dialogs = new GuiSpecSystem { ManualSetup = true, Name = "Dialogs" };
-                app.AddSystem(dialogs);
-                dialogs.Root.Add("EditorDialogs", new NullProxyViewSpec());
-                dialogs.Root.Add("DirectEditDialogs", new NullProxyViewSpec());
-            }
+            AddGraphicsSystems(app, m_context);
             m_graphics = (GraphicsComm)app["GraphicsEngine"];
             m_view = (GraphicsViewportViewSpec)((GuiSpecSystem)app["Graphics"]).Root["Viewport"];
             PackageComm package = new PackageComm();
@@ -100,6 +83,30 @@ namespace Welvoro.Comm.Graphics.Test
             m_context.CurrentRootDocument = m_doc;
             m_context.CurrentPackage = package;
             m_doc.InitializeDocument(m_context);
+        }
+
+        /// <summary>The application's GraphicsComm "GraphicsEngine", its "Graphics" views with the
+        /// viewport and its "Dialogs", added once as the program's start adds them.</summary>
+        internal static void AddGraphicsSystems(IApplicationComm app, ICommContext context)
+        {
+            if (!app.Contains("GraphicsEngine"))
+            {
+                // The viewport reads its antialiasing and object-name preferences.
+                if (!app.Contains("Preferences"))
+                    app.Add(new PreferencesComm { Name = "Preferences", PreferencePath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "WelvoroCommGraphicsTest-Preferences.xml") });
+                GraphicsComm graphics = new GraphicsComm();
+                app.AddSystem(graphics);
+                graphics.InitializeSystem(context);
+                GuiSpecSystem views = new GuiSpecSystem { ManualSetup = true, Name = "Graphics" };
+                app.AddSystem(views);
+                views.Root.Add("Viewport", new GraphicsViewportViewSpec());
+                views.InitializeSystem(context);
+                // The editors open on geometry, which follow the moves made in the view.
+                GuiSpecSystem dialogs = new GuiSpecSystem { ManualSetup = true, Name = "Dialogs" };
+                app.AddSystem(dialogs);
+                dialogs.Root.Add("EditorDialogs", new NullProxyViewSpec());
+                dialogs.Root.Add("DirectEditDialogs", new NullProxyViewSpec());
+            }
         }
 
         internal static void SetBox(IGeometryComm geom, double sx, double sy, double sz, double x, double y, double z)
