@@ -69,17 +69,7 @@ namespace Welvoro.Comm.Graphics.Test
 
         private RoomDocument NewDocument()
         {
-            RoomDocument doc = new RoomDocument();
-            m_package.AddDocument(doc);
-            doc.Add(new GeometryGroupContainer { Name = "Geometry Group Container" });
-            doc.Room = new GeometryBrickComm { Name = "Room" };
-            doc.Add(doc.Room);
-            SetBox(doc.Room, 20, 4, 20, 0, 2, 0);
-            m_context.CurrentDocument = doc;
-            m_context.CurrentRootDocument = doc;
-            m_context.CurrentPackage = m_package;
-            doc.InitializeDocument(m_context);
-            return doc;
+            return GeometryDocumentTest.NewDocument(m_package, m_context);
         }
 
         /// <summary>The 3D view in the viewport's panel.</summary>

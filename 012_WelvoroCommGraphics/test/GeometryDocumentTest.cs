@@ -73,16 +73,7 @@ namespace Welvoro.Comm.Graphics.Test
             m_view = (GraphicsViewportViewSpec)((GuiSpecSystem)app["Graphics"]).Root["Viewport"];
             PackageComm package = new PackageComm();
             app.AddPackage(package);
-            m_doc = new RoomDocument();
-            package.AddDocument(m_doc);
-            m_doc.Add(new GeometryGroupContainer { Name = "Geometry Group Container" });
-            m_doc.Room = new GeometryBrickComm { Name = "Room" };
-            m_doc.Add(m_doc.Room);
-            SetBox(m_doc.Room, 20, 4, 20, 0, 2, 0);
-            m_context.CurrentDocument = m_doc;
-            m_context.CurrentRootDocument = m_doc;
-            m_context.CurrentPackage = package;
-            m_doc.InitializeDocument(m_context);
+            m_doc = NewDocument(package, m_context);
         }
 
         /// <summary>The application's GraphicsComm "GraphicsEngine", its "Graphics" views with the
@@ -107,6 +98,23 @@ namespace Welvoro.Comm.Graphics.Test
                 dialogs.Root.Add("EditorDialogs", new NullProxyViewSpec());
                 dialogs.Root.Add("DirectEditDialogs", new NullProxyViewSpec());
             }
+        }
+
+        /// <summary>A new room document of 20 x 4 x 20 in the package, made the current one and
+        /// initialized.</summary>
+        internal static RoomDocument NewDocument(PackageComm package, ICommContext context)
+        {
+            RoomDocument doc = new RoomDocument();
+            package.AddDocument(doc);
+            doc.Add(new GeometryGroupContainer { Name = "Geometry Group Container" });
+            doc.Room = new GeometryBrickComm { Name = "Room" };
+            doc.Add(doc.Room);
+            SetBox(doc.Room, 20, 4, 20, 0, 2, 0);
+            context.CurrentDocument = doc;
+            context.CurrentRootDocument = doc;
+            context.CurrentPackage = package;
+            doc.InitializeDocument(context);
+            return doc;
         }
 
         internal static void SetBox(IGeometryComm geom, double sx, double sy, double sz, double x, double y, double z)
